@@ -1,0 +1,7 @@
+''' <summary>
+''' Base form must match the designer half; the grid and buttons are declared there.
+''' </summary>
+Friend Class FormEAC_EAMTestSchedulesStatus
+    Inherits belmemex.util.BelmemexForm
+
+End Class

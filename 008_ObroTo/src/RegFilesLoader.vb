@@ -1,0 +1,4 @@
+Imports KeyCommon
+Public Class RegFilesLoader
+  
+End Class

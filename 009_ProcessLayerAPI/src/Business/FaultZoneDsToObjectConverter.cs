@@ -1,0 +1,11 @@
+using ProcessLayerAPI.Models;
+using System.Runtime.Remoting.Proxies;
+using System.Web;
+using System.Xml.Serialization;
+
+namespace ProcessLayerAPI.Business
+{
+    public class FaultZoneDsToObjectConverter
+    {
+    }
+}

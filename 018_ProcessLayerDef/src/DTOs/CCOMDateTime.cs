@@ -1,0 +1,7 @@
+namespace ProcessLayerDef.DTOs
+{
+    public class CCOMDateTime
+    {
+        public string dateTime = "";
+    }
+}

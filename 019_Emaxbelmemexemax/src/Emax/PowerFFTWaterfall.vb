@@ -1,0 +1,8 @@
+Imports Emax.belmemex.emax
+Namespace Global.Emax
+''' <summary>
+''' Form through its designer-generated partial declaration; no controls declared.
+''' </summary>
+Friend Class PowerFFTWaterfall
+End Class
+End Namespace

@@ -1,0 +1,55 @@
+Imports Emax.belmemex.emax
+Namespace Global.Emax
+Public Enum LCStatus
+    DataValid = 0
+    NotApplicable = 1
+    NotCalculated = 2
+    NotTested = 3
+    ToBeDetermined = 4
+    Tripped = 5
+
+End Enum
+
+Module modCalc
+
+    ''' <summary>
+    ''' The ByRef Double parameters take the first element of an array, so the native code reads the
+    ''' following values from memory. Count and cnt must not exceed the number of elements there.
+    ''' </summary>
+    Public Declare Function MeasureFreq Lib "emaxmfc.dll" (ByRef arr As Double, ByRef arr2 As Double, ByVal Count As Integer, ByVal freqHz As Double) As Integer
+
+    Public Declare Function RemoveDC Lib "emaxmfc.dll" (ByRef arr As Double, ByVal cnt As Integer) As Double
+
+    Public Declare Function CalculateRMS Lib "emaxmfc.dll" (ByRef arr As Double, ByVal cnt As Integer) As Double
+
+    Public Declare Function MeasurePhase Lib "emaxmfc.dll" (ByRef arr As Double, ByRef arr2 As Double, ByVal freqHz As Double) As Double
+
+    Public Declare Function CalculateFFT Lib "emaxmfc.dll" (ByRef arr As Double, ByVal cnt As Integer, ByVal Windowf As Short) As Double
+
+    ''' <summary>
+    ''' A Declare returning Boolean is marshalled as a 4-byte Win32 BOOL, so any nonzero native
+    ''' result reads as True.
+    ''' </summary>
+    Public Declare Function CalcPowerItems Lib "emaxmfc.dll" (ByRef arr As Double, _
+                                   ByRef arr2 As Double, _
+                                   ByVal ChartType As Integer, _
+                                   ByVal PhaseSeq As Short, _
+                                   ByVal PhaseConfig As Short, _
+                                   ByVal missingCurrent As Integer, _
+                                   ByVal NumSamples As Integer, _
+                                   ByVal SampFreq As Single, _
+                                   ByVal Windowf As Short, _
+                                   ByVal PowerType As Short, _
+                                   ByVal TechType As Short _
+                                    ) As Boolean
+
+    Public Declare Function CalcCurrentTD Lib "emaxmfc.dll" (ByRef arr As Double, ByRef arr2 As Double, ByVal NumSamples As Integer, ByVal PowerType As Short) As Double
+
+    Public Declare Function CalcCurrentFFT Lib "emaxmfc.dll" (ByRef arr As Double, ByRef arr2 As Double, ByVal NumSamples As Integer, ByVal windowFunction As Short, ByVal samplingFreq As Single, ByVal PowerType As Short) As Boolean
+End Module
+End Namespace
+
+Public Enum AmplitudeType
+    Line = 0
+    DB = 1
+End Enum

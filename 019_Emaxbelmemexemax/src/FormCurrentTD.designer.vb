@@ -1,0 +1,427 @@
+Partial Class FormCurrentTD
+    Inherits ClsFormControlUtil
+
+    Friend WithEvents ChartLegend As C1.Win.C1Chart.C1Chart
+    Friend WithEvents PanelChartLegend As System.Windows.Forms.Panel
+    Friend WithEvents PanelChart As System.Windows.Forms.Panel
+    Friend WithEvents PanelChartTools As System.Windows.Forms.Panel
+    Friend WithEvents PanelGridRMS As System.Windows.Forms.Panel
+    Friend WithEvents PanelNP As System.Windows.Forms.Panel
+
+    Public WithEvents PanelTop As System.Windows.Forms.Panel
+    Public WithEvents PanelRight As System.Windows.Forms.Panel
+    Public WithEvents PanelBottom As System.Windows.Forms.Panel
+
+    Friend WithEvents gridRMS As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents gridRMS_Sheet1 As FarPoint.Win.Spread.SheetView
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents cboScale As System.Windows.Forms.ComboBox
+    Friend WithEvents chart As C1.Win.C1Chart.C1Chart
+    Friend WithEvents grpShowLines As System.Windows.Forms.GroupBox
+    Friend WithEvents chkI3 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkI2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chkI1 As System.Windows.Forms.CheckBox
+    Friend WithEvents ScrollHChart As System.Windows.Forms.HScrollBar
+    Friend WithEvents lblValProbeSetting As System.Windows.Forms.Label
+    Friend WithEvents lblProbeSetting As System.Windows.Forms.Label
+    Public WithEvents lblValCond As System.Windows.Forms.Label
+    Public WithEvents lblCond As System.Windows.Forms.Label
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If components IsNot Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormCurrentTD))
+        Dim TextCellType1 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType2 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType3 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType4 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType5 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType6 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType7 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType8 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType9 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType10 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType11 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType12 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType13 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Me.PanelRight = New System.Windows.Forms.Panel()
+        Me.PanelNP = New System.Windows.Forms.Panel()
+        Me.PanelChartLegend = New System.Windows.Forms.Panel()
+        Me.ChartLegend = New C1.Win.C1Chart.C1Chart()
+        Me.chart = New C1.Win.C1Chart.C1Chart()
+        Me.PanelTop = New System.Windows.Forms.Panel()
+        Me.lblValProbeSetting = New System.Windows.Forms.Label()
+        Me.lblProbeSetting = New System.Windows.Forms.Label()
+        Me.lblValCond = New System.Windows.Forms.Label()
+        Me.lblCond = New System.Windows.Forms.Label()
+        Me.PanelBottom = New System.Windows.Forms.Panel()
+        Me.grpShowLines = New System.Windows.Forms.GroupBox()
+        Me.chkI3 = New System.Windows.Forms.CheckBox()
+        Me.chkI2 = New System.Windows.Forms.CheckBox()
+        Me.chkI1 = New System.Windows.Forms.CheckBox()
+        Me.PanelGridRMS = New System.Windows.Forms.Panel()
+        Me.gridRMS = New FarPoint.Win.Spread.FpSpread()
+        Me.gridRMS_Sheet1 = New FarPoint.Win.Spread.SheetView()
+        Me.PanelChart = New System.Windows.Forms.Panel()
+        Me.PanelChartTools = New System.Windows.Forms.Panel()
+        Me.ScrollHChart = New System.Windows.Forms.HScrollBar()
+        Me.cboScale = New System.Windows.Forms.ComboBox()
+        Me.PanelRight.SuspendLayout()
+        Me.PanelChartLegend.SuspendLayout()
+        CType(Me.ChartLegend, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.chart, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelTop.SuspendLayout()
+        Me.PanelBottom.SuspendLayout()
+        Me.grpShowLines.SuspendLayout()
+        Me.PanelGridRMS.SuspendLayout()
+        CType(Me.gridRMS, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.gridRMS_Sheet1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelChart.SuspendLayout()
+        Me.PanelChartTools.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PanelRight
+        '
+        Me.PanelRight.BackColor = System.Drawing.Color.White
+        Me.PanelRight.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelRight.Controls.Add(Me.PanelNP)
+        Me.PanelRight.Controls.Add(Me.PanelChartLegend)
+        resources.ApplyResources(Me.PanelRight, "PanelRight")
+        Me.PanelRight.Name = "PanelRight"
+        '
+        'PanelNP
+        '
+        resources.ApplyResources(Me.PanelNP, "PanelNP")
+        Me.PanelNP.Name = "PanelNP"
+        '
+        'PanelChartLegend
+        '
+        Me.PanelChartLegend.Controls.Add(Me.ChartLegend)
+        resources.ApplyResources(Me.PanelChartLegend, "PanelChartLegend")
+        Me.PanelChartLegend.Name = "PanelChartLegend"
+        '
+        'ChartLegend
+        '
+        Me.ChartLegend.BackColor = System.Drawing.Color.White
+        resources.ApplyResources(Me.ChartLegend, "ChartLegend")
+        Me.ChartLegend.Name = "ChartLegend"
+        Me.ChartLegend.PropBag = resources.GetString("ChartLegend.PropBag")
+        '
+        'chart
+        '
+        resources.ApplyResources(Me.chart, "chart")
+        Me.chart.Name = "chart"
+        Me.chart.PropBag = resources.GetString("chart.PropBag")
+        '
+        'PanelTop
+        '
+        Me.PanelTop.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelTop.Controls.Add(Me.lblValProbeSetting)
+        Me.PanelTop.Controls.Add(Me.lblProbeSetting)
+        Me.PanelTop.Controls.Add(Me.lblValCond)
+        Me.PanelTop.Controls.Add(Me.lblCond)
+        resources.ApplyResources(Me.PanelTop, "PanelTop")
+        Me.PanelTop.Name = "PanelTop"
+        '
+        'lblValProbeSetting
+        '
+        Me.lblValProbeSetting.BackColor = System.Drawing.SystemColors.Control
+        Me.lblValProbeSetting.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        resources.ApplyResources(Me.lblValProbeSetting, "lblValProbeSetting")
+        Me.lblValProbeSetting.Name = "lblValProbeSetting"
+        '
+        'lblProbeSetting
+        '
+        resources.ApplyResources(Me.lblProbeSetting, "lblProbeSetting")
+        Me.lblProbeSetting.Name = "lblProbeSetting"
+        '
+        'lblValCond
+        '
+        Me.lblValCond.BackColor = System.Drawing.SystemColors.Control
+        Me.lblValCond.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        resources.ApplyResources(Me.lblValCond, "lblValCond")
+        Me.lblValCond.Name = "lblValCond"
+        '
+        'lblCond
+        '
+        resources.ApplyResources(Me.lblCond, "lblCond")
+        Me.lblCond.Name = "lblCond"
+        '
+        'PanelBottom
+        '
+        Me.PanelBottom.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelBottom.Controls.Add(Me.grpShowLines)
+        Me.PanelBottom.Controls.Add(Me.PanelGridRMS)
+        resources.ApplyResources(Me.PanelBottom, "PanelBottom")
+        Me.PanelBottom.Name = "PanelBottom"
+        '
+        'grpShowLines
+        '
+        Me.grpShowLines.Controls.Add(Me.chkI3)
+        Me.grpShowLines.Controls.Add(Me.chkI2)
+        Me.grpShowLines.Controls.Add(Me.chkI1)
+        resources.ApplyResources(Me.grpShowLines, "grpShowLines")
+        Me.grpShowLines.Name = "grpShowLines"
+        Me.grpShowLines.TabStop = False
+        '
+        'chkI3
+        '
+        resources.ApplyResources(Me.chkI3, "chkI3")
+        Me.chkI3.Name = "chkI3"
+        '
+        'chkI2
+        '
+        resources.ApplyResources(Me.chkI2, "chkI2")
+        Me.chkI2.Name = "chkI2"
+        '
+        'chkI1
+        '
+        resources.ApplyResources(Me.chkI1, "chkI1")
+        Me.chkI1.Name = "chkI1"
+        '
+        'PanelGridRMS
+        '
+        Me.PanelGridRMS.Controls.Add(Me.gridRMS)
+        resources.ApplyResources(Me.PanelGridRMS, "PanelGridRMS")
+        Me.PanelGridRMS.Name = "PanelGridRMS"
+        '
+        'gridRMS
+        '
+        resources.ApplyResources(Me.gridRMS, "gridRMS")
+        Me.gridRMS.HorizontalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
+        Me.gridRMS.Name = "gridRMS"
+        Me.gridRMS.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Sheet
+        Me.gridRMS.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.gridRMS_Sheet1})
+        Me.gridRMS.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
+        '
+        'gridRMS_Sheet1
+        '
+        Me.gridRMS_Sheet1.Reset()
+        Me.gridRMS_Sheet1.SheetName = "Sheet1"
+        Me.gridRMS_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+        Me.gridRMS_Sheet1.ColumnCount = 2
+        Me.gridRMS_Sheet1.RowCount = 6
+        Me.gridRMS_Sheet1.ActiveSkin = New FarPoint.Win.Spread.SheetSkin("CleanSkin2", System.Drawing.SystemColors.ControlLight, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.LightGray, FarPoint.Win.Spread.GridLines.Both, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, False, False, False, False, False, False, False, False, CType(Nothing, String), CType(Nothing, String), CType(Nothing, String), CType(Nothing, String), CType(Nothing, String))
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType1.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).CellType = TextCellType1
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType2.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).CellType = TextCellType2
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).Value = "Total RMS"
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType3.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).CellType = TextCellType3
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).Value = "I1"
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType4.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).CellType = TextCellType4
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(2, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType5.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(2, 0).CellType = TextCellType5
+        Me.gridRMS_Sheet1.Cells.Get(2, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(2, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(2, 0).Value = "I2"
+        Me.gridRMS_Sheet1.Cells.Get(2, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType6.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).CellType = TextCellType6
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(2, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType7.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).CellType = TextCellType7
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).Value = "I3"
+        Me.gridRMS_Sheet1.Cells.Get(3, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType8.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).CellType = TextCellType8
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(3, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType9.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).CellType = TextCellType9
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).Value = "Average"
+        Me.gridRMS_Sheet1.Cells.Get(4, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(4, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType10.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(4, 1).CellType = TextCellType10
+        Me.gridRMS_Sheet1.Cells.Get(4, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.Cells.Get(4, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(4, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType11.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).CellType = TextCellType11
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).Value = "Imbalance (%)"
+        Me.gridRMS_Sheet1.Cells.Get(5, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(5, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType12.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(5, 1).CellType = TextCellType12
+        Me.gridRMS_Sheet1.Cells.Get(5, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.Cells.Get(5, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(5, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.ColumnFooter.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.ColumnFooter.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.ColumnFooter.Columns.Default.Width = 90.0!
+        Me.gridRMS_Sheet1.ColumnFooter.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.ColumnFooter.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.ColumnFooterSheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.ColumnHeader.Cells.Get(0, 1).Value = "Total RMS"
+        Me.gridRMS_Sheet1.ColumnHeader.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.ColumnHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.ColumnHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.gridRMS_Sheet1.ColumnHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.Columns.Default.Width = 90.0!
+        Me.gridRMS_Sheet1.Columns.Get(0).Locked = True
+        Me.gridRMS_Sheet1.Columns.Get(0).Width = 100.0!
+        Me.gridRMS_Sheet1.Columns.Get(1).Font = New System.Drawing.Font("Arial Narrow", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Columns.Get(1).Label = "Total RMS"
+        Me.gridRMS_Sheet1.Columns.Get(1).Locked = True
+        Me.gridRMS_Sheet1.Columns.Get(1).Width = 100.0!
+        TextCellType13.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.DefaultStyle.CellType = TextCellType13
+        Me.gridRMS_Sheet1.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.DefaultStyle.HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.DefaultStyle.Locked = True
+        Me.gridRMS_Sheet1.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.DefaultStyle.Parent = "DataAreaDefault"
+        Me.gridRMS_Sheet1.DefaultStyle.Renderer = TextCellType13
+        Me.gridRMS_Sheet1.DefaultStyle.VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.BackColor = System.Drawing.Color.FromArgb(211, 220, 233)
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.Parent = "FilterBarEnhanced"
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.BackColor = System.Drawing.Color.FromArgb(228, 236, 247)
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.Parent = "RowHeaderEnhanced"
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.OperationMode = FarPoint.Win.Spread.OperationMode.ReadOnly
+        Me.gridRMS_Sheet1.RestrictColumns = True
+        Me.gridRMS_Sheet1.RowHeader.Cells.Get(1, 0).Value = "I1"
+        Me.gridRMS_Sheet1.RowHeader.Cells.Get(2, 0).Value = "I2"
+        Me.gridRMS_Sheet1.RowHeader.Cells.Get(3, 0).Value = "I3"
+        Me.gridRMS_Sheet1.RowHeader.Cells.Get(4, 0).Value = "Average"
+        Me.gridRMS_Sheet1.RowHeader.Cells.Get(5, 0).Value = "Imbalance (%)"
+        Me.gridRMS_Sheet1.RowHeader.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.RowHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.RowHeader.Columns.Get(0).Width = 93.0!
+        Me.gridRMS_Sheet1.RowHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.RowHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.gridRMS_Sheet1.RowHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.RowHeader.Visible = False
+        Me.gridRMS_Sheet1.Rows.Get(0).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(1).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(1).Label = "I1"
+        Me.gridRMS_Sheet1.Rows.Get(2).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(2).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(2).Label = "I2"
+        Me.gridRMS_Sheet1.Rows.Get(3).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(3).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(3).Label = "I3"
+        Me.gridRMS_Sheet1.Rows.Get(3).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(4).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(4).Label = "Average"
+        Me.gridRMS_Sheet1.Rows.Get(5).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(5).Label = "Imbalance (%)"
+        Me.gridRMS_Sheet1.Rows.Get(5).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.SheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        '
+        'PanelChart
+        '
+        Me.PanelChart.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelChart.Controls.Add(Me.chart)
+        Me.PanelChart.Controls.Add(Me.PanelChartTools)
+        resources.ApplyResources(Me.PanelChart, "PanelChart")
+        Me.PanelChart.Name = "PanelChart"
+        '
+        'PanelChartTools
+        '
+        Me.PanelChartTools.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelChartTools.Controls.Add(Me.ScrollHChart)
+        Me.PanelChartTools.Controls.Add(Me.cboScale)
+        resources.ApplyResources(Me.PanelChartTools, "PanelChartTools")
+        Me.PanelChartTools.Name = "PanelChartTools"
+        '
+        'ScrollHChart
+        '
+        resources.ApplyResources(Me.ScrollHChart, "ScrollHChart")
+        Me.ScrollHChart.Name = "ScrollHChart"
+        '
+        'cboScale
+        '
+        resources.ApplyResources(Me.cboScale, "cboScale")
+        Me.cboScale.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboScale.Name = "cboScale"
+        '
+        'FormCurrentTD
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.Controls.Add(Me.PanelChart)
+        Me.Controls.Add(Me.PanelBottom)
+        Me.Controls.Add(Me.PanelTop)
+        Me.Controls.Add(Me.PanelRight)
+        Me.Name = "FormCurrentTD"
+        Me.PanelRight.ResumeLayout(False)
+        Me.PanelChartLegend.ResumeLayout(False)
+        CType(Me.ChartLegend, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.chart, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelTop.ResumeLayout(False)
+        Me.PanelBottom.ResumeLayout(False)
+        Me.grpShowLines.ResumeLayout(False)
+        Me.PanelGridRMS.ResumeLayout(False)
+        CType(Me.gridRMS, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.gridRMS_Sheet1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelChart.ResumeLayout(False)
+        Me.PanelChartTools.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+End Class

@@ -1,0 +1,320 @@
+Partial Class FormDCCurrentTD
+    Inherits ClsFormControlUtil
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If (Not (components) Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormDCCurrentTD))
+        Dim TextCellType1 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType2 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType3 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType4 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType5 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Me.PanelRight = New System.Windows.Forms.Panel()
+        Me.PanelNP = New System.Windows.Forms.Panel()
+        Me.PanelChartLegend = New System.Windows.Forms.Panel()
+        Me.ChartLegend = New C1.Win.C1Chart.C1Chart()
+        Me.chart = New C1.Win.C1Chart.C1Chart()
+        Me.PanelTop = New System.Windows.Forms.Panel()
+        Me.ConditionCodeControl1 = New healthLevelControl()
+        Me.lblValProbeSetting = New System.Windows.Forms.Label()
+        Me.lblProbeSetting = New System.Windows.Forms.Label()
+        Me.PanelBottom = New System.Windows.Forms.Panel()
+        Me.grpShowLines = New System.Windows.Forms.GroupBox()
+        Me.chkI1 = New System.Windows.Forms.CheckBox()
+        Me.PanelGridRMS = New System.Windows.Forms.Panel()
+        Me.gridRMS = New FarPoint.Win.Spread.FpSpread()
+        Me.gridRMS_Sheet1 = New FarPoint.Win.Spread.SheetView()
+        Me.PanelChart = New System.Windows.Forms.Panel()
+        Me.PanelChartTools = New System.Windows.Forms.Panel()
+        Me.ScrollHChart = New System.Windows.Forms.HScrollBar()
+        Me.cboScale = New System.Windows.Forms.ComboBox()
+        Me.PanelRight.SuspendLayout()
+        Me.PanelChartLegend.SuspendLayout()
+        CType(Me.ChartLegend, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.chart, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelTop.SuspendLayout()
+        Me.PanelBottom.SuspendLayout()
+        Me.grpShowLines.SuspendLayout()
+        Me.PanelGridRMS.SuspendLayout()
+        CType(Me.gridRMS, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.gridRMS_Sheet1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelChart.SuspendLayout()
+        Me.PanelChartTools.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PanelRight
+        '
+        Me.PanelRight.BackColor = System.Drawing.Color.White
+        Me.PanelRight.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelRight.Controls.Add(Me.PanelNP)
+        Me.PanelRight.Controls.Add(Me.PanelChartLegend)
+        resources.ApplyResources(Me.PanelRight, "PanelRight")
+        Me.PanelRight.Name = "PanelRight"
+        '
+        'PanelNP
+        '
+        resources.ApplyResources(Me.PanelNP, "PanelNP")
+        Me.PanelNP.Name = "PanelNP"
+        '
+        'PanelChartLegend
+        '
+        Me.PanelChartLegend.Controls.Add(Me.ChartLegend)
+        resources.ApplyResources(Me.PanelChartLegend, "PanelChartLegend")
+        Me.PanelChartLegend.Name = "PanelChartLegend"
+        '
+        'ChartLegend
+        '
+        Me.ChartLegend.BackColor = System.Drawing.Color.White
+        resources.ApplyResources(Me.ChartLegend, "ChartLegend")
+        Me.ChartLegend.Name = "ChartLegend"
+        Me.ChartLegend.PropBag = resources.GetString("ChartLegend.PropBag")
+        '
+        'chart
+        '
+        resources.ApplyResources(Me.chart, "chart")
+        Me.chart.Name = "chart"
+        Me.chart.PropBag = resources.GetString("chart.PropBag")
+        '
+        'PanelTop
+        '
+        Me.PanelTop.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelTop.Controls.Add(Me.ConditionCodeControl1)
+        Me.PanelTop.Controls.Add(Me.lblValProbeSetting)
+        Me.PanelTop.Controls.Add(Me.lblProbeSetting)
+        resources.ApplyResources(Me.PanelTop, "PanelTop")
+        Me.PanelTop.Name = "PanelTop"
+        '
+        'ConditionCodeControl1
+        '
+        resources.ApplyResources(Me.ConditionCodeControl1, "ConditionCodeControl1")
+        Me.ConditionCodeControl1.AssetDS = Nothing
+        Me.ConditionCodeControl1.HealthColor = System.Drawing.Color.Empty
+        Me.ConditionCodeControl1.HealthLevelID = 0
+        Me.ConditionCodeControl1.HealthName = Nothing
+        Me.ConditionCodeControl1.Name = "ConditionCodeControl1"
+        Me.ConditionCodeControl1.References = Nothing
+        Me.ConditionCodeControl1.SelectedAsset = Nothing
+        '
+        'lblValProbeSetting
+        '
+        Me.lblValProbeSetting.BackColor = System.Drawing.SystemColors.Control
+        Me.lblValProbeSetting.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        resources.ApplyResources(Me.lblValProbeSetting, "lblValProbeSetting")
+        Me.lblValProbeSetting.Name = "lblValProbeSetting"
+        '
+        'lblProbeSetting
+        '
+        resources.ApplyResources(Me.lblProbeSetting, "lblProbeSetting")
+        Me.lblProbeSetting.Name = "lblProbeSetting"
+        '
+        'PanelBottom
+        '
+        Me.PanelBottom.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelBottom.Controls.Add(Me.grpShowLines)
+        Me.PanelBottom.Controls.Add(Me.PanelGridRMS)
+        resources.ApplyResources(Me.PanelBottom, "PanelBottom")
+        Me.PanelBottom.Name = "PanelBottom"
+        '
+        'grpShowLines
+        '
+        Me.grpShowLines.Controls.Add(Me.chkI1)
+        resources.ApplyResources(Me.grpShowLines, "grpShowLines")
+        Me.grpShowLines.Name = "grpShowLines"
+        Me.grpShowLines.TabStop = False
+        '
+        'chkI1
+        '
+        resources.ApplyResources(Me.chkI1, "chkI1")
+        Me.chkI1.Name = "chkI1"
+        '
+        'PanelGridRMS
+        '
+        Me.PanelGridRMS.Controls.Add(Me.gridRMS)
+        resources.ApplyResources(Me.PanelGridRMS, "PanelGridRMS")
+        Me.PanelGridRMS.Name = "PanelGridRMS"
+        '
+        'gridRMS
+        '
+        resources.ApplyResources(Me.gridRMS, "gridRMS")
+        Me.gridRMS.HorizontalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
+        Me.gridRMS.Name = "gridRMS"
+        Me.gridRMS.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Sheet
+        Me.gridRMS.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.gridRMS_Sheet1})
+        Me.gridRMS.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
+        '
+        'gridRMS_Sheet1
+        '
+        Me.gridRMS_Sheet1.Reset()
+        Me.gridRMS_Sheet1.SheetName = "Sheet1"
+        Me.gridRMS_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+        Me.gridRMS_Sheet1.ColumnCount = 2
+        Me.gridRMS_Sheet1.RowCount = 2
+        Me.gridRMS_Sheet1.ActiveSkin = New FarPoint.Win.Spread.SheetSkin("CleanSkin2", System.Drawing.Color.White, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.LightGray, FarPoint.Win.Spread.GridLines.Both, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, False, False, False, False, False, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing)
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType1.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).CellType = TextCellType1
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(0, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType2.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).CellType = TextCellType2
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).Value = "Total RMS"
+        Me.gridRMS_Sheet1.Cells.Get(0, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType3.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).CellType = TextCellType3
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).Value = "I1"
+        Me.gridRMS_Sheet1.Cells.Get(1, 0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).BackColor = System.Drawing.SystemColors.Menu
+        TextCellType4.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).CellType = TextCellType4
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).ForeColor = System.Drawing.SystemColors.WindowText
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).Locked = False
+        Me.gridRMS_Sheet1.Cells.Get(1, 1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.ColumnFooter.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.ColumnFooter.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.ColumnFooter.Columns.Default.Width = 90.0!
+        Me.gridRMS_Sheet1.ColumnFooter.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.ColumnFooter.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.ColumnFooterSheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.ColumnHeader.Cells.Get(0, 1).Value = "Total RMS"
+        Me.gridRMS_Sheet1.ColumnHeader.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.ColumnHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.ColumnHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.gridRMS_Sheet1.ColumnHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.Columns.Default.Width = 90.0!
+        Me.gridRMS_Sheet1.Columns.Get(0).Locked = True
+        Me.gridRMS_Sheet1.Columns.Get(0).Width = 100.0!
+        Me.gridRMS_Sheet1.Columns.Get(1).Font = New System.Drawing.Font("Arial Narrow", 8.25!, System.Drawing.FontStyle.Bold)
+        Me.gridRMS_Sheet1.Columns.Get(1).Label = "Total RMS"
+        Me.gridRMS_Sheet1.Columns.Get(1).Locked = True
+        Me.gridRMS_Sheet1.Columns.Get(1).Width = 100.0!
+        TextCellType5.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.AllArrows
+        Me.gridRMS_Sheet1.DefaultStyle.CellType = TextCellType5
+        Me.gridRMS_Sheet1.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridRMS_Sheet1.DefaultStyle.HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.DefaultStyle.Locked = True
+        Me.gridRMS_Sheet1.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.DefaultStyle.Parent = "DataAreaDefault"
+        Me.gridRMS_Sheet1.DefaultStyle.Renderer = TextCellType5
+        Me.gridRMS_Sheet1.DefaultStyle.VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.BackColor = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(233, Byte), Integer))
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.Parent = "FilterBarEnhanced"
+        Me.gridRMS_Sheet1.FilterBar.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(236, Byte), Integer), CType(CType(247, Byte), Integer))
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.Parent = "RowHeaderEnhanced"
+        Me.gridRMS_Sheet1.FilterBarHeaderStyle.VisualStyles = FarPoint.Win.VisualStyles.Auto
+        Me.gridRMS_Sheet1.OperationMode = FarPoint.Win.Spread.OperationMode.ReadOnly
+        Me.gridRMS_Sheet1.RestrictColumns = True
+        Me.gridRMS_Sheet1.RowHeader.Cells.Get(1, 0).Value = "I1"
+        Me.gridRMS_Sheet1.RowHeader.Columns.Default.Resizable = False
+        Me.gridRMS_Sheet1.RowHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.RowHeader.Columns.Get(0).Width = 93.0!
+        Me.gridRMS_Sheet1.RowHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.gridRMS_Sheet1.RowHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.gridRMS_Sheet1.RowHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.gridRMS_Sheet1.RowHeader.Visible = False
+        Me.gridRMS_Sheet1.Rows.Get(0).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(1).Height = 16.0!
+        Me.gridRMS_Sheet1.Rows.Get(1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.gridRMS_Sheet1.Rows.Get(1).Label = "I1"
+        Me.gridRMS_Sheet1.SheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        '
+        'PanelChart
+        '
+        Me.PanelChart.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelChart.Controls.Add(Me.chart)
+        Me.PanelChart.Controls.Add(Me.PanelChartTools)
+        resources.ApplyResources(Me.PanelChart, "PanelChart")
+        Me.PanelChart.Name = "PanelChart"
+        '
+        'PanelChartTools
+        '
+        Me.PanelChartTools.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelChartTools.Controls.Add(Me.ScrollHChart)
+        Me.PanelChartTools.Controls.Add(Me.cboScale)
+        resources.ApplyResources(Me.PanelChartTools, "PanelChartTools")
+        Me.PanelChartTools.Name = "PanelChartTools"
+        '
+        'ScrollHChart
+        '
+        resources.ApplyResources(Me.ScrollHChart, "ScrollHChart")
+        Me.ScrollHChart.Name = "ScrollHChart"
+        '
+        'cboScale
+        '
+        resources.ApplyResources(Me.cboScale, "cboScale")
+        Me.cboScale.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboScale.Name = "cboScale"
+        '
+        'FormDCCurrentTD
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.Controls.Add(Me.PanelChart)
+        Me.Controls.Add(Me.PanelBottom)
+        Me.Controls.Add(Me.PanelTop)
+        Me.Controls.Add(Me.PanelRight)
+        Me.Name = "FormDCCurrentTD"
+        Me.PanelRight.ResumeLayout(False)
+        Me.PanelChartLegend.ResumeLayout(False)
+        CType(Me.ChartLegend, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.chart, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelTop.ResumeLayout(False)
+        Me.PanelBottom.ResumeLayout(False)
+        Me.grpShowLines.ResumeLayout(False)
+        Me.PanelGridRMS.ResumeLayout(False)
+        CType(Me.gridRMS, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.gridRMS_Sheet1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelChart.ResumeLayout(False)
+        Me.PanelChartTools.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+    Public WithEvents PanelTop As Panel
+    Public WithEvents PanelRight As Panel
+    Public WithEvents PanelBottom As Panel
+    Friend WithEvents gridRMS As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents gridRMS_Sheet1 As FarPoint.Win.Spread.SheetView
+    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents cboScale As ComboBox
+    Friend WithEvents chart As C1.Win.C1Chart.C1Chart
+    Friend WithEvents grpShowLines As GroupBox
+    Friend WithEvents chkI1 As CheckBox
+    Friend WithEvents ScrollHChart As HScrollBar
+    Friend WithEvents ChartLegend As C1.Win.C1Chart.C1Chart
+    Friend WithEvents PanelChartLegend As Panel
+    Friend WithEvents PanelChart As Panel
+    Friend WithEvents PanelChartTools As Panel
+    Friend WithEvents PanelGridRMS As Panel
+    Friend WithEvents PanelNP As Panel
+    Friend WithEvents lblValProbeSetting As Label
+    Friend WithEvents lblProbeSetting As Label
+End Class

@@ -1,0 +1,244 @@
+Partial Public Class FormInstantPower
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Public WithEvents PanelTop As System.Windows.Forms.Panel
+    Public WithEvents PanelRight As System.Windows.Forms.Panel
+    Public WithEvents PanelBottom As System.Windows.Forms.Panel
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents PanelChartlegend As System.Windows.Forms.Panel
+    Friend WithEvents PanelNP As System.Windows.Forms.Panel
+    Friend WithEvents ChartLegend As C1.Win.C1Chart.C1Chart
+    Friend WithEvents PanelChart As System.Windows.Forms.Panel
+    Friend WithEvents chart As C1.Win.C1Chart.C1Chart
+    Friend WithEvents PanelSelectLine As System.Windows.Forms.Panel
+    Friend WithEvents fraPhase1 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelScroll As System.Windows.Forms.Panel
+    Friend WithEvents ScrollHChart As System.Windows.Forms.HScrollBar
+    Friend WithEvents cboScale As System.Windows.Forms.ComboBox
+    Friend WithEvents chk2 As System.Windows.Forms.CheckBox
+    Friend WithEvents chk1 As System.Windows.Forms.CheckBox
+    Friend WithEvents chk3 As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdPhaseOn As System.Windows.Forms.Button
+    Friend WithEvents cmdPhaseOff As System.Windows.Forms.Button
+    Friend WithEvents lblValProbeSetting As System.Windows.Forms.Label
+    Friend WithEvents lblProbeSetting As System.Windows.Forms.Label
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormInstantPower))
+        Me.PanelRight = New System.Windows.Forms.Panel()
+        Me.PanelNP = New System.Windows.Forms.Panel()
+        Me.PanelChartlegend = New System.Windows.Forms.Panel()
+        Me.ChartLegend = New C1.Win.C1Chart.C1Chart()
+        Me.chart = New C1.Win.C1Chart.C1Chart()
+        Me.PanelTop = New System.Windows.Forms.Panel()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
+        Me.lblValProbeSetting = New System.Windows.Forms.Label()
+        Me.lblProbeSetting = New System.Windows.Forms.Label()
+        Me.PanelChart = New System.Windows.Forms.Panel()
+        Me.PanelScroll = New System.Windows.Forms.Panel()
+        Me.ScrollHChart = New System.Windows.Forms.HScrollBar()
+        Me.cboScale = New System.Windows.Forms.ComboBox()
+        Me.PanelBottom = New System.Windows.Forms.Panel()
+        Me.PanelSelectLine = New System.Windows.Forms.Panel()
+        Me.cmdPhaseOn = New System.Windows.Forms.Button()
+        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.cmdPhaseOff = New System.Windows.Forms.Button()
+        Me.fraPhase1 = New System.Windows.Forms.GroupBox()
+        Me.chk2 = New System.Windows.Forms.CheckBox()
+        Me.chk1 = New System.Windows.Forms.CheckBox()
+        Me.chk3 = New System.Windows.Forms.CheckBox()
+        Me.PanelRight.SuspendLayout()
+        Me.PanelChartlegend.SuspendLayout()
+        CType(Me.ChartLegend, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.chart, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelTop.SuspendLayout()
+        Me.PanelChart.SuspendLayout()
+        Me.PanelScroll.SuspendLayout()
+        Me.PanelBottom.SuspendLayout()
+        Me.PanelSelectLine.SuspendLayout()
+        Me.fraPhase1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PanelRight
+        '
+        resources.ApplyResources(Me.PanelRight, "PanelRight")
+        Me.PanelRight.BackColor = System.Drawing.Color.White
+        Me.PanelRight.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelRight.Controls.Add(Me.PanelNP)
+        Me.PanelRight.Controls.Add(Me.PanelChartlegend)
+        Me.PanelRight.Name = "PanelRight"
+        '
+        'PanelNP
+        '
+        resources.ApplyResources(Me.PanelNP, "PanelNP")
+        Me.PanelNP.Name = "PanelNP"
+        '
+        'PanelChartlegend
+        '
+        Me.PanelChartlegend.Controls.Add(Me.ChartLegend)
+        resources.ApplyResources(Me.PanelChartlegend, "PanelChartlegend")
+        Me.PanelChartlegend.Name = "PanelChartlegend"
+        '
+        'ChartLegend
+        '
+        Me.ChartLegend.BackColor = System.Drawing.Color.White
+        resources.ApplyResources(Me.ChartLegend, "ChartLegend")
+        Me.ChartLegend.Name = "ChartLegend"
+        Me.ChartLegend.PropBag = resources.GetString("ChartLegend.PropBag")
+        '
+        'chart
+        '
+        resources.ApplyResources(Me.chart, "chart")
+        Me.chart.Name = "chart"
+        Me.chart.PropBag = resources.GetString("chart.PropBag")
+        '
+        'PanelTop
+        '
+        Me.PanelTop.Controls.Add(Me.ConditionCodeControl1)
+        Me.PanelTop.Controls.Add(Me.lblValProbeSetting)
+        Me.PanelTop.Controls.Add(Me.lblProbeSetting)
+        resources.ApplyResources(Me.PanelTop, "PanelTop")
+        Me.PanelTop.Name = "PanelTop"
+        '
+        'ConditionCodeControl1
+        '
+        resources.ApplyResources(Me.ConditionCodeControl1, "ConditionCodeControl1")
+        Me.ConditionCodeControl1.AssetDS = Nothing
+        Me.ConditionCodeControl1.Name = "ConditionCodeControl1"
+        Me.ConditionCodeControl1.References = Nothing
+        Me.ConditionCodeControl1.SelectedAsset = Nothing
+        Me.ConditionCodeControl1.HealthColor = System.Drawing.Color.Empty
+        Me.ConditionCodeControl1.HealthName = Nothing
+        Me.ConditionCodeControl1.HealthLevelID = 0
+        '
+        'lblValProbeSetting
+        '
+        Me.lblValProbeSetting.BackColor = System.Drawing.SystemColors.Control
+        Me.lblValProbeSetting.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        resources.ApplyResources(Me.lblValProbeSetting, "lblValProbeSetting")
+        Me.lblValProbeSetting.Name = "lblValProbeSetting"
+        '
+        'lblProbeSetting
+        '
+        resources.ApplyResources(Me.lblProbeSetting, "lblProbeSetting")
+        Me.lblProbeSetting.Name = "lblProbeSetting"
+        '
+        'PanelChart
+        '
+        resources.ApplyResources(Me.PanelChart, "PanelChart")
+        Me.PanelChart.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelChart.Controls.Add(Me.chart)
+        Me.PanelChart.Controls.Add(Me.PanelScroll)
+        Me.PanelChart.Name = "PanelChart"
+        '
+        'PanelScroll
+        '
+        Me.PanelScroll.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelScroll.Controls.Add(Me.ScrollHChart)
+        Me.PanelScroll.Controls.Add(Me.cboScale)
+        resources.ApplyResources(Me.PanelScroll, "PanelScroll")
+        Me.PanelScroll.Name = "PanelScroll"
+        '
+        'ScrollHChart
+        '
+        resources.ApplyResources(Me.ScrollHChart, "ScrollHChart")
+        Me.ScrollHChart.Name = "ScrollHChart"
+        '
+        'cboScale
+        '
+        resources.ApplyResources(Me.cboScale, "cboScale")
+        Me.cboScale.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboScale.Name = "cboScale"
+        '
+        'PanelBottom
+        '
+        resources.ApplyResources(Me.PanelBottom, "PanelBottom")
+        Me.PanelBottom.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelBottom.Controls.Add(Me.PanelSelectLine)
+        Me.PanelBottom.Name = "PanelBottom"
+        '
+        'PanelSelectLine
+        '
+        Me.PanelSelectLine.Controls.Add(Me.cmdPhaseOn)
+        Me.PanelSelectLine.Controls.Add(Me.cmdPhaseOff)
+        Me.PanelSelectLine.Controls.Add(Me.fraPhase1)
+        resources.ApplyResources(Me.PanelSelectLine, "PanelSelectLine")
+        Me.PanelSelectLine.Name = "PanelSelectLine"
+        '
+        'cmdPhaseOn
+        '
+        resources.ApplyResources(Me.cmdPhaseOn, "cmdPhaseOn")
+        Me.cmdPhaseOn.ImageList = Me.ImageList1
+        Me.cmdPhaseOn.Name = "cmdPhaseOn"
+        '
+        'ImageList1
+        '
+        Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.ImageList1.Images.SetKeyName(0, "icon-x.png")
+        Me.ImageList1.Images.SetKeyName(1, "icon-checkmark.png")
+        '
+        'cmdPhaseOff
+        '
+        resources.ApplyResources(Me.cmdPhaseOff, "cmdPhaseOff")
+        Me.cmdPhaseOff.ImageList = Me.ImageList1
+        Me.cmdPhaseOff.Name = "cmdPhaseOff"
+        '
+        'fraPhase1
+        '
+        Me.fraPhase1.Controls.Add(Me.chk2)
+        Me.fraPhase1.Controls.Add(Me.chk1)
+        Me.fraPhase1.Controls.Add(Me.chk3)
+        resources.ApplyResources(Me.fraPhase1, "fraPhase1")
+        Me.fraPhase1.Name = "fraPhase1"
+        Me.fraPhase1.TabStop = False
+        '
+        'chk2
+        '
+        resources.ApplyResources(Me.chk2, "chk2")
+        Me.chk2.Name = "chk2"
+        '
+        'chk1
+        '
+        resources.ApplyResources(Me.chk1, "chk1")
+        Me.chk1.Name = "chk1"
+        '
+        'chk3
+        '
+        resources.ApplyResources(Me.chk3, "chk3")
+        Me.chk3.Name = "chk3"
+        '
+        'FormInstantPower
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.Controls.Add(Me.PanelChart)
+        Me.Controls.Add(Me.PanelBottom)
+        Me.Controls.Add(Me.PanelTop)
+        Me.Controls.Add(Me.PanelRight)
+        Me.Name = "FormInstantPower"
+        Me.PanelRight.ResumeLayout(False)
+        Me.PanelChartlegend.ResumeLayout(False)
+        CType(Me.ChartLegend, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.chart, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelTop.ResumeLayout(False)
+        Me.PanelChart.ResumeLayout(False)
+        Me.PanelScroll.ResumeLayout(False)
+        Me.PanelBottom.ResumeLayout(False)
+        Me.PanelSelectLine.ResumeLayout(False)
+        Me.fraPhase1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+End Class

@@ -1,0 +1,126 @@
+Partial Class InrushWaterfall
+    Inherits Global.belmemex.util.BelmemexForm
+
+    Friend WithEvents WaterfallChart As BelmemexControls.WaterfallChart
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(InrushWaterfall))
+        Me.WaterfallChart = New BelmemexControls.WaterfallChart()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.btnNext = New System.Windows.Forms.Button()
+        Me.IconImages = New System.Windows.Forms.ImageList(Me.components)
+        Me.btnPrevious = New System.Windows.Forms.Button()
+        Me.listChartData = New System.Windows.Forms.ListView()
+        Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader3 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ColumnHeader4 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.OpenTestDataToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.GroupBox1.SuspendLayout
+        Me.ContextMenuStrip1.SuspendLayout
+        Me.SuspendLayout
+        '
+        'WaterfallChart
+        '
+        resources.ApplyResources(Me.WaterfallChart, "WaterfallChart")
+        Me.WaterfallChart.CurrentXMax = 1.0R
+        Me.WaterfallChart.CurrentXMin = 0.0R
+        Me.WaterfallChart.CurrentYMax = System.Double.NaN
+        Me.WaterfallChart.CurrentYMin = System.Double.NaN
+        Me.WaterfallChart.CurrentYPoints = CType(resources.GetObject("WaterfallChart.CurrentYPoints"),System.Collections.Generic.List(Of Double))
+        Me.WaterfallChart.Name = "WaterfallChart"
+        '
+        'GroupBox1
+        '
+        resources.ApplyResources(Me.GroupBox1, "GroupBox1")
+        Me.GroupBox1.Controls.Add(Me.btnNext)
+        Me.GroupBox1.Controls.Add(Me.btnPrevious)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.TabStop = false
+        '
+        'btnNext
+        '
+        resources.ApplyResources(Me.btnNext, "btnNext")
+        Me.btnNext.ImageList = Me.IconImages
+        Me.btnNext.Name = "btnNext"
+        Me.btnNext.UseVisualStyleBackColor = true
+        '
+        'IconImages
+        '
+        Me.IconImages.ImageStream = CType(resources.GetObject("IconImages.ImageStream"),System.Windows.Forms.ImageListStreamer)
+        Me.IconImages.TransparentColor = System.Drawing.Color.Transparent
+        Me.IconImages.Images.SetKeyName(0, "arrow_up")
+        Me.IconImages.Images.SetKeyName(1, "arrow_down")
+        '
+        'btnPrevious
+        '
+        resources.ApplyResources(Me.btnPrevious, "btnPrevious")
+        Me.btnPrevious.ImageList = Me.IconImages
+        Me.btnPrevious.Name = "btnPrevious"
+        Me.btnPrevious.UseVisualStyleBackColor = true
+        '
+        'listChartData
+        '
+        resources.ApplyResources(Me.listChartData, "listChartData")
+        Me.listChartData.BackColor = System.Drawing.SystemColors.Control
+        Me.listChartData.CausesValidation = false
+        Me.listChartData.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2, Me.ColumnHeader3, Me.ColumnHeader4})
+        Me.listChartData.FullRowSelect = true
+        Me.listChartData.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
+        Me.listChartData.Items.AddRange(New System.Windows.Forms.ListViewItem() {CType(resources.GetObject("listChartData.Items"),System.Windows.Forms.ListViewItem), CType(resources.GetObject("listChartData.Items1"),System.Windows.Forms.ListViewItem), CType(resources.GetObject("listChartData.Items2"),System.Windows.Forms.ListViewItem), CType(resources.GetObject("listChartData.Items3"),System.Windows.Forms.ListViewItem), CType(resources.GetObject("listChartData.Items4"),System.Windows.Forms.ListViewItem)})
+        Me.listChartData.Name = "listChartData"
+        Me.listChartData.UseCompatibleStateImageBehavior = false
+        Me.listChartData.View = System.Windows.Forms.View.Details
+        '
+        'ColumnHeader1
+        '
+        resources.ApplyResources(Me.ColumnHeader1, "ColumnHeader1")
+        '
+        'ColumnHeader2
+        '
+        resources.ApplyResources(Me.ColumnHeader2, "ColumnHeader2")
+        '
+        'ColumnHeader3
+        '
+        resources.ApplyResources(Me.ColumnHeader3, "ColumnHeader3")
+        '
+        'ColumnHeader4
+        '
+        resources.ApplyResources(Me.ColumnHeader4, "ColumnHeader4")
+        '
+        'ContextMenuStrip1
+        '
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenTestDataToolStripMenuItem})
+        Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
+        resources.ApplyResources(Me.ContextMenuStrip1, "ContextMenuStrip1")
+        '
+        'OpenTestDataToolStripMenuItem
+        '
+        Me.OpenTestDataToolStripMenuItem.Name = "OpenTestDataToolStripMenuItem"
+        resources.ApplyResources(Me.OpenTestDataToolStripMenuItem, "OpenTestDataToolStripMenuItem")
+        '
+        'InrushWaterfall
+        '
+        resources.ApplyResources(Me, "$this")
+        Me.Controls.Add(Me.listChartData)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.WaterfallChart)
+        Me.Name = "InrushWaterfall"
+        Me.GroupBox1.ResumeLayout(false)
+        Me.ContextMenuStrip1.ResumeLayout(false)
+        Me.ResumeLayout(false)
+
+    End Sub
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents btnNext As Button
+    Friend WithEvents btnPrevious As Button
+    Friend WithEvents listChartData As ListView
+    Friend WithEvents ColumnHeader1 As ColumnHeader
+    Friend WithEvents ColumnHeader2 As ColumnHeader
+    Friend WithEvents ColumnHeader3 As ColumnHeader
+    Friend WithEvents ColumnHeader4 As ColumnHeader
+    Friend WithEvents IconImages As ImageList
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents OpenTestDataToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

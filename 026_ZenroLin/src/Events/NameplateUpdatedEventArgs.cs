@@ -1,0 +1,7 @@
+namespace ZenroLin.Events
+{
+    /// <summary>
+    /// Unlike the other handlers here, this takes no sender.
+    /// </summary>
+    public delegate void NameplateUpdatedEventHandler(NameplateUpdatedEventArgs e);
+}

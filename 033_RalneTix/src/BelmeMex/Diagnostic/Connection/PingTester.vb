@@ -1,0 +1,79 @@
+Option Explicit On
+Option Strict On
+
+Imports System.Net.NetworkInformation
+
+Namespace BelmeMex.Diagnostic.Connection
+
+    Public Class PingTester
+
+        ''' <summary>
+        ''' pings the remote network address and returns a ipstatus
+        ''' </summary>
+        ''' <param name="hostName">The network address that referes to the database server to which to try to connect</param>
+        ''' <returns>The ipstatus from the ping attempt</returns>
+        Public Function Ping(ByVal hostName As String) As IPStatus
+            Try
+                Dim oPing As New Ping
+                Dim oPingReply As PingReply
+
+                oPingReply = oPing.Send(hostName)
+                Ping = oPingReply.Status
+            Catch ex As Exception
+                Ping = IPStatus.Unknown
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' pings the remote network address and throws any errors or returns a pingreply object with round trip time and status information
+        ''' </summary>
+        ''' <param name="hostName">The network address that referes to the database server to which to try to connect</param>
+        ''' <returns>The pingreply object with full information about the round trip</returns>
+        Public Function FullPing(ByVal hostName As String) As PingReply
+
+            Dim oPing As New Ping
+            Dim oPingReply As PingReply
+
+            oPingReply = oPing.Send(hostName)
+
+            Return oPingReply
+        End Function
+
+        Public Function RunDiagnostic() As DataTable
+
+            Dim dT As New DataTable("Ping")
+
+            dT.Columns.Add(New DataColumn("host"))
+            dT.Columns.Add(New DataColumn("ipstatus"))
+            dT.Columns.Add(New DataColumn("round_trip_time"))
+            dT.Columns.Add(New DataColumn("address"))
+
+            RunPingDiagnosticOnSingleHost(dT, "google.com")
+
+            RunPingDiagnosticOnSingleHost(dT, "yahoo.com")
+
+            Return dT
+
+        End Function
+
+        Private Sub RunPingDiagnosticOnSingleHost(ByRef resultsTable As DataTable, ByVal host As String)
+
+            Dim dR As DataRow
+            Dim pRes As PingReply
+            dR = resultsTable.NewRow
+
+            pRes = FullPing(host)
+
+            dR("host") = host
+            dR("ipstatus") = CType(pRes.Status, System.Net.NetworkInformation.IPStatus).ToString
+            dR("round_trip_time") = pRes.RoundtripTime.ToString
+            dR("address") = pRes.Address
+
+            resultsTable.Rows.Add(dR)
+
+        End Sub
+
+
+    End Class
+
+End Namespace

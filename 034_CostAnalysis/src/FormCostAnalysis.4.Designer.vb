@@ -1,0 +1,4 @@
+Partial Class FormCostAnalysis
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,80 @@
+Namespace belmemex.costanalysis
+Partial Class FormCostAnalysis
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents pnlExistingMeasured As System.Windows.Forms.Panel
+    Friend WithEvents pnlExistingCostAnalysis As System.Windows.Forms.Panel
+    Friend WithEvents pnlReplacementCostAnalysis As System.Windows.Forms.Panel
+    Friend WithEvents btn_SpeedClear As System.Windows.Forms.Button
+    Friend WithEvents btn_KilowattsClear As System.Windows.Forms.Button
+    Friend WithEvents btn_HorsepowerClear As System.Windows.Forms.Button
+    Friend WithEvents btn_VoltageClear As System.Windows.Forms.Button
+    Friend WithEvents btn_FLAClear As System.Windows.Forms.Button
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents Label41 As System.Windows.Forms.Label
+    Friend WithEvents Label42 As System.Windows.Forms.Label
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents pnlReplacementAccounting As System.Windows.Forms.Panel
+    Friend WithEvents pnlExistingAccounting As System.Windows.Forms.Panel
+    Friend WithEvents gbox_ReplacementEnergyPrice As System.Windows.Forms.GroupBox
+    Friend WithEvents btn_SaveEnergyPrices As System.Windows.Forms.Button
+    Friend WithEvents tc_MotorReplacementTabControl As System.Windows.Forms.TabControl
+    Friend WithEvents tp_assetInformation As System.Windows.Forms.TabPage
+    Friend WithEvents tp_costanalysis As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents lbl_frame As System.Windows.Forms.Label
+    Friend WithEvents lbl_insulation As System.Windows.Forms.Label
+    Friend WithEvents lbl_serialno As System.Windows.Forms.Label
+    Friend WithEvents lbl_model As System.Windows.Forms.Label
+    Friend WithEvents lbl_manufacturer As System.Windows.Forms.Label
+    Friend WithEvents lbl_motortype As System.Windows.Forms.Label
+    Friend WithEvents lbl_circuit As System.Windows.Forms.Label
+    Friend WithEvents lbl_assetid As System.Windows.Forms.Label
+    Friend WithEvents lbl_motorname As System.Windows.Forms.Label
+    Friend WithEvents lbl_location As System.Windows.Forms.Label
+    Friend WithEvents tp_replacementMotor As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents tbox_CA_EXT_costToRepairOrReplace As System.Windows.Forms.TextBox
+    Friend WithEvents Label58 As System.Windows.Forms.Label
+    Friend WithEvents tbox_CA_EXT_discount As System.Windows.Forms.TextBox
+    Friend WithEvents tbox_CA_EXT_removalInstallationCost As System.Windows.Forms.TextBox
+    Friend WithEvents tbox_CA_EXT_lessSalvageValueRebate As System.Windows.Forms.TextBox
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents Label55 As System.Windows.Forms.Label
+    Friend WithEvents Label54 As System.Windows.Forms.Label
+    Friend WithEvents Label53 As System.Windows.Forms.Label
+    Friend WithEvents Label52 As System.Windows.Forms.Label
+    Friend WithEvents Label51 As System.Windows.Forms.Label
+    Friend WithEvents tbox_CA_RMT_costToRepairOrReplace As System.Windows.Forms.TextBox
+    Friend WithEvents Label50 As System.Windows.Forms.Label
+    Friend WithEvents tbox_CA_RMT_discount As System.Windows.Forms.TextBox
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents tbox_CA_RMT_RemovalInstallationCost As System.Windows.Forms.TextBox
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents tbox_CA_RMT_lessSalvageValueRebate As System.Windows.Forms.TextBox
+    Friend WithEvents gbPaybackAndRecovery As System.Windows.Forms.GroupBox
+
+End Class
+End Namespace

@@ -1,0 +1,157 @@
+Imports belmemex.util
+Imports belmemex.util.General
+
+Namespace belmemex.mce
+Public Class DCStandardTest
+    Inherits MceTestType
+
+    Private _teststatus As New TestStatusUpdater
+    Private _data As MceTestDataStore
+    Private _refs As ReferenceObjects
+    Private _mceRun As Object
+    Private _valueChecker As CheckValues
+
+    Public Sub New(ByRef references As ReferenceObjects)
+        _refs = references
+        _valueChecker = New CheckValues(_data, _refs)
+    End Sub
+
+    ''' <summary>
+    ''' The text is returned unchanged unless the preference is 1, when it is converted to
+    ''' Fahrenheit. Non-numeric text or any lookup failure returns the input as given.
+    ''' </summary>
+    Private Function getPreferredTemperatureValue(temp_val As String) As String
+        Dim updated_temp_val As String = temp_val
+        Try
+            Select Case CInt(Int(_refs.UI.SystemPreferences.SystemPrefs(0).SpecialTempDisplay))
+                Case 1
+                    updated_temp_val = ConvertCelsiusToFahrenheit(Convert.ToDouble(updated_temp_val)).ToString
+                Case Else
+
+            End Select
+        Catch ex As Exception
+            updated_temp_val = temp_val
+        End Try
+        Return updated_temp_val
+    End Function
+
+    Public Overloads Overrides Property TestEvents() As TestStatusUpdater
+        Get
+            Return _teststatus
+        End Get
+        Set(value As TestStatusUpdater)
+            _teststatus = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' With a PI test, the result of SavePIDATest replaces that of SaveStandardTest. The returned
+    ''' value then reflects only the PI save.
+    ''' </summary>
+    Public Overloads Overrides Function SaveTest(ByRef references As ReferenceObjects) As Boolean
+        Dim saved As Boolean
+        Dim mcedata As New ClsSaveMCEData(_refs)
+        mcedata.setParentForm = _data
+        saved = mcedata.SaveStandardTest()
+        If _data.DoPiTest Then
+            saved = mcedata.SavePIDATest(_data.TestResults, _data.TestsCompleted, Nothing)
+        End If
+
+        Return saved
+    End Function
+
+    ''' <summary>
+    ''' Any nonzero status makes LCStatus 1. An empty array gives 0.
+    ''' </summary>
+    Private Sub UpdateLCStatus(ByRef LCStatus As Integer, ByVal DataStatus() As Integer)
+        Dim FullyValid As Boolean = True
+        For DSIndex As Integer = 0 To DataStatus.Length - 1
+            If DataStatus(DSIndex) Then
+                FullyValid = False
+            End If
+        Next
+        If FullyValid Then
+            LCStatus = 0
+        Else
+            LCStatus = 1
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Leads run in order, and the first failure stops the rest. Combo field tests use leads 1, 3
+    ''' and 4; other tests use leads 1, 2 and 4.
+    ''' </summary>
+    Public Function TestAllLeads(ByRef mceRun As Object, ByRef leadChecker As LeadChecker, isComboFieldTest As Boolean) As Boolean
+        If isComboFieldTest Then
+            If Not TestAllLeadsHelper(mceRun, leadChecker, 1).TestSuccess Then
+                Return False
+            End If
+            If Not TestAllLeadsHelper(mceRun, leadChecker, 3).TestSuccess Then
+                Return False
+            End If
+            If Not TestAllLeadsHelper(mceRun, leadChecker, 4).TestSuccess Then
+                Return False
+            End If
+        Else
+            If Not TestAllLeadsHelper(mceRun, leadChecker, 1).TestSuccess Then
+                Return False
+            End If
+            If Not TestAllLeadsHelper(mceRun, leadChecker, 2).TestSuccess Then
+                Return False
+            End If
+            If Not TestAllLeadsHelper(mceRun, leadChecker, 4).TestSuccess Then
+                Return False
+            End If
+        End If
+
+        Return True
+    End Function
+
+    Private Function TestAllLeadsHelper(ByRef mceRun As Object, ByRef leadChecker As LeadChecker, currentLead As Integer) As TestResult
+        Dim result As TestResult = Nothing
+        TestEvents.SubTestStatusUpdate(MultiLang.TranslateFormat("Testing Lead {0}", currentLead))
+        If _data.UserStopTest Then
+            mceRun.CloseCommport(_data.isPractice)
+            result.TestSuccess = False
+            Return result
+        Else
+            result = leadChecker.TestLead(currentLead, 0)
+            result.AssetSectionId = _data.BelmemexAssetSectionId
+            ' Each lead's result is reported before its success is checked, so failed leads also
+            ' reach the status display.
+            LeadCheckTestResultEventHandler(result)
+            If Not result.TestSuccess Then
+                Return result
+            End If
+            ' Sub-test progress is 33 times the lead number; for example, lead 1 gives 33 and lead
+            ' 2 gives 66.
+            TestEvents.UpdateSubTestProgressChanged(33 * currentLead)
+            Return result
+        End If
+    End Function
+
+    Public Sub LeadCheckTestResultEventHandler(result As TestResult)
+        _teststatus.TestStatusUpdate(result.StatusMessage)
+        If result.TestSuccess Then
+            ' Passed results show in white and failed results in red, both as ARGB integers.
+            result.AlertAlarm = New AlarmDisplay(MultiLang.Translate("PASSED"), Color.White.ToArgb)
+        Else
+            result.AlertAlarm = New AlarmDisplay(MultiLang.Translate("FAILED"), Color.Red.ToArgb)
+        End If
+        _teststatus.ReportTestResult(result)
+    End Sub
+
+    ''' <summary>
+    ''' When the user has stopped the test, the port is closed and the stop flag is returned.
+    ''' Otherwise the result is False.
+    ''' </summary>
+    Private Function UserHasStoppedTest(ByRef data As MceTestDataStore, ByRef mceRun As Object) As Boolean
+        If data.UserStopTest Then
+            mceRun.CloseCommport(data.isPractice)
+            UserHasStoppedTest = data.UserStopTest
+        Else
+            Return False
+        End If
+    End Function
+End Class
+End Namespace

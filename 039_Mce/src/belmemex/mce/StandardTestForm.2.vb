@@ -1,0 +1,650 @@
+Imports C1.Win.C1Chart
+Imports Mce.belmemex.mce
+Imports ZenroLin
+Imports ZenroLin.Simplified
+Imports System.Data.SqlClient
+Imports System.Windows.Forms
+Imports FarPoint.Win
+Imports FarPoint.Win.Spread
+Imports FarPoint.Win.Spread.CellType
+Imports FarPoint.Win.Spread.Model
+Imports System.IO
+Imports Microsoft.VisualBasic.FileIO.FileSystem
+Namespace belmemex.mce
+Partial Public Class StandardTestForm
+    Inherits System.Windows.Forms.Form
+    Implements ZenroLin.Simplified.IFormStackable
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(StandardTestForm))
+        Dim TextCellType1 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType2 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim TextCellType3 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
+        Dim RoundedLineBorder1 As FarPoint.Win.RoundedLineBorder = New FarPoint.Win.RoundedLineBorder(System.Drawing.SystemColors.WindowFrame)
+        Dim ButtonCellType2 As FarPoint.Win.Spread.CellType.ButtonCellType = New FarPoint.Win.Spread.CellType.ButtonCellType()
+        Me.gbVoltage = New System.Windows.Forms.GroupBox()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.cboxVoltage = New System.Windows.Forms.ComboBox()
+        Me.gbTemp = New System.Windows.Forms.GroupBox()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.tboxTemp = New System.Windows.Forms.TextBox()
+        Me.LabelStatus = New System.Windows.Forms.Label()
+        Me.PanelBottom = New System.Windows.Forms.Panel()
+        Me.lblTotalTest = New System.Windows.Forms.Label()
+        Me.BtnExit = New System.Windows.Forms.Button()
+        Me.lblIndvTests = New System.Windows.Forms.Label()
+        Me.ProgressBar2 = New System.Windows.Forms.ProgressBar()
+        Me.lblTestProgress = New System.Windows.Forms.Label()
+        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.ButtonTest = New System.Windows.Forms.Button()
+        Me.imageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ButtonStop = New System.Windows.Forms.Button()
+        Me.btnSave = New System.Windows.Forms.Button()
+        Me.DataGrid = New FarPoint.Win.Spread.FpSpread()
+        Me.DataGrid_Sheet1 = New FarPoint.Win.Spread.SheetView()
+        Me.Chart = New C1.Win.C1Chart.C1Chart()
+        Me.TestText = New System.Windows.Forms.ListBox()
+        Me.tmrTestTime = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrAutoButton = New System.Windows.Forms.Timer(Me.components)
+        Me.ComboBox1 = New System.Windows.Forms.ComboBox()
+        Me.RTGTimer = New System.Windows.Forms.Timer(Me.components)
+        Me.gbVoltage.SuspendLayout()
+        Me.gbTemp.SuspendLayout()
+        Me.PanelBottom.SuspendLayout()
+        CType(Me.DataGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.DataGrid_Sheet1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.Chart, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'gbVoltage
+        '
+        Me.gbVoltage.Controls.Add(Me.Label6)
+        Me.gbVoltage.Controls.Add(Me.cboxVoltage)
+        resources.ApplyResources(Me.gbVoltage, "gbVoltage")
+        Me.gbVoltage.Name = "gbVoltage"
+        Me.gbVoltage.TabStop = False
+        '
+        'Label6
+        '
+        resources.ApplyResources(Me.Label6, "Label6")
+        Me.Label6.Name = "Label6"
+        '
+        'cboxVoltage
+        '
+        resources.ApplyResources(Me.cboxVoltage, "cboxVoltage")
+        Me.cboxVoltage.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboxVoltage.FormattingEnabled = True
+        Me.cboxVoltage.Name = "cboxVoltage"
+        '
+        'gbTemp
+        '
+        Me.gbTemp.Controls.Add(Me.Label5)
+        Me.gbTemp.Controls.Add(Me.tboxTemp)
+        resources.ApplyResources(Me.gbTemp, "gbTemp")
+        Me.gbTemp.Name = "gbTemp"
+        Me.gbTemp.TabStop = False
+        '
+        'Label5
+        '
+        resources.ApplyResources(Me.Label5, "Label5")
+        Me.Label5.Name = "Label5"
+        '
+        'tboxTemp
+        '
+        resources.ApplyResources(Me.tboxTemp, "tboxTemp")
+        Me.tboxTemp.Name = "tboxTemp"
+        '
+        'LabelStatus
+        '
+        resources.ApplyResources(Me.LabelStatus, "LabelStatus")
+        Me.LabelStatus.BackColor = System.Drawing.SystemColors.Control
+        Me.LabelStatus.Name = "LabelStatus"
+        '
+        'PanelBottom
+        '
+        Me.PanelBottom.Controls.Add(Me.LabelStatus)
+        Me.PanelBottom.Controls.Add(Me.lblTotalTest)
+        Me.PanelBottom.Controls.Add(Me.BtnExit)
+        Me.PanelBottom.Controls.Add(Me.lblIndvTests)
+        Me.PanelBottom.Controls.Add(Me.ProgressBar2)
+        Me.PanelBottom.Controls.Add(Me.lblTestProgress)
+        Me.PanelBottom.Controls.Add(Me.ProgressBar1)
+        Me.PanelBottom.Controls.Add(Me.ButtonTest)
+        Me.PanelBottom.Controls.Add(Me.ButtonStop)
+        Me.PanelBottom.Controls.Add(Me.btnSave)
+        resources.ApplyResources(Me.PanelBottom, "PanelBottom")
+        Me.PanelBottom.Name = "PanelBottom"
+        '
+        'lblTotalTest
+        '
+        resources.ApplyResources(Me.lblTotalTest, "lblTotalTest")
+        Me.lblTotalTest.Name = "lblTotalTest"
+        '
+        'BtnExit
+        '
+        resources.ApplyResources(Me.BtnExit, "BtnExit")
+        Me.BtnExit.Name = "BtnExit"
+        '
+        'lblIndvTests
+        '
+        resources.ApplyResources(Me.lblIndvTests, "lblIndvTests")
+        Me.lblIndvTests.Name = "lblIndvTests"
+        '
+        'ProgressBar2
+        '
+        resources.ApplyResources(Me.ProgressBar2, "ProgressBar2")
+        Me.ProgressBar2.Name = "ProgressBar2"
+        '
+        'lblTestProgress
+        '
+        resources.ApplyResources(Me.lblTestProgress, "lblTestProgress")
+        Me.lblTestProgress.Name = "lblTestProgress"
+        '
+        'ProgressBar1
+        '
+        resources.ApplyResources(Me.ProgressBar1, "ProgressBar1")
+        Me.ProgressBar1.Name = "ProgressBar1"
+        '
+        'ButtonTest
+        '
+        resources.ApplyResources(Me.ButtonTest, "ButtonTest")
+        Me.ButtonTest.ImageList = Me.imageList1
+        Me.ButtonTest.Name = "ButtonTest"
+        '
+        'imageList1
+        '
+        Me.imageList1.ImageStream = CType(resources.GetObject("imageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.imageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.imageList1.Images.SetKeyName(0, "save_64.png")
+        Me.imageList1.Images.SetKeyName(1, "testselection_64.png")
+        '
+        'ButtonStop
+        '
+        resources.ApplyResources(Me.ButtonStop, "ButtonStop")
+        Me.ButtonStop.Image = My.Resources.Resources.stop_test_64
+        Me.ButtonStop.Name = "ButtonStop"
+        '
+        'btnSave
+        '
+        resources.ApplyResources(Me.btnSave, "btnSave")
+        Me.btnSave.ImageList = Me.imageList1
+        Me.btnSave.Name = "btnSave"
+        '
+        'DataGrid
+        '
+        resources.ApplyResources(Me.DataGrid, "DataGrid")
+        Me.DataGrid.BackColor = System.Drawing.Color.White
+        Me.DataGrid.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.DataGrid.HorizontalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
+        Me.DataGrid.Name = "DataGrid"
+        Me.DataGrid.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Rows
+        Me.DataGrid.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.DataGrid_Sheet1})
+        Me.DataGrid.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
+        '
+        'DataGrid_Sheet1
+        '
+        Me.DataGrid_Sheet1.Reset()
+        Me.DataGrid_Sheet1.SheetName = "Sheet1"
+        '
+        'Formulas and custom names must be loaded with R1C1 reference style
+        '
+        Me.DataGrid_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+        Me.DataGrid_Sheet1.ColumnCount = 4
+        Me.DataGrid_Sheet1.RowCount = 22
+        Me.DataGrid_Sheet1.ActiveSkin = New FarPoint.Win.Spread.SheetSkin("CustomSkinStandardTest", System.Drawing.SystemColors.Control, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Gray, FarPoint.Win.Spread.GridLines.Horizontal, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, System.Drawing.Color.Empty, False, False, False, False, False, False, False, False, Nothing, Nothing, Nothing, Nothing, Nothing)
+        Me.DataGrid_Sheet1.Cells.Get(0, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(0, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(0, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(1, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(1, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(1, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(2, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(2, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(2, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(3, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(3, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(3, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(4, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(4, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(4, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(5, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(5, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(5, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(6, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(6, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(6, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(7, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(7, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(7, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(8, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(8, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(8, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(9, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(9, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(9, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(10, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(10, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(10, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(11, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(11, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(11, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(12, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(12, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(12, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(13, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(13, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(13, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(14, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(14, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(14, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(15, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(15, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(15, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(16, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(16, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(16, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(17, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(17, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(17, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(18, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(18, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(18, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(19, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(19, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(19, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(20, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(20, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(20, 2).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(21, 0).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(21, 1).Locked = True
+        Me.DataGrid_Sheet1.Cells.Get(21, 2).Locked = True
+        Me.DataGrid_Sheet1.ColumnFooter.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.[Auto]
+        Me.DataGrid_Sheet1.ColumnFooter.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.ColumnFooter.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.[Auto]
+        Me.DataGrid_Sheet1.ColumnFooterSheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.ColumnHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.[Auto]
+        Me.DataGrid_Sheet1.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.ColumnHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.DataGrid_Sheet1.ColumnHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.[Auto]
+        TextCellType1.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.Standard
+        Me.DataGrid_Sheet1.Columns.Get(0).CellType = TextCellType1
+        Me.DataGrid_Sheet1.Columns.Get(0).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Columns.Get(0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Left
+        Me.DataGrid_Sheet1.Columns.Get(0).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.DataGrid_Sheet1.Columns.Get(0).Width = 170.0!
+        TextCellType2.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.Standard
+        Me.DataGrid_Sheet1.Columns.Get(1).CellType = TextCellType2
+        Me.DataGrid_Sheet1.Columns.Get(1).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Columns.Get(1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.DataGrid_Sheet1.Columns.Get(1).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.DataGrid_Sheet1.Columns.Get(1).Width = 173.0!
+        TextCellType3.AcceptsArrowKeys = FarPoint.Win.SuperEdit.AcceptsArrowKeys.Standard
+        Me.DataGrid_Sheet1.Columns.Get(2).CellType = TextCellType3
+        Me.DataGrid_Sheet1.Columns.Get(2).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Columns.Get(2).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Left
+        Me.DataGrid_Sheet1.Columns.Get(2).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.DataGrid_Sheet1.Columns.Get(2).Width = 106.0!
+        Me.DataGrid_Sheet1.Columns.Get(3).Border = RoundedLineBorder1
+        ButtonCellType2.ButtonColor2 = System.Drawing.SystemColors.ButtonFace
+        ButtonCellType2.Picture = CType(resources.GetObject("ButtonCellType2.Picture"), System.Drawing.Image)
+        ButtonCellType2.TextAlign = FarPoint.Win.ButtonTextAlign.Right
+        Me.DataGrid_Sheet1.Columns.Get(3).CellType = ButtonCellType2
+        Me.DataGrid_Sheet1.Columns.Get(3).Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Columns.Get(3).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
+        Me.DataGrid_Sheet1.Columns.Get(3).VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+        Me.DataGrid_Sheet1.Columns.Get(3).Width = 28.0!
+        Me.DataGrid_Sheet1.DefaultStyle.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.DefaultStyle.Parent = "DataAreaDefault"
+        Me.DataGrid_Sheet1.FilterBar.DefaultStyle.BackColor = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(233, Byte), Integer))
+        Me.DataGrid_Sheet1.FilterBar.DefaultStyle.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.DataGrid_Sheet1.FilterBar.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.FilterBar.DefaultStyle.Parent = "FilterBarEnhanced"
+        Me.DataGrid_Sheet1.FilterBar.DefaultStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.DataGrid_Sheet1.FilterBarHeaderStyle.BackColor = System.Drawing.Color.FromArgb(CType(CType(228, Byte), Integer), CType(CType(236, Byte), Integer), CType(CType(247, Byte), Integer))
+        Me.DataGrid_Sheet1.FilterBarHeaderStyle.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.DataGrid_Sheet1.FilterBarHeaderStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.FilterBarHeaderStyle.Parent = "RowHeaderEnhanced"
+        Me.DataGrid_Sheet1.FilterBarHeaderStyle.VisualStyles = FarPoint.Win.VisualStyles.Off
+        Me.DataGrid_Sheet1.RowHeader.Columns.Default.Resizable = False
+        Me.DataGrid_Sheet1.RowHeader.Columns.Default.VisualStyles = FarPoint.Win.VisualStyles.[Auto]
+        Me.DataGrid_Sheet1.RowHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        Me.DataGrid_Sheet1.RowHeader.DefaultStyle.Parent = "HeaderDefault"
+        Me.DataGrid_Sheet1.RowHeader.Rows.Default.VisualStyles = FarPoint.Win.VisualStyles.[Auto]
+        Me.DataGrid_Sheet1.RowHeader.Visible = False
+        Me.DataGrid_Sheet1.Rows.Get(0).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(1).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(2).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(3).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(4).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(5).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(6).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(7).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(8).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(9).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(10).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(11).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(12).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(13).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(14).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(15).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(16).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(17).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(18).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(19).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(20).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.Rows.Get(21).Font = New System.Drawing.Font("Microsoft Sans Serif", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DataGrid_Sheet1.SelectionPolicy = FarPoint.Win.Spread.Model.SelectionPolicy.[Single]
+        Me.DataGrid_Sheet1.SelectionStyle = FarPoint.Win.Spread.SelectionStyles.SelectionColors
+        Me.DataGrid_Sheet1.SelectionUnit = FarPoint.Win.Spread.Model.SelectionUnit.Row
+        Me.DataGrid_Sheet1.SheetCornerStyle.NoteIndicatorColor = System.Drawing.Color.Red
+        '
+        'Chart
+        '
+        resources.ApplyResources(Me.Chart, "Chart")
+        Me.Chart.Name = "Chart"
+        Me.Chart.PropBag = resources.GetString("Chart.PropBag")
+        '
+        'TestText
+        '
+        resources.ApplyResources(Me.TestText, "TestText")
+        Me.TestText.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.TestText.Name = "TestText"
+        Me.TestText.TabStop = False
+        '
+        'tmrTestTime
+        '
+        Me.tmrTestTime.Interval = 5000
+        '
+        'tmrAutoButton
+        '
+        Me.tmrAutoButton.Interval = 250
+        '
+        'ComboBox1
+        '
+        Me.ComboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ComboBox1.FormattingEnabled = True
+        resources.ApplyResources(Me.ComboBox1, "ComboBox1")
+        Me.ComboBox1.Name = "ComboBox1"
+        '
+        'RTGTimer
+        '
+        Me.RTGTimer.Interval = 5000
+        '
+        'StandardTestForm
+        '
+        Me.AcceptButton = Me.ButtonTest
+        resources.ApplyResources(Me, "$this")
+        Me.Controls.Add(Me.gbVoltage)
+        Me.Controls.Add(Me.TestText)
+        Me.Controls.Add(Me.gbTemp)
+        Me.Controls.Add(Me.Chart)
+        Me.Controls.Add(Me.DataGrid)
+        Me.Controls.Add(Me.PanelBottom)
+        Me.Name = "StandardTestForm"
+        Me.gbVoltage.ResumeLayout(False)
+        Me.gbVoltage.PerformLayout()
+        Me.gbTemp.ResumeLayout(False)
+        Me.gbTemp.PerformLayout()
+        Me.PanelBottom.ResumeLayout(False)
+        CType(Me.DataGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.DataGrid_Sheet1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.Chart, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+#Region "Private Log Functions"
+
+    ''' <summary>
+    ''' Path.Combine drops AssemblyLocation and "Icons" if fileName is itself a rooted path, so
+    ''' callers should pass a bare file name.
+    ''' </summary>
+    Private Function FullPathLocation(ByVal fileName As String) As String
+        Return IO.Path.Combine(AssemblyLocation, "Icons", fileName)
+    End Function
+
+
+#End Region
+
+#Region "Print Menu"
+
+    Private Sub showInClipBoardMenu_Click(sender As Object, e As EventArgs)
+    End Sub
+
+    Private Sub saveBitmapMenu_Click(sender As Object, e As EventArgs)
+
+    End Sub
+
+    Private Sub printMenu_Click(sender As Object, e As EventArgs)
+        '' Print the current view:
+        print(False)
+    End Sub
+
+    Private Sub printPreviewMenu_Click(sender As Object, e As EventArgs)
+        print(True)
+    End Sub
+
+    Private Sub print(IsPreview As Boolean)
+        MsgBox("This function not yet implemented")
+    End Sub
+
+    Private Sub saveAsExcelMenu_Click(sender As Object, e As EventArgs)
+
+    End Sub
+
+#End Region
+
+    ''' <summary>
+    ''' Retest buttons are disabled before SaveTest runs, so they stay disabled whatever SaveTest
+    ''' returns.
+    ''' </summary>
+    Private Sub saveMenu_Click(sender As Object, e As EventArgs)
+
+        'Utility Functions for updating buttons.
+        DissableRetestButtons()
+
+        'Save Data
+        Dim ok As Boolean = SaveTest()
+
+
+    End Sub
+
+    ''' <summary>
+    ''' The IFormStackable properties below read the backing fields at call time, so the stack sees
+    ''' whatever the form holds when it asks, not a copy taken at save.
+    ''' </summary>
+    Public ReadOnly Property StandardAssetSiteId As String Implements IFormStackable.StandardAssetSiteId
+        Get
+            Return _assetOrgSite
+        End Get
+    End Property
+
+
+    Public ReadOnly Property StandardAssetUUID As String Implements IFormStackable.StandardAssetUUID
+        Get
+            Return _assetUUID
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardGMTDateTime As String Implements IFormStackable.StandardGMTDateTime
+        Get
+            Return _gmtDateTime
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardBelmemexAssetSectionId As Integer Implements IFormStackable.StandardBelmemexAssetSectionId
+        Get
+            Return _belmemexAssetSectionId
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardBelmemexTechClassName As String Implements IFormStackable.StandardBelmemexTechClassName
+        Get
+            Return _belmemexTechClassName
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Always 1 for this form; no field backs it, so it does not follow _belmemexTechClassName.
+    ''' </summary>
+    Public ReadOnly Property StandardBelmemexTechClassId As Integer Implements IFormStackable.StandardBelmemexTechClassId
+        Get
+            Return 1
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardTestTypeId As Integer Implements IFormStackable.StandardTestTypeId
+        Get
+            Return _testTypeId
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardUnitID As Integer Implements IFormStackable.StandardUnitID
+        Get
+            Return _UnitID
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardIsBaseline As Boolean Implements IFormStackable.StandardIsBaseline
+        Get
+            Return _isBaseline
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardAgentName As String Implements IFormStackable.StandardAgentName
+        Get
+            Return _agentName
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardFrequency As Integer Implements IFormStackable.StandardFrequency
+        Get
+            Return _testFreq
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardChargeTime As Integer Implements IFormStackable.StandardChargeTime
+        Get
+            Return _chargeTime
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardVoltage As Integer Implements IFormStackable.StandardVoltage
+        Get
+            Return _selectedVoltage
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardMotorTemp As Single Implements IFormStackable.StandardMotorTemp
+        Get
+            Return _ambTemp
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardRes As Single Implements IFormStackable.StandardRes
+        Get
+            Return _Res
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardCorrRes As Single Implements IFormStackable.StandardCorrRes
+        Get
+            Return _CorrRes
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardCap As Single Implements IFormStackable.StandardCap
+        Get
+            Return _Cap
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' _ResisVals holds the pairwise results in the order 12, 13, 23 at indexes 0 to 2. If the
+    ''' array has fewer than three entries, these getters throw IndexOutOfRangeException.
+    ''' </summary>
+    Public ReadOnly Property StandardRes12 As Single Implements IFormStackable.StandardRes12
+        Get
+            Return _ResisVals(0)
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardRes13 As Single Implements IFormStackable.StandardRes13
+        Get
+            Return _ResisVals(1)
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardRes23 As Single Implements IFormStackable.StandardRes23
+        Get
+            Return _ResisVals(2)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' _IndVals uses the same order as _ResisVals: index 0 is 12, 1 is 13 and 2 is 23. It also
+    ''' needs at least three entries.
+    ''' </summary>
+    Public ReadOnly Property StandardInd12 As Single Implements IFormStackable.StandardInd12
+        Get
+            Return _IndVals(0)
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardInd13 As Single Implements IFormStackable.StandardInd13
+        Get
+            Return _IndVals(1)
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardInd23 As Single Implements IFormStackable.StandardInd23
+        Get
+            Return _IndVals(2)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Returns the stored _AveInd field. It is not worked out here from the three _IndVals entries,
+    ''' so it can differ from them if only one is updated.
+    ''' </summary>
+    Public ReadOnly Property StandardAveInd As Single Implements IFormStackable.StandardAveInd
+        Get
+            Return _AveInd
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardResImbl As Single Implements IFormStackable.StandardResImbl
+        Get
+            Return _ResImbl
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardIndImbl As Single Implements IFormStackable.StandardIndImbl
+        Get
+            Return _IndImbl
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Only the 12 pair has a corrected resistance exposed; StandardCorrRes is a separate field.
+    ''' </summary>
+    Public ReadOnly Property StandardCorrRes12 As Single Implements IFormStackable.StandardCorrRes12
+        Get
+            Return _CorrRes12
+        End Get
+    End Property
+
+    Public ReadOnly Property StandardResDataStatus As Integer Implements IFormStackable.StandardResDataStatus
+        Get
+            Return _ResDataStatus
+        End Get
+    End Property
+
+End Class
+End Namespace

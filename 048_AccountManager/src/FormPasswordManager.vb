@@ -1,0 +1,5 @@
+''' <summary>
+''' Password policy settings: length, character minimums, expiry days, previous-password reuse.
+''' </summary>
+Friend Class FormPasswordManager
+End Class
