@@ -162,7 +162,7 @@ Public Class Main
 		Dim boxIcon As MessageBoxIcon = MessageBoxIcon.Error
 
 		Select Case status
-			Case DatabaseAccessStatus.DbConnectionEstablished
+			Case DatabaseAccessStatus.LoginSuccessful
 				msg = "Connected to Database successfully!"
 				title = "Connection Established"
 				boxIcon = MessageBoxIcon.Information
@@ -184,7 +184,7 @@ Public Class Main
 				msg = "A SQL Error occured."
 				title = "SQL Error"
 
-			Case DatabaseAccessStatus.WinAuthInvalidLogin
+			Case DatabaseAccessStatus.LoginFailedForTrustedConnection
 				msg = "That login is not associated with a Windows Authentication login"
 				title = "Invalid Windows Auth Login"
 		End Select

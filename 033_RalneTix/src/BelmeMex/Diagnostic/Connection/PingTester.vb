@@ -62,9 +62,16 @@ Namespace BelmeMex.Diagnostic.Connection
             Dim pRes As PingReply
             dR = resultsTable.NewRow
 
-            pRes = FullPing(host)
-
             dR("host") = host
+            Try
+                pRes = FullPing(host)
+            Catch ex As Exception
+                ' A host that can't be resolved or reached is reported as Ping reports it.
+                dR("ipstatus") = IPStatus.Unknown.ToString
+                resultsTable.Rows.Add(dR)
+                Exit Sub
+            End Try
+
             dR("ipstatus") = CType(pRes.Status, System.Net.NetworkInformation.IPStatus).ToString
             dR("round_trip_time") = pRes.RoundtripTime.ToString
             dR("address") = pRes.Address

@@ -1,0 +1,88 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports RalneTix.BelmeMex.Diagnostic.Connection
+Imports RalneTix.BelmeMex.Util
+
+' Main creates one ConnectionManager and sends every button and menu job to it; these tests call it as Main does.
+Public Class ConnectionManagerTests
+
+    Private ReadOnly _manager As New ConnectionManager
+
+    <Fact>
+    Public Sub PortTestTellsOpenFromClosedPort()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim openPort = CType(listener.LocalEndpoint, IPEndPoint).Port
+        Dim message As String = ""
+        Try
+            Assert.True(_manager.IsPortOpen("127.0.0.1", openPort, message))
+            Assert.Contains("is open", message)
+        Finally
+            listener.Stop()
+        End Try
+        Assert.False(_manager.IsPortOpen("127.0.0.1", openPort, message))
+        Assert.False(_manager.IsPortOpen("127.0.0.1", 70000, message))
+        Assert.Contains("out of range", message)
+    End Sub
+
+    <Fact>
+    Public Sub TestServerLocatesAListeningServerOnly()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
+        Try
+            Dim token As New ConnectionToken("127.0.0.1," & port, "mcegold", "sa", "pw", True)
+            Assert.Equal(ServerAccessStatus.ServerLocated, _manager.TestServer(token))
+        Finally
+            listener.Stop()
+        End Try
+        Assert.Equal(ServerAccessStatus.NetworkAddressNotFound, _manager.TestServer(New ConnectionToken("127.0.0.1," & port, "mcegold", "sa", "pw", True)))
+    End Sub
+
+    <Fact>
+    Public Sub ImportReadsTheConnectionFromAnEncodedDbcFile()
+        Dim ds As New DataSet("dbc")
+        Dim table = ds.Tables.Add("connectionstring")
+        For Each col In {"server", "database", "userid", "password", "isSQL"}
+            table.Columns.Add(col)
+        Next
+        table.Rows.Add("127.0.0.1,14330 ", "mcegold", "sa", "secret", "true")
+        Dim path = IO.Path.GetTempFileName()
+        Assert.True(General.WriteEncodedXMLFile(ds.GetXml, path))
+
+        Dim token = _manager.ImportDssFile(path)
+
+        Assert.Equal("127.0.0.1,14330", token.Server)
+        Assert.Equal("mcegold", token.Database)
+        Assert.Equal("sa", token.Login)
+        Assert.Equal("secret", token.Password)
+        Assert.True(token.IsSqlAuth)
+        Assert.Null(_manager.ImportDssFile(path & ".missing"))
+    End Sub
+
+    <Fact>
+    Public Sub DiagnosticIsSavedEncodedAndReadsBackWithAllItsTables()
+        ' Nothing listens on this port: the database tables say that the server could not be reached.
+        Dim token As New ConnectionToken("127.0.0.1,1", "mcegold", "sa", "pw", True)
+        Dim ds = _manager.GetDiagnosticResults(token)
+
+        Dim names = ds.Tables.Cast(Of DataTable).Select(Function(t) t.TableName).ToList()
+        Assert.Equal({"ClientSystemInfo", "ConnectionInfo", "Ping", "Table1", "Ports", "BelmemexDbServerInfo"}, names)
+        Assert.Equal("********", ds.Tables("ConnectionInfo").Rows(0)("password"))
+        ' The outside hosts can't be reached from here: the ping rows say so instead of ending the run.
+        Assert.Equal(2, ds.Tables("Ping").Rows.Count)
+        Assert.NotEqual("Success", ds.Tables("Ping").Rows(0)("ipstatus"))
+        Assert.Equal("CouldNotConnect", ds.Tables("Table1").Columns(0).ColumnName)
+
+        Dim path = IO.Path.GetTempFileName()
+        Assert.True(_manager.SaveEncodedFile(path, ds))
+        Assert.False(File.ReadAllText(path).Contains("ClientSystemInfo"))
+        Dim ms As New MemoryStream
+        Assert.True(General.getEncodedXMLFile(path, ms))
+        Dim back As New DataSet
+        back.ReadXml(ms)
+        Assert.Equal(ds.Tables("Ports").Rows.Count, back.Tables("Ports").Rows.Count)
+        Assert.Equal(ds.Tables("ClientSystemInfo").Rows(0)(0).ToString, back.Tables("ClientSystemInfo").Rows(0)(0).ToString)
+    End Sub
+
+End Class
