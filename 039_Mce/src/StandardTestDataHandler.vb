@@ -137,7 +137,7 @@ Public Class StandardTestDataHandler
                 ' type. It is passed as the first base temperature test date.
                 Dim firstBaseTemperatureTestDate = General.convertTestDateTimeStandardFormat(queryDateString, 17)
 
-                ds = pdo.getpdmatestdatadataset(.Selection.AssetOrgSite, .Selection.AssetUUID, CInt(.SectionType), CInt(.TestType), testdateStandardized, firstBaseTemperatureTestDate, False)
+                ds = pdo.getBelmeMexTestDataDataSet(.Selection.AssetOrgSite, .Selection.AssetUUID, CInt(.SectionType), CInt(.TestType), testdateStandardized, firstBaseTemperatureTestDate, False)
             End With
         End If
         Return ds

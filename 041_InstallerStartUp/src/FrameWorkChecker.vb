@@ -71,7 +71,7 @@ Public Class FrameWorkChecker
         Try
 
 
-            Using ndpKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full")
+            Using ndpKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full")
                 Select Case dwordVersion
                     Case FrameWorkDword.Framwork_4_5
                     Case FrameWorkDword.FrameWork4_5_1_Win8_Win7Sp1_WinVistaSP2

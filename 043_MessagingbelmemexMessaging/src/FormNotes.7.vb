@@ -167,7 +167,7 @@ Partial Public Class FormNotes
                 nRow(MultiLang.Translate("Order")) = Row("ordering_seq")
                 nRow(MultiLang.Translate("Status")) = Row("name")
                 nRow(MultiLang.Translate("Updated On")) = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(Row("gmt_audit")))
-                Dim ds3 As DataSet = PdO.getpdmaAgent(Row("by_agent_uuid").ToString)
+                Dim ds3 As DataSet = PdO.getBelmeMexAgent(Row("by_agent_uuid").ToString)
                 ' When no agent or several agents match, the alias is not used.
                 If ds3.Tables("q_belmemex_belmemex_agent").Rows.Count = 1 Then
                     nRow(MultiLang.Translate("Updated By")) = ds3.Tables("q_belmemex_belmemex_agent").Rows(0).Item("alias")

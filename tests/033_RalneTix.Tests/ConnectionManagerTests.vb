@@ -1,7 +1,7 @@
 Imports System.Net
 Imports System.Net.Sockets
 Imports RalneTix.BelmeMex.Diagnostic.Connection
-Imports RalneTix.BelmeMex.Util
+Imports General = belmemex.util.General
 
 ' Main creates one ConnectionManager and sends every button and menu job to it; these tests call it as Main does.
 Public Class ConnectionManagerTests

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 ''' <summary>
 ''' Each public query takes a connection, a two-column parameter array (column 0 a key or column
 ''' name, column 1 its value), a return_columns array handed to BuildSelectColumns, and the dataset

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBAssetQrys
 
     ''' <summary>

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBAssetQrys
     ''' <summary>
     ''' Wraps the value as a T-SQL string literal and doubles each single quote. For example, ab'c

@@ -5,7 +5,7 @@ Imports System.Data.SqlClient
 Imports JALNEBEX
 Imports System.String
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBAssetQrys
 	
 #Region "PdM Analyzer Queries"

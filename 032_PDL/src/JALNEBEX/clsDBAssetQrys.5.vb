@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBAssetQrys
 
     ''' <summary>

@@ -1,17 +1,9 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBAssetQrys
 
 
-    ''' <summary>
-    ''' Column names cannot be sent as parameters, so caller-supplied names are bracket-quoted by
-    ''' QuoteIdentifier, which also doubles any closing bracket.
-    ''' </summary>
-    Private Shared Function QuoteColumnName(ByVal column_name As Object) As String
-        Dim builder As New SqlCommandBuilder
-        Return builder.QuoteIdentifier(Trim(CStr(column_name)))
-    End Function
 
     Public Function q_ccom_asset_health(ByVal sql_connection As SqlConnection, _
                                         ByVal sql_parameters(,) As Object, _

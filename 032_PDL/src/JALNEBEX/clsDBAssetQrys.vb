@@ -1,4 +1,4 @@
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBAssetQrys
 
     ''' <summary>
@@ -104,7 +104,7 @@ Partial Public Class clsDBAssetQrys
                     ' Every condition was appended with a trailing " and ", and the list goes
                     ' through removeLastAndORInString before use. With no filters, all joined rows
                     ' are returned.
-                    l_SQL = l_SQL & " where " & Util.ClsUtil.removeLastAndORInString(l_where_or_extension)
+                    l_SQL = l_SQL & " where " & ClsUtil.removeLastAndORInString(l_where_or_extension)
                 End If
             End If
 
@@ -197,7 +197,7 @@ Partial Public Class clsDBAssetQrys
 
         ' With no watch-list rows there is no WHERE clause at all, not even the rstat_type_code
         ' test, so the query covers every row of asset.
-        If Not l_where_or_extension = "" Then l_SQL = l_SQL & " where " & Util.ClsUtil.removeLastAndORInString(l_where_or_extension) & " and (asset.rstat_type_code) = 1"
+        If Not l_where_or_extension = "" Then l_SQL = l_SQL & " where " & ClsUtil.removeLastAndORInString(l_where_or_extension) & " and (asset.rstat_type_code) = 1"
 
         If l_count_only Then
             l_return_count = _clsDBGlobs.GetCountOnly(sql_connection, l_SQL, True, l_zero_records)
@@ -289,7 +289,7 @@ Partial Public Class clsDBAssetQrys
                 ' As in query_as: column structure only, no rows, and the filters are dropped.
                 l_SQL = l_SQL & " where 1 = 2"
             Else
-                If Not l_where_or_extension = "" Then l_SQL = l_SQL & " where " & Util.ClsUtil.removeLastAndORInString(l_where_or_extension)
+                If Not l_where_or_extension = "" Then l_SQL = l_SQL & " where " & ClsUtil.removeLastAndORInString(l_where_or_extension)
             End If
 
             If l_count_only Then

@@ -1,4 +1,4 @@
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBEACQrys
 
     Public Function q_belmemex_eac_on_site(ByVal sql_connection As SqlClient.SqlConnection, ByVal sql_parameters As Object(,), ByVal return_columns As Object(,), Optional ByVal return_dataset As DataSet = Nothing) As Integer

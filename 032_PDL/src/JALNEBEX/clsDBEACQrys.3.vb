@@ -7,7 +7,7 @@ Imports System.Data.SqlClient
 Imports CYREVO.Shared
 Imports System.Text.RegularExpressions
 
-Namespace JALNEBEX
+Namespace PDL
     Partial Public Class clsDBEACQrys
 
         ''' <summary>

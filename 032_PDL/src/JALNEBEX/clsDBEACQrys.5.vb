@@ -1,16 +1,6 @@
 Imports System.Data.SqlClient
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBEACQrys
-    ''' <summary>
-    ''' The name is trimmed on the right and then bracket-quoted with any ] doubled, so
-    ''' "sched_config_uuid " becomes [sched_config_uuid] and "a]b" becomes [a]]b]. A Nothing name
-    ''' fails on ToString.
-    ''' </summary>
-    Private Shared Function QuoteColumnName(ByVal column_name As Object) As String
-        Using builder As New SqlCommandBuilder()
-            Return builder.QuoteIdentifier(RTrim(column_name.ToString()))
-        End Using
-    End Function
     ''' <summary>
     ''' Runs a filtered select over eam_schedule_on_segment joined to eam_on_segment. sql_parameters
     ''' is a two-column array of name/value pairs, read from row 0 to UBound. COUNT_ONLY and

@@ -1,4 +1,4 @@
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBEACQrys
     ''' <summary>
     ''' One instance per query object builds the column list and runs the count queries.
@@ -550,11 +550,6 @@ Partial Public Class clsDBEACQrys
 
     End Function
 
-    Private Shared Function EscapeSqlLiteral(value As Object) As String
-        ' Doubles each single quote so the value stays inside the surrounding quotes, e.g. O'Neil
-        ' becomes O''Neil. Every filter value is compared as a quoted string, whatever its type.
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
 
     Private Shared Function BracketSqlIdentifier(name As Object) As String
         ' Trims the name, doubles any closing bracket and wraps it, e.g. "a]b" becomes [a]]b].

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports System.Environment
 Imports System.Text
 Imports System.IO
-Namespace JALNEBEX
+Namespace PDL
 Public Class clsDBImportCatchupProcess
     Private _clsDBGlobals As New clsDBGlobals
     Private _GMTUpdatedStr As String = ""

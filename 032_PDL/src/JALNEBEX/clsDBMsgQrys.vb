@@ -1,4 +1,4 @@
-Namespace JALNEBEX
+Namespace PDL
 Public Class clsDBMsgQrys
     Dim _clsDBGlobs As New clsDBGlobals
     Public Function q_belmemex_msg_num_tmp(ByVal sql_connection As SqlClient.SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports BelmeMex_csSql
-Namespace JALNEBEX
+Namespace PDL
 ''' <summary>
 ''' Query methods share one contract. sql_parameters is an n-by-2 array with the name in column 0
 ''' and the value in column 1, and return_columns is passed to BuildSelectColumns. The return value

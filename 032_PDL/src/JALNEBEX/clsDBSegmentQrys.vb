@@ -1,4 +1,4 @@
-Namespace JALNEBEX
+Namespace PDL
 Public Class clsDBSegmentQrys
 
     Private _clsDBGlobs As New clsDBGlobals

@@ -1,4 +1,4 @@
-Namespace JALNEBEX
+Namespace PDL
 ''' <summary>
 ''' Builds SQL Server SELECT text from filter pairs. Column 0 of each pair is a column name or a
 ''' control key such as COUNT_ONLY, and column 1 is its value. Results are returned as a count or as

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
     Private Function advancedSearchTestQuery(ByVal sql_connection As SqlConnection, ByVal meas_event_num_data_dataset As DataSet, _

@@ -1,15 +1,8 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
-    ''' <summary>
-    ''' Trims the name, bracket-quotes it and doubles any closing bracket so it cannot end the
-    ''' identifier early: "a]b" becomes "[a]]b]".
-    ''' </summary>
-    Private Shared Function QuoteColumnName(ByVal column_name As Object) As String
-        Return "[" & Trim(CStr(column_name)).Replace("]", "]]") & "]"
-    End Function
     ''' <summary>
     ''' sql_parameters holds one filter or option per row, with the name in column 0 and the value
     ''' in column 1. return_columns is passed to BuildSelectColumns for the full select. Fills the

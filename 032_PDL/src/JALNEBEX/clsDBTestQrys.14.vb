@@ -8,7 +8,7 @@ Imports System.Math
 Imports System.DBNull
 Imports JALNEBEX.clsDBCtl
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
 #Region "clsDBTestQrys Query Methods"

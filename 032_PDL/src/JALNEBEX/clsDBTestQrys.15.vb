@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
     Private Shared Function QuoteSqlIdentifier(ByVal name As Object) As String

@@ -5,7 +5,7 @@ Imports System.Data.DataTable
 Imports System.Data.DataColumn
 Imports System.Data.DataRow
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
     Private Shared Function AddInListParameters(ByVal sql_command As SqlCommand, ByVal prefix As String, ByVal values() As String) As String

@@ -1,15 +1,8 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
-    ''' <summary>
-    ''' Wraps a caller-supplied name as a bracketed SQL identifier, trimming spaces and doubling any
-    ''' closing bracket so the name stays one identifier. For example, " a]b " becomes "[a]]b]".
-    ''' </summary>
-    Private Shared Function QuoteColumnName(ByVal column_name As Object) As String
-        Return "[" & Trim(CStr(column_name)).Replace("]", "]]") & "]"
-    End Function
 
 #Region "Channel options"
 

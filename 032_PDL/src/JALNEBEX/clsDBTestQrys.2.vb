@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Data
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
     ''' <summary>
@@ -327,16 +327,6 @@ Partial Public Class clsDBTestQrys
         Return return_dataset.Tables("q_belmemex_test_event_num_data").Rows.Count
     End Function
 
-    ''' <summary>
-    ''' Trims the name and wraps it in brackets, doubling any ']' inside. For example, "test_type_id
-    ''' " becomes "[test_type_id]". An unknown column therefore fails when the query runs, not while
-    ''' the text is built.
-    ''' </summary>
-    Private Shared Function QuoteColumnName(ByVal column_name As Object) As String
-        Using builder As New SqlCommandBuilder()
-            Return builder.QuoteIdentifier(Trim(CStr(column_name)))
-        End Using
-    End Function
 
 
 End Class

@@ -5,7 +5,7 @@ Imports Microsoft.VisualBasic
 Imports System
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
     'UPGRADE_NOTE: object return_columns may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'

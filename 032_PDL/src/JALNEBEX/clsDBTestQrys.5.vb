@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
     ''' <summary>
     ''' Returns the row count of the named result table. The count can include rows from earlier

@@ -1,7 +1,7 @@
 Imports System.Data.Sql
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
 #Region "BelmeMex Tables"

@@ -1,16 +1,9 @@
 Option Strict Off
 Imports System.Data.SqlClient
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
 
-    ''' <summary>
-    ''' Wraps a caller-supplied name in brackets and doubles any "]" so the name cannot end the
-    ''' bracket early. For example, "a]b" becomes "[a]]b]".
-    ''' </summary>
-    Private Shared Function QuoteColumnName(ByVal column_name As Object) As String
-        Return "[" & Replace(Trim(CStr(column_name)), "]", "]]") & "]"
-    End Function
 
 
     ''' <summary>

@@ -1,26 +1,11 @@
 Imports System.Data.SqlClient
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsDBTestQrys
 
 
-    Dim _clsDBGlobs As clsDBGlobals
 
-    Private Function AddSqlValueParameter(ByVal sql_command As SqlClient.SqlCommand, ByVal value As Object) As String
-        Dim parameter_name As String = "@p" & sql_command.Parameters.Count
-        sql_command.Parameters.AddWithValue(parameter_name, CStr(value))
-        Return parameter_name
-    End Function
 
-    ''' <summary>
-    ''' Trims the key and wraps it as an identifier via SqlCommandBuilder, e.g. " asset_UUID"
-    ''' becomes [asset_UUID], so the key cannot break out of the column position.
-    ''' </summary>
-    Private Function QuoteColumnName(ByVal column_name As Object) As String
-        Using command_builder As New SqlClient.SqlCommandBuilder()
-            Return command_builder.QuoteIdentifier(Trim(CStr(column_name)))
-        End Using
-    End Function
 
     ''' <summary>
     ''' sql_parameters is a two-column array: column 0 holds a key and column 1 its value.

@@ -3,9 +3,9 @@ Option Explicit On
 Imports System.Data.DataSet
 Imports System.Data.SqlClient
 Imports JALNEBEX.clsDBGlobals
-Imports Util.ClsUtil
+Imports PDL.ClsUtil
 
-Namespace JALNEBEX
+Namespace PDL
 Public Class clsModelQrys
 
     Private _clsDBGlobs As New clsDBGlobals

@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports belmemex.util
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsPDSProcess
 
     Private Function getTestEventsByAssetForWSDataSync(ByVal connection_string As String, ByVal incoming_params(,) As String, ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet

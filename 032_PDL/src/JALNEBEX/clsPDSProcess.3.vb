@@ -3,12 +3,9 @@ Imports System.Xml
 Imports System.Data.SqlClient
 Imports System.Data.OleDb
 Imports belmemex.util
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsPDSProcess
 
-    Private _clsDBAgent As clsDBAgentQrys
-    Private _clsDBEACQrys As clsDBEACQrys
-    Private _clsDBTimeSeriesQrys As clsDBTimeSeriesQrys
 
     Friend Function getBelmeMexTestEventWithMinimumInfoLessThanMaximumTestDate(ByVal connection_string As String, ByVal incoming_params(,) As String, ByVal level_2_qry_xml As Xml.XmlDocument, ByRef row_count As String) As DataSet
         Dim ds As New DataSet

@@ -5,21 +5,16 @@ Imports System.Xml 'For XMLDocument
 Imports belmemex.util.General
 Imports belmemex.util.Globals
 
-Namespace JALNEBEX
+Namespace PDL
 Partial Public Class clsPDSProcess
-    Private _clsDBSegment As clsDBSegmentQrys
-    Private _clsDBAsset As clsDBAssetQrys
-    Private _clsDBTest As clsDBTestQrys
-    Private _clsDBGlobals As clsDBGlobals
-    Private _clsDBMsgs As clsDBMsgQrys
 
     ''' <summary>
     ''' Builds a message template by merging six query results into one dataset; any failure is
     ''' rethrown wrapped, with Source set.
     ''' </summary>
     Protected Function getMsgTemplate(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dsUnion As New belmemex.util.BelmemexDataset
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dsUnion As New Global.belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim tmp_params(0, 2) As String
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
@@ -90,8 +85,8 @@ Partial Public Class clsPDSProcess
     ''' merged into one dataset.
     ''' </summary>
     Protected Function getMsg(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dsUnion As New belmemex.util.BelmemexDataset
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dsUnion As New Global.belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
         Dim tmp_params(0, 2) As String
@@ -291,7 +286,7 @@ Partial Public Class clsPDSProcess
     End Function
 
     Protected Function getMsgBlobDataList(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
         Try
@@ -309,7 +304,7 @@ Partial Public Class clsPDSProcess
     End Function
 
     Protected Function getScheduleMsgBlobDataList(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
         Try
@@ -327,7 +322,7 @@ Partial Public Class clsPDSProcess
     End Function
 
     Protected Function getScheduleAuditMsgBlobDataList(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
         Try
@@ -345,8 +340,8 @@ Partial Public Class clsPDSProcess
     End Function
 
     Protected Function getAssetMsgList(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dsUnion As New belmemex.util.BelmemexDataset
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dsUnion As New Global.belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
         ' The value-list query here gets a zero-row array, where the other methods pass one row of
@@ -405,8 +400,8 @@ Partial Public Class clsPDSProcess
     ''' </summary>
     Protected Function getTestSetupBelmeMexGlobal(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
 
-        Dim dsUnion As New belmemex.util.BelmemexDataset
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dsUnion As New Global.belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim qry_details(,) As Object = Nothing
         Dim msgConn As SqlConnection = New SqlConnection
         Try
@@ -433,7 +428,7 @@ Partial Public Class clsPDSProcess
     ''' mlocs, merged into one dataset named getUserAAByTmpID.
     ''' </summary>
     Private Function getGlobalAATemplate(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim dsUnion As New DataSet
         Dim dAAGroup As New DataSet
         Dim dAAMlocs As New DataSet
@@ -494,7 +489,7 @@ Partial Public Class clsPDSProcess
     ''' rows for the asset.
     ''' </summary>
     Private Function getUserAATemplate(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim dsUnion As New DataSet
         Dim dAAGroup As New DataSet
         Dim dAAMlocs As New DataSet
@@ -548,11 +543,11 @@ Partial Public Class clsPDSProcess
     End Function
 
     Private Function getUserFaultZoneTextTemplate(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim msgConn As SqlConnection = New SqlConnection
         Dim qry_details(,) As Object = Nothing
 
-        Dim dFZones As New belmemex.util.BelmemexDataset
+        Dim dFZones As New Global.belmemex.util.BelmemexDataset
         Dim msgConnMlocs As SqlConnection = New SqlConnection
         Dim qry_detailsFZones(,) As Object = Nothing
 
@@ -578,7 +573,7 @@ Partial Public Class clsPDSProcess
     End Function
 
     Private Function getUserMlocBaseTypeDescTemplate(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
-        Dim dTmp As New belmemex.util.BelmemexDataset
+        Dim dTmp As New Global.belmemex.util.BelmemexDataset
         Dim msgConn As SqlConnection = New SqlConnection
         Dim qry_details(,) As Object = Nothing
         Try

@@ -16,13 +16,6 @@ Partial Public Class clsDBAssetQrys
         Return CStr(value).Replace("'", "''")
     End Function
 
-    ''' <summary>
-    ''' Brackets the trimmed name and doubles any "]", so a]b becomes [a]]b] and cannot close the
-    ''' identifier early.
-    ''' </summary>
-    Private Shared Function QuoteSqlIdentifier(ByVal name As Object) As String
-        Return "[" & Trim(CStr(name)).Replace("]", "]]") & "]"
-    End Function
 
     Public Function q_belmemex_as_by_sg_list(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As DataSet
         Dim sql_str As String

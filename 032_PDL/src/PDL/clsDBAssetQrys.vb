@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Namespace PDL
 Partial Public Class clsDBAssetQrys
 
-    Private _clsDBGlobs As clsDBGlobals
 
     Public Function query_as_chr_data(ByVal sql_connection As SqlConnection, _
                                          ByVal sql_parameters(,) As Object, _

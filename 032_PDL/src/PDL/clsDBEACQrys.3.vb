@@ -16,13 +16,6 @@ Partial Public Class clsDBEACQrys
 		Return Replace(CStr(value), "'", "''")
 	End Function
 
-	''' <summary>
-	''' Brackets the trimmed name and doubles any closing bracket, e.g. a]b becomes [a]]b]. Caller
-	''' keys become column names this way, so the key text must match a real column.
-	''' </summary>
-	Private Shared Function SqlColumnName(ByVal name As Object) As String
-		Return "[" & Replace(Trim(CStr(name)), "]", "]]") & "]"
-	End Function
 
 	''' <summary>
 	''' Accepts a list with or without surrounding parentheses and returns every item as a quoted

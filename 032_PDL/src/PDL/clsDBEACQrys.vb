@@ -1,6 +1,5 @@
 Namespace PDL
 Partial Public Class clsDBEACQrys
-	Private _clsDBGlobs As clsDBGlobals
 	''' <summary>
 	''' Wraps a caller-supplied name in brackets and doubles any "]", so the name cannot end the
 	''' identifier early. For example, "a]b" becomes "[a]]b]".

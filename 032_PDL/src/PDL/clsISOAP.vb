@@ -13,7 +13,7 @@ Public Class clsISOAP
     ''' One instance is created with the object and never replaced. Set the address and modes
     ''' through the setters below before making any call.
     ''' </summary>
-    Private _utilSOAP As belmemex.util.clsISOAP = New belmemex.util.clsISOAP("")
+    Private _utilSOAP As Global.belmemex.util.clsISOAP = New Global.belmemex.util.clsISOAP("")
 
 
     WriteOnly Property setLocation() As String
@@ -46,7 +46,7 @@ Public Class clsISOAP
         _utilSOAP.setCompression = compress_soap_calls
         ' The integer is cast to security_mode without a range check, so callers must pass a value
         ' that is defined in that enum.
-        _utilSOAP.setSecurityEncodingMode = CType(soap_web_security, belmemex.util.clsISOAP.security_mode)
+        _utilSOAP.setSecurityEncodingMode = CType(soap_web_security, Global.belmemex.util.clsISOAP.security_mode)
     End Sub
 
     ''' <summary>
@@ -62,7 +62,7 @@ Public Class clsISOAP
     ''' Same pattern as setSoapAESKeys: the server argument comes first, and the client setting is
     ''' applied first.
     ''' </summary>
-    Sub setSoapx509Encryption(server_x509_encryption As belmemex.util.clsISOAP.x509Encryption, client_x509_encryption As belmemex.util.clsISOAP.x509Encryption)
+    Sub setSoapx509Encryption(server_x509_encryption As Global.belmemex.util.x509Encryption, client_x509_encryption As Global.belmemex.util.x509Encryption)
         _utilSOAP.setClientX509Encryption = client_x509_encryption
         _utilSOAP.setServerX509Encryption = server_x509_encryption
     End Sub

@@ -173,7 +173,7 @@ Partial Public Class clsPDSProcess
 
                 datetime_now = dummy_dataset.Tables(0).Rows(0).Item("now_datetime")
 
-                datetime_expire = DateAdd(DateInterval.Second, token_timeout_interval, datetime_now)
+                datetime_expire = DateAdd(DateInterval.Second, CDbl(token_timeout_interval), datetime_now)
 
                 datetime_expire = General.convertTestDateTimeStandardFormat(datetime_expire, 0)
 
@@ -343,7 +343,7 @@ Partial Public Class clsPDSProcess
 
                 datetime_now = dummy_dataset.Tables(0).Rows(0).Item("now_datetime")
 
-                datetime_expire = DateAdd(DateInterval.Second, token_timeout_interval, datetime_now)
+                datetime_expire = DateAdd(DateInterval.Second, CDbl(token_timeout_interval), datetime_now)
 
                 datetime_expire = General.convertTestDateTimeStandardFormat(datetime_expire, 0)
 
@@ -465,13 +465,13 @@ Partial Public Class clsPDSProcess
 
 
         Try
-            my_connection = belmemex.util.General.initializeConnection(connection_string)
+            my_connection = Global.belmemex.util.General.initializeConnection(connection_string)
 
             _clsDBGlobals.GetTableData(my_connection, "db_info", my_dataset, table_row_count, "")
             If CInt(my_dataset.Tables(0).Rows(0)("db_version").ToString.Split(".")(0)) < 1037 Then
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list_pre_1037", level_2_qry_xml, params)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list_pre_1037", level_2_qry_xml, params)
             Else
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list", level_2_qry_xml, params)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list", level_2_qry_xml, params)
 
             End If
 
@@ -479,7 +479,7 @@ Partial Public Class clsPDSProcess
 
             _clsDBAgent.q_belmemex_agent_list(my_connection, incoming_params, params, my_dataset)
 
-            If Not belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
+            If Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
 
         Catch ex As Exception
             DisplayError(ex, "Error pdo 9201")
@@ -500,20 +500,20 @@ Partial Public Class clsPDSProcess
 
 
         Try
-            my_connection = belmemex.util.General.initializeConnection(connection_string)
+            my_connection = Global.belmemex.util.General.initializeConnection(connection_string)
 
             _clsDBGlobals.GetTableData(my_connection, "db_info", my_dataset, table_row_count, "")
             If CInt(my_dataset.Tables(0).Rows(0)("db_version").ToString.Split(".")(0)) < 1037 Then
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list_pre_1037", level_2_qry_xml, params)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list_pre_1037", level_2_qry_xml, params)
             Else
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list", level_2_qry_xml, params)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list", level_2_qry_xml, params)
             End If
 
             my_dataset = New DataSet
 
             _clsDBAgent.q_belmemex_agent_on_site_list(my_connection, incoming_params, params, my_dataset)
 
-            If Not belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
+            If Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
 
         Catch ex As Exception
             DisplayError(ex, "Error pdo 9246")
@@ -547,9 +547,9 @@ Partial Public Class clsPDSProcess
             incoming_params = removeParams(incoming_params, "include_group_table")
 
 
-            my_connection = belmemex.util.General.initializeConnection(connection_string)
+            my_connection = Global.belmemex.util.General.initializeConnection(connection_string)
 
-            belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_group_no_rights", level_2_qry_xml, params)
+            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_group_no_rights", level_2_qry_xml, params)
 
             _clsDBAgent.q_belmemex_agent_on_group(my_connection, incoming_params, params, my_dataset)
 
@@ -568,14 +568,14 @@ Partial Public Class clsPDSProcess
                 query_in_param(0, 2) = AppMode.pdmp
                 Dim temp_dataset As New DataSet
 
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_group_list", level_2_qry_xml, params)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_group_list", level_2_qry_xml, params)
                 _clsDBAgent.q_belmemex_agent_group_list(my_connection, query_in_param, params, temp_dataset)
 
                 my_dataset.Merge(temp_dataset)
                 temp_dataset.Clear()
             End If
 
-            If Not belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
+            If Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
 
         Catch ex As Exception
             DisplayError(ex, "Error pdo 9246")
@@ -636,7 +636,7 @@ Partial Public Class clsPDSProcess
             Next
 
             'open connection
-            my_connection = belmemex.util.General.initializeConnection(connection_string)
+            my_connection = Global.belmemex.util.General.initializeConnection(connection_string)
 
             queryParamsCountOnly(0, 0) = "count_only"
             queryParamsCountOnly(0, 1) = IIf(return_count_only, "1", "0")
@@ -650,14 +650,14 @@ Partial Public Class clsPDSProcess
             _clsDBGlobals.GetTableData(my_connection, "db_info", db_info_dataset, table_row_count, "")
             If CInt(db_info_dataset.Tables(0).Rows(0)("db_version").ToString.Split(".")(0)) < 1037 Then
                 do_ver_1037 = True
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list_pre_1037", level_2_qry_xml, qryAgentBELMEMEX)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list_pre_1037", level_2_qry_xml, qryAgentBELMEMEX)
             Else
-                belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list", level_2_qry_xml, qryAgentBELMEMEX)
+                Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_list", level_2_qry_xml, qryAgentBELMEMEX)
             End If
 
             _clsDBAgent.q_belmemex_agent_list(my_connection, queryParamsCountOnly, qryAgentBELMEMEX, dsUsers)
 
-            If Not belmemex.util.General.isValidDataset(dsUsers) Then
+            If Not Global.belmemex.util.General.isValidDataset(dsUsers) Then
                 Return Nothing
             Else
                 If dsUsers.Tables(0).Rows.Count > 0 Then
@@ -732,7 +732,7 @@ Partial Public Class clsPDSProcess
                             End Try
                         Case "3"
                             Try
-                                pass_logon_password_valid = belmemex.util.timeKeyClass.TimeKeyValidate(incoming_password, incoming_logon_name, 900)
+                                pass_logon_password_valid = Global.belmemex.util.timeKeyClass.TimeKeyValidate(incoming_password, incoming_logon_name, 900)
                             Catch ex As Exception
                             End Try
                     End Select
@@ -742,12 +742,12 @@ Partial Public Class clsPDSProcess
                             queryParamsAgentNoPwAuth(0, 0) = "agent_id"
                             queryParamsAgentNoPwAuth(0, 1) = drArrFound(row_idx).Item("agent_id").ToString
                             queryParamsAgentNoPwAuth(0, 2) = "200"
-                            belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list_pre_1037", level_2_qry_xml, qryAgentBELMEMEX)
+                            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list_pre_1037", level_2_qry_xml, qryAgentBELMEMEX)
                         Else
                             queryParamsAgentNoPwAuth(0, 0) = "agent_uuid"
                             queryParamsAgentNoPwAuth(0, 1) = drArrFound(row_idx).Item("agent_uuid").ToString
                             queryParamsAgentNoPwAuth(0, 2) = "200"
-                            belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list", level_2_qry_xml, qryAgentBELMEMEX)
+                            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_agent_on_site_list", level_2_qry_xml, qryAgentBELMEMEX)
 
                         End If
                         _clsDBAgent.q_belmemex_agent_on_site_list(my_connection, queryParamsAgentNoPwAuth, qryAgentBELMEMEX, dsSites)

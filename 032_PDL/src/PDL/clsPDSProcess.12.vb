@@ -97,7 +97,7 @@ Partial Public Class clsPDSProcess
                     ' value. Only the first windows_user_info row is used.
                     Dim index_h As String = values_ds.Tables("windows_user_info").Rows(0)("index_s").ToString()
                     Dim index_p As String = values_ds.Tables("windows_user_info").Rows(0)("index_h").ToString()
-                    rtn = belmemex.util.intetgratedHash.verifypassword(new_password, index_p, index_h, num_second_multiple, num_divison)
+                    rtn = Global.belmemex.util.intetgratedHash.verifypassword(new_password, index_p, index_h, num_second_multiple, num_divison)
                 End If
             End If
         Catch ex As Exception

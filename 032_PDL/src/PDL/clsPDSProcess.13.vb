@@ -30,19 +30,19 @@ Partial Public Class clsPDSProcess
             correction_params(0, 2) = ""
 
             conn = General.initializeConnection(connection_string)
-            belmemex.util.General.getQueryInfoFromXML("q_belmemex_scm_info_on_eam", level_2_qry_xml, level_3_qry_xml)
+            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_scm_info_on_eam", level_2_qry_xml, level_3_qry_xml)
             Me._clsDBEACQrys.q_belmemex_scm_info_on_eam(conn, incoming_params, level_3_qry_xml, scm_ds)
             ds.Merge(scm_ds)
             ' Merge has already copied the rows into ds. Clearing scm_ds keeps its tables but
             ' stops the next query's fill from carrying these rows into ds a second time.
             scm_ds.Clear()
 
-            belmemex.util.General.getQueryInfoFromXML("q_belmemex_ref_belmemex_scm_global_correction_info", level_2_qry_xml, level_3_qry_xml)
+            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_ref_belmemex_scm_global_correction_info", level_2_qry_xml, level_3_qry_xml)
             Me._clsDBEACQrys.q_belmemex_ref_belmemex_scm_global_correction_info(conn, correction_params, level_3_qry_xml, scm_ds)
             ds.Merge(scm_ds)
             scm_ds.Clear()
 
-            belmemex.util.General.getQueryInfoFromXML("q_belmemex_scm_correction_info", level_2_qry_xml, level_3_qry_xml)
+            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_scm_correction_info", level_2_qry_xml, level_3_qry_xml)
             Me._clsDBEACQrys.q_belmemex_scm_correction_info(conn, num_data_params, level_3_qry_xml, scm_ds)
             ds.Merge(scm_ds)
             scm_ds.Clear()
@@ -65,9 +65,9 @@ Partial Public Class clsPDSProcess
         ' if initializeConnection throws. Close on a connection that is not open does nothing.
         Dim conn As New SqlClient.SqlConnection()
         Try
-            conn = belmemex.util.General.initializeConnection(connection_string)
+            conn = Global.belmemex.util.General.initializeConnection(connection_string)
 
-            belmemex.util.General.getQueryInfoFromXML("q_belmemex_channel_eam_info", level_2_qry_xml, level_3_qry_xml)
+            Global.belmemex.util.General.getQueryInfoFromXML("q_belmemex_channel_eam_info", level_2_qry_xml, level_3_qry_xml)
             row_count = Me._clsDBEACQrys.q_belmemex_channel(conn, incoming_params, level_3_qry_xml, ds)
 
             Return ds

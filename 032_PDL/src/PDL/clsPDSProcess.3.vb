@@ -29,7 +29,7 @@ Partial Public Class clsPDSProcess
 		Dim ds_lu_setup As New DataSet 'setup dataset to check for lookuptables
 		Dim new_rw As DataRow
 		Try
-			cnDB = belmemex.util.General.initializeConnection(connection_string)
+			cnDB = Global.belmemex.util.General.initializeConnection(connection_string)
 
 			'before the query load the model stuff to start the transaction
 			lu_setup_qry = "SELECT * FROM asset_model where 1=2"
@@ -72,7 +72,7 @@ Partial Public Class clsPDSProcess
 	End Function
 
 #Region "PdM Queries"
-	Private Function getBelmeMexBaslineTestDataDataSet(ByVal connection_string As String, _
+	Private Function getBelmeMexBaselineTestDataDataSet(ByVal connection_string As String, _
 									  ByVal incoming_params As String(,), _
 									  ByVal level_2_qry_xml As Xml.XmlDocument,
 									  ByRef row_count As String) As DataSet
@@ -133,7 +133,7 @@ Partial Public Class clsPDSProcess
 						ds_results.Merge(getListFromDBUsingLookupXML("getBelmeMexTestRawData", connection_string, incoming_params_no_test, level_2_qry_xml, row_count))
 
 						'convert raw_data to base64
-						belmemex.util.General.convertBinarytoBase64(ds_results, "raw_data")
+						Global.belmemex.util.General.convertBinarytoBase64(ds_results, "raw_data")
 
 					End If
 				End If
@@ -144,7 +144,7 @@ Partial Public Class clsPDSProcess
 					ds_results.Merge(getListFromDBUsingLookupXML("getBelmeMexTestEventNumData", connection_string, incoming_params_no_test, level_2_qry_xml, row_count))
 					ds_results.Merge(getListFromDBUsingLookupXML("getBelmeMexTestScalarData", connection_string, incoming_params_no_test, level_2_qry_xml, row_count))
 					ds_results.Merge(getListFromDBUsingLookupXML("getBelmeMexTestRawData", connection_string, incoming_params_no_test, level_2_qry_xml, row_count))
-					belmemex.util.General.convertBinarytoBase64(ds_results, "raw_data")
+					Global.belmemex.util.General.convertBinarytoBase64(ds_results, "raw_data")
 				End If
 				'load raw_data if it in a file
 				If ds_results.Tables("belmemex_test_event").Rows.Count > 0 Then
@@ -257,7 +257,7 @@ Partial Public Class clsPDSProcess
 		Dim cnDB As New SqlConnection
 		Try
 
-			cnDB = belmemex.util.General.initializeConnection(connection_string)
+			cnDB = Global.belmemex.util.General.initializeConnection(connection_string)
 			ds_server_time = clsDBGlobals.GetServerTime(cnDB)
 			ds_server_time.DataSetName = "db_server_info"
 
@@ -343,7 +343,7 @@ Partial Public Class clsPDSProcess
 			' This is built from the array before add_relations is removed below.
 			Dim incoming_params_ex_test As String(,) = changeParams(incoming_params, test_params_to_change)
 
-			cnDB = belmemex.util.General.initializeConnection(connection_string)
+			cnDB = Global.belmemex.util.General.initializeConnection(connection_string)
 			'check if relations must be added
 			For i As Integer = 0 To (incoming_params.Length / 3) - 1
 				If incoming_params(i, 0) = "add_relations" Then

@@ -352,7 +352,7 @@ Public Class formWindowsAccountManager
         Dim belmemexAgent_DS As New DataSet
         
         Try
-            belmemexAgent_DS = pdo.getpdmaagenttemplate
+            belmemexAgent_DS = pdo.getBelmeMexAgentTemplate
             Dim dRow As DataRow = belmemexAgent_DS.Tables("q_belmemex_belmemex_agent").NewRow
             
             ' A blank first or last name falls back to the logon name, so neither column is left

@@ -771,7 +771,7 @@ Public Class frmCreateAgentWizard
 
     Private Sub FillBELMEMEXAgentTemplate()
         Try
-            _dsBelmeMexAgentTemplate = pdo.getpdmaagenttemplate()
+            _dsBelmeMexAgentTemplate = pdo.getBelmeMexAgentTemplate()
             Dim dt As DataTable = _dsBelmeMexAgentTemplate.Tables("q_belmemex_belmemex_agent")
             Dim dr As DataRow = dt.NewRow()
 

@@ -514,7 +514,7 @@ Namespace belmemex.accountmanager
                 _dsAgentRoleList = pdo.getAgentRoleList("", "")
             End If
             If _dsBelmeMexAgentList Is Nothing Or force_refresh Then
-                _dsBelmeMexAgentList = pdo.getpdmaAgentList
+                _dsBelmeMexAgentList = pdo.getBelmeMexAgentList
             End If
         End Sub
 
@@ -1140,7 +1140,7 @@ Namespace belmemex.accountmanager
                                     ' _dsAgentOnGroupList before the panels read them.
                                     getAgentOnGroupDataViaAgent(nodeType.DataRow("agent_uuid").ToString)
                                     If _dsBelmeMexAgentList Is Nothing Then
-                                        _dsBelmeMexAgentList = pdo.getpdmaAgentList
+                                        _dsBelmeMexAgentList = pdo.getBelmeMexAgentList
                                     End If
                                     ' The parent of an agent node is its role node. Its row
                                     ' supplies the role db id and type code for ASI.agent.

@@ -539,7 +539,7 @@ Namespace PDL.belmemex.pdl
                                     update_table_name = "insert_" & data_table.TableName
                                     data_table.Rows(0).Item("segment_uuid") = segment_uuid
                                     update_dataset = copyTableChangesToNewDataset(data_table, update_table_name)
-                                    insertIntoDB("createSegmentRTConfigs", update_dataset, selected_site:=selected_site)
+                                    insertIntoDB("createSegmentRTConfigs", update_dataset, site_code:=selected_site)
                                 Else
                                     update_dataset = copyTableChangesToNewDataset(data_table, update_table_name)
                                     If update_dataset.Tables.Count > 0 Then

@@ -333,7 +333,7 @@ Partial Public Class PDL
                     If Not row("raw_data").GetType().ToString().ToLower() = "system.dbnull" Then
                         readings = row("raw_data")
                         Dim bytes() As Byte = Nothing
-                        IEEEtoBinary(readings, bytes)
+                        ClsUtil.IEEEtoBinary(readings, bytes)
                         Dim IEEE As String = Convert.ToBase64String(bytes)
                         row("raw_data") = IEEE
                     End If

@@ -379,7 +379,7 @@ Partial Public Class PDL
     Private Sub buildNode(ByRef reference_xml_document As XmlDocument, _
                           ByVal destination_node_name As String, _
                           ByVal incoming_name As String, _
-                          ByVal incoming_xml_string As String)
+                          Optional ByVal incoming_xml_string As String = "")
 
         Dim incoming_node As XmlNode = reference_xml_document.CreateNode(XmlNodeType.Element, incoming_name, "")
         incoming_node.InnerXml = incoming_xml_string

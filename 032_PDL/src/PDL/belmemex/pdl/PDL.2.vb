@@ -11,7 +11,7 @@ Namespace PDL.belmemex.pdl
         ''' times are added before translation, and errors reach the caller unchanged, so wrappers
         ''' decide whether a failure becomes Nothing.
         ''' </summary>
-        Private Function processGetObjectRequest(interface_name As String, param_names() As String, param_values() As String, ByRef row_count As String, Optional ByRef data_definition_dataset As Data.DataSet = Nothing, Optional ws_url As String = "") As Data.DataSet
+        Private Function processGetObjectRequest(interface_name As String, param_names() As String, param_values() As String, Optional ByRef row_count As String = "", Optional ByRef data_definition_dataset As Data.DataSet = Nothing, Optional ws_url As String = "") As Data.DataSet
 
             Try
                 Dim req_xml As XmlDocument = buildInterfaceReqXML("belmemex_interface", interface_name, param_names, param_values)

@@ -590,7 +590,7 @@ Partial Public Class PDL
         Dim returnSuccess As Boolean = False
 
         Try
-            If Util.isValidDataset(changed_dataset) Then updateDB("editEACAgent", changed_dataset)
+            If Global.belmemex.util.General.isValidDataset(changed_dataset) Then updateDB("editEACAgent", changed_dataset)
             returnSuccess = True
         Catch ex As Exception
 

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.NetworkInformation
-Imports RalneTix.BelmeMex.Util
 
 Namespace BelmeMex.Diagnostic.Connection
 

@@ -1,0 +1,57 @@
+Namespace belmemex.util
+
+    ''' <summary>The program's DataSet, with the splitting and templates the data layer uses.</summary>
+    Public Class BelmemexDataset
+        Inherits DataSet
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal dataset_name As String)
+            MyBase.New(dataset_name)
+        End Sub
+
+        ''' <summary>
+        ''' The rows of the first table split into datasets of at most rows_per_dataset rows each
+        ''' (same table and dataset names); one empty copy when there are no rows.
+        ''' </summary>
+        Public Shared Function ConvertDatasetToArray(ByVal ds As DataSet, ByVal rows_per_dataset As Integer) As DataSet()
+            Dim result As New List(Of DataSet)
+            If ds Is Nothing OrElse ds.Tables.Count = 0 Then Return result.ToArray
+            Dim table = ds.Tables(0)
+            If rows_per_dataset < 1 Then rows_per_dataset = 1
+            Dim part As DataSet = Nothing
+            For i As Integer = 0 To table.Rows.Count - 1
+                If i Mod rows_per_dataset = 0 Then
+                    part = New DataSet(ds.DataSetName)
+                    part.Tables.Add(table.Clone)
+                    result.Add(part)
+                End If
+                part.Tables(0).ImportRow(table.Rows(i))
+            Next
+            If result.Count = 0 Then
+                Dim empty As New DataSet(ds.DataSetName)
+                empty.Tables.Add(table.Clone)
+                result.Add(empty)
+            End If
+            Return result.ToArray
+        End Function
+
+        ''' <summary>An empty batch for the alert/alarm rating: table AABatchData with the columns its callers fill and read.</summary>
+        Public Shared Function GetAlarmDataset() As DataSet
+            Dim ds As New DataSet("DatasetAlertAlarm")
+            Dim table = ds.Tables.Add("AABatchData")
+            For Each name In {"asset_org_site", "asset_uuid", "belmemex_mloc_id", "belmemex_mloc_type_id", "belmemex_mloc_base_type_id",
+                              "belmemex_as_sect_id", "data_value", "data_status", "display_label", "display_color", "severity_rank",
+                              "baseline_value", "baseline_status", "baseline_display_label", "baseline_display_color", "baseline_severity_rank",
+                              "belmemex_eu_name", "belmemex_ml_name", "test_type_id", "meas_loc_UUID", "eu_db_site", "eu_db_id", "eu_type_code",
+                              "tech_class_name", "belmemex_tech_type_id"}
+                table.Columns.Add(name)
+            Next
+            Return ds
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,60 @@
+Namespace belmemex.util.selection
+
+    ''' <summary>
+    ''' What the program has selected and set up for this session: the agent and their rights,
+    ''' the application mode, the selected site, segment, asset and test, the tester, and the
+    ''' database and version facts the start-up found.
+    ''' </summary>
+    Public Class ActiveSelection
+        Public agent As New Agent
+        Public agentrights As New AgentRights
+        Public appMode As AppMode
+        Public appModeText As String = ""
+        Public asset As New Asset
+        Public site As New Site
+        Public segment As New Segment
+        Public test As New Test
+        Public hardware As New Hardware
+        Public TimeZone As New TimeZone
+        Public DateTimeFormat As New DateTimeFormat
+
+        Public NodeType As String = ""
+        Public isMultiSelectMode As Boolean
+        Public isPractice As Byte
+        Public isValidation As Boolean
+        Public isEACEnabled As Boolean
+        Public sessionID As String = ""
+        Public BasePath As String = ""
+        Public calPath As String = ""
+        Public WSHTTPAddress As String = ""
+        Public LOGIN_AUTHENTICATION_MODE As Integer
+
+        Public CurrentDBVersion As Integer
+        Public DBVersion As Integer
+        Public MinimumSupportedDBVersion As Integer
+        Public MinimumSupportedMCEGoldVersion As String = ""
+        Public RequiredServerVersion As String = ""
+        Public spVersion As String = ""
+        Public srVersion As String = ""
+
+        Public TechComponent As New DataSet
+        Public AppSecurity As DataSet
+        Public belmemexLogonSiteList As DataSet
+        Public dsServerProbes As DataSet
+        Public MCEGoldPasswordReq As passwordRequirements
+        Public actualLogFileTime As String = ""
+        Public eacOnPremEndDate As DateTime
+
+        ''' <summary>
+        ''' Time left until eacOnPremEndDate (end of that day): whole days, the hours past those
+        ''' days, and all hours as a positive number. Negative when the date has passed.
+        ''' </summary>
+        Public Sub getOnPremSubscriptionDaysLeft(ByRef days_left As Integer, ByRef hours_left As Integer, ByRef hours_abs As Integer)
+            Dim remaining As TimeSpan = eacOnPremEndDate.Date.AddDays(1) - DateTime.Now
+            days_left = CInt(Math.Truncate(remaining.TotalDays))
+            hours_left = remaining.Hours
+            hours_abs = CInt(Math.Abs(Math.Truncate(remaining.TotalHours)))
+        End Sub
+    End Class
+
+End Namespace

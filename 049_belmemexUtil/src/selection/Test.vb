@@ -1,0 +1,16 @@
+Namespace belmemex.util.selection
+
+    ''' <summary>The test chosen for the selected asset.</summary>
+    Public Class Test
+        Public asset_UUID As String = ""
+        Public asset_org_site As String = ""
+        Public belmemex_as_sect_id As String = ""
+        Public belmemex_as_sect_name As String = ""
+        Public belmemex_class_name As String = ""
+        Public tech_type_id As String = ""
+        Public test_type_id As String = ""
+        Public test_name As String = ""
+        Public testSelectionMethodCall As String = ""
+    End Class
+
+End Namespace
