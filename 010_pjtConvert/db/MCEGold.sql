@@ -1,0 +1,2111 @@
+-- MCEGold database schema (T-SQL, as SQL Server takes it). The program's default database
+-- (Datasync\db\default\default.mdf) is built from this script; pjtConvert Newdb copies and attaches it.
+-- Tables, keys and columns as the data layer (032 query classes), 009, 010, 011, 001 and 033 read and write them.
+-- Column types follow the naming of the schema: *_UUID uniqueidentifier, gmt_* datetime, *_site varchar(32),
+-- *_id/*_code int, data_value by table (num float, chr nvarchar, blobs image).
+
+CREATE TABLE [dbo].[aa_asset] (
+    [asset_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[aa_belmemex_global] (
+    [belmemex_as_type_id] int NULL,
+    [by_agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[aa_belmemex_global_mloc] (
+    [belmemex_mloc_id] int NULL,
+    [severity_rank_id] int NULL,
+    [calc_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_g_aa_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[aa_user_global] (
+    [user_g_aa_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [by_agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent] (
+    [agent_uuid] uniqueidentifier NOT NULL,
+    [name] nvarchar(255) NULL,
+    [agent_db_site] varchar(32) NULL,
+    [agent_db_id] int NULL,
+    [agent_type_code] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [lc_status] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [agent_id] int NULL,
+    CONSTRAINT [PK_agent] PRIMARY KEY CLUSTERED ([agent_uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_group] (
+    [agent_group_id] int NULL,
+    [belmemex_agent_group_type_id] int NULL,
+    [site_code] varchar(32) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_group_on_site] (
+    [agent_group_id] int NULL,
+    [site_code] varchar(32) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_info] (
+    [agent_uuid] uniqueidentifier NULL,
+    [agent_site] varchar(32) NULL,
+    [session] nvarchar(255) NULL,
+    [gmt_lease] datetime NULL,
+    [logon_mode] int NULL,
+    [gmt_profile_expire] datetime NULL,
+    [token] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_on_group] (
+    [agent_group_id] int NULL,
+    [agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_on_site] (
+    [agent_uuid] uniqueidentifier NOT NULL,
+    [site_code] varchar(32) NOT NULL,
+    [org_agent_site] varchar(32) NULL,
+    [lc_status] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_agent_on_site] PRIMARY KEY CLUSTERED ([agent_uuid], [site_code])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_role] (
+    [ag_role_type_code] int NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [ag_role_db_site] varchar(32) NULL,
+    [ag_role_db_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [name] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_role_type] (
+    [ag_role_type_code] int NULL,
+    [ag_role_db_site] varchar(32) NULL,
+    [ag_role_db_id] int NULL,
+    [name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[agent_type] (
+    [agent_db_site] varchar(32) NULL,
+    [agent_db_id] int NULL,
+    [agent_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[alarm_type] (
+    [al_db_site] varchar(32) NULL,
+    [al_db_id] int NULL,
+    [al_type_code] int NULL,
+    [al_severity_rank] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_chr_dat_type] (
+    [ac_db_site] varchar(32) NULL,
+    [ac_db_id] int NULL,
+    [ac_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_msg_on_sg] (
+    [segment_uuid] uniqueidentifier NULL,
+    [msg_UUID] uniqueidentifier NULL,
+    [asset_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_num_dat_type] (
+    [an_db_id] int NULL,
+    [an_db_site] varchar(32) NULL,
+    [an_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_on_as_schedule_config] (
+    [gmt_assigned] datetime NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [gmt_start] datetime NULL,
+    [gmt_end] datetime NULL,
+    [by_agent_uuid] uniqueidentifier NULL,
+    [as_sched_config_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_readiness_type] (
+    [asr_db_id] int NULL,
+    [asr_db_site] varchar(32) NULL,
+    [asr_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_sched_config_items_on_as_sched_config] (
+    [gmt_next_scheduled] datetime NULL,
+    [as_sched_config_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_schedule] (
+    [as_schedule_id] int IDENTITY(1,1) NOT NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [gmt_created] datetime NULL,
+    [assigned_agent_uuid] uniqueidentifier NULL,
+    [by_agent_uuid] uniqueidentifier NULL,
+    [gmt_scheduled] datetime NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [msg_UUID] uniqueidentifier NULL,
+    [asset_org_site] varchar(32) NULL,
+    [scheduled_date] datetime NULL,
+    [as_sched_config_id] int NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    CONSTRAINT [PK_as_schedule] PRIMARY KEY CLUSTERED ([as_schedule_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_schedule_audit] (
+    [as_schedule_id] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [gmt_audit] datetime NULL,
+    [as_sched_audit_db_site] varchar(32) NULL,
+    [as_sched_audit_db_id] int NULL,
+    [as_sched_audit_type_code] int NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [asset_id] int NULL,
+    [msg_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_schedule_config] (
+    [gmt_created] datetime NULL,
+    [rstat_type_code] int NULL,
+    [as_sched_config_id] int NULL,
+    [by_agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_schedule_config_items] (
+    [gmt_created] datetime NULL,
+    [by_agent_uuid] uniqueidentifier NULL,
+    [first_eu_db_site] varchar(32) NULL,
+    [first_eu_db_id] int NULL,
+    [first_eu_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[as_test_event_on_sg] (
+    [asset_UUID] uniqueidentifier NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [gmt_event] datetime NULL,
+    [segment_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset] (
+    [UUID] uniqueidentifier NOT NULL,
+    [as_type_code] int NULL,
+    [as_db_site] varchar(32) NULL,
+    [as_db_id] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [lc_health_level_id] int NULL,
+    [rstat_type_code] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_manu_date] datetime NULL,
+    [lc_manu_id] int NULL,
+    [lc_criticality] int NULL,
+    [lc_active_session_id] int NULL,
+    [lc_user_as_tag] nvarchar(255) NULL,
+    [lc_aa_tmp_id] int NULL,
+    [asr_db_id] int NULL,
+    [asr_db_site] varchar(32) NULL,
+    [asr_type_code] int NULL,
+    [lc_severity_rank] nvarchar(255) NULL,
+    [asset_uuid] uniqueidentifier NULL,
+    [asset_id] int NULL,
+    [lc_aa_local_as] nvarchar(255) NULL,
+    [belmemex_mloc_id] int NULL,
+    [data_value_gmt] datetime NULL,
+    [ordering_seq] int NULL,
+    [lc_mtap_id] int NULL,
+    [lc_model_id] int NULL,
+    [lc_circuit] nvarchar(255) NULL,
+    [lc_gmt_last_health_level_chg] nvarchar(255) NULL,
+    CONSTRAINT [PK_asset] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_chr_data] (
+    [UUID] uniqueidentifier NOT NULL,
+    [ac_type_code] int NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [ac_db_site] varchar(32) NULL,
+    [ac_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [asset_org_site] varchar(32) NULL,
+    [rstat_type_code] int NULL,
+    [data_value] nvarchar(max) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_IsPending] bit NULL,
+    CONSTRAINT [PK_asset_chr_data] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_health] (
+    [asset_UUID] uniqueidentifier NULL,
+    [health_level_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_model] (
+    [asset_UUID] uniqueidentifier NULL,
+    [model_id] int NULL,
+    [model_db_site] varchar(32) NULL,
+    [model_db_id] int NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_msgs] (
+    [asset_UUID] uniqueidentifier NOT NULL,
+    [msg_UUID] uniqueidentifier NOT NULL,
+    [asset_org_site] varchar(32) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [UUID] uniqueidentifier NULL,
+    CONSTRAINT [PK_asset_msgs] PRIMARY KEY CLUSTERED ([asset_UUID], [msg_UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_num_data] (
+    [UUID] uniqueidentifier NOT NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [an_type_code] int NULL,
+    [an_db_site] varchar(32) NULL,
+    [an_db_id] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [data_value] float NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [rstat_type_code] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_IsPending] bit NULL,
+    CONSTRAINT [PK_asset_num_data] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_on_segment] (
+    [asset_UUID] uniqueidentifier NOT NULL,
+    [segment_uuid] uniqueidentifier NOT NULL,
+    [gmt_installed] datetime NOT NULL,
+    [rstat_type_code] int NULL,
+    [lc_session_id] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [lc_ordering_seq] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_install_status_id] int NULL,
+    [segment_site] varchar(32) NULL,
+    [segment_id] int NULL,
+    [gmt_removed] datetime NULL,
+    [lc_status] int NULL,
+    [installed_by_agent_site] varchar(32) NULL,
+    [installed_by_agent_uuid] uniqueidentifier NULL,
+    [uuid] uniqueidentifier NULL,
+    [lc_IsPending] bit NULL,
+    [asset_id] int NULL,
+    CONSTRAINT [PK_asset_on_segment] PRIMARY KEY CLUSTERED ([asset_UUID], [segment_uuid], [gmt_installed])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_type] (
+    [as_db_site] varchar(32) NULL,
+    [as_db_id] int NULL,
+    [as_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ave_synch_type] (
+    [ave_sy_db_id] int NULL,
+    [ave_sy_db_site] varchar(32) NULL,
+    [ave_sy_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ave_weight_type] (
+    [ave_wt_db_id] int NULL,
+    [ave_wt_db_site] varchar(32) NULL,
+    [ave_wt_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[average_type] (
+    [ave_db_id] int NULL,
+    [ave_db_site] varchar(32) NULL,
+    [ave_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_agent] (
+    [agent_uuid] uniqueidentifier NOT NULL,
+    [logon] nvarchar(255) NULL,
+    [rstat_type_code] int NULL,
+    [first_name] nvarchar(255) NULL,
+    [last_name] nvarchar(255) NULL,
+    [wv_id] int NULL,
+    [alias] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [password] image NULL,
+    [agent_creation_orig] nvarchar(255) NULL,
+    [status] int NULL,
+    [default_ag_role_db_site] varchar(32) NULL,
+    [default_ag_role_db_id] int NULL,
+    [default_ag_role_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [email] nvarchar(255) NULL,
+    CONSTRAINT [PK_belmemex_agent] PRIMARY KEY CLUSTERED ([agent_uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_logon_agent] (
+    [agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_sg_model] (
+    [sg_model_site] varchar(32) NULL,
+    [sg_model_id] int NULL,
+    [sg_db_site] varchar(32) NULL,
+    [sg_db_id] int NULL,
+    [sg_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_sg_network_model_connect] (
+    [sg_model_site] varchar(32) NULL,
+    [sg_model_id] int NULL,
+    [ordering_seq] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_sp_raw_data] (
+    [gmt_event] datetime NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [rstat_type_code] int NULL,
+    [ordering_seq] int NULL,
+    [x_eu_db_site] varchar(32) NULL,
+    [x_eu_type_code] int NULL,
+    [ave_sy_db_id] int NULL,
+    [ave_sy_db_site] varchar(32) NULL,
+    [ave_sy_type_code] int NULL,
+    [ave_wt_db_id] int NULL,
+    [ave_wt_db_site] varchar(32) NULL,
+    [ave_wt_type_code] int NULL,
+    [ave_db_id] int NULL,
+    [ave_db_site] varchar(32) NULL,
+    [ave_type_code] int NULL,
+    [sp_str_db_id] int NULL,
+    [sp_str_db_site] varchar(32) NULL,
+    [sp_stream_id] int NULL,
+    [win_db_id] int NULL,
+    [win_db_site] varchar(32) NULL,
+    [win_type_code] int NULL,
+    [meas_loc_site] varchar(32) NULL,
+    [meas_loc_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_spa_peak] (
+    [gmt_event] datetime NULL,
+    [meas_loc_site] varchar(32) NULL,
+    [meas_loc_UUID] uniqueidentifier NULL,
+    [ordering_seq] int NULL,
+    [meas_loc_id] int NULL,
+    [alarm_db_site] varchar(32) NULL,
+    [alarm_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_test_event] (
+    [asset_UUID] uniqueidentifier NOT NULL,
+    [gmt_event] datetime NOT NULL,
+    [test_type_id] int NOT NULL,
+    [belmemex_as_sect_id] int NOT NULL,
+    [asset_org_site] varchar(32) NULL,
+    [belmemex_tech_class_id] int NULL,
+    [measurement_source] int NULL,
+    [session_id] int NULL,
+    [baseline] bit NULL,
+    [lc_test_status] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [test_loc_item_id] int NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [eam_test_queue_type] nvarchar(255) NULL,
+    [eac_agent_uuid] uniqueidentifier NULL,
+    [lc_IsPending] bit NULL,
+    [raw_data_file_location] nvarchar(1024) NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [measurement_source_condition] nvarchar(255) NULL,
+    [UUID] uniqueidentifier NULL,
+    [org_agent_site] varchar(32) NULL,
+    CONSTRAINT [PK_belmemex_test_event] PRIMARY KEY CLUSTERED ([asset_UUID], [gmt_event], [test_type_id], [belmemex_as_sect_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_test_event_channel_test_setup] (
+    [gmt_event] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_test_event_chr_data] (
+    [asset_uuid] uniqueidentifier NULL,
+    [gmt_event] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_test_event_num_data] (
+    [gmt_event] datetime NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_mloc_id] int NULL,
+    [test_type_id] int NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [data_value] float NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_test_loc_items] (
+    [Test_Loc_ID] int NULL,
+    [Test_Loc_Item_ID] int NULL,
+    [Test_Loc_Type_ID] int NULL,
+    [ordering_seq] int NULL,
+    [name] nvarchar(255) NULL,
+    [wv_point] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_test_location] (
+    [test_loc_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [has_drive] nvarchar(255) NULL,
+    [excite_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[belmemex_watch_list] (
+    [belmemex_agent_uuid] uniqueidentifier NULL,
+    [name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[channel] (
+    [UUID] uniqueidentifier NOT NULL,
+    [belmemex_as_type_id] int NULL,
+    [multi_mode] nvarchar(255) NULL,
+    [asset_assignment] nvarchar(255) NULL,
+    CONSTRAINT [PK_channel] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[channel_items] (
+    [belmemex_as_sect_id] int NULL,
+    [channel_UUID] uniqueidentifier NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_db_id] int NULL,
+    [ml_type_code] int NULL,
+    [slot] nvarchar(255) NULL,
+    [application_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[channel_msgs] (
+    [msg_UUID] uniqueidentifier NULL,
+    [channel_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[channel_num_data] (
+    [channel_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[channel_on_segment] (
+    [segment_UUID] uniqueidentifier NULL,
+    [channel_UUID] uniqueidentifier NULL,
+    [asset_assignment] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[data_qual_type] (
+    [dqual_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[data_source] (
+    [asset_UUID] uniqueidentifier NULL,
+    [ds_asset_site] varchar(32) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[data_source_type] (
+    [ds_db_id] int NULL,
+    [ds_db_site] varchar(32) NULL,
+    [ds_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[db_info] (
+    [version_id] int NOT NULL,
+    [db_version] nvarchar(255) NULL,
+    [data_value] image NULL,
+    [acm_data_value] image NULL,
+    [data_name] nvarchar(255) NULL,
+    CONSTRAINT [PK_db_info] PRIMARY KEY CLUSTERED ([version_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[drive_on_asset] (
+    [asset_UUID] uniqueidentifier NULL,
+    [manufacturer] nvarchar(255) NULL,
+    [model] nvarchar(255) NULL,
+    [serial] nvarchar(255) NULL,
+    [asset_identification] nvarchar(255) NULL,
+    [stator_voltage] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[drive_on_segment] (
+    [segment_UUID] uniqueidentifier NULL,
+    [belmemex_as_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eac] (
+    [UUID] uniqueidentifier NOT NULL,
+    [user_serial] nvarchar(255) NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [exe] nvarchar(255) NULL,
+    CONSTRAINT [PK_eac] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eac_agent] (
+    [eac_uuid] uniqueidentifier NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [user_tag_ident] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eac_ip_whitelist] (
+    [eac_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eac_on_site] (
+    [eac_UUID] uniqueidentifier NULL,
+    [site_code] varchar(32) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eac_task_queue] (
+    [gmt_request_time] datetime NULL,
+    [task_uuid] uniqueidentifier NULL,
+    [priority] nvarchar(255) NULL,
+    [completed] nvarchar(255) NULL,
+    [eam_uuid] uniqueidentifier NULL,
+    [lc_IsPending] bit NULL,
+    [eam_action_type] nvarchar(255) NULL,
+    [test_type_id] int NULL,
+    [eac_UUID] uniqueidentifier NULL,
+    [gmt_completed_time] datetime NULL,
+    [test_event_uuid] uniqueidentifier NULL,
+    [data_value] image NULL,
+    [belmemex_as_sect_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam] (
+    [UUID] uniqueidentifier NOT NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [serial] nvarchar(255) NULL,
+    [multi_mode] nvarchar(255) NULL,
+    CONSTRAINT [PK_eam] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_configuration_history] (
+    [uuid] uniqueidentifier NOT NULL,
+    [eam_uuid] uniqueidentifier NULL,
+    [segment_uuid] uniqueidentifier NULL,
+    [gmt_last_updated] datetime NULL,
+    [date_updated] datetime NULL,
+    CONSTRAINT [PK_eam_configuration_history] PRIMARY KEY CLUSTERED ([uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_history] (
+    [eam_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_on_eac] (
+    [eam_UUID] uniqueidentifier NULL,
+    [eac_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_on_segment] (
+    [segment_UUID] uniqueidentifier NULL,
+    [eam_uuid] uniqueidentifier NULL,
+    [segment_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_schedule] (
+    [sched_config_uuid] uniqueidentifier NULL,
+    [gmt_creation_date] datetime NULL,
+    [completed] nvarchar(255) NULL,
+    [data_value] image NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_schedule_on_segment] (
+    [sched_config_uuid] uniqueidentifier NULL,
+    [segment_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_surveillance_configuration] (
+    [network_save_interval_in_hours] nvarchar(255) NULL,
+    [gmt_start_date] datetime NULL,
+    [gmt_end_date] datetime NULL,
+    [last_network_gmt_save_time] nvarchar(255) NULL,
+    [test_order] nvarchar(255) NULL,
+    [sched_config_uuid] uniqueidentifier NULL,
+    [eam_uuid] uniqueidentifier NULL,
+    [test_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eam_test_queue] (
+    [SCHED_CONFIG_UUID] uniqueidentifier NULL,
+    [event_test_date] datetime NULL,
+    [completed] nvarchar(255) NULL,
+    [task_uuid] uniqueidentifier NULL,
+    [eam_test_queue_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eng_unit_enum] (
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eng_unit_type] (
+    [eu_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [ru_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[enterprise] (
+    [enterprise_id] int NOT NULL,
+    [ent_db_site] varchar(32) NULL,
+    [ent_db_id] int NULL,
+    [ent_type_code] int NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [name] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_enterprise] PRIMARY KEY CLUSTERED ([enterprise_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[event_history] (
+    [entity_type] nvarchar(255) NULL,
+    [entity_UUID] uniqueidentifier NULL,
+    [event_type_uuid] uniqueidentifier NULL,
+    [agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[event_message] (
+    [uuid] uniqueidentifier NOT NULL,
+    [gmt_event] datetime NULL,
+    [segment_uuid] uniqueidentifier NULL,
+    [eam_uuid] uniqueidentifier NULL,
+    [event_type_UUID] uniqueidentifier NULL,
+    [event_message_type_id] int NULL,
+    [asset_uuid] uniqueidentifier NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    CONSTRAINT [PK_event_message] PRIMARY KEY CLUSTERED ([uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[faultzone_alerts] (
+    [gmt_event] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[health_level_type] (
+    [health_lev_type_code] int NOT NULL,
+    [lc_color_code] int NULL,
+    [belmemex_health_name] nvarchar(255) NULL,
+    [name] nvarchar(255) NULL,
+    [UUID] uniqueidentifier NULL,
+    CONSTRAINT [PK_health_level_type] PRIMARY KEY CLUSTERED ([health_lev_type_code])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[manufacturer] (
+    [lc_manu_id] int NULL,
+    [rstat_type_code] int NULL,
+    [manuid] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[meas_event] (
+    [meas_loc_UUID] uniqueidentifier NOT NULL,
+    [gmt_event] datetime NOT NULL,
+    [meas_loc_site] varchar(32) NULL,
+    [meas_loc_id] int NULL,
+    [segment_uuid] uniqueidentifier NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [ml_db_id] int NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_type_code] int NULL,
+    [dqual_type_code] int NULL,
+    [ds_asset_site] varchar(32) NULL,
+    [mc_db_id] int NULL,
+    [mc_db_site] varchar(32) NULL,
+    [mc_type_code] int NULL,
+    CONSTRAINT [PK_meas_event] PRIMARY KEY CLUSTERED ([meas_loc_UUID], [gmt_event])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[meas_loc_type] (
+    [ml_db_id] int NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[meas_location] (
+    [UUID] uniqueidentifier NOT NULL,
+    [lc_belmemex_mloc_id] int NULL,
+    [meas_loc_site] varchar(32) NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [lc_belmemex_as_sect_id] int NULL,
+    [ml_db_id] int NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_type_code] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [segment_or_asset] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [meas_loc_id] int NULL,
+    [ds_db_id] int NULL,
+    [ds_db_site] varchar(32) NULL,
+    [ds_type_code] int NULL,
+    [int_eu_db_id] int NULL,
+    [int_eu_db_site] varchar(32) NULL,
+    [int_eu_type_code] int NULL,
+    [mc_db_id] int NULL,
+    [mc_db_site] varchar(32) NULL,
+    [mc_type_code] int NULL,
+    [ta_db_id] int NULL,
+    [ta_db_site] varchar(32) NULL,
+    [ta_type_code] int NULL,
+    [tr_db_id] int NULL,
+    [tr_db_site] varchar(32) NULL,
+    [tr_type_code] int NULL,
+    CONSTRAINT [PK_meas_location] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[messages] (
+    [UUID] uniqueidentifier NOT NULL,
+    [gmt_created] datetime NULL,
+    [msg_type_id] int NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [msg_class_id] int NULL,
+    [data_value] image NULL,
+    [title] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [msg_chr_data] nvarchar(255) NULL,
+    CONSTRAINT [PK_messages] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[mevent_num_data] (
+    [meas_loc_site] varchar(32) NOT NULL,
+    [meas_loc_UUID] uniqueidentifier NOT NULL,
+    [gmt_event] datetime NOT NULL,
+    [lc_status] int NULL,
+    [data_value] float NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [meas_loc_id] int NULL,
+    CONSTRAINT [PK_mevent_num_data] PRIMARY KEY CLUSTERED ([meas_loc_site], [meas_loc_UUID], [gmt_event])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[mloc_calc_type] (
+    [mc_db_id] int NULL,
+    [mc_db_site] varchar(32) NULL,
+    [mc_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[mobile_fcm_tokens] (
+    [FirebaseDeviceToken] nvarchar(255) NULL,
+    [UserName] nvarchar(255) NULL,
+    [lastNotification] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[mobile_push_info] (
+    [agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[mobile_session_tokens] (
+    [token] nvarchar(255) NULL,
+    [user_name] nvarchar(255) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [expiration_timestamp] nvarchar(255) NULL,
+    [updated_at] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[model] (
+    [model_id] int NULL,
+    [model_db_site] varchar(32) NULL,
+    [as_type_code] int NULL,
+    [model_db_id] int NULL,
+    [as_db_site] varchar(32) NULL,
+    [as_db_id] int NULL,
+    [lc_ts_tmp_id] int NULL,
+    [rstat_type_code] int NULL,
+    [segment_UUID] uniqueidentifier NULL,
+    [def] nvarchar(255) NULL,
+    [lc_aa_tmp_id] int NULL,
+    [ico] nvarchar(255) NULL,
+    [lc_model_id] int NULL,
+    [user_tag_ident] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[model_chr_data] (
+    [ac_db_site] varchar(32) NULL,
+    [ac_db_id] int NULL,
+    [ac_type_code] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [model_db_site] varchar(32) NULL,
+    [model_id] int NULL,
+    [data_value] nvarchar(max) NULL,
+    [model_db_id] int NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[model_num_data] (
+    [an_db_id] int NULL,
+    [an_db_site] varchar(32) NULL,
+    [an_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL,
+    [rstat_type_code] int NULL,
+    [model_db_site] varchar(32) NULL,
+    [model_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[msg_blob_data] (
+    [msg_UUID] uniqueidentifier NOT NULL,
+    [data_value] image NULL,
+    CONSTRAINT [PK_msg_blob_data] PRIMARY KEY CLUSTERED ([msg_UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[msg_chr_data] (
+    [UUID] uniqueidentifier NOT NULL,
+    [belmemex_msg_nc_type_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [data_value] nvarchar(max) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [msg_UUID] uniqueidentifier NULL,
+    CONSTRAINT [PK_msg_chr_data] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[msg_num_data] (
+    [UUID] uniqueidentifier NOT NULL,
+    [belmemex_msg_nc_type_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [data_value] float NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [msg_UUID] uniqueidentifier NULL,
+    CONSTRAINT [PK_msg_num_data] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[parent_segments] (
+    [child_segment_UUID] uniqueidentifier NULL,
+    [segment_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[post_scaling_type] (
+    [pst_sc_db_id] int NULL,
+    [pst_sc_db_site] varchar(32) NULL,
+    [pst_sc_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_asset_type_options] (
+    [belmemex_as_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_aa_meas_loc] (
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_mloc_id] int NULL,
+    [belmemex_mloc_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_aa_mloc_grp] (
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_mloc_type_id] int NULL,
+    [ordering_seq] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_agent_creation_type] (
+    [agent_creation_orig] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_agent_group_type] (
+    [belmemex_agent_group_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_application_class] (
+    [belmemex_app_class_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_application_type] (
+    [belmemex_app_class_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_as_chr] (
+    [ac_db_site] varchar(32) NULL,
+    [ac_db_id] int NULL,
+    [ac_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_as_classifs_subtypes] (
+    [belmemex_as_type_id] int NULL,
+    [as_db_site] varchar(32) NULL,
+    [as_db_id] int NULL,
+    [as_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_as_nc_type] (
+    [belmemex_as_nc_type_id] int NULL,
+    [anc_type_code] int NULL,
+    [anc_db_site] varchar(32) NULL,
+    [anc_db_id] int NULL,
+    [num_or_chr] nvarchar(255) NULL,
+    [list_style] nvarchar(255) NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [Is_np_search] bit NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_as_sect_type] (
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [ref_belmemex_as_sect_id] int NULL,
+    [ref_belmemex_as_sect_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_asset_class] (
+    [belmemex_as_class_id] int NULL,
+    [belmemex_as_class_name] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_asset_faultzone_type] (
+    [faultzone_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_asset_np_chr_props] (
+    [ac_type_code] int NULL,
+    [ac_db_id] int NULL,
+    [ac_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [belmemex_as_type_id] int NULL,
+    [group_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_asset_np_num_props] (
+    [an_db_site] varchar(32) NULL,
+    [an_db_id] int NULL,
+    [an_type_code] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [group_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_asset_type] (
+    [as_type_code] int NULL,
+    [as_db_site] varchar(32) NULL,
+    [as_db_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [belmemex_as_class_id] int NULL,
+    [belmemex_as_type_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_channel_application_type] (
+    [application_type] nvarchar(255) NULL,
+    [slot_setup_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_channel_default_measurement_locations] (
+    [slot_setup_type] nvarchar(255) NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_db_id] int NULL,
+    [ml_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_channel_global_num_data] (
+    [belmemex_channel_mapping] nvarchar(255) NULL,
+    [slot] nvarchar(255) NULL,
+    [ts_nc_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_channel_mapping] (
+    [belmemex_as_type_id] int NULL,
+    [multi_mode] nvarchar(255) NULL,
+    [belmemex_channel_mapping] nvarchar(255) NULL,
+    [enable_mapping] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_channel_sect_test_type] (
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [display] nvarchar(255) NULL,
+    [belmemex_tech_type_id] int NULL,
+    [section_ordering_seq] int NULL,
+    [test_ordering_seq] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_channel_ts_setup] (
+    [ts_nc_id] int NULL,
+    [channel_ts_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [ordering_seq] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_event_category_type] (
+    [category_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_event_history_event_type] (
+    [event_type_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_event_message_type] (
+    [event_message_type_id] int NULL,
+    [category_type_id] int NULL,
+    [sub_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_event_sub_type] (
+    [sub_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_event_type] (
+    [UUID] uniqueidentifier NOT NULL,
+    CONSTRAINT [PK_ref_belmemex_event_type] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_faultzone] (
+    [faultzone_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_groups] (
+    [group_id] int NULL,
+    [np_ordering_seq] int NULL,
+    [group_name] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_grp_as_nc_type] (
+    [belmemex_as_nc_type_id] int NULL,
+    [group_id] int NULL,
+    [as_db_site] varchar(32) NULL,
+    [as_db_id] int NULL,
+    [as_type_code] int NULL,
+    [ordering_seq] int NULL,
+    [np_sum_ordering_seq] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [belmemex_np_ref_id] int NULL,
+    [asset_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_grp_msg_nc_type] (
+    [belmemex_msg_nc_type_id] int NULL,
+    [msg_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_icon_blob_data] (
+    [belmemex_icon_type] nvarchar(255) NULL,
+    [belmemex_icon_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_icon_type] (
+    [belmemex_icon_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_meas_loc] (
+    [belmemex_mloc_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [ml_type_code] int NULL,
+    [belmemex_mloc_type_id] int NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [belmemex_ml_name] nvarchar(255) NULL,
+    [AlarmPrefix] nvarchar(255) NULL,
+    [lc_belmemex_as_sect_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_meas_loc_type] (
+    [belmemex_mloc_type_id] int NULL,
+    [belmemex_mloc_base_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_mim_as_type] (
+    [belmemex_as_type_id] int NULL,
+    [as_type_code] int NULL,
+    [as_db_id] int NULL,
+    [as_db_site] varchar(32) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_mloc_base_type] (
+    [belmemex_mloc_base_type_id] int NULL,
+    [belmemex_mloc_type_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_msg_class] (
+    [msg_class_id] int NULL,
+    [description] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_msg_group] (
+    [msg_type_id] int NULL,
+    [msg_class_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_msg_nc_type] (
+    [belmemex_msg_nc_type_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [num_or_chr] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_msg_type] (
+    [msg_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_msg_values] (
+    [belmemex_msg_nc_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_np_values] (
+    [np_value] nvarchar(255) NULL,
+    [np_value_id] int NULL,
+    [np_list_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_pre_test_msgs] (
+    [test_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_probes] (
+    [probe_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_schedule_audit_type] (
+    [sched_audit_db_site] varchar(32) NULL,
+    [sched_audit_db_id] int NULL,
+    [sched_audit_type_code] int NULL,
+    [name] nvarchar(255) NULL,
+    [user_tag_ident] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_scm_asset_config_defaults] (
+    [belmemex_as_type_id] int NULL,
+    [application_type] nvarchar(255) NULL,
+    [belmemex_as_sect_id] int NULL,
+    [slot] nvarchar(255) NULL,
+    [has_drive] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_scm_config_defaults] (
+    [multi_mode] nvarchar(255) NULL,
+    [asset_assignment] nvarchar(255) NULL,
+    [physical_channel_index] nvarchar(255) NULL,
+    [application_type] nvarchar(255) NULL,
+    [scm_physical_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_scm_corrections_setup] (
+    [ts_nc_id] int NULL,
+    [ts_list_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_search_group] (
+    [search_group_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_search_param] (
+    [search_group_id] int NULL,
+    [belmemex_mloc_type_id] int NULL,
+    [test_type_id] int NULL,
+    [ordering_seq] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_sect_test_type] (
+    [belmemex_tech_class_id] int NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_sect_Id] int NULL,
+    [test_ordering_seq] int NULL,
+    [section_ordering_seq] int NULL,
+    [meas_loc_UUID] uniqueidentifier NULL,
+    [belmemex_as_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_section] (
+    [ref_belmemex_as_sect_id] int NULL,
+    [belmemex_as_sect_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_segment_class] (
+    [belmemex_sg_class_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_segment_type] (
+    [belmemex_sg_type_id] int NULL,
+    [sg_db_site] varchar(32) NULL,
+    [sg_db_id] int NULL,
+    [sg_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_sg_install_asset_type] (
+    [belmemex_sg_type_id] int NULL,
+    [belmemex_sg_class_id] int NULL,
+    [belmemex_as_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_sub_faultzone] (
+    [sub_faultzone_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_tech_class] (
+    [belmemex_tech_class_id] int NULL,
+    [name] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_tech_mloc_range] (
+    [belmemex_mloc_type_id] int NULL,
+    [belmemex_mloc_ovr_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [belmemex_tech_type_id] int NULL,
+    [ref_value] nvarchar(255) NULL,
+    [ovr_value] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_tech_type] (
+    [belmemex_tech_class_id] int NULL,
+    [belmemex_tech_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_event_chr_prop] (
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_mloc_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_event_num_prop] (
+    [belmemex_mloc_id] int NULL,
+    [ordering_seq] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [test_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_loc_type] (
+    [test_loc_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_mloc] (
+    [belmemex_mloc_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [test_type_id] int NULL,
+    [ordering_seq] int NULL,
+    [mim_tech_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_type] (
+    [test_type_id] int NULL,
+    [test_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_ts_list_values] (
+    [ts_list_id] int NULL,
+    [ts_list_value] nvarchar(255) NULL,
+    [ordering_seq] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_ts_nc_type] (
+    [ts_nc_id] int NULL,
+    [wv_ts_name] nvarchar(255) NULL,
+    [ts_point_name] nvarchar(255) NULL,
+    [ts_point_name_abbr] nvarchar(255) NULL,
+    [rstat_type_code] int NULL,
+    [belmemex_mloc_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_ts_setup] (
+    [ts_nc_id] int NULL,
+    [test_type_id] int NULL,
+    [ts_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [ts_list_id] int NULL,
+    [ordering_seq] int NULL,
+    [belmemex_as_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_faultzone_mloc_label] (
+    [belmemex_mloc_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_faultzone_template] (
+    [faultzone_id] int NULL,
+    [sub_faultzone_id] int NULL,
+    [belmemex_mloc_type_id] int NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_scm_configuration_type] (
+    [scm_physical_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_scm_physical_type] (
+    [scm_physical_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_scm_supported_application] (
+    [application_type] nvarchar(255) NULL,
+    [scm_physical_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_slot_type] (
+    [slot_setup_type] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_unit_type] (
+    [ru_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[scm] (
+    [scm_serial_number] nvarchar(255) NULL,
+    [slot] nvarchar(255) NULL,
+    [scm_physical_type] nvarchar(255) NULL,
+    [scm_model_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[scm_correction_info] (
+    [scm_serial_number] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[scm_on_channel] (
+    [scm_serial_number] nvarchar(255) NULL,
+    [channel_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[scm_on_eam] (
+    [scm_serial_number] nvarchar(255) NULL,
+    [eam_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment] (
+    [segment_UUID] uniqueidentifier NOT NULL,
+    [sg_db_site] varchar(32) NULL,
+    [sg_db_id] int NULL,
+    [sg_type_code] int NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [rstat_type_code] int NULL,
+    [name] nvarchar(255) NULL,
+    [segment_group_yn] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [is_virtual] bit NULL,
+    [Segment_site] varchar(32) NULL,
+    [Segment_id] int NULL,
+    CONSTRAINT [PK_segment] PRIMARY KEY CLUSTERED ([segment_UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_child] (
+    [segment_uuid] uniqueidentifier NOT NULL,
+    [child_segment_uuid] uniqueidentifier NOT NULL,
+    [rstat_type_code] int NULL,
+    [ordering_seq] int NULL,
+    [Segment_site] varchar(32) NULL,
+    [Segment_id] int NULL,
+    [child_sg_site] varchar(32) NULL,
+    [child_sg_id] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    CONSTRAINT [PK_segment_child] PRIMARY KEY CLUSTERED ([segment_uuid], [child_segment_uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_chr_data] (
+    [sc_db_id] int NULL,
+    [sc_db_site] varchar(32) NULL,
+    [sc_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL,
+    [segment_UUID] uniqueidentifier NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_meas_location] (
+    [segment_uuid] uniqueidentifier NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_db_id] int NULL,
+    [ml_type_code] int NULL,
+    [lc_belmemex_as_sect_id] int NULL,
+    [lc_belmemex_mloc_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_msgs] (
+    [msg_UUID] uniqueidentifier NULL,
+    [segment_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_num_data] (
+    [sn_db_id] int NULL,
+    [sn_db_site] varchar(32) NULL,
+    [sn_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL,
+    [segment_UUID] uniqueidentifier NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_on_site] (
+    [site_code] varchar(32) NOT NULL,
+    [segment_UUID] uniqueidentifier NOT NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_segment_on_site] PRIMARY KEY CLUSTERED ([site_code], [segment_UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_rt_configs] (
+    [segment_UUID] uniqueidentifier NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[segment_type] (
+    [sg_db_id] int NULL,
+    [sg_db_site] varchar(32) NULL,
+    [sg_type_code] int NULL,
+    [name] nvarchar(255) NULL,
+    [display] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[severity_type] (
+    [severity_rank] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sg_chr_dat_type] (
+    [sc_db_id] int NULL,
+    [sc_db_site] varchar(32) NULL,
+    [sc_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sg_num_dat_type] (
+    [sn_db_id] int NULL,
+    [sn_db_site] varchar(32) NULL,
+    [sn_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sg_schedule] (
+    [msg_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sg_schedule_audit] (
+    [msg_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[signal_proc_blk] (
+    [sp_blk_db_id] int NULL,
+    [sp_blk_db_site] varchar(32) NULL,
+    [sp_block_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[site] (
+    [site_code] varchar(32) NOT NULL,
+    [rstat_type_code] int NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [UUID] uniqueidentifier NULL,
+    [st_type_code] int NULL,
+    [enterprise_id] int NULL,
+    [site_id] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_virtual_sg] nvarchar(255) NULL,
+    [st_db_site] varchar(32) NULL,
+    [st_db_id] int NULL,
+    [name] nvarchar(255) NULL,
+    [is_virtual] bit NULL,
+    CONSTRAINT [PK_site] PRIMARY KEY CLUSTERED ([site_code])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[site_database] (
+    [db_site] varchar(32) NOT NULL,
+    [db_id] int NOT NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [name] nvarchar(255) NULL,
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_site_database] PRIMARY KEY CLUSTERED ([db_site], [db_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sp_blk_num_data] (
+    [sp_blk_db_id] int NULL,
+    [sp_blk_db_site] varchar(32) NULL,
+    [sp_block_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sp_fft_data] (
+    [ave_sy_db_id] int NULL,
+    [ave_sy_db_site] varchar(32) NULL,
+    [ave_sy_type_code] int NULL,
+    [ave_wt_db_id] int NULL,
+    [ave_wt_db_site] varchar(32) NULL,
+    [ave_wt_type_code] int NULL,
+    [ave_db_id] int NULL,
+    [ave_db_site] varchar(32) NULL,
+    [ave_type_code] int NULL,
+    [eu_db_id] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_type_code] int NULL,
+    [pst_sc_db_id] int NULL,
+    [pst_sc_db_site] varchar(32) NULL,
+    [pst_sc_type_code] int NULL,
+    [sp_str_db_id] int NULL,
+    [sp_str_db_site] varchar(32) NULL,
+    [sp_stream_id] int NULL,
+    [win_db_id] int NULL,
+    [win_db_site] varchar(32) NULL,
+    [win_type_code] int NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sp_stream] (
+    [sp_str_db_id] int NULL,
+    [sp_str_db_site] varchar(32) NULL,
+    [sp_stream_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[sp_stream_block] (
+    [sp_str_db_id] int NULL,
+    [sp_str_db_site] varchar(32) NULL,
+    [sp_stream_id] int NULL,
+    [sp_blk_db_id] int NULL,
+    [sp_blk_db_site] varchar(32) NULL,
+    [sp_block_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[spa_alarm_reg] (
+    [meas_loc_site] varchar(32) NULL,
+    [meas_loc_UUID] uniqueidentifier NULL,
+    [lc_display_ordering_seq] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL,
+    [al_db_site] varchar(32) NULL,
+    [al_db_id] int NULL,
+    [al_type_code] int NULL,
+    [lc_alert_db_site] varchar(32) NULL,
+    [lc_alert_db_id] int NULL,
+    [lc_alert_db_type_code] int NULL,
+    [alarm_db_site] varchar(32) NULL,
+    [alarm_db_id] int NULL,
+    [ordering_seq] int NULL,
+    [gmt_alarm_start] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[time_series_data] (
+    [gmt_event] datetime NULL,
+    [asset_UUID] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[time_series_faultzone_alerts_upload_queue] (
+    [gmt_event] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[tr_axis_dir_type] (
+    [ta_db_id] int NULL,
+    [ta_db_site] varchar(32) NULL,
+    [ta_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[trans_type] (
+    [tr_db_id] int NULL,
+    [tr_db_site] varchar(32) NULL,
+    [tr_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_asset_num_data] (
+    [UUID] uniqueidentifier NOT NULL,
+    [ts_id] int NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [data_value] float NULL,
+    [asset_org_site] varchar(32) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    CONSTRAINT [PK_ts_asset_num_data] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_belmemex_channel_global_num_data] (
+    [belmemex_channel_g_ts_id] int NULL,
+    [channel_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_belmemex_global] (
+    [belmemex_g_ts_id] int NULL,
+    [by_agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_belmemex_global_num_data] (
+    [ts_id] int NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [belmemex_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_channel_num_data] (
+    [channel_UUID] uniqueidentifier NULL,
+    [channel_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_channel_test_location] (
+    [channel_UUID] uniqueidentifier NULL,
+    [belmemex_tech_class_id] int NULL,
+    [belmemex_as_sect_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_probe] (
+    [UUID] uniqueidentifier NOT NULL,
+    [probe_id] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    CONSTRAINT [PK_ts_probe] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_test_location] (
+    [UUID] uniqueidentifier NOT NULL,
+    [asset_UUID] uniqueidentifier NULL,
+    [asset_org_site] varchar(32) NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [test_loc_item_id] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    CONSTRAINT [PK_ts_test_location] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_user_global] (
+    [user_g_ts_id] int NULL,
+    [by_agent_uuid] uniqueidentifier NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_user_global_num_data] (
+    [ts_id] int NULL,
+    [user_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_user_probe] (
+    [probe_id] int NULL,
+    [user_g_ts_id] int NULL,
+    [test_type_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ts_user_test_location] (
+    [user_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[window_type] (
+    [win_db_id] int NULL,
+    [win_db_site] varchar(32) NULL,
+    [win_type_code] int NULL
+) ON [PRIMARY]
+GO
+-- Assets that hold at least one test event (clsDBAssetQrys: asset INNER JOIN View_BelmeMex_tested_asset).
+CREATE VIEW [dbo].[View_BelmeMex_tested_asset]
+AS
+SELECT DISTINCT belmemex_test_event.asset_org_site, belmemex_test_event.asset_UUID
+FROM belmemex_test_event
+GO
+
+-- clsDBScheduleQrys / PermissionsTester: the first statement fills #LastGMTAudit (the latest audit per
+-- schedule and asset), the second reads it.
+CREATE PROCEDURE [dbo].[sp_last_as_sched_audits]
+    @as_latest_sched_audit varchar(8000),
+    @as_latest_sched_audit_result varchar(8000)
+AS
+BEGIN
+    SET NOCOUNT ON
+    CREATE TABLE #LastGMTAudit (
+        as_schedule_id int NULL,
+        asset_org_site varchar(32) NULL,
+        asset_UUID uniqueidentifier NULL,
+        max_gmt_audit datetime NULL,
+        site_code varchar(32) NULL
+    )
+    INSERT INTO #LastGMTAudit EXEC (@as_latest_sched_audit)
+    EXEC (@as_latest_sched_audit_result)
+    DROP TABLE #LastGMTAudit
+END
+GO
+
+-- clsDBMsgQrys.q_belmemex_last_as_msg_list_by_asset: @asset fills #display (latest message per asset and
+-- type), @latest_msgs (optional) fills #latest_msgs, @select_string reads them.
+CREATE PROCEDURE [dbo].[sp_as_last_msgs]
+    @asset varchar(8000),
+    @latest_msgs varchar(8000),
+    @select_string varchar(8000)
+AS
+BEGIN
+    SET NOCOUNT ON
+    CREATE TABLE #display (
+        asset_org_site varchar(32) NULL,
+        asset_UUID nvarchar(36) NULL,
+        gmt_created datetime NULL,
+        msg_type_id int NULL
+    )
+    CREATE TABLE #latest_msgs (
+        asset_org_site varchar(32) NULL,
+        asset_UUID uniqueidentifier NULL,
+        gmt_created datetime NULL
+    )
+    INSERT INTO #display EXEC (@asset)
+    IF LEN(ISNULL(@latest_msgs, '')) > 0
+        INSERT INTO #latest_msgs EXEC (@latest_msgs)
+    EXEC (@select_string)
+    DROP TABLE #display
+    DROP TABLE #latest_msgs
+END
+GO
+
+-- clsDBTestQrys.q_... advanced motor search: each criterion is a SELECT of (asset_org_site, asset_UUID[, value])
+-- that fills its temp table; @asset fills #display; @select_string joins them. An empty criterion leaves its
+-- table empty.
+CREATE PROCEDURE [dbo].[sp_adv_motor_search]
+    @test_type varchar(8000),
+    @as_type varchar(8000),
+    @np_num varchar(8000),
+    @KW varchar(8000),
+    @HP varchar(8000),
+    @Voltage varchar(8000),
+    @FLA varchar(8000),
+    @Speed varchar(8000),
+    @np_chr nvarchar(4000),
+    @asset nvarchar(4000),
+    @num_data varchar(8000),
+    @Severity varchar(8000),
+    @test_date varchar(8000),
+    @select_string varchar(8000)
+AS
+BEGIN
+    SET NOCOUNT ON
+    CREATE TABLE #display (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL, user_tag_ident nvarchar(255) NULL)
+    CREATE TABLE #test_type_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #as_type_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #np_num_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #np_chr_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #num_data_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #severity_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #test_date_tmp (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL)
+    CREATE TABLE #KW (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL, KW float NULL)
+    CREATE TABLE #HP (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL, HP float NULL)
+    CREATE TABLE #Voltage (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL, Voltage float NULL)
+    CREATE TABLE #FLA (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL, FLA float NULL)
+    CREATE TABLE #Speed (asset_org_site varchar(32) NULL, asset_UUID uniqueidentifier NULL, Speed float NULL)
+    IF LEN(ISNULL(@asset, '')) > 0 INSERT INTO #display EXEC (@asset)
+    IF LEN(ISNULL(@test_type, '')) > 0 INSERT INTO #test_type_tmp EXEC (@test_type)
+    IF LEN(ISNULL(@as_type, '')) > 0 INSERT INTO #as_type_tmp EXEC (@as_type)
+    IF LEN(ISNULL(@np_num, '')) > 0 INSERT INTO #np_num_tmp EXEC (@np_num)
+    IF LEN(ISNULL(@np_chr, '')) > 0 INSERT INTO #np_chr_tmp EXEC (@np_chr)
+    IF LEN(ISNULL(@num_data, '')) > 0 INSERT INTO #num_data_tmp EXEC (@num_data)
+    IF LEN(ISNULL(@Severity, '')) > 0 INSERT INTO #severity_tmp EXEC (@Severity)
+    IF LEN(ISNULL(@test_date, '')) > 0 INSERT INTO #test_date_tmp EXEC (@test_date)
+    IF LEN(ISNULL(@KW, '')) > 0 INSERT INTO #KW EXEC (@KW)
+    IF LEN(ISNULL(@HP, '')) > 0 INSERT INTO #HP EXEC (@HP)
+    IF LEN(ISNULL(@Voltage, '')) > 0 INSERT INTO #Voltage EXEC (@Voltage)
+    IF LEN(ISNULL(@FLA, '')) > 0 INSERT INTO #FLA EXEC (@FLA)
+    IF LEN(ISNULL(@Speed, '')) > 0 INSERT INTO #Speed EXEC (@Speed)
+    EXEC (@select_string)
+END
+GO

@@ -1,0 +1,403 @@
+// Stand-in for Microsoft SQL Server: turns the T-SQL of one statement into SQLite SQL
+// (names, N'' strings, TOP, string +, ISNULL/CONVERT/DATEADD..., temp tables, table hints, COLLATE).
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Linq;
+using System.Text;
+
+namespace SqlServerStandIn
+{
+    public sealed class Translator
+    {
+        // Words that end an operand chain of "+" (SQL keywords); NULL and the like are operands.
+        static readonly HashSet<string> Keywords = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
+        {
+            "SELECT","FROM","WHERE","AND","OR","NOT","WHEN","THEN","ELSE","END","AS","ON","IN","IS","LIKE","BETWEEN","CASE",
+            "ORDER","GROUP","BY","HAVING","SET","VALUES","INTO","JOIN","INNER","LEFT","RIGHT","OUTER","CROSS","FULL","UNION",
+            "ALL","DISTINCT","TOP","ESCAPE","COLLATE","DESC","ASC","EXISTS","INSERT","UPDATE","DELETE","LIMIT","OFFSET",
+            "EXCEPT","INTERSECT","WITH","RETURN","PRINT","IF","WHILE","DECLARE","EXEC","EXECUTE","OUTPUT","OUT","DEFAULT"
+        };
+
+        // Identifiers SQLite reserves but T-SQL lets stand bare.
+        static readonly HashSet<string> SqliteReserved = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
+        {
+            "limit","offset","glob","regexp","notnull","abort","indexed","autoincrement","temp","vacuum","pragma","raise",
+            "instead","attach","detach","analyze","conflict","fail","ignore","query","plan","explain","virtual","without",
+            "window","filter","range","rows","groups","others","exclude","ties","do","nothing","returning","materialized",
+            "generated","always","first","last","nulls","isnull","action","after","before","deferred","immediate","exclusive",
+            "initially","reindex","rename","row","current","each"
+        };
+
+        static readonly Dictionary<string, string> DateParts = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
+        {
+            ["year"]="year",["yy"]="year",["yyyy"]="year",["quarter"]="quarter",["qq"]="quarter",["q"]="quarter",
+            ["month"]="month",["mm"]="month",["m"]="month",["dayofyear"]="dayofyear",["dy"]="dayofyear",["y"]="dayofyear",
+            ["day"]="day",["dd"]="day",["d"]="day",["week"]="week",["wk"]="week",["ww"]="week",["weekday"]="weekday",["dw"]="weekday",
+            ["hour"]="hour",["hh"]="hour",["minute"]="minute",["mi"]="minute",["n"]="minute",["second"]="second",["ss"]="second",
+            ["s"]="second",["millisecond"]="millisecond",["ms"]="millisecond"
+        };
+
+        readonly Session _s;
+        public readonly HashSet<string> ParamsUsed = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+        public Translator(Session s) { _s = s; }
+
+        /// <summary>Translates a statement (or an expression) to SQLite text.</summary>
+        public string Translate(List<Token> input)
+        {
+            var t = input.Select(x => x.Clone()).ToList();
+            t = Names(t);
+            t = Functions(t);
+            t = Top(t);
+            t = Adds(t);
+            return Emit(t);
+        }
+
+        public List<Token> TranslateNames(List<Token> t) => Names(t.Select(x => x.Clone()).ToList());
+
+        // ---------- names: dbo., db.dbo.x, sys.x, INFORMATION_SCHEMA.x, #temp, table hints, COLLATE
+        List<Token> Names(List<Token> t)
+        {
+            var r = new List<Token>();
+            for (int i = 0; i < t.Count; i++)
+            {
+                var x = t[i];
+                // table hints: WITH (NOLOCK ...) or (NOLOCK)
+                if (x.Kind == Tk.LParen && i + 1 < t.Count && IsHint(t[i + 1]))
+                {
+                    int j = i; while (j < t.Count && t[j].Kind != Tk.RParen) j++;
+                    if (r.Count > 0 && r[r.Count - 1].Is("WITH")) r.RemoveAt(r.Count - 1);
+                    i = j; continue;
+                }
+                if (x.Is("COLLATE") && i + 1 < t.Count)
+                {
+                    string c = t[i + 1].Text.ToUpperInvariant();
+                    r.Add(x); r.Add(new Token(Tk.Ident, c.Contains("_CS") || c.Contains("_BIN") ? "BINARY" : "NOCASE") { Raw = true });
+                    i++; continue;
+                }
+                if (x.Kind == Tk.Ident && i + 1 < t.Count && t[i + 1].Kind == Tk.Dot)
+                {
+                    // collect a dotted name a.b.c (with empty parts for a..b)
+                    var parts = new List<Token> { x };
+                    int j = i + 1;
+                    while (j < t.Count && t[j].Kind == Tk.Dot)
+                    {
+                        if (j + 1 < t.Count && t[j + 1].Kind == Tk.Ident) { parts.Add(t[j + 1]); j += 2; }
+                        else if (j + 1 < t.Count && t[j + 1].Kind == Tk.Dot) { parts.Add(null); j += 1; }
+                        else if (j + 1 < t.Count && t[j + 1].IsOp("*")) { parts.Add(t[j + 1]); j += 2; }
+                        else break;
+                    }
+                    r.AddRange(ResolveDotted(parts));
+                    i = j - 1; continue;
+                }
+                if (x.Kind == Tk.Ident && !x.Quoted && x.Text.StartsWith("#")) { x.Quoted = true; }
+                else if (x.Kind == Tk.Ident && x.Quoted && x.Text.StartsWith("#")) { }
+                r.Add(x);
+            }
+            return r;
+        }
+
+        static bool IsHint(Token t) => t.Kind == Tk.Ident && !t.Quoted && (t.Is("NOLOCK") || t.Is("ROWLOCK") || t.Is("UPDLOCK") ||
+            t.Is("HOLDLOCK") || t.Is("READPAST") || t.Is("TABLOCK") || t.Is("TABLOCKX") || t.Is("PAGLOCK") || t.Is("READUNCOMMITTED") ||
+            t.Is("READCOMMITTED") || t.Is("XLOCK") || t.Is("NOWAIT") || t.Is("SERIALIZABLE") || t.Is("REPEATABLEREAD") || t.Is("INDEX"));
+
+        IEnumerable<Token> ResolveDotted(List<Token> parts)
+        {
+            // sys.x, INFORMATION_SCHEMA.x, master.dbo.sysdatabases
+            string Norm(Token p) => p == null ? "" : p.Text;
+            var names = parts.Select(Norm).ToList();
+            int n = names.Count;
+            // find a virtual catalog view
+            for (int k = 0; k < n - 1; k++)
+            {
+                if (names[k].Equals("sys", StringComparison.OrdinalIgnoreCase) || names[k].Equals("INFORMATION_SCHEMA", StringComparison.OrdinalIgnoreCase))
+                {
+                    string v = _s.VirtualTable(names[k] + "." + names[k + 1]);
+                    if (v != null)
+                    {
+                        var res = new List<Token> { Token.Id(v, true) };
+                        for (int m = k + 2; m < n; m++) { res.Add(new Token(Tk.Dot, ".")); res.Add(parts[m]); }
+                        return res;
+                    }
+                }
+            }
+            if (n >= 2 && names[n - 1].Equals("sysdatabases", StringComparison.OrdinalIgnoreCase) || n >= 2 && names[n - 1].Equals("sysobjects", StringComparison.OrdinalIgnoreCase))
+            {
+                string v = _s.VirtualTable(names[n - 1]);
+                if (v != null) return new[] { Token.Id(v, true) };
+            }
+            // strip schema "dbo" and the database part
+            var outParts = new List<Token>();
+            int start = 0;
+            if (n >= 3 && (names[1] == "" || names[1].Equals("dbo", StringComparison.OrdinalIgnoreCase)) && parts[n - 1] != null && !_s.IsAlias(names[0]))
+            {
+                // db.dbo.table[.col] or db..table
+                string schema = _s.SchemaForDatabase(names[0]);
+                if (schema != null) outParts.Add(Token.Id(schema, true));
+                start = 2;
+            }
+            else if (n >= 2 && names[0].Equals("dbo", StringComparison.OrdinalIgnoreCase)) start = 1;
+            for (int m = start; m < n; m++)
+            {
+                if (m == start + 1 && start == 0 && n >= 3 && names[m].Equals("dbo", StringComparison.OrdinalIgnoreCase)) continue;
+                outParts.Add(parts[m]);
+            }
+            var list = new List<Token>();
+            for (int m = 0; m < outParts.Count; m++)
+            {
+                if (m > 0) list.Add(new Token(Tk.Dot, "."));
+                var p = outParts[m];
+                if (p.Kind == Tk.Ident && p.Text.StartsWith("#")) p.Quoted = true;
+                list.Add(p);
+            }
+            return list;
+        }
+
+        // ---------- functions
+        List<Token> Functions(List<Token> t)
+        {
+            var r = new List<Token>();
+            for (int i = 0; i < t.Count; i++)
+            {
+                var x = t[i];
+                bool call = i + 1 < t.Count && t[i + 1].Kind == Tk.LParen && x.Kind == Tk.Ident && !x.Quoted;
+                if (x.Kind == Tk.Var && x.Text.StartsWith("@@"))
+                {
+                    string g = x.Text.Substring(2).ToUpperInvariant();
+                    r.Add(new Token(Tk.Var, "@__g_" + g.ToLowerInvariant()));
+                    ParamsUsed.Add("@__g_" + g);
+                    continue;
+                }
+                if (x.Kind == Tk.Var)
+                {
+                    string tv = _s.TableVar(x.Text);
+                    if (tv != null) { r.Add(Token.Id(tv, true)); continue; }
+                    ParamsUsed.Add(x.Text); r.Add(new Token(Tk.Var, x.Text.ToLowerInvariant())); continue;
+                }
+                if (x.Kind == Tk.Ident && !x.Quoted && (x.Is("CURRENT_TIMESTAMP")))
+                {
+                    r.Add(Token.Id("GETDATE")); r.Add(new Token(Tk.LParen, "(")); r.Add(new Token(Tk.RParen, ")")); continue;
+                }
+                if (x.Kind == Tk.Ident && !x.Quoted && (x.Is("SYSTEM_USER") || x.Is("CURRENT_USER") || x.Is("SESSION_USER")) && !call)
+                {
+                    r.Add(Token.Str(_s.User)); continue;
+                }
+                if (!call) { r.Add(x); continue; }
+                string u = x.Text.ToUpperInvariant();
+                int close = Match(t, i + 1);
+                switch (u)
+                {
+                    case "ISNULL": r.Add(Token.Id("ifnull")); continue;
+                    case "LEFT": r.Add(Token.Id("__left")); continue;
+                    case "RIGHT": r.Add(Token.Id("__right")); continue;
+                    case "SCOPE_IDENTITY":
+                        r.Add(new Token(Tk.Var, "@__g_identity")); ParamsUsed.Add("@__g_IDENTITY"); i = close; continue;
+                    case "DATEADD": case "DATEDIFF": case "DATEPART": case "DATENAME": case "DATEDIFF_BIG":
+                        {
+                            r.Add(Token.Id(u == "DATEDIFF_BIG" ? "DATEDIFF" : u)); r.Add(t[i + 1]);
+                            var part = t[i + 2];
+                            r.Add(Token.Str(DateParts.TryGetValue(part.Text, out var dp) ? dp : part.Text));
+                            i += 2; continue;
+                        }
+                    case "CONVERT": case "TRY_CONVERT":
+                        {
+                            // CONVERT(type, expr [, style]) -> __convert('type', expr, style)
+                            int j = i + 2; var type = new StringBuilder();
+                            int depth = 0;
+                            while (j < close && !(depth == 0 && t[j].Kind == Tk.Comma))
+                            {
+                                if (t[j].Kind == Tk.LParen) depth++;
+                                if (t[j].Kind == Tk.RParen) depth--;
+                                type.Append(t[j].Text); j++;
+                            }
+                            r.Add(Token.Id("__convert")); r.Add(new Token(Tk.LParen, "("));
+                            r.Add(Token.Str(type.ToString().ToLowerInvariant()));
+                            var inner = Functions(t.GetRange(j, close - j));
+                            r.AddRange(inner); r.Add(new Token(Tk.RParen, ")"));
+                            i = close; continue;
+                        }
+                    case "CAST": case "TRY_CAST":
+                        {
+                            // CAST(expr AS type) -> __convert('type', expr)
+                            int asAt = -1, depth = 0;
+                            for (int j = i + 2; j < close; j++)
+                            {
+                                if (t[j].Kind == Tk.LParen) depth++;
+                                else if (t[j].Kind == Tk.RParen) depth--;
+                                else if (depth == 0 && t[j].Is("AS")) asAt = j;
+                            }
+                            if (asAt < 0) { r.Add(x); continue; }
+                            var type = string.Concat(t.GetRange(asAt + 1, close - asAt - 1).Select(k => k.Text)).ToLowerInvariant();
+                            r.Add(Token.Id("__convert")); r.Add(new Token(Tk.LParen, "(")); r.Add(Token.Str(type)); r.Add(new Token(Tk.Comma, ","));
+                            r.AddRange(Functions(t.GetRange(i + 2, asAt - i - 2)));
+                            r.Add(new Token(Tk.RParen, ")"));
+                            i = close; continue;
+                        }
+                    case "OBJECTPROPERTY": case "OBJECT_ID": case "DB_ID": case "DB_NAME": case "SERVERPROPERTY": case "IDENT_CURRENT":
+                    case "COL_LENGTH": case "USER_NAME": case "SUSER_SNAME": case "SUSER_NAME": case "HOST_NAME": case "DATABASEPROPERTYEX":
+                    case "IS_MEMBER": case "IS_SRVROLEMEMBER": case "HAS_DBACCESS": case "OBJECT_NAME": case "APP_NAME":
+                        r.Add(Token.Id("__" + u.ToLowerInvariant())); continue;
+                }
+                r.Add(x);
+            }
+            return r;
+        }
+
+        public static int Match(List<Token> t, int open)
+        {
+            int depth = 0;
+            for (int j = open; j < t.Count; j++)
+            {
+                if (t[j].Kind == Tk.LParen) depth++;
+                else if (t[j].Kind == Tk.RParen && --depth == 0) return j;
+            }
+            throw new SqlError(102, "Incorrect syntax near '('.");
+        }
+
+        // ---------- TOP n -> LIMIT n
+        List<Token> Top(List<Token> t)
+        {
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (!t[i].Is("SELECT") && !t[i].Is("DELETE") && !t[i].Is("UPDATE")) continue;
+                int k = i + 1;
+                if (k < t.Count && (t[k].Is("DISTINCT") || t[k].Is("ALL"))) k++;
+                if (k >= t.Count || !t[k].Is("TOP")) continue;
+                List<Token> count;
+                int end;
+                if (t[k + 1].Kind == Tk.LParen) { end = Match(t, k + 1); count = t.GetRange(k + 1, end - k); }
+                else { end = k + 1; count = new List<Token> { t[k + 1] }; }
+                int after = end + 1;
+                bool percent = after < t.Count && t[after].Is("PERCENT");
+                if (percent) after++;
+                if (after + 1 < t.Count && t[after].Is("WITH") && t[after + 1].Is("TIES")) after += 2;
+                t.RemoveRange(k, after - k);
+                if (percent) continue;
+                if (!t[i].Is("SELECT")) continue;
+                // the end of this SELECT: a closing paren of its level, or the end
+                int depth = 0, pos = t.Count;
+                for (int j = i + 1; j < t.Count; j++)
+                {
+                    if (t[j].Kind == Tk.LParen) depth++;
+                    else if (t[j].Kind == Tk.RParen) { if (depth == 0) { pos = j; break; } depth--; }
+                    else if (depth == 0 && (t[j].Is("UNION") || t[j].Is("EXCEPT") || t[j].Is("INTERSECT") || t[j].Kind == Tk.Semi)) { pos = j; break; }
+                }
+                var ins = new List<Token> { new Token(Tk.Ident, "LIMIT") { Raw = true } };
+                ins.AddRange(count);
+                t.InsertRange(pos, ins);
+            }
+            return t;
+        }
+
+        // ---------- a + b -> __add(a, b), as T-SQL adds numbers and joins strings
+        List<Token> Adds(List<Token> t)
+        {
+            // first the insides of parentheses
+            var r = new List<Token>();
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (t[i].Kind == Tk.LParen)
+                {
+                    int c = Match(t, i);
+                    r.Add(t[i]);
+                    r.AddRange(Adds(t.GetRange(i + 1, c - i - 1)));
+                    r.Add(t[c]);
+                    i = c; continue;
+                }
+                r.Add(t[i]);
+            }
+            // then chains at this level
+            var output = new List<Token>();
+            var chain = new List<List<Token>>(); var ops = new List<string>();
+            var term = new List<Token>();
+            bool hasPlus = false;
+            void FlushChain()
+            {
+                if (term.Count > 0 || chain.Count > 0) chain.Add(term);
+                if (hasPlus && chain.Count > 1 && chain.All(c => c.Count > 0))
+                {
+                    var acc = chain[0];
+                    for (int k = 1; k < chain.Count; k++)
+                    {
+                        var n = new List<Token>();
+                        if (ops[k - 1] == "+") { n.Add(Token.Id("__add")); n.Add(new Token(Tk.LParen, "(")); n.AddRange(acc); n.Add(new Token(Tk.Comma, ",")); n.AddRange(chain[k]); n.Add(new Token(Tk.RParen, ")")); }
+                        else { n.Add(new Token(Tk.LParen, "(")); n.AddRange(acc); n.Add(Token.Op(ops[k - 1])); n.AddRange(chain[k]); n.Add(new Token(Tk.RParen, ")")); }
+                        acc = n;
+                    }
+                    output.AddRange(acc);
+                }
+                else
+                {
+                    for (int k = 0; k < chain.Count; k++) { if (k > 0) output.Add(Token.Op(ops[k - 1])); output.AddRange(chain[k]); }
+                }
+                chain = new List<List<Token>>(); ops = new List<string>(); term = new List<Token>(); hasPlus = false;
+            }
+            for (int i = 0; i < r.Count; i++)
+            {
+                var x = r[i];
+                if (x.Kind == Tk.LParen)
+                {
+                    int c = MatchFlat(r, i);
+                    term.AddRange(r.GetRange(i, c - i + 1)); i = c; continue;
+                }
+                if (x.Is("CASE"))
+                {
+                    int depth = 0, j = i;
+                    for (; j < r.Count; j++) { if (r[j].Is("CASE")) depth++; else if (r[j].Is("END") && --depth == 0) break; }
+                    var inner = r.GetRange(i + 1, Math.Max(0, Math.Min(j, r.Count) - i - 1));
+                    term.Add(x); term.AddRange(Adds(inner)); if (j < r.Count) term.Add(r[j]);
+                    i = j; continue;
+                }
+                bool delim = x.Kind == Tk.Comma || x.Kind == Tk.Semi ||
+                    (x.Kind == Tk.Op && x.Text != "+" && x.Text != "-" && x.Text != "*" && x.Text != "/" && x.Text != "%" && x.Text != "&" && x.Text != "|" && x.Text != "^" && x.Text != "~") ||
+                    (x.Kind == Tk.Ident && !x.Quoted && Keywords.Contains(x.Text));
+                if (delim) { FlushChain(); output.Add(x); continue; }
+                if (x.Kind == Tk.Op && (x.Text == "+" || x.Text == "-") && term.Count > 0)
+                {
+                    chain.Add(term); ops.Add(x.Text); term = new List<Token>();
+                    if (x.Text == "+") hasPlus = true;
+                    continue;
+                }
+                term.Add(x);
+            }
+            FlushChain();
+            return output;
+        }
+
+        static int MatchFlat(List<Token> t, int open) => Match(t, open);
+
+        // ---------- emit SQLite text
+        public static string Emit(List<Token> t)
+        {
+            var sb = new StringBuilder();
+            Token prev = null;
+            foreach (var x in t)
+            {
+                bool noSpace = prev == null || prev.Kind == Tk.Dot || x.Kind == Tk.Dot || x.Kind == Tk.Comma || x.Kind == Tk.RParen || prev.Kind == Tk.LParen ||
+                    (x.Kind == Tk.LParen && prev.Kind == Tk.Ident && !prev.Quoted);
+                if (!noSpace) sb.Append(' ');
+                sb.Append(Text(x));
+                prev = x;
+            }
+            return sb.ToString();
+        }
+
+        public static string Text(Token x)
+        {
+            switch (x.Kind)
+            {
+                case Tk.String: return "'" + x.Text.Replace("'", "''") + "'";
+                case Tk.Hex: return "X'" + (x.Text.Length % 2 == 1 ? "0" + x.Text : x.Text) + "'";
+                case Tk.Ident:
+                    if (x.Raw) return x.Text;
+                    if (x.Quoted || SqliteReserved.Contains(x.Text) || x.Text.Contains('#') || x.Text.Contains('$') || x.Text.Contains('@')) return "\"" + x.Text.Replace("\"", "\"\"") + "\"";
+                    return x.Text;
+                case Tk.Op:
+                    if (x.Text == "!<") return ">=";
+                    if (x.Text == "!>") return "<=";
+                    return x.Text;
+                default: return x.Text;
+            }
+        }
+    }
+}

@@ -1,0 +1,71 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
+
+namespace SqlServer.Tests
+{
+    /// <summary>Starts the SQL Server stand-in (bin/SqlServer/SqlServer.dll) on a free port for the tests.</summary>
+    public sealed class StandInFixture : IDisposable
+    {
+        public const string Password = "Stand-in-1";
+        public readonly string Root;
+        public readonly int Port;
+        readonly string _data;
+        readonly Process _process;
+
+        public StandInFixture()
+        {
+            Root = FindRoot();
+            string dll = Path.Combine(Root, "bin", "SqlServer", "SqlServer.dll");
+            if (!File.Exists(dll))
+                Run("dotnet", "build \"" + Path.Combine(Root, "stubs", "SqlServer", "SqlServer.csproj") + "\" -nologo -v q");
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            Port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            _data = Path.Combine(Path.GetTempPath(), "sqlstandin-tests-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(_data);
+            _process = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + Port + " --data \"" + _data + "\" --login sa=" + Password)
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                RedirectStandardError = true,
+            });
+            for (int i = 0; i < 150; i++)
+            {
+                try
+                {
+                    using (var c = new TcpClient()) { c.Connect(IPAddress.Loopback, Port); return; }
+                }
+                catch (SocketException) { Thread.Sleep(200); }
+            }
+            throw new InvalidOperationException("The SQL Server stand-in did not start: " + _process.StandardError.ReadToEnd());
+        }
+
+        public string ConnectionString(string database, string password = Password) =>
+            "Data Source=127.0.0.1," + Port + ";Initial Catalog=" + database + ";User ID=sa;Password=" + password + ";Pooling=false;Connect Timeout=15";
+
+        static string FindRoot()
+        {
+            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
+            while (dir != null && !File.Exists(Path.Combine(dir.FullName, "MCEGold.sln"))) dir = dir.Parent;
+            if (dir == null) throw new InvalidOperationException("MCEGold.sln not found above " + AppDomain.CurrentDomain.BaseDirectory);
+            return dir.FullName;
+        }
+
+        static void Run(string file, string args)
+        {
+            using (var p = Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false }))
+                p.WaitForExit();
+        }
+
+        public void Dispose()
+        {
+            try { if (!_process.HasExited) _process.Kill(); _process.WaitForExit(5000); } catch (InvalidOperationException) { }
+            try { Directory.Delete(_data, true); } catch (IOException) { }
+        }
+    }
+}
