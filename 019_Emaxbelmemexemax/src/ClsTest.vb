@@ -59,7 +59,7 @@ Public Class ClsTest
             ' The status is stored before the OK check, so callers also see failure codes.
             ATD.CaptureStatus = CType(result, ZenroLin.belmemex.emax.eCaptureStatus)
 
-            If result = ZenroLin.eCaptureStatus.OK Then
+            If result = ZenroLin.belmemex.emax.eCaptureStatus.OK Then
 
                 ' This overwrites the RotEvalRawData and RotEvalSampFreq returned by the hardware
                 ' with data resampled from the demodulation capture. carrierFreq is used as the
@@ -68,7 +68,7 @@ Public Class ClsTest
 
                 ' An unscheduled run shows the hardware message whenever quality is anything but
                 ' LOW, yet the capture still returns True.
-                If Not ATD.com.m_TestDataQuality = ZenroLin.eDataQuality.LOW And IsScheduled = 0 Then
+                If Not ATD.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.LOW And IsScheduled = 0 Then
                     MessageBox.Show(msg, MultiLang.Translate("EMAX Auto Capture"),
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
@@ -84,7 +84,7 @@ Public Class ClsTest
                     AutoCapture = True
                 End If
 
-                If result = ZenroLin.eCaptureStatus.Overloaded Then
+                If result = ZenroLin.belmemex.emax.eCaptureStatus.Overloaded Then
                     AutoCapture = False
                 End If
 
@@ -169,10 +169,10 @@ Public Class ClsTest
 
                 atd.CaptureStatus = CType(result, ZenroLin.belmemex.emax.eCaptureStatus)
 
-                If result = ZenroLin.eCaptureStatus.OK Then
+                If result = ZenroLin.belmemex.emax.eCaptureStatus.OK Then
                     ' An OK capture with HIGH quality shows the message as an error but still
                     ' returns True. DC captures (PowerType 2) skip that message.
-                    If (atd.com.m_TestDataQuality = ZenroLin.eDataQuality.HIGH) And Not (PowerType = 2) Then
+                    If (atd.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.HIGH) And Not (PowerType = 2) Then
                         MessageBox.Show(msg, MultiLang.Translate("Capture"),
                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
@@ -200,9 +200,9 @@ Public Class ClsTest
                 result = _hardwareCapture.CaptureEccentricity(atd.eccen, atd.com, msg)
                 atd.CaptureStatus = CType(result, ZenroLin.belmemex.emax.eCaptureStatus)
 
-                If result = ZenroLin.eCaptureStatus.OK Then
+                If result = ZenroLin.belmemex.emax.eCaptureStatus.OK Then
                     ' HIGH quality shows the message but the capture still returns True.
-                    If atd.com.m_TestDataQuality = ZenroLin.eDataQuality.HIGH Then
+                    If atd.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.HIGH Then
                         MessageBox.Show(msg, MultiLang.TranslateFormat("{0} Capture", atd.com.m_TestName),
                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
@@ -273,8 +273,8 @@ Public Class ClsTest
 
                 atd.CaptureStatus = CType(result, ZenroLin.belmemex.emax.eCaptureStatus)
 
-                If result = ZenroLin.eCaptureStatus.OK Then
-                    If (atd.com.m_TestDataQuality = ZenroLin.eDataQuality.HIGH) And Not (PowerType = 2) Then
+                If result = ZenroLin.belmemex.emax.eCaptureStatus.OK Then
+                    If (atd.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.HIGH) And Not (PowerType = 2) Then
                         MessageBox.Show(msg, MultiLang.TranslateFormat("{0} Capture", atd.com.m_TestName),
                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
@@ -318,14 +318,14 @@ Public Class ClsTest
 
                 ' Only an OK capture with LOW quality returns True. OK with HIGH quality shows the
                 ' message and returns False, and any other quality returns False with no message.
-                If (result = ZenroLin.eCaptureStatus.OK) And (atd.com.m_TestDataQuality = ZenroLin.eDataQuality.LOW) Then
+                If (result = ZenroLin.belmemex.emax.eCaptureStatus.OK) And (atd.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.LOW) Then
                     DemodCapture = True
                 End If
 
 
-                If result = ZenroLin.eCaptureStatus.OK Then
+                If result = ZenroLin.belmemex.emax.eCaptureStatus.OK Then
 
-                    If atd.com.m_TestDataQuality = ZenroLin.eDataQuality.HIGH Then
+                    If atd.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.HIGH Then
                         MessageBox.Show(msg, MultiLang.TranslateFormat("{0} Capture", atd.com.m_TestName),
                                             MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
@@ -376,11 +376,11 @@ Public Class ClsTest
 
                 atd.CaptureStatus = CType(result, ZenroLin.belmemex.emax.eCaptureStatus)
 
-                If result = ZenroLin.eCaptureStatus.OK Then
+                If result = ZenroLin.belmemex.emax.eCaptureStatus.OK Then
 
                     ' Unlike the other captures, an AC inrush capture with HIGH quality returns
                     ' False.
-                    If (atd.com.m_TestDataQuality = ZenroLin.eDataQuality.HIGH) And Not (PowerType = 2) Then
+                    If (atd.com.m_TestDataQuality = ZenroLin.belmemex.emax.eDataQuality.HIGH) And Not (PowerType = 2) Then
                         MessageBox.Show(msg, MultiLang.TranslateFormat("{0} Capture", atd.com.m_TestName),
                                              MessageBoxButtons.OK, MessageBoxIcon.Error)
                         InRushCapture = False

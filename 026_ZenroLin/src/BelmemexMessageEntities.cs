@@ -26,6 +26,10 @@ namespace ZenroLin
         preNotes = 8,
         assetSchedule = 9,
         segmentSchedule = 10,
-        scheduleAdudit = 11
+        scheduleAdudit = 11,
+        // Message types the compose form offers.
+        NC = 12,
+        Maintenance = 13,
+        WorkOrder = 14,
     }
 }

@@ -4,6 +4,7 @@ using System.Reflection;
 using ZenroLin.Simplified;
 using ZenroLin.Emax;
 using ZenroLin.belmemex.emax;
+using belmemex.util;
 
 public static class DynamicLoad
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
-using belmemex.sql.sqlsyscfg;
 using belmemex.util;
 using ZenroLin.Messaging;
 using ZenroLin.SiteInfo;
@@ -272,6 +271,11 @@ namespace ZenroLin
             TestSetup = testSetup;
             Note = note;
         }
+
+        /// <summary>
+        /// A save with no pre-test note.
+        /// </summary>
+        public SaveTestSetupRequestedArgs(ITestSetup testSetup) : this(testSetup, null) { }
     }
 }
 
@@ -590,6 +594,23 @@ namespace ZenroLin.Messaging
         /// Throws IndexOutOfRangeException if no row has this type id; the id is pasted into the
         /// filter, so it must be a numeric literal.
         /// </summary>
+        /// <summary>
+        /// The message characteristic a q_belmemex_msg_chr_tmp row holds: its belmemex_msg_nc_type_id.
+        /// </summary>
+        public enum MsgChrKeyType
+        {
+            TB_TO_BE_REFACTORED_BELMEMEX_AS_SECT = 1,
+            BELMEMEX_Test = 2
+        }
+
+        /// <summary>
+        /// Sets the row of that characteristic, as the string form below does.
+        /// </summary>
+        public void UpdateMsgChrData(ref DataSet MsgTemplateDataSet, AppMode app_mode, MsgChrKeyType key, object data_value)
+        {
+            UpdateMsgChrData(ref MsgTemplateDataSet, app_mode, ((int)key).ToString(), data_value.ToString());
+        }
+
         public void UpdateMsgChrData(ref DataSet MsgTemplateDataSet, AppMode app_mode, string belmemex_msg_nc_type_id, string data_value)
         {
             DataRow dr = MsgTemplateDataSet.Tables["q_belmemex_msg_chr_tmp"].Select("belmemex_msg_nc_type_id = " + belmemex_msg_nc_type_id)[0];
@@ -749,6 +770,14 @@ namespace ZenroLin.Mce.Test
         public BaseMceTestSetup(ref DataSet testSetupDS, BelmemexTestTypes testType, BelmemexSectionType sectionType, int belmemexAsSectID, int belmemexTechClassID,
                                     int hasDrive, int exciteType)
             : base(ref testSetupDS, testType, sectionType, belmemexAsSectID, belmemexTechClassID, hasDrive, exciteType)
+        {
+        }
+
+        /// <summary>
+        /// A setup of any MCE test type, with no section or tech class ids.
+        /// </summary>
+        public BaseMceTestSetup(ref DataSet testSetupDS, BelmemexTestTypes testType, BelmemexSectionType sectionType)
+            : this(ref testSetupDS, testType, sectionType, 0, 0, 0, 0)
         {
         }
 

@@ -6,7 +6,11 @@ namespace ZenroLin
     public enum InRushCaptureTypes
     {
         SingleChannel = 1,
-        SixChannels = 6
+        SixChannels = 6,
+        // Capture types the setup forms and the capture code name.
+        SixChannel = SixChannels,
+        ThreeChannel = 3,
+        NewCapture = 7,
     }
 
     /// <summary>
@@ -56,12 +60,18 @@ namespace ZenroLin
     public enum InRushTriggerTypes
     {
         Manual = 0,
-        PreTrigger = 2
+        PreTrigger = 2,
+        // Trigger on the drive output.
+        DriveOut = 3,
     }
 
     public enum PhaseAngle
     {
         Degrees120,
-        Other
+        Other,
+        // The 120 degree (wye) and zero degree angles under the names the capture code uses.
+        Wye = Degrees120,
+        Angle0 = Other,
+        Zero = Other,
     }
 }

@@ -26,6 +26,18 @@ namespace ZenroLin
         DCTriggerChannel = 23,
         DCLineFrequency = 24,
         CaptureType = 26,
+        // Names the setup forms use for the items above, and items of their own.
+        Frequency = TestFrequency,
+        LineFreq = LineFrequency,
+        DCLineFreq = DCLineFrequency,
+        DcChargeTime = ChargeTime,
+        MissingCh = MissingCurrents,
+        MissingCurrent = MissingCurrents,
+        PhaseConnection = PhaseConfiguration,
+        PhaseConnections = PhaseConfiguration,
+        TrendingTriggerSet = TriggerFactor,
+        CaptureWindow = CaptureLength,
+        HiPotMinCurrent = 27,
     }
 
     /// <summary>
@@ -40,7 +52,19 @@ namespace ZenroLin
         LowLimitShutOff = 11,
         MeasuredMohmLowLimit = 14,
         MotorTemperature = 16,
-        Span = 20
+        Span = 20,
+        // Names the setup forms use for the items above, and items of their own.
+        CTScale = CurrentTransformerScale,
+        PTScale = PotentialTransformerScale,
+        MaximumTemperature = MotorTemperature,
+        TsLowLimitValue = LowLimitShutOff,
+        CTScaleDivisor = 28,
+        PTScaleDivisor = 29,
+        TsLowLimitEnabled = 30,
+        // Values the business layer forwards to every test of a section.
+        LongValueBeforePeak = 31,
+        LongValueAtPeak = 32,
+        PdConditionValueBeforePeak = 33,
     }
 
     /// <summary>
@@ -59,7 +83,9 @@ namespace ZenroLin
     public enum PhaseConfiguration
     {
         PhaseToGround = 0,
-        PhaseToPhase = 1
+        PhaseToPhase = 1,
+        // A delta connection is measured phase to phase.
+        Delta = PhaseToPhase,
     }
 
     [Serializable]
@@ -74,7 +100,14 @@ namespace ZenroLin
     public enum BelmemexTechClass
     {
         MCE = 1,
-        EMax
+        EMax,
+        // Further tech classes the asset manager lists, and the names the simplified GUI tests with.
+        AXIAL = 3,
+        Vibration = 4,
+        PdM = 5,
+        TECH_HISTORY = 6,
+        IsMceTest = MCE,
+        IsEmaxTest = EMax,
     }
 
     /// <summary>
@@ -88,6 +121,10 @@ namespace ZenroLin
         ResistorBank = 3,
         Armature = 4,
         Field = 5,
-        WoundGenerator = 7
+        WoundGenerator = 7,
+        // Brush sections of DC machines, and the power section of an Emax power test.
+        Brush = 8,
+        Brush2 = 9,
+        Power = 10,
     }
 }

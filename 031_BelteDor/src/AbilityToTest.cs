@@ -191,7 +191,7 @@ namespace BelteDor
                 // is cast directly to bool.
                 bool testsAllowed = (bool)DynamicLoad.RunMethod("UI", "AllowedToRunTests",_refs);
 
-                if (testTechClass == BelmemexTechClass.Emax)
+                if (testTechClass == BelmemexTechClass.EMax)
                 {
                     if (EmaxProbeListExists() == false)
                     {

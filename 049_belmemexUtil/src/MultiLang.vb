@@ -139,12 +139,12 @@ Namespace belmemex.util
 
         ''' <summary>
         ''' Translates the text cells of every table (or only of the columns named in column_names)
-        ''' in place. Nothing changes while no translation is loaded for the selected language.
+        ''' in place, and returns ds. Nothing changes while no translation is loaded for the selected language.
         ''' </summary>
-        Public Shared Sub TranslateDataset(ByRef ds As DataSet, Optional ByVal column_names As Object = Nothing)
-            If ds Is Nothing Then Exit Sub
+        Public Shared Function TranslateDataset(ByRef ds As DataSet, Optional ByVal column_names As Object = Nothing) As DataSet
+            If ds Is Nothing Then Return ds
             Dim texts As Dictionary(Of String, String) = Nothing
-            If Not _translations.TryGetValue(_selected.Name, texts) OrElse texts.Count = 0 Then Exit Sub
+            If Not _translations.TryGetValue(_selected.Name, texts) OrElse texts.Count = 0 Then Return ds
             Dim names As New List(Of String)
             If column_names IsNot Nothing Then
                 If TypeOf column_names Is String Then
@@ -166,7 +166,8 @@ Namespace belmemex.util
                     Next
                 Next
             Next
-        End Sub
+            Return ds
+        End Function
 
         ''' <summary>
         ''' A number written in the current culture or invariantly ("1,5" or "1.5") as a Double.

@@ -63,8 +63,8 @@ Namespace belmemex.util
 
         ''' <summary>Days left until a password set at password_date expires, counted from server_time.</summary>
         Public Function daysBeforePasswordExpires(ByVal password_date As String, ByVal server_time As String) As Integer
-            Dim set_on = General.convertTestDateTime(password_date)
-            Dim now = General.convertTestDateTime(server_time)
+            Dim set_on = General.parseTestDateTime(password_date)
+            Dim now = General.parseTestDateTime(server_time)
             Return CInt(Math.Floor((set_on.AddDays(expiration_days) - now).TotalDays))
         End Function
 

@@ -1,9 +1,7 @@
 using System;
 using System.Data;
 
-using belmemexPDEntitySqlClient.Interfaces;
 using belmemex.util;
-using Util;
 
 
 namespace ZenroLin.AssetManager

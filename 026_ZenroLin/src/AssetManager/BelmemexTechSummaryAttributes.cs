@@ -1,6 +1,5 @@
 using System;
 
-using Util;
 
 namespace ZenroLin.AssetManager
 {

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Data;
 
-using belmemexPDEntitySqlClient.Interfaces;
 
 
 namespace ZenroLin.AssetManager

@@ -7,7 +7,10 @@ namespace ZenroLin.Emax
     public enum BelmemexCurrentTestTypes
     {
         Spectrum,
-        TimeDomain
+        TimeDomain,
+        // Names the simplified GUI uses.
+        SPECTRUM = Spectrum,
+        TIME_DOMAIN = TimeDomain,
     }
 
     public enum BelmemexPowerTestTypes
@@ -19,6 +22,15 @@ namespace ZenroLin.Emax
         VoltageAndCurrentHarmonics,
         Instantaneous,
         PowerFFT,
-        PowerHarmonics
+        PowerHarmonics,
+        // Names the simplified GUI uses.
+        PHASOR_POWER = Phasor,
+        POWER_RESULTS = Results,
+        TIME_DOMAIN = TimeDomain,
+        VOLTAGE_CURRENT_FFT = VoltageAndCurrentFFT,
+        VOLTAGE_CURRENT_HARMONICS = VoltageAndCurrentHarmonics,
+        INSTANT_POWER = Instantaneous,
+        POWER_FFT = PowerFFT,
+        POWER_HARMONICS = PowerHarmonics,
     }
 }

@@ -32,6 +32,16 @@ namespace ZenroLin.Emax
         DCCurrentAnalysisSpectrum,
         DCCurrentAnalysisTimeDomain,
         DCInRush,
-        PowerPhasor
+        PowerPhasor,
+        // Names the Emax component's display switch uses.
+        demodSpec = DemodSpectrum,
+        demodTd = DemodTimeDomain,
+        rotorEvalTD = RotorEvaluaton,
+        rotorEvalSpec = RotorEvaluationSpectrum,
+        inRush2Dx = InRush,
+        eccenSpectrum = Eccentricity,
+        dcpowerTD = DCPower,
+        dccurrentspec = DCCurrentAnalysisSpectrum,
+        dccurrentTD = DCCurrentAnalysisTimeDomain,
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using belmemex.util;
 
 namespace ZenroLin.Events
 {

@@ -186,13 +186,13 @@ namespace BelteDor.AssetManager
         {
             // Other tech classes do nothing. A failed as-cast passes null and makes the forward
             // method throw.
-            if (testSetup.TechClass == BelmemexTechClass.Emax)
+            if (testSetup.TechClass == BelmemexTechClass.EMax)
             {
                 Debug.Info("Forwarding EMax settings for: "+ testSetup.SelectionIdentification.AssetUUID.ToString());
                 ForwardEmaxTestSettings(testSetup as BaseEmaxTestSetup);
             }
 
-            if (testSetup.TechClass == BelmemexTechClass.Mce)
+            if (testSetup.TechClass == BelmemexTechClass.MCE)
             {
                 Debug.Info("Forwarding MCE settings for: " + testSetup.SelectionIdentification.AssetUUID.ToString());
                 ForwardMCETestSettings(testSetup as BaseMceTestSetup);

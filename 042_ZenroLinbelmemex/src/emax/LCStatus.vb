@@ -9,5 +9,8 @@ Public Enum LCStatus
     NotTested
     ToBeDetermined
     Tripped
+    ' OK is valid data.
+    OK = DataValid
+    Bad_No_Speed = 6
 End Enum
 End Namespace

@@ -15,5 +15,18 @@ Public Enum SixChannelData
     VoltageOneToTwo
     VoltageTwoToThree
     VoltageThreeToOne
+    ' Channel names the spectrum forms use for the same channels.
+    Current1 = CurrentOne
+    Current2 = CurrentTwo
+    Current3 = CurrentThree
+    chI1 = CurrentOne
+    chI2 = CurrentTwo
+    chI3 = CurrentThree
+    chV1 = VoltageOne
+    chV2 = VoltageTwo
+    chV3 = VoltageThree
+    chV1_2 = VoltageOneToTwo
+    chV2_3 = VoltageTwoToThree
+    chV3_1 = VoltageThreeToOne
 End Enum
 End Namespace

@@ -7,5 +7,15 @@ Public Enum eCaptureStatus As Short
     Complete = 1
     TerminatedByUser = 2
     TerminatedByApplication = 3
+    ' Other names the callers use for the same outcomes.
+    OK = Complete
+    Succeed = Complete
+    eCaptureStatus_Captured = Complete
+    CancelCapture = TerminatedByUser
+    eCaptureStatus_Cancelled = TerminatedByUser
+    eCaptureStatus_Stopped = TerminatedByApplication
+    eCaptureStatus_Failed_NO_TEST_DATA_RESPONSE = NoResponse
+    Failed = 4
+    Overloaded = 5
 End Enum
 End Namespace

@@ -7,5 +7,11 @@ Public Enum eDataQuality As Short
     Good = 2
     UnderReview = 3
     Bad = 4
+    ' Good read as high quality by the capture code.
+    HIGH = Good
+    eGood = Good
+    LOW = 5
+    NoCaptureData = 6
+    original_user_data = 7
 End Enum
 End Namespace

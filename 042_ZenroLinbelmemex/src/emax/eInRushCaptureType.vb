@@ -5,5 +5,33 @@ Namespace emax
 Public Enum eInRushCaptureType
     SingleChannel
     AllChannels
+    ' Other names the capture code uses: the six-channel capture is AllChannels.
+    SixChannel = AllChannels
+    SixChannelInRush = AllChannels
+    SixChannelWaveform = AllChannels
+    ThreeChannel = 2
+    ENHANCED = 3
+    FileLoadRaw = 4
+    FileLoadRms = 5
+    Gate = 6
+    IInRush = 7
+    Iabc = 8
+    Locked_Rotor = 9
+    Normal = 10
+    OVERSAMPLING = 11
+    PostCapturedLongDuration = 12
+    RAW = 13
+    RMS = 14
+    RMSData = 15
+    RawData = 16
+    ReadFromSensor = 17
+    Resistive = 18
+    Running = 19
+    SetupOnSensor = 20
+    StartUp = 21
+    UserSelected = 22
+    VInRush = 23
+    mcm = 24
+    point = 25
 End Enum
 End Namespace

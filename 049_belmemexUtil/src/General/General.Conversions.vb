@@ -35,8 +35,19 @@ Namespace belmemex.util
             Return value.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
         End Function
 
-        ''' <summary>A test date/time text (with or without the test type in its fraction) as a Date.</summary>
-        Public Shared Function convertTestDateTime(ByVal test_date_time As String, Optional ByVal mode As Integer = 0) As DateTime
+        ''' <summary>
+        ''' The stored test time of a date: "yyyy-MM-dd HH:mm:ss", and for a test type above 0 its id in
+        ''' the fraction, padded to nine digits, so tests of one second still get distinct keys
+        ''' (type 14 at 2020-01-02 03:04:05 gives "2020-01-02 03:04:05.000000014").
+        ''' </summary>
+        Public Shared Function convertTestDateTime(ByVal test_date_time As Object, Optional ByVal test_type_id As Integer = 0) As String
+            Dim text = ParseDate(test_date_time).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
+            If test_type_id > 0 Then text &= "." & test_type_id.ToString("000000000", CultureInfo.InvariantCulture)
+            Return text
+        End Function
+
+        ''' <summary>A stored test time text (with or without the test type in its fraction) as a Date.</summary>
+        Public Shared Function parseTestDateTime(ByVal test_date_time As Object) As DateTime
             Return ParseDate(test_date_time)
         End Function
 

@@ -25,25 +25,25 @@ Namespace belmemex.util
         End Function
 
         ''' <summary>
-        ''' A new dataset holding only the added, changed and deleted rows of the table (row states
-        ''' kept), in a table named table_name. Nothing when the table has no changes.
+        ''' A new dataset named dataset_name holding only the added, changed and deleted rows of the
+        ''' table (row states and table name kept). It holds no table when there is no table or no
+        ''' change (callers test Tables.Count).
         ''' </summary>
-        Public Shared Function copyTableChangesToNewDataset(ByVal table As DataTable, ByVal table_name As String) As DataSet
-            If table Is Nothing Then Return Nothing
-            Dim changes = table.GetChanges
-            If changes Is Nothing Then Return Nothing
-            If table_name <> "" Then changes.TableName = table_name
-            Dim ds As New DataSet
+        Public Shared Function copyTableChangesToNewDataset(ByVal dt As DataTable, ByVal dataset_name As String) As DataSet
+            Dim ds As New DataSet(If(String.IsNullOrEmpty(dataset_name), "NewDataSet", dataset_name))
+            If dt Is Nothing Then Return ds
+            Dim changes = dt.GetChanges
+            If changes Is Nothing Then Return ds
             ds.Tables.Add(changes)
             Return ds
         End Function
 
-        ''' <summary>A new dataset named dataset_name with the rows of the table that match the filter.</summary>
-        Public Shared Function copySelectionToNewDataset(ByVal table As DataTable, ByVal filter As String, ByVal dataset_name As String) As DataSet
-            Dim ds As New DataSet(If(String.IsNullOrEmpty(dataset_name), "NewDataSet", dataset_name))
-            If table Is Nothing Then Return ds
-            Dim copy = table.Clone
-            For Each row As DataRow In table.Select(filter)
+        ''' <summary>A new dataset named new_dataset_name with the rows of the table that match select_statement.</summary>
+        Public Shared Function copySelectionToNewDataset(ByVal dt As DataTable, ByVal select_statement As String, ByVal new_dataset_name As String) As DataSet
+            Dim ds As New DataSet(If(String.IsNullOrEmpty(new_dataset_name), "NewDataSet", new_dataset_name))
+            If dt Is Nothing Then Return ds
+            Dim copy = dt.Clone
+            For Each row As DataRow In dt.Select(select_statement)
                 copy.ImportRow(row)
             Next
             ds.Tables.Add(copy)

@@ -33,7 +33,7 @@ Namespace belmemex.util
         Public Shared Function GenerateEncryptionKey(ByVal seed As String, ByVal key_size As Integer) As Byte()
             Dim hash As Byte()
             Using sha = SHA256.Create()
-                hash = sha.ComputeHash(Text.Encoding.UTF8.GetBytes(If(seed, "")))
+                hash = sha.ComputeHash(Encoding.UTF8.GetBytes(If(seed, "")))
             End Using
             Dim key(KeyBytes(key_size) - 1) As Byte
             Array.Copy(hash, key, key.Length)
@@ -75,7 +75,7 @@ Namespace belmemex.util
         Public Shared Function AES_Encrypt(ByVal plain_text As String, ByVal key() As Byte, Optional ByRef error_message As String = "") As String
             Try
                 error_message = ""
-                Return Convert.ToBase64String(AES_EncryptBytes(Text.Encoding.UTF8.GetBytes(If(plain_text, "")), key))
+                Return Convert.ToBase64String(AES_EncryptBytes(Encoding.UTF8.GetBytes(If(plain_text, "")), key))
             Catch ex As Exception
                 error_message = ex.Message
                 Return ""
@@ -86,7 +86,7 @@ Namespace belmemex.util
         Public Shared Function AES_Decrypt(ByVal cipher_text As String, ByVal key() As Byte, Optional ByRef error_message As String = "") As String
             Try
                 error_message = ""
-                Return Text.Encoding.UTF8.GetString(AES_DecryptBytes(Convert.FromBase64String(If(cipher_text, "")), key))
+                Return Encoding.UTF8.GetString(AES_DecryptBytes(Convert.FromBase64String(If(cipher_text, "")), key))
             Catch ex As Exception
                 error_message = ex.Message
                 Return ""

@@ -97,7 +97,7 @@ namespace MCEGoldGUI.AssetManager.Simplified
                     OpenMCETestData(dataArgs);
                 }
 
-                if (dataArgs.TechClass == BelmemexTechClass.EMAX)
+                if (dataArgs.TechClass == BelmemexTechClass.EMax)
                 {
                     OpenEmaxTestData(dataArgs);
                 }               

@@ -37,13 +37,13 @@ namespace MCEGoldGUI.Emax.Simplified
                         RotorEvalFormRepository rotorEvalRepo = new RotorEvalFormRepository(ref testData, ref references);
                         return new CurrentFormsContainer(ref testData, rotorEvalRepo, ref references);
 
-                    case BelmemexTestTypes.ECCENTRICITY:
+                    case BelmemexTestTypes.Eccentricity:
                         EccentricityFormRepository eccRepo = new EccentricityFormRepository(ref testData, ref references);
                         return new CurrentFormsContainer(ref testData, eccRepo, ref references);
 
                     // Iabc capture uses the plain in-rush form; every other capture type gets the
                     // six-channel variant, returned through its InRushForm base.
-                    case BelmemexTestTypes.INRUSH:
+                    case BelmemexTestTypes.InRush:
                         if (testData.inrush.CaptureType == ZenroLin.belmemex.emax.eInRushCaptureType.Iabc)
                         {
                             // FormInitialize must run after construction and before the form is

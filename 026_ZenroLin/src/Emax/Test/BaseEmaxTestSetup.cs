@@ -1,9 +1,8 @@
 using System;
 using System.Data;
 using System.Windows.Forms;
-using belmemexPDEntitySqlClient.Interfaces;
 using ZenroLin;
-using Util;
+using belmemex.util;
 
 namespace ZenroLin.Emax.Test
 {
@@ -15,6 +14,12 @@ namespace ZenroLin.Emax.Test
 	{          
 		public BaseEmaxTestSetup(ref DataSet testSetupDS,  BelmemexTestTypes testType, BelmemexSectionType sectionType, int belmemexAsSectID,  int belmemexTechClassID, int hasDrive, int exciteType)
 			:base(ref testSetupDS, testType, sectionType, belmemexAsSectID, belmemexTechClassID, hasDrive, exciteType) { }
+
+		/// <summary>
+		/// A setup of any EMAX test type, with no section or tech class ids.
+		/// </summary>
+		public BaseEmaxTestSetup(ref DataSet testSetupDS, BelmemexTestTypes testType, BelmemexSectionType sectionType)
+			: this(ref testSetupDS, testType, sectionType, 0, 0, 0, 0) { }
 
 		/// <summary>
 		/// Plain flag held in memory only; it is not written to the data set.

@@ -1,7 +1,5 @@
 using System.Data;
 using System.Windows.Forms;
-using belmemexPDEntitySqlClient.Interfaces;
-using Util;
 
 namespace ZenroLin.Emax.Test
 {

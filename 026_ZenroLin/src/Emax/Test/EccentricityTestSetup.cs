@@ -1,8 +1,6 @@
 using ZenroLin;
 using System.Data;
 using System.Windows.Forms;
-using belmemexPDEntitySqlClient.Interfaces;
-using Util;
 
 namespace ZenroLin.Emax.Test
 {

@@ -1,9 +1,7 @@
 using System.Data;
 using System.Windows.Forms;
-using belmemexPDEntitySqlClient.Interfaces;
 using ZenroLin.Enums;
 using ZenroLin;
-using Util;
 
 namespace ZenroLin.Mce.Test
 {

@@ -1,8 +1,6 @@
 using System.Data;
 using System.Windows.Forms;
-using belmemexPDEntitySqlClient.Interfaces;
 using ZenroLin;
-using Util;
 
 namespace ZenroLin.Mce.Test
 {

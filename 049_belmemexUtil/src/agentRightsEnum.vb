@@ -1,0 +1,13 @@
+Namespace belmemex.util
+
+    ''' <summary>
+    ''' Agent rights by the right_id their user_right_def rows carry (AgentRights.checkRights).
+    ''' Only the rights the code checks by name are listed. The numbers are not given anywhere in
+    ''' the code or its data: they are this library's, and a rights table must use the same ones.
+    ''' </summary>
+    Public Enum agentRightsEnum
+        User_write = 1
+        EditAsset = 2
+    End Enum
+
+End Namespace
