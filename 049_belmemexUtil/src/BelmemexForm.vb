@@ -12,6 +12,15 @@ Namespace belmemex.util
 
         Public Property References As ReferenceObjects
 
+        Public Sub New()
+        End Sub
+
+        ''' <summary>Keeps the references; as_mdi_child makes the form a child of the main window (UI.AddForm).</summary>
+        Public Sub New(ByRef refs As ReferenceObjects, Optional ByVal as_mdi_child As Boolean = False)
+            References = refs
+            If as_mdi_child AndAlso refs IsNot Nothing AndAlso refs.UI IsNot Nothing Then refs.UI.AddForm(Me)
+        End Sub
+
         ''' <summary>The main window; from the references when not set directly.</summary>
         Public Property UI As Object
             Get

@@ -1,80 +1,78 @@
-Namespace belmemex.util
+''' <summary>
+''' It stands in the global namespace, where the C# parts name it without a using (the VB
+''' parts find it there as well).
+''' The references a component gets from the main program: the main window (UI), the data
+''' layer (Pdo), the active selection, the licence, and the folder of the program. Other
+''' components are reached by name through the main window.
+''' </summary>
+Public Class ReferenceObjects
 
-    ''' <summary>
-    ''' The references a component gets from the main program: the main window (UI), the data
-    ''' layer (Pdo), the active selection, the licence, and the folder of the program. Other
-    ''' components are reached by name through the main window.
-    ''' </summary>
-    Public Class ReferenceObjects
+    Public Property UI As Object
+    Public Property Pdo As Object
+    Public Property Location As String = ""
+    Public Property isMSeries As Boolean
 
-        Public Property UI As Object
-        Public Property Pdo As Object
-        Public Property Location As String = ""
-        Public Property isMSeries As Boolean
-
-        ''' <summary>References taken from the main window (its pdo, activeSelection, Licensing and folder).</summary>
-        Public Shared Function CreateReferenceObject(ByVal ui_ref As Object) As ReferenceObjects
-            Dim refs As New ReferenceObjects
-            refs.UI = ui_ref
-            If ui_ref Is Nothing Then Return refs
-            Try
-                refs.Pdo = ui_ref.getComponentRef("pdl")
-            Catch ex As Exception
-                Debug.WriteLine("CreateReferenceObject: no pdl: " & ex.Message)
-            End Try
-            Try
-                refs.Location = ui_ref.getComponentAssemblyLocation("ui")
-            Catch ex As Exception
-                refs.Location = AppDomain.CurrentDomain.BaseDirectory
-            End Try
-            Try
-                refs.isMSeries = ui_ref.isMSeries
-            Catch ex As Exception
-            End Try
-            Return refs
-        End Function
+    ''' <summary>References taken from the main window (its pdo, activeSelection, Licensing and folder).</summary>
+    Public Shared Function CreateReferenceObject(ByVal ui_ref As Object) As ReferenceObjects
+        Dim refs As New ReferenceObjects
+        refs.UI = ui_ref
+        If ui_ref Is Nothing Then Return refs
+        Try
+            refs.Pdo = ui_ref.getComponentRef("pdl")
+        Catch ex As Exception
+            Global.belmemex.util.Debug.WriteLine("CreateReferenceObject: no pdl: " & ex.Message)
+        End Try
+        Try
+            refs.Location = ui_ref.getComponentAssemblyLocation("ui")
+        Catch ex As Exception
+            refs.Location = AppDomain.CurrentDomain.BaseDirectory
+        End Try
+        Try
+            refs.isMSeries = ui_ref.isMSeries
+        Catch ex As Exception
+        End Try
+        Return refs
+    End Function
 
 
-        Public ReadOnly Property ActiveSelection As selection.ActiveSelection
-            Get
-                If UI Is Nothing Then Return Nothing
-                Return UI.activeSelection
-            End Get
-        End Property
-
-        Public ReadOnly Property ActiveAsset As selection.Asset
-            Get
-                Dim current = ActiveSelection
-                If current Is Nothing Then Return Nothing
-                Return current.asset
-            End Get
-        End Property
-
-        Public ReadOnly Property Licensing As Licensing
-            Get
-                If UI Is Nothing Then Return Nothing
-                Return UI.Licensing
-            End Get
-        End Property
-
-        Public ReadOnly Property AgentPreferences As Object
-            Get
-                If UI Is Nothing Then Return Nothing
-                Return UI.AgentPreferences
-            End Get
-        End Property
-
-        ''' <summary>The loaded component of that name (through the main window); Nothing when there is none.</summary>
-        Public Function GetComponentRef(ByVal component_name As String) As Object
+    Public ReadOnly Property ActiveSelection As Global.belmemex.util.selection.ActiveSelection
+        Get
             If UI Is Nothing Then Return Nothing
-            Try
-                Return UI.getComponentRef(component_name)
-            Catch ex As Exception
-                Debug.DisplayError(ex, "GetComponentRef " & component_name)
-                Return Nothing
-            End Try
-        End Function
+            Return UI.activeSelection
+        End Get
+    End Property
 
-    End Class
+    Public ReadOnly Property ActiveAsset As Global.belmemex.util.selection.Asset
+        Get
+            Dim current = ActiveSelection
+            If current Is Nothing Then Return Nothing
+            Return current.asset
+        End Get
+    End Property
 
-End Namespace
+    Public ReadOnly Property Licensing As Global.belmemex.util.Licensing
+        Get
+            If UI Is Nothing Then Return Nothing
+            Return UI.Licensing
+        End Get
+    End Property
+
+    Public ReadOnly Property AgentPreferences As Object
+        Get
+            If UI Is Nothing Then Return Nothing
+            Return UI.AgentPreferences
+        End Get
+    End Property
+
+    ''' <summary>The loaded component of that name (through the main window); Nothing when there is none.</summary>
+    Public Function GetComponentRef(ByVal component_name As String) As Object
+        If UI Is Nothing Then Return Nothing
+        Try
+            Return UI.getComponentRef(component_name)
+        Catch ex As Exception
+            Global.belmemex.util.Debug.DisplayError(ex, "GetComponentRef " & component_name)
+            Return Nothing
+        End Try
+    End Function
+
+End Class

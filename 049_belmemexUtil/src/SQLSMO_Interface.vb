@@ -6,7 +6,7 @@ Namespace belmemex.util
     ''' Server-level database work through SqlClient: attach, detach, checks, scripts and plain
     ''' selects against the server of a connection token. initialize must run first.
     ''' </summary>
-    Public Class SQLSMO_Interface
+    Partial Public Class SQLSMO_Interface
 
         Private _token As ConnectionToken
         Private _connection As SqlConnection
@@ -149,7 +149,6 @@ Namespace belmemex.util
             End Using
         End Function
 
-        ''' <summary>Server facts: table RDMS_Info (version, edition, product_level, server_name).</summary>
         Public Function RDMS_Info() As DataSet
             Dim ds As New DataSet
             Using adapter As New SqlDataAdapter("select cast(SERVERPROPERTY('ProductVersion') as varchar(128)) as version, cast(SERVERPROPERTY('Edition') as varchar(128)) as edition, cast(SERVERPROPERTY('ProductLevel') as varchar(128)) as product_level, @@SERVERNAME as server_name", _connection)

@@ -18,11 +18,12 @@ Public Class DatasetHelperTests
         Assert.Equal("kept", selected.DataSetName)
         Assert.Equal(2, selected.Tables("asset").Rows.Count)
 
-        Assert.Null(General.copyTableChangesToNewDataset(table, "asset_upd"))
+        Assert.Equal(0, General.copyTableChangesToNewDataset(table, "asset_upd").Tables.Count)
         table.Rows(0)("asset_UUID") = "a2"
         Dim changes = General.copyTableChangesToNewDataset(table, "asset_upd")
-        Assert.Equal(1, changes.Tables("asset_upd").Rows.Count)
-        Assert.Equal(DataRowState.Modified, changes.Tables("asset_upd").Rows(0).RowState)
+        Assert.Equal("asset_upd", changes.DataSetName)
+        Assert.Equal(1, changes.Tables("asset").Rows.Count)
+        Assert.Equal(DataRowState.Modified, changes.Tables("asset").Rows(0).RowState)
     End Sub
 
     <Fact>
@@ -60,6 +61,37 @@ Public Class DatasetHelperTests
     <Fact>
     Public Sub SiteCodeIsEnterpriseAndSerialInHex()
         Assert.Equal("0000001F000003E8", General.generateSiteCode("31", 1000))
+    End Sub
+
+    <Fact>
+    Public Sub FillsWhatThePreferencesLackFromTheDefaults()
+        Dim defaults As New DataSet
+        Dim system = defaults.Tables.Add("System")
+        system.Columns.Add("DefaultSaveLocation")
+        system.Columns.Add("isSystemTimeZone", GetType(Boolean))
+        system.Rows.Add("C:\MCEGold", True)
+        defaults.Tables.Add("SearchOptions").Columns.Add("results_count", GetType(Integer))
+        defaults.Tables("SearchOptions").Rows.Add(25)
+
+        Dim user As New DataSet
+        user.Tables.Add("System").Columns.Add("DefaultSaveLocation")
+        user.Tables("System").Rows.Add(DBNull.Value)
+        DatasetDataPopulateHelper.IterateAndFill(defaults, user)
+        Assert.Equal("C:\MCEGold", user.Tables("System").Rows(0)("DefaultSaveLocation"))
+        Assert.Equal(True, user.Tables("System").Rows(0)("isSystemTimeZone"))
+        Assert.Equal(25, user.Tables("SearchOptions").Rows(0)("results_count"))
+
+        Dim zone As Object = "keep"
+        DatasetDataPopulateHelper.SetValueIfExisting(user.Tables("System").Rows(0), "no_such_column", zone)
+        Assert.Equal("keep", zone)
+    End Sub
+
+    <Fact>
+    Public Sub StoredTestTimeCarriesTheTestType()
+        Dim moment As New DateTime(2020, 1, 2, 3, 4, 5)
+        Assert.Equal("2020-01-02 03:04:05.000000014", General.convertTestDateTime(moment, 14))
+        Assert.Equal("2020-01-02 03:04:05", General.convertTestDateTime(moment))
+        Assert.Equal(moment, General.parseTestDateTime("2020-01-02 03:04:05.000000014"))
     End Sub
 
 End Class

@@ -135,8 +135,9 @@ Namespace belmemex.util
             Dim ds As New DataSet
             Dim table = ds.Tables.Add(table_name)
             If values Is Nothing Then Return ds
+            ' A (name, value) array, as the data layer's insert keys, gives columns name and value.
             For j As Integer = 0 To values.GetUpperBound(1)
-                table.Columns.Add("column" & j)
+                table.Columns.Add(If(values.GetUpperBound(1) = 1, If(j = 0, "name", "value"), "column" & j))
             Next
             For i As Integer = 0 To values.GetUpperBound(0)
                 Dim row = table.NewRow
