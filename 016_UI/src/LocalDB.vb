@@ -8,7 +8,7 @@ Public Class LocalDB
     ''' Returns True only when both the .mdf and .ldf files are in the folder and the server reports
     ''' the database as attached. Any failure returns False.
     ''' </summary>
-    Public Shared Function FieldTesterLocalDBIsAttached(ByVal connectToken As belmemex.util.ConnectionToken,
+    Public Shared Function FieldTesterLocalDBIsAttached(ByVal connectToken As Global.belmemex.util.ConnectionToken,
                                                         ByVal basePath As String,
                                                         Optional ByVal showMessages As Boolean = True,
                                                         Optional ByVal developmentMode As Boolean = False) As Boolean
@@ -34,7 +34,7 @@ Public Class LocalDB
         If System.IO.File.Exists(MDF) And System.IO.File.Exists(LDF) Then 'Folder database exists
             'check if database is attached
             'check if localDB instance has been initialized yet
-            Dim sql_smo_interface_ft As New belmemex.util.SQLSMO_Interface
+            Dim sql_smo_interface_ft As New Global.belmemex.util.SQLSMO_Interface
             Dim dt_attached_ft As Boolean = True
             Dim initError As String = ""
             sql_smo_interface_ft.initialize(connectToken, False, initError)
@@ -43,11 +43,11 @@ Public Class LocalDB
             If initError.ToLower().Contains("failed") Then
                 Dim errorMessage As String = ""
                 If initError.ToLower().Contains("login failed") Then
-                    errorMessage = belmemex.util.MultiLang.TranslateFormat("Failed to connect to local SQL server. INCORRECT LOGIN PASSWORD.{0}Please run the MCEGold Utility and make changes to the Local Server Information.{0}{0}If further assistance is needed please contact BelmeMex Tech Support.", Environment.NewLine)
+                    errorMessage = Global.belmemex.util.MultiLang.TranslateFormat("Failed to connect to local SQL server. INCORRECT LOGIN PASSWORD.{0}Please run the MCEGold Utility and make changes to the Local Server Information.{0}{0}If further assistance is needed please contact BelmeMex Tech Support.", Environment.NewLine)
                 ElseIf initError.ToLower().Contains("failed to connect to server") Then
-                    errorMessage = belmemex.util.MultiLang.TranslateFormat("Failed to connect to local SQL server.{0}Please ensure that the local server is running.{0}{0}If further assistance is needed please contact BelmeMex Tech Support.", Environment.NewLine)
+                    errorMessage = Global.belmemex.util.MultiLang.TranslateFormat("Failed to connect to local SQL server.{0}Please ensure that the local server is running.{0}{0}If further assistance is needed please contact BelmeMex Tech Support.", Environment.NewLine)
                 End If
-                MessageBox.Show(errorMessage, belmemex.util.MultiLang.Translate("Local Connection Error"), MessageBoxButtons.OK)
+                MessageBox.Show(errorMessage, Global.belmemex.util.MultiLang.Translate("Local Connection Error"), MessageBoxButtons.OK)
                 Return False
             End If
 
@@ -58,14 +58,14 @@ Public Class LocalDB
 
             If dt_attached_ft = False Then
                 If showMessages = True Then
-                    MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("Local database is not attached.{0}Please run the MCEGold Utility to attach the local database to run a datasync.", Environment.NewLine), belmemex.util.MultiLang.Translate("MCEGold"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("Local database is not attached.{0}Please run the MCEGold Utility to attach the local database to run a datasync.", Environment.NewLine), Global.belmemex.util.MultiLang.Translate("MCEGold"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 End If
                 Return False
             End If
             Return True
         Else 'Folder database doesn't exist
             If showMessages = True Then
-                MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("No local database is attached.{0}There are missing database files. Please run the MCEGold Utility to attach the local database.", Environment.NewLine), belmemex.util.MultiLang.Translate("MCEGold"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("No local database is attached.{0}There are missing database files. Please run the MCEGold Utility to attach the local database.", Environment.NewLine), Global.belmemex.util.MultiLang.Translate("MCEGold"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End If
             Return False
         End If
@@ -75,9 +75,9 @@ Public Class LocalDB
     ''' Returns True only when the asset table has at least one row. An empty result set counts as
     ''' zero.
     ''' </summary>
-    Public Shared Function DoesDatabaseHaveAssets(ByVal connectToken As belmemex.util.ConnectionToken) As Boolean
+    Public Shared Function DoesDatabaseHaveAssets(ByVal connectToken As Global.belmemex.util.ConnectionToken) As Boolean
         Dim dscheck As New DataSet
-        Dim sql_smo_interface_by As New belmemex.util.SQLSMO_Interface
+        Dim sql_smo_interface_by As New Global.belmemex.util.SQLSMO_Interface
         Dim sqlAsset = "select count(*) from asset"
         sql_smo_interface_by.initialize(connectToken, False)
         sql_smo_interface_by.runSQLSelect(connectToken.Database, sqlAsset, dscheck)
@@ -98,13 +98,13 @@ Public Class LocalDB
     ''' Swaps the file behind connectionToken.Database for the file at fullPath. The ByRef flags are
     ''' only written on the success path, so callers should set them to False before the call.
     ''' </summary>
-    Public Shared Sub AttachDifferentDatabase(ByVal connectionToken As belmemex.util.ConnectionToken,
+    Public Shared Sub AttachDifferentDatabase(ByVal connectionToken As Global.belmemex.util.ConnectionToken,
                                        ByVal fullPath As String,
                                        ByRef detachSuccessful As Boolean,
                                        ByRef attachSuccessful As Boolean)
         Try
             Dim tabName As String = connectionToken.Database
-            Dim sql_smo_interface As New belmemex.util.SQLSMO_Interface
+            Dim sql_smo_interface As New Global.belmemex.util.SQLSMO_Interface
             'Check if DBF is valid before detaching
             Dim allowAttachment As Boolean = True
             Debug.WriteLine("b4 dbfValidVal - ")
@@ -186,7 +186,7 @@ Public Class LocalDB
     ''' Returns True only when a raise was made and read back at 90 or more, for example 80 becomes
     ''' 90 and returns True. It also returns False when the level was already acceptable.
     ''' </summary>
-    Private Shared Function checkAndUpdateDBCompatibilityLevel(ByRef localSRV As belmemex.util.SQLSMO_Interface, ByVal databaseName As String) As Boolean
+    Private Shared Function checkAndUpdateDBCompatibilityLevel(ByRef localSRV As Global.belmemex.util.SQLSMO_Interface, ByVal databaseName As String) As Boolean
         Dim return_bool As Boolean = False
 
         Dim currentDatabaseCompatibilityLevel As Integer
@@ -221,15 +221,15 @@ Public Class LocalDB
         Try
             Select Case dbf_status_code
                 Case Is = -3
-                    System.Windows.Forms.MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to gather the database information.{0}Database cannot be attached.", Environment.NewLine), belmemex.util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to gather the database information.{0}Database cannot be attached.", Environment.NewLine), Global.belmemex.util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     allow_an_mdf_to_be_attached = False
                 Case Is = -2
-                    MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("Could not detect an instance of 'MCEGold_EE'.{0}Database cannot be attached.", Environment.NewLine), belmemex.util.MultiLang.Translate("Missing SQL Instance"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("Could not detect an instance of 'MCEGold_EE'.{0}Database cannot be attached.", Environment.NewLine), Global.belmemex.util.MultiLang.Translate("Missing SQL Instance"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     allow_an_mdf_to_be_attached = False
                 Case Is = -1
                     ' Attaching upgrades the file, so the older server can no longer open it. That
                     ' is why the user must confirm.
-                    If System.Windows.Forms.MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("The database file you have selected is from an older server version ({1}) than your existing server ({2}).{0}Attaching it will prevent the older SQL server from opening it.{0}Do you still want to continue?", Environment.NewLine, mdf_server_name, server_version_name), belmemex.util.MultiLang.Translate("Older Database Files"), MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) = DialogResult.Yes Then
+                    If System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("The database file you have selected is from an older server version ({1}) than your existing server ({2}).{0}Attaching it will prevent the older SQL server from opening it.{0}Do you still want to continue?", Environment.NewLine, mdf_server_name, server_version_name), Global.belmemex.util.MultiLang.Translate("Older Database Files"), MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) = DialogResult.Yes Then
                         allow_an_mdf_to_be_attached = True
                     Else
                         allow_an_mdf_to_be_attached = False
@@ -237,12 +237,12 @@ Public Class LocalDB
                 Case Is = 0
                     allow_an_mdf_to_be_attached = True
                 Case Is = 1
-                    System.Windows.Forms.MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("The database you have selected is a newer version ({0}) than your server ({1}) and cannot be attached.", mdf_server_name, server_version_name), belmemex.util.MultiLang.Translate("Newer Database Files"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                    System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("The database you have selected is a newer version ({0}) than your server ({1}) and cannot be attached.", mdf_server_name, server_version_name), Global.belmemex.util.MultiLang.Translate("Newer Database Files"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                     allow_an_mdf_to_be_attached = False
             End Select
         Catch ex As Exception
             Debug.DisplayError(ex, "check DB/SQL allowance")
-            System.Windows.Forms.MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to gather the database information.{0}Database cannot be attached.", Environment.NewLine), belmemex.util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to gather the database information.{0}Database cannot be attached.", Environment.NewLine), Global.belmemex.util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             allow_an_mdf_to_be_attached = False
         End Try
         Return allow_an_mdf_to_be_attached
@@ -261,7 +261,7 @@ Public Class LocalDB
                 If IO.File.Exists(isnFilePath) Then
                     ' Only the first AppInfo row is read. A missing AppInfo table or an empty one
                     ' throws, and the Catch turns that into the default value.
-                    If belmemex.util.General.getEncodedXMLFile(isnFilePath, msISN) = True Then
+                    If Global.belmemex.util.General.getEncodedXMLFile(isnFilePath, msISN) = True Then
                         ' msISN is binary - you use it as a stream or write the bytes out to file or whatever
                         ds_mcegold_info.ReadXml(msISN)
                         If ds_mcegold_info.Tables("AppInfo").Columns.Contains("db_version") Then
@@ -289,7 +289,7 @@ Public Class LocalDB
         Dim version_number = ""
         Try
             If IO.File.Exists(isnFilePath) Then
-                If belmemex.util.General.getEncodedXMLFile(isnFilePath, msISN) = True Then
+                If Global.belmemex.util.General.getEncodedXMLFile(isnFilePath, msISN) = True Then
                     ' msISN is binary - you use it as a stream or write the bytes out to file or whatever
                     ds_mcegold_info.ReadXml(msISN)
                     If ds_mcegold_info.Tables("AppInfo").Columns.Contains("minimum_supported_mcegold_version") Then
@@ -315,7 +315,7 @@ Public Class LocalDB
         Dim version_number_rqd = ""
         Try
             If IO.File.Exists(isn_file_path) Then
-                If belmemex.util.General.getEncodedXMLFile(isn_file_path, msISN) = True Then
+                If Global.belmemex.util.General.getEncodedXMLFile(isn_file_path, msISN) = True Then
                     ' msISN is binary - you use it as a stream or write the bytes out to file or whatever
                     ds_info.ReadXml(msISN)
                     If ds_info.Tables("AppInfo").Columns.Contains("required_server_version") Then
@@ -378,7 +378,7 @@ Public Class LocalDB
     End Function
 
 
-    Public Shared Function GetUnsupportedDBUpdates(ByVal activeselection As belmemex.util.selection.ActiveSelection,
+    Public Shared Function GetUnsupportedDBUpdates(ByVal activeselection As Global.belmemex.util.selection.ActiveSelection,
                                                    ByVal isnFilePath As String,
                                                    Optional getDBVersionAsInt As Boolean = False) As String
         Dim ds_mcegold_info As New DataSet
@@ -386,7 +386,7 @@ Public Class LocalDB
         Dim version_number = ""
         Try
             If IO.File.Exists(isnFilePath) Then
-                If belmemex.util.General.getEncodedXMLFile(isnFilePath, msISN) = True Then
+                If Global.belmemex.util.General.getEncodedXMLFile(isnFilePath, msISN) = True Then
                     'Here we are looking for minimum_supported_db_version in the isn file
                     ds_mcegold_info.ReadXml(msISN)
                     If ds_mcegold_info.Tables("AppInfo").Columns.Contains("minimum_supported_db_version") Then

@@ -14,7 +14,7 @@ Public Class SeatManagement
     ''' <summary>
     ''' Returns the session key, or "" on failure, and sets return_login_status on every path.
     ''' </summary>
-    Public Function GetSeatConnectionToken(ByRef dbc_file As DBCFile, ByVal application_mode As belmemex.util.AppMode, _
+    Public Function GetSeatConnectionToken(ByRef dbc_file As DBCFile, ByVal application_mode As Global.belmemex.util.AppMode, _
                                            ByVal agent_org_site As String, ByVal agent_uuid As String, _
                                            ByRef return_login_status As Boolean, ByVal selected_site As String, _
                                            Optional ByVal site_code as String = "0") As String
@@ -43,14 +43,14 @@ Public Class SeatManagement
                 ' Expiry is built from the database server's clock rather than the local one. For
                 ' example, 10:00:00 becomes 10:02:00.
                 Dim dt_str As String = DateAdd(DateInterval.Second, _DEFAULT_TIMEOUT / 1000, now_time)
-                Dim gmt_logon As String = belmemex.util.General.convertTestDateTimeStandardFormat(now_time)
-                dt_str = belmemex.util.General.convertTestDateTimeStandardFormat(dt_str)
+                Dim gmt_logon As String = Global.belmemex.util.General.convertTestDateTimeStandardFormat(now_time)
+                dt_str = Global.belmemex.util.General.convertTestDateTimeStandardFormat(dt_str)
                 If matching_rows.Length = 0 Then
                     ' With 10 licensed seats, 9 in use gives 10 <= 10 and login is allowed, while
                     ' 10 in use is refused. Modes that take no seat skip the limit.
                     If ((registeredUsers + 1) <= licensed) Or (Not doesApplicationModeTakeASeat(application_mode)) Then
                         ' We believe we can get a seat, assign it now
-                        Dim session_key As String = belmemex.util.General.Random_number(2000000000)
+                        Dim session_key As String = Global.belmemex.util.General.Random_number(2000000000)
                         Dim new_agent_org As New DataSet
                         new_agent_org = _pdo.getAgentInfoTemplate
                         ' Update for the correct seat usage by this (agent,session) pair.
@@ -73,7 +73,7 @@ Public Class SeatManagement
                         Return session_key
                     Else
                         ' No available seats
-                        MessageBox.Show(belmemex.util.MultiLang.Translate("Login Failed!... No seat available at this time...Please try again later."), belmemex.util.MultiLang.Translate("Login"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Login Failed!... No seat available at this time...Please try again later."), Global.belmemex.util.MultiLang.Translate("Login"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         return_login_status = False
                         Return ""
                     End If
@@ -93,13 +93,13 @@ Public Class SeatManagement
                 End If
 
             Else ' Unable to get Server DB Info, return
-                MessageBox.Show(belmemex.util.MultiLang.Translate("Unable to gather server info. Please try again."), belmemex.util.MultiLang.Translate("Login Failed"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Unable to gather server info. Please try again."), Global.belmemex.util.MultiLang.Translate("Login Failed"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 return_login_status = False
                 Return ""
             End If
         Catch ex As Exception
-            belmemex.util.Debug.DisplayError(ex)
-            MessageBox.Show(belmemex.util.MultiLang.Translate("Unable to communicate with server. Please try again."), belmemex.util.MultiLang.Translate("Login Failed"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Global.belmemex.util.Debug.DisplayError(ex)
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Unable to communicate with server. Please try again."), Global.belmemex.util.MultiLang.Translate("Login Failed"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             return_login_status = False
             Return ""
         End Try
@@ -109,11 +109,11 @@ Public Class SeatManagement
     ''' Only pdacom, server_op_setup and session_install skip the seat count. Every other mode takes
     ''' a seat.
     ''' </summary>
-    Public Function doesApplicationModeTakeASeat(ByVal application_mode As belmemex.util.AppMode) As Boolean
+    Public Function doesApplicationModeTakeASeat(ByVal application_mode As Global.belmemex.util.AppMode) As Boolean
         Try
-            If (application_mode = belmemex.util.AppMode.pdacom) Or _
-               (application_mode = belmemex.util.AppMode.server_op_setup) Or _
-               (application_mode = belmemex.util.AppMode.session_install) Then
+            If (application_mode = Global.belmemex.util.AppMode.pdacom) Or _
+               (application_mode = Global.belmemex.util.AppMode.server_op_setup) Or _
+               (application_mode = Global.belmemex.util.AppMode.session_install) Then
                 ' pda: Doesn't use a seat
                 ' server_op_setup: Doesn't use a seat.. Should login using server login mode
                 Return False
@@ -138,7 +138,7 @@ Public Class SeatManagement
 
             Return True
         Catch ex As Exception
-            belmemex.util.Debug.DisplayError(ex)
+            Global.belmemex.util.Debug.DisplayError(ex)
             Return False
         End Try
     End Function
@@ -170,20 +170,20 @@ Public Class SeatManagement
             ' This path reaches the end of the function and returns False, as an exception also
             ' does.
             If dbinfo_data Is Nothing Then
-                MessageBox.Show(belmemex.util.MultiLang.Translate("Unable to gather server info. Please try again."), _
-                                belmemex.util.MultiLang.Translate("Login Failed"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Unable to gather server info. Please try again."), _
+                                Global.belmemex.util.MultiLang.Translate("Login Failed"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 result = False
             Else
                 ' Check the enterprise id.
                 If dbinfo_data.Tables.Contains("enterprise") = False Then
-                    MessageBox.Show(belmemex.util.MultiLang.Translate("Server key has not been entered."),
-                                    belmemex.util.MultiLang.Translate("Enterprise Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Server key has not been entered."),
+                                    Global.belmemex.util.MultiLang.Translate("Enterprise Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
                 End If
 
                 ' The override is checked before the ids are compared, so it passes even when the
                 ' ids differ.
-                If belmemex.util.enterpriseOverride.isIDAEnterpriseOverride(current_enterprise_id) = True Then
+                If Global.belmemex.util.enterpriseOverride.isIDAEnterpriseOverride(current_enterprise_id) = True Then
                     Return True
                 End If
 

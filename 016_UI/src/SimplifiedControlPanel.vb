@@ -210,7 +210,7 @@ Public Class SimplifiedControlPanel
         btnTest.Visible = True
     End Sub
 
-    Public Sub SetButtonEnabledState(buttonStates As belmemex.util.SimpleControlPanelButtonsState)
+    Public Sub SetButtonEnabledState(buttonStates As Global.belmemex.util.SimpleControlPanelButtonsState)
 
         With buttonStates
 

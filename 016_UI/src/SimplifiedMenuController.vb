@@ -58,7 +58,7 @@ Public Class SimplifiedMenuController
 
     Public Sub OpenTestHistory()
         Try
-            RaiseDataRetrievalStarted(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Loading Test History..."))
+            RaiseDataRetrievalStarted(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Loading Test History..."))
             ' The started event is raised before this guard, so a progress window opens even when
             ' the call returns here. Exit Sub inside Try still runs the Finally block.
             If _loading Then
@@ -136,7 +136,7 @@ Public Class SimplifiedMenuController
         Catch ex As Exception
             Debug.DisplayError(ex, "")
         Finally
-            RaiseDataRetrievalFinished(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Test history loaded."))
+            RaiseDataRetrievalFinished(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Test history loaded."))
             _loading = False
 
         End Try
@@ -149,7 +149,7 @@ Public Class SimplifiedMenuController
     ''' <returns>returns 'true' if it can successfully open the test page and false if we aren't on an asset node.</returns>
     Public Function OpenAssetTestScreen() As Boolean
         Try
-            RaiseDataRetrievalStarted(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Loading Testing screen..."))
+            RaiseDataRetrievalStarted(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Loading Testing screen..."))
             If _loading Then
                 Return False
             End If
@@ -180,7 +180,7 @@ Public Class SimplifiedMenuController
         Catch ex As Exception
             Debug.DisplayError(ex, "")
         Finally
-            RaiseDataRetrievalFinished(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Test Screen complete."))
+            RaiseDataRetrievalFinished(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Test Screen complete."))
             _loading = False
         End Try
         ' This line is also reached after a caught exception, so True only means the call was
@@ -190,7 +190,7 @@ Public Class SimplifiedMenuController
 
     Public Sub OpenComposeMessage()
         Try
-            RaiseDataRetrievalStarted(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Opening panel to compose a message..."))
+            RaiseDataRetrievalStarted(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Opening panel to compose a message..."))
             If _loading Then
                 Exit Sub
             End If
@@ -205,7 +205,7 @@ Public Class SimplifiedMenuController
             MessageBox.Show(MultiLang.Translate("An error occurred while attempting to open the Compose message window"), MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Debug.DisplayError(ex, "")
         Finally
-            RaiseDataRetrievalFinished(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Compose message completed."))
+            RaiseDataRetrievalFinished(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Compose message completed."))
             _loading = False
 
         End Try
@@ -213,7 +213,7 @@ Public Class SimplifiedMenuController
 
     Public Sub OpenMessageCenter()
         Try
-            RaiseDataRetrievalStarted(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Opening Message Center..."))
+            RaiseDataRetrievalStarted(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Opening Message Center..."))
             If _loading Then
                 Exit Sub
             End If
@@ -236,7 +236,7 @@ Public Class SimplifiedMenuController
         Catch ex As Exception
             Debug.DisplayError(ex, "")
         Finally
-            RaiseDataRetrievalFinished(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Message Center opened."))
+            RaiseDataRetrievalFinished(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Message Center opened."))
             _loading = False
 
         End Try
@@ -244,7 +244,7 @@ Public Class SimplifiedMenuController
 
     Public Sub OpenFaultZones()
         Try
-            RaiseDataRetrievalStarted(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Calculating FaultZones..."))
+            RaiseDataRetrievalStarted(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Calculating FaultZones..."))
             If _loading Then
                 Exit Sub
             End If
@@ -270,7 +270,7 @@ Public Class SimplifiedMenuController
         Catch ex As Exception
             Debug.DisplayError(ex, "")
         Finally
-            RaiseDataRetrievalFinished(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Loaded FaultZones."))
+            RaiseDataRetrievalFinished(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Loaded FaultZones."))
             ' The main UI is re-enabled whatever the outcome, including after an exception.
             _refs.UI.Enabled = True
             _loading = False
@@ -283,9 +283,9 @@ Public Class SimplifiedMenuController
 
     Public Sub CloseTheTopForm()
         ' Going back is not guarded by _loading.
-        RaiseDataRetrievalStarted(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Going Back..."))
+        RaiseDataRetrievalStarted(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Going Back..."))
         _refs.UI.openformdata.CloseTheTopForm()
-        RaiseDataRetrievalFinished(New belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Closing this view..."))
+        RaiseDataRetrievalFinished(New Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs("Closing this view..."))
     End Sub
 
 
@@ -468,7 +468,7 @@ Public Class SimplifiedMenuController
         _simplifiedControlPanel.AddImageToButton(button, icon)
     End Sub
 
-    Private Sub DataRetrievalStarted_Handler(sender As belmemex.util.events.DataAccessEvents.DataAccessEventArgs)
+    Private Sub DataRetrievalStarted_Handler(sender As Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs)
         ' Each started event opens a new thread running a modal DoingWork dialog with its own
         ' message loop, so the UI thread is not blocked. Nothing in this class closes the dialog;
         ' the finished handler is empty.
@@ -476,7 +476,7 @@ Public Class SimplifiedMenuController
         th.Start(sender)
     End Sub
 
-    Private Sub DataRetrievalFinished_Handler(sender As belmemex.util.events.DataAccessEvents.DataAccessEventArgs)
+    Private Sub DataRetrievalFinished_Handler(sender As Global.belmemex.util.events.DataAccessEvents.DataAccessEventArgs)
     End Sub
 
     ''' <summary>

@@ -1,4 +1,3 @@
-using FensaLor.TCP;
 
 namespace MCEGoldGUI
 {

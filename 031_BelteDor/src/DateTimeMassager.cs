@@ -1,5 +1,6 @@
 using System;
 using belmemex;
+using ZenroLin;
 
 namespace BelteDor {
     /// <summary>

@@ -16,7 +16,7 @@ namespace LantaNor
         /// Must run before any DAL is constructed, since each DAL copies Pdl in its constructor and
         /// keeps a null reference otherwise.
         /// </summary>
-        public static void InitializePdo(AppMode appMode, Licensing licensing, Agent agent, string pdsServiceLocation, ConnectionToken connToken)
+        public static void InitializePdo(AppMode appMode, Licensing licensing, belmemex.util.selection.Agent agent, string pdsServiceLocation, ConnectionToken connToken)
         {
             pdoRef = new PDL.belmemex.pdl.PDL();
             pdoRef.inititializePDO(appMode, licensing, agent, pdsServiceLocation, connToken);

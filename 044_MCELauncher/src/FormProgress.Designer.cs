@@ -4,7 +4,6 @@ using MCEWebUpdater;
 using System.Net.Sockets;
 using System.Security.Cryptography.X509Certificates;
 using Microsoft.Win32;
-using Util;
 using LicenseAgreement;
 
 namespace MCELauncher

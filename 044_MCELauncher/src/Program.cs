@@ -13,7 +13,7 @@ using System.Net;
 using System.Net.Sockets;
 using System.Security.Cryptography.X509Certificates;
 using Microsoft.Win32;
-using Util;
+using WebApiModel;
 using LicenseAgreement;
 using Entities;
 
@@ -79,7 +79,7 @@ namespace MCELauncher
             else
             {
                 constAccountManager = ConfigurationManager.AppSettings["AccountManager"].ToString();
-                _appMode = "MCEGold";
+                _appMode = Convert.ToBoolean(constAccountManager) ? "-am" : "MCEGold";
             }
 
             constLauncherPath = Path.Combine((Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)), ConfigurationManager.AppSettings["LauncherPath"].ToString());

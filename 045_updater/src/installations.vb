@@ -5504,7 +5504,7 @@ Public Class installations
     Private x86ProgPath As String = System.Environment.GetEnvironmentVariable("ProgramFiles(x86)")
 
     'sysWOW64 path
-    Private sysWOW64Path As String = Path.Combine(System.Environment.GetEnvironmentVariable("windir"), _
+    Private sysWOW64Path As String = Path.Combine(System.Environment.GetEnvironmentVariable("windir") & "", _
                                                   "SysWOW64")
 
 #End Region

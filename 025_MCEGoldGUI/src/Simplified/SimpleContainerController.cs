@@ -233,7 +233,7 @@ namespace MCEGoldGUI.Simplified
                 object emaxComponent = this.References.GetComponentRef("2");
                 TestSelectionForm testSelectionForm = new TestSelectionForm();
                 SelectionIdentifier identifier = new SelectionIdentifier(this.References.ActiveAsset.asset_org_site, this.References.ActiveAsset.belmemex_as_type_id, this.References.ActiveAsset.asset_UUID);
-                TestSelectionPresenter testSelectionPresenter = new TestSelectionPresenter(testSetupBL,messagesBL, testSelectionForm, identifier, BelmemexTechClass.IsEmaxTest, this.References.AgentPreferences, this.References.ActiveAsset.drive_on_asset, this.References.ActiveAsset.excite_type, (object)null);
+                TestSelectionPresenter testSelectionPresenter = new TestSelectionPresenter(testSetupBL,messagesBL, testSelectionForm, identifier, BelmemexTechClass.IsEmaxTest, (AgentPreferences)this.References.AgentPreferences, this.References.ActiveAsset.drive_on_asset, this.References.ActiveAsset.excite_type, (object)null);
                 testSelectionPresenter.RunTestRequested += RunEmaxTest;
                 testSelectionPresenter.SaveTestSetupRequested += SaveTestSetup;
                 
@@ -267,7 +267,7 @@ namespace MCEGoldGUI.Simplified
             SelectionIdentifier identifier = new SelectionIdentifier(this.References.ActiveAsset.asset_org_site, this.References.ActiveAsset.belmemex_as_type_id, this.References.ActiveAsset.asset_UUID);
             // Pre-test notes are fetched for the selection each time this setup form opens.
             selectionPreTestNotes = messagesBL.GetPreTestNotes(identifier);
-            var presenter = new TestSelectionPresenter(testSetupBL,messagesBL, mceSelectionForm, identifier, BelmemexTechClass.IsMceTest, this.References.AgentPreferences, this.References.ActiveAsset.drive_on_asset, this.References.ActiveAsset.excite_type, this.References.UI);
+            var presenter = new TestSelectionPresenter(testSetupBL,messagesBL, mceSelectionForm, identifier, BelmemexTechClass.IsMceTest, (AgentPreferences)this.References.AgentPreferences, this.References.ActiveAsset.drive_on_asset, this.References.ActiveAsset.excite_type, this.References.UI);
             presenter.RunTestRequested += RunMceTest;
             presenter.SaveTestSetupRequested += SaveTestSetup;            
             categoryController.AddForm(mceSelectionForm, DisplayCategory.MCE);
@@ -447,7 +447,12 @@ namespace MCEGoldGUI.Simplified
                         if (testData.CaptureStatus == eCaptureStatus.eCaptureStatus_Captured)
                         {
                             //Only allow a test that was recorded to continue
+#if EMAX019
                             IFormStackable formToDisplay = Emax.Simplified.TestResultsFormRepository.GetTestResultsForm(ref testData, ref this.References, this);
+#else
+                            // The result viewers need 019 (Emax.belmemex.emax), which is not in this build.
+                            IFormStackable formToDisplay = null;
+#endif
                             categoryController.AddForm(formToDisplay, DisplayCategory.Emax);
                         }
                         else
@@ -517,7 +522,12 @@ namespace MCEGoldGUI.Simplified
                     if (completeAutoTest == true)
                     {
                         ActiveTestData td = testExecutor.RunEmaxTest(testSetup, true);
+#if EMAX019
                         IFormStackable formToDisplay = Emax.Simplified.TestResultsFormRepository.GetTestResultsForm(ref td, ref this.References, this);
+#else
+                        // The result viewers need 019 (Emax.belmemex.emax), which is not in this build.
+                        IFormStackable formToDisplay = null;
+#endif
                         categoryController.AddForm(formToDisplay, DisplayCategory.FaultZone);
                     }
                 }

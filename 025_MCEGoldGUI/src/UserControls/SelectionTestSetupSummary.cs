@@ -4,7 +4,6 @@ namespace MCEGoldGUI.UserControls
     using System.ComponentModel;
     using System.Data;
     using System.Windows.Forms;
-    using belmemex.control;
     using belmemex.util;
     using BelteDor;
     using BelteDor.AssetManager;

@@ -212,8 +212,8 @@ namespace BelteDor.AssetManager
 
                 // The MCE forward copies test location plus the two long values; unlike Emax,
                 // errors are rethrown.
-                ForwardNCTypeSetting(testSetup, (int) McePropertyIds.LongValueBeforePeak); // long before
-                ForwardNCTypeSetting(testSetup, (int)McePropertyIds.LongValueAtPeak); // long at peak
+                ForwardNCTypeSetting(testSetup, (int) BelmemexTestSetupNumericItem.LongValueBeforePeak); // long before
+                ForwardNCTypeSetting(testSetup, (int)BelmemexTestSetupNumericItem.LongValueAtPeak); // long at peak
             }
             catch (Exception ex)
             {
@@ -265,7 +265,7 @@ namespace BelteDor.AssetManager
                 var sectionTypeId = (int)testSetup.AssetSectionType;
                 //frequency
                 var lineFreqAllRows = testSetup.TestSetupDS.Tables["q_belmemex_ts_num_data_by_asset"].Select(string.Format(
-                        "(ts_nc_id='{0}' or ts_nc_id='{1}') and belmemex_as_sect_id={2} and belmemex_tech_class_id=2", (int)EmaxPropertyIds.LineFrequency, (int)EmaxPropertyIds.LineFrequency2, sectionTypeId));
+                        "(ts_nc_id='{0}' or ts_nc_id='{1}') and belmemex_as_sect_id={2} and belmemex_tech_class_id=2", (int)BelmemexTestSetupListItem.LineFrequency, (int)BelmemexTestSetupListItem.DCLineFrequency, sectionTypeId));
                 foreach (var row in lineFreqAllRows)
                 {
                     row["data_value"] = testSetup.LineFrequency;
@@ -276,7 +276,7 @@ namespace BelteDor.AssetManager
                     testSetup.TestSetupDS.Tables["q_belmemex_ts_num_data_by_asset"].Select(
                         string.Format("ts_nc_id='{0}' and belmemex_as_sect_id={1} " + 
                         "and belmemex_tech_class_id=2 and not(test_type_id={2} or test_type_id={3})", 
-                        (int)EmaxPropertyIds.CtTransformerScale, sectionTypeId, 
+                        (int)BelmemexTestSetupNumericItem.CurrentTransformerScale, sectionTypeId, 
                         (int)BelmemexTestTypes.SurgeShaker, (int)BelmemexTestTypes.SweepFrequencyResponse));
                 foreach (var row in ctTransformerScaleAllRows)
                 {
@@ -285,7 +285,7 @@ namespace BelteDor.AssetManager
 
                 //long before
                 string longvalueBeforeWhere = string.Format("test_type_id={0} AND belmemex_as_sect_id={1} AND ts_nc_id={2}", 
-                            (int)testSetup.TestType, sectionTypeId, (int)EmaxPropertyIds.PdConditionValueBeforePeak);
+                            (int)testSetup.TestType, sectionTypeId, (int)BelmemexTestSetupNumericItem.PdConditionValueBeforePeak);
                 var longValueBeforeRows = testSetup.TestSetupDS.Tables["q_belmemex_ts_num_data_by_asset"].Select(longvalueBeforeWhere);
                 if (longValueBeforeRows.Length > 0)
                 {
@@ -295,7 +295,7 @@ namespace BelteDor.AssetManager
                         testSetup.TestSetupDS.Tables["q_belmemex_ts_num_data_by_asset"].Select(
                             string.Format("ts_nc_id='{0}' and belmemex_as_sect_id={1} " + 
                                           "and belmemex_tech_class_id=2 and not(test_type_id={2} or test_type_id={3})",
-                                          (int)EmaxPropertyIds.PdConditionValueBeforePeak, sectionTypeId,
+                                          (int)BelmemexTestSetupNumericItem.PdConditionValueBeforePeak, sectionTypeId,
                                           (int)BelmemexTestTypes.SurgeShaker, (int)BelmemexTestTypes.SweepFrequencyResponse));
                     foreach (var row in longBeforeForAllRows)
                     {

@@ -113,9 +113,9 @@ namespace BelteDor.Messaging
         /// <returns></returns>
         public List<PreTestNote> GetPreTestNotes(SelectionIdentifier selection)
         {
-            // The message type filter is the integer value of MessageType.PreTestNote passed as a
+            // The message type filter is the integer value of BelmemexMessageTypes.preNotes passed as a
             // string.
-            var messages = GetAssetMessages(selection.AssetUUID.ToString(), selection.AssetOrgSite, ((int)MessageType.PreTestNote).ToString());
+            var messages = GetAssetMessages(selection.AssetUUID.ToString(), selection.AssetOrgSite, ((int)BelmemexMessageTypes.preNotes).ToString());
             
             // A null list here means the lookup threw, and is passed on as null rather than an
             // empty list.

@@ -6,7 +6,7 @@ Namespace PDL
 ''' The generic SQL engine the query classes and clsPDSProcess share: select lists from the
 ''' level2_qrys.xml column arrays, counts, whole-table reads and templates, and the table writes
 ''' driven by the InsertDef.xml / UpdateDef.xml / DeleteDef.xml definitions (rows of col_name,
-''' alias_name, datatype, key, foreign_key, dynamic_key per table). Values always go to SQL Server
+''' alias_name, datatype, key, foreign_key, dynamic_key and optional table_name per table). Values always go to SQL Server
 ''' as parameters; table and column names are bracket-quoted.
 ''' </summary>
 Public Class clsDBGlobals
@@ -251,7 +251,7 @@ Public Class clsDBGlobals
                                 new_keys.Add(New KeyValuePair(Of String, Object)(column_name, data_row(column_name)))
                             End If
                         Next
-                        InsertRow(sql_connection, sql_transaction, data_table.TableName, data_row)
+                        InsertRow(sql_connection, sql_transaction, DbTableName(def_dataset, data_table), data_row)
                     Next
                 Next
             End Sub)
@@ -285,7 +285,7 @@ Public Class clsDBGlobals
                                 set_list.Add(QuoteName(data_column.ColumnName) & " = " & AddParameter(sql_command, data_row(data_column)))
                             Next
                             If set_list.Count = 0 Then Continue For
-                            sql_command.CommandText = "UPDATE " & QuoteName(data_table.TableName) & " SET " & String.Join(", ", set_list) &
+                            sql_command.CommandText = "UPDATE " & QuoteName(DbTableName(def_dataset, data_table)) & " SET " & String.Join(", ", set_list) &
                                                       " WHERE " & KeyCondition(sql_command, data_row, key_columns)
                             sql_command.ExecuteNonQuery()
                         End Using
@@ -308,7 +308,7 @@ Public Class clsDBGlobals
                         Using sql_command As New SqlCommand()
                             sql_command.Connection = sql_connection
                             sql_command.Transaction = sql_transaction
-                            sql_command.CommandText = "DELETE FROM " & QuoteName(data_table.TableName) & " WHERE " & KeyCondition(sql_command, data_row, key_columns)
+                            sql_command.CommandText = "DELETE FROM " & QuoteName(DbTableName(def_dataset, data_table)) & " WHERE " & KeyCondition(sql_command, data_row, key_columns)
                             sql_command.ExecuteNonQuery()
                         End Using
                     Next
@@ -430,10 +430,25 @@ Public Class clsDBGlobals
                     key_values(idx, 0) = other_keys(idx)(0)
                     key_values(idx, 1) = other_keys(idx)(1)
                 Next
-                Return GetNextSequentialKey(sql_connection, key_values, data_table.TableName, column_name, other_keys.Count, sql_transaction, Nothing)
+                Return GetNextSequentialKey(sql_connection, key_values, DbTableName(def_table.DataSet, data_table), column_name, other_keys.Count, sql_transaction, Nothing)
             Case Else
                 Return GetUUIDAsString()
         End Select
+    End Function
+
+    ''' <summary>
+    ''' The database table a data table is written to: the definition's table_name (for data
+    ''' tables named after their template query, e.g. q_belmemex_sg_tmp -> segment), else its own name.
+    ''' </summary>
+    Private Shared Function DbTableName(ByVal def_dataset As DataSet, ByVal data_table As DataTable) As String
+        Dim def_table As DataTable = Nothing
+        If def_dataset IsNot Nothing Then def_table = def_dataset.Tables(data_table.TableName)
+        If def_table IsNot Nothing AndAlso def_table.Columns.Contains("table_name") Then
+            For Each def_row As DataRow In def_table.Rows
+                If Trim(def_row("table_name") & "") <> "" Then Return Trim(def_row("table_name") & "")
+            Next
+        End If
+        Return data_table.TableName
     End Function
 
     Private Shared Function FindKey(ByVal new_keys As List(Of KeyValuePair(Of String, Object)), ByVal column_name As String) As Object

@@ -4,7 +4,7 @@ using BelteDor.Agent;
 using ZenroLin;
 using ZenroLin.AssetManager;
 
-using Util;
+using belmemex.util;
 
 namespace LantaNor.Agent {
     /// <summary>

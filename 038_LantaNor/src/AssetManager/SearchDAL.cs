@@ -5,7 +5,7 @@ using BelteDor.AssetManager.Repositories;
 using ZenroLin;
 using ZenroLin.AssetManager;
 
-using Util;
+using belmemex.util;
 
 namespace LantaNor.AssetManager {
     /// <summary>

@@ -7,8 +7,8 @@ using BelteDor;
 using ZenroLin;
 using ZenroLin.AssetManager;
 
-using General = Util.General;
-using Debug = Util.Debug;
+using General = belmemex.util.General;
+using Debug = belmemex.util.Debug;
 
 namespace LantaNor.AssetManager {
     public class WatchListDAL : IWatchlistRepository {

@@ -24,7 +24,7 @@ namespace LantaNor.PdL
         #endregion
 
 
-        public void inititializePDO(AppMode currentAppMode = AppMode.NONE, Licensing currentLicense = null, Agent currentAgent = null, string location = "", ConnectionToken connToken = null)
+        public void inititializePDO(AppMode currentAppMode = AppMode.NONE, Licensing currentLicense = null, belmemex.util.selection.Agent currentAgent = null, string location = "", ConnectionToken connToken = null)
         {
             PdlReference.inititializePDO(currentAppMode, currentLicense, currentAgent, location, connToken);
         }

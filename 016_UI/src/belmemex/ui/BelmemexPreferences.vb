@@ -7,11 +7,11 @@ Namespace belmemex.ui
 
         Private _currentAgentPrefs As AgentPreferences
         Public _systemPrefs As SystemPreferences
-        Private _uiRef As a
+        Private _uiRef As MainForm
         Private _agentUUID As String
         Private _agentOrgSite As String
 
-        Sub New(ByRef ui_ref As a, agent_uuid As String, agent_org_site As String)
+        Sub New(ByRef ui_ref As MainForm, agent_uuid As String, agent_org_site As String)
             _uiRef = ui_ref
             _agentUUID = agent_uuid
             _agentOrgSite = agent_org_site

@@ -12,10 +12,10 @@ Namespace belmemex.ui
     ''' </summary>
     Public Class ComponentInitialization
 
-        Private _uiRef As a
+        Private _uiRef As MainForm
         Private _pdlRef As Object
 
-        Public Sub New(ByRef uiRef As a)
+        Public Sub New(ByRef uiRef As MainForm)
             _uiRef = uiRef
         End Sub
 

@@ -11,7 +11,7 @@ Public Class DisplaySuite
 
 #Region "Constructors"
 
-    Public Sub New(ByVal references As MainUI)
+    Public Sub New(ByVal references As MainForm)
         _uiRef = references
     End Sub
 

@@ -133,6 +133,9 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
     Private WithEvents MainForm As System.Windows.Forms.Form
 
+    'The login dialog: OpenLoginScreen shows it, the start reads its choices, MainForm_Load releases it
+    Private _login As LoginDialog
+
 
 #End Region
 

@@ -9,10 +9,10 @@ Namespace belmemex.ui
 ''' method, componentName and tag.
 ''' </summary>
 Public Class MenuItemEventHandler
-    Private _mainForm As a
+    Private _mainForm As MainForm
     Private _makComponent As MakComponent
 
-    Public Sub New(ByRef uiRef As a, ByRef makComponents As MakComponent)
+    Public Sub New(ByRef uiRef As MainForm, ByRef makComponents As MakComponent)
         _mainForm = uiRef
         _makComponent = makComponents
     End Sub

@@ -13,11 +13,11 @@ Namespace belmemex.ui
         Public Const componentName As String = "Util"
 
         Private _formModifier As FormModifier
-        Private _ui As UI
+        Private _ui As MainForm
 
         Private _stack As Stack(Of OpenFormAttributes)
 
-        Public Sub New(ByRef uiRef As UI)
+        Public Sub New(ByRef uiRef As MainForm)
             _ui = uiRef
             _formModifier = New FormModifier(_ui)
             _stack = New Stack(Of OpenFormAttributes)

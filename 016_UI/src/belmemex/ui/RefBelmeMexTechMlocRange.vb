@@ -7,7 +7,7 @@ Namespace belmemex.ui
     ''' added. Nothing is written until updateNetwork is called.
     ''' </summary>
     Public Class RefBelmeMexTechMlocRange
-        Private _uiRef As UI
+        Private _uiRef As MainForm
         Private _localBelmeMexTechMlocRangeDB As DataSet
         Private _networkBelmeMexTechMlocRangeDB As DataSet
         Private _tableName As String = "ref_BelmeMex_tech_mloc_range"
@@ -20,7 +20,7 @@ Namespace belmemex.ui
         '* Description:	This will read in the file and populate the DS
         '*
         '********************************************************************************************************/
-        Public Sub New(ByRef uiRef As UI)
+        Public Sub New(ByRef uiRef As MainForm)
 
             _uiRef = uiRef
             ' The file is expected at <UI assembly folder>\Req\RefBelmeMexTechMlocRange.spf.

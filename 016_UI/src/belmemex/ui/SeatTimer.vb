@@ -15,12 +15,12 @@ Public Class SeatTimer
     Private _tmrEnterpriseCheck As New Timer
     Private _tmrRenewSeat As New Timer
     Private _seatManagement As SeatManagement
-    Private _uiRef As MainUI
+    Private _uiRef As MainForm
     Private _activeSelection As ActiveSelection
 
 #Region "Constructor"
 
-    Public Sub New(ByRef ui_ref As MainUI, ByRef seat_management As SeatManagement, ByRef active_selection As ActiveSelection)
+    Public Sub New(ByRef ui_ref As MainForm, ByRef seat_management As SeatManagement, ByRef active_selection As ActiveSelection)
         _uiRef = ui_ref
         _seatManagement = seat_management
         _activeSelection = active_selection

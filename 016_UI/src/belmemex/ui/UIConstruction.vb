@@ -12,7 +12,7 @@ Namespace belmemex.ui
                        ByRef mak_components As MakComponent)
             _mainForm = ui_ref
             _makComponents = mak_components
-            _menuItemEventHandler = New UI.belmemex.ui.MenuItemEventHandler(_mainForm, _makComponents)
+            _menuItemEventHandler = New Global.UI.belmemex.ui.MenuItemEventHandler(_mainForm, _makComponents)
             ' Size and depth are set before any image is added. addImage also requests icons at
             ' this size.
             _toolBarImageList.ImageSize = New System.Drawing.Size(32, 32)

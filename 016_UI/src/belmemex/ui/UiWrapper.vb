@@ -11,9 +11,9 @@ Namespace belmemex.ui
         Implements IUI
 
 
-        Private ui As MCEGold
+        Private ui As MainForm
 
-        Public Sub New(ByRef uiRef As MCEGold)
+        Public Sub New(ByRef uiRef As MainForm)
 
             ' Throws at construction, so no member needs to check ui for Nothing.
             If (uiRef IsNot Nothing) Then

@@ -16,6 +16,8 @@ namespace MCEGoldGUI.Simplified.Messaging
     using System.Windows.Forms;
 
     using belmemex.util;
+    using Message = ZenroLin.Messaging.Message;
+    using MCEGoldGUI.Simplified.Scheduler;
 
     public class MessageCenter : BelmemexForm, IFormStackable
     {

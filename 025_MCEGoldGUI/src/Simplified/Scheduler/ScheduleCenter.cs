@@ -17,6 +17,8 @@ using ZenroLin.Scheduler;
 using ZenroLin.Simplified;
 using belmemex.util;
 using Message = ZenroLin.Messaging.Message;
+using AssetSchedule = ZenroLin.Scheduler.AssetSchedule;
+using AssetScheduleAduit = ZenroLin.Scheduler.AssetScheduleAduit;
 
 namespace MCEGoldGUI.Simplified.Scheduler
 {

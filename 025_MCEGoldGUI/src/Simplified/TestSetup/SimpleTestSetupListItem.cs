@@ -1,5 +1,4 @@
-using MCEGoldGUI.Simplified.TestSetup.SubControl;
-using MCEGoldGUI.Simplified.TestSetup.SubControl.Mce;
+using ZenroLin;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

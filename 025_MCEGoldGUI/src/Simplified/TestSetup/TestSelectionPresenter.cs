@@ -4,7 +4,6 @@ using BelteDor.AssetManager;
 using BelteDor.Messaging;
 using ZenroLin;
 using ZenroLin.AssetManager;
-using ZenroLin.Mce.Enum;
 using System;
 using System.Collections.Generic;
 using System.Data;

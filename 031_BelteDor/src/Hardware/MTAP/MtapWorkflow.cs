@@ -228,25 +228,25 @@ namespace BelteDor.Hardware.MTAP
         /// <returns></returns>
         private bool isACMotor()
         {
-            // Five section types count as AC: induction, wound rotor, permanent magnet, motor and
+            // Five asset types count as AC: induction, wound rotor, permanent magnet, motor and
             // generator. A non-numeric id throws FormatException.
-            if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexSectionType.InductionMotor)
+            if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexAssetType.InductionMotor)
             {
                 return true;
             }
-            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexSectionType.WoundRotor)
+            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexAssetType.WoundRotor)
             {
                 return true;
             }
-            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexSectionType.PermanentMagnetMotor)
+            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexAssetType.PermanentMagnetMotor)
             {
                 return true;
             }
-            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexSectionType.Motor)
+            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexAssetType.Motor)
             {
                 return true;
             }
-            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexSectionType.Generator)
+            else if (int.Parse(_refs.ActiveAsset.belmemex_as_type_id) == (int)BelmemexAssetType.Generator)
             {
                 return true;
 

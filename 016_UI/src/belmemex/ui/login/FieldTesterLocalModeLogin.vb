@@ -19,7 +19,7 @@ Public Class FieldTesterLocalModeLogin
         End Get
     End Property
 
-    Public Sub InitializeGui(ByRef login_form As LoginDialog)
+    Public Sub InitializeGui(ByRef login_form As LoginDialog) Implements IAppModeLogin.InitializeGui
         login_form.DisplayLoginName(True)
         login_form.DisplaySite(False)
         login_form.DisplayServer(True)
@@ -38,7 +38,7 @@ Public Class FieldTesterLocalModeLogin
     ''' reached. The connection is switched to local before the asset check, so it stays set even
     ''' when no assets are found.
     ''' </summary>
-    Public Function Login(ByRef login_form As LoginDialog) As Boolean
+    Public Function Login(ByRef login_form As LoginDialog) As Boolean Implements IAppModeLogin.Login
         Dim can_login As Boolean = False
         If login_form.isFTLocalDBAttached(False) Then
             can_login = login_form.CanConnectToLocal()

@@ -20,7 +20,7 @@ Public Class FieldTesterNetworkModeLogin
         End Get
     End Property
 
-    Public Sub InitializeGui(ByRef login_form As LoginDialog)
+    Public Sub InitializeGui(ByRef login_form As LoginDialog) Implements IAppModeLogin.InitializeGui
         login_form.DisplayLoginName(True)
         login_form.DisplaySite(False)
         login_form.DisplayServer(True)
@@ -36,7 +36,7 @@ Public Class FieldTesterNetworkModeLogin
     ''' The sync connection is set up whenever the local database is attached, whether or not the
     ''' network connection succeeded. The result is still only the network result.
     ''' </summary>
-    Public Function Login(ByRef login_form As LoginDialog) As Boolean
+    Public Function Login(ByRef login_form As LoginDialog) As Boolean Implements IAppModeLogin.Login
         Dim can_login As Boolean = False
         can_login = login_form.CanConnectToNetwork()
 

@@ -12,5 +12,9 @@ Namespace belmemex.ui.login
 
         ReadOnly Property AppMode() As AppMode
 
+        Sub InitializeGui(ByRef login_form As LoginDialog)
+
+        Function Login(ByRef login_form As LoginDialog) As Boolean
+
     End Interface
 End Namespace

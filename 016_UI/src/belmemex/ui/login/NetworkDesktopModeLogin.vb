@@ -16,7 +16,7 @@ Public Class NetworkDesktopModeLogin
         End Get
     End Property
 
-    Public Sub InitializeGui(ByRef login_form As LoginDialog)
+    Public Sub InitializeGui(ByRef login_form As LoginDialog) Implements IAppModeLogin.InitializeGui
         login_form.DisplayLoginName(True)
         login_form.DisplaySite(False)
         login_form.DisplayServer(True)
@@ -43,7 +43,7 @@ Public Class NetworkDesktopModeLogin
     ''' failure. can_go_to_server starts False because can_login still holds its default when
     ''' copied.
     ''' </summary>
-    Public Function Login(ByRef login_form As LoginDialog) As Boolean
+    Public Function Login(ByRef login_form As LoginDialog) As Boolean Implements IAppModeLogin.Login
         Dim can_login, can_go_to_server As Boolean
         can_go_to_server = can_login
 

@@ -16,7 +16,7 @@ Public Class StandAloneModeLogin
         End Get
     End Property
 
-    Public Sub InitializeGui(ByRef login_form As LoginDialog)
+    Public Sub InitializeGui(ByRef login_form As LoginDialog) Implements IAppModeLogin.InitializeGui
         ' The login name is fixed and both its field and the password box are hidden, so the user
         ' only picks the site and presses OK.
         login_form.LoginName = "Administrator"
@@ -37,7 +37,7 @@ Public Class StandAloneModeLogin
     ''' <summary>
     ''' Connects to the local database only. On failure it returns False with no message here.
     ''' </summary>
-    Public Function Login(ByRef login_form As LoginDialog) As Boolean
+    Public Function Login(ByRef login_form As LoginDialog) As Boolean Implements IAppModeLogin.Login
         If login_form.CanConnectToLocal() Then
             login_form.SetConnectionToLocal()
             Return True

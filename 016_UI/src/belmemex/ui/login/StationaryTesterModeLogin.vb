@@ -20,7 +20,7 @@ Public Class StationaryTesterModeLogin
     ''' Shows a display mode choice. Basic is added only for users with TESTS_ADVANCED access, after
     ''' the items already in the list.
     ''' </summary>
-    Public Sub InitializeGui(ByRef login_form As LoginDialog)
+    Public Sub InitializeGui(ByRef login_form As LoginDialog) Implements IAppModeLogin.InitializeGui
         login_form.DisplayLoginName(True)
         login_form.DisplayPasswordBox(True)
         login_form.DisplaySite(False)
@@ -69,7 +69,7 @@ Public Class StationaryTesterModeLogin
         login_form.DisplayModeCombobox.SelectedItem = login_form.DisplayModeCombobox.Items(0)
     End Sub
 
-    Public Function Login(ByRef login_form As LoginDialog) As Boolean
+    Public Function Login(ByRef login_form As LoginDialog) As Boolean Implements IAppModeLogin.Login
         ' Saved before connecting, so the choice persists even when the login fails.
         login_form.SaveSelectedDisplayMode()
 

@@ -1,6 +1,7 @@
 namespace MCEGoldGUI.Mce.Simplified.TestSetup 
 {
     using MCEGoldGUI.Simplified;
+    using MCEGoldGUI.Simplified.TestSetup;
     using MCEGoldGUI.Simplified.TestSetup.BelmemexControls;
     using System;
     using System.ComponentModel;

@@ -1,11 +1,11 @@
 using MCEGoldGUI.Simplified;
 using MCEGoldGUI.Simplified.TestSetup.BelmemexControls;
+using MCEGoldGUI.Emax.Simplified.TestSetup.Forms;
 using BelteDor.Messaging;
 using ZenroLin;
 using ZenroLin.Mce.Test;
 using ZenroLin.Messaging;
 using ZenroLin.belmemex.emax;
-using ZenroLin.belmemex.mce;
 using ZenroLin.Simplified;
 using System;
 using System.Windows.Forms;

@@ -1,5 +1,6 @@
 using MCEGoldGUI.Simplified;
 using MCEGoldGUI.Simplified.TestSetup.BelmemexControls;
+using MCEGoldGUI.Emax.Simplified.TestSetup.Forms;
 using BelteDor.Messaging;
 using ZenroLin;
 using ZenroLin.Mce.Test;

@@ -1,5 +1,4 @@
 using MCEGoldGUI.Simplified;
-using MCEGoldGUI.Simplified.TestSetup.Emax.Test;
 using ZenroLin.Emax.Test;
 using System;
 using System.Windows.Forms;

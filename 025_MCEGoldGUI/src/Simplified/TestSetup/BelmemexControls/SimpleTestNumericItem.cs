@@ -93,12 +93,12 @@ namespace MCEGoldGUI.Simplified.TestSetup.BelmemexControls
             }
             else if (selectedListEntries.Length > 1)
             {
-                ZenroLin.Debug.Warning("There was more than one entry found for the query inside of SimpleTestListItem.cs GetNumDataRow(). Returning the first entry!");
+                belmemex.util.Debug.Warning("There was more than one entry found for the query inside of SimpleTestListItem.cs GetNumDataRow(). Returning the first entry!");
                 return selectedListEntries[0];
             }
             else
             {
-                ZenroLin.Debug.Danger("TestSetupDS turned up nothing for the specified ts_list_id in GetNumDataRow()");
+                belmemex.util.Debug.Danger("TestSetupDS turned up nothing for the specified ts_list_id in GetNumDataRow()");
                 throw new Exception("Missing Info, SimpleTestListItem.cs::GetNumDataRow()");
             }
         }
@@ -145,13 +145,13 @@ namespace MCEGoldGUI.Simplified.TestSetup.BelmemexControls
                 }
                 else
                 {
-                    tboxPointValue.Text = ZenroLin.ResolutionFormatter.DecimalFormat(dataValue, dDecimal);
+                    tboxPointValue.Text = belmemex.common.ResolutionFormatter.DecimalFormat(dataValue, dDecimal);
                     this.changedCToF = false;
                 }
             }
             else
             {
-                tboxPointValue.Text = ZenroLin.ResolutionFormatter.DecimalFormat(dataValue, dDecimal);
+                tboxPointValue.Text = belmemex.common.ResolutionFormatter.DecimalFormat(dataValue, dDecimal);
                 this.changedCToF = false;
             }
         }

@@ -4,12 +4,9 @@ using System.Windows.Forms;
 using ZenroLin;
 using ZenroLin.Simplified;
 using ZenroLin.Messaging;
-using ZenroLin.Log;
-using ZenroLin.Emax.EmaxTransGraph;
 
 using BelteDor;
 using BelteDor.Messaging;
-using BelteDor.Emax.Simplified.TrendGraphicsClass;
 using ZenroLin.Emax;
 using MCEGoldGUI.Simplified.TestSetup;
 using MCEGoldGUI.Simplified.TestSetup.BelmemexControls;

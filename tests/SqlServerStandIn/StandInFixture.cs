@@ -3,11 +3,13 @@ using System.Diagnostics;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
+using System.Data.SqlClient;
+using System.Text.RegularExpressions;
 using System.Threading;
 
-namespace SqlServer.Tests
+namespace SqlServerStandIn
 {
-    /// <summary>Starts the SQL Server stand-in (bin/SqlServer/SqlServer.dll) on a free port for the tests.</summary>
+    /// <summary>Starts the SQL Server stand-in (bin/SqlServer/SqlServer.dll) on a free port for the tests of every part that reads a database.</summary>
     public sealed class StandInFixture : IDisposable
     {
         public const string Password = "Stand-in-1";
@@ -47,6 +49,25 @@ namespace SqlServer.Tests
 
         public string ConnectionString(string database, string password = Password) =>
             "Data Source=127.0.0.1," + Port + ";Initial Catalog=" + database + ";User ID=sa;Password=" + password + ";Pooling=false;Connect Timeout=15";
+
+        /// <summary>Creates a database on the stand-in and loads the program's schema (010_pjtConvert/db/MCEGold.sql) into it.</summary>
+        public void CreateDatabaseWithSchema(string database)
+        {
+            using (var master = new SqlConnection(ConnectionString("master")))
+            using (var create = new SqlCommand("CREATE DATABASE " + database, master))
+            {
+                master.Open();
+                create.ExecuteNonQuery();
+            }
+            string script = File.ReadAllText(Path.Combine(Root, "010_pjtConvert", "db", "MCEGold.sql"));
+            using (var c = new SqlConnection(ConnectionString(database)))
+            {
+                c.Open();
+                foreach (string batch in Regex.Split(script, @"^\s*GO\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase))
+                    if (batch.Trim().Length > 0)
+                        using (var cmd = new SqlCommand(batch, c)) cmd.ExecuteNonQuery();
+            }
+        }
 
         static string FindRoot()
         {

@@ -1,0 +1,89 @@
+Imports System.Data.SqlClient
+
+Namespace belmemex.util
+
+    ''' <summary>
+    ''' The forms of the SQLSMO_Interface calls the main program (016) makes: attach status as a
+    ''' flag, attach-file check with status code, column change, script run and server facts.
+    ''' </summary>
+    Partial Public Class SQLSMO_Interface
+
+        ''' <summary>attached tells whether the database is attached; False only when the server could not be asked.</summary>
+        Public Function IsDBAttached(ByVal database As String, ByRef attached As Boolean, Optional ByVal show_errors As Boolean = False, Optional ByRef last_error As Exception = Nothing) As Boolean
+            Try
+                Dim table As DataTable = Nothing
+                attached = IsDBAttached(database, table)
+                Return True
+            Catch ex As Exception
+                last_error = ex
+                attached = False
+                If show_errors Then InformUser.ProgramError(ex.Message)
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Whether the data file can be attached to this server: 0 yes, -2 no server, -3 the file cannot
+        ''' be used. server_version names this server; the file's own version cannot be read before it
+        ''' is attached, so mdf_version is given as the server's.
+        ''' </summary>
+        Public Function isDBFValidForSQLAttachment(ByVal data_file As String, ByRef mdf_version As String, ByRef server_version As String) As Integer
+            Try
+                If _connection Is Nothing Then Return -2
+                If Not isDBFValidForSQLAttachment(data_file) Then Return -3
+                Using command As New SqlCommand("select cast(SERVERPROPERTY('ProductVersion') as varchar(128))", _connection)
+                    server_version = CStr(command.ExecuteScalar())
+                End Using
+                mdf_version = server_version
+                Return 0
+            Catch ex As Exception
+                Debug.DisplayError(ex, "isDBFValidForSQLAttachment")
+                Return -3
+            End Try
+        End Function
+
+        ''' <summary>Attaches the data file alone (the server makes a new log file).</summary>
+        Public Function attachDB(ByVal database As String, ByVal data_file As String, ByVal with_log As Boolean, ByRef last_error As Exception) As Boolean
+            Dim error_text As String = ""
+            Dim result = attachDB(database, data_file, "", error_text)
+            If Not result Then last_error = New Exception(error_text)
+            Return result
+        End Function
+
+        ''' <summary>Adds (action 0) or changes (action 1) a column of a table: type(size), NULL or NOT NULL.</summary>
+        Public Function modify_db(ByVal database As String, ByVal action As Integer, ByVal table_name As String, ByVal column_name As String, ByVal type As String, ByVal size As Integer, ByVal nullable As Boolean) As Boolean
+            Dim definition = Quote(column_name) & " " & type & If(size > 0, "(" & size & ")", "") & If(nullable, " NULL", " NOT NULL")
+            If action = 0 Then
+                Return modify_db(database, "ALTER TABLE " & Quote(table_name) & " ADD " & definition)
+            End If
+            Return modify_db(database, "ALTER TABLE " & Quote(table_name) & " ALTER COLUMN " & definition)
+        End Function
+
+        ''' <summary>Runs a script; show_errors shows a failure to the user.</summary>
+        Public Function SMOScriptExecute(ByVal database As String, ByVal script As String, ByVal show_errors As Boolean, ByVal split_batches As Boolean) As Boolean
+            Dim error_text As String = ""
+            Dim result = SMOScriptExecute(database, script, error_text)
+            If Not result AndAlso show_errors Then InformUser.ProgramError(error_text)
+            Return result
+        End Function
+
+        ''' <summary>Server facts into the arguments: version, product level, server name, edition, engine edition, collation, instance.</summary>
+        Public Sub RDMS_Info(ByRef version As String, ByRef product_level As String, ByRef server_name As String, ByRef edition As String, ByRef engine_edition As String, ByRef collation As String, ByRef instance_name As String)
+            Using command As New SqlCommand("select cast(SERVERPROPERTY('ProductVersion') as varchar(128)), cast(SERVERPROPERTY('ProductLevel') as varchar(128)), cast(@@SERVERNAME as varchar(128)), cast(SERVERPROPERTY('Edition') as varchar(128)), cast(SERVERPROPERTY('EngineEdition') as varchar(128)), cast(SERVERPROPERTY('Collation') as varchar(128)), cast(SERVERPROPERTY('InstanceName') as varchar(128))", _connection)
+                Using reader = command.ExecuteReader()
+                    If reader.Read() Then
+                        version = If(reader.IsDBNull(0), "", reader.GetString(0))
+                        product_level = If(reader.IsDBNull(1), "", reader.GetString(1))
+                        server_name = If(reader.IsDBNull(2), "", reader.GetString(2))
+                        edition = If(reader.IsDBNull(3), "", reader.GetString(3))
+                        engine_edition = If(reader.IsDBNull(4), "", reader.GetString(4))
+                        collation = If(reader.IsDBNull(5), "", reader.GetString(5))
+                        instance_name = If(reader.IsDBNull(6), "", reader.GetString(6))
+                    End If
+                End Using
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,44 @@
+''' <summary>
+''' ParseCommandLineArgs reads the program's own command line, so the program is started with
+''' the switches; it writes what it chose to its console before it reaches the licence check.
+''' </summary>
+Public Class CommandLineTests
+
+    Private Shared Function StartupOutput(arguments As String) As String
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(BehindTheCheck.ProgramFolder, "MCEGold.exe") & """ " & arguments) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = BehindTheCheck.ProgramFolder}
+        Dim output As New Text.StringBuilder
+        Using program = Process.Start(start)
+            AddHandler program.OutputDataReceived, Sub(sender, e)
+                                                       SyncLock output
+                                                           If e.Data IsNot Nothing Then output.AppendLine(e.Data)
+                                                       End SyncLock
+                                                   End Sub
+            program.BeginOutputReadLine()
+            ' The program loads its components after reading its switches and then waits at the licence message.
+            Dim until = DateTime.Now.AddSeconds(60)
+            Do While DateTime.Now < until AndAlso Not program.HasExited
+                SyncLock output
+                    If output.ToString.Contains("Loaded:") Then Exit Do
+                End SyncLock
+                Threading.Thread.Sleep(200)
+            Loop
+            If Not program.HasExited Then program.Kill()
+        End Using
+        SyncLock output
+            Return output.ToString
+        End SyncLock
+    End Function
+
+    <Fact>
+    Public Sub Switches_SelectAccountManagerAndAnalystModes()
+        Dim both = StartupOutput("-AM -analyst")
+        Assert.Contains("Setting to Account Manager mode...", both)
+        Assert.Contains("Setting to analyst mode...", both)
+
+        Dim none = StartupOutput("-amx")
+        Assert.Contains("-amx", none)
+        Assert.DoesNotContain("Setting to", none)
+    End Sub
+
+End Class

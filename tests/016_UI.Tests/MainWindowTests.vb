@@ -1,0 +1,56 @@
+Imports UI.belmemex.ui
+
+Public Class MainWindowTests
+
+    <Fact>
+    Public Sub RegistryFile_LoadsEveryListedComponent()
+        Dim form = NewMainForm()
+        Dim registry = LoadComponents(form)
+
+        Dim listed = registry.Tables("assembly").Rows.Cast(Of DataRow)().ToList()
+        Assert.NotEmpty(listed)
+        For Each row In listed
+            Dim component = form.getComponentRef(row("ComponentName").ToString)
+            Assert.NotNull(component)
+            Assert.Equal(row("ClassName").ToString, component.GetType.FullName)
+        Next
+        ' The data layer is loaded first and knows where it lives.
+        Assert.Equal("PDL", CType(GetField(form, "_componentRefArrayList"), List(Of ComponentRefAttributes))(0).componentName)
+    End Sub
+
+    <Fact>
+    Public Sub InterfaceFiles_GiveTheMenus_AndAClickRunsItsMethod()
+        Dim form = NewMainForm()
+        LoadComponents(form)
+        PassCheck(form, Global.belmemex.util.AppMode.NetworkDesktop)
+
+        form.ConstructUIMenus()
+
+        Dim captions = form.Menu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
+        Assert.Equal({"File", "Options", "Windows", "Help"}, captions)
+        Dim exit_item = CType(form.Menu.MenuItems(0).MenuItems(0), BelmemexMenuItem)
+        Assert.Equal("uiclose", exit_item.method)
+        Assert.Equal("ui", exit_item.componentName)
+
+        ' A click goes through the menu handler to executeMethod: "uiclose" closes the main window.
+        form.Show()
+        Application.DoEvents()
+        exit_item.PerformClick()
+        Application.DoEvents()
+        Assert.False(form.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub MenusOfAnotherSuiteOrMode_AreNotBuilt()
+        Dim form = NewMainForm()
+        LoadComponents(form)
+        PassCheck(form, Global.belmemex.util.AppMode.Developer)
+
+        form.ConstructUIMenus()
+
+        ' UIComp.xml has no block for this mode: only the program's static menus remain.
+        Dim captions = form.Menu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
+        Assert.Equal({"Windows", "Help"}, captions)
+    End Sub
+
+End Class
