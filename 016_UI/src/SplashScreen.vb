@@ -2,6 +2,20 @@ Public NotInheritable Class SplashScreen
 
     Dim lblActivatedTech(0) As Label
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>
+    ''' The launcher's splash: the version, the licensee, the application mode and the model.
+    ''' </summary>
+    Public Sub New(ByVal versionText As String, ByVal licensedTo As String, ByVal appModeName As String, ByVal modelName As String)
+        Me.New()
+        Version.Text = versionText
+        LabelLicensedTo.Text = licensedTo
+        LabelAppMode.Text = appModeName
+        LabelModel.Text = modelName
+    End Sub
 
     Private Sub SplashScreen1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     End Sub

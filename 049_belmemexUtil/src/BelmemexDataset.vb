@@ -49,6 +49,9 @@ Namespace belmemex.util
                               "tech_class_name", "belmemex_tech_type_id"}
                 table.Columns.Add(name)
             Next
+            ' White until rated, as in DatasetAlertAlarm: the exception lookup hands these on as Strings.
+            table.Columns("display_color").DefaultValue = "255,255,255"
+            table.Columns("baseline_display_color").DefaultValue = "255,255,255"
             Return ds
         End Function
 

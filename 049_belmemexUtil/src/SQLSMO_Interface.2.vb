@@ -67,6 +67,26 @@ Namespace belmemex.util
             Return result
         End Function
 
+        ''' <summary>Runs a script and fills result with the tables its batches return (001, 011: "select * from db_info").</summary>
+        Public Function SMOScriptExecute(ByVal database As String, ByVal script As String, ByVal show_errors As Boolean, ByVal split_batches As Boolean, ByRef result As DataSet) As Boolean
+            Try
+                If result Is Nothing Then result = New DataSet
+                If database <> "" Then _connection.ChangeDatabase(database)
+                Dim batches = If(split_batches, Text.RegularExpressions.Regex.Split(script, "^\s*GO\s*$", Text.RegularExpressions.RegexOptions.Multiline Or Text.RegularExpressions.RegexOptions.IgnoreCase), {script})
+                For Each batch In batches
+                    If batch.Trim = "" Then Continue For
+                    Using command As New SqlCommand(batch, _connection), adapter As New SqlDataAdapter(command)
+                        command.CommandTimeout = If(_token IsNot Nothing AndAlso _token.Timeout > 0, _token.Timeout, 30)
+                        adapter.Fill(result)
+                    End Using
+                Next
+                Return True
+            Catch ex As Exception
+                If show_errors Then InformUser.ProgramError(ex.Message)
+                Return False
+            End Try
+        End Function
+
         ''' <summary>Server facts into the arguments: version, product level, server name, edition, engine edition, collation, instance.</summary>
         Public Sub RDMS_Info(ByRef version As String, ByRef product_level As String, ByRef server_name As String, ByRef edition As String, ByRef engine_edition As String, ByRef collation As String, ByRef instance_name As String)
             Using command As New SqlCommand("select cast(SERVERPROPERTY('ProductVersion') as varchar(128)), cast(SERVERPROPERTY('ProductLevel') as varchar(128)), cast(@@SERVERNAME as varchar(128)), cast(SERVERPROPERTY('Edition') as varchar(128)), cast(SERVERPROPERTY('EngineEdition') as varchar(128)), cast(SERVERPROPERTY('Collation') as varchar(128)), cast(SERVERPROPERTY('InstanceName') as varchar(128))", _connection)

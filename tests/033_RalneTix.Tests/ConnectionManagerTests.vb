@@ -86,3 +86,28 @@ Public Class ConnectionManagerTests
     End Sub
 
 End Class
+
+' Test Connection against the SQL Server stand-in, as a user types its host and port into the form.
+Public Class TestConnectionTests
+    Implements IClassFixture(Of SqlServerStandIn.StandInFixture)
+
+    Private ReadOnly _server As SqlServerStandIn.StandInFixture
+    Private ReadOnly _manager As New ConnectionManager
+
+    Public Sub New(ByVal server As SqlServerStandIn.StandInFixture)
+        _server = server
+    End Sub
+
+    Private Function Token(ByVal database As String, ByVal password As String) As ConnectionToken
+        Return New ConnectionToken("127.0.0.1," & _server.Port, database, "sa", password, True)
+    End Function
+
+    <Fact>
+    Public Sub TestConnectionTellsGoodLoginFromWrongPasswordAndMissingDatabase()
+        Assert.Equal(ServerAccessStatus.ServerLocated, _manager.TestServer(Token("master", SqlServerStandIn.StandInFixture.Password)))
+        Assert.Equal(DatabaseAccessStatus.LoginSuccessful, _manager.TestDatabase(Token("master", SqlServerStandIn.StandInFixture.Password)))
+        Assert.Equal(DatabaseAccessStatus.LoginFailed, _manager.TestDatabase(Token("master", "wrong")))
+        Assert.Equal(DatabaseAccessStatus.InvalidDatabase, _manager.TestDatabase(Token("no_such_db", SqlServerStandIn.StandInFixture.Password)))
+    End Sub
+
+End Class

@@ -1,0 +1,80 @@
+Namespace belmemex.util
+
+    ''' <summary>Asset look-ups through the data layer (the PDL object, late-bound) that several parts share.</summary>
+    Partial Public Class General
+
+        ''' <summary>
+        ''' The dataset stored in the first row's column_name: its XML, as bytes, as base64 text or as plain
+        ''' XML text (General.DataSetToByteArray writes it). An empty DataSet when there is none.
+        ''' </summary>
+        Public Shared Function GetInnerDataSet(ByVal ds As DataSet, ByVal column_name As String) As DataSet
+            Dim inner As New DataSet
+            If Not isValidDataset(ds) OrElse Not ds.Tables(0).Columns.Contains(column_name) Then Return inner
+            Dim value As Object = ds.Tables(0).Rows(0)(column_name)
+            If value Is Nothing OrElse value Is DBNull.Value Then Return inner
+            Dim bytes As Byte() = TryCast(value, Byte())
+            If bytes Is Nothing Then
+                Dim text As String = value.ToString.Trim
+                If text = "" Then Return inner
+                If text.StartsWith("<") Then
+                    inner.ReadXml(New StringReader(text), XmlReadMode.ReadSchema)
+                    Return inner
+                End If
+                bytes = Convert.FromBase64String(text)
+            End If
+            Using ms As New MemoryStream(bytes)
+                inner.ReadXml(ms, XmlReadMode.ReadSchema)
+            End Using
+            Return inner
+        End Function
+
+        ''' <summary>
+        ''' The alert/alarm limits that apply to an asset (rows belmemex_mloc_id, calc_type_id, value in the
+        ''' first table, asset_aa_mlocs): its own limits, or, when it has none and its lc_aa_local_as is 0, those
+        ''' of its template lc_aa_tmp_id. asset_dataset is the asset's getAssetsList result (read when not given).
+        ''' An empty DataSet when neither gives limits.
+        ''' </summary>
+        Public Shared Function GetAASettingsDataSet(ByRef pdl As Object, ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal lc_aa_tmp_id As String, Optional ByVal asset_dataset As DataSet = Nothing) As DataSet
+            Dim settings As DataSet = GetInnerDataSet(pdl.getAssetAA(asset_uuid), "data_value")
+            If settings.Tables.Contains("user_aa_mlocs") Then settings.Tables("user_aa_mlocs").TableName = "asset_aa_mlocs"
+            If settings.Tables.Contains("asset_aa_mlocs") Then Return settings
+
+            If asset_dataset Is Nothing Then asset_dataset = pdl.getAssetsList(asset_org_site, asset_uuid, False)
+            Dim local_as As String = ""
+            If isValidDatatable(asset_dataset, "asset") AndAlso asset_dataset.Tables("asset").Columns.Contains("lc_aa_local_as") Then
+                local_as = asset_dataset.Tables("asset").Rows(0)("lc_aa_local_as").ToString
+            End If
+            If local_as = "0" AndAlso Not String.IsNullOrEmpty(lc_aa_tmp_id) Then
+                Dim tmp_ids As New DataSet
+                tmp_ids.Tables.Add(New DataTable("q_belmemex_aa_user_by_tmp_id"))
+                tmp_ids.Tables(0).Columns.Add("user_g_aa_id", GetType(String))
+                tmp_ids.Tables(0).Rows.Add(lc_aa_tmp_id)
+                settings = GetInnerDataSet(pdl.getUserAAByTmpID(tmp_ids), "data_value")
+                If settings.Tables.Contains("user_aa_mlocs") Then settings.Tables("user_aa_mlocs").TableName = "asset_aa_mlocs"
+            End If
+            Return settings
+        End Function
+
+        ''' <summary>
+        ''' The asset's place in the plant: the names (user_tag_ident) of its parent segments from the top down,
+        ''' joined with "\", then display_name when one is given. "" when the data layer gives no parents.
+        ''' </summary>
+        Public Shared Function GetAssetParentDisplayPath(ByRef pdl As Object, ByVal asset_uuid As String, ByVal asset_org_site As String, ByVal display_name As String) As String
+            Dim names As New List(Of String)
+            Try
+                Dim parents As DataSet = pdl.getBelmeMexAssetParentsList(asset_org_site, asset_uuid)
+                If isValidDataset(parents) Then
+                    For Each row As DataRow In parents.Tables(0).Rows
+                        names.Add(row("user_tag_ident").ToString)
+                    Next
+                End If
+            Catch ex As Exception
+                Debug.DisplayError(ex, "GetAssetParentDisplayPath")
+            End Try
+            If Not String.IsNullOrEmpty(display_name) Then names.Add(display_name)
+            Return String.Join("\", names)
+        End Function
+
+    End Class
+
+End Namespace
