@@ -5,7 +5,14 @@
 -- *_id/*_code int, data_value by table (num float, chr nvarchar, blobs image).
 
 CREATE TABLE [dbo].[aa_asset] (
-    [asset_UUID] uniqueidentifier NULL
+    [asset_UUID] uniqueidentifier NULL,
+    [asset_org_site] varchar(32) NULL,
+    [data_value] image NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL
 ) ON [PRIMARY]
 GO
 
@@ -20,14 +27,24 @@ CREATE TABLE [dbo].[aa_belmemex_global_mloc] (
     [severity_rank_id] int NULL,
     [calc_type_id] int NULL,
     [belmemex_as_sect_id] int NULL,
-    [belmemex_g_aa_id] int NULL
+    [belmemex_g_aa_id] int NULL,
+    [value] nvarchar(255) NULL,
+    [lc_color_code] varchar(32) NULL,
+    [additional_belmemex_mloc_id] nvarchar(255) NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[aa_user_global] (
     [user_g_aa_id] int NULL,
     [belmemex_as_type_id] int NULL,
-    [by_agent_uuid] uniqueidentifier NULL
+    [by_agent_uuid] uniqueidentifier NULL,
+    [tmp_name] nvarchar(255) NULL,
+    [data_value] image NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -530,7 +547,8 @@ CREATE TABLE [dbo].[belmemex_test_loc_items] (
     [Test_Loc_Type_ID] int NULL,
     [ordering_seq] int NULL,
     [name] nvarchar(255) NULL,
-    [wv_point] nvarchar(255) NULL
+    [wv_point] nvarchar(255) NULL,
+    [display] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -539,14 +557,26 @@ CREATE TABLE [dbo].[belmemex_test_location] (
     [belmemex_as_type_id] int NULL,
     [belmemex_tech_class_id] int NULL,
     [belmemex_as_sect_id] int NULL,
-    [has_drive] nvarchar(255) NULL,
-    [excite_type] nvarchar(255) NULL
+    [has_drive] int NULL,
+    [excite_type] int NULL
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[belmemex_watch_list] (
     [belmemex_agent_uuid] uniqueidentifier NULL,
-    [name] nvarchar(255) NULL
+    [name] nvarchar(255) NULL,
+    [watch_list_id] int NOT NULL,
+    [site_code] varchar(32) NULL,
+    [description] nvarchar(max) NULL,
+    [is_shared] bit NULL,
+    [data_value] varbinary(max) NULL,
+    [gmt_created] datetime NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
+    CONSTRAINT [PK_belmemex_watch_list] PRIMARY KEY CLUSTERED ([watch_list_id])
 ) ON [PRIMARY]
 GO
 
@@ -763,7 +793,8 @@ CREATE TABLE [dbo].[eng_unit_type] (
     [eu_db_site] varchar(32) NULL,
     [eu_type_code] int NULL,
     [eu_db_id] int NULL,
-    [ru_type_code] int NULL
+    [ru_type_code] int NULL,
+    [name] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -917,6 +948,8 @@ CREATE TABLE [dbo].[mevent_num_data] (
     [eu_db_id] int NULL,
     [eu_type_code] int NULL,
     [meas_loc_id] int NULL,
+    [lc_belmemex_tech_type_id] int NULL,
+    [lc_belmemex_class_type_id] int NULL,
     CONSTRAINT [PK_mevent_num_data] PRIMARY KEY CLUSTERED ([meas_loc_site], [meas_loc_UUID], [gmt_event])
 ) ON [PRIMARY]
 GO
@@ -998,6 +1031,16 @@ GO
 CREATE TABLE [dbo].[msg_blob_data] (
     [msg_UUID] uniqueidentifier NOT NULL,
     [data_value] image NULL,
+    [msg_blob_data_id] int NULL,
+    [name] nvarchar(255) NULL,
+    [extension] nvarchar(50) NULL,
+    [image_data] image NULL,
+    [gmt_created] datetime NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL,
     CONSTRAINT [PK_msg_blob_data] PRIMARY KEY CLUSTERED ([msg_UUID])
 ) ON [PRIMARY]
 GO
@@ -1254,7 +1297,9 @@ CREATE TABLE [dbo].[ref_belmemex_event_type] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_faultzone] (
-    [faultzone_id] int NULL
+    [faultzone_id] int NULL,
+    [faultzone_name] nvarchar(255) NULL,
+    [zone_ordering_seq] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1357,12 +1402,15 @@ CREATE TABLE [dbo].[ref_belmemex_msg_nc_type] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_msg_type] (
-    [msg_type_id] int NULL
+    [msg_type_id] int NULL,
+    [msg_type_name] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_msg_values] (
-    [belmemex_msg_nc_type_id] int NULL
+    [belmemex_msg_nc_type_id] int NULL,
+    [data_value] nvarchar(255) NULL,
+    [ordering_seq] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1379,7 +1427,8 @@ CREATE TABLE [dbo].[ref_belmemex_pre_test_msgs] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_probes] (
-    [probe_id] int NULL
+    [probe_id] int NULL,
+    [name] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1467,7 +1516,9 @@ CREATE TABLE [dbo].[ref_belmemex_sg_install_asset_type] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_sub_faultzone] (
-    [sub_faultzone_id] int NULL
+    [sub_faultzone_id] int NULL,
+    [sub_zone_name] nvarchar(255) NULL,
+    [sub_zone_ordering_seq] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1533,7 +1584,9 @@ GO
 CREATE TABLE [dbo].[ref_belmemex_ts_list_values] (
     [ts_list_id] int NULL,
     [ts_list_value] nvarchar(255) NULL,
-    [ordering_seq] int NULL
+    [ordering_seq] int NULL,
+    [ts_list_item_id] int NULL,
+    [ts_caption] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1557,12 +1610,16 @@ CREATE TABLE [dbo].[ref_belmemex_ts_setup] (
     [eu_type_code] int NULL,
     [ts_list_id] int NULL,
     [ordering_seq] int NULL,
-    [belmemex_as_type_id] int NULL
+    [belmemex_as_type_id] int NULL,
+    [decimal_point] int NULL,
+    [min_value] float NULL,
+    [max_value] float NULL
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[ref_faultzone_mloc_label] (
-    [belmemex_mloc_type_id] int NULL
+    [belmemex_mloc_type_id] int NULL,
+    [display_label] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1571,7 +1628,11 @@ CREATE TABLE [dbo].[ref_faultzone_template] (
     [sub_faultzone_id] int NULL,
     [belmemex_mloc_type_id] int NULL,
     [test_type_id] int NULL,
-    [belmemex_as_type_id] int NULL
+    [belmemex_as_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_mloc_base_type_id] int NULL,
+    [additional_belmemex_mloc_type_id] nvarchar(255) NULL,
+    [test_ordering_seq] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2108,4 +2169,23 @@ BEGIN
     IF LEN(ISNULL(@Speed, '')) > 0 INSERT INTO #Speed EXEC (@Speed)
     EXEC (@select_string)
 END
+GO
+
+-- Reference rows the test setup reads (032 getTestSetupDatasetByAsset, the section and technology summary lists):
+-- the induction motor (belmemex_as_type_id 1) with its stator, the MCE and EMax tests offered on it, the
+-- test voltage of the polarization index test and the test location of each tech class.
+INSERT INTO [dbo].[ref_belmemex_tech_class] ([belmemex_tech_class_id], [name]) VALUES (1, 'MCE'), (2, 'EMAX')
+INSERT INTO [dbo].[ref_belmemex_tech_type] ([belmemex_tech_class_id], [belmemex_tech_type_id]) VALUES (1, 1), (2, 2)
+INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_as_sect_name]) VALUES (1, 'Stator')
+INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
+INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
+INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name]) VALUES (1, 1, 1, 'Stator')
+INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (1, 'AC Standard'), (6, 'Polarization Index'), (7, 'RIC'), (8, 'Step Voltage'), (10, 'Demodulation'), (13, 'Power'), (17, 'EMAX Auto')
+INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 1, 1, 1, 1, 1), (1, 6, 1, 2, 1, 1), (1, 7, 1, 3, 1, 1), (1, 8, 1, 4, 1, 1), (2, 10, 1, 1, 1, 1), (2, 13, 1, 2, 1, 1), (2, 17, 1, 3, 1, 1)
+INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code]) VALUES ('BELMEMEX', 1, 1, 1)
+INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (15, 'Voltage', 'Voltage', 'V', 1)
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 6, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)
+INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (15, '500', 1, 1, '500'), (15, '1000', 2, 2, '1000')
+INSERT INTO [dbo].[belmemex_test_location] ([test_loc_id], [belmemex_as_type_id], [belmemex_tech_class_id], [belmemex_as_sect_id], [has_drive], [excite_type]) VALUES (1, 1, 1, 1, 0, 0), (2, 1, 2, 1, 0, 0)
+INSERT INTO [dbo].[belmemex_test_loc_items] ([Test_Loc_ID], [Test_Loc_Item_ID], [Test_Loc_Type_ID], [ordering_seq], [name], [display]) VALUES (1, 1, 0, -1, 'Motor Control Center', 1), (2, 2, 0, -1, 'Motor Control Center', 1)
 GO

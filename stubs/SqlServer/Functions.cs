@@ -287,7 +287,12 @@ namespace SqlServerStandIn
                         if (v is string si) return long.Parse(si.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture);
                         return Lng(v);
                     case "bit":
-                        if (v is string sbit) return sbit.Trim() == "1" || sbit.Trim().Equals("true", StringComparison.OrdinalIgnoreCase) ? 1L : 0L;
+                        if (v is string sbit)
+                        {
+                            if (sbit.Trim().Equals("true", StringComparison.OrdinalIgnoreCase)) return 1L;
+                            if (sbit.Trim().Equals("false", StringComparison.OrdinalIgnoreCase)) return 0L;
+                            return double.Parse(sbit.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture) != 0 ? 1L : 0L;
+                        }
                         return Dbl(v) != 0 ? 1L : 0L;
                     case "float": case "real":
                         return v is string sf ? double.Parse(sf.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture) : Dbl(v);

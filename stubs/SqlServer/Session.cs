@@ -1378,6 +1378,23 @@ namespace SqlServerStandIn
             return r;
         }
 
+        (string db, long version, Dictionary<string, HashSet<string>> cols) _bitColumns;
+
+        /// <summary>The bit columns of each table of the current database (read again after a schema change).</summary>
+        public Dictionary<string, HashSet<string>> BitColumns()
+        {
+            long version = Convert.ToInt64(Query("PRAGMA schema_version").rows[0][0]);
+            if (_bitColumns.cols != null && _bitColumns.db == CurrentDatabase && _bitColumns.version == version) return _bitColumns.cols;
+            var r = new Dictionary<string, HashSet<string>>(StringComparer.OrdinalIgnoreCase);
+            foreach (var row in Query("SELECT m.name, p.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table' AND lower(p.type) = 'bit'").rows)
+            {
+                if (!r.TryGetValue((string)row[0], out var set)) r[(string)row[0]] = set = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                set.Add((string)row[1]);
+            }
+            _bitColumns = (CurrentDatabase, version, r);
+            return r;
+        }
+
         public static string Lit(string s) => "'" + (s ?? "").Replace("'", "''") + "'";
 
         public string IdentityColumn(string table)

@@ -47,6 +47,9 @@ namespace SqlServerStandIn
         {
             var t = input.Select(x => x.Clone()).ToList();
             t = Names(t);
+            t = NestedJoins(t);
+            t = DateLiterals(t);
+            t = Bits(t);
             t = Functions(t);
             t = Top(t);
             t = Adds(t);
@@ -151,6 +154,117 @@ namespace SqlServerStandIn
                 list.Add(p);
             }
             return list;
+        }
+
+        // ---------- col = '06/01/2024 08:00:00': SQL Server turns a date text compared with a datetime column into a
+        // datetime. Datetimes are kept here as text (yyyy-MM-dd HH:mm:ss with or without .fff), so a column compared with
+        // a literal that reads as a date and time (or a bare yyyy-MM-dd) is compared through strftime, with the literal
+        // written in the same form: strftime('%Y-%m-%d %H:%M:%f', col) = '2024-06-01 08:00:00.000'.
+        static readonly string[] ComparedDateFormats = { "MM/dd/yyyy HH:mm:ss", "M/d/yyyy h:mm:ss tt", "M/d/yyyy H:mm:ss",
+            "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm:ss.fff", "yyyy-MM-ddTHH:mm:ss", "yyyy-MM-ddTHH:mm:ss.fff", "yyyy-MM-dd" };
+        static List<Token> DateLiterals(List<Token> t)
+        {
+            for (int i = 2; i < t.Count; i++)
+            {
+                if (t[i].Kind != Tk.String || t[i - 1].Kind != Tk.Op || !"= <> != < > <= >=".Split(' ').Contains(t[i - 1].Text)) continue;
+                if (!DateTime.TryParseExact(t[i].Text.Trim(), ComparedDateFormats, CultureInfo.InvariantCulture, DateTimeStyles.None, out var d)) continue;
+                // the column before the operator: name or qualified name
+                int start = i - 2;
+                if (t[start].Kind != Tk.Ident || Keywords.Contains(t[start].Text) && !t[start].Quoted) continue;
+                while (start >= 2 && t[start - 1].Kind == Tk.Dot && t[start - 2].Kind == Tk.Ident) start -= 2;
+                t[i].Text = d.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture);
+                t.Insert(i - 1, new Token(Tk.RParen, ")"));
+                t.InsertRange(start, new[] { new Token(Tk.Ident, "strftime") { Raw = true }, new Token(Tk.LParen, "("), Token.Str("%Y-%m-%d %H:%M:%f"), new Token(Tk.Comma, ",") });
+                i += 5;
+            }
+            return t;
+        }
+
+        // ---------- A JOIN B JOIN C ON c1 ON c2: T-SQL pairs each ON with the nearest open JOIN, so a JOIN whose
+        // operand holds joins of its own is a nested join; SQLite takes it only in parentheses: A JOIN (B JOIN C ON c1) ON c2.
+        static List<Token> NestedJoins(List<Token> t)
+        {
+            var open = new List<Stack<(int start, bool nested)>> { new Stack<(int, bool)>() };
+            var inserts = new List<(int at, Token tok)>();
+            for (int i = 0; i < t.Count; i++)
+            {
+                var x = t[i];
+                var joins = open[open.Count - 1];
+                if (x.Kind == Tk.LParen) { open.Add(new Stack<(int, bool)>()); continue; }
+                if (x.Kind == Tk.RParen) { if (open.Count > 1) open.RemoveAt(open.Count - 1); continue; }
+                if (x.Is("JOIN") || x.Is("APPLY"))
+                {
+                    if (joins.Count > 0) { var top = joins.Pop(); joins.Push((top.start, true)); }
+                    if (!(i > 0 && t[i - 1].Is("CROSS")) && !x.Is("APPLY")) joins.Push((i + 1, false));
+                    continue;
+                }
+                if (x.Is("ON") && joins.Count > 0)
+                {
+                    var j = joins.Pop();
+                    if (j.nested) { inserts.Add((j.start, new Token(Tk.LParen, "("))); inserts.Add((i, new Token(Tk.RParen, ")"))); }
+                }
+            }
+            if (inserts.Count == 0) return t;
+            foreach (var (at, tok) in inserts.OrderByDescending(p => p.at)) t.Insert(at, tok);
+            return t;
+        }
+
+        // ---------- a string or parameter set into or compared with a bit column ('True', 'False', '1'): SQL Server
+        // converts it to bit; SQLite would keep or compare the text.
+        List<Token> Bits(List<Token> t)
+        {
+            if (!t.Any(x => x.Kind == Tk.String || x.Kind == Tk.Var)) return t;
+            var tables = _s.BitColumns();
+            var bits = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+            foreach (var x in t) if (x.Kind == Tk.Ident && tables.TryGetValue(x.Text, out var c)) bits.UnionWith(c);
+            if (bits.Count == 0) return t;
+            bool IsBit(int k) => k >= 0 && k < t.Count && t[k].Kind == Tk.Ident && bits.Contains(t[k].Text) && !(k + 1 < t.Count && t[k + 1].Kind == Tk.Dot);
+            bool Arith(int k) => k >= 0 && k < t.Count && (t[k].Kind == Tk.Dot || t[k].Kind == Tk.Op && "+-*/%&|^".Contains(t[k].Text));
+            bool IsValue(int k) => k >= 0 && k < t.Count && (t[k].Kind == Tk.String || t[k].Kind == Tk.Var && !t[k].Text.StartsWith("@@")) && !Arith(k - 1) && !Arith(k + 1);
+            var wrap = new HashSet<int>();
+            for (int i = 1; i + 1 < t.Count; i++)
+            {
+                if (t[i].Kind != Tk.Op || !(t[i].Text == "=" || t[i].Text == "<>" || t[i].Text == "!=")) continue;
+                if (IsBit(i - 1) && IsValue(i + 1)) wrap.Add(i + 1);
+                else if (IsBit(i + 1) && IsValue(i - 1)) wrap.Add(i - 1);
+            }
+            // INSERT INTO t (c1, ...) VALUES (v1, ...), (...)
+            int open = t.Count > 0 && t[0].Is("INSERT") ? t.FindIndex(x => x.Kind == Tk.LParen) : -1;
+            if (open > 0 && tables.TryGetValue(t[open - 1].Text, out var tableBits))
+            {
+                int close = Match(t, open);
+                var cols = Items(t, open + 1, close).Select(a => t[a.end - 1].Text).ToList();
+                for (int k = close + 1; k < t.Count && t[close + 1].Is("VALUES"); k++)
+                {
+                    if (t[k].Kind != Tk.LParen) continue;
+                    int end = Match(t, k);
+                    var vals = Items(t, k + 1, end);
+                    for (int v = 0; v < vals.Count && v < cols.Count; v++)
+                        if (tableBits.Contains(cols[v]) && vals[v].end - vals[v].start == 1 && (t[vals[v].start].Kind == Tk.String || t[vals[v].start].Kind == Tk.Var)) wrap.Add(vals[v].start);
+                    k = end;
+                }
+            }
+            foreach (int k in wrap.OrderByDescending(k => k))
+            {
+                t.Insert(k + 1, new Token(Tk.RParen, ")"));
+                t.InsertRange(k, new[] { Token.Id("__convert"), new Token(Tk.LParen, "("), Token.Str("bit"), new Token(Tk.Comma, ",") });
+            }
+            return t;
+        }
+
+        // the comma-separated items between two positions, each as [start, end)
+        static List<(int start, int end)> Items(List<Token> t, int from, int to)
+        {
+            var r = new List<(int, int)>();
+            int s = from, depth = 0;
+            for (int i = from; i < to; i++)
+            {
+                if (t[i].Kind == Tk.LParen) depth++;
+                else if (t[i].Kind == Tk.RParen) depth--;
+                else if (t[i].Kind == Tk.Comma && depth == 0) { r.Add((s, i)); s = i + 1; }
+            }
+            if (to > s) r.Add((s, to));
+            return r;
         }
 
         // ---------- functions

@@ -127,6 +127,50 @@ namespace SqlServer.Tests
         }
 
         [Fact]
+        public void A_nested_join_binds_its_late_ON_to_the_outer_RIGHT_OUTER_JOIN()
+        {
+            // the shape of 032 clsDBAssetQrys.query_as: RIGHT OUTER JOIN x INNER JOIN y ON .. RIGHT OUTER JOIN z ON .. ON ..
+            using (var c = NewDatabase("join_db"))
+            {
+                Exec(c, "IF OBJECT_ID('model') IS NULL CREATE TABLE model (model_id int, name varchar(20)); DELETE FROM model\n" +
+                        "IF OBJECT_ID('asset_model') IS NULL CREATE TABLE asset_model (asset_UUID varchar(10), model_id int); DELETE FROM asset_model\n" +
+                        "IF OBJECT_ID('health_level_type') IS NULL CREATE TABLE health_level_type (health_lev_type_code int); DELETE FROM health_level_type\n" +
+                        "IF OBJECT_ID('asset') IS NULL CREATE TABLE asset (UUID varchar(10), lc_health_level_id int); DELETE FROM asset\n" +
+                        "IF OBJECT_ID('asset_on_segment') IS NULL CREATE TABLE asset_on_segment (asset_UUID varchar(10), segment_UUID varchar(10)); DELETE FROM asset_on_segment\n" +
+                        "INSERT INTO model VALUES (1, 'M1'); INSERT INTO model VALUES (2, 'unused'); INSERT INTO asset_model VALUES ('A1', 1)\n" +
+                        "INSERT INTO health_level_type VALUES (0); INSERT INTO asset VALUES ('A1', 0); INSERT INTO asset VALUES ('A2', 0)\n" +
+                        "INSERT INTO asset_on_segment VALUES ('A1', 'S1'); INSERT INTO asset_on_segment VALUES ('A2', 'S2'); INSERT INTO asset_on_segment VALUES ('gone', 'S3')");
+                var rows = new List<string>();
+                using (var r = new SqlCommand("SELECT asset_on_segment.segment_UUID, asset.UUID, model.name " +
+                    "FROM model INNER JOIN asset_model ON model.model_id = asset_model.model_id RIGHT OUTER JOIN health_level_type " +
+                    " INNER JOIN asset ON health_level_type.health_lev_type_code=asset.lc_health_level_id " +
+                    " RIGHT OUTER JOIN asset_on_segment ON asset.UUID = asset_on_segment.asset_UUID " +
+                    " ON asset_model.asset_UUID = asset.UUID ORDER BY asset_on_segment.segment_UUID", c).ExecuteReader())
+                    while (r.Read()) rows.Add(string.Join("/", Enumerable.Range(0, 3).Select(i => r.IsDBNull(i) ? "-" : r.GetString(i))));
+                Assert.Equal(new[] { "S1/A1/M1", "S2/A2/-", "S3/-/-" }, rows);
+            }
+        }
+
+        [Fact]
+        public void Strings_set_into_or_compared_with_a_bit_column_convert_to_bit()
+        {
+            // 032 clsDBGlobals sends the XML's "True"/"False" as nvarchar parameters; clsDBTestQrys reads "baseline = 1"
+            using (var c = NewDatabase("bit_db"))
+            {
+                Exec(c, "IF OBJECT_ID('belmemex_test_event') IS NULL CREATE TABLE belmemex_test_event (test_event_id int, baseline bit NULL); DELETE FROM belmemex_test_event");
+                var ins = new SqlCommand("INSERT INTO [belmemex_test_event] ([test_event_id], [baseline]) VALUES (@p0, @p1)", c);
+                ins.Parameters.AddWithValue("@p0", "1"); ins.Parameters.AddWithValue("@p1", "True"); ins.ExecuteNonQuery();
+                ins.Parameters["@p0"].Value = "2"; ins.Parameters["@p1"].Value = "False"; ins.ExecuteNonQuery();
+                Assert.Equal(1, new SqlCommand("SELECT test_event_id FROM belmemex_test_event WHERE baseline = 1", c).ExecuteScalar());
+                Assert.Equal(2, new SqlCommand("SELECT test_event_id FROM belmemex_test_event WHERE baseline = 'false'", c).ExecuteScalar());
+                var upd = new SqlCommand("UPDATE [belmemex_test_event] SET [baseline] = @p0 WHERE [baseline] = @p1", c);
+                upd.Parameters.AddWithValue("@p0", "True"); upd.Parameters.AddWithValue("@p1", "False");
+                Assert.Equal(1, upd.ExecuteNonQuery());
+                Assert.Equal(2, new SqlCommand("SELECT COUNT(*) FROM belmemex_test_event WHERE baseline = 'True'", c).ExecuteScalar());
+            }
+        }
+
+        [Fact]
         public void A_stored_procedure_returns_its_rows_output_parameter_and_status()
         {
             using (var c = NewDatabase("proc_db"))

@@ -17,13 +17,13 @@ Namespace belmemex.util
                 Dim text As String = value.ToString.Trim
                 If text = "" Then Return inner
                 If text.StartsWith("<") Then
-                    inner.ReadXml(New StringReader(text), XmlReadMode.ReadSchema)
+                    inner.ReadXml(New StringReader(text), XmlReadMode.Auto)
                     Return inner
                 End If
                 bytes = Convert.FromBase64String(text)
             End If
             Using ms As New MemoryStream(bytes)
-                inner.ReadXml(ms, XmlReadMode.ReadSchema)
+                inner.ReadXml(ms, XmlReadMode.Auto)
             End Using
             Return inner
         End Function
@@ -56,17 +56,16 @@ Namespace belmemex.util
         End Function
 
         ''' <summary>
-        ''' The asset's place in the plant: the names (user_tag_ident) of its parent segments from the top down,
-        ''' joined with "\", then display_name when one is given. "" when the data layer gives no parents.
+        ''' The asset's place in the plant: the names of its segments from the top down as the data layer joins
+        ''' them ("\"-separated segment_name_path of its first segment row), then display_name when one is given.
+        ''' "" when the data layer gives no segment.
         ''' </summary>
         Public Shared Function GetAssetParentDisplayPath(ByRef pdl As Object, ByVal asset_uuid As String, ByVal asset_org_site As String, ByVal display_name As String) As String
             Dim names As New List(Of String)
             Try
                 Dim parents As DataSet = pdl.getBelmeMexAssetParentsList(asset_org_site, asset_uuid)
                 If isValidDataset(parents) Then
-                    For Each row As DataRow In parents.Tables(0).Rows
-                        names.Add(row("user_tag_ident").ToString)
-                    Next
+                    names.Add(parents.Tables(0).Rows(0)("segment_name_path").ToString)
                 End If
             Catch ex As Exception
                 Debug.DisplayError(ex, "GetAssetParentDisplayPath")

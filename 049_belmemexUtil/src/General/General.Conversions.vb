@@ -85,11 +85,11 @@ Namespace belmemex.util
             End SyncLock
         End Function
 
-        ''' <summary>"r,g,b" as a colour's integer (ARGB, opaque); 0 when unreadable.</summary>
+        ''' <summary>"r,g,b" as a Win32 colour integer (red in the low byte, as ColorTranslator.FromWin32 reads it); 0 when unreadable.</summary>
         Public Shared Function convertRGBStringToInteger(ByVal rgb As String) As Integer
             Try
                 Dim parts = rgb.Split(","c)
-                Return Drawing.Color.FromArgb(CInt(parts(0)), CInt(parts(1)), CInt(parts(2))).ToArgb
+                Return Drawing.ColorTranslator.ToWin32(Drawing.Color.FromArgb(CInt(parts(0)), CInt(parts(1)), CInt(parts(2))))
             Catch ex As Exception
                 Return 0
             End Try
