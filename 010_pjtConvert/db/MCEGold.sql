@@ -215,7 +215,14 @@ CREATE TABLE [dbo].[as_schedule_audit] (
     [as_sched_audit_type_code] int NULL,
     [asset_UUID] uniqueidentifier NULL,
     [asset_id] int NULL,
-    [msg_UUID] uniqueidentifier NULL
+    [msg_UUID] uniqueidentifier NULL,
+    [by_agent_uuid] uniqueidentifier NULL,
+    [by_agent_site] varchar(32) NULL,
+    [ordering_seq] int NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -852,7 +859,9 @@ GO
 CREATE TABLE [dbo].[manufacturer] (
     [lc_manu_id] int NULL,
     [rstat_type_code] int NULL,
-    [manuid] nvarchar(255) NULL
+    [manuid] nvarchar(255) NULL,
+    [manuf_trade_name] nvarchar(255) NULL,
+    [company_name] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1093,7 +1102,8 @@ CREATE TABLE [dbo].[post_scaling_type] (
 GO
 
 CREATE TABLE [dbo].[ref_asset_type_options] (
-    [belmemex_as_type_id] int NULL
+    [belmemex_as_type_id] int NULL,
+    [drive] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1203,6 +1213,12 @@ CREATE TABLE [dbo].[ref_belmemex_asset_np_num_props] (
     [eu_db_id] int NULL,
     [eu_type_code] int NULL,
     [group_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_asset_group] (
+    [group_id] int NULL,
+    [belmemex_as_type_id] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1417,7 +1433,8 @@ GO
 CREATE TABLE [dbo].[ref_belmemex_np_values] (
     [np_value] nvarchar(255) NULL,
     [np_value_id] int NULL,
-    [np_list_id] int NULL
+    [np_list_id] int NULL,
+    [ordering_seq] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -361,7 +361,7 @@ Public Class DCCurrentSpectrumForm
         End Set
     End Property
 
-    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements IFormStackable.ResizeGraphOnlyAllowed
+    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
         Get
             Return True
         End Get
@@ -410,11 +410,11 @@ Public Class DCCurrentSpectrumForm
         End Try
     End Sub
 
-    Public Sub showForm() Implements IFormStackable.showForm
+    Public Sub showForm()
         MyBase.Show()
     End Sub
 
-    Public Function FormInitialize() As Boolean Implements Simplified.IFormStackable.FormInitialize
+    Public Function FormInitialize() As Boolean
         Try
             Dim cSeries As ChartDataSeriesCollection
             Dim cSeries_legend As ChartDataSeriesCollection

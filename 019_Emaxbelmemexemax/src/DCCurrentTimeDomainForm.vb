@@ -43,7 +43,7 @@ Public Class DCCurrentTimeDomainForm
             Report = value
         End Set
     End Property
-    Public Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData Implements Simplified.IFormStackable.ActiveTestData
+    Public Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData
         Get
             Return atd
         End Get
@@ -52,7 +52,7 @@ Public Class DCCurrentTimeDomainForm
         End Set
     End Property
 
-    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements Simplified.IFormStackable.ResizeGraphOnlyAllowed
+    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
         Get
             Return True
         End Get
@@ -83,7 +83,7 @@ Public Class DCCurrentTimeDomainForm
         UI.openFormData.selectedForm = Me.GetHashCode()
         UI.activeFormSelectionGroup = Emax.name
     End Sub
-    Public Sub CorrectDisplayUpdated() Implements Simplified.IFormStackable.CorrectDisplayUpdated
+    Public Sub CorrectDisplayUpdated()
         DisplayUpdater.UpdateRotEval(atd, isFormInitialize, 2)
         ' A display correction marks the test data as unsaved.
         FormControlSharedMethods.setDataSaved(atd, False)
@@ -128,7 +128,7 @@ Public Class DCCurrentTimeDomainForm
     Public Sub showForm() Implements Simplified.IFormStackable.show
         MyBase.Show()
     End Sub
-    Public Function FormInitialize() As Boolean Implements Simplified.IFormStackable.FormInitialize
+    Public Function FormInitialize() As Boolean
         Try
 
             'INITIALIZE SPREADSHEET
@@ -194,7 +194,7 @@ Public Class DCCurrentTimeDomainForm
         End Try
 
     End Function
-    Public Sub DisplayChanged() Implements Simplified.IFormStackable.DisplayChanged
+    Public Sub DisplayChanged()
         Try
             GetResultsArrayData()
             InitGridSpectrum()
@@ -355,7 +355,7 @@ Public Class DCCurrentTimeDomainForm
     End Function
 
 
-    Public Sub CloseFormStackable() Implements Simplified.IFormStackable.Close
+    Public Sub CloseFormStackable() Implements Simplified.IFormStackable.CloseFormStackable
         Close()
     End Sub
 

@@ -865,7 +865,7 @@ Public Class DCPowerTimeDomainForm
     End Sub
 
 #Region "  interface implementation for IFormStackable "
-    Public Sub AddContextMenus() Implements ZenroLin.Simplified.IFormStackable.AddContextMenus
+    Public Sub AddContextMenus()
         Try
             ctxtMenuShowGraphOnly.Text = MultiLang.Translate("Show Graph Only")
             ctxtMenuShowGraphOnly.Checked = False

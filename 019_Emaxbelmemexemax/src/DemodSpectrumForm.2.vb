@@ -48,7 +48,7 @@ Partial Public Class DemodSpectrumForm
 
 #Region "Methods"
 
-    Public Function FormInitialize() As Boolean Implements ZenroLin.Simplified.IFormStackable.FormInitialize
+    Public Function FormInitialize() As Boolean
         Try
             Dim loop9 As Integer
             Dim loop1 As Integer

@@ -236,8 +236,7 @@ Partial Public Class DemodSpectrumForm
         End Set
     End Property
 
-    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean _
-        Implements IFormStackable.ResizeGraphOnlyAllowed
+    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
         Get
             ' Stacked layouts may resize only the graph of this form.
             Return True

@@ -57,7 +57,7 @@ Partial Public Class EccentricitySpectrumForm
   ''' <summary>
   ''' Always True for this form.
   ''' </summary>
-  Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements IFormStackable.ResizeGraphOnlyAllowed
+  Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
       Get
           Return True
       End Get

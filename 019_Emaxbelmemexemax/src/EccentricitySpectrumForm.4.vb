@@ -31,7 +31,7 @@ Partial Public Class EccentricitySpectrumForm
 	Public Overrides Sub windowItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 		ClsFormControlUtil.SendFormToFront(atd, sender.text)
 	End Sub
-	Public Sub formControlMenuButton_Click(sender As Object, e As EventArgs) Implements IFormStackable.formControlMenuButton_Click
+	Public Sub formControlMenuButton_Click(sender As Object, e As EventArgs)
 		Util.FormControlGuiGeneration.formControlMenuButton_Click(sender, e, atd)
 	End Sub
 	Private Sub Form_Closed(sender As Object, e As EventArgs) Handles Me.Closed
@@ -41,7 +41,7 @@ Partial Public Class EccentricitySpectrumForm
 		End If
 	End Sub
 
-	Public Sub showForm() Implements ZenroLin.Simplified.IFormStackable.showForm
+	Public Sub showForm()
 		Me.Show()
 	End Sub
 

@@ -84,7 +84,7 @@ Public Class EccentricityTimeDomainForm
             Report = value
         End Set
     End Property
-    Public Property ActiveTestData() As ActiveTestData Implements ZenroLin.Simplified.IFormStackable.ActiveTestData
+    Public Property ActiveTestData() As ActiveTestData
         Get
             Return (atd)
         End Get
@@ -920,7 +920,7 @@ Public Class EccentricityTimeDomainForm
 #End Region
 
 
-    Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.Close
+    Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.CloseFormStackable
         Me.Close()
     End Sub
     Public Overloads Sub Show() Implements ZenroLin.Simplified.IFormStackable.Show

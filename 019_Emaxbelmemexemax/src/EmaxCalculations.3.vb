@@ -719,11 +719,11 @@ Partial Public Class EmaxCalculations
                 ' "6" selects Locked_Rotor. Every other value, including "1", selects Running.
                 Select Case temprow_in_rush_capture_type.Item("data_value")
                     Case "6"
-                        CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Locked_Rotor
+                        CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Locked_Rotor
                     Case "1"
-                        CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Running
+                        CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Running
                     Case Else
-                        CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Running
+                        CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Running
                 End Select
 
 
@@ -735,10 +735,10 @@ Partial Public Class EmaxCalculations
                 ' An empty capture length falls back to 15. A non-numeric value, or one outside
                 ' the Int16 range, throws.
                 If Not String.IsNullOrEmpty(row_capture_length.Item("data_value").ToString()) Then
-                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).CaptureLength = _
+                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).CaptureLength = _
                           Convert.ToInt16(row_capture_length.Item("data_value").ToString())
                 Else
-                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).CaptureLength = 15
+                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).CaptureLength = 15
 
                 End If
 
@@ -768,7 +768,7 @@ Partial Public Class EmaxCalculations
 
                     calcNumSamples = calcNumSamples + preTriggerCount
 
-                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).SampNum = calcNumSamples
+                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).SampNum = calcNumSamples
 
                 Else
                     'SampFreq=> 30 SampFreq/2 = first 15 seconds
@@ -777,8 +777,8 @@ Partial Public Class EmaxCalculations
                     Dim calcNumSamples As Integer
                     ' Without a pre-trigger, SampNum = capture length * sampling factor. For
                     ' example, 15 * 30 = 450.
-                    calcNumSamples = CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).CaptureLength * actual_sampling_factor
-                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).SampNum = calcNumSamples
+                    calcNumSamples = CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).CaptureLength * actual_sampling_factor
+                    CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).SampNum = calcNumSamples
 
                 End If
 
@@ -854,16 +854,16 @@ Partial Public Class EmaxCalculations
 
                                 'For current test type, raw data size = (sample size * 2) - (sample size / 2)
                                 CType(active_test_data.com, ZenroLin.belmemex.emax.ActiveTestData.clsCommon).defRawData = arrDataDouble
-                                CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).RawData = arrDataDouble
+                                CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).RawData = arrDataDouble
                             Else
-                                CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).RawData = arrData
+                                CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).RawData = arrData
                             End If
 
                         Else
                             diagnostic_mode = False
                             ' Device data is always formatted as an inrush type here, using the
                             ' real m_test_type_id.
-                            RawDataFormatter.FomatPowerRawData(dsRawData, CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).RawData, m_test_type_id)
+                            RawDataFormatter.FomatPowerRawData(dsRawData, CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).RawData, m_test_type_id)
 
                         End If
                     End If
@@ -914,7 +914,7 @@ Partial Public Class EmaxCalculations
 
                 Dim actual_sampling_factor As Integer = Convert.ToInt32(objMessageSource1.Item("captureData").Item("samp_freq_factor"))
 
-                CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRush).SampFreqFactor = actual_sampling_factor
+                CType(active_test_data.inrush, ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp).SampFreqFactor = actual_sampling_factor
                 ' Inrush always runs with unit transformers, phase angle and configuration 1, no
                 ' missing currents and zero offsets. The values read into com above are not used
                 ' here.

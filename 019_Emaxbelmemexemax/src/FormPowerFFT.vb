@@ -7,7 +7,7 @@ Imports belmemex.util.methodInterfaceObjects
 
 Partial Public Class FormPowerFFT
     Inherits ClsFormControlUtil
-    Implements ZenroLin.belmemex.emax.ISaveTestData
+    Implements ISaveTestData
 
     Public isFormInitialize As Boolean
     Private _refs As ReferenceObjects
@@ -310,7 +310,7 @@ Partial Public Class FormPowerFFT
             MessageBox.Show("Not Available", "Correct Displayed Data", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If
-        Dim frmCorrectionsDialog As New FormCorrectionsDialog(_refs, CType(Me, ZenroLin.belmemex.emax.ISaveTestData))
+        Dim frmCorrectionsDialog As New FormCorrectionsDialog(_refs, CType(Me, ISaveTestData))
         frmCorrectionsDialog.SetActiveTestData = atd
         frmCorrectionsDialog.SetParentForm = Me
         frmCorrectionsDialog.setUiRef(UI)
@@ -1173,7 +1173,7 @@ Partial Public Class FormPowerFFT
 
     End Sub
 
-    Public Function SaveTestData() As Boolean Implements ZenroLin.belmemex.emax.ISaveTestData.SaveTestData
+    Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
 
         SaveTest(New SavePowerData(atd))
 

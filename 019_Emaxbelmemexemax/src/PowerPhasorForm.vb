@@ -545,8 +545,7 @@ Public Class PowerPhasorForm
             atd = value
         End Set
     End Property
-    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean _
-        Implements Simplified.IFormStackable.ResizeGraphOnlyAllowed
+    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
         Get
             Return True
         End Get
@@ -1181,7 +1180,7 @@ Public Class PowerPhasorForm
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
     End Function
-    Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.Close
+    Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.CloseFormStackable
         Me.Close()
     End Sub
 

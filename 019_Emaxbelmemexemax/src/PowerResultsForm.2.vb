@@ -24,7 +24,7 @@ Partial Public Class PowerResultsForm
             assemblyLocation = value
         End Set
     End Property 'system location of the executable!
-    Public Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData Implements IFormStackable.ActiveTestData
+    Public Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData
         Get
             Return atd
         End Get
@@ -32,7 +32,7 @@ Partial Public Class PowerResultsForm
             atd = value
         End Set
     End Property
-    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements IFormStackable.ResizeGraphOnlyAllowed
+    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
         Get
             Return False
         End Get

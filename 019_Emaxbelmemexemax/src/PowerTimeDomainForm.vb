@@ -360,8 +360,7 @@ Public Class PowerTimeDomainForm
     End Set
   End Property
 
-  Public Overloads Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData _
-                                        Implements ZenroLin.Simplified.IFormStackable.ActiveTestData
+  Public Overloads Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData
     Get
       Return Me.atd
     End Get
@@ -370,7 +369,7 @@ Public Class PowerTimeDomainForm
     End Set
   End Property
 
-  Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements ZenroLin.Simplified.IFormStackable.ResizeGraphOnlyAllowed
+  Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
     Get
       ' Always True for this form.
       Return True
@@ -388,7 +387,7 @@ Public Class PowerTimeDomainForm
     SendFormToFront(atd, target)
   End Sub
 
-  Public Sub formControlMenuButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Implements ZenroLin.Simplified.IFormStackable.formControlMenuButton_Click
+  Public Sub formControlMenuButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     FormControlGuiGeneration.formControlMenuButton_Click(sender, e, atd)
   End Sub
 
@@ -1220,7 +1219,7 @@ Public Class PowerTimeDomainForm
   End Function
 
 
-  Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.Close
+  Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.CloseFormStackable
     Me.Close()
   End Sub
 

@@ -76,7 +76,7 @@ Public Class RotorEvalTimeDomainForm
 		End Set
 	End Property
 
-	Public Property ActiveTestData() As ZenroLin.belmemex.emax.ActiveTestData Implements ZenroLin.Simplified.IFormStackable.ActiveTestData
+	Public Property ActiveTestData() As ZenroLin.belmemex.emax.ActiveTestData
 		Get
 			Return atd
 		End Get
@@ -85,7 +85,7 @@ Public Class RotorEvalTimeDomainForm
 		End Set
 	End Property
 
-	Public ReadOnly Property ResizeGraphOnlyAllowed() As Boolean Implements ZenroLin.Simplified.IFormStackable.ResizeGraphOnlyAllowed
+	Public ReadOnly Property ResizeGraphOnlyAllowed() As Boolean
 		Get
 			Return True
 		End Get

@@ -384,7 +384,7 @@ Partial Public Class SixChannelInRushForm
         UI.activeFormSelectionGroup = Emax.name
     End Sub
 
-    Public Property ActiveTestData As ActiveTestData Implements IFormStackable.ActiveTestData
+    Public Property ActiveTestData As ActiveTestData
         Get
             Return atd
         End Get
@@ -393,7 +393,7 @@ Partial Public Class SixChannelInRushForm
         End Set
     End Property
 
-    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements IFormStackable.ResizeGraphOnlyAllowed
+    Public ReadOnly Property ResizeGraphOnlyAllowed As Boolean
         Get
             Return False
         End Get

@@ -5,7 +5,8 @@ namespace ZenroLin
 {
     /// <summary>
     /// The system preferences as a typed dataset: one SystemPrefs table whose first row
-    /// (PreferenceOptions.PREF_GLOBAL) holds the program-wide settings, read and saved as XML.
+    /// (PreferenceOptions.PREF_GLOBAL) holds the program-wide settings, and one StationTester
+    /// table whose first row holds this station's search settings, read and saved as XML.
     /// </summary>
     [Serializable]
     public class SystemPreferencesDS : DataSet
@@ -14,11 +15,21 @@ namespace ZenroLin
         {
             DataSetName = "SystemPreferencesDS";
             Tables.Add(new SystemPrefsDataTable());
+            Tables.Add(new StationTesterDataTable());
         }
 
         public SystemPrefsDataTable SystemPrefs
         {
             get { return (SystemPrefsDataTable)Tables["SystemPrefs"]; }
+        }
+
+        /// <summary>
+        /// The search settings of this station (one row): the site it searches by default and
+        /// which kinds of partial search the asset search offers.
+        /// </summary>
+        public StationTesterDataTable StationTester
+        {
+            get { return (StationTesterDataTable)Tables["StationTester"]; }
         }
 
         public class SystemPrefsDataTable : DataTable
@@ -29,9 +40,9 @@ namespace ZenroLin
                 Columns.Add("SpecialTempDisplay", typeof(int)).DefaultValue = (int)SpecialTemps.DISPLAY_DEGREES_C;
                 // 0 detaches the database on close without asking, 1 leaves it attached, 2 asks.
                 Columns.Add("DetachDatabaseOnCloseOptions", typeof(int)).DefaultValue = 0;
-                // 0 shows every site in the navigator, 1 the agent's own.
+                // ShowAllSitesDataOptions: 0 hides the navigator's site panel, 1 shows all sites.
                 Columns.Add("ShowAllSites", typeof(int)).DefaultValue = 0;
-                // Whether saving a test offers a message: the callers' SystemPrefsBoolean values.
+                // Whether saving a test offers a message: CreateMessageAfterTestDataOptions.
                 Columns.Add("CreateMessageAfterSaveTest", typeof(int)).DefaultValue = 0;
             }
 
@@ -97,6 +108,89 @@ namespace ZenroLin
             {
                 get { return Convert.ToInt32(this["CreateMessageAfterSaveTest"]); }
                 set { this["CreateMessageAfterSaveTest"] = value; }
+            }
+        }
+
+        public class StationTesterDataTable : DataTable
+        {
+            public StationTesterDataTable() : base("StationTester")
+            {
+                Columns.Add("DefaultSiteCode", typeof(string)).DefaultValue = "";
+                // Off: a search must match the asset name or id exactly.
+                Columns.Add("AllowPartialSearch", typeof(bool)).DefaultValue = true;
+                Columns.Add("NamePartialSearch", typeof(bool)).DefaultValue = true;
+                Columns.Add("IdPartialSearch", typeof(bool)).DefaultValue = true;
+                Columns.Add("DisplayOnScreenKeyboard", typeof(bool)).DefaultValue = false;
+            }
+
+            public StationTesterRow this[int index]
+            {
+                get { return (StationTesterRow)Rows[index]; }
+            }
+
+            public int Count
+            {
+                get { return Rows.Count; }
+            }
+
+            public StationTesterRow NewStationTesterRow()
+            {
+                return (StationTesterRow)NewRow();
+            }
+
+            public void AddStationTesterRow(StationTesterRow row)
+            {
+                Rows.Add(row);
+            }
+
+            protected override Type GetRowType()
+            {
+                return typeof(StationTesterRow);
+            }
+
+            protected override DataRow NewRowFromBuilder(DataRowBuilder builder)
+            {
+                return new StationTesterRow(builder);
+            }
+
+            protected override DataTable CreateInstance()
+            {
+                return new StationTesterDataTable();
+            }
+        }
+
+        public class StationTesterRow : DataRow
+        {
+            internal StationTesterRow(DataRowBuilder builder) : base(builder) { }
+
+            public string DefaultSiteCode
+            {
+                get { return Convert.ToString(this["DefaultSiteCode"]); }
+                set { this["DefaultSiteCode"] = value; }
+            }
+
+            public bool AllowPartialSearch
+            {
+                get { return Convert.ToBoolean(this["AllowPartialSearch"]); }
+                set { this["AllowPartialSearch"] = value; }
+            }
+
+            public bool NamePartialSearch
+            {
+                get { return Convert.ToBoolean(this["NamePartialSearch"]); }
+                set { this["NamePartialSearch"] = value; }
+            }
+
+            public bool IdPartialSearch
+            {
+                get { return Convert.ToBoolean(this["IdPartialSearch"]); }
+                set { this["IdPartialSearch"] = value; }
+            }
+
+            public bool DisplayOnScreenKeyboard
+            {
+                get { return Convert.ToBoolean(this["DisplayOnScreenKeyboard"]); }
+                set { this["DisplayOnScreenKeyboard"] = value; }
             }
         }
     }

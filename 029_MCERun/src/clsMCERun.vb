@@ -25,13 +25,13 @@ Partial Public Class clsMCERun
     ''' </summary>
     Private internalMCERun As ZenroLin.IMCERun
 
-    Public WriteOnly Property setReportRef() As Object Implements ZenroLin.IMCERun.setReportRef
+    Public WriteOnly Property setReportRef() As Object
         Set(ByVal value As Object)
             report = value
         End Set
     End Property
 
-    Public WriteOnly Property setLocation() As String Implements ZenroLin.IMCERun.setLocation
+    Public WriteOnly Property setLocation() As String
         Set(ByVal value As String)
             assemblyLocation = value
         End Set
@@ -42,7 +42,7 @@ Partial Public Class clsMCERun
     ''' Only the object reference held at call time is stored. If the caller later reassigns its
     ''' variable, this field does not change.
     ''' </summary>
-    Public Sub setpdoRef(ByRef pdo As Object) Implements ZenroLin.IMCERun.setpdoRef
+    Public Sub setpdoRef(ByRef pdo As Object)
         Me.pdo = pdo
     End Sub
 
@@ -430,7 +430,7 @@ Partial Public Class clsMCERun
         Return internalMCERun.LeadCheck(CalValue, Lead, TestValue, DataQuality, FilePath, MessageText, IsPractice, CaptureMode)
     End Function
 
-    Public Function StandardLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.StandardLeadCheck
+    Public Function StandardLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         ' This one-element array stands in for the calibration values. Anything the driver writes
         ' into it is discarded when the method returns.
         Dim CalValue(0) As Single
@@ -439,17 +439,17 @@ Partial Public Class clsMCERun
         Return LeadCheck(CalValue, 0, TestValue, DataQuality, FilePath, MessageText, IsPractice, eLeadCheckMode.Normal)
     End Function
 
-    Public Function FirstLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.FirstLeadCheck
+    Public Function FirstLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim CalValue(0) As Single
         Return LeadCheck(CalValue, Lead, TestValue, DataQuality, FilePath, MessageText, IsPractice, eLeadCheckMode.FirstCheck)
     End Function
 
-    Public Function ContinuedLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.ContinuedLeadCheck
+    Public Function ContinuedLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim CalValue(0) As Single
         Return LeadCheck(CalValue, Lead, TestValue, DataQuality, FilePath, MessageText, IsPractice, eLeadCheckMode.Continued)
     End Function
 
-    Public Function LastLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.LastLeadCheck
+    Public Function LastLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim CalValue(0) As Single
         Return LeadCheck(CalValue, Lead, TestValue, DataQuality, FilePath, MessageText, IsPractice, eLeadCheckMode.LastCheck)
     End Function
@@ -476,13 +476,13 @@ Partial Public Class clsMCERun
         Return internalMCERun.CaptureResPhToPh(CalValue, ResistanceMode, PhToPh, ScaleFactor, InitialScale, ActualScale, TestValue, DataQuality, FilePath, MessageText, IsPractice)
     End Function
 
-    Function CaptureFirstBarToBarResistance(ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.CaptureFirstBarToBarResistance
+    Function CaptureFirstBarToBarResistance(ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim CalVal(0) As Single
         ' Mode 1 is used for the first bar-to-bar capture and mode 2 for the ones after it. Both
         ' go through CaptureResPhToPh with a throwaway calibration array.
         Return internalMCERun.CaptureResPhToPh(CalVal, 1, PhToPh, ScaleFactor, InitialScale, ActualScale, TestValue, DataQuality, FilePath, MessageText, IsPractice)
     End Function
-    Function CaptureBarToBarResistance(ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.CaptureBarToBarResistance
+    Function CaptureBarToBarResistance(ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim CalVal(0) As Single
         Return internalMCERun.CaptureResPhToPh(CalVal, 2, PhToPh, ScaleFactor, InitialScale, ActualScale, TestValue, DataQuality, FilePath, MessageText, IsPractice)
     End Function
@@ -497,7 +497,7 @@ Partial Public Class clsMCERun
         Return ModLowLevel.ModSetupCheckBar(DataQuality, FilePath, IsPractice)
     End Function
 
-    Function LeadCheckBar(ByRef IsConnected As Boolean, ByRef returnValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.LeadCheckBar
+    Function LeadCheckBar(ByRef IsConnected As Boolean, ByRef returnValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
         ' Like ModSetupCheckBar, this bypasses internalMCERun and always uses ModLowLevel.
         Return ModLowLevel.ModLeadCheckBar(IsConnected, returnValue, DataQuality, FilePath, IsPractice)
     End Function
@@ -517,13 +517,13 @@ Partial Public Class clsMCERun
         Return internalMCERun.ComboBoxRedOff(IsPractice)
     End Function
 
-    Function ComboBoxSetup(Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.ComboBoxSetup
+    Function ComboBoxSetup(Optional ByRef IsPractice As Boolean = False) As Short
         ' The combo box setup and shutdown always use ModLowLevel, even though the green and red
         ' lamp calls go through the selected driver.
         Return ModLowLevel.ModComboBoxSetup(IsPractice)
     End Function
 
-    Function ComboBoxShutDown(Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.ComboBoxShutDown
+    Function ComboBoxShutDown(Optional ByRef IsPractice As Boolean = False) As Short
         Return ModLowLevel.ModComboBoxShutDown(IsPractice)
     End Function
 
@@ -539,7 +539,7 @@ Partial Public Class clsMCERun
         Return internalMCERun.CalculateResImbal(ResPH12, ResPH13, ResPH23, ResImb, DataQuality)
     End Function
 
-    Function CalculateResToGNDCorrected(ByRef Meg_Result As Single, ByRef Meg_Corrected As Single, ByRef AmbTemp As Single, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.CalculateResToGNDCorrected
+    Function CalculateResToGNDCorrected(ByRef Meg_Result As Single, ByRef Meg_Corrected As Single, ByRef AmbTemp As Single, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim LOGLine(0) As String
 
         ' At exactly 40 the correction factor would be 1, so the value is copied as is. This
@@ -577,7 +577,7 @@ Partial Public Class clsMCERun
         End If   'AmbTemp = 40
     End Function
 
-    Public Function CalculateResPhToPhCorrected(ByRef Result As Single, ByRef CorrectedResult As Single, ByRef AmbTemp As Single, ByVal belmemex_as_section_id As Integer) As Short Implements ZenroLin.IMCERun.CalculateResPhToPhCorrected
+    Public Function CalculateResPhToPhCorrected(ByRef Result As Single, ByRef CorrectedResult As Single, ByRef AmbTemp As Single, ByVal belmemex_as_section_id As Integer) As Short
         Dim coldWindingTemp As Integer
 
         coldWindingTemp = GetColdWindingTemperatureConstant(belmemex_as_section_id)

@@ -388,20 +388,32 @@ namespace SqlServerStandIn
                 t.RemoveRange(k, after - k);
                 if (percent) continue;
                 if (!t[i].Is("SELECT")) continue;
-                // the end of this SELECT: a closing paren of its level, or the end
-                int depth = 0, pos = t.Count;
+                // the end of this SELECT: a closing paren of its level, a UNION/EXCEPT/INTERSECT, or the end
+                int depth = 0, pos = t.Count, orderBy = -1;
+                bool leads = false, follows = i > 0 && (IsSetOp(t[i - 1]) || t[i - 1].Is("ALL") && i > 1 && t[i - 2].Is("UNION"));
                 for (int j = i + 1; j < t.Count; j++)
                 {
                     if (t[j].Kind == Tk.LParen) depth++;
                     else if (t[j].Kind == Tk.RParen) { if (depth == 0) { pos = j; break; } depth--; }
-                    else if (depth == 0 && (t[j].Is("UNION") || t[j].Is("EXCEPT") || t[j].Is("INTERSECT") || t[j].Kind == Tk.Semi)) { pos = j; break; }
+                    else if (depth == 0 && IsSetOp(t[j])) { pos = j; leads = true; break; }
+                    else if (depth == 0 && t[j].Kind == Tk.Semi) { pos = j; break; }
+                    else if (depth == 0 && orderBy < 0 && t[j].Is("ORDER")) orderBy = j;
                 }
                 var ins = new List<Token> { new Token(Tk.Ident, "LIMIT") { Raw = true } };
                 ins.AddRange(count);
+                if (!leads && !follows) { t.InsertRange(pos, ins); continue; }
+                // one arm of a UNION/EXCEPT/INTERSECT: TOP limits that arm only, while a LIMIT there would end the whole
+                // compound in SQLite, so the arm becomes SELECT * FROM (arm LIMIT n); the last arm's ORDER BY is the compound's.
+                if (follows && orderBy >= 0) pos = orderBy;
+                ins.Add(new Token(Tk.RParen, ")"));
                 t.InsertRange(pos, ins);
+                t.InsertRange(i, new[] { new Token(Tk.Ident, "SELECT") { Raw = true }, Token.Op("*"), new Token(Tk.Ident, "FROM") { Raw = true }, new Token(Tk.LParen, "(") });
+                i += 4;
             }
             return t;
         }
+
+        static bool IsSetOp(Token x) => x.Is("UNION") || x.Is("EXCEPT") || x.Is("INTERSECT");
 
         // ---------- a + b -> __add(a, b), as T-SQL adds numbers and joins strings
         List<Token> Adds(List<Token> t)

@@ -1,86 +1,47 @@
 using System;
-using System.Collections.Generic;
-using System.Data;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
-using BelteDor.AssetManager;
-using BelteDor.AssetManager.Repositories;
 using MCEGoldGUI.Emax.Simplified.TestSetup;
 using MCEGoldGUI.Mce.Simplified.TestSetup;
 using MCEGoldGUI.Simplified;
-using MCEGoldGUI.Simplified.TestSetup;
-using ZenroLin;
-using ZenroLin.AssetManager;
-using ZenroLin.Simplified;
 using Xunit;
+using ZenroLin;
+using ZenroLin.Simplified;
 
 namespace MCEGoldGUI.Tests
 {
-    /// <summary>The watch lists of one site, as the data layer gives them.</summary>
-    internal class WatchlistData : BelteDor.IWatchlistRepository
-    {
-        public IList<Site> GetSitesWatchLists()
-        {
-            return new List<Site> { new Site { Name = "Plant", SiteCode = "1", WatchLists = new List<WatchList> { new WatchList { Id = 1, Name = "Pumps" } } } };
-        }
-
-        public WatchList GetWatchlist(int watchlistID)
-        {
-            return new WatchList { Id = watchlistID, Name = "Pumps", Assets = new List<WatchlistAsset>() };
-        }
-    }
-
-    /// <summary>Keeps the test setup of one asset in a DataSet, as the database does.</summary>
-    internal class TestSetupData : ITestSetupRepository
-    {
-        public DataSet Stored = new DataSet("TestSetup");
-        public int TestPerformedCount(SelectionIdentifier assetIdent, BelmemexTechClass techType, BelmemexSectionType sectionType) { return 1; }
-        public DataSet GetTestableAssetSections(SelectionIdentifier assetIdent) { return new DataSet(); }
-        public DataSet GetTestSetupForAsset(string assetOrgSite, string assetUUID) { return Stored.Copy(); }
-        public void UpdateTestSetup(SelectionIdentifier selectionIdent, DataSet testSetup) { Stored = testSetup.Copy(); }
-        public DataSet GetBelmeMexTestTypesByAsset(string asset_org_site, string asset_UUID) { return new DataSet(); }
-    }
-
-    internal class StackableForm : Form, IFormStackable
-    {
-        public bool Closed;
-        public void CloseFormStackable() { Closed = true; Close(); }
-    }
-
+    [Collection("analyst gui")]
     public class SimplifiedGuiTests
     {
-        /// <summary>The test setup of one asset as the data layer returns it (its num-data table).</summary>
-        private static DataSet NewTestSetupDataset()
+        readonly AnalystGuiFixture _f;
+
+        public SimplifiedGuiTests(AnalystGuiFixture f)
         {
-            DataSet ds = new DataSet();
-            DataTable table = ds.Tables.Add("q_belmemex_ts_num_data_by_asset");
-            table.Columns.Add("asset_org_site", typeof(string));
-            table.Columns.Add("asset_UUID", typeof(string));
-            table.Columns.Add("test_type_id", typeof(int));
-            table.Columns.Add("belmemex_as_sect_type_id", typeof(int));
-            table.Columns.Add("ts_list_id", typeof(int));
-            table.Columns.Add("ts_list_value", typeof(string));
-            table.Columns.Add("data_value", typeof(string));
-            table.Columns.Add("decimal_point", typeof(int));
-            table.Rows.Add("1", Guid.NewGuid().ToString(), (int)BelmemexTestTypes.PI, 0, (int)BelmemexTestSetupListItem.Voltage, "1", "1", 0);
-            return ds;
+            _f = f;
         }
 
-        private static SimpleContainerController NewController(TestSetupBL testSetupBL)
+        static Control Find(Control parent, string name)
         {
-            ReferenceObjects refs = new ReferenceObjects();
-            return new SimpleContainerController(ref refs, new WatchListBL(new WatchlistData()), null, null, testSetupBL, null, null, null);
+            return parent.Controls.Find(name, true).Single();
         }
 
-        private static Control Find(Form form, string name)
+        /// <summary>
+        /// Opens the test selection of a tech class as the container's test setup button does once
+        /// AbilityToTest.AllowedToTest has let the user test (tester, licence and rights are checked there).
+        /// </summary>
+        static TestSelectionForm OpenTestSelection(SimpleContainerController controller, Form view, BelmemexTechClass techClass)
         {
-            return form.Controls.Find(name, true).Single();
+            string step = techClass == BelmemexTechClass.MCE ? "ShowMceTestSetup" : "ShowEmaxTestSetup";
+            typeof(SimpleContainerController).GetMethod(step, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(controller, null);
+            return Find(view, "mainPanel").Controls.OfType<TestSelectionForm>().Single();
         }
+
 
         [Fact]
         public void ContainerStacksAndClosesFormsByCategoryAndShowsNavigation()
         {
-            SimpleContainerController controller = NewController(null);
+            SimpleContainerController controller = _f.NewController();
             Form view = controller.GetContainerForm();
             view.Show();
             try
@@ -91,9 +52,9 @@ namespace MCEGoldGUI.Tests
                 Assert.False(Find(view, "btnBack").Visible);
                 Assert.False(Find(view, "btnHome").Enabled);
 
-                var emax1 = new StackableForm();
-                var emax2 = new StackableForm();
-                var messages = new StackableForm();
+                var emax1 = new TestSelectionForm();
+                var emax2 = new TestSelectionForm();
+                var messages = new TestSelectionForm();
                 controller.AddForm(emax1, DisplayCategory.Emax);
                 controller.AddForm(emax2, DisplayCategory.Emax);
                 controller.AddForm(messages, DisplayCategory.Messages);
@@ -103,15 +64,15 @@ namespace MCEGoldGUI.Tests
 
                 // Back closes the top form of the top category only.
                 controller.CloseTopMostForm();
-                Assert.True(messages.Closed);
-                Assert.False(emax2.Closed);
+                Assert.True(messages.IsDisposed);
+                Assert.False(emax2.IsDisposed);
                 controller.CloseTopMostForm();
-                Assert.True(emax2.Closed);
-                Assert.False(emax1.Closed);
+                Assert.True(emax2.IsDisposed);
+                Assert.False(emax1.IsDisposed);
 
                 // Home closes every other category and leaves Exit.
                 controller.DisplayHome();
-                Assert.True(emax1.Closed);
+                Assert.True(emax1.IsDisposed);
                 Assert.True(Find(view, "btnExit").Visible);
                 Assert.False(Find(view, "btnHome").Enabled);
             }
@@ -123,58 +84,67 @@ namespace MCEGoldGUI.Tests
         }
 
         [Theory]
-        [InlineData(BelmemexTestTypes.BarToBar, typeof(BarToBarTestSetupForm))]
-        [InlineData(BelmemexTestTypes.PolarizationIndex, typeof(PolarizationIndexTestSetupForm))]
-        [InlineData(BelmemexTestTypes.RIC, typeof(RICTestSetupForm))]
-        [InlineData(BelmemexTestTypes.StepVoltage, typeof(StepVoltageTestSetupForm))]
-        [InlineData(BelmemexTestTypes.PowerAnalysis, typeof(FormPowerTestSetup))]
-        [InlineData(BelmemexTestTypes.Demodulation, typeof(FormBasicTestSetup))]
-        [InlineData(BelmemexTestTypes.EmaxAuto, typeof(EmaxAutoTestSetupForm))]
-        public void TestSelectionShowsTheSetupFormOfTheTestType(BelmemexTestTypes testType, Type formType)
+        [InlineData(BelmemexTechClass.MCE, new[] { "AC Standard", "Polarization Index", "RIC", "Step Voltage" },
+            new[] { typeof(ACStandardTestSetupForm), typeof(PolarizationIndexTestSetupForm), typeof(RICTestSetupForm), typeof(StepVoltageTestSetupForm) })]
+        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto" },
+            new[] { typeof(FormBasicTestSetup), typeof(FormPowerTestSetup), typeof(EmaxAutoTestSetupForm) })]
+        public void TestSelectionShowsTheSetupFormOfEachTestTypeOfTheAsset(BelmemexTechClass techClass, string[] testNames, Type[] formTypes)
         {
-            DataSet ds = NewTestSetupDataset();
-            ITestSetupView view = TestSetupFormRepository.GetTestSetupForm(testType, BelmemexSectionType.Stator, ref ds, new belmemex.util.AgentPreferences());
-            Form form = (Form)view;
+            _f.NewActiveInductionMotor();
+            SimpleContainerController controller = _f.NewController();
+            Form view = controller.GetContainerForm();
+            view.Show();
             try
             {
-                form.Show();
-                Assert.IsType(formType, view);
-                Assert.Equal(testType, view.TestSetup.TestType);
-                // Embedded in the selection screen, the full settings hide behind the setup button.
-                Assert.False(form.Controls["tsPanel"].Visible);
-                Assert.True(form.Controls["simpleTestSetup"].Visible);
-                Assert.False(form.Controls["btnSave"].Visible);
+                TestSelectionForm selection = OpenTestSelection(controller, view, techClass);
+                Button[] buttons = Find(selection, "buttonPanel").Controls.OfType<Button>().ToArray();
+                Assert.Equal(testNames, buttons.Select(b => b.Text).ToArray());
+
+                for (int i = 0; i < buttons.Length; i++)
+                {
+                    selection.SelectTestToDisplay(((BelmemexAssetTechSummary)buttons[i].Tag).TestType);
+                    Form shown = Find(selection, "testSetupPanel").Controls.OfType<Form>().First(f => f.Visible);
+                    Assert.IsType(formTypes[i], shown);
+                    Assert.Equal(((BelmemexAssetTechSummary)buttons[i].Tag).TestType, ((ITestSetupView)shown).TestSetup.TestType);
+                }
             }
             finally
             {
-                form.Dispose();
+                view.Dispose();
+                controller.Dispose();
             }
         }
 
         [Fact]
-        public void SavedSetupEditLandsInTheTestSetupDataset()
+        public void SetupEditSavedFromTheSetupFormLandsInTheDatabase()
         {
-            var data = new TestSetupData();
-            var testSetupBL = new TestSetupBL(data, null);
-            SimpleContainerController controller = NewController(testSetupBL);
+            string asset = _f.NewActiveInductionMotor();
+            // A stator MCE test has been performed, so the save is not offered for forwarding to all tests.
+            _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id) VALUES (@p0, '2020-01-02 03:04:05', 1, 1, @p1, 1)", asset, AnalystGuiFixture.AssetSite);
+            SimpleContainerController controller = _f.NewController();
+            Form view = controller.GetContainerForm();
+            view.Show();
             try
             {
-                DataSet ds = NewTestSetupDataset();
-                ITestSetupView view = TestSetupFormRepository.GetTestSetupForm(BelmemexTestTypes.PolarizationIndex, BelmemexSectionType.Stator, ref ds, new belmemex.util.AgentPreferences());
-                view.TestSetup.SelectionIdentification = new SelectionIdentifier("1", "1", Guid.NewGuid().ToString());
-                ds.Tables[0].Rows[0]["data_value"] = "5";
-                // A test has been performed, so no forwarding question; the save goes straight through.
+                TestSelectionForm selection = OpenTestSelection(controller, view, BelmemexTechClass.MCE);
+                selection.SelectTestToDisplay(BelmemexTestTypes.PolarizationIndex);
+                var form = (PolarizationIndexTestSetupForm)Find(selection, "testSetupPanel").Controls.OfType<Form>().First(f => f.Visible);
+                var voltage = (ComboBox)Find(Find(form, "VoltageControl"), "cboxListValues");
+                Assert.Equal("500", voltage.Text);
+                voltage.SelectedIndex = voltage.Items.Cast<object>().ToList().FindIndex(o => o.ToString() == "1000");
+
                 // The "saved" message box is answered as the user would.
                 var closer = new Timer { Interval = 300 };
                 closer.Tick += (o, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) { if (f.GetType().Name.Contains("MessageBox")) f.Close(); } };
                 closer.Start();
-                controller.SaveTestSetup(view, new SaveTestSetupRequestedArgs(view.TestSetup));
+                form.saveTestSetup();
                 closer.Stop();
-                Assert.Equal("5", data.Stored.Tables["q_belmemex_ts_num_data_by_asset"].Rows[0]["data_value"]);
-                ((Form)view).Dispose();
+
+                Assert.Equal(1000.0, Convert.ToDouble(_f.Scalar("SELECT data_value FROM ts_asset_num_data WHERE asset_UUID = @p0 AND ts_id = 1", asset)));
             }
             finally
             {
+                view.Dispose();
                 controller.Dispose();
             }
         }

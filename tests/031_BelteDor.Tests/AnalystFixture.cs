@@ -73,6 +73,12 @@ namespace BelteDor.Tests
             }
         }
 
+        public object Scalar(string sql)
+        {
+            using (var c = Connect())
+            using (var cmd = new SqlCommand(sql, c)) return cmd.ExecuteScalar();
+        }
+
         public void Dispose() => _server.Dispose();
     }
 

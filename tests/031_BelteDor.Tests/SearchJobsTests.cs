@@ -16,9 +16,7 @@ namespace BelteDor.Tests
             _f = f;
         }
 
-        // The query sends T-SQL's "SELECT TOP n ... UNION SELECT ..." (q_belmemex_as_and_seg_using_like), which the SQL Server
-        // stand-in turns into a LIMIT before the UNION that SQLite refuses; without TOP the same query returns both rows.
-        [Fact(Skip = "SQL Server stand-in: TOP in the first branch of a UNION is not yet translated")]
+        [Fact]
         public void AssetsAndSegmentsOfTheSiteAreFoundByPartOfTheirName()
         {
             var search = new SearchBL(new LantaNor.AssetManager.SearchDAL());

@@ -573,30 +573,5 @@ Public Interface IMCERun
     Function ModSetupCheckBar(ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
 #End Region
 
-#Region " REFERENCES AND LEAD CHECK STEPS "
-    ' The report, location and process-layer objects the tester run writes to.
-    WriteOnly Property setReportRef As Object
-    WriteOnly Property setLocation As String
-    Sub setpdoRef(ByRef pdo As Object)
-
-    ' LeadCheck in its plain, first, continued and last steps.
-    Function StandardLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
-    Function FirstLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
-    Function ContinuedLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
-    Function LastLeadCheck(ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
-
-    ' Bar-to-bar resistance, the first bar and each one after it.
-    Function CaptureFirstBarToBarResistance(ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
-    Function CaptureBarToBarResistance(ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
-    Function LeadCheckBar(ByRef IsConnected As Boolean, ByRef returnValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
-
-    Function ComboBoxSetup(Optional ByRef IsPractice As Boolean = False) As Short
-    Function ComboBoxShutDown(Optional ByRef IsPractice As Boolean = False) As Short
-
-    ' Resistances corrected to the reference temperature.
-    Function CalculateResToGNDCorrected(ByRef Meg_Result As Single, ByRef Meg_Corrected As Single, ByRef AmbTemp As Single, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
-    Function CalculateResPhToPhCorrected(ByRef Result As Single, ByRef CorrectedResult As Single, ByRef AmbTemp As Single, ByVal belmemex_as_section_id As Integer) As Short
-#End Region
-
 End Interface
 End Namespace

@@ -28,5 +28,12 @@ Public Enum SixChannelData
     chV1_2 = VoltageOneToTwo
     chV2_3 = VoltageTwoToThree
     chV3_1 = VoltageThreeToOne
+    ' Channel numbers of the six-channel in-rush grid: odd channels carry the currents, even the voltages.
+    Channel1Amplitude = CurrentOne
+    Channel2Amplitude = VoltageOne
+    Channel3Amplitude = CurrentTwo
+    Channel4Amplitude = VoltageTwo
+    Channel5Amplitude = CurrentThree
+    Channel6Amplitude = VoltageThree
 End Enum
 End Namespace

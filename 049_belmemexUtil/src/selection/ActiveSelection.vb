@@ -29,9 +29,9 @@ Namespace belmemex.util.selection
         Public WSHTTPAddress As String = ""
         Public LOGIN_AUTHENTICATION_MODE As Integer
 
-        Public CurrentDBVersion As Integer
-        Public DBVersion As Integer
-        Public MinimumSupportedDBVersion As Integer
+        Public CurrentDBVersion As String = ""
+        Public DBVersion As String = ""
+        Public MinimumSupportedDBVersion As String = ""
         Public MinimumSupportedMCEGoldVersion As String = ""
         Public RequiredServerVersion As String = ""
         Public spVersion As String = ""

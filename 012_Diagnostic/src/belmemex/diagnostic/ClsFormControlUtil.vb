@@ -155,7 +155,7 @@ Public Class ClsFormControlUtil
             If atd.com.m_IsTestSaved = True Then
                 ' Only a saved test gets the baseline written and a sync task queued. An unsaved
                 ' test is just flagged in memory.
-                Me.References.Pdo.editTestBaseline(atd.com.m_TestTypeId, atd.com.m_AssetSiteId, atd.com.m_AssetUUID, atd.com.m_BelmemexAssetSectionId, atd.com.m_GMTTestDateTime, True)
+                Me.References.Pdo.editTestBaseline(atd.com.m_TestTypeId, atd.com.m_AssetOrgSite, atd.com.m_AssetUUID, atd.com.m_BelmemexAssetSectionId, atd.com.m_GMTTestDateTime, True)
                 Me.addToBaselineEACTaskQueue(atd.com.m_AssetUUID)
             Else
                 atd.com.m_isBaseline = 1

@@ -26,7 +26,7 @@ Namespace belmemex.diagnostic
         End Class
 
 
-        ReadOnly Property ResizeGraphOnlyAllowed As Boolean Implements IFormStackable.ResizeGraphOnlyAllowed
+        ReadOnly Property ResizeGraphOnlyAllowed As Boolean
             Get
                 Return False
             End Get
@@ -121,7 +121,7 @@ Namespace belmemex.diagnostic
                 _healthName = value
             End Set
         End Property
-        Public Property isFormInitialize As Boolean Implements IFormStackable.isFormInitialize
+        Public Property isFormInitialize As Boolean
             Get
                 Return _isFormInitialized
             End Get
@@ -129,7 +129,7 @@ Namespace belmemex.diagnostic
                 _isFormInitialized = Value
             End Set
         End Property
-        Public Property userTagId As String Implements IFormStackable.userTagId
+        Public Property userTagId As String
             Get
                 Return _UserAssetID
             End Get

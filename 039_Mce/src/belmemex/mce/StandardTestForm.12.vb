@@ -18,121 +18,121 @@ Partial Public Class StandardTestForm
 
     'Added for BelmemexForm Interface
 #Region "BelmemexForm Interface"
-    Public ReadOnly Property PIDAAssetSiteId As String Implements ZenroLin.Simplified.IFormStackable.PIDAAssetSiteId
+    Public ReadOnly Property PIDAAssetSiteId As String
         Get
             Return _assetOrgSite
         End Get
     End Property
 
-    Public ReadOnly Property PIDAAssetUUID As String Implements ZenroLin.Simplified.IFormStackable.PIDAAssetUUID
+    Public ReadOnly Property PIDAAssetUUID As String
         Get
             Return _assetUUID
         End Get
     End Property
 
-    Public ReadOnly Property PIDAGMTDateTime As String Implements ZenroLin.Simplified.IFormStackable.PIDAGMTDateTime
+    Public ReadOnly Property PIDAGMTDateTime As String
         Get
             Return _piGMTDateTime
         End Get
     End Property
 
-    Public ReadOnly Property PIDADisplayDateTime As String Implements ZenroLin.Simplified.IFormStackable.PIDADisplayDateTime
+    Public ReadOnly Property PIDADisplayDateTime As String
         Get
             Return _piDisplayDateTime
         End Get
     End Property
 
-    Public ReadOnly Property PIDABelmemexAssetSectionID As Integer Implements ZenroLin.Simplified.IFormStackable.PIDABelmemexAssetSectionID
+    Public ReadOnly Property PIDABelmemexAssetSectionID As Integer
         Get
             Return _belmemexAssetSectionId
         End Get
     End Property
 
-    Public ReadOnly Property PIDABelmemexTechClassName As String Implements ZenroLin.Simplified.IFormStackable.PIDABelmemexTechClassName
+    Public ReadOnly Property PIDABelmemexTechClassName As String
         Get
             Return _belmemexTechClassName
         End Get
     End Property
 
-    Public ReadOnly Property PIDABelmemexTechClassID As Integer Implements ZenroLin.Simplified.IFormStackable.PIDABelmemexTechClassID
+    Public ReadOnly Property PIDABelmemexTechClassID As Integer
         Get
             Return 1
         End Get
     End Property
 
-    Public ReadOnly Property PIDATestTypeID As Integer Implements ZenroLin.Simplified.IFormStackable.PIDATestTypeID
+    Public ReadOnly Property PIDATestTypeID As Integer
         Get
             Return 2
         End Get
     End Property
 
-    Public ReadOnly Property PIDAUnitID As String Implements ZenroLin.Simplified.IFormStackable.PIDAUnitID
+    Public ReadOnly Property PIDAUnitID As String
         Get
             Return _UnitID
         End Get
     End Property
 
-    Public ReadOnly Property PIDAIsBaseline As Boolean Implements ZenroLin.Simplified.IFormStackable.PIDAIsBaseline
+    Public ReadOnly Property PIDAIsBaseline As Boolean
         Get
             Return _PIIsBaseline
         End Get
     End Property
 
-    Public ReadOnly Property PIDAAgentName As String Implements ZenroLin.Simplified.IFormStackable.PIDAAgentName
+    Public ReadOnly Property PIDAAgentName As String
         Get
             Return _agentName
         End Get
     End Property
 
-    Public ReadOnly Property PIDA_PIDataStatus As Integer Implements ZenroLin.Simplified.IFormStackable.PIDA_PIDataStatus
+    Public ReadOnly Property PIDA_PIDataStatus As Integer
         Get
             Return _PIDataStatus
         End Get
     End Property
 
-    Public ReadOnly Property PIDA_DADataStatus As Integer Implements ZenroLin.Simplified.IFormStackable.PIDA_DADataStatus
+    Public ReadOnly Property PIDA_DADataStatus As Integer
         Get
             Return _DADataStatus
         End Get
     End Property
 
-    Public ReadOnly Property PIDATestVoltage As Integer Implements ZenroLin.Simplified.IFormStackable.PIDATestVoltage
+    Public ReadOnly Property PIDATestVoltage As Integer
         Get
             Return _selectedVoltage
         End Get
     End Property
 
-    Public ReadOnly Property PIDA_DALCStatus As Integer Implements ZenroLin.Simplified.IFormStackable.PIDA_DALCStatus
+    Public ReadOnly Property PIDA_DALCStatus As Integer
         Get
             Return _DALCStatus
         End Get
     End Property
 
-    Public ReadOnly Property PIDA_PILCStatus As Integer Implements ZenroLin.Simplified.IFormStackable.PIDA_PILCStatus
+    Public ReadOnly Property PIDA_PILCStatus As Integer
         Get
             Return _PILCStatus
         End Get
     End Property
 
-    Public ReadOnly Property PIDAFinalPolarIndex As String Implements ZenroLin.Simplified.IFormStackable.PIDAFinalPolarIndex
+    Public ReadOnly Property PIDAFinalPolarIndex As String
         Get
             Return _FinalPolarIndex
         End Get
     End Property
 
-    Public ReadOnly Property PIDAFinalDARatio As String Implements ZenroLin.Simplified.IFormStackable.PIDAFinalDARatio
+    Public ReadOnly Property PIDAFinalDARatio As String
         Get
             Return _FinalDARatio
         End Get
     End Property
 
-    Public ReadOnly Property PIDABaselineExists As Boolean Implements ZenroLin.Simplified.IFormStackable.PIDABaselineExists
+    Public ReadOnly Property PIDABaselineExists As Boolean
         Get
             Return _PIBaseLineExists
         End Get
     End Property
 
-    Public ReadOnly Property PIDABaslineGMTDateTime As String Implements ZenroLin.Simplified.IFormStackable.PIDABaslineGMTDateTime
+    Public ReadOnly Property PIDABaslineGMTDateTime As String
         Get
             Return _PIBaselineDateTime
         End Get

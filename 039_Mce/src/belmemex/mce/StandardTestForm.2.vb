@@ -459,32 +459,32 @@ Partial Public Class StandardTestForm
     ''' The IFormStackable properties below read the backing fields at call time, so the stack sees
     ''' whatever the form holds when it asks, not a copy taken at save.
     ''' </summary>
-    Public ReadOnly Property StandardAssetSiteId As String Implements IFormStackable.StandardAssetSiteId
+    Public ReadOnly Property StandardAssetSiteId As String
         Get
             Return _assetOrgSite
         End Get
     End Property
 
 
-    Public ReadOnly Property StandardAssetUUID As String Implements IFormStackable.StandardAssetUUID
+    Public ReadOnly Property StandardAssetUUID As String
         Get
             Return _assetUUID
         End Get
     End Property
 
-    Public ReadOnly Property StandardGMTDateTime As String Implements IFormStackable.StandardGMTDateTime
+    Public ReadOnly Property StandardGMTDateTime As String
         Get
             Return _gmtDateTime
         End Get
     End Property
 
-    Public ReadOnly Property StandardBelmemexAssetSectionId As Integer Implements IFormStackable.StandardBelmemexAssetSectionId
+    Public ReadOnly Property StandardBelmemexAssetSectionId As Integer
         Get
             Return _belmemexAssetSectionId
         End Get
     End Property
 
-    Public ReadOnly Property StandardBelmemexTechClassName As String Implements IFormStackable.StandardBelmemexTechClassName
+    Public ReadOnly Property StandardBelmemexTechClassName As String
         Get
             Return _belmemexTechClassName
         End Get
@@ -493,73 +493,73 @@ Partial Public Class StandardTestForm
     ''' <summary>
     ''' Always 1 for this form; no field backs it, so it does not follow _belmemexTechClassName.
     ''' </summary>
-    Public ReadOnly Property StandardBelmemexTechClassId As Integer Implements IFormStackable.StandardBelmemexTechClassId
+    Public ReadOnly Property StandardBelmemexTechClassId As Integer
         Get
             Return 1
         End Get
     End Property
 
-    Public ReadOnly Property StandardTestTypeId As Integer Implements IFormStackable.StandardTestTypeId
+    Public ReadOnly Property StandardTestTypeId As Integer
         Get
             Return _testTypeId
         End Get
     End Property
 
-    Public ReadOnly Property StandardUnitID As Integer Implements IFormStackable.StandardUnitID
+    Public ReadOnly Property StandardUnitID As Integer
         Get
             Return _UnitID
         End Get
     End Property
 
-    Public ReadOnly Property StandardIsBaseline As Boolean Implements IFormStackable.StandardIsBaseline
+    Public ReadOnly Property StandardIsBaseline As Boolean
         Get
             Return _isBaseline
         End Get
     End Property
 
-    Public ReadOnly Property StandardAgentName As String Implements IFormStackable.StandardAgentName
+    Public ReadOnly Property StandardAgentName As String
         Get
             Return _agentName
         End Get
     End Property
 
-    Public ReadOnly Property StandardFrequency As Integer Implements IFormStackable.StandardFrequency
+    Public ReadOnly Property StandardFrequency As Integer
         Get
             Return _testFreq
         End Get
     End Property
 
-    Public ReadOnly Property StandardChargeTime As Integer Implements IFormStackable.StandardChargeTime
+    Public ReadOnly Property StandardChargeTime As Integer
         Get
             Return _chargeTime
         End Get
     End Property
 
-    Public ReadOnly Property StandardVoltage As Integer Implements IFormStackable.StandardVoltage
+    Public ReadOnly Property StandardVoltage As Integer
         Get
             Return _selectedVoltage
         End Get
     End Property
 
-    Public ReadOnly Property StandardMotorTemp As Single Implements IFormStackable.StandardMotorTemp
+    Public ReadOnly Property StandardMotorTemp As Single
         Get
             Return _ambTemp
         End Get
     End Property
 
-    Public ReadOnly Property StandardRes As Single Implements IFormStackable.StandardRes
+    Public ReadOnly Property StandardRes As Single
         Get
             Return _Res
         End Get
     End Property
 
-    Public ReadOnly Property StandardCorrRes As Single Implements IFormStackable.StandardCorrRes
+    Public ReadOnly Property StandardCorrRes As Single
         Get
             Return _CorrRes
         End Get
     End Property
 
-    Public ReadOnly Property StandardCap As Single Implements IFormStackable.StandardCap
+    Public ReadOnly Property StandardCap As Single
         Get
             Return _Cap
         End Get
@@ -569,19 +569,19 @@ Partial Public Class StandardTestForm
     ''' _ResisVals holds the pairwise results in the order 12, 13, 23 at indexes 0 to 2. If the
     ''' array has fewer than three entries, these getters throw IndexOutOfRangeException.
     ''' </summary>
-    Public ReadOnly Property StandardRes12 As Single Implements IFormStackable.StandardRes12
+    Public ReadOnly Property StandardRes12 As Single
         Get
             Return _ResisVals(0)
         End Get
     End Property
 
-    Public ReadOnly Property StandardRes13 As Single Implements IFormStackable.StandardRes13
+    Public ReadOnly Property StandardRes13 As Single
         Get
             Return _ResisVals(1)
         End Get
     End Property
 
-    Public ReadOnly Property StandardRes23 As Single Implements IFormStackable.StandardRes23
+    Public ReadOnly Property StandardRes23 As Single
         Get
             Return _ResisVals(2)
         End Get
@@ -591,19 +591,19 @@ Partial Public Class StandardTestForm
     ''' _IndVals uses the same order as _ResisVals: index 0 is 12, 1 is 13 and 2 is 23. It also
     ''' needs at least three entries.
     ''' </summary>
-    Public ReadOnly Property StandardInd12 As Single Implements IFormStackable.StandardInd12
+    Public ReadOnly Property StandardInd12 As Single
         Get
             Return _IndVals(0)
         End Get
     End Property
 
-    Public ReadOnly Property StandardInd13 As Single Implements IFormStackable.StandardInd13
+    Public ReadOnly Property StandardInd13 As Single
         Get
             Return _IndVals(1)
         End Get
     End Property
 
-    Public ReadOnly Property StandardInd23 As Single Implements IFormStackable.StandardInd23
+    Public ReadOnly Property StandardInd23 As Single
         Get
             Return _IndVals(2)
         End Get
@@ -613,19 +613,19 @@ Partial Public Class StandardTestForm
     ''' Returns the stored _AveInd field. It is not worked out here from the three _IndVals entries,
     ''' so it can differ from them if only one is updated.
     ''' </summary>
-    Public ReadOnly Property StandardAveInd As Single Implements IFormStackable.StandardAveInd
+    Public ReadOnly Property StandardAveInd As Single
         Get
             Return _AveInd
         End Get
     End Property
 
-    Public ReadOnly Property StandardResImbl As Single Implements IFormStackable.StandardResImbl
+    Public ReadOnly Property StandardResImbl As Single
         Get
             Return _ResImbl
         End Get
     End Property
 
-    Public ReadOnly Property StandardIndImbl As Single Implements IFormStackable.StandardIndImbl
+    Public ReadOnly Property StandardIndImbl As Single
         Get
             Return _IndImbl
         End Get
@@ -634,13 +634,13 @@ Partial Public Class StandardTestForm
     ''' <summary>
     ''' Only the 12 pair has a corrected resistance exposed; StandardCorrRes is a separate field.
     ''' </summary>
-    Public ReadOnly Property StandardCorrRes12 As Single Implements IFormStackable.StandardCorrRes12
+    Public ReadOnly Property StandardCorrRes12 As Single
         Get
             Return _CorrRes12
         End Get
     End Property
 
-    Public ReadOnly Property StandardResDataStatus As Integer Implements IFormStackable.StandardResDataStatus
+    Public ReadOnly Property StandardResDataStatus As Integer
         Get
             Return _ResDataStatus
         End Get

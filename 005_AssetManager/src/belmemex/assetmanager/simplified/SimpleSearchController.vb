@@ -147,7 +147,7 @@ Namespace belmemex.assetmanager.simplified
 #End Region
 #Region "search"
 
-        Private _systemPrefs As SystemPreferencesRow
+        Private _systemPrefs As SystemPreferencesDS.StationTesterRow
         Private _agentPrefs As AgentPreferences.SearchOptionsRow
 
 
