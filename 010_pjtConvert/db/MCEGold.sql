@@ -85,7 +85,15 @@ CREATE TABLE [dbo].[agent_info] (
     [gmt_lease] datetime NULL,
     [logon_mode] int NULL,
     [gmt_profile_expire] datetime NULL,
-    [token] nvarchar(255) NULL
+    [token] nvarchar(255) NULL,
+    [instance] nvarchar(255) NULL,
+    [site_code] varchar(32) NULL,
+    [gmt_logon] datetime NULL,
+    [gmt_seat_expire] datetime NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -284,6 +292,11 @@ CREATE TABLE [dbo].[asset] (
     [lc_model_id] int NULL,
     [lc_circuit] nvarchar(255) NULL,
     [lc_gmt_last_health_level_chg] nvarchar(255) NULL,
+    [model_number] nvarchar(255) NULL,
+    [revision_number] nvarchar(255) NULL,
+    [serial_number] nvarchar(255) NULL,
+    [lc_gmt_receiving] datetime NULL,
+    [lc_IsPending] bit NULL,
     CONSTRAINT [PK_asset] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -943,6 +956,7 @@ CREATE TABLE [dbo].[messages] (
     [lc_IsPending] bit NULL,
     [asset_UUID] uniqueidentifier NULL,
     [msg_chr_data] nvarchar(255) NULL,
+    [org_agent_site] varchar(32) NULL,
     CONSTRAINT [PK_messages] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -2197,11 +2211,11 @@ INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_a
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
 INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name]) VALUES (1, 1, 1, 'Stator')
-INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (1, 'AC Standard'), (6, 'Polarization Index'), (7, 'RIC'), (8, 'Step Voltage'), (10, 'Demodulation'), (13, 'Power'), (17, 'EMAX Auto')
-INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 1, 1, 1, 1, 1), (1, 6, 1, 2, 1, 1), (1, 7, 1, 3, 1, 1), (1, 8, 1, 4, 1, 1), (2, 10, 1, 1, 1, 1), (2, 13, 1, 2, 1, 1), (2, 17, 1, 3, 1, 1)
+INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto')
+INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 5, 1, 1, 1, 1), (1, 2, 1, 2, 1, 1), (1, 4, 1, 3, 1, 1), (1, 9, 1, 4, 1, 1), (2, 15, 1, 1, 1, 1), (2, 13, 1, 2, 1, 1), (2, 16, 1, 3, 1, 1)
 INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code]) VALUES ('BELMEMEX', 1, 1, 1)
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (15, 'Voltage', 'Voltage', 'V', 1)
-INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 6, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 2, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)
 INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (15, '500', 1, 1, '500'), (15, '1000', 2, 2, '1000')
 INSERT INTO [dbo].[belmemex_test_location] ([test_loc_id], [belmemex_as_type_id], [belmemex_tech_class_id], [belmemex_as_sect_id], [has_drive], [excite_type]) VALUES (1, 1, 1, 1, 0, 0), (2, 1, 2, 1, 0, 0)
 INSERT INTO [dbo].[belmemex_test_loc_items] ([Test_Loc_ID], [Test_Loc_Item_ID], [Test_Loc_Type_ID], [ordering_seq], [name], [display]) VALUES (1, 1, 0, -1, 'Motor Control Center', 1), (2, 2, 0, -1, 'Motor Control Center', 1)

@@ -51,7 +51,7 @@ namespace BelteDor.Tests
             // A test of another tech class on the section does not count; an EMax test does.
             _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id) VALUES (@p0, '2020-01-02 03:04:05', 1, 1, 'S1', 1)", assetUuid);
             Assert.True(testSetupBusinessLayer.AllowedToForwardSettings(power));
-            _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id) VALUES (@p0, '2020-01-02 03:04:06', 10, 1, 'S1', 2)", assetUuid);
+            _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id) VALUES (@p0, '2020-01-02 03:04:06', 15, 1, 'S1', 2)", assetUuid);
             Assert.False(testSetupBusinessLayer.AllowedToForwardSettings(power));
         }
 

@@ -1,8 +1,9 @@
 ''' <summary>
-''' Asset jobs through the loaded data layer over the stand-in: the asset rows (getTableDataList, as
-''' editAsset takes them), an edit (update_asset) and the remove by asset id
-''' (delete_asset_using_asset_id) that 023's site removal uses. getAssetsList (query_as) needs the
-''' stand-in to take T-SQL's nested join (... RIGHT OUTER JOIN a INNER JOIN b ON .. ON ..), not yet there.
+''' Asset jobs through the loaded data layer over the stand-in: a create from the asset template as
+''' 005 FormAddAsset fills it (getAssetTemplate, the asset and asset_on_segment rows, createAsset with
+''' the NewDataSet insert definition), the asset rows (getTableDataList, as editAsset takes them), an
+''' edit (update_asset) and the remove by asset id (delete_asset_using_asset_id) that 023's site
+''' removal uses.
 ''' </summary>
 <Collection("pdl")>
 Public Class AssetTests
@@ -13,17 +14,42 @@ Public Class AssetTests
     End Sub
 
     <Fact>
-    Public Sub AssetIsReadEditedAndRemoved()
+    Public Sub AssetIsCreatedFromItsTemplateReadEditedAndRemoved()
         Dim pdl As Object = _f.Pdl
-        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
         Dim segment_uuid As String = Guid.NewGuid().ToString().ToUpper()
-        ' An installed motor.
-        _f.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES ('" & asset_uuid & "', 901, 'R', 0, 'S300', 'Motor 1', 1, 1)")
-        _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code) VALUES ('" & asset_uuid & "', '" & segment_uuid & "', '2024-01-01', 'S300', 'S300', 1)")
+        ' 005 FormAddAsset: the template of the chosen asset type, one asset row, then
+        ' FillOutAssetOnSegment's asset_on_segment row.
+        Dim template As DataSet = pdl.getAssetTemplate("R", "0", "901", "")
+        Dim asset_row As DataRow = template.Tables("asset").NewRow
+        asset_row("as_type_code") = 901
+        asset_row("as_db_site") = "R"
+        asset_row("as_db_id") = 0
+        asset_row("user_tag_ident") = "Motor 1"
+        asset_row("serial_number") = "SN-1"
+        asset_row("lc_health_level_id") = 1
+        asset_row("asset_org_site") = "S300"
+        template.Tables("asset").Rows.Add(asset_row)
+        Dim aos_row As DataRow = template.Tables("asset_on_segment").NewRow
+        aos_row("asset_org_site") = "S300"
+        aos_row("segment_site") = "S300"
+        aos_row("segment_uuid") = segment_uuid
+        aos_row("gmt_installed") = "2024-01-01T00:00:00"
+        aos_row("lc_ordering_seq") = 1
+        aos_row("lc_status") = 1
+        aos_row("rstat_type_code") = 1
+        template.Tables("asset_on_segment").Rows.Add(aos_row)
 
+        Dim keys As New DataSet
+        pdl.createAsset(template, "", "S300", keys)
+        Dim asset_uuid As String = keys.Tables("keys").Rows(0)("value").ToString()
+
+        ' The new asset key was carried into its place on the segment.
+        Assert.Equal(1, CInt(_f.Scalar("SELECT COUNT(*) FROM asset_on_segment WHERE asset_UUID = '" & asset_uuid & "' AND segment_uuid = '" & segment_uuid & "'")))
         Dim where As String = "where UUID = '" & asset_uuid & "'"
         Dim assets As DataSet = pdl.getTableDataList("asset", , where)
         Assert.Equal("Motor 1", assets.Tables("asset").Rows(0)("user_tag_ident"))
+        Assert.Equal("SN-1", assets.Tables("asset").Rows(0)("serial_number"))
+        Assert.Equal("S300", assets.Tables("asset").Rows(0)("last_upd_db_site"))
 
         assets.Tables("asset").Rows(0)("user_tag_ident") = "Motor 2"
         Assert.True(pdl.editAsset(assets, "S300"))

@@ -25,7 +25,7 @@ Public Class FaultZoneTests
     ''' asks for a power test (type 13) that the motor never had.
     ''' </summary>
     Private Sub PutMotorIntoDatabase()
-        ' Tech class 1, section 1 (Stator) of asset type 1 and test type 13 (Power) are reference rows the schema ships.
+        ' Tech class 1, section 1 (Stator) of asset type 1 and test types 5 (AC Standard, with its MCE stator row) and 13 (Power) are reference rows the schema ships.
         Dim limits As New DataSet
         Dim mlocs As DataTable = limits.Tables.Add("Asset_AA_Mlocs")
         For Each column In {"belmemex_mloc_id", "calc_type_id", "severity_rank_id", "belmemex_as_sect_id", "value", "rstat_type_code"}
@@ -45,8 +45,6 @@ Public Class FaultZoneTests
             "INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code, lc_session_id) VALUES ('" & ASSET & "', '" & SEGMENT & "', '2023-01-01', 'S300', 'S300', 1, 1)",
             "INSERT INTO agent (agent_uuid, name) VALUES ('" & AGENT & "', 'Engineer')",
             "INSERT INTO aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, tmp_name, data_value, rstat_type_code) VALUES (7, 1, '" & AGENT & "', 'Motor limits', @p0, 1)",
-            "INSERT INTO ref_belmemex_test_type (test_type_id, test_name) VALUES (5, 'Standard Test')",
-            "INSERT INTO ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, belmemex_as_type_id) VALUES (1, 5, 1, 1, 1)",
             "INSERT INTO eng_unit_type (eu_db_site, eu_db_id, eu_type_code, name) VALUES ('R', 0, 1, 'Ohm')",
             "INSERT INTO severity_type (severity_rank) VALUES ('5')",
             "INSERT INTO severity_type (severity_rank) VALUES ('10')"}

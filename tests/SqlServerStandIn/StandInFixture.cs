@@ -17,6 +17,7 @@ namespace SqlServerStandIn
         public readonly int Port;
         readonly string _data;
         readonly Process _process;
+        readonly System.Text.StringBuilder _errors = new System.Text.StringBuilder();
 
         public StandInFixture()
         {
@@ -36,6 +37,11 @@ namespace SqlServerStandIn
                 RedirectStandardOutput = true,
                 RedirectStandardError = true,
             });
+            // The stand-in's output is read as it comes, so that a full pipe never stops it.
+            _process.OutputDataReceived += (sender, e) => { };
+            _process.ErrorDataReceived += (sender, e) => { lock (_errors) _errors.AppendLine(e.Data); };
+            _process.BeginOutputReadLine();
+            _process.BeginErrorReadLine();
             for (int i = 0; i < 150; i++)
             {
                 try
@@ -44,7 +50,7 @@ namespace SqlServerStandIn
                 }
                 catch (SocketException) { Thread.Sleep(200); }
             }
-            throw new InvalidOperationException("The SQL Server stand-in did not start: " + _process.StandardError.ReadToEnd());
+            lock (_errors) throw new InvalidOperationException("The SQL Server stand-in did not start: " + _errors);
         }
 
         public string ConnectionString(string database, string password = Password) =>

@@ -251,7 +251,7 @@ Public Class clsDBGlobals
                                 new_keys.Add(New KeyValuePair(Of String, Object)(column_name, data_row(column_name)))
                             End If
                         Next
-                        InsertRow(sql_connection, sql_transaction, DbTableName(def_dataset, data_table), data_row)
+                        InsertRow(sql_connection, sql_transaction, DbTableName(def_dataset, data_table), data_row, def_table)
                     Next
                 Next
             End Sub)
@@ -282,7 +282,7 @@ Public Class clsDBGlobals
                             Dim set_list As New List(Of String)
                             For Each data_column As DataColumn In data_table.Columns
                                 If key_columns.Contains(data_column.ColumnName) OrElse data_row(data_column) Is DBNull.Value Then Continue For
-                                set_list.Add(QuoteName(data_column.ColumnName) & " = " & AddParameter(sql_command, data_row(data_column)))
+                                set_list.Add(QuoteName(data_column.ColumnName) & " = " & AddParameter(sql_command, ColumnValue(def_dataset.Tables(data_table.TableName), data_column.ColumnName, data_row(data_column))))
                             Next
                             If set_list.Count = 0 Then Continue For
                             sql_command.CommandText = "UPDATE " & QuoteName(DbTableName(def_dataset, data_table)) & " SET " & String.Join(", ", set_list) &
@@ -394,7 +394,7 @@ Public Class clsDBGlobals
         End Try
     End Sub
 
-    Private Sub InsertRow(ByVal sql_connection As SqlConnection, ByVal sql_transaction As SqlTransaction, ByVal table_name As String, ByVal data_row As DataRow)
+    Private Sub InsertRow(ByVal sql_connection As SqlConnection, ByVal sql_transaction As SqlTransaction, ByVal table_name As String, ByVal data_row As DataRow, ByVal def_table As DataTable)
         Using sql_command As New SqlCommand()
             sql_command.Connection = sql_connection
             sql_command.Transaction = sql_transaction
@@ -404,7 +404,7 @@ Public Class clsDBGlobals
                 ' Null columns are left out, so the table's defaults apply.
                 If data_row(data_column) Is DBNull.Value Then Continue For
                 column_list.Add(QuoteName(data_column.ColumnName))
-                value_list.Add(AddParameter(sql_command, data_row(data_column)))
+                value_list.Add(AddParameter(sql_command, ColumnValue(def_table, data_column.ColumnName, data_row(data_column))))
             Next
             sql_command.CommandText = "INSERT INTO " & QuoteName(table_name) & " (" & String.Join(", ", column_list) & ") VALUES (" & String.Join(", ", value_list) & ")"
             sql_command.ExecuteNonQuery()
@@ -449,6 +449,22 @@ Public Class clsDBGlobals
             Next
         End If
         Return data_table.TableName
+    End Function
+
+    ''' <summary>
+    ''' Blob columns reach the server as Base64 text (the request XML carries no schema): a column
+    ''' the definition types as image/varbinary/binary is written as the decoded bytes.
+    ''' </summary>
+    Private Shared Function ColumnValue(ByVal def_table As DataTable, ByVal column_name As String, ByVal value As Object) As Object
+        If def_table Is Nothing OrElse Not TypeOf value Is String OrElse Not def_table.Columns.Contains("datatype") Then Return value
+        For Each def_row As DataRow In def_table.Rows
+            If String.Compare(CStr(def_row("col_name")), column_name, True) <> 0 Then Continue For
+            Select Case CStr(def_row("datatype") & "").ToLower
+                Case "image", "varbinary", "binary"
+                    Return Convert.FromBase64String(CStr(value))
+            End Select
+        Next
+        Return value
     End Function
 
     Private Shared Function FindKey(ByVal new_keys As List(Of KeyValuePair(Of String, Object)), ByVal column_name As String) As Object

@@ -2,7 +2,9 @@ Namespace Global.BelmemexTypes.ConstantValues
     ''' <summary>
     ''' Measurement-location types: each value is the belmemex_mloc_type_id of the rows that hold
     ''' the quantity in the test-data tables. The values are those the Emax save code (019) writes
-    ''' each quantity under; the ones from 301 on were found in no writer.
+    ''' each quantity under (CarrierSelect: 11 by ActiveTestData's note; Phase2UnscaledCurrentRMSData:
+    ''' 23, the row the in-rush window is read from). Those from 301 on are invented: no writer gives
+    ''' their id, and CHANNEL_NAME writes the in-rush ones under the same numbers.
     ''' </summary>
     Public Enum DataElementNum
         CarrierFrequency = 58
@@ -123,7 +125,7 @@ Namespace Global.BelmemexTypes.ConstantValues
         CurrentSymmetricalNegtive = 20
         CurrentSymmetricalZero = 22
         NotchFilteredCzero = 111
-        CarrierSelect = 301
+        CarrierSelect = 11
         CaptureRate = 302
         CaptureType = 303
         StartAmplitude = 304
@@ -142,16 +144,16 @@ Namespace Global.BelmemexTypes.ConstantValues
         Phase3ScaledCurrentRawData = 317
         Phase3UnscaledCurrentRawData = 318
         Phase2ScaledCurrentRMSData = 319
-        Phase2UnscaledCurrentRMSData = 320
+        Phase2UnscaledCurrentRMSData = 23
         Phase1ScaledCurrentRMSData = 321
         Phase1UnscaledCurrentRMSData = 322
         Phase3ScaledCurrentRMSData = 323
         Phase3UnscaledCurrentRMSData = 324
         RotorBarCount = 325
-        EstimatedTorque = 326
-        RMSUnmodifiedVoltage = 327
-        RMSUnmodifiedCurrent = 328
-        SumCurrent = 329
-        DifferentialCurrent = 330
+        EstimatedTorque = 110
+        RMSUnmodifiedVoltage = 168
+        RMSUnmodifiedCurrent = 169
+        SumCurrent = 170
+        DifferentialCurrent = 171
     End Enum
 End Namespace

@@ -1,0 +1,69 @@
+''' <summary>
+''' Messages through the loaded data layer over the stand-in, as 043 (clsMsgUtil, FormCompose) does
+''' it: getMsgTemplate, the message and asset-link rows, createAssetMsg (insert definition
+''' NewDataSet: q_belmemex_msg_tmp -> messages, q_belmemex_asset_msg_tmp -> asset_msgs), the asset's
+''' message list and getMsg, editMsg (update_message) and removeMsg.
+''' </summary>
+<Collection("pdl")>
+Public Class MessageTests
+    Private ReadOnly _f As PdlFixture
+
+    Public Sub New(ByVal f As PdlFixture)
+        _f = f
+    End Sub
+
+    <Fact>
+    Public Sub AssetMessageIsCreatedReadEditedAndRemoved()
+        Dim pdl As Object = _f.Pdl
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        ' The site createAssetMsg stamps the message from, and the asset it is about.
+        _f.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, rstat_type_code) VALUES ('S400', 7, 400, 'Plant 4', 1)")
+        _f.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) VALUES ('" & asset_uuid & "', 901, 'R', 0, 'S400', 'Pump 4', 1)")
+        ' What the asset message list joins: the asset's type and place, the message class and type, the author.
+        Dim agent_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code) VALUES ('" & asset_uuid & "', '" & Guid.NewGuid().ToString() & "', '2024-01-01', 'S400', 'S400', 1)")
+        _f.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 'Motor')")
+        _f.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (1, 'Asset')")
+        _f.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (1, 'Note')")
+        _f.Exec("INSERT INTO agent (agent_uuid, name) VALUES ('" & agent_uuid & "', 'Ann')")
+        _f.Exec("INSERT INTO belmemex_agent (agent_uuid, first_name, last_name) VALUES ('" & agent_uuid & "', 'Ann', 'Lee')")
+
+        Dim template As DataSet = pdl.getMsgTemplate("1", "1")
+        Dim msg As DataRow = template.Tables("q_belmemex_msg_tmp").NewRow
+        msg("msg_class_id") = 1
+        msg("msg_type_id") = 1
+        msg("data_value") = "Bearing noise at 3 kHz"
+        msg("org_agent_site") = "S400"
+        msg("agent_uuid") = agent_uuid
+        msg("title") = "Inspection"
+        msg("gmt_created") = "2024-02-01T10:00:00"
+        msg("lc_ispending") = 0
+        template.Tables("q_belmemex_msg_tmp").Rows.Add(msg)
+        Dim link As DataRow = template.Tables("q_belmemex_asset_msg_tmp").NewRow
+        link("asset_org_site") = "S400"
+        link("asset_UUID") = asset_uuid
+        link("rstat_type_code") = 1
+        link("lc_ispending") = 0
+        template.Tables("q_belmemex_asset_msg_tmp").Rows.Add(link)
+        Assert.True(pdl.createAssetMsg(template, , "S400"))
+
+        Dim list As DataSet = pdl.getAssetMsgList(, , asset_uuid)
+        Dim list_table As DataTable = list.Tables("q_belmemex_asset_msg_list")
+        Assert.Equal(1, list_table.Rows.Count)
+        Assert.Equal("Inspection", list_table.Rows(0)("title"))
+        Dim msg_uuid As String = list_table.Rows(0)("msg_UUID").ToString()
+
+        ' The body travels encoded and comes back as written.
+        Dim message As DataSet = pdl.getMsg(msg_uuid)
+        Assert.Equal("Bearing noise at 3 kHz", message.Tables("q_belmemex_msg").Rows(0)("data_value"))
+        Assert.Equal("S400", message.Tables("q_belmemex_msg").Rows(0)("last_upd_db_site"))
+
+        message.Tables("q_belmemex_msg").Rows(0)("title") = "Inspection (checked)"
+        Assert.True(pdl.editMsg(message, "S400"))
+        Assert.Equal("Inspection (checked)", CType(pdl.getMsg(msg_uuid), DataSet).Tables("q_belmemex_msg").Rows(0)("title"))
+
+        Assert.True(pdl.removeMsg(pdl.getMsg(msg_uuid)))
+        Assert.Equal(0, CInt(_f.Scalar("SELECT COUNT(*) FROM messages WHERE UUID = '" & msg_uuid & "'")))
+        Assert.Equal(0, CInt(_f.Scalar("SELECT COUNT(*) FROM asset_msgs WHERE asset_UUID = '" & asset_uuid & "'")))
+    End Sub
+End Class
