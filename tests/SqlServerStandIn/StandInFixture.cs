@@ -17,7 +17,6 @@ namespace SqlServerStandIn
         public readonly int Port;
         readonly string _data;
         readonly Process _process;
-        readonly System.Text.StringBuilder _errors = new System.Text.StringBuilder();
 
         public StandInFixture()
         {
@@ -34,14 +33,8 @@ namespace SqlServerStandIn
             _process = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + Port + " --data \"" + _data + "\" --login sa=" + Password)
             {
                 UseShellExecute = false,
-                RedirectStandardOutput = true,
-                RedirectStandardError = true,
+                // Its output is not taken: an unread pipe that fills would stop the stand-in.
             });
-            // The stand-in's output is read as it comes, so that a full pipe never stops it.
-            _process.OutputDataReceived += (sender, e) => { };
-            _process.ErrorDataReceived += (sender, e) => { lock (_errors) _errors.AppendLine(e.Data); };
-            _process.BeginOutputReadLine();
-            _process.BeginErrorReadLine();
             for (int i = 0; i < 150; i++)
             {
                 try
@@ -50,7 +43,7 @@ namespace SqlServerStandIn
                 }
                 catch (SocketException) { Thread.Sleep(200); }
             }
-            lock (_errors) throw new InvalidOperationException("The SQL Server stand-in did not start: " + _errors);
+            throw new InvalidOperationException("The SQL Server stand-in did not start on port " + Port);
         }
 
         public string ConnectionString(string database, string password = Password) =>

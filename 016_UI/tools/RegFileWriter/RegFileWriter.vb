@@ -6,6 +6,8 @@
 ''' "\folder\file" under the base directory the program computes at its start
 ''' (MainForm.VerifyPathsExistenceInRegFile): the program folder's parent, or its grandparent when
 ''' the folder is named ...bin.
+''' A source without registry tables (the connection-settings file mcegold.dbc) is written as it is,
+''' in the Unicode layout DBCFile.SaveFile writes.
 ''' </summary>
 Module RegFileWriter
 
@@ -21,12 +23,13 @@ Module RegFileWriter
 
         Dim registry As New DataSet
         registry.ReadXml(args(0))
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(args(1))))
+        If Not registry.Tables.Contains("assembly") Then Return If(belmemex.util.General.WriteUnicodeEncodedXmlFile(registry.GetXml, args(1)), 0, 1)
         registry.Tables("globals").Rows(0)("basedir") = base_directory
         For Each row As DataRow In registry.Tables("assembly").Rows
             row("ServiceLocation") = folder_under_base & "\" & row("ServiceLocation").ToString
             row("InterfaceLocation") = folder_under_base & "\" & row("InterfaceLocation").ToString
         Next
-        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(args(1))))
         belmemex.util.General.WriteEncodedXMLFile(registry.GetXml, args(1))
         Return 0
     End Function

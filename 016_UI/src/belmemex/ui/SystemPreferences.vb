@@ -1,9 +1,9 @@
 Namespace belmemex.ui
 
     ''' <summary>
-    ''' The program-wide preferences (ZenroLin SystemPreferencesDS, table SystemPrefs, row 0), kept as
-    ''' XML in SystemPreferences.xml beside the program. A missing or unreadable file gives one row of
-    ''' defaults.
+    ''' The program-wide preferences (ZenroLin SystemPreferencesDS, tables SystemPrefs and StationTester,
+    ''' row 0 each), kept as XML in SystemPreferences.xml beside the program. A missing or unreadable
+    ''' file gives one row of defaults in each.
     ''' </summary>
     Public Class SystemPreferences
 
@@ -20,6 +20,9 @@ Namespace belmemex.ui
             End Try
             If _systemPrefs.SystemPrefs.Count = 0 Then
                 _systemPrefs.SystemPrefs.AddSystemPrefsRow(_systemPrefs.SystemPrefs.NewSystemPrefsRow())
+            End If
+            If _systemPrefs.StationTester.Count = 0 Then
+                _systemPrefs.StationTester.AddStationTesterRow(_systemPrefs.StationTester.NewStationTesterRow())
             End If
             _systemPrefs.AcceptChanges()
         End Sub

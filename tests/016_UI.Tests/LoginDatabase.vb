@@ -1,0 +1,66 @@
+Imports System.Data.SqlClient
+Imports SqlServerStandIn
+
+''' <summary>
+''' A database on the SQL Server stand-in (schema 010_pjtConvert/db/MCEGold.sql) under the name the shipped
+''' mcegold.dbc names, with one agent the test puts in as the program keeps agents (agent, belmemex_agent with
+''' its password encoded as the data layer stores it, role, site), and the server's db_info (enterprise,
+''' seats). The shipped mcegold.dbc (bin/) is copied to a folder of its own with the stand-in's port.
+''' </summary>
+Public NotInheritable Class LoginDatabase
+    Implements IDisposable
+
+    Public Const AgentLogon As String = "Administrator"
+    Public Const AgentPassword As String = "Stand1n-Pass"
+    Public Const EnterpriseId As String = "1008"
+    Public Const DBVersion As String = "1040.0.0"
+    Public Const SiteCode As String = "000003F000000001"
+    Public ReadOnly AgentUuid As Guid = Guid.NewGuid
+    Public ReadOnly DbcFolder As String = Path.Combine(Path.GetTempPath(), "mcegold-login-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly _server As New StandInFixture
+
+    Public Sub New()
+        Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramFolder, "mcegold.dbc"))
+        Dim database As String = dbc.Tables("connectionstring").Rows(0)("database").ToString
+        _server.CreateDatabaseWithSchema(database)
+        dbc.Tables("connectionstring").Rows(0)("port") = _server.Port
+        Directory.CreateDirectory(DbcFolder)
+        Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, Path.Combine(DbcFolder, "mcegold.dbc"))
+
+        Using c As New SqlConnection(_server.ConnectionString(database)), cmd As New SqlCommand(
+            "insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, @version, @info, '');" &
+            "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1);" &
+            "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @logon, @site, 0, 1, @site, 1, 1);" &
+            "insert into belmemex_agent (agent_uuid, logon, rstat_type_code, password, agent_creation_orig, status) values (@uuid, @logon, 1, @password, '1', 1);" &
+            "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (1, @uuid, @site, 0, @site);" &
+            "insert into site (site_code, name, rstat_type_code) values (@site, 'Plant', 1);" &
+            "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)", c)
+            cmd.Parameters.AddWithValue("@version", DBVersion)
+            ' The server's settings: its enterprise, seats, and the subscription the login checks (built here, as the check would find it).
+            cmd.Parameters.AddWithValue("@info", Encoded($"<db_info><enterprise><id>{EnterpriseId}</id></enterprise><seats><licensed>5</licensed></seats>" &
+                $"<on_prem_subscription_date_range><end_date>{Date.Today.AddDays(100):dd/MM/yyyy}</end_date></on_prem_subscription_date_range></db_info>"))
+            cmd.Parameters.AddWithValue("@site", SiteCode)
+            cmd.Parameters.AddWithValue("@uuid", AgentUuid)
+            cmd.Parameters.AddWithValue("@logon", AgentLogon)
+            cmd.Parameters.AddWithValue("@password", Encoded(AgentPassword))
+            c.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>A value as the data layer keeps its encoded image columns (password, data_value): the encoded bytes.</summary>
+    Private Shared Function Encoded(value As String) As Byte()
+        Dim bytes() As Byte = Nothing
+        Global.belmemex.util.General.WriteEncodedXMLFile(value, bytes)
+        Return bytes
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _server.Dispose()
+        Try
+            Directory.Delete(DbcFolder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+
+End Class

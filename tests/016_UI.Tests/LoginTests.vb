@@ -1,0 +1,84 @@
+Imports UI.belmemex.ui
+
+''' <summary>
+''' The login behind the licence check, against the SQL Server stand-in: the login dialog filled from
+''' mcegold.dbc, the Network Desktop strategy's SQL login, the agent's password checked by the data
+''' layer, then the main window's steps after the login, as its constructor runs them (ReloadPreferences
+''' not yet: the data layer's Req files lack getAgentProfile and the profile template).
+''' </summary>
+Public Class LoginTests
+
+    ''' <summary>
+    ''' The main window as the licence check leaves it (licence for Network Desktop of the database's
+    ''' enterprise), its seat manager, and the login dialog as OpenLoginScreen makes it, filled from
+    ''' the test's copy of mcegold.dbc.
+    ''' </summary>
+    Private Shared Function OpenLoginDialog(form As MainForm, db As LoginDatabase) As LoginDialog
+        LoadComponents(form)
+        PassCheck(form, Global.belmemex.util.AppMode.NetworkDesktop)
+        form.Licensing.EnterpriseID = LoginDatabase.EnterpriseId
+        ' The program's database version comes from utility\setup.isn, which a build run (folder bin) does not read.
+        form.activeSelection.DBVersion = LoginDatabase.DBVersion
+        Dim seats As New SeatManagement(GetField(form, "_pdo"))
+        SetField(form, "_seatManagement", seats)
+        Dim login As New LoginDialog(Global.ReferenceObjects.CreateReferenceObject(form), seats)
+        SetField(form, "_login", login)
+        Dim local_pdo As Object = GetField(form, "_pdo").clone()
+        SetField(form, "_localPDO", local_pdo)
+        login.formInitialize(db.DbcFolder, local_pdo, form.Licensing)
+        Return login
+    End Function
+
+    Private Shared Function SignIn(login As LoginDialog, password As String) As Boolean
+        CType(GetField(login, "_tboxPassword"), TextBox).Text = password
+        login.LogIntoMceGold()
+        Return login.isLoginOk AndAlso login.loginStatusIsOk
+    End Function
+
+    <Fact>
+    Public Sub Login_ListsTheServersOfMcegoldDbc_RefusesAWrongPassword_AndLogsTheAgentIn()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            Dim servers As List(Of String) = Nothing
+            Dim refused, accepted As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = OpenLoginDialog(form, db)
+                    servers = CType(GetField(login, "_cboxServer"), ComboBox).Items.Cast(Of Object).Select(Function(i) i.Text.ToString).ToList()
+                    refused = Not SignIn(login, "wrong")
+                    accepted = SignIn(login, LoginDatabase.AgentPassword)
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"MCEGold (this machine)"}, servers)
+            Assert.True(refused, String.Join(" / ", shown))
+            Assert.Contains(shown, Function(s) s.Contains("Incorrect user name or password"))
+            Assert.True(accepted, String.Join(" / ", shown))
+            Assert.Equal(db.AgentUuid.ToString, form.activeSelection.agent.agent_uuid, ignoreCase:=True)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StepsAfterLogin_DatabaseChecksAndRights_Run()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            Dim result As Integer
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = OpenLoginDialog(form, db)
+                    Assert.True(SignIn(login, LoginDatabase.AgentPassword))
+                    Dim app_mode = login.AppModeSelected
+                    SetField(form, "_appmode", app_mode)
+                    Invoke(form, "InitializeLocalPdo", app_mode, GetField(form, "_localPDO"))
+                    result = form.RunDatabaseChecksAndUpdates(UIMode.MCEGold)
+                    form.InitAgentRights()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            ' The test host is no build folder (bin), so the login dialog looks for utility\setup.isn and says it is missing; nothing else is shown.
+            Assert.True(shown.Count = 1, String.Join(" / ", shown))
+            Assert.Equal(0, result)
+            Assert.Equal(LoginDatabase.DBVersion, form.activeSelection.CurrentDBVersion)
+            Assert.Equal(db.AgentUuid.ToString, form.activeSelection.agent.agent_uuid, ignoreCase:=True)
+        End Using
+    End Sub
+
+End Class
