@@ -116,6 +116,18 @@ CREATE TABLE [dbo].[agent_on_site] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[agent_profile] (
+    [agent_uuid] uniqueidentifier NOT NULL,
+    [org_agent_site] varchar(32) NULL,
+    [data_value] image NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_agent_profile] PRIMARY KEY CLUSTERED ([agent_uuid])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[agent_role] (
     [ag_role_type_code] int NULL,
     [agent_uuid] uniqueidentifier NULL,

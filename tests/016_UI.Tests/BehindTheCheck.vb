@@ -17,6 +17,8 @@ Friend Module BehindTheCheck
         form.activeSelection = New Global.belmemex.util.selection.ActiveSelection
         Invoke(form, "InitializeComponent")
         SetField(form, "_uiAssemblyLocation", ProgramFolder)
+        SetField(form, "_timeZone", New Global.belmemex.util.selection.TimeZone)
+        SetField(form, "_dateTimeFormat", New Global.belmemex.util.selection.DateTimeFormat)
         SetField(form, "_menuItemRefArrayList", New ArrayList)
         SetField(form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
         SetField(form, "_toolBar1", New ToolBar)

@@ -13,21 +13,23 @@ Public NotInheritable Class LoginDatabase
     Public Const AgentLogon As String = "Administrator"
     Public Const AgentPassword As String = "Stand1n-Pass"
     Public Const EnterpriseId As String = "1008"
+    ''' <summary>The database version the program's utility\setup.isn names (016_UI/utility/setup.isn.xml).</summary>
     Public Const DBVersion As String = "1040.0.0"
     Public Const SiteCode As String = "000003F000000001"
     Public ReadOnly AgentUuid As Guid = Guid.NewGuid
     Public ReadOnly DbcFolder As String = Path.Combine(Path.GetTempPath(), "mcegold-login-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly _server As New StandInFixture
+    Private ReadOnly _database As String
 
     Public Sub New()
         Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramFolder, "mcegold.dbc"))
-        Dim database As String = dbc.Tables("connectionstring").Rows(0)("database").ToString
-        _server.CreateDatabaseWithSchema(database)
+        _database = dbc.Tables("connectionstring").Rows(0)("database").ToString
+        _server.CreateDatabaseWithSchema(_database)
         dbc.Tables("connectionstring").Rows(0)("port") = _server.Port
         Directory.CreateDirectory(DbcFolder)
         Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, Path.Combine(DbcFolder, "mcegold.dbc"))
 
-        Using c As New SqlConnection(_server.ConnectionString(database)), cmd As New SqlCommand(
+        Using c As New SqlConnection(_server.ConnectionString(_database)), cmd As New SqlCommand(
             "insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, @version, @info, '');" &
             "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1);" &
             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @logon, @site, 0, 1, @site, 1, 1);" &
@@ -53,6 +55,14 @@ Public NotInheritable Class LoginDatabase
         Dim bytes() As Byte = Nothing
         Global.belmemex.util.General.WriteEncodedXMLFile(value, bytes)
         Return bytes
+    End Function
+
+    ''' <summary>One value read from the test's database.</summary>
+    Public Function Scalar(sql As String) As Object
+        Using c As New SqlConnection(_server.ConnectionString(_database)), cmd As New SqlCommand(sql, c)
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -3,8 +3,7 @@ Imports UI.belmemex.ui
 ''' <summary>
 ''' The login behind the licence check, against the SQL Server stand-in: the login dialog filled from
 ''' mcegold.dbc, the Network Desktop strategy's SQL login, the agent's password checked by the data
-''' layer, then the main window's steps after the login, as its constructor runs them (ReloadPreferences
-''' not yet: the data layer's Req files lack getAgentProfile and the profile template).
+''' layer, then the main window's steps after the login, as its constructor runs them.
 ''' </summary>
 Public Class LoginTests
 
@@ -17,8 +16,6 @@ Public Class LoginTests
         LoadComponents(form)
         PassCheck(form, Global.belmemex.util.AppMode.NetworkDesktop)
         form.Licensing.EnterpriseID = LoginDatabase.EnterpriseId
-        ' The program's database version comes from utility\setup.isn, which a build run (folder bin) does not read.
-        form.activeSelection.DBVersion = LoginDatabase.DBVersion
         Dim seats As New SeatManagement(GetField(form, "_pdo"))
         SetField(form, "_seatManagement", seats)
         Dim login As New LoginDialog(Global.ReferenceObjects.CreateReferenceObject(form), seats)
@@ -58,10 +55,11 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub StepsAfterLogin_DatabaseChecksAndRights_Run()
+    Public Sub StepsAfterLogin_DatabaseChecksRightsAndPreferences_Run()
         Dim form = NewMainForm()
         Using db As New LoginDatabase
             Dim result As Integer
+            Dim profiles_after_first_load As Object = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim login = OpenLoginDialog(form, db)
@@ -71,13 +69,26 @@ Public Class LoginTests
                     Invoke(form, "InitializeLocalPdo", app_mode, GetField(form, "_localPDO"))
                     result = form.RunDatabaseChecksAndUpdates(UIMode.MCEGold)
                     form.InitAgentRights()
+                    ' The agent has no profile yet: its default preferences are made and stored.
+                    form.ReloadPreferences()
+                    profiles_after_first_load = db.Scalar("select count(*) from agent_profile")
+                    SetField(form, "_fileSaveLocation", New FileSaveLocation(form.AgentPreferences))
+                    ' A preference saved (as the time zone form saves it), then read back from the database.
+                    form.AgentPreferences.System(0).isSystemDateTimeFormat = False
+                    form.AgentPreferences.System(0).UserDefinedDateFormat = "yyyy-MM-dd"
+                    form.SavePreferences()
+                    form.ReloadPreferences()
                 End Sub, Function(caption, text) DialogResult.OK)
 
-            ' The test host is no build folder (bin), so the login dialog looks for utility\setup.isn and says it is missing; nothing else is shown.
-            Assert.True(shown.Count = 1, String.Join(" / ", shown))
+            ' The program's version and database version come from utility\setup.isn under the program folder: nothing is shown.
+            Assert.True(shown.Count = 0, String.Join(" / ", shown))
+            Assert.Equal(LoginDatabase.DBVersion, form.activeSelection.DBVersion)
             Assert.Equal(0, result)
             Assert.Equal(LoginDatabase.DBVersion, form.activeSelection.CurrentDBVersion)
             Assert.Equal(db.AgentUuid.ToString, form.activeSelection.agent.agent_uuid, ignoreCase:=True)
+            Assert.Equal(1, CInt(profiles_after_first_load))
+            Assert.Equal({"yyyy-MM-dd"}, form.DateTimeFormat.DatePattern)
+            Assert.False(form.DateTimeFormat.UseLocal)
         End Using
     End Sub
 

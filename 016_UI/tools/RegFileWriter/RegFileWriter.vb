@@ -4,10 +4,11 @@
 ''' name ServiceLocation and InterfaceLocation relative to the program folder, and writes it encoded
 ''' the way the main program reads it (General.getEncodedXMLFile), with those locations made
 ''' "\folder\file" under the base directory the program computes at its start
-''' (MainForm.VerifyPathsExistenceInRegFile): the program folder's parent, or its grandparent when
-''' the folder is named ...bin.
-''' A source without registry tables (the connection-settings file mcegold.dbc) is written as it is,
-''' in the Unicode layout DBCFile.SaveFile writes.
+''' (MainForm.VerifyPathsExistenceInRegFile): the program folder's parent, or the folder itself when
+''' it is named ...bin.
+''' A source without registry tables is written as it is: the connection-settings file mcegold.dbc in
+''' the Unicode layout DBCFile.SaveFile writes, utility\setup.isn (table AppInfo) in the layout
+''' LocalDB reads (General.getEncodedXMLFile).
 ''' </summary>
 Module RegFileWriter
 
@@ -18,12 +19,13 @@ Module RegFileWriter
         End If
         Dim program_folder As String = IO.Path.GetFullPath(args(2)).TrimEnd(IO.Path.DirectorySeparatorChar)
         Dim base_directory As String = program_folder.Substring(0, program_folder.LastIndexOf(IO.Path.DirectorySeparatorChar))
-        If program_folder.ToLower.EndsWith("bin") Then base_directory = IO.Directory.GetParent(base_directory).ToString
+        If program_folder.ToLower.EndsWith("bin") Then base_directory = program_folder
         Dim folder_under_base As String = program_folder.Substring(base_directory.Length).Replace(IO.Path.DirectorySeparatorChar, "\"c)
 
         Dim registry As New DataSet
         registry.ReadXml(args(0))
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.GetFullPath(args(1))))
+        If registry.Tables.Contains("AppInfo") Then Return If(belmemex.util.General.WriteEncodedXMLFile(registry.GetXml, args(1)), 0, 1)
         If Not registry.Tables.Contains("assembly") Then Return If(belmemex.util.General.WriteUnicodeEncodedXmlFile(registry.GetXml, args(1)), 0, 1)
         registry.Tables("globals").Rows(0)("basedir") = base_directory
         For Each row As DataRow In registry.Tables("assembly").Rows

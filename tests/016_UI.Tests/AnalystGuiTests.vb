@@ -1,0 +1,66 @@
+Imports UI.belmemex.ui
+
+''' <summary>
+''' The simplified Analyst GUI as the main program opens it: a Tester (Stand Alone) login on the local
+''' database of mcegold.dbc with the display mode "MCEGold Lite", the steps after the login, then
+''' SetupDisplayMode, which runs StartAnalystGUI and docks the container in the main window.
+''' </summary>
+Public Class AnalystGuiTests
+
+    <Fact>
+    Public Sub TesterLoginWithLiteDisplayMode_DocksTheContainerWithItsHomeScreen()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            ' This machine's local database is the stand-in's database (the test's copy of mcegold.dbc).
+            Dim dbc_file = Path.Combine(db.DbcFolder, "mcegold.dbc")
+            Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_file)
+            Dim connection = dbc.Tables("connectionstring").Rows(0)
+            dbc.Tables("localserver").Rows(0)("server") = connection("server").ToString & "," & connection("port").ToString
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, dbc_file)
+            ' A tester's local Administrator has no password: the Stand Alone login hides the box and sends none.
+            db.Scalar("update belmemex_agent set password = null")
+
+            Dim container As Form = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    LoadComponents(form)
+                    PassCheck(form, Global.belmemex.util.AppMode.Tester)
+                    form.Licensing.EnterpriseID = LoginDatabase.EnterpriseId
+                    Dim seats As New SeatManagement(GetField(form, "_pdo"))
+                    SetField(form, "_seatManagement", seats)
+                    Dim login As New LoginDialog(Global.ReferenceObjects.CreateReferenceObject(form), seats)
+                    SetField(form, "_login", login)
+                    Dim local_pdo As Object = GetField(form, "_pdo").clone()
+                    SetField(form, "_localPDO", local_pdo)
+                    login.formInitialize(db.DbcFolder, local_pdo, form.Licensing)
+                    ' The user picks the Stand Alone mode and the display mode MCEGold Lite, then OK.
+                    Dim modes = CType(GetField(login, "_cboxLoginMode"), ComboBox)
+                    modes.SelectedItem = modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = Global.belmemex.util.AppMode.Tester)
+                    Dim display_modes = CType(GetField(login, "_cboxAnalystDisplayMode"), ComboBox)
+                    display_modes.SelectedItem = display_modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = BelmemexDisplayMode.Tester)
+                    login.LogIntoMceGold()
+                    Assert.True(login.isLoginOk AndAlso login.loginStatusIsOk)
+
+                    Dim app_mode = login.AppModeSelected
+                    SetField(form, "_appmode", app_mode)
+                    Invoke(form, "InitializeLocalPdo", app_mode, GetField(form, "_localPDO"))
+                    Assert.Equal(0, form.RunDatabaseChecksAndUpdates(UIMode.MCEGold))
+                    form.InitAgentRights()
+                    form.ReloadPreferences()
+                    SetField(form, "_fileSaveLocation", New FileSaveLocation(form.AgentPreferences))
+                    Invoke(form, "SetupDisplayMode")
+                    container = form.SimpleContainer.GetContainerForm()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.True(shown.Count = 0, String.Join(" / ", shown))
+            Assert.True(form.IsMdiContainer)
+            Assert.Same(form, container.MdiParent)
+            Assert.Equal(DockStyle.Fill, container.Dock)
+            Dim home = container.Controls.Find("mainPanel", True).Single().Controls(0)
+            Assert.IsType(Of MCEGoldGUI.Simplified.Home)(home)
+            Assert.Single(home.Controls.Find("watchListTree", True))
+            Assert.Single(home.Controls.Find("txtSearch", True))
+        End Using
+    End Sub
+
+End Class
