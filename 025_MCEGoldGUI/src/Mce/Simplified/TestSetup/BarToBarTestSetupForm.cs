@@ -104,12 +104,20 @@ namespace MCEGoldGUI.Mce.Simplified.TestSetup
         #endregion ---- ITestSetupView Implementation ---
 
         /// <summary>
+        /// A new form of this kind over the same setup and note.
+        /// </summary>
+        protected virtual BarToBarTestSetupForm CreateCopy(ITestSetup _testSetup, MessagesBL _messaging)
+        {
+            return new BarToBarTestSetupForm(_testSetup, _messaging);
+        }
+
+        /// <summary>
         /// Shows a dialog copy that shares this form's setup object and subscribers, so its save
         /// and start requests go to the same handlers.
         /// </summary>
         private void simpleTestSetup_Click(object sender, EventArgs e)
         {
-            BarToBarTestSetupForm form = new BarToBarTestSetupForm(testSetup, messaging);
+            BarToBarTestSetupForm form = CreateCopy(testSetup, messaging);
             form.RunTestRequested = RunTestRequested;
             form.SaveTestSetupRequested = SaveTestSetupRequested;
 

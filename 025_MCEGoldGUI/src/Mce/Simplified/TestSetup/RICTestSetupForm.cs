@@ -1,120 +1,24 @@
-using MCEGoldGUI.Simplified;
-using MCEGoldGUI.Simplified.TestSetup.BelmemexControls;
-using MCEGoldGUI.Emax.Simplified.TestSetup.Forms;
 using BelteDor.Messaging;
 using ZenroLin;
-using ZenroLin.Mce.Test;
-using ZenroLin.Messaging;
-using ZenroLin.Simplified;
-using System;
-using System.Windows.Forms;
 
 namespace MCEGoldGUI.Mce.Simplified.TestSetup
 {
-    public partial class RICTestSetupForm : Form, ITestSetupView, IFormStackable
+    /// <summary>
+    /// The RIC setup form. Like the bar-to-bar setup, the RIC setup has no low limit (RICTestSetup turns
+    /// it off): only the test location and the pre-test note are bound, so it is the bar-to-bar form
+    /// under its own name and title.
+    /// </summary>
+    public class RICTestSetupForm : BarToBarTestSetupForm
     {
-        #region --- member constructors ---
-
-        private ITestSetup testSetup;
-        private MessagesBL messaging;
-
-        public RICTestSetupForm(ITestSetup _testSetup, MessagesBL _messaging) : base()
+        public RICTestSetupForm(ITestSetup _testSetup, MessagesBL _messaging) : base(_testSetup, _messaging)
         {
-
-            testSetup = _testSetup;
-            messaging = _messaging;
-            InitializeComponent();
-            InitializeGui();
+            Name = "RICTestSetupForm";
+            Text = "RIC Test Setup Form";
         }
 
-        /// <summary>
-        /// The RIC setup has no low limit (RICTestSetup turns it off); only the test location and the
-        /// pre-test note are bound.
-        /// </summary>
-        private void InitializeGui()
+        protected override BarToBarTestSetupForm CreateCopy(ITestSetup _testSetup, MessagesBL _messaging)
         {
-            simpleTestLocation1.InitializeControl(ref testSetup);
-
-            simplePreTestNote1.InitializeControl(messaging, testSetup);
-        }
-
-        #endregion ---- member constructors ---
-
-        public event EventHandler<ITestSetup> RunTestRequested;
-        public event EventHandler<SaveTestSetupRequestedArgs> SaveTestSetupRequested;
-
-        public void CloseFormStackable()
-        {
-            Close();
-        }
-
-        #region --- event handlers ---
-
-        private void btnSaveSetup_Click(object sender, EventArgs e)
-        {
-            saveTestSetup();
-        }
-
-        public void saveTestSetup()
-        {
-            if (SaveTestSetupRequested != null)
-            {
-                SaveTestSetupRequested(this, new SaveTestSetupRequestedArgs(TestSetup, null));
-            }
-        }
-
-        private void btnStart_Click(object sender, EventArgs e)
-        {
-            if (RunTestRequested != null)
-            {
-                RunTestRequested(this, testSetup);
-            }
-            else
-            {
-                Debug.Info("RunTestRequested was null");
-            }
-        }
-
-        #endregion --- event handlers ---
-
-        /// <summary>
-        /// Copies the new data into the existing setup object so the bound controls keep their
-        /// reference, then rebinds them.
-        /// </summary>
-        public void RefreshTestSetup(ITestSetup testSetup)
-        {
-            this.testSetup.ResetTestSetupDataSet(testSetup.TestSetupDS);
-            InitializeGui();
-        }
-
-        #region --- ITestSetupView Implementation ----
-
-        public PreTestNote Note
-        {
-            get { return simplePreTestNote1.Note; }
-            // The assigned value is discarded; the note control is only refreshed.
-            set { simplePreTestNote1.Refresh(); }
-        }
-
-        public ITestSetup TestSetup
-        {
-            get { return testSetup; }
-            set { testSetup = value; }
-        }
-        #endregion ---- ITestSetupView Implementation ---
-
-        /// <summary>
-        /// Shows a dialog copy that shares this form's setup object and subscribers, so its save
-        /// and start requests go to the same handlers.
-        /// </summary>
-        private void simpleTestSetup_Click(object sender, EventArgs e)
-        {
-            RICTestSetupForm form = new RICTestSetupForm(testSetup, messaging);
-            form.RunTestRequested = RunTestRequested;
-            form.SaveTestSetupRequested = SaveTestSetupRequested;
-
-            SimpleTestSetupDisplay display = new SimpleTestSetupDisplay(form);
-            display.ShowDialog();
+            return new RICTestSetupForm(_testSetup, _messaging);
         }
     }
 }

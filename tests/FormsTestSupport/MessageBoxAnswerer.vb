@@ -3,7 +3,7 @@
 ''' records "caption|text". Mono draws MessageBox as a managed form (MessageBox+MessageBoxForm,
 ''' text in its field msgbox_text), so a timer on that thread finds it among the open forms.
 ''' </summary>
-Friend Class MessageBoxAnswerer
+Public Class MessageBoxAnswerer
 
     Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult)) As List(Of String)
         Dim shown As New List(Of String)
