@@ -23,7 +23,9 @@ Public Class CommandLineTests
                 End SyncLock
                 Threading.Thread.Sleep(200)
             Loop
+            ' The program allows one running copy: the next start waits until this one is gone.
             If Not program.HasExited Then program.Kill()
+            program.WaitForExit()
         End Using
         SyncLock output
             Return output.ToString

@@ -2288,9 +2288,14 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
         instance_count = 0
         For Each app_process In app_processes
-            If LCase(app_process.ProcessName.ToString) = process_name.ToLower Then
-                instance_count += 1
-            End If
+            ' Mono reads a process's name when it is asked for; a process that has ended since the
+            ' list was taken has none and is not counted.
+            Try
+                If LCase(app_process.ProcessName.ToString) = process_name.ToLower Then
+                    instance_count += 1
+                End If
+            Catch ex As InvalidOperationException
+            End Try
         Next
 
         Return instance_count
