@@ -25,8 +25,6 @@ namespace MCEWebUpdater.Tests
         {
             string root = FindRoot();
             string dll = Path.Combine(root, "bin", "UpdateServer", "UpdateServer.dll");
-            if (!File.Exists(dll))
-                Run("dotnet", "build \"" + Path.Combine(root, "stubs", "UpdateServer", "UpdateServer.csproj") + "\" -nologo -v q");
 
             Data = Path.Combine(Path.GetTempPath(), "updateserver-tests-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(Path.Combine(Data, "packages"));
@@ -57,8 +55,7 @@ namespace MCEWebUpdater.Tests
             _process = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + port + " --data \"" + Data + "\"")
             {
                 UseShellExecute = false,
-                RedirectStandardOutput = true,
-                RedirectStandardError = true,
+                // Its output is not taken: an unread pipe that fills would stop the stand-in.
             });
             for (int i = 0; i < 150; i++)
             {
@@ -68,7 +65,7 @@ namespace MCEWebUpdater.Tests
                 }
                 catch (SocketException) { Thread.Sleep(200); }
             }
-            throw new InvalidOperationException("The update server stand-in did not start: " + _process.StandardError.ReadToEnd());
+            throw new InvalidOperationException("The update server stand-in did not start on port " + port);
         }
 
         static string FindRoot()
@@ -77,12 +74,6 @@ namespace MCEWebUpdater.Tests
             while (dir != null && !File.Exists(Path.Combine(dir.FullName, "MCEGold.sln"))) dir = dir.Parent;
             if (dir == null) throw new InvalidOperationException("MCEGold.sln not found above " + AppDomain.CurrentDomain.BaseDirectory);
             return dir.FullName;
-        }
-
-        static void Run(string file, string args)
-        {
-            using (var p = Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false }))
-                p.WaitForExit();
         }
 
         public void Dispose()

@@ -22,8 +22,6 @@ namespace SqlServerStandIn
         {
             Root = FindRoot();
             string dll = Path.Combine(Root, "bin", "SqlServer", "SqlServer.dll");
-            if (!File.Exists(dll))
-                Run("dotnet", "build \"" + Path.Combine(Root, "stubs", "SqlServer", "SqlServer.csproj") + "\" -nologo -v q");
             var probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
             Port = ((IPEndPoint)probe.LocalEndpoint).Port;
@@ -74,12 +72,6 @@ namespace SqlServerStandIn
             while (dir != null && !File.Exists(Path.Combine(dir.FullName, "MCEGold.sln"))) dir = dir.Parent;
             if (dir == null) throw new InvalidOperationException("MCEGold.sln not found above " + AppDomain.CurrentDomain.BaseDirectory);
             return dir.FullName;
-        }
-
-        static void Run(string file, string args)
-        {
-            using (var p = Process.Start(new ProcessStartInfo(file, args) { UseShellExecute = false }))
-                p.WaitForExit();
         }
 
         public void Dispose()
