@@ -1,0 +1,26 @@
+Namespace emax
+''' <summary>
+''' The test types that 019's raw-data readers and formatters branch on (setATDRawDataFromSCVFile,
+''' RawDataFormatter, SignalModification). Where 019 passes an id for one of these names, the
+''' member carries it, so that the caller reaches its own branch.
+''' </summary>
+Public Enum TestTypes
+    ' EmaxCalculations.4's diagnostic run passes -1 with no test data and reads back the array
+    ' that only the INRUSH branch fills.
+    INRUSH = -1
+    ' emaxCalculations.6 passes these for its demodulation and rotor evaluation simulations,
+    ' EmaxCalculations.3 tests 13 as the active power test, and the raw inrush capture is
+    ' formatted as eUnbalanceLineVoltage.
+    DEMOD = BelmemexTestTypes.eDemodulation
+    ROV = BelmemexTestTypes.eRotorEvaluation
+    ACTIVETEST = BelmemexTestTypes.POWER_ACTIVE
+    UnbalancedVoltage = BelmemexTestTypes.eUnbalanceLineVoltage
+    Startup = BelmemexTestTypes.eInrush
+    DynamicEccentricity = BelmemexTestTypes.eEccentricity
+    ' Invented: the code gives no id for the names below; each keeps a number no test type uses.
+    SWEDCIR = 200
+    COGGINGTORQUE = 201
+    TRANSIENT = 202
+    DCSweep = 203
+End Enum
+End Namespace
