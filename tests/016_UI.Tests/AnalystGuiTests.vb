@@ -23,16 +23,7 @@ Public Class AnalystGuiTests
             Dim container As Form = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    LoadComponents(form)
-                    PassCheck(form, Global.belmemex.util.AppMode.Tester)
-                    form.Licensing.EnterpriseID = LoginDatabase.EnterpriseId
-                    Dim seats As New SeatManagement(GetField(form, "_pdo"))
-                    SetField(form, "_seatManagement", seats)
-                    Dim login As New LoginDialog(Global.ReferenceObjects.CreateReferenceObject(form), seats)
-                    SetField(form, "_login", login)
-                    Dim local_pdo As Object = GetField(form, "_pdo").clone()
-                    SetField(form, "_localPDO", local_pdo)
-                    login.formInitialize(db.DbcFolder, local_pdo, form.Licensing)
+                    Dim login = LoginTests.OpenLoginDialog(form, db, Global.belmemex.util.AppMode.Tester)
                     ' The user picks the Stand Alone mode and the display mode MCEGold Lite, then OK.
                     Dim modes = CType(GetField(login, "_cboxLoginMode"), ComboBox)
                     modes.SelectedItem = modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = Global.belmemex.util.AppMode.Tester)

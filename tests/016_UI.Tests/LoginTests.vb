@@ -8,13 +8,13 @@ Imports UI.belmemex.ui
 Public Class LoginTests
 
     ''' <summary>
-    ''' The main window as the licence check leaves it (licence for Network Desktop of the database's
+    ''' The main window as the licence check leaves it (licence for app_mode of the database's
     ''' enterprise), its seat manager, and the login dialog as OpenLoginScreen makes it, filled from
     ''' the test's copy of mcegold.dbc.
     ''' </summary>
-    Private Shared Function OpenLoginDialog(form As MainForm, db As LoginDatabase) As LoginDialog
+    Friend Shared Function OpenLoginDialog(form As MainForm, db As LoginDatabase, Optional app_mode As Global.belmemex.util.AppMode = Global.belmemex.util.AppMode.NetworkDesktop) As LoginDialog
         LoadComponents(form)
-        PassCheck(form, Global.belmemex.util.AppMode.NetworkDesktop)
+        PassCheck(form, app_mode)
         form.Licensing.EnterpriseID = LoginDatabase.EnterpriseId
         Dim seats As New SeatManagement(GetField(form, "_pdo"))
         SetField(form, "_seatManagement", seats)

@@ -2,9 +2,7 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.IO.Compression;
-using System.Net;
-using System.Net.Sockets;
-using System.Threading;
+using SqlServerStandIn;
 
 namespace MCEWebUpdater.Tests
 {
@@ -23,7 +21,7 @@ namespace MCEWebUpdater.Tests
 
         public UpdateServerFixture()
         {
-            string root = FindRoot();
+            string root = StandInProcess.FindRoot();
             string dll = Path.Combine(root, "bin", "UpdateServer", "UpdateServer.dll");
 
             Data = Path.Combine(Path.GetTempPath(), "updateserver-tests-" + Guid.NewGuid().ToString("N"));
@@ -47,39 +45,10 @@ namespace MCEWebUpdater.Tests
                 entry.Write(ProgramFile, 0, ProgramFile.Length);
             Package = File.ReadAllBytes(zip);
 
-            var probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
+            _process = StandInProcess.Start("update server", dll, "--data \"" + Data + "\"", out int port);
             Url = "http://127.0.0.1:" + port + "/";
-            _process = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + port + " --data \"" + Data + "\"")
-            {
-                UseShellExecute = false,
-                // Its output is not taken: an unread pipe that fills would stop the stand-in.
-            });
-            for (int i = 0; i < 150; i++)
-            {
-                try
-                {
-                    using (var c = new TcpClient()) { c.Connect(IPAddress.Loopback, port); return; }
-                }
-                catch (SocketException) { Thread.Sleep(200); }
-            }
-            throw new InvalidOperationException("The update server stand-in did not start on port " + port);
         }
 
-        static string FindRoot()
-        {
-            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
-            while (dir != null && !File.Exists(Path.Combine(dir.FullName, "MCEGold.sln"))) dir = dir.Parent;
-            if (dir == null) throw new InvalidOperationException("MCEGold.sln not found above " + AppDomain.CurrentDomain.BaseDirectory);
-            return dir.FullName;
-        }
-
-        public void Dispose()
-        {
-            try { if (!_process.HasExited) _process.Kill(); _process.WaitForExit(5000); } catch (InvalidOperationException) { }
-            try { Directory.Delete(Data, true); } catch (IOException) { }
-        }
+        public void Dispose() => StandInProcess.Stop(_process, Data);
     }
 }

@@ -1,11 +1,8 @@
 using System;
 using System.Diagnostics;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
 using System.Data.SqlClient;
 using System.Text.RegularExpressions;
-using System.Threading;
 
 namespace SqlServerStandIn
 {
@@ -20,28 +17,11 @@ namespace SqlServerStandIn
 
         public StandInFixture()
         {
-            Root = FindRoot();
-            string dll = Path.Combine(Root, "bin", "SqlServer", "SqlServer.dll");
-            var probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            Port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
+            Root = StandInProcess.FindRoot();
             _data = Path.Combine(Path.GetTempPath(), "sqlstandin-tests-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(_data);
-            _process = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + Port + " --data \"" + _data + "\" --login sa=" + Password)
-            {
-                UseShellExecute = false,
-                // Its output is not taken: an unread pipe that fills would stop the stand-in.
-            });
-            for (int i = 0; i < 150; i++)
-            {
-                try
-                {
-                    using (var c = new TcpClient()) { c.Connect(IPAddress.Loopback, Port); return; }
-                }
-                catch (SocketException) { Thread.Sleep(200); }
-            }
-            throw new InvalidOperationException("The SQL Server stand-in did not start on port " + Port);
+            _process = StandInProcess.Start("SQL Server", Path.Combine(Root, "bin", "SqlServer", "SqlServer.dll"),
+                "--data \"" + _data + "\" --login sa=" + Password, out Port);
         }
 
         public string ConnectionString(string database, string password = Password) =>
@@ -66,18 +46,6 @@ namespace SqlServerStandIn
             }
         }
 
-        static string FindRoot()
-        {
-            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
-            while (dir != null && !File.Exists(Path.Combine(dir.FullName, "MCEGold.sln"))) dir = dir.Parent;
-            if (dir == null) throw new InvalidOperationException("MCEGold.sln not found above " + AppDomain.CurrentDomain.BaseDirectory);
-            return dir.FullName;
-        }
-
-        public void Dispose()
-        {
-            try { if (!_process.HasExited) _process.Kill(); _process.WaitForExit(5000); } catch (InvalidOperationException) { }
-            try { Directory.Delete(_data, true); } catch (IOException) { }
-        }
+        public void Dispose() => StandInProcess.Stop(_process, _data);
     }
 }
