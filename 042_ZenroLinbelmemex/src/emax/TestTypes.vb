@@ -8,9 +8,9 @@ Public Enum TestTypes
     ' EmaxCalculations.4's diagnostic run passes -1 with no test data and reads back the array
     ' that only the INRUSH branch fills.
     INRUSH = -1
-    ' emaxCalculations.6 passes these for its demodulation and rotor evaluation simulations,
-    ' EmaxCalculations.3 tests 13 as the active power test, and the raw inrush capture is
-    ' formatted as eUnbalanceLineVoltage.
+    ' emaxCalculations.6 passes these for its demodulation and rotor evaluation simulations and
+    ' as its inrush and eccentricity ids, and formats the raw inrush capture as
+    ' eUnbalanceLineVoltage; EmaxCalculations.3 tests 13 as the active power test.
     DEMOD = BelmemexTestTypes.eDemodulation
     ROV = BelmemexTestTypes.eRotorEvaluation
     ACTIVETEST = BelmemexTestTypes.POWER_ACTIVE
