@@ -79,21 +79,22 @@ CREATE TABLE [dbo].[agent_group_on_site] (
 GO
 
 CREATE TABLE [dbo].[agent_info] (
-    [agent_uuid] uniqueidentifier NULL,
+    [agent_uuid] uniqueidentifier NOT NULL,
     [agent_site] varchar(32) NULL,
     [session] nvarchar(255) NULL,
     [gmt_lease] datetime NULL,
     [logon_mode] int NULL,
     [gmt_profile_expire] datetime NULL,
     [token] nvarchar(255) NULL,
-    [instance] nvarchar(255) NULL,
+    [instance] nvarchar(255) NOT NULL,
     [site_code] varchar(32) NULL,
     [gmt_logon] datetime NULL,
     [gmt_seat_expire] datetime NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [rstat_type_code] int NULL
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_agent_info] PRIMARY KEY CLUSTERED ([agent_uuid], [instance])
 ) ON [PRIMARY]
 GO
 

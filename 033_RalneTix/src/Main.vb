@@ -76,6 +76,10 @@ Public Class Main
 		About.ShowDialog()
 	End Sub
 
+	Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
+		Me.Close()
+	End Sub
+
 	Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 		RunDiagnosticTest()
 	End Sub

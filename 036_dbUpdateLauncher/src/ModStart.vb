@@ -10,14 +10,7 @@ Module ModStart
         Dim ProcName As String = "DBUpdate"
         Dim procCount As Integer
         For Each proces In Process.GetProcesses
-            ' Mono reads a process's name when it is asked for, and a process that has ended since
-            ' the list was taken has none: it is not a running DBUpdate.
-            Dim name As String = ""
-            Try
-                name = proces.ProcessName
-            Catch ex As InvalidOperationException
-            End Try
-            If name.ToLower = ProcName.ToLower Then
+            If belmemex.util.General.GetProgramName(proces).ToLower = ProcName.ToLower Then
                 procCount = procCount + 1
                 ' One running copy is tolerated; only a second one found ends the launcher at
                 ' once, before the file check.

@@ -76,12 +76,9 @@ Namespace belmemex.util
                 Dim delta As New Delta With {.Kind = node.GetAttribute("kind").Trim.ToLower, .Description = node.GetAttribute("description"), .Script = node.InnerText}
                 delta.Version = ParseVersion(node.GetAttribute("version"))
                 If delta.Version Is Nothing Then Continue For
-                If delta.Kind = "structure" Then
-                    delta.Version = {delta.Version(0), -1, -1}
-                    delta.VersionText = node.GetAttribute("version").Trim.Split("."c)(0) & ".-1.-1"
-                Else
-                    delta.VersionText = node.GetAttribute("version").Trim
-                End If
+                If delta.Kind = "structure" Then delta.Version = {delta.Version(0), -1, -1}
+                ' Kept in the program's own form ("1038.1.0", as setup.isn writes it), which the main window compares as text.
+                delta.VersionText = String.Join(".", delta.Version)
                 deltas.Add(delta)
             Next
             deltas.Sort(Function(x, y) CompareVersions(x.Version, y.Version))

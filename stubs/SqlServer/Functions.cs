@@ -305,6 +305,7 @@ namespace SqlServerStandIn
                         }
                     case "datetime": case "smalldatetime": case "datetime2":
                         {
+                            if (v is string empty && empty.Trim() == "") return Session.DateText(new DateTime(1900, 1, 1));
                             var dt = v is string ds && style.HasValue ? ParseStyled(ds, style.Value) : Session.ParseDate(v);
                             if (dt == null) throw new FormatException();
                             return Session.DateText(dt.Value);

@@ -170,12 +170,15 @@ namespace SqlServerStandIn
                         scope.Vars[pn] = new Variable { Type = decl1.type ?? ps[i].TypeName, Value = ToStorage(ps[i].Value) };
                     }
                     var saved = _scope; _scope = scope;
+                    // SET options changed inside sp_executesql (the client's FMTONLY / NO_BROWSETABLE for key information)
+                    // last until it returns, as on SQL Server.
+                    var options = (_noCount, _browse, _fmtOnly);
                     try
                     {
                         foreach (var st in Parser.Parse(stmt)) Exec(st, sink);
                     }
                     catch (ReturnSignal) { }
-                    finally { _scope = saved; DropScopeTemps(scope); }
+                    finally { _scope = saved; DropScopeTemps(scope); (_noCount, _browse, _fmtOnly) = options; }
                     for (int i = 2; i < ps.Count; i++)
                         if (ps[i].Output) sink.ReturnValue(i, ps[i].Name, ColumnForType(scope.Vars[ps[i].Name].Type, "x"), FromStorage(scope.Vars[ps[i].Name]));
                     return;
@@ -1266,7 +1269,9 @@ namespace SqlServerStandIn
             return null;
         }
 
-        public static string DateText(DateTime d) => d.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture);
+        // A datetime keeps 1/300 of a second, as on the wire: the value stored is the value a client reads back and compares.
+        public static string DateText(DateTime d) =>
+            d.Date.AddMilliseconds(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3) / 0.3).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture);
 
         object ToWire(Column c, object v)
         {
@@ -1378,20 +1383,21 @@ namespace SqlServerStandIn
             return r;
         }
 
-        (string db, long version, Dictionary<string, HashSet<string>> cols) _bitColumns;
+        readonly Dictionary<string, (string db, long version, Dictionary<string, HashSet<string>> cols)> _typedColumns =
+            new Dictionary<string, (string, long, Dictionary<string, HashSet<string>>)>();
 
-        /// <summary>The bit columns of each table of the current database (read again after a schema change).</summary>
-        public Dictionary<string, HashSet<string>> BitColumns()
+        /// <summary>The columns of the given declared type ('bit', 'datetime'), by table.</summary>
+        public Dictionary<string, HashSet<string>> ColumnsOfType(string type)
         {
             long version = Convert.ToInt64(Query("PRAGMA schema_version").rows[0][0]);
-            if (_bitColumns.cols != null && _bitColumns.db == CurrentDatabase && _bitColumns.version == version) return _bitColumns.cols;
+            if (_typedColumns.TryGetValue(type, out var known) && known.db == CurrentDatabase && known.version == version) return known.cols;
             var r = new Dictionary<string, HashSet<string>>(StringComparer.OrdinalIgnoreCase);
-            foreach (var row in Query("SELECT m.name, p.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table' AND lower(p.type) = 'bit'").rows)
+            foreach (var row in Query("SELECT m.name, p.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table' AND lower(p.type) = " + Lit(type)).rows)
             {
                 if (!r.TryGetValue((string)row[0], out var set)) r[(string)row[0]] = set = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
                 set.Add((string)row[1]);
             }
-            _bitColumns = (CurrentDatabase, version, r);
+            _typedColumns[type] = (CurrentDatabase, version, r);
             return r;
         }
 

@@ -468,7 +468,7 @@ namespace SqlServerStandIn
             string key = name.ToLowerInvariant();
             switch (key)
             {
-                case "sys.databases": case "sysdatabases": case "sys.sysdatabases":
+                case "sys.databases": case "sysdatabases": case "sys.sysdatabases": case "sys.master_files":
                 case "sys.tables": case "sys.objects": case "sys.columns": case "sys.procedures": case "sys.views": case "sysobjects": case "sys.sysobjects":
                 case "sys.database_principals": case "sys.syslogins": case "sys.database_permissions": case "sys.database_role_members": case "sys.server_principals":
                 case "information_schema.columns": case "information_schema.tables": case "information_schema.table_constraints":
@@ -498,6 +498,11 @@ namespace SqlServerStandIn
                 case "sys.databases":
                     cols = new List<string> { "name sysname", "database_id int", "create_date datetime", "compatibility_level tinyint", "state_desc nvarchar(60)", "state tinyint", "user_access_desc nvarchar(60)", "physical_database_name sysname" };
                     rows = Server.Databases().Select(d => new object[] { d.name, d.id, DateText(d.created), 110L, "ONLINE", 0L, "MULTI_USER", d.name });
+                    break;
+                case "sys.master_files":
+                    // one data file (type 0, ROWS) a database: the file the stand-in keeps it in
+                    cols = new List<string> { "database_id int", "file_id int", "type tinyint", "type_desc nvarchar(60)", "name sysname", "physical_name nvarchar(260)", "state_desc nvarchar(60)" };
+                    rows = Server.Databases().Select(d => new object[] { d.id, 1L, 0L, "ROWS", d.name, d.path, "ONLINE" });
                     break;
                 case "sysdatabases": case "sys.sysdatabases":
                     cols = new List<string> { "name sysname", "dbid smallint", "filename nvarchar(260)", "crdate datetime", "cmptlevel tinyint", "status int" };

@@ -49,7 +49,8 @@ namespace SqlServerStandIn
             t = Names(t);
             t = NestedJoins(t);
             t = DateLiterals(t);
-            t = Bits(t);
+            t = Converted(t, "bit", "= <> !=");
+            t = Converted(t, "datetime", "= <> != < > <= >=");
             t = Functions(t);
             t = Top(t);
             t = Adds(t);
@@ -209,28 +210,28 @@ namespace SqlServerStandIn
             return t;
         }
 
-        // ---------- a string or parameter set into or compared with a bit column ('True', 'False', '1'): SQL Server
-        // converts it to bit; SQLite would keep or compare the text.
-        List<Token> Bits(List<Token> t)
+        // ---------- a string or parameter set into or compared with a bit column ('True', 'False', '1') or a datetime column
+        // ('20240601 08:00:00'): SQL Server converts it to the column's type; SQLite would keep or compare the text.
+        List<Token> Converted(List<Token> t, string type, string operators)
         {
             if (!t.Any(x => x.Kind == Tk.String || x.Kind == Tk.Var)) return t;
-            var tables = _s.BitColumns();
-            var bits = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
-            foreach (var x in t) if (x.Kind == Tk.Ident && tables.TryGetValue(x.Text, out var c)) bits.UnionWith(c);
-            if (bits.Count == 0) return t;
-            bool IsBit(int k) => k >= 0 && k < t.Count && t[k].Kind == Tk.Ident && bits.Contains(t[k].Text) && !(k + 1 < t.Count && t[k + 1].Kind == Tk.Dot);
+            var tables = _s.ColumnsOfType(type);
+            var typed = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+            foreach (var x in t) if (x.Kind == Tk.Ident && tables.TryGetValue(x.Text, out var c)) typed.UnionWith(c);
+            if (typed.Count == 0) return t;
+            bool IsTyped(int k) => k >= 0 && k < t.Count && t[k].Kind == Tk.Ident && typed.Contains(t[k].Text) && !(k + 1 < t.Count && t[k + 1].Kind == Tk.Dot);
             bool Arith(int k) => k >= 0 && k < t.Count && (t[k].Kind == Tk.Dot || t[k].Kind == Tk.Op && "+-*/%&|^".Contains(t[k].Text));
             bool IsValue(int k) => k >= 0 && k < t.Count && (t[k].Kind == Tk.String || t[k].Kind == Tk.Var && !t[k].Text.StartsWith("@@")) && !Arith(k - 1) && !Arith(k + 1);
             var wrap = new HashSet<int>();
             for (int i = 1; i + 1 < t.Count; i++)
             {
-                if (t[i].Kind != Tk.Op || !(t[i].Text == "=" || t[i].Text == "<>" || t[i].Text == "!=")) continue;
-                if (IsBit(i - 1) && IsValue(i + 1)) wrap.Add(i + 1);
-                else if (IsBit(i + 1) && IsValue(i - 1)) wrap.Add(i - 1);
+                if (t[i].Kind != Tk.Op || !operators.Split(' ').Contains(t[i].Text)) continue;
+                if (IsTyped(i - 1) && IsValue(i + 1)) wrap.Add(i + 1);
+                else if (IsTyped(i + 1) && IsValue(i - 1)) wrap.Add(i - 1);
             }
             // INSERT INTO t (c1, ...) VALUES (v1, ...), (...)
             int open = t.Count > 0 && t[0].Is("INSERT") ? t.FindIndex(x => x.Kind == Tk.LParen) : -1;
-            if (open > 0 && tables.TryGetValue(t[open - 1].Text, out var tableBits))
+            if (open > 0 && tables.TryGetValue(t[open - 1].Text, out var tableTyped))
             {
                 int close = Match(t, open);
                 var cols = Items(t, open + 1, close).Select(a => t[a.end - 1].Text).ToList();
@@ -240,14 +241,14 @@ namespace SqlServerStandIn
                     int end = Match(t, k);
                     var vals = Items(t, k + 1, end);
                     for (int v = 0; v < vals.Count && v < cols.Count; v++)
-                        if (tableBits.Contains(cols[v]) && vals[v].end - vals[v].start == 1 && (t[vals[v].start].Kind == Tk.String || t[vals[v].start].Kind == Tk.Var)) wrap.Add(vals[v].start);
+                        if (tableTyped.Contains(cols[v]) && vals[v].end - vals[v].start == 1 && (t[vals[v].start].Kind == Tk.String || t[vals[v].start].Kind == Tk.Var)) wrap.Add(vals[v].start);
                     k = end;
                 }
             }
             foreach (int k in wrap.OrderByDescending(k => k))
             {
                 t.Insert(k + 1, new Token(Tk.RParen, ")"));
-                t.InsertRange(k, new[] { Token.Id("__convert"), new Token(Tk.LParen, "("), Token.Str("bit"), new Token(Tk.Comma, ",") });
+                t.InsertRange(k, new[] { Token.Id("__convert"), new Token(Tk.LParen, "("), Token.Str(type), new Token(Tk.Comma, ",") });
             }
             return t;
         }

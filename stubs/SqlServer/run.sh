@@ -2,11 +2,11 @@
 # Starts the SQL Server stand-in (stubs/SqlServer) in the background on 127.0.0.1 and waits until it listens.
 #   stubs/SqlServer/run.sh [port]      start (port: argument, else $SQLSERVER_PORT, else 14330)
 #   stubs/SqlServer/run.sh stop        stop the one this script started
-# Data: $SQLSERVER_DATA (default bin/SqlServer/data). Log: bin/SqlServer/sqlserver.log. PID: bin/SqlServer/sqlserver.pid
+# Data: $SQLSERVER_DATA (default out/SqlServer/data). Log: out/SqlServer/sqlserver.log. PID: out/SqlServer/sqlserver.pid
 set -euo pipefail
 here="$(cd "$(dirname "$0")" && pwd)"
 root="$(cd "$here/../.." && pwd)"
-out="$root/bin/SqlServer"
+out="$root/out/SqlServer"
 pidfile="$out/sqlserver.pid"
 
 if [ "${1:-}" = "stop" ]; then

@@ -1,12 +1,12 @@
 #!/usr/bin/env bash
 # Starts the update web API stand-in (stubs/UpdateServer) in the background on 127.0.0.1 and waits until it listens.
-#   stubs/UpdateServer/run.sh [port]   start (port: argument, else $UPDATESERVER_PORT, else 8095, the port of bin/Updater/ref/Updater.cfg)
+#   stubs/UpdateServer/run.sh [port]   start (port: argument, else $UPDATESERVER_PORT, else 8095, the port of install/Updater/ref/Updater.cfg)
 #   stubs/UpdateServer/run.sh stop     stop the one this script started
-# Data: $UPDATESERVER_DATA (default bin/UpdateServer/data). Log: bin/UpdateServer/updateserver.log. PID: bin/UpdateServer/updateserver.pid
+# Data: $UPDATESERVER_DATA (default out/UpdateServer/data). Log: out/UpdateServer/updateserver.log. PID: out/UpdateServer/updateserver.pid
 set -euo pipefail
 here="$(cd "$(dirname "$0")" && pwd)"
 root="$(cd "$here/../.." && pwd)"
-out="$root/bin/UpdateServer"
+out="$root/out/UpdateServer"
 pidfile="$out/updateserver.pid"
 
 if [ "${1:-}" = "stop" ]; then

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The "Alert Alarm" component, loaded from bin/ as the main program loads it, rating batches and
+''' The "Alert Alarm" component, loaded from install/UI/ as the main program loads it, rating batches and
 ''' looking up status codes. The code lists are handed over beforehand, as the summary report does.
 ''' </summary>
 Public Class AlertAlarmTests

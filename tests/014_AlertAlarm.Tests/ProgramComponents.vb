@@ -1,16 +1,16 @@
 ''' <summary>
-''' Loads components from the program folder (bin/) the way the main program's ComponentInitialization
+''' Loads components from the program folder (install/UI/) the way the main program's ComponentInitialization
 ''' does: Assembly.LoadFrom + CreateInstance per registry row, "PDL" set up first, then every other
 ''' component gets setUiRef, setpdoRef, setReportRef and setLocation. This class plays the main window
 ''' that is handed to them (getComponentRef).
 ''' </summary>
 Public Class ProgramComponents
     Public Shared ReadOnly ProgramBin As String =
-        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ProgramComponents).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"))
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ProgramComponents).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI"))
 
     Private ReadOnly _components As New Dictionary(Of String, Object)
 
-    ''' <summary>rows: ComponentName, ClassName, ServiceLocation (file in bin/), as in Req\mcegold.reg.</summary>
+    ''' <summary>rows: ComponentName, ClassName, ServiceLocation (file in install/UI/), as in Req\mcegold.reg.</summary>
     Public Sub New(ParamArray rows As String()())
         For Each row In rows
             Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(ProgramBin, row(2)))

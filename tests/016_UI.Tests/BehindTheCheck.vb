@@ -3,13 +3,13 @@ Imports UI.belmemex.ui
 ''' <summary>
 ''' The main window as it stands once its licence check has passed. The program's constructor runs
 ''' the check (MCEGold.dss, Req\MCEGold.cdf) and ends without them, so the window is built here
-''' without it: the form itself and its designer parts, the program folder bin/, then what the check
+''' without it: the form itself and its designer parts, the program folder install/UI/, then what the check
 ''' would have given (a licence and module activation built in the test). The steps that follow the
 ''' check are the program's own, called as its constructor calls them.
 ''' </summary>
 Friend Module BehindTheCheck
 
-    Friend ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "bin"))
+    Friend ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "install", "UI"))
 
     Friend Function NewMainForm() As MainForm
         Dim form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)

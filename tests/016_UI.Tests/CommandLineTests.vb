@@ -43,4 +43,25 @@ Public Class CommandLineTests
         Assert.DoesNotContain("Setting to", none)
     End Sub
 
+    <Fact>
+    Public Sub ARunningCopyIsCounted_SoASecondStartSeesIt()
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(BehindTheCheck.ProgramFolder, "MCEGold.exe") & """") With {
+            .UseShellExecute = False, .WorkingDirectory = BehindTheCheck.ProgramFolder}
+        Using program = Process.Start(start)
+            Try
+                ' While it runs (up to its licence message), the count a second start makes finds it.
+                Dim counted As Integer = 0
+                Dim until = DateTime.Now.AddSeconds(30)
+                Do While counted = 0 AndAlso DateTime.Now < until AndAlso Not program.HasExited
+                    counted = UI.belmemex.ui.MainForm.GetProcessInstanceCount("MCEGold")
+                    Threading.Thread.Sleep(200)
+                Loop
+                Assert.Equal(1, counted)
+            Finally
+                If Not program.HasExited Then program.Kill()
+                program.WaitForExit()
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -5,7 +5,7 @@ Imports SqlServerStandIn
 ''' A database on the SQL Server stand-in (schema 010_pjtConvert/db/MCEGold.sql) under the name the shipped
 ''' mcegold.dbc names, with one agent the test puts in as the program keeps agents (agent, belmemex_agent with
 ''' its password encoded as the data layer stores it, role, site), and the server's db_info (enterprise,
-''' seats). The shipped mcegold.dbc (bin/) is copied to a folder of its own with the stand-in's port.
+''' seats). The shipped mcegold.dbc (install/UI/Req/) is copied to a folder of its own with the stand-in's port.
 ''' </summary>
 Public NotInheritable Class LoginDatabase
     Implements IDisposable
@@ -22,7 +22,7 @@ Public NotInheritable Class LoginDatabase
     Private ReadOnly _database As String
 
     Public Sub New()
-        Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramFolder, "mcegold.dbc"))
+        Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramFolder, "Req", "mcegold.dbc"))
         _database = dbc.Tables("connectionstring").Rows(0)("database").ToString
         _server.CreateDatabaseWithSchema(_database)
         dbc.Tables("connectionstring").Rows(0)("port") = _server.Port
@@ -35,7 +35,7 @@ Public NotInheritable Class LoginDatabase
             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @logon, @site, 0, 1, @site, 1, 1);" &
             "insert into belmemex_agent (agent_uuid, logon, rstat_type_code, password, agent_creation_orig, status) values (@uuid, @logon, 1, @password, '1', 1);" &
             "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (1, @uuid, @site, 0, @site);" &
-            "insert into site (site_code, name, rstat_type_code) values (@site, 'Plant', 1);" &
+            "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code) values (@site, 'Plant', 'Plant', @site, 1, 2, 1);" &
             "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)", c)
             cmd.Parameters.AddWithValue("@version", DBVersion)
             ' The server's settings: its enterprise, seats, and the subscription the login checks (built here, as the check would find it).

@@ -55,11 +55,36 @@ Public Class LoginTests
     End Sub
 
     <Fact>
+    Public Sub AsInstalled_NotInDevelopmentMode_ExpiredSeatsGo_ASecondLoginOfTheSameAgentIsRefused()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            ' Another agent's seat that expired long ago: the log-in removes it and goes on.
+            db.Scalar("insert into agent_info (agent_uuid, instance, logon_mode, gmt_seat_expire) values (newid(), 'stale-session', 1, '2020-01-01 00:00:00')")
+            Dim first, second As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = OpenLoginDialog(form, db)
+                    first = SignIn(login, LoginDatabase.AgentPassword)
+                    ' The first log-in holds its seat (agent_info): the seat check finds the agent's log-in in use.
+                    second = SignIn(login, LoginDatabase.AgentPassword)
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.False(form.DevelopmentMode)
+            Assert.True(first, String.Join(" / ", shown))
+            Assert.Equal(0, CInt(db.Scalar("select count(*) from agent_info where instance = 'stale-session'")))
+            Assert.False(second)
+            Assert.Contains(shown, Function(s) s.Contains("This login is already in use"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StepsAfterLogin_DatabaseChecksRightsAndPreferences_Run()
         Dim form = NewMainForm()
         Using db As New LoginDatabase
             Dim result As Integer
             Dim profiles_after_first_load As Object = Nothing
+            Dim date_patterns As List(Of String) = Nothing
+            Dim chosen_pattern As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim login = OpenLoginDialog(form, db)
@@ -78,6 +103,13 @@ Public Class LoginTests
                     form.AgentPreferences.System(0).UserDefinedDateFormat = "yyyy-MM-dd"
                     form.SavePreferences()
                     form.ReloadPreferences()
+                    ' Options -> Time Zone (the program's method "timezone") lists the date patterns, the agent's chosen.
+                    form.executeMethod("timezone", "ui")
+                    Dim time_zone_form = form.MdiChildren.OfType(Of TimeZoneForm)().Single()
+                    Dim date_formats = CType(GetField(time_zone_form, "_cboUserDateFormat"), ComboBox)
+                    date_patterns = date_formats.Items.Cast(Of String)().ToList()
+                    chosen_pattern = CStr(date_formats.SelectedItem)
+                    time_zone_form.Close()
                 End Sub, Function(caption, text) DialogResult.OK)
 
             ' The program's version and database version come from utility\setup.isn under the program folder: nothing is shown.
@@ -89,6 +121,8 @@ Public Class LoginTests
             Assert.Equal(1, CInt(profiles_after_first_load))
             Assert.Equal({"yyyy-MM-dd"}, form.DateTimeFormat.DatePattern)
             Assert.False(form.DateTimeFormat.UseLocal)
+            Assert.Contains("dd/MM/yyyy", date_patterns)
+            Assert.Equal("yyyy-MM-dd", chosen_pattern)
         End Using
     End Sub
 

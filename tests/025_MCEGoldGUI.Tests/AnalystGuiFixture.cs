@@ -38,7 +38,7 @@ namespace MCEGoldGUI.Tests
             _server.CreateDatabaseWithSchema(DatabaseName);
             var token = new ConnectionToken(ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
                 false, _server.Port.ToString(), "", ConnectionToken.security_mode.None, null, null, 0, 15);
-            LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(_server.Root, "bin"), token);
+            LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(_server.Root, "install", "UI"), token);
         }
 
         public SimpleContainerController NewController()

@@ -8,7 +8,7 @@ using Xunit;
 namespace BelteDor.Tests
 {
     /// <summary>
-    /// Starts the SQL Server stand-in (bin/SqlServer/SqlServer.dll) on a free port, loads the schema
+    /// Starts the SQL Server stand-in (out/SqlServer/SqlServer.dll) on a free port, loads the schema
     /// (010_pjtConvert/db/MCEGold.sql) into a new database and initializes the data layer as 016
     /// MainForm.StartAnalystGUI does: LantaNor.ReferenceHolder.InitializePdo with the application mode,
     /// the program folder (where Req\ lies) and the connection token the login hands over.
@@ -26,7 +26,7 @@ namespace BelteDor.Tests
 
             var token = new ConnectionToken(ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
                 false, _server.Port.ToString(), "", ConnectionToken.security_mode.None, null, null, 0, 15);
-            LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(Root, "bin"), token);
+            LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(Root, "install", "UI"), token);
 
             // One asset type (an induction motor of the motor class) and the health levels every asset joins.
             Exec("INSERT INTO ref_belmemex_asset_class (belmemex_as_class_id, belmemex_as_class_name) VALUES (1, 'Motor')");

@@ -1,7 +1,7 @@
 Imports System.Xml
 
 ''' <summary>
-''' The rules of the data layer's SQL engine (PDL.clsDBGlobals, from the loaded bin/PDL.dll): select
+''' The rules of the data layer's SQL engine (PDL.clsDBGlobals, from the loaded install/UI/PDL.dll): select
 ''' lists from Req\level2_qrys.xml and where clauses from a search dataset.
 ''' </summary>
 <Collection("pdl")>
@@ -19,7 +19,7 @@ Public Class DbGlobalsRuleTests
     <Fact>
     Public Sub SelectListComesFromTheQueryColumnsOfLevel2Qrys()
         Dim doc As New XmlDocument
-        doc.Load(Path.Combine(_f.Root, "bin", "Req", "level2_qrys.xml"))
+        doc.Load(Path.Combine(_f.Root, "install", "UI", "Req", "level2_qrys.xml"))
         Dim cols(,) As Object = Nothing
         Assert.True(General.getQueryInfoFromXML("query_sg", doc, cols))
         Dim select_list As String = NewGlobals().BuildSelectColumns(cols, "")

@@ -3,9 +3,9 @@ Imports System.Reflection
 Imports SqlServerStandIn
 
 ''' <summary>
-''' Starts the SQL Server stand-in (bin/SqlServer/SqlServer.dll) on a free port, loads the schema
+''' Starts the SQL Server stand-in (out/SqlServer/SqlServer.dll) on a free port, loads the schema
 ''' (010_pjtConvert/db/MCEGold.sql) into a new database, and loads the data layer as the main
-''' program does (016 ComponentInitialization): Assembly.LoadFrom(bin/PDL.dll), CreateInstance of
+''' program does (016 ComponentInitialization): Assembly.LoadFrom(install/UI/PDL.dll), CreateInstance of
 ''' PDL.belmemex.pdl.PDL, setLocation and inititializePDO with the program folder, then the
 ''' connection token the login would hand it.
 ''' </summary>
@@ -24,7 +24,7 @@ Public NotInheritable Class PdlFixture
         Port = _server.Port
         _server.CreateDatabaseWithSchema(DatabaseName)
 
-        Dim bin As String = Path.Combine(Root, "bin")
+        Dim bin As String = Path.Combine(Root, "install", "UI")
         PdlAssembly = Assembly.LoadFrom(Path.Combine(bin, "PDL.dll"))
         Pdl = Activator.CreateInstance(PdlAssembly.GetType("PDL.belmemex.pdl.PDL"))
         Pdl.setLocation = bin

@@ -9,7 +9,7 @@ namespace Mover.Tests
     public class MoverTests
     {
         static readonly string ProgramBin = Path.GetFullPath(Path.Combine(
-            Path.GetDirectoryName(new Uri(typeof(MoverTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"));
+            Path.GetDirectoryName(new Uri(typeof(MoverTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "Updater"));
 
         static void Write(string path, string text)
         {

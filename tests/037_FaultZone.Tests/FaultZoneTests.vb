@@ -119,5 +119,10 @@ Public Class FaultZoneTests
         Assert.Equal({"Not Tested", ""}, {details("6")("Value"), details("6")("TestDate")})
         Assert.Equal(New DateTime(2024, 6, 1, 8, 0, 0), CDate(details("1")("TestDate")))
         Assert.Equal({"Motor 7", "Pump House"}, {fault_zones.Tables("AssetInfo").Rows(0)("AssetName"), fault_zones.Tables("AssetInfo").Rows(0)("AssetLocation")})
+
+        ' Then an asset that is not in the database: Not Available, with nothing of the motor before it.
+        Assert.False(_program.getComponentRef("CalcFaultZone").calcFaultZone(fault_zones, "S300", Guid.NewGuid.ToString))
+        Assert.Equal("Not Available", fault_zones.Tables("Abstract").Rows(0)("FaultZone"))
+        Assert.Equal({"", ""}, {fault_zones.Tables("AssetInfo").Rows(0)("AssetName").ToString, fault_zones.Tables("AssetInfo").Rows(0)("AssetLocation").ToString})
     End Sub
 End Class

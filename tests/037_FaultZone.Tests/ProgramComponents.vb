@@ -2,7 +2,7 @@ Imports SqlServerStandIn
 
 ''' <summary>
 ''' The program as far as the fault zones need it, over the SQL Server stand-in: a database with the
-''' schema of 010_pjtConvert/db/MCEGold.sql, and the components loaded from bin/ as 016's
+''' schema of 010_pjtConvert/db/MCEGold.sql, and the components loaded from install/UI/ as 016's
 ''' ComponentInitialization loads them (Assembly.LoadFrom + CreateInstance; "PDL" first, given the
 ''' connection token the login hands it; the others get setUiRef, setpdoRef, setReportRef, setLocation).
 ''' This class plays the main window handed to them (getComponentRef).
@@ -16,7 +16,7 @@ Public NotInheritable Class ProgramComponents
 
     Public Sub New()
         _server.CreateDatabaseWithSchema(DatabaseName)
-        Dim bin As String = Path.Combine(_server.Root, "bin")
+        Dim bin As String = Path.Combine(_server.Root, "install", "UI")
         For Each row In {({"PDL", "PDL.belmemex.pdl.PDL", "PDL.dll"}),
                          ({"Alert Alarm", "AlertAlarm.belmemex.alertalarm.AlertAlarm", "AlertAlarm.dll"}),
                          ({"CalcFaultZone", "FaultZone.belmemex.calcfaultzone.CalcFaultZone", "FaultZone.dll"})}

@@ -9,7 +9,7 @@ Public Class InstallerStartUpTests
     Private ReadOnly _releaseBefore As Object
 
     Private Shared ReadOnly ProgramBin As String =
-        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(InstallerStartUpTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"))
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(InstallerStartUpTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "setup"))
 
     Public Sub New()
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(FullKey)

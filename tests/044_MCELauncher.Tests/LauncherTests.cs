@@ -10,7 +10,7 @@ namespace MCELauncher.Tests
     public class LauncherTests
     {
         static readonly string ProgramBin = Path.GetFullPath(Path.Combine(
-            Path.GetDirectoryName(new Uri(typeof(LauncherTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"));
+            Path.GetDirectoryName(new Uri(typeof(LauncherTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI"));
 
         /// <summary>
         /// Runs a copy of MCELauncher.exe (with the program's other assemblies beside it) with no update server
@@ -67,8 +67,8 @@ namespace MCELauncher.Tests
         [Fact]
         public void GetWebApiUrlChoosesTheBetaServerForBetaEnterprisesAndWritesTheChoiceBack()
         {
-            // UpdaterConfigFile reads <launcher folder>\<RefFileName>\<UpdaterConfig> (App.config: Updater/ref/Updater.cfg).
-            string cfg = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Updater", "ref", "Updater.cfg");
+            // UpdaterConfigFile reads <launcher folder>\<RefFileName>\<UpdaterConfig> (App.config: ../Updater/ref/Updater.cfg).
+            string cfg = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "Updater", "ref", "Updater.cfg");
             Type configFile = typeof(MCELauncher.Progress).Assembly.GetType("MCELauncher.UpdaterConfigFile");
             MethodInfo getWebApiUrl = configFile.GetMethod("getWebApiUrl");
             WriteUpdaterCfg(cfg, @"<NewDataSet>
@@ -87,6 +87,18 @@ namespace MCELauncher.Tests
             Assert.Equal("http://127.0.0.1:8095/", written.Tables["api_server_table"].Rows[0]["server_url"]);
             Assert.True(written.Tables.Contains("api_server_options"));
             Assert.Equal("1.0.0.0", configFile.GetMethod("getRefFolderVersion").Invoke(null, null));
+        }
+
+        [Fact]
+        public void TheLicenceAgreementWindowShowsTheShippedAgreement()
+        {
+            // license\license.rtf ships beside the launcher, where LicenseAgreementForm reads it.
+            Assert.True(File.Exists(Path.Combine(ProgramBin, "license", "license.rtf")));
+            using (var form = new LicenseAgreement.LicenseAgreementForm())
+            {
+                string shown = ((System.Windows.Forms.RichTextBox)form.Controls.Find("licenseTB", true)[0]).Text;
+                Assert.StartsWith("MCEGold Software Licence Agreement", shown);
+            }
         }
     }
 }

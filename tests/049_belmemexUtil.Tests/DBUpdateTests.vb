@@ -59,7 +59,8 @@ Public Class DBUpdateTests
             "<delta version='1038.000.000' kind='structure'>alter table ref_belmemex_groups add note nvarchar(50) NULL</delta>" &
             "<delta version='1038.001.001' kind='insert'>insert into ref_belmemex_groups (group_id, group_name, note) values (2, 'second', @site_code)</delta>" &
             "<delta version='1038.001.000' kind='update'>insert into ref_belmemex_groups (group_id, group_name) values (1, 'first')" & vbLf & "GO" & vbLf & "update ref_belmemex_groups set note = 'u' where group_id = 1</delta>")
-        Dim update As New clsDBUpdate(Nothing, 0, req, token)
+        ' As the Analyst start runs it: the database is backed up before its first script.
+        Dim update As New clsDBUpdate(Nothing, 1, req, token)
         Assert.True(update.doesUpdateVersionExistInScripts("1038.001.001"))
         Assert.False(update.doesUpdateVersionExistInScripts("1038.002.000"))
 
@@ -70,6 +71,8 @@ Public Class DBUpdateTests
         Assert.True(references_to_check)
         Dim current = CStr(info.Tables(0).Rows(0)("db_version"))
         Assert.Equal("1038.-1.-1", current)
+        ' The backup lies beside the database's data file (sys.master_files names it).
+        Assert.True(Path.IsPathRooted(update.BackupFile) AndAlso File.Exists(update.BackupFile), update.BackupFile)
 
         Assert.True(update.checkUserRightsDef(info, False))
         Assert.False(update.checkUserRightsDef(info, False))
@@ -77,9 +80,10 @@ Public Class DBUpdateTests
         Assert.False(update.appendDBInfoIntegrationInfo())
 
         Assert.True(update.checkReferencesUpdateRoutine(current, "1038.001.001", references_to_check, Nothing, Nothing, True, "S1", Nothing, Nothing))
-        Assert.Equal("1038.001.001", current)
+        ' The version reached is in the program's form (setup.isn's "1038.1.1"), which the main window compares as text.
+        Assert.Equal("1038.1.1", current)
         Assert.True(update.setDBInfoDBVersion(current))
-        Assert.Equal("1038.001.001", Scalar(token, "select db_version from db_info where version_id = 1038"))
+        Assert.Equal("1038.1.1", Scalar(token, "select db_version from db_info where version_id = 1038"))
         Assert.Equal("u", Scalar(token, "select note from ref_belmemex_groups where group_id = 1"))
         Assert.Equal("S1", Scalar(token, "select note from ref_belmemex_groups where group_id = 2"))
 
@@ -103,7 +107,7 @@ Public Class DBUpdateTests
 
         Dim current = "1038.000.000"
         Assert.True(update.checkReferencesUpdateRoutine(current, "1038.002.000", True, Nothing, Nothing, False, "", Nothing, Nothing))
-        Assert.Equal("1038.001.000", current)
+        Assert.Equal("1038.1.0", current)
         ' The failing script's first batch is rolled back with it.
         Assert.Equal(1, CInt(Scalar(token, "select count(*) from ref_belmemex_groups")))
 

@@ -10,9 +10,8 @@ Public Class SecurityTests
         ' Two encryptions of one text differ (random IV); a derived key is the same on both sides.
         Assert.NotEqual(secret, AES_Encryption.AES_Encrypt("user;pässword", key))
         Assert.Equal(AES_Encryption.GenerateEncryptionKey("2024-01-02 03.04.05", 1), AES_Encryption.GenerateEncryptionKey("2024-01-02 03.04.05", 1))
-        Dim message As String = ""
-        Assert.Equal("", AES_Encryption.AES_Decrypt(secret, AES_Encryption.GenerateEncryptionKey(3), message))
-        Assert.NotEqual("", message)
+        ' A wrong key never gives back the plain text (now and then its padding passes and it gives other bytes).
+        Assert.NotEqual("user;pässword", AES_Encryption.AES_Decrypt(secret, AES_Encryption.GenerateEncryptionKey(3)))
     End Sub
 
     <Fact>
@@ -20,7 +19,7 @@ Public Class SecurityTests
         Dim key_file = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "simpleaes.key")
         Dim stored = New SimpleAES(key_file).EncryptToString("12345")
         Assert.Equal("12345", New SimpleAES(key_file).DecryptString(stored))
-        Assert.Equal("", New SimpleAES(key_file & ".other").DecryptString(stored))
+        Assert.NotEqual("12345", New SimpleAES(key_file & ".other").DecryptString(stored))
     End Sub
 
     <Fact>

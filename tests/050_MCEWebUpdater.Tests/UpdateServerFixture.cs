@@ -7,7 +7,7 @@ using SqlServerStandIn;
 namespace MCEWebUpdater.Tests
 {
     /// <summary>
-    /// Starts the update web API stand-in (bin/UpdateServer/UpdateServer.dll) on a free port over a data folder
+    /// Starts the update web API stand-in (out/UpdateServer/UpdateServer.dll) on a free port over a data folder
     /// holding: enterprise 7 offered MCEGold release 12 (app mode 3, downloads enabled) and enterprise 8 whose
     /// server is under maintenance (task type 1) with downloads disabled; the package MCEGold.zip for release 12.
     /// </summary>
@@ -22,7 +22,7 @@ namespace MCEWebUpdater.Tests
         public UpdateServerFixture()
         {
             string root = StandInProcess.FindRoot();
-            string dll = Path.Combine(root, "bin", "UpdateServer", "UpdateServer.dll");
+            string dll = Path.Combine(root, "out", "UpdateServer", "UpdateServer.dll");
 
             Data = Path.Combine(Path.GetTempPath(), "updateserver-tests-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(Path.Combine(Data, "packages"));

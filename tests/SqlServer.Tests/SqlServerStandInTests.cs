@@ -291,7 +291,7 @@ namespace SqlServer.Tests
 
             // the default database built from the same script attaches as SQL Server attaches an mdf
             string copy = Path.Combine(Path.GetTempPath(), "attach-" + Guid.NewGuid().ToString("N") + ".mdf");
-            File.Copy(Path.Combine(_f.Root, "bin", "Datasync", "db", "default", "default.mdf"), copy);
+            File.Copy(Path.Combine(_f.Root, "install", "DataSync", "db", "default", "default.mdf"), copy);
             using (var m = new SqlConnection(_f.ConnectionString("master")))
             {
                 m.Open();

@@ -6,7 +6,7 @@ using System.Text.RegularExpressions;
 
 namespace SqlServerStandIn
 {
-    /// <summary>Starts the SQL Server stand-in (bin/SqlServer/SqlServer.dll) on a free port for the tests of every part that reads a database.</summary>
+    /// <summary>Starts the SQL Server stand-in (out/SqlServer/SqlServer.dll) on a free port for the tests of every part that reads a database.</summary>
     public sealed class StandInFixture : IDisposable
     {
         public const string Password = "Stand-in-1";
@@ -20,7 +20,7 @@ namespace SqlServerStandIn
             Root = StandInProcess.FindRoot();
             _data = Path.Combine(Path.GetTempPath(), "sqlstandin-tests-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(_data);
-            _process = StandInProcess.Start("SQL Server", Path.Combine(Root, "bin", "SqlServer", "SqlServer.dll"),
+            _process = StandInProcess.Start("SQL Server", Path.Combine(Root, "out", "SqlServer", "SqlServer.dll"),
                 "--data \"" + _data + "\" --login sa=" + Password, out Port);
         }
 

@@ -7,7 +7,7 @@ using System.Threading;
 
 namespace SqlServerStandIn
 {
-    /// <summary>Starts a stand-in server (a dotnet program under bin/) on a free port of 127.0.0.1 and stops it: shared by the fixtures of the SQL Server and update-server stand-ins.</summary>
+    /// <summary>Starts a stand-in server (a dotnet program under out/) on a free port of 127.0.0.1 and stops it: shared by the fixtures of the SQL Server and update-server stand-ins.</summary>
     public static class StandInProcess
     {
         /// <summary>The folder of MCEGold.sln above the test's own folder.</summary>

@@ -19,7 +19,6 @@ Module RegFileWriter
         End If
         Dim program_folder As String = IO.Path.GetFullPath(args(2)).TrimEnd(IO.Path.DirectorySeparatorChar)
         Dim base_directory As String = program_folder.Substring(0, program_folder.LastIndexOf(IO.Path.DirectorySeparatorChar))
-        If program_folder.ToLower.EndsWith("bin") Then base_directory = program_folder
         Dim folder_under_base As String = program_folder.Substring(base_directory.Length).Replace(IO.Path.DirectorySeparatorChar, "\"c)
 
         Dim registry As New DataSet

@@ -8,6 +8,13 @@ Namespace belmemex.util.selection
         Public DatePattern As String() = {"yyyy-MM-dd"}
         Public TimePattern As String() = {"HH:mm:ss"}
         Public UseLocal As Boolean = True
+
+        ''' <summary>The date patterns an agent chooses from (the time zone form's list): the program's own forms.</summary>
+        Public ReadOnly Property defaultDatePatterns As String()
+            Get
+                Return {"yyyy-MM-dd", "MM/dd/yyyy", "dd/MM/yyyy", "MM-dd-yyyy"}
+            End Get
+        End Property
     End Class
 
 End Namespace

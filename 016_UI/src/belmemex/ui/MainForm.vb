@@ -1143,12 +1143,12 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
             Return False
         End Try
 
-        ' The base folder is the parent of the UI folder: "X\App\UI" gives "X\App". A build folder
-        ' ("...bin") holds every part itself (the one-folder build), so it is its own base. A location
-        ' without any separator makes Substring throw.
+        ' The base folder is the parent of the UI folder, one more level up when running from
+        ' "bin": "X\App\UI" gives "X\App", and "X\Src\UI\bin" gives "X\Src". A location without
+        ' any separator makes Substring throw.
         Dim baseDirectory As String = Me._uiAssemblyLocation.Substring(0, Me._uiAssemblyLocation.LastIndexOf(System.IO.Path.DirectorySeparatorChar))
         If Me._uiAssemblyLocation.ToLower.EndsWith("bin") Then
-            baseDirectory = Me._uiAssemblyLocation
+            baseDirectory = System.IO.Directory.GetParent(baseDirectory).ToString()
         End If
 
         'Check to see if the column exist
@@ -2288,14 +2288,9 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
         instance_count = 0
         For Each app_process In app_processes
-            ' Mono reads a process's name when it is asked for; a process that has ended since the
-            ' list was taken has none and is not counted.
-            Try
-                If LCase(app_process.ProcessName.ToString) = process_name.ToLower Then
-                    instance_count += 1
-                End If
-            Catch ex As InvalidOperationException
-            End Try
+            If LCase(General.GetProgramName(app_process)) = process_name.ToLower Then
+                instance_count += 1
+            End If
         Next
 
         Return instance_count

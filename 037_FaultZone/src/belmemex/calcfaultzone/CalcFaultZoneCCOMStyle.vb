@@ -27,6 +27,8 @@ Partial Public Class CalcFaultZone
             End If
 
             If asset_dataset Is Nothing OrElse Not asset_dataset.Tables.Contains("asset") OrElse asset_dataset.Tables("asset").Rows.Count = 0 Then
+                ' No asset: its row names none, not the asset of the call before.
+                _assetTypeID = "" : _assetName = "" : _assetLocation = "" : _userAssetID = "" : _asDBID = "" : _asDBSite = "" : _asTypeCode = ""
                 return_faultzone_dataset = createInvalidFaultZoneDataSet()
                 Return False
             End If
