@@ -37,6 +37,8 @@ Public Class CommandLineTests
         Dim both = StartupOutput("-AM -analyst")
         Assert.Contains("Setting to Account Manager mode...", both)
         Assert.Contains("Setting to analyst mode...", both)
+        ' As installed, it reads its version (Utility\setup.isn) and loads its components up to the licence check.
+        Assert.Contains("Loaded: PDL", both)
 
         Dim none = StartupOutput("-amx")
         Assert.Contains("-amx", none)

@@ -28,7 +28,6 @@ Partial Public Class MainForm
 
         _uiAssemblyLocation = Application.StartupPath
         _UIVersion = Application.ProductVersion
-        GetMceGoldVersion(_UIVersion)
 
         LoadAndSelectLanguages()
 
@@ -38,6 +37,8 @@ Partial Public Class MainForm
             InformUser.ProgramError(MultiLang.TranslateFormat("Unable to read the registry file {0}.", _regFileName), MultiLang.Translate("MCEGold"))
             End
         End If
+        ' setup.isn is read under the base folder, which the registry file gives.
+        GetMceGoldVersion(_UIVersion)
         Dim reg_memory_stream As IO.MemoryStream = getRegistryToMemoryStream(_uiAssemblyLocation, _regFileName)
         _componentArrayList = LoadComponentList(reg_memory_stream)
         reg_memory_stream.Position = 0
