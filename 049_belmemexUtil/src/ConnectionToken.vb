@@ -27,6 +27,11 @@ Namespace belmemex.util
             WebServices = 2
             isWeb = 2
             CONNECT_WEB = 2
+
+            ' the isSQL codes of the EAC's settings file (config.dbc): MSSQLS "0", PG "1", JSON "2"
+            MSSQLS = 0
+            PG = 1
+            JSON = 2
         End Enum
 
         ''' <summary>The security column of the connection file: 0 none, 1 X509 signing with AES payloads.</summary>
@@ -85,6 +90,13 @@ Namespace belmemex.util
             _clientCertificate = client_certificate
             _aesKeySize = aes_key_size
             _timeout = timeout
+        End Sub
+
+        ''' <summary>A row of the EAC's settings file (config.dbc): every column as its text; usePort "1" is the dynamic port.</summary>
+        Public Sub New(ByVal is_sql As String, ByVal userid As String, ByVal password As String, ByVal server As String,
+                       ByVal database As String, ByVal use_port As String, ByVal port As String, ByVal connection_alias As String)
+            Me.New(CType(CInt(is_sql), connectionType), userid, password, server, database, use_port = "1", port,
+                   connection_alias, security_mode.noSSL, Nothing, Nothing, 1, 15)
         End Sub
 
         Private Shared Function NotNull(ByVal value As Object) As String

@@ -116,10 +116,9 @@ namespace eacDefinitions
                     // stays null.
                     if (RW["uuid"].ToString().Length > 0)
                     {
-                        // The hardware serial from WMI is the default. A non-empty
-                        // motherboard_serial in the file overrides it, so a saved value wins over
-                        // the live board.
-                        string motherboardID = GetMotherboardID();
+                        // A non-empty motherboard_serial in the file wins over the live board, so
+                        // the hardware serial from WMI is read only when the file holds none.
+                        string motherboardID = "";
                         if (this._configDS.Tables["eac"].Columns.Contains("motherboard_serial"))
                         {
                             if (this._configDS.Tables["eac"].Rows[0]["motherboard_serial"].ToString() != "")
@@ -127,6 +126,7 @@ namespace eacDefinitions
                                 motherboardID = this._configDS.Tables["eac"].Rows[0]["motherboard_serial"].ToString();
                             }
                         }
+                        if (motherboardID == "") motherboardID = GetMotherboardID();
                         bool onprem = false;
                         if (this._configDS.Tables["eac"].Columns.Contains("on_prem"))
                         {

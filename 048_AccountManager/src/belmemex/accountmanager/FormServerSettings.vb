@@ -867,7 +867,7 @@ closeOut:
             ' the restart loop keeps going.
             If Me._refs.AzureBus IsNot Nothing Then
 
-                Dim bod_interface As bodInterface = New bodInterface("syncTasks", "9.0", "1.0", ui.activeSelection.Agent.agent_uuid, , eac_uuid, , , , """message"" : ""sync status""")
+                Dim bod_interface As bodInterface = New bodInterface("syncTasks", "9.0", "1.0", ui.activeSelection.Agent.agent_uuid, "", eac_uuid, "", "", "", """message"" : ""sync status""")
                 Me._refs.AzureBus.SendMessage(bod_interface.getJsonString)
             End If
         Catch ex As Exception
