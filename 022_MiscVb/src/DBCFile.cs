@@ -298,7 +298,7 @@ namespace MiscVb
             try
             {
                 // Any mode other than Live selects the "mcegold_ft" database row.
-                string db = !(applicationMode == AppMode.Live) ? "mcegold_ft" : "mcegold_local";
+                string db = !(applicationMode == AppMode.live) ? "mcegold_ft" : "mcegold_local";
                 DataRow[] f = _loginDS.Tables["localserver"].Select(Conversions.ToString("database = '" + db.ToLower() + "'"));
 
                 if (f.Length > 0)
@@ -327,8 +327,7 @@ namespace MiscVb
                     {
                         // When there is no password column, a default password is derived from the
                         // matched row's server.
-                        var o = new SQLSMO_Interface();
-                        password = o.getMCEGoldEEDefaultPassword(Conversions.ToString(rw["server"]));
+                        password = SQLSMO_Interface.getMCEGoldEEDefaultPassword(Conversions.ToString(rw["server"]));
                     }
 
                     objConnToken = new ConnectionToken(ConnectionToken.connectionType.CONNECT_SSQL, userid, password, Conversions.ToString(rw["server"]), Conversions.ToString(rw["database"]), true, "1433", "", ConnectionToken.security_mode.enumSECURITY_OFF, null, null, 1, 15);
