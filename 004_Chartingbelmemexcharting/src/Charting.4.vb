@@ -197,6 +197,103 @@ Partial Public Class Charting
     End Function
 
     ''' <summary>
+    ''' The RMS view of an all-channel start-up capture, beside GraphStartUpSixChannelRawData: the three RMS
+    ''' currents in group 0 and the three RMS voltages in group 1, tagged "data-I1" ... "data-V3" as the raw view
+    ''' is, over the time axis of the RMS points (SampFreqFactor / SampFreq apart, from UserSelectedData_Offset).
+    ''' </summary>
+    Public Function GraphStartUpSixChannelRMS(ByRef Chart As C1.Win.C1Chart.C1Chart, ByRef atd As Object, Optional ByVal resolution As Integer = 1) As Boolean
+        Try
+            If resolution < 1 Then resolution = 1
+            InitializeChart(Chart, "")
+            AddGroups(Chart, 0, 3, 3)
+            SetGraphType(Chart, "Line", 1)
+
+            ' Channel order of SixChannelRmsData: 0 V1, 1 I1, 2 V2, 3 I2, 4 V3, 5 I3.
+            Dim rmsData() As Array = atd.inrush.SixChannelRmsData
+            Dim dataCount As Integer = Floor(rmsData(0).Length / resolution)
+            Dim upperBound As Integer = dataCount - 1
+            Dim timeArray(upperBound) As Single
+            Dim currentArrays(2)() As Single
+            Dim voltageArrays(2)() As Single
+            For phase As Integer = 0 To 2
+                ReDim currentArrays(phase)(upperBound)
+                ReDim voltageArrays(phase)(upperBound)
+            Next
+
+            Dim deltaT As Single = atd.inrush.SampFreqFactor / atd.inrush.SampFreq
+            Dim offset As Single = atd.inrush.UserSelectedData_Offset
+            Dim xn As Integer
+            For i As Integer = 0 To upperBound
+                xn = i * resolution
+                timeArray(i) = CSng(deltaT * xn + offset)
+                For phase As Integer = 0 To 2
+                    voltageArrays(phase)(i) = rmsData(phase * 2)(xn)
+                    currentArrays(phase)(i) = rmsData(phase * 2 + 1)(xn)
+                Next
+            Next
+
+            Dim currentSeries As ChartDataSeriesCollection = Chart.ChartGroups.Item(0).ChartData.SeriesList
+            Dim voltageSeries As ChartDataSeriesCollection = Chart.ChartGroups.Item(1).ChartData.SeriesList
+            Chart.ChartGroups.Item(0).ChartType = Chart2DTypeEnum.XYPlot
+            Chart.ChartGroups.Item(1).ChartType = Chart2DTypeEnum.XYPlot
+
+            Dim colors(0) As Color
+            CreatePowerColorArray(colors)
+            Dim labels() As String = {"I1", "I2", "I3", "V1", "V2", "V3"}
+
+            For phase As Integer = 0 To 2
+                With currentSeries.Item(phase)
+                    .X.CopyDataIn(timeArray)
+                    .Y.CopyDataIn(currentArrays(phase))
+                    .LegendEntry = True
+                    .Display = SeriesDisplayEnum.Show
+                    .Label = labels(phase)
+                    .LineStyle.Color = colors(phase)
+                    .SymbolStyle.Shape = SymbolShapeEnum.None
+                    .Tag = String.Format("data-{0}", labels(phase))
+                End With
+
+                With voltageSeries.Item(phase)
+                    .X.CopyDataIn(timeArray)
+                    .Y.CopyDataIn(voltageArrays(phase))
+                    .LegendEntry = True
+                    .Display = SeriesDisplayEnum.Show
+                    .Label = labels(phase + 3)
+                    .LineStyle.Color = colors(phase + 3)
+                    .SymbolStyle.Shape = SymbolShapeEnum.None
+                    .Tag = String.Format("data-{0}", labels(phase + 3))
+                End With
+            Next
+
+            SetAnnotation(Chart, "StartUpSixChannel", 0)
+
+            ' The time axis spans the points; the RMS axes run from zero to 10% above the largest value.
+            Dim cdp As ChartData = Chart.ChartGroups.Item(0).ChartData
+            Dim cds As ChartData = Chart.ChartGroups.Item(1).ChartData
+            With Chart.ChartArea
+                .Axes.Item(0).Visible = True
+                .Axes.Item(1).Visible = True
+                .Axes.Item(2).Visible = True
+                If dataCount > 0 Then
+                    .AxisX.Max = timeArray(upperBound)
+                    .AxisX.Min = offset
+                    .AxisY.Max = cdp.MaxY * 1.1
+                    .AxisY.Min = 0
+                    .AxisY2.Max = cds.MaxY * 1.1
+                    .AxisY2.Min = 0
+                End If
+                .AxisX.GridMinor.Visible = False
+                .AxisY2.AnnoFormatString = "#.##"
+            End With
+
+            Return True
+
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+        End Try
+    End Function
+
+    ''' <summary>
     ''' A zero limit means "take it from the data", so an explicit limit of exactly 0 cannot be
     ''' requested. When cd2 is given, the range widens to the larger maximum and the smaller minimum
     ''' of the two.
