@@ -77,7 +77,8 @@ namespace C1.Win.C1Chart
         {
             Chart = chart;
             Kind = kind;
-            Name = kind == 0 ? "AxisX" : kind == 1 ? "AxisY" : "AxisY2";
+            // The callers tell the axes apart by name: "X", "Y", "Y2".
+            Name = kind == 0 ? "X" : kind == 1 ? "Y" : "Y2";
             GridMajor = new ChartGridStyle(chart, false);
             GridMinor = new ChartGridStyle(chart, false);
         }

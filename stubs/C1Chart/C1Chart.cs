@@ -734,7 +734,7 @@ namespace C1.Win.C1Chart
                         break;
                     case "Axis":
                         Axis a = null;
-                        foreach (Axis x in ChartArea.Axes) if (string.Equals(x.Name, Attr(e, "Name"), StringComparison.OrdinalIgnoreCase)) a = x;
+                        foreach (Axis x in ChartArea.Axes) if (string.Equals(x.Name, Attr(e, "Name"), StringComparison.OrdinalIgnoreCase) || string.Equals("Axis" + x.Name, Attr(e, "Name"), StringComparison.OrdinalIgnoreCase)) a = x;
                         if (a == null) break;
                         a.Text = Attr(e, "Text") ?? "";
                         a.Visible = BoolAttr(e, "Visible", a.Visible);

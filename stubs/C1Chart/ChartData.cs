@@ -202,7 +202,9 @@ namespace C1.Win.C1Chart
         public LineStyle LineStyle { get => _lineStyle; set { if (value != null) _lineStyle.CopyFrom(value); } }
         public SymbolStyle SymbolStyle { get => _symbolStyle; set { if (value != null) _symbolStyle.CopyFrom(value); } }
         public string Label { get => _label; set { _label = value ?? ""; Chart?.Changed(); } }
-        public string LegendEntry { get => _label; set => Label = value; }
+        /// <summary>Whether the series has its entry (its Label) in the legend.</summary>
+        public bool LegendEntry { get => _legendEntry; set { _legendEntry = value; Chart?.Changed(); } }
+        private bool _legendEntry = true;
         public object Tag { get; set; }
         public int Offset { get; set; }
         public SeriesDisplayEnum Display { get => _display; set { _display = value; Chart?.Changed(); } }
@@ -222,7 +224,7 @@ namespace C1.Win.C1Chart
         internal bool IsDrawn => _display == SeriesDisplayEnum.Show || _display == SeriesDisplayEnum.Showing || _display == SeriesDisplayEnum.Shown
                                  || _display == SeriesDisplayEnum.Visible || _display == SeriesDisplayEnum.Normal || _display == SeriesDisplayEnum.ClipData;
         internal bool IsIncluded => _display != SeriesDisplayEnum.Exclude && _display != SeriesDisplayEnum.ExcludeFromLegend;
-        internal bool InLegend => IsIncluded && _label.Length > 0;
+        internal bool InLegend => IsIncluded && _legendEntry && _label.Length > 0;
 
         internal double XAt(int i) => X.Length == 0 ? i : X.GetDouble(i);
 
