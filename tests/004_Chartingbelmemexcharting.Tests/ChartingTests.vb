@@ -380,6 +380,109 @@ Public Class ChartingTests
 
 #End Region
 
+#Region "Markers and axis formats"
+
+    ''' <summary>
+    ''' The spectrum forms' cursors: a click snaps the vertical marker to the nearest sample and puts the
+    ''' horizontal one at the clicked value, the arrow keys step it by samples, and the peak search finds the
+    ''' highest sample within the tolerance around it.
+    ''' </summary>
+    <Fact>
+    Public Sub MarkersSnapToSamplesStepBySamplesAndFindThePeak()
+        _charting.InitializeChart(_chart)
+        _charting.AddGroups(_chart, CByte(0), 3, 0)
+        Dim xs = Enumerable.Range(0, 21).Select(Function(i) CDbl(i)).ToArray
+        Dim ys = xs.Select(Function(x) If(x = 11, 50.0, x)).ToArray
+        Dim data = _chart.ChartGroups(0).ChartData.SeriesList(0)
+        data.X.CopyDataIn(xs)
+        data.Y.CopyDataIn(ys)
+        _chart.ChartArea.AxisX.Min = 0
+        _chart.ChartArea.AxisX.Max = 20
+        _chart.ChartArea.AxisY.Min = 0
+        _chart.ChartArea.AxisY.Max = 50
+        Assert.True(_charting.InitializeCursors(_chart, CByte(0), True, True, 0S, 1S, 2S))
+        Dim vertical = _chart.ChartGroups(0).ChartData.SeriesList(1)
+        Dim horizontal = _chart.ChartGroups(0).ChartData.SeriesList(2)
+        Assert.Equal({10.0, 10}, Values(vertical.X))
+        Assert.Equal(SeriesDisplayEnum.Hide, vertical.Display)
+        Assert.Equal("XLineMarker", vertical.Label)
+
+        Dim px, py As Integer
+        _chart.ChartGroups(0).DataCoordToCoord(7.3, 25.0, px, py)
+        _charting.MoveMarker(_chart, px, py, CByte(0), vertical, horizontal)
+        Assert.Equal({7.0, 7}, Values(vertical.X))
+        Assert.Equal({0.0, 50}, Values(vertical.Y))
+        Assert.Equal(SeriesDisplayEnum.Show, vertical.Display)
+        Assert.Equal(25.0, Values(horizontal.Y)(0), 0)
+
+        _charting.MoveMarkerBy(_chart, vertical, CByte(0), "X"c, 3.0)
+        Assert.Equal({10.0, 10}, Values(vertical.X))
+        _charting.MoveMarkerBy(_chart, horizontal, CByte(0), "Y"c, 40.0)
+        Assert.Equal({50.0, 50}, Values(horizontal.Y))
+
+        Dim peak As Single, location As Integer
+        Assert.Equal(11.0F, CSng(_charting.GetPeakAtX(data, 10.2, 2, peak, location)))
+        Assert.Equal(50.0F, peak)
+        Assert.Equal(11, location)
+    End Sub
+
+    ''' <summary>The axis label format follows the axis reach: decimals down to the first significant digit below 5, whole numbers above.</summary>
+    <Fact>
+    Public Sub AxisFormatsFollowTheAxisReach()
+        Dim axis = _chart.ChartArea.AxisY
+        axis.Origin = 0
+        axis.Min = 0
+        axis.Max = 0.0034
+        _charting.SetAxisAnnoFormat(axis)
+        Assert.Equal("#0.000", axis.AnnoFormatString)
+
+        axis.Max = 2.5
+        _charting.SetAxisAnnoFormat(axis)
+        Assert.Equal("#0.0", axis.AnnoFormatString)
+
+        axis.Max = 250
+        _charting.SetAxisAnnoFormat(axis)
+        Assert.Equal("#0", axis.AnnoFormatString)
+    End Sub
+
+#End Region
+
+#Region "Number boxes"
+
+    ''' <summary>
+    ''' The key filter of the forms' number boxes: digits and one decimal separator pass within the lengths
+    ''' given, letters and a second separator don't, backspace always does, and a minus (when allowed) is put
+    ''' in front of the text rather than typed.
+    ''' </summary>
+    <Fact>
+    Public Sub NumberBoxesTakeOnlyNumbersWithinTheirLengths()
+        Using box As New TextBox
+            box.Text = "12.34"
+            box.SelectionStart = box.Text.Length
+            Dim accepts = Function(c As Char, right As Integer, neg As Boolean) CBool(_charting.TextBox_ComboBox_NumbersOnly(box, c, 10, right, neg))
+
+            Assert.True(accepts("5"c, 4, False))
+            Assert.False(accepts("5"c, 2, False))
+            Assert.False(accepts("a"c, 4, False))
+            Assert.False(accepts("."c, 4, False))
+            Assert.True(accepts(ChrW(8), 4, False))
+            Assert.False(accepts("-"c, 4, False))
+            Assert.Equal("12.34", box.Text)
+            Assert.False(accepts("-"c, 4, True))
+            Assert.Equal("-12.34", box.Text)
+            Assert.False(accepts("+"c, 4, True))
+            Assert.Equal("12.34", box.Text)
+
+            box.Text = "1234567890.5"
+            box.SelectionStart = 5
+            Assert.False(accepts("1"c, 4, False))
+            box.SelectionStart = box.Text.Length
+            Assert.True(accepts("1"c, 4, False))
+        End Using
+    End Sub
+
+#End Region
+
 #Region "Chart datasets and alarm boxes"
 
     ''' <summary>
