@@ -373,7 +373,8 @@ Partial Public Class Charting
                 'grow series length to new size
                 .Item(0).PointData.Length = oldsize + AddPoints
                 For i = oldsize To (oldsize + AddPoints - 1)
-                    .Item(0).X(i) = i * deltalt
+                    ' Bars are numbered from X(0) = 1, so the new bars continue from there.
+                    .Item(0).X(i) = .Item(0).X(0) + i * deltalt
                     .Item(0).Y(i) = -1 'blank out Z plane
                 Next i
             End If 'if old size >1

@@ -163,6 +163,39 @@ Public Class ChartingTests
 
 #End Region
 
+#Region "Live plots"
+
+    ''' <summary>
+    ''' The bar-to-bar test's live plot (039 BarToBarTestMSeries): bars numbered from 1 start blank (the hole
+    ''' value), each reading fills its bar and rescales the Y axis to the readings, and a bar beyond the planned
+    ''' count is added after the last one.
+    ''' </summary>
+    <Fact>
+    Public Sub BarToBarPlotFillsBarsAsReadingsArriveAndGrowsPastThePlannedCount()
+        Assert.True(_charting.GraphBarToBar_InitTest(_chart, CByte(0)))
+        Assert.True(_charting.GraphBarToBar_BeginTest(_chart, CByte(0), 4, 0.0F))
+        Dim bars = _chart.ChartGroups(0).ChartData.SeriesList(0)
+        Assert.Equal({1.0, 2, 3, 4}, Values(bars.X))
+        Assert.Equal({0.0, -1, -1, -1}, Values(bars.Y))
+
+        _charting.GraphBarToBar_AddTestPoint(_chart, CByte(0), 0, 2.0)
+        Assert.Equal(2.0, _chart.ChartArea.AxisY.Max, 6)
+        Assert.Equal(0.0, _chart.ChartArea.AxisY.Min)
+        For Each reading In {(1, 2.2), (2, 2.1), (3, 2.4)}
+            _charting.GraphBarToBar_AddTestPoint(_chart, CByte(0), reading.Item1, reading.Item2)
+        Next
+        _charting.GraphBarToBar_IncreaseSeriesSizeBy(_chart, CByte(0), 1)
+        Assert.Equal(-1.0, Values(bars.Y)(4))
+        _charting.GraphBarToBar_AddTestPoint(_chart, CByte(0), 4, 2.3)
+
+        Assert.Equal({1.0, 2, 3, 4, 5}, Values(bars.X))
+        Assert.Equal({2.0, 2.2, 2.1, 2.4, 2.3}, Values(bars.Y))
+        Assert.Equal(2.42, _chart.ChartArea.AxisY.Max, 5)
+        Assert.Equal("Bar Number", _chart.ChartArea.AxisX.Text)
+    End Sub
+
+#End Region
+
 #Region "Six-channel start-up"
 
     ''' <summary>An all-channel start-up capture: RMS slots 0 V1, 1 I1, 2 V2, 3 I2, 4 V3, 5 I3, four points each.</summary>
