@@ -196,6 +196,30 @@ Public Class ChartingTests
 
 #End Region
 
+#Region "Power"
+
+    ''' <summary>
+    ''' The power harmonics view (019 PowerGraphs): three values per harmonic order, one bar series per phase and
+    ''' their total, the X range widened half an order beyond orders 0 and 24, titled with the power unit.
+    ''' </summary>
+    <Fact>
+    Public Sub PowerHarmonicsBarsEachPhaseAndTheirTotal()
+        Dim data = Enumerable.Range(0, 75).Select(Function(i) CDbl(i Mod 3 + 1) * (i \ 3)).ToArray
+        Assert.True(_charting.GraphPowerHarmonics(_chart, CByte(0), data))
+
+        Dim series = _chart.ChartGroups(0).ChartData.SeriesList
+        Assert.Equal({"Phase 1", "Phase 2", "Phase 3", "Total"}, Enumerable.Range(0, 4).Select(Function(i) series(i).Label))
+        Dim order = 7
+        Assert.Equal(CDbl(order), Values(series(0).X)(order))
+        Assert.Equal({7.0, 14, 21, 42}, Enumerable.Range(0, 4).Select(Function(i) Values(series(i).Y)(order)))
+        Assert.Equal(-0.5, _chart.ChartGroups(0).ChartData.MinX)
+        Assert.Equal(24.5, _chart.ChartGroups(0).ChartData.MaxX)
+        Assert.Equal(Chart2DTypeEnum.Bar, _chart.ChartGroups(0).ChartType)
+        Assert.Equal("Power (kW)", _chart.Header.Text)
+    End Sub
+
+#End Region
+
 #Region "Six-channel start-up"
 
     ''' <summary>An all-channel start-up capture: RMS slots 0 V1, 1 I1, 2 V2, 3 I2, 4 V3, 5 I3, four points each.</summary>
