@@ -203,7 +203,6 @@ Partial Public Class Charting
     ''' </summary>
     Public Function GraphStartUpSixChannelRMS(ByRef Chart As C1.Win.C1Chart.C1Chart, ByRef atd As Object, Optional ByVal resolution As Integer = 1) As Boolean
         Try
-            If resolution < 1 Then resolution = 1
             InitializeChart(Chart, "")
             AddGroups(Chart, 0, 3, 3)
             SetGraphType(Chart, "Line", 1)
