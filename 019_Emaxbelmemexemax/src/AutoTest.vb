@@ -38,6 +38,93 @@ Public Class AutoTest
 #Region "Main Run Methods"
 
     ''' <summary>
+    ''' The AC auto test: one capture of every channel (ClsTest.AutoCapture with the eccentricity, power,
+    ''' rotor evaluation and demodulation definitions of EmaxDef.xml), then each of the four tests is
+    ''' built for its section of the selected asset, calculated and saved (demodulation first: its
+    ''' speed serves the other two). False when the set-up, the probe or the capture fails; the tests
+    ''' that did not save are reported (DisplayFailedTestSaves).
+    ''' </summary>
+    Public Function RunTest(ByVal test_selection As String, ByVal is_scheduled As Integer) As Boolean
+        Dim test_setup_dataset As DataSet = GetTestSetup(test_selection)
+        If test_setup_dataset Is Nothing Then Return False
+        If Not IsTestSelectionTest(test_selection) AndAlso Not FoundCalValues(test_setup_dataset) Then Return False
+
+        ATD.setUiRef(_refs.UI)
+        ATD.assemblyLocation = _refs.Location
+        ATD.setpdoRef(_refs.Pdo)
+        ATD.com.m_UsingMtapPT = ShouldSetMtapPT(test_selection)
+        SetWyeConnectionSwitch(test_setup_dataset)
+
+        Dim emax_def As New EmaxDefinition(_refs.Location)
+        Dim test_defs(,) As String = Nothing
+        If Not emax_def.GetTestDefArray(test_defs, New String() {"11", "13", "14", "15"}) Then Return False
+
+        Dim power_raw(), eccen_raw(), demod_raw(), rot_eval_raw() As Integer
+        Dim power_freq, eccen_freq, demod_freq, rot_eval_freq, rot_eval_factor As Single
+        Dim rot_eval_samples As Long
+        Dim carrier_freq As Integer = GetTempCarrierFrequency(test_setup_dataset)
+        Dim test As New ClsTest(_refs)
+        If Not test.AutoCapture(test_defs, carrier_freq, power_raw, power_freq, eccen_raw, eccen_freq, demod_raw, demod_freq,
+                                rot_eval_raw, rot_eval_freq, rot_eval_samples, rot_eval_factor, ATD, is_scheduled, 1) Then Return False
+
+        Dim test_date As DateTime = Now.ToUniversalTime()
+        Dim tech_summary As DataSet = _refs.Pdo.getBelmeMexTechSummaryByAssetList(_refs.ActiveAsset.asset_UUID)
+        Dim location_id As Integer = GetSelectedTestLocation(test_setup_dataset)
+
+        PrepareTest(DemodATD, BelmemexTestTypes.DEMOD, tech_summary, test_setup_dataset, test_date, location_id)
+        DemodATD.demod.rawData = demod_raw
+        DemodATD.demod.SampFreq = demod_freq
+        CalculateDemodTest(DemodATD, test_setup_dataset, test_date, test_selection)
+
+        PrepareTest(PowerATD, BelmemexTestTypes.POWER_ACTIVE, tech_summary, test_setup_dataset, test_date, location_id)
+        PowerATD.power.RawData = power_raw
+        PowerATD.power.SampFreq = power_freq
+        CalculatePowerTest(PowerATD)
+
+        PrepareTest(EccenATD, BelmemexTestTypes.TEF, tech_summary, test_setup_dataset, test_date, location_id)
+        EccenATD.eccen.rawData = eccen_raw
+        EccenATD.eccen.SampFreq = eccen_freq
+        CalculateEccentricityTest(EccenATD, DemodATD.demod)
+
+        PrepareTest(RotEvalATD, BelmemexTestTypes.FAST_ROTOR_TSA, tech_summary, test_setup_dataset, test_date, location_id)
+        RotEvalATD.RotEval.rawData = rot_eval_raw
+        RotEvalATD.RotEval.SampFreq = rot_eval_freq
+        RotEvalATD.RotEval.SampNum = rot_eval_samples
+        RotEvalATD.RotEval.SampFreqFactor = rot_eval_factor
+        CalculateRotorEvalTest(RotEvalATD, DemodATD.demod)
+
+        DisplayFailedTestSaves(New List(Of ActiveTestData) From {DemodATD, PowerATD, EccenATD, RotEvalATD})
+        _refs.ActiveSelection.actualLogFileTime = PowerATD.com.m_GMTTestDateTime
+        Return True
+    End Function
+
+    ''' <summary>One test of the auto test: its section, template, common data and set-up (as the single tests build theirs).</summary>
+    Private Sub PrepareTest(ByVal test_atd As ActiveTestData, ByVal test_type_id As Integer, ByVal tech_summary As DataSet,
+                            ByVal test_setup_dataset As DataSet, ByVal test_date As DateTime, ByVal location_id As Integer)
+        SetActiveselectionPropertiesToCurrentTest(tech_summary, test_type_id)
+        test_atd.setUiRef(_refs.UI)
+        test_atd.assemblyLocation = _refs.Location
+        test_atd.setpdoRef(_refs.Pdo)
+        test_atd.com.isAutoTest = True
+        test_atd.com.m_IsTestSaved = False
+        test_atd.com.m_Mode = Mode.demand
+        test_atd.com.m_TestTypeId = test_type_id
+        test_atd.com.m_testLocItemID = location_id
+        test_atd.com.m_TestDataQuality = ATD.com.m_TestDataQuality
+        test_atd.com.WyeConnection = ATD.com.WyeConnection
+        test_atd.com.m_UsingMtapPT = ATD.com.m_UsingMtapPT
+        test_atd.com.dsTestSetup = test_setup_dataset
+        test_atd.com.m_GMTTestDateTime = General.convertTestDateTime(test_date, test_type_id)
+        test_atd.com.m_GMTDisplayTestDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(test_date)
+        test_atd.com.m_TestDataTemplate = _refs.Pdo.getBelmeMexTestTemplate(test_type_id, _refs.ActiveSelection.test.belmemex_as_sect_id,
+                                                                             _refs.ActiveAsset.asset_UUID, _refs.ActiveAsset.asset_org_site)
+        Dim retriever As New ATDRetriever(_refs)
+        retriever.GetCommonActiveData(test_atd, Nothing, False)
+        _getTestSetup.getTestSetUp(test_atd, CStr(test_type_id), test_setup_dataset)
+    End Sub
+
+
+    ''' <summary>
     ''' Looks the setup up by the active asset's site and UUID rather than through the test
     ''' selection form.
     ''' </summary>
@@ -159,7 +246,7 @@ Public Class AutoTest
     Private Sub DisplayFailedTestSaves(ByVal test_atd_list As List(Of ZenroLin.belmemex.emax.ActiveTestData))
         _refs.UI.RefreshAndUpdateInfo(PowerATD.com.m_AssetUUID)
         Dim msg = ""
-        For Each atd In test_atd_list
+        For Each atd As ActiveTestData In test_atd_list
             If atd.com.m_IsTestSaved = False Then
                 If msg <> "" Then
                     msg += ", "
@@ -219,7 +306,7 @@ Public Class AutoTest
             eccen_atd.eccen.Speed_lc_status = LCStatus.Set
             eccen_atd.eccen.Speed = 4
         End If
-        If Not eccen_calcs.CalcSpectrum(True) Then Exit Sub
+        If Not eccen_calcs.CalcSpectrum(True, False) Then Exit Sub
         Call EmaxCalculations.SetDefaultValues(eccen_atd)
         eccen_calcs.calcChartMaxMin()
         eccen_calcs.CalcSpectrumEccenPoints(False, False)

@@ -63,7 +63,7 @@ Public Class BandAlarms
                 Next
 
             Catch ex As Exception
-                Emax.Debug.DisplayError(ex, "")
+                Debug.DisplayError(ex, "")
             End Try
 
             'Create new row
@@ -142,7 +142,7 @@ Public Class BandAlarms
                 End If
 
             Catch ex As Exception
-                Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+                Debug.DisplayError(ex, "Empty Exception Handler")
             End Try
 
 
@@ -150,7 +150,7 @@ Public Class BandAlarms
             ' row, the peak row and the actualTable row.
             Return (highest_ordering_seq + 1)
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return -1
         End Try
     End Function
@@ -227,7 +227,7 @@ Public Class BandAlarms
             Return True
 
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
     End Function
@@ -288,7 +288,7 @@ Public Class BandAlarms
                         Debug.WriteLine("Found no results for updateActualTable")
                     End If
                 Catch ex As Exception
-                    Emax.Debug.DisplayError(ex, "")
+                    Debug.DisplayError(ex, "")
                 End Try
                 ' The counter advances even when a row's update throws, so later rows keep
                 ' consecutive positions.
@@ -313,7 +313,7 @@ Public Class BandAlarms
 
             Return True
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
     End Function
@@ -464,7 +464,7 @@ Public Class BandAlarms
 
             Return True
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
     End Function
@@ -546,7 +546,7 @@ Public Class BandAlarms
                     End If
                 End If
             Catch ex As Exception
-                Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+                Debug.DisplayError(ex, "Empty Exception Handler")
             End Try
 
             ' Selected again so the row reflects the shifts above before its own values are set.
@@ -616,7 +616,7 @@ Public Class BandAlarms
 
             Return True
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
 
@@ -750,7 +750,7 @@ Public Class BandAlarms
                 target_peak_rows = ds_correct.Tables("q_belmemex_spa_peak").Select("Ordering_Seq='" & ordering_seq & "' AND rstat_type_code<>'0'")
 
             Catch ex As Exception
-                Emax.Debug.DisplayError(ex, "")
+                Debug.DisplayError(ex, "")
             End Try
 
             If edit_peak_data Then
@@ -781,7 +781,7 @@ Public Class BandAlarms
             Return True
 
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
 
@@ -830,7 +830,7 @@ Public Class BandAlarms
             End If
 
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
         Return True
@@ -924,7 +924,7 @@ Public Class BandAlarms
         Catch ex As Exception
             ' The function has no Return after the handler, so an exception returns the default
             ' False.
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
         End Try
     End Function
 
@@ -1080,7 +1080,7 @@ Public Class BandAlarms
                         test2.ItemArray = row.ItemArray.Clone()
                         atd.demod.dsBandAlarms.Tables("actualTable").Rows.Add(test2)
                     Catch ex As Exception
-                        Emax.Debug.DisplayError(ex, "")
+                        Debug.DisplayError(ex, "")
                     End Try
                 Next
 
@@ -1133,7 +1133,7 @@ Public Class BandAlarms
             Return True
 
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "Empty Exception Handler")
+            Debug.DisplayError(ex, "Empty Exception Handler")
             Return False
         End Try
     End Function
@@ -1435,7 +1435,7 @@ Public Class BandAlarms
 
             Return True
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
             Return False
         End Try
     End Function
@@ -1461,7 +1461,7 @@ Public Class BandAlarms
 
             Return True
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
             Return False
         End Try
     End Function
@@ -1488,7 +1488,7 @@ Public Class BandAlarms
             Next
 
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -1516,7 +1516,7 @@ Public Class BandAlarms
             Next
 
         Catch ex As Exception
-            Emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 

@@ -108,21 +108,21 @@ Public Class DCCurrentSpectrumForm
 
 #Region "ZenroLin.belmemexItems.IformBase implementations"
 
-    Public WriteOnly Property setLocation() As String Implements Simplified.IformBase.setLocation
+    Public WriteOnly Property setLocation() As String
         Set(ByVal value As String)
             assemblyLocation = value
         End Set
     End Property
 
-    Public Sub setpdoRef(ByRef pdo As Object) Implements Simplified.IformBase.setPdoRef
+    Public Sub setpdoRef(ByRef pdo As Object)
     End Sub
 
-    Public WriteOnly Property setReportRef() As Object Implements Simplified.IformBase.setReportRef
+    Public WriteOnly Property setReportRef() As Object
         Set(ByVal value As Object)
         End Set
     End Property
 
-    Public WriteOnly Property setTestSelectionRef() As Object Implements Simplified.IformBase.setTestSelectionRef
+    Public WriteOnly Property setTestSelectionRef() As Object
         Set(ByVal value As Object)
             TestSelection = value
         End Set
@@ -393,7 +393,7 @@ Public Class DCCurrentSpectrumForm
         End If
     End Sub
 
-    Public Sub UpdateAssetHealth(asset_UUID As String, asset_org_site As String, HealthName As String, HealthRGBColor As String, HealthLevelID As String) Implements ISharedFormFunctions.UpdateAssetHealth
+    Public Sub UpdateAssetHealth(asset_UUID As String, asset_org_site As String, HealthName As String, HealthRGBColor As String, HealthLevelID As String)
 
 
         Try
@@ -419,8 +419,8 @@ Public Class DCCurrentSpectrumForm
             Dim cSeries As ChartDataSeriesCollection
             Dim cSeries_legend As ChartDataSeriesCollection
 
-            gridSpectrum.defaultGridSetup(OperationMode.ReadOnly)
-            gridTestData.defaultGridSetup(OperationMode.ReadOnly)
+            Spreads.defaultGridSetup(gridSpectrum, OperationMode.ReadOnly)
+            Spreads.defaultGridSetup(gridTestData, OperationMode.ReadOnly)
 
             _chartingRef = UI.getComponentRef("Charting")
 
@@ -500,7 +500,7 @@ Public Class DCCurrentSpectrumForm
             ' the combo boxes are filled.
             isFormInitialize = True
 
-            gridSpectrum.TranslateSpreadSheet()
+            MultiLang.TranslateSpreadSheet(gridSpectrum)
             ChartLegend.Header.Text = MultiLang.Translate("Legend")
             FormId = atd.RotEval.Spec.FormID(CInt(atd.com.m_TestTypeId))
 

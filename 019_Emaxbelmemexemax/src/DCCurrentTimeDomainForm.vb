@@ -188,7 +188,7 @@ Public Class DCCurrentTimeDomainForm
             MenuShowGraphOnly()
             Return True
         Catch ex As Exception
-            DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
             ' Shows the error and then rethrows it, so the caller still sees the failure.
             Throw
         End Try

@@ -162,7 +162,7 @@ Public Class DCGraphs
             Dim dPwr(18432) As Double
             ' dPwr is declared with upper bound 18432, so it holds 18433 values. It is passed
             ' to CalcPower and then graphed.
-            MfcLibrary.CalcPower(atd.power.m_AdjustedRawData, dPwr, 1, atd.power.PhaseRotationSeq, atd.power.PhaseConfiguration, atd.power.MissingCurrents, atd.power.PhaseAngle, atd.power.SampNum, atd.power.SampFreq, 0, atd.power.BelmemexTechTypeId, 2, EmaxLibrary.clsEmaxRelDB.Mode.NORMAL)
+            MfcLibrary.CalcPower(atd.power.m_AdjustedRawData, dPwr, 1, atd.power.PhaseRotationSeq, atd.power.PhaseConfiguration, atd.power.MissingCurrents, atd.power.PhaseAngle, atd.power.SampNum, atd.power.SampFreq, 0, atd.power.BelmemexTechTypeId, 2, Mode.Normal)
 
 
             'graph the power time domain
@@ -203,7 +203,7 @@ Public Class DCGraphs
             Dim ChGroupInspect As Byte = atd.RotEval.TD.chGroup_Sec
 
             Dim dCurr(150) As Double
-            MfcLibrary.CalcCurrentTimeDomain(atd.RotEval.m_AdjustedRawData, dCurr, atd.RotEval.SampNum, 2, EmaxLibrary.clsEmaxRelDB.Mode.NORMAL)
+            MfcLibrary.CalcCurrentTimeDomain(atd.RotEval.m_AdjustedRawData, dCurr, atd.RotEval.SampNum, 2, Mode.Normal)
 
             _chartingRef.GraphDCCurrentTimeDomain(chart, ChGroupDisp, atd.RotEval.m_AdjustedRawData, atd.RotEval.SampNum, atd.RotEval.SampFreq)
             Dim FrmSer As ChartDataSeriesCollection = chart.ChartGroups(ChGroupDisp).ChartData.SeriesList

@@ -84,7 +84,7 @@ Public Class DatasetValueSetter
             End If
 
         Catch ex As Exception
-            Emax.belmemex.emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
 
 

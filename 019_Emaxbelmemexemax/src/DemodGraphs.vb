@@ -14,10 +14,10 @@ Public Class DemodGraphs
 #End Region
 
 #Region "Constructors and Destructors"
-    Public Sub New(ByRef refs As BELMEMEX_VB.ReferenceObjects)
+    Public Sub New(ByRef refs As ReferenceObjects)
         _refs = refs
         _chartingRef = _refs.GetComponentRef("Charting")
-        _chartLegend = New BELMEMEX_VB.ChartLegend(_chartingRef)
+        _chartLegend = New ChartLegend(_chartingRef)
     End Sub
 #End Region
 

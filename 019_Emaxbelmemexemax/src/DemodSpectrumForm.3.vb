@@ -277,7 +277,7 @@ Partial Public Class DemodSpectrumForm
         Try
 
             ' A new Demod calculator is built for this call; _demodCalculations is not used here.
-            Dim demodcalculations As New calculations.Demod(New ReferenceObjects(UI), atd)
+            Dim demodcalculations As New calculations.Demod(ReferenceObjects.CreateReferenceObject(UI), atd)
 
             'verify good values to display.
             BandAlarmCalculations.verifyGoodCalculatePctFLA(atd)

@@ -6,7 +6,7 @@ Partial Class DemodWaterfall
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As ComponentModel.ComponentResourceManager = New ComponentModel.ComponentResourceManager(GetType(DemodWaterfall))
-        Me.WaterfallChart = New Emax.belmemex.emax.WaterfallChart()
+        Me.WaterfallChart = New Global.Emax.belmemex.emax.WaterfallChart()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.btnNext = New System.Windows.Forms.Button()
         Me.IconImages = New System.Windows.Forms.ImageList(Me.components)
@@ -128,7 +128,7 @@ Partial Class DemodWaterfall
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents btnNext As System.Windows.Forms.Button
     Friend WithEvents btnPrevious As System.Windows.Forms.Button
-    Friend WithEvents WaterfallChart As Emax.belmemex.emax.WaterfallChart
+    Friend WithEvents WaterfallChart As Global.Emax.belmemex.emax.WaterfallChart
     Friend WithEvents listChartData As System.Windows.Forms.ListView
     Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader

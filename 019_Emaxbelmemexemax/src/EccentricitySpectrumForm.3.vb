@@ -52,44 +52,44 @@ Partial Public Class EccentricitySpectrumForm
         FormControlSharedMethods.setDataSaved(atd, False)
     End Sub
     Private Sub funcRectangleMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcRectangleMenu, CalcSpectrum.Window.RECTANGLE)
+        windowFunctionChange(funcRectangleMenu, WindowFunction.RECTANGLE)
     End Sub
 
     Private Sub funcTriangularMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcTriangularMenu, CalcSpectrum.Window.Triangular)
+        windowFunctionChange(funcTriangularMenu, WindowFunction.Triangular)
     End Sub
     Private Sub funcSineMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcSineMenu, CalcSpectrum.Window.SINE)
+        windowFunctionChange(funcSineMenu, WindowFunction.SINE)
     End Sub
     Private Sub funcSineCubedMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcSineCubedMenu, CalcSpectrum.Window.SINE_CUBED)
+        windowFunctionChange(funcSineCubedMenu, WindowFunction.SINE_CUBED)
     End Sub
     Private Sub funcSineFourthMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcSineFourthMenu, CalcSpectrum.Window.SINE_FOURTH)
+        windowFunctionChange(funcSineFourthMenu, WindowFunction.SINE_FOURTH)
     End Sub
     Private Sub funcHammingMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcHammingMenu, CalcSpectrum.Window.Hamming)
+        windowFunctionChange(funcHammingMenu, WindowFunction.Hamming)
     End Sub
     Private Sub funcHanningMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcHanningMenu, CalcSpectrum.Window.Hanning)
+        windowFunctionChange(funcHanningMenu, WindowFunction.Hanning)
     End Sub
     Private Sub funcBlackmanMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcBlackmanMenu, CalcSpectrum.Window.Blackman)
+        windowFunctionChange(funcBlackmanMenu, WindowFunction.Blackman)
     End Sub
     Private Sub funcBlackmanHarris3aMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcBlackmanHarris3aMenu, CalcSpectrum.Window.Blackman_Harris_3a)
+        windowFunctionChange(funcBlackmanHarris3aMenu, WindowFunction.Blackman_Harris_3a)
     End Sub
     Private Sub funcBlackmanHarris3bMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcBlackmanHarris3bMenu, CalcSpectrum.Window.Blackman_Harris_3b)
+        windowFunctionChange(funcBlackmanHarris3bMenu, WindowFunction.Blackman_Harris_3b)
     End Sub
     Private Sub funcBlackmanHarris4aMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcBlackmanHarris4aMenu, CalcSpectrum.Window.Blackman_Harris_4a)
+        windowFunctionChange(funcBlackmanHarris4aMenu, WindowFunction.Blackman_Harris_4a)
     End Sub
     Private Sub funcBlackmanHarris4bMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcBlackmanHarris4bMenu, CalcSpectrum.Window.Blackman_Harris_4b)
+        windowFunctionChange(funcBlackmanHarris4bMenu, WindowFunction.Blackman_Harris_4b)
     End Sub
     Private Sub funcGuassianMenu_click(sender As Object, e As EventArgs)
-        windowFunctionChange(funcGuassianMenu, CalcSpectrum.Window.Gaussian)
+        windowFunctionChange(funcGuassianMenu, WindowFunction.Gaussian)
     End Sub
     Private Sub ChangeSpeedMenu_click(sender As Object, e As EventArgs)
         Try

@@ -32,7 +32,7 @@ Partial Public Class EccentricitySpectrumForm
 		ClsFormControlUtil.SendFormToFront(atd, sender.text)
 	End Sub
 	Public Sub formControlMenuButton_Click(sender As Object, e As EventArgs)
-		Util.FormControlGuiGeneration.formControlMenuButton_Click(sender, e, atd)
+		FormControlGuiGeneration.formControlMenuButton_Click(sender, e, atd)
 	End Sub
 	Private Sub Form_Closed(sender As Object, e As EventArgs) Handles Me.Closed
 		' Child forms are released only when CloseAll is set.

@@ -12,8 +12,8 @@ Partial Class EccentricitySpectrumForm
     Friend WithEvents ScrollHChart As HScrollBar
     Friend WithEvents PanelChart As Panel
     Friend WithEvents PanelChartTools As Panel
-    Friend WithEvents lblValProbeSetting As Label
+    Friend WithEvents lblValProbeSetting As System.Windows.Forms.Label
     Friend WithEvents PanelMessage As Panel
-    Friend WithEvents chartMessage As Label
+    Friend WithEvents chartMessage As System.Windows.Forms.Label
     Friend WithEvents chkVerticle As CheckBox
 End Class

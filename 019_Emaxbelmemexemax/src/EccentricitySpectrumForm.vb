@@ -179,7 +179,7 @@ Partial Public Class EccentricitySpectrumForm
     Friend WithEvents cmdClearTables As Button
     Friend WithEvents cmdFindPeak As Button
     Friend WithEvents cboTolerance As ComboBox
-    Friend WithEvents lblTolerance As Label
+    Friend WithEvents lblTolerance As System.Windows.Forms.Label
     Friend WithEvents cmdRight As Button
     Friend WithEvents cmdLeft As Button
 

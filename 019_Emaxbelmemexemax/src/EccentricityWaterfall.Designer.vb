@@ -6,7 +6,7 @@ Partial Class EccentricityWaterfall
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(EccentricityWaterfall))
-        Me.WaterfallChart = New Emax.belmemex.emax.WaterfallChart()
+        Me.WaterfallChart = New Global.Emax.belmemex.emax.WaterfallChart()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.btnNext = New System.Windows.Forms.Button()
         Me.IconImages = New System.Windows.Forms.ImageList(Me.components)

@@ -592,7 +592,7 @@ Partial Public Class EmaxCalculations
 
                     End If
 
-                    Dim inrush_calc As New InRush(cs, pdata)
+                    Dim inrush_calc As New calculations.InRush(cs, pdata)
                     ' cs.Location is set after the InRush object is created but before
                     ' CalcSpectrum.
                     cs.Location = System.IO.Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase))

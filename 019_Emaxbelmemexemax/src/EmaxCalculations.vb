@@ -175,9 +175,9 @@ Partial Public Class EmaxCalculations
                             ByVal show_capture_data_internal_bod As String,
                             ByVal asset_org_site As String,
                             ByVal asset_uuid As String,
-                            ByVal pdo,
-                            ByVal costAnalysis,
-                            ByVal charting,
+                            ByVal pdo As Object,
+                            ByVal costAnalysis As Object,
+                            ByVal charting As Object,
                             ByVal scm_config_dataset As DataSet,
                             ByVal sections_summary_dataset As DataSet
                         )

@@ -97,7 +97,7 @@ Public Class EmaxDataCapture
       atd.com.WyeConnection = True
 
       SetupMtapInfo(atd, testSetup.UseMtap2Voltage)
-      Dim test As New belmemex.ClsTest(refs)
+      Dim test As New ClsTest(refs)
       If test.PowerCapture(atd, 1) = False Then
         Debug.Danger("Test.PowerCapture returned false")
         Return atd
@@ -136,7 +136,7 @@ Public Class EmaxDataCapture
         .ProbeSetting = testSetup.Probe.Id
       End With
 
-      Dim test As New belmemex.ClsTest(refs)
+      Dim test As New ClsTest(refs)
       If test.DemodCapture(atd, 1) = False Then
         Debug.Warning("DemodCapture returned false")
         Return atd
@@ -240,7 +240,7 @@ Public Class EmaxDataCapture
         .CarrierFreq = testSetup.LineFrequency
         .ProbeSetting = testSetup.Probe.Id
       End With
-      Dim test As New belmemex.ClsTest(refs)
+      Dim test As New ClsTest(refs)
       If test.EccenCurrentCapture(atd) = False Then
         Debug.Warning("EccenCurrentCapture returned false")
         Return atd
@@ -316,7 +316,7 @@ Public Class EmaxDataCapture
         atd.com.WyeConnection = True
       End If
 
-      Dim test As New belmemex.ClsTest(refs)
+      Dim test As New ClsTest(refs)
       If test.PowerCapture(atd, 1) = False Then
         Debug.Warning("Returning false from DriveInput PowerCapture")
         Return atd

@@ -128,7 +128,7 @@ Public Class EmaxInterface
     End Function
 
     Public Sub RunPowerTest(ByRef test_select_controller As FormTestSelectController)
-        Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+        Dim start_form As DataRow = test_select_controller.StartForm(0)
         Dim power_test As New PowerTest(test_select_controller, _refs)
         power_test.RunPowerTest(start_form)
     End Sub
@@ -164,14 +164,14 @@ Public Class EmaxInterface
     End Function
 
     Public Sub RunDCPower(ByRef test_select_controller As FormTestSelectController)
-        Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+        Dim start_form As DataRow = test_select_controller.StartForm(0)
         Dim power_test As New PowerTest(test_select_controller, _refs)
         power_test.RunDCPower(start_form)
     End Sub
 
     Friend Sub RunDemodTest(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)
@@ -249,7 +249,7 @@ Public Class EmaxInterface
 
     Friend Sub RunInRushTest(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)
@@ -335,7 +335,7 @@ Public Class EmaxInterface
 
     Friend Sub RunDriveInputInRushStartUpTest(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)
@@ -473,7 +473,7 @@ Public Class EmaxInterface
 
     Friend Sub RunCurrentTest(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)
@@ -544,7 +544,7 @@ Public Class EmaxInterface
     'Inputs: test selected on the pseudo form
     Friend Sub RunEccenTest(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
 
             ' atd is not declared in this method. ThreadEccenTest fills and uses the same
@@ -911,7 +911,7 @@ Public Class EmaxInterface
     Friend Sub RunDCCurrentTest(ByRef test_select_controller As FormTestSelectController)
         'Use the same design as DemodTest
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)
@@ -979,7 +979,7 @@ Public Class EmaxInterface
 
     Friend Sub RunDCDriveInput(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)
@@ -1057,7 +1057,7 @@ Public Class EmaxInterface
     ''' </summary>
     Friend Sub RunDCInRushTest(ByRef test_select_controller As FormTestSelectController)
         Try
-            Dim start_form As DataRow = test_select_controller.StartForm.Item(0)
+            Dim start_form As DataRow = test_select_controller.StartForm(0)
             Dim interface_name As String = start_form.Item("Interface")
             Dim atd = New ActiveTestData
             atd.setUiRef(UI)

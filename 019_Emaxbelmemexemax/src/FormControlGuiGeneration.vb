@@ -65,7 +65,7 @@ Friend Module FormControlGuiGeneration
             nameViewParent = CStr(dr(x).Item("Interface"))
             Dim buttonName2 As String = CStr(dr(x).Item("ButtonName"))
             ' obj is late bound and must expose viewMenu and formControlMenuButton_Click.
-            Dim menuTool As New ToolStripMenuItem(buttonName2, Nothing, AddressOf obj.formControlMenuButton_Click)
+            Dim menuTool As New ToolStripMenuItem(buttonName2, Nothing, Sub(s, e) obj.formControlMenuButton_Click(s, e))
 
             For z As Short = 0 To CShort(viewArray.GetUpperBound(0))
                If viewArray(z, 0).ToLower = nameViewParent.ToLower Then

@@ -87,7 +87,7 @@ Public Class FormCorrectionsDialog
             updatePhaseConfigItems()
             'Check user's right to save. When the user don't have the save right, they can modify the value, but can't save.
             cmdApply.Enabled = False
-            If UI.activeSelection.agentrights.checkRights([Enum].agentRightsEnum.rightsteststarting) Then
+            If UI.activeSelection.agentrights.checkRights(agentRightsEnum.rightsteststarting) Then
                 cmdApply.Enabled = True
                 cmdOK.Enabled = True
                 cmdReset.Enabled = True
@@ -104,7 +104,7 @@ Public Class FormCorrectionsDialog
     ''' Combo changes re-check the right before enabling Apply.
     ''' </summary>
     Private Sub EnableApplyBasedOnRights()
-        If UI.activeSelection.agentrights.checkRights([Enum].agentRightsEnum.rightsteststarting) Then
+        If UI.activeSelection.agentrights.checkRights(agentRightsEnum.rightsteststarting) Then
             cmdApply.Enabled = True
         Else
             cmdApply.Enabled = False

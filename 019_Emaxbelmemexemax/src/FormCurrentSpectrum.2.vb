@@ -27,8 +27,6 @@ Partial Public Class FormCurrentSpectrum
     Private componentResourceManager As System.Resources.ResourceManager
     Private _isConditionControlIntialized As Boolean = False
 
-    Private ctxtMenuShowGraphOnly As New System.Windows.Forms.MenuItem
-    Private ctxtMenuShowAll As New System.Windows.Forms.MenuItem
 
     Public ReadOnly Property funcBlackmanMenu As System.Windows.Forms.ToolStripMenuItem
         Get

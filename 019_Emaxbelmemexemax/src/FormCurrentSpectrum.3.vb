@@ -212,7 +212,7 @@ Partial Public Class FormCurrentSpectrum
 
             chart.Header.Visible = False
         Catch ex As Exception
-            DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
 
     End Sub
@@ -266,7 +266,7 @@ Partial Public Class FormCurrentSpectrum
             msgObj.AssetUUID = atd.com.m_AssetUUID
             ref.methodInterface("composeDiagnosticMsg", msgObj)
         Catch ex As Exception
-            DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -274,43 +274,43 @@ Partial Public Class FormCurrentSpectrum
     ''' FFT.WindowFunction value. Keep each pair in step when adding or renaming a function.
     ''' </summary>
     Private Sub funcRectangleMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcRectangleMenu, FFT.WindowFunction.RECTANGLE)
+        windowFunctionChange(_funcRectangleMenu, WindowFunction.RECTANGLE)
     End Sub
     Private Sub funcTriangularMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcTriangularMenu, FFT.WindowFunction.TRIANGULAR)
+        windowFunctionChange(_funcTriangularMenu, WindowFunction.TRIANGULAR)
     End Sub
     Private Sub funcSineMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcSineMenu, FFT.WindowFunction.SINE)
+        windowFunctionChange(_funcSineMenu, WindowFunction.SINE)
     End Sub
     Private Sub funcSineCubedMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcSineCubedMenu, FFT.WindowFunction.SINE_CUBED)
+        windowFunctionChange(_funcSineCubedMenu, WindowFunction.SINE_CUBED)
     End Sub
     Private Sub funcSineFourthMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcSineFourthMenu, FFT.WindowFunction.SINE_FOURTH)
+        windowFunctionChange(_funcSineFourthMenu, WindowFunction.SINE_FOURTH)
     End Sub
     Private Sub funcHammingMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcHammingMenu, FFT.WindowFunction.HAMMING)
+        windowFunctionChange(_funcHammingMenu, WindowFunction.HAMMING)
     End Sub
     Private Sub funcHanningMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcHanningMenu, FFT.WindowFunction.HANNING)
+        windowFunctionChange(_funcHanningMenu, WindowFunction.HANNING)
     End Sub
     Private Sub funcBlackmanMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcBlackmanMenu, FFT.WindowFunction.BLACKMAN)
+        windowFunctionChange(_funcBlackmanMenu, WindowFunction.BLACKMAN)
     End Sub
     Private Sub funcBlackmanHarris3aMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcBlackmanHarris3aMenu, FFT.WindowFunction.BLACKMAN_HARRIS_3A)
+        windowFunctionChange(_funcBlackmanHarris3aMenu, WindowFunction.BLACKMAN_HARRIS_3A)
     End Sub
     Private Sub funcBlackmanHarris3bMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcBlackmanHarris3bMenu, FFT.WindowFunction.BLACKMAN_HARRIS_3B)
+        windowFunctionChange(_funcBlackmanHarris3bMenu, WindowFunction.BLACKMAN_HARRIS_3B)
     End Sub
     Private Sub funcBlackmanHarris4aMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcBlackmanHarris4aMenu, FFT.WindowFunction.BLACKMAN_HARRIS_4A)
+        windowFunctionChange(_funcBlackmanHarris4aMenu, WindowFunction.BLACKMAN_HARRIS_4A)
     End Sub
     Private Sub funcBlackmanHarris4bMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcBlackmanHarris4bMenu, FFT.WindowFunction.BLACKMAN_HARRIS_4B)
+        windowFunctionChange(_funcBlackmanHarris4bMenu, WindowFunction.BLACKMAN_HARRIS_4B)
     End Sub
     Private Sub funcGuassianMenu_click(ByVal sender As Object, ByVal e As EventArgs)
-        windowFunctionChange(_funcGuassianMenu, FFT.WindowFunction.GUASSIAN)
+        windowFunctionChange(_funcGuassianMenu, WindowFunction.GUASSIAN)
     End Sub
     Private Sub ChangeSpeedMenu_click(ByVal sender As Object, ByVal e As EventArgs)
         Try

@@ -530,4 +530,20 @@ Partial Public Class FormCurrentSpectrum
 
     End Sub
 
+    ''' <summary>
+    ''' Moves the speed cursor to the spectrum's peak near it (Charting GetPeakAtX), searching tolerance
+    ''' lines each side (the Tolerance box's when 0), as RotorEvalSpectrumForm.FindPeak does; with
+    ''' show_message the user is told when there is no peak.
+    ''' </summary>
+    Public Sub FindPeak(Optional ByVal tolerance As Integer = 0, Optional ByVal show_message As Boolean = False)
+        Try
+            Dim dataSeries As ChartDataSeriesCollection = chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.SeriesList
+            If tolerance = 0 Then tolerance = Me.cboTolerance.SelectedIndex + 2
+            Dim fp As Double = _chartingRef.GetPeakAtX(dataSeries(0), _chartLineChart_VLine.X(0), tolerance)
+            _chartingRef.MoveVerticle(_chartLineChart_VLine, fp)
+            DisplayGridSpectrum(False)
+        Catch ex As Exception
+            If show_message Then InformUser.Info(MultiLang.Translate("No peak was found near the cursor."), MultiLang.Translate("Find Peak"))
+        End Try
+    End Sub
 End Class

@@ -9,7 +9,6 @@ Partial Public Class FormCurrentSpectrum
 
 #Region "Variables"
 
-    Private Const HTCLOSE As Int32 = 20
 
 #End Region
     Private Sub AddChartInfo()

@@ -154,8 +154,8 @@ Partial Public Class FormCurrentSpectrum
     Public WithEvents PanelRight As Panel
     Public WithEvents PanelBottom As Panel
     Public WithEvents showGraphMenu As System.Windows.Forms.ContextMenu
-    Public WithEvents ctxtMenuShowGraphOnly As System.Windows.Forms.MenuItem
-    Public WithEvents ctxtMenuShowAll As System.Windows.Forms.MenuItem
+    Public WithEvents ctxtMenuShowGraphOnly As New System.Windows.Forms.MenuItem
+    Public WithEvents ctxtMenuShowAll As New System.Windows.Forms.MenuItem
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -78,7 +78,7 @@ Partial Class FormDCCurrentSpectrum
         Dim TextCellType16 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
         Dim TextCellType17 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
         Me.PanelTop = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New Global.Emax.belmemex.emax.healthLevelControl()
+        Me.ConditionCodeControl1 = New healthLevelControl()
         Me.lblValProbeSetting = New System.Windows.Forms.Label()
         Me.lblProbeSetting = New System.Windows.Forms.Label()
         Me.ContextMenu2 = New System.Windows.Forms.ContextMenu()

@@ -477,7 +477,7 @@ Public Class FormDCCurrentSpectrum
     ''' Recomputes with mode 2 after a correction and marks the data unsaved.
     ''' </summary>
     Public Sub CorrectDisplayUpdated()
-        UpdateRotEval(atd, isFormInitialize, 2)
+        DisplayUpdater.UpdateRotEval(atd, isFormInitialize, 2)
         setDataSaved(atd, False)
     End Sub
     Private Sub HarmonicsMenu_click(ByVal sender As Object, ByVal e As EventArgs)

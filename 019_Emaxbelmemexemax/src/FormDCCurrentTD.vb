@@ -371,7 +371,7 @@ Public Class FormDCCurrentTD
         Try
 
             ' The grid is made read-only before InitGridSpectrum writes the RMS value.
-            defaultGridSetup(gridRMS, OperationMode.ReadOnly)
+            Spreads.defaultGridSetup(gridRMS, OperationMode.ReadOnly)
             initMenu()
             AddContextMenus()
             _chartingRef = UI.getComponentRef("Charting")

@@ -71,7 +71,7 @@ Partial Class FormDemodSpectrum
         Dim TextCellType54 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
         Dim TextCellType55 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType()
         Me.PanelTop = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New Emax.belmemex.emax.healthLevelControl()
+        Me.ConditionCodeControl1 = New healthLevelControl()
         Me.lblValProbeSetting = New System.Windows.Forms.Label()
         Me.lblProbeSetting = New System.Windows.Forms.Label()
         Me.PanelBottom = New System.Windows.Forms.Panel()

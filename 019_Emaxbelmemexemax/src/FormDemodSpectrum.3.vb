@@ -210,12 +210,12 @@ Partial Public Class FormDemodSpectrum
         ' Rows 9 to 14 of the cursor grid are hidden when the vertical cursor is not shown, and
         ' row 8 when the horizontal cursor is not shown. Row 7 is hidden only when both are not
         ' shown.
-        If _chartLineChart_VLine.Display <> DisplayEnum.Show Then
+        If _chartLineChart_VLine.Display <> SeriesDisplayEnum.Show Then
             tempCursorGrid.ActiveSheet.Rows(9, 14).Visible = False
         End If
-        If _chartLineChart_HLine.Display <> DisplayEnum.Show Then
+        If _chartLineChart_HLine.Display <> SeriesDisplayEnum.Show Then
             tempCursorGrid.ActiveSheet.Rows(8).Visible = False
-            If _chartLineChart_VLine.Display <> DisplayEnum.Show Then
+            If _chartLineChart_VLine.Display <> SeriesDisplayEnum.Show Then
                 tempCursorGrid.ActiveSheet.Rows(7).Visible = False
             End If
         End If
@@ -274,10 +274,10 @@ Partial Public Class FormDemodSpectrum
 
     Public Sub DisplayChanged()
         Try
-            Dim calcs As Emax.belmemex.emax.calculations.Demod
+            Dim calcs As Global.Emax.belmemex.emax.calculations.Demod
             Dim refs As ReferenceObjects = ReferenceObjects.CreateReferenceObject(UI)
 
-            calcs = New Emax.belmemex.emax.calculations.Demod(refs, atd, Nothing)
+            calcs = New Global.Emax.belmemex.emax.calculations.Demod(refs, atd, Nothing)
 
             ' When the spectrum calculation fails, alarms, grids and chart info keep their
             ' previous state.

@@ -67,7 +67,7 @@ Partial Public Class FormDemodSpectrum
             tableInfo.Rows.Add(row)
 
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     Private Sub AddChartInfo()
@@ -87,7 +87,7 @@ Partial Public Class FormDemodSpectrum
             End With
 
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     Private Sub AddGraphInfo()
@@ -105,7 +105,7 @@ Partial Public Class FormDemodSpectrum
             tableInfo.Rows.Add(row)
 
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     ''' <summary>
@@ -127,7 +127,7 @@ Partial Public Class FormDemodSpectrum
                 tableInfo.Rows(0).Item("Scale") = CboScale.SelectedItem
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     Private Sub InitializeNamePlateData()
@@ -274,7 +274,7 @@ Partial Public Class FormDemodSpectrum
             band_alarm_row.Item("BandSelected") = True
             band_alarm_dataset.Tables("BandAlarms").Rows.Add(band_alarm_row)
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     Private Sub SelectAlarms(ByVal alarm_selection_direction As String)
@@ -311,7 +311,7 @@ Partial Public Class FormDemodSpectrum
             HighLightAlarm()
 
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     Private Function SpeedModeChanged(ByVal speed_type As Byte) As Boolean
@@ -367,7 +367,7 @@ Partial Public Class FormDemodSpectrum
             Return True
 
         Catch ex As Exception
-            DisplayError(ex, " in SpeedModeChanged :: FormDemodSpectrum")
+            Debug.DisplayError(ex, " in SpeedModeChanged :: FormDemodSpectrum")
 
             ' Leaving the Try after an error makes the function return False, the default Boolean.
             Exit Try
@@ -394,7 +394,7 @@ Partial Public Class FormDemodSpectrum
             _gridAlarmsSelectedCol = new_alarm_row(0)("LCOrderSeq")
             Return True
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             Return False
         End Try
     End Function
@@ -416,7 +416,7 @@ Partial Public Class FormDemodSpectrum
 
             Return True
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Function
     Public Function DeleteSelectedBandAlarm(ByRef new_alarm_dataset As DataSet) As Boolean 'Save Button Event
@@ -431,7 +431,7 @@ Partial Public Class FormDemodSpectrum
             _gridAlarmsSelectedCol = -1
             Return True
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Function
     Public Sub selectBandAlarm(ByVal selection As Short)
@@ -440,7 +440,7 @@ Partial Public Class FormDemodSpectrum
             changeBandAlarmBGColor(_gridAlarmsSelectedCol)
             HighLightAlarm()
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
     Private Sub showGraphMenu_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles showGraphMenu.Popup

@@ -16,8 +16,8 @@ Imports belmemex.emax.emaxLicenseManager
 Imports ZenroLin
 
 Partial Public Class FormDemodSpectrum
-    Inherits emaxControlsTest.ClsFormControlUtil
-    Implements emaxControlsTest.ISaveTestData
+    Inherits ClsFormControlUtil
+    Implements ISaveTestData
 
 #Region "SaveTestDataMenu"
     Private Sub SaveTestDataMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -131,7 +131,7 @@ Partial Public Class FormDemodSpectrum
 
 #Region "PrintMenu"
     Private Sub printMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        print()
+        print(False)
     End Sub
 #End Region
 
@@ -202,7 +202,7 @@ Partial Public Class FormDemodSpectrum
     ''' The call goes to the update path when the test was already saved, and to the new-test path
     ''' otherwise.
     ''' </summary>
-    Public Function SaveTestData() As Boolean Implements emaxControlsTest.ISaveTestData.SaveTestData
+    Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         If atd.com.m_IsTestSaved Then
             SavePreviouslySavedDemodData()
         Else

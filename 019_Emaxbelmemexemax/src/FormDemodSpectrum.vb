@@ -84,14 +84,14 @@ Partial Public Class FormDemodSpectrum
     Friend WithEvents chkVertical As CheckBox
     Friend WithEvents chkHorizontal As CheckBox
     Friend WithEvents cboTol As ComboBox
-    Friend WithEvents Label6 As Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents cmdSnaper As Button
     Friend WithEvents cboYmove As ComboBox
     Friend WithEvents cmdRight As Button
     Friend WithEvents cmdDown As Button
     Friend WithEvents cmdLeft As Button
     Friend WithEvents cmdUp As Button
-    Friend WithEvents Label3 As Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents GroupBox1 As GroupBox
     Friend WithEvents optDB As RadioButton
     Friend WithEvents optLinear As RadioButton
@@ -104,8 +104,8 @@ Partial Public Class FormDemodSpectrum
     Friend WithEvents PanelSelectGraph As Panel
     Friend WithEvents PanelNamePlate As Panel
     Friend WithEvents PanelCursorGrid As Panel
-    Friend WithEvents lblValProbeSetting As Label
-    Friend WithEvents lblProbeSetting As Label
+    Friend WithEvents lblValProbeSetting As System.Windows.Forms.Label
+    Friend WithEvents lblProbeSetting As System.Windows.Forms.Label
     Friend WithEvents PanelGridAlarms As Panel
     Friend WithEvents GroupBox3 As GroupBox
     Friend WithEvents cmdDeleteBand As Button

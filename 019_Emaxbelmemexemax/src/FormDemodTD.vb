@@ -249,7 +249,7 @@ Public Class FormDemodTD
             msg.AssetUUID = atd.com.m_AssetUUID
             messageRef.methodInterface("composeDiagnosticMsg", msg)
         Catch ex As Exception
-            DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     Private Sub CorrectDisplayedDataMenu_click(ByVal sender As Object, ByVal e As System.EventArgs)

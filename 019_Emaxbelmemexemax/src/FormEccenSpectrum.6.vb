@@ -9,7 +9,6 @@ Partial Public Class FormEccenSpectrum
 
     'Spec Vertical rod
 
-    Public Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData
 
 #Region "Grid Data"
     Private Sub DisplayGridSpectrum(ByVal initialize As Boolean)
@@ -470,14 +469,14 @@ ExitCalcEccentricity:
             ' Display names come from the first row of DataAnalysis_Header. A missing column ends
             ' the method in the catch, and rows already added stay in the table.
             dr("Display_Name") = dsRptDef.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim reportTitle As String = Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim reportTitle As String = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
             dr("Value") = reportTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dt.Rows.Add(dr)
 
             dr = dt.NewRow
             dr("Name") = "TestName"
             dr("Display_Name") = dsRptDef.Tables("DataAnalysis_Header").Rows(0)("TestName")
-            dr("Value") = Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "FullTitle")
+            dr("Value") = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "FullTitle")
             dt.Rows.Add(dr)
 
             dr = dt.NewRow

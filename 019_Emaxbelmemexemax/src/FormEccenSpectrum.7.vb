@@ -34,10 +34,10 @@ Partial Public Class FormEccenSpectrum
             'If there is no HealthLevel, then use healthname.
             If (atd.com.m_HealthLevelID <> -1) Then
                 ' A level is set, so its name goes in together with the health colour.
-                _chartingRef.AddChartInfo(atd.eccen.Spec.dsChartXML, Translate("Health Level"), ConditionCodeControl1.HealthName, "", False, atd.com.m_HealthColor)
+                _chartingRef.AddChartInfo(atd.eccen.Spec.dsChartXML, MultiLang.Translate("Health Level"), ConditionCodeControl1.HealthName, "", False, atd.com.m_HealthColor)
             Else
                 ' No level (-1), so the ID value itself goes in.
-                _chartingRef.AddChartInfo(atd.eccen.Spec.dsChartXML, Translate("Health Level"), ConditionCodeControl1.HealthLevelID, "", True)
+                _chartingRef.AddChartInfo(atd.eccen.Spec.dsChartXML, MultiLang.Translate("Health Level"), ConditionCodeControl1.HealthLevelID, "", True)
             End If
         Catch ex As Exception
             'unable to update chart info
@@ -87,10 +87,10 @@ Partial Public Class FormEccenSpectrum
 
         Try
             'assign the default status
-            ctxtMenuShowGraphOnly.Text = Translate("Show Graph Only")
+            ctxtMenuShowGraphOnly.Text = MultiLang.Translate("Show Graph Only")
             ' Starts in full view, so the first Show All click is ignored by its guard.
             ctxtMenuShowGraphOnly.Checked = False
-            ctxtMenuShowAll.Text = Translate("Show All")
+            ctxtMenuShowAll.Text = MultiLang.Translate("Show All")
             ctxtMenuShowAll.Checked = True
             'add them to the menu
             showGraphMenu = New ContextMenu

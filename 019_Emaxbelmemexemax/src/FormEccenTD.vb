@@ -491,14 +491,14 @@ Public Class FormEccenTD
             drReportInfo = dtReportInfo.NewRow
             drReportInfo("Name") = "Title"
             drReportInfo("Display_Name") = dsReportDef.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim reportTitle As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim reportTitle As String = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
             drReportInfo("Value") = reportTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dtReportInfo.Rows.Add(drReportInfo)
 
             drReportInfo = dtReportInfo.NewRow
             drReportInfo("Name") = "TestName"
             drReportInfo("Display_Name") = dsReportDef.Tables("DataAnalysis_Header").Rows(0)("TestName")
-            drReportInfo("Value") = ReportTitle.Generate(assemblyLocation, atd.eccen.TD.FormID(atd.com.m_TestTypeId), "FullTitle")
+            drReportInfo("Value") = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, atd.eccen.TD.FormID(atd.com.m_TestTypeId), "FullTitle")
             dtReportInfo.Rows.Add(drReportInfo)
 
             drReportInfo = dtReportInfo.NewRow

@@ -122,7 +122,7 @@ Partial Public Class FormInRushSixChannel
 
             Return True
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             ' The error is shown and then rethrown, so this function either returns True or throws
             ' and never returns False.
             Throw ex
@@ -157,7 +157,7 @@ Partial Public Class FormInRushSixChannel
             ' The RMS cursor is placed at the X of the first point of that peak series.
             _charting.MoveVerticle(_verticalCursorRMS, aDataSeries.X(0))
         Catch ex As Exception
-            DisplayError(ex, "An error occurred while attempting to move the vertical cursor to the peak")
+            Debug.DisplayError(ex, "An error occurred while attempting to move the vertical cursor to the peak")
         End Try
 
         UpdateRMSCursorPointData()
@@ -191,7 +191,7 @@ Partial Public Class FormInRushSixChannel
             UpdateRMSCursorPointData()
             RefreshTimeDomainChannelAmplitudes()
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
 
@@ -360,7 +360,7 @@ Partial Public Class FormInRushSixChannel
                 columns.Remove(4, num2)
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             InformUser.Exception(MultiLang.Translate("Unable to clear the data."), Nothing, "Error")
         End Try
     End Sub
@@ -412,7 +412,7 @@ Partial Public Class FormInRushSixChannel
                 setDataSaved(atd, False)
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
 
@@ -429,7 +429,7 @@ Partial Public Class FormInRushSixChannel
                 .Cells(3, 1).Text = Format(atd.inrush.Duration, "0.##")
             End With
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
 #End Region

@@ -147,9 +147,9 @@ Partial Public Class FormInRushSixChannel
 
             'for each index between and including start and stop, insert the value between said indexes in the original rawdata array
             'into the newRawData array
-            For channel = 0 To newRawData.Length - 1
+            For channel As Integer = 0 To newRawData.Length - 1
 
-                For index = 0 To newArrSize - 1
+                For index As Integer = 0 To newArrSize - 1
                     Dim indexValue As Integer = start + (index * resolution)
                     newRawData(channel)(index) = rawData(channel)(indexValue)
                 Next
@@ -253,7 +253,7 @@ Partial Public Class FormInRushSixChannel
             ' characters; any other title is used whole as the file name base.
             If (m.Length = 2) Then
                 msg = m(1).Trim()
-                msg = RemoveIllegalFilePaths(msg)
+                msg = General.RemoveIllegalFilePaths(msg)
             End If
 
             If chartRMS.Visible Then
@@ -403,7 +403,7 @@ Partial Public Class FormInRushSixChannel
             ' corrected data is written and the form is marked unsaved.
             AdjustSixChannelRMSData(atd)
             AdjustSixChannelRawData(atd)
-            CalculateLineToLine(Me.atd.inrush.AdjustedRawDataSixChannel)
+            InRushCalculations.CalculateLineToLine(Me.atd.inrush.AdjustedRawDataSixChannel)
 
 
             RefreshChartsAndDataDisplays()

@@ -243,9 +243,9 @@ Partial Public Class FormInstantPower
         Me.AddGraphInfo() 'Add Graph information
         Me.UpdateGraphInfo() 'Update the graph information
 
-        Dim ch As C1.Win.C1Chart.C1Chart = Global.belmemex.util.printing.PrintingPreparation.PrepareChart(chart)
-        Dim chInstantPower As C1.Win.C1Chart.C1Chart = Global.belmemex.util.printing.PrintingPreparation.PrepareChart(Me.ChartLegend)
-        Dim grdNP As FarPoint.Win.Spread.FpSpread = Global.belmemex.util.printing.PrintingPreparation.PrepareGrid(gridNamePlate, False, False)
+        Dim ch As C1.Win.C1Chart.C1Chart = PrintingPreparation.PrepareChart(chart)
+        Dim chInstantPower As C1.Win.C1Chart.C1Chart = PrintingPreparation.PrepareChart(Me.ChartLegend)
+        Dim grdNP As FarPoint.Win.Spread.FpSpread = PrintingPreparation.PrepareGrid(gridNamePlate, False, False)
         Report.showInstantPowerReport(ch, chInstantPower, grdNP, Me.atd.power.Instant.dsChartXML, IsPreview)
     End Sub
     Private Sub saveAsExcelMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -827,7 +827,7 @@ Partial Public Class FormInstantPower
                 prevY2Minor = chart.ChartArea.AxisY2.UnitMinor
             End If
         End If
-        If Me.WindowState = FormStates.Normal AndAlso LastWindowState = FormWindowState.Maximized Then
+        If Me.WindowState = FormWindowState.Normal AndAlso LastWindowState = FormWindowState.Maximized Then
             If chart IsNot Nothing Then
                 chart.ChartArea.AxisX.UnitMajor = prevXMajor
                 chart.ChartArea.AxisX.UnitMinor = prevXMinor

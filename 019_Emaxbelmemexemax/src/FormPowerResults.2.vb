@@ -19,7 +19,7 @@ Partial Public Class FormPowerResults
     Private _dsAATemplateData As DataSet
 
     Friend WithEvents gridVoltage_Sheet1 As SheetView
-    Friend WithEvents lblProbeSetting As Label
+    Friend WithEvents lblProbeSetting As System.Windows.Forms.Label
 
     Private Sub AddReportInfo()
         Try

@@ -15,8 +15,8 @@ Partial Public Class FormPowerResults
   ''' </summary>
   Private _menuBar As New MenuStrip
   Friend WithEvents testCountPanel As Panel
-  Friend WithEvents numberOfTestsNumLabel As Label
-  Friend WithEvents numberOfTestsLabel As Label
+  Friend WithEvents numberOfTestsNumLabel As System.Windows.Forms.Label
+  Friend WithEvents numberOfTestsLabel As System.Windows.Forms.Label
   Friend WithEvents gridSequence_Sheet1 As FarPoint.Win.Spread.SheetView
   Friend WithEvents gridEfficiency_Sheet1 As FarPoint.Win.Spread.SheetView
   Friend WithEvents gridPower_Sheet1 As FarPoint.Win.Spread.SheetView

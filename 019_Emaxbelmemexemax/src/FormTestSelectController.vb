@@ -370,14 +370,14 @@ Public Class FormTestSelectController
             End If
             ' Setting Checked raises UsingMTapPT_CheckStateChanged, which keeps _usingMtap in step
             ' as well.
-            If getHadwareCapabilities().IsMtapCapable() Then
+            If EmaxInterface.GetHadwareCapabilities().IsMtapCapable() Then
                 _usingMtap = isHookedUpToMtap()
                 _formTestSelect.UsingMTapPT.Checked = _usingMtap
             Else
                 _usingMtap = False
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             _isLoaded = True
             Throw ex
 
@@ -448,7 +448,7 @@ Public Class FormTestSelectController
                 Load_PanelPhaseSequence(False)
                 ' The PT, phase configuration and capture type panels appear only on six-channel
                 ' inrush hardware or in LoadVIEW mode.
-                Dim showInrushPhasePanels As Boolean = getHadwareCapabilities().SupportsSixChannelInrush() Or (_ui.GetAppMode = AppMode.LoadVIEW)
+                Dim showInrushPhasePanels As Boolean = EmaxInterface.GetHadwareCapabilities().SupportsSixChannelInrush() Or (_ui.GetAppMode = AppMode.LoadVIEW)
 
                 Load_PanelPotentialTrans(showInrushPhasePanels)
                 Load_PanelPhaseConfig(showInrushPhasePanels)
@@ -605,7 +605,7 @@ Public Class FormTestSelectController
         If Not _isShowDAQCableWarning Then
             Return False
         Else
-            If Not getHadwareCapabilities().UsesDaqCard() Then
+            If Not EmaxInterface.GetHadwareCapabilities().UsesDaqCard() Then
                 Return False
             End If
         End If
@@ -648,7 +648,7 @@ Public Class FormTestSelectController
 
         _PhaseConfiguration_val = CSng(_formTestSelect.cboPhaseConfig.SelectedItem.tag(1)("ts_list_value"))
 
-        If getHadwareCapabilities().SupportsSixChannelInrush() Or _ui.activeselection.appmode = AppMode.LoadVIEW Then
+        If EmaxInterface.GetHadwareCapabilities().SupportsSixChannelInrush() Or _ui.activeselection.appmode = AppMode.LoadVIEW Then
             ' On six-channel or LoadVIEW setups, value 1 shows the line-to-neutral options, except
             ' for test type 12.
             If _PhaseConfiguration_val = 1 Then
@@ -685,7 +685,7 @@ Public Class FormTestSelectController
 
         End If
         ' On modular series hardware, value 2 clears WyeConnection and any other value sets it.
-        If getHadwareCapabilities().IsModularSeries() Then
+        If EmaxInterface.GetHadwareCapabilities().IsModularSeries() Then
             If _PhaseConfiguration_val = 2 Then
                 WyeConnection = False
             Else
@@ -712,7 +712,7 @@ Public Class FormTestSelectController
                 Return 0.0
             End If
         Catch ex As Exception
-            DisplayError(ex, "--- getFLA ---")
+            Debug.DisplayError(ex, "--- getFLA ---")
             Return 0.0
         End Try
     End Function
@@ -729,7 +729,7 @@ Public Class FormTestSelectController
                 field_current = CSng(np_ds.Tables(0).Rows(0).Item("data_value"))
             End If
         Catch ex As Exception
-            DisplayError(ex, "--- getFieldCurrentValue ---")
+            Debug.DisplayError(ex, "--- getFieldCurrentValue ---")
             field_current = 0.0F
         End Try
         Return field_current
@@ -764,7 +764,7 @@ Public Class FormTestSelectController
                 Return True
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             Return False
         End Try
     End Function
@@ -828,7 +828,7 @@ Public Class FormTestSelectController
                 temp_val = incoming_combo_box.SelectedItem.Tag(1)("ts_list_value")
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             Throw ex
         End Try
     End Sub
@@ -844,7 +844,7 @@ Public Class FormTestSelectController
                 temp_val = incoming_textbox.Text.ToString
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             Throw ex
         End Try
     End Sub
@@ -887,7 +887,7 @@ Public Class FormTestSelectController
                 End If
             Next
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             Throw ex
         End Try
     End Sub
@@ -1097,7 +1097,7 @@ Public Class FormTestSelectController
         Try
             Return True
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             Return False
         End Try
 
@@ -1425,7 +1425,7 @@ Public Class FormTestSelectController
         'MTap only displayed for ALL DA, ALL HY, Mini BrushHF, ALL CC, ALL MSA, DC motor, dc 2-3 HV, 2-6 Connecter Mounting end float, 4-3 MIP, Soft foot, Speed, Voltage,  and New Current Hardware (Dual Current)Tests.  It is is excluded from FO, GP, 2G, and AV (access and generic tests).
         Dim show_mtap_combo As Boolean = False
         If show_mtap Then
-            show_mtap_combo = getHadwareCapabilities.IsModularSeries
+            show_mtap_combo = EmaxInterface.GetHadwareCapabilities.IsModularSeries
         End If
 
         If show_mtap_combo Then
@@ -1711,7 +1711,7 @@ Public Class FormTestSelectController
                     UserSelectedEmaxForms.Save(_ui, SelectedForms)
             End Select
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             MessageBox.Show(MultiLang.Translate("An error occurred while attempting to perform the following action:") & interface_name, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
@@ -1870,7 +1870,7 @@ Public Class FormTestSelectController
                 End If
 
             Catch ex As Exception
-                DisplayError(ex)
+                Debug.DisplayError(ex)
             End Try
         End If
 
@@ -2119,7 +2119,7 @@ Public Class FormTestSelectController
             Dim catureLengthModifier As New InRushCaptureLengthModifier(_ui, _formTestSelect)
             catureLengthModifier.UpdateInrushCaptureLengthsForTestAndAssetTypes()
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
 
 

@@ -372,7 +372,7 @@ Public Class FormTestSelectOriginal
 
     End Function
 
-    Private ReadOnly Property IFormTestSelect_UsingMTapPT As CheckBox
+    Private ReadOnly Property IFormTestSelect_UsingMTapPT As CheckBox Implements IFormTestSelect.UsingMTapPT
         Get
             Return UsingMTapPT
         End Get

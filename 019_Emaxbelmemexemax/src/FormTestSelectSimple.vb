@@ -374,7 +374,7 @@ Public Class FormTestSelectSimple
     ''' checkbox through it; it is reachable only through this concrete type or the public
     ''' UsingMTapPT1 field.
     ''' </summary>
-    Public ReadOnly Property UsingMTapPT As CheckBox
+    Public ReadOnly Property UsingMTapPT As CheckBox Implements IFormTestSelect.UsingMTapPT
         Get
             Return Me.UsingMTapPT1
         End Get

@@ -3,8 +3,6 @@ Partial Class FormVCFFT
     Implements ISaveTestData
 
     Private menuBar As New System.Windows.Forms.MenuStrip()
-    Private ctxtMenuShowGraphOnly As New System.Windows.Forms.MenuItem()
-    Private ctxtMenuShowAll As New System.Windows.Forms.MenuItem()
     Private LastWindowState As System.Windows.Forms.FormWindowState = System.Windows.Forms.FormWindowState.Minimized
 
     Public Sub New(ByRef refs As ReferenceObjects)

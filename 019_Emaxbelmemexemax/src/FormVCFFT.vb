@@ -61,15 +61,6 @@ Partial Public Class FormVCFFT
     ''' V12, V23 and V13. The cRow fields use the same suffixes, so adding a signal takes both a
     ''' series and a row.
     ''' </summary>
-    Private cLine_I1 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_I2 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_I3 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_V1 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_V2 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_V3 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_V12 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_V23 As C1.Win.C1Chart.ChartDataSeries
-    Private cLine_V13 As C1.Win.C1Chart.ChartDataSeries
     Private cLine_VLine As C1.Win.C1Chart.ChartDataSeries
     ''' <summary>
     ''' Cursor grid rows, one per signal, matched to its chart series by suffix.
@@ -107,13 +98,13 @@ Partial Public Class FormVCFFT
     Public WithEvents PanelRight As System.Windows.Forms.Panel
     Public WithEvents PanelBottom As System.Windows.Forms.Panel
     Public WithEvents showGraphMenu As ContextMenu
-    Public WithEvents ctxtMenuShowGraphOnly As MenuItem
+    Public WithEvents ctxtMenuShowGraphOnly As New MenuItem
     Friend WithEvents GridCursor As FpSpread
     Friend WithEvents GridCursor_Sheet1 As SheetView
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents ConditionCodeControl1 As healthLevelControl
-    Public WithEvents ctxtMenuShowAll As MenuItem
+    Public WithEvents ctxtMenuShowAll As New MenuItem
 
     ''' <summary> Windows Forms Designer requires this line, do not remove or move</summary>
     Private components As System.ComponentModel.IContainer

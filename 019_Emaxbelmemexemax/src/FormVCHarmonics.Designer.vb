@@ -16,7 +16,7 @@ Partial Class FormVCHarmonics
   Public WithEvents PanelRight As System.Windows.Forms.Panel
   Public WithEvents PanelBottom As System.Windows.Forms.Panel
   Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
-  Friend WithEvents ConditionCodeControl1 As Emax.belmemex.emax.healthLevelControl
+  Friend WithEvents ConditionCodeControl1 As healthLevelControl
   Friend WithEvents PanelChartlegend As System.Windows.Forms.Panel
   Friend WithEvents PanelNP As System.Windows.Forms.Panel
   Friend WithEvents ChartLegend As C1.Win.C1Chart.C1Chart
@@ -66,7 +66,7 @@ Partial Class FormVCHarmonics
     Me.ChartLegend = New C1.Win.C1Chart.C1Chart()
     Me.chart = New C1.Win.C1Chart.C1Chart()
     Me.PanelTop = New System.Windows.Forms.Panel()
-    Me.ConditionCodeControl1 = New Emax.belmemex.emax.healthLevelControl()
+    Me.ConditionCodeControl1 = New healthLevelControl()
     Me.lblValProbeSetting = New System.Windows.Forms.Label()
     Me.lblProbeSetting = New System.Windows.Forms.Label()
     Me.PanelChart = New System.Windows.Forms.Panel()

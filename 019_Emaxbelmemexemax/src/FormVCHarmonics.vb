@@ -297,7 +297,7 @@ Public Class FormVCHarmonics
 
   Public Sub CorrectDisplayUpdated()
     ' This recomputes the displayed data from corrected values and marks the test unsaved.
-    UpdatePower(atd, DATAOPTION.CORRECTEDDATA)
+    DisplayUpdater.UpdatePower(atd, DATAOPTION.CORRECTEDDATA)
     setDataSaved(atd, False)
   End Sub
   Private Sub ShowPatternsMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -680,7 +680,7 @@ Public Class FormVCHarmonics
         Exit Sub
     End Select
     ' Every single box change replots the whole chart in the current PlotMode.
-    ReplotHarmonicsChart(atd, chart, PlotMode)
+    VCFFTChartPlotting.ReplotHarmonicsChart(atd, chart, PlotMode)
 
     cmdButtonDisplay(c.Name)
 

@@ -72,4 +72,6 @@ Public Interface IFormTestSelect
     Function RunPretestChecks() As Boolean
     ReadOnly Property CaptureType As ComboBox
     ReadOnly Property lblCaptureType As Label
+    ''' <summary>The "using M-TAP PTs" check box of the Testing Only panel.</summary>
+    ReadOnly Property UsingMTapPT As CheckBox
 End Interface

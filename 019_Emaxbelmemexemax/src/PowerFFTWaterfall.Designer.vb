@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PowerFFTWaterfall
-    Inherits System.Windows.Forms.Form
+    Inherits BelmemexForm
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
@@ -15,7 +15,7 @@ Partial Class PowerFFTWaterfall
         Me.btnNext = New System.Windows.Forms.Button()
         Me.IconImages = New System.Windows.Forms.ImageList(Me.components)
         Me.btnPrevious = New System.Windows.Forms.Button()
-        Me.WaterfallChart = New Emax.belmemex.emax.WaterfallChart()
+        Me.WaterfallChart = New Global.Emax.belmemex.emax.WaterfallChart()
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()
         Me.Phase3RadioButton = New System.Windows.Forms.RadioButton()
         Me.Phase2RadioButton = New System.Windows.Forms.RadioButton()

@@ -363,7 +363,7 @@ Public Class PowerFFTWaterfall
         Dim dataPoint As DataPointItem = Me.listChartData.SelectedItems(0).Tag
         ' This writes to the ActiveTestData object that is shared with AtdList.
         dataPoint.ATD.com.controlDefTestName = "power"
-        Dim initForm = New Emax.belmemex.emax.InitForms(Me.References, dataPoint.ATD)
+        Dim initForm = New Global.Emax.belmemex.emax.InitForms(Me.References, dataPoint.ATD)
         Dim newForm = initForm.initFormPowerPowerFFT
         newForm.Show()
       End If

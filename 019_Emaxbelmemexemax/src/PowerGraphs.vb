@@ -184,7 +184,7 @@ Public Class PowerGraphs
 
             Call _chartingRef.GraphPhasor(chart, chGroupPrm, atd.power.m_AdjustedRawData, atd.power.Phasor.DisplayData, atd.power.SampNum, atd.power.SampFreq, atd.power.PhaseRotationSeq, atd.power.PhaseConfiguration)
 
-            Call _chartLegend.Create(chart, chartLegend, chGroupPrm, chGroupSec, 9)
+            Call _chartLegend.Create(chart, chartLegend, chGroupPrm, chGroupSec, 9, 0)
 
             Call _chartingRef.SetAxisAnnoFormat(chart.ChartArea.AxisY)
 

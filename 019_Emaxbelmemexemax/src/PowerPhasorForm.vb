@@ -104,7 +104,7 @@ Public Class PowerPhasorForm
             Dim cl As C1.Win.C1Chart.ChartLabels
 
             Dim mygrid As FarPoint.Win.Spread.FpSpread = gridPhasor
-            defaultGridSetup(mygrid, FarPoint.Win.Spread.OperationMode.ReadOnly)
+            Spreads.defaultGridSetup(mygrid, FarPoint.Win.Spread.OperationMode.ReadOnly)
             gridPhasor = mygrid
 
             Dim elPower As PowerGraphs = _powerGraphs

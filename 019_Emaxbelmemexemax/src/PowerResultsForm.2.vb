@@ -116,7 +116,7 @@ Partial Public Class PowerResultsForm
 
     Private Sub CopyMenu_Click(sender As Object, e As EventArgs)
         Try
-            Dim jsonData = getCondensedResultPage()
+            getCondensedResultPage()
 
         Catch ex As Exception
 

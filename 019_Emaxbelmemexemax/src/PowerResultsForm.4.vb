@@ -179,4 +179,16 @@ Partial Public Class PowerResultsForm
         End Get
     End Property
 
+    ''' <summary>
+    ''' The alert/alarm data of the shown results: the "Alert Alarm" component's empty batch (dsAATemplateData),
+    ''' one row a measurement (AddAlertAlarmToAATemplateData), rated against the asset's alert/alarm
+    ''' settings (calcAABatch), so each cell can take its colour.
+    ''' </summary>
+    Private Sub getAATemplateDataSet()
+        Dim alert_alarm As Object = AA
+        dsAATemplateData = alert_alarm.getCalcAATemplate()
+        AddAlertAlarmToAATemplateData()
+        Dim settings As DataSet = General.GetAASettingsDataSet(_refs.Pdo, atd.com.m_AssetOrgSite, atd.com.m_AssetUUID, "")
+        alert_alarm.calcAABatch(dsAATemplateData, settings)
+    End Sub
 End Class

@@ -21,7 +21,6 @@ Partial Public Class PowerResultsForm
 	Public SaveTestDataMenu As ToolStripMenuItem
 	Public SaveChangedDataMenu As ToolStripMenuItem
 	Public WithEvents ViewMenu As ToolStripMenuItem
-	Public Property ActiveTestData As ZenroLin.belmemex.emax.ActiveTestData
 	Public isFormInitialize As Boolean
 
 	Public Sub New(ByRef refs As ReferenceObjects, ByRef testData As ZenroLin.belmemex.emax.ActiveTestData)

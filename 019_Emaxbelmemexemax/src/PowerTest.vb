@@ -169,6 +169,59 @@ Public Class PowerTest
 
     End Sub
 
+    ''' <summary>The capture kinds: an AC power capture (six channels) and a DC power capture.</summary>
+    Private Const POWER As Short = CaptureDesign.ACPowerSix
+    Private Const DCCurrent As Short = CaptureDesign.DCPower
+
+    ''' <summary>
+    ''' Builds an ActiveTestData for a power test of test type test_type_id from the asset selected in
+    ''' the main window (its test template and common data), takes the set-up from dsTestSetup when
+    ''' use_test_setup_dataset is set (else from the test selection), captures through ClsTest (capture
+    ''' design 1 AC, 2 DC), stamps the test time and calculates the power results. Nothing when the
+    ''' capture or the calculation fails.
+    ''' </summary>
+    Public Function RunPowerTestInternal(ByVal interfaceName As String, ByVal controlDefTestName As String, ByVal dsTestSetup As DataSet,
+                                         ByVal useTestSetupDataset As Boolean, ByVal testTypeId As Integer, ByVal captureDesign As Short,
+                                         ByVal useMtapPTs As Boolean) As ActiveTestData
+        Dim ui As Object = _refs.UI
+        Dim atd As New ActiveTestData
+        atd.setUiRef(ui)
+        atd.assemblyLocation = _refs.Location
+        atd.setpdoRef(_refs.Pdo)
+        atd.com.m_TestTypeId = testTypeId
+        atd.com.m_TestName = ui.activeSelection.test.test_name
+        atd.com.controlDefTestName = controlDefTestName
+        atd.com.m_Mode = Mode.demand
+        atd.com.m_IsTestSaved = False
+        atd.com.dsTestSetup = dsTestSetup
+        atd.com.m_UsingMtapPT = useMtapPTs
+        atd.com.m_TestDataTemplate = _refs.Pdo.getBelmeMexTestTemplate(testTypeId, ui.activeSelection.test.belmemex_as_sect_id, ui.activeSelection.asset.asset_UUID, ui.activeSelection.asset.asset_org_site)
+        Dim retriever As New ATDRetriever(_refs)
+        retriever.GetCommonActiveData(atd, Nothing, False)
+        _getTestSetup.getTestSetUp(atd, CStr(testTypeId), If(useTestSetupDataset, dsTestSetup, Nothing))
+
+        If dsTestSetup IsNot Nothing AndAlso dsTestSetup.Tables.Contains("q_belmemex_ts_test_locations_by_asset_id") Then
+            Dim rows = dsTestSetup.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & testTypeId & "' and belmemex_as_sect_id = '" & atd.com.m_BelmemexAssetSectionId & "'")
+            atd.com.m_testLocItemID = If(rows.Length > 0, CType(rows(0).Item("test_loc_item_id"), Integer), 0)
+        End If
+
+        Dim test As New ClsTest(_refs)
+        If Not test.PowerCapture(atd, captureDesign) Then Return Nothing
+
+        _calculationLog.SetupCalculationLog(atd)
+        Dim datet As Date = Now.ToUniversalTime
+        atd.com.m_GMTTestDateTime = General.convertTestDateTime(datet, testTypeId)
+        atd.com.m_GMTDisplayTestDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(datet)
+
+        Dim calc As New calculations.Power(_refs, atd)
+        If Not calc.CalcPower(True, captureDesign) Then Return Nothing
+        calc.Calc_pw_FFT()
+        calc.Calc_vc_FFT()
+        _calculationLog.SetupCalculationLog(atd.com.m_TestName + " Graph")
+        EmaxCalculations.SetDefaultValues(atd)
+        Return atd
+    End Function
+
     Private Function GetCorrectTechTypeId() As Integer
         Dim testTypeId = 2
         If _refs.UI.isMseries Then
@@ -183,6 +236,12 @@ Public Class PowerTest
         Return testTypeId
     End Function
 End Class
+
+''' <summary>The capture design of a power test: 1 an AC power capture of six channels, 2 a DC power capture (ClsTest.PowerCapture's PowerType).</summary>
+Public Enum CaptureDesign As Short
+    ACPowerSix = 1
+    DCPower = 2
+End Enum
 
 ''' <summary>
 ''' Fills the per-test settings on an ActiveTestData. When no dataset is given, the settings come

@@ -15,7 +15,7 @@ Public Class PrintingPreparation
         Return c
     End Function
 
-    Public Shared Function PrepareGrid(ByRef O As FarPoint.Win.Spread.FpSpread, ByRef RowHeader As Boolean, ByRef ColHeader As Boolean) As FarPoint.Win.Spread.FpSpread
+    Public Shared Function PrepareGrid(ByRef O As FarPoint.Win.Spread.FpSpread, Optional ByRef RowHeader As Boolean = True, Optional ByRef ColHeader As Boolean = True) As FarPoint.Win.Spread.FpSpread
         Try
             Dim sht, sht1 As SheetView
             Dim i, j As Integer

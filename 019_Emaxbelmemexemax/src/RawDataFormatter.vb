@@ -52,7 +52,7 @@ Public Class RawDataFormatter
     ''' Interleaves V1, Ia, V2, Ib, V3, Ic per sample, the six-value layout of Swap2Signals.
     ''' E.g. 500 samples give 3000 elements, with sample 2's V2 at index 14.
     ''' </summary>
-    Public Shared Sub FomatPowerRawData(TestData As DataSet, ByRef RawData() As Integer, Optional testType As Integer = belmemexPdmQuerySearchIdentifier.StartUp)
+    Public Shared Sub FomatPowerRawData(TestData As DataSet, ByRef RawData() As Integer, Optional testType As Integer = TestTypes.Startup)
         Dim arraySizeUBound As Int64
 
         Dim Voltage1() As Single = Nothing 'pdmavbl.vbl

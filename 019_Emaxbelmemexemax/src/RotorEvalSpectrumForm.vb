@@ -22,7 +22,7 @@ Public Class RotorEvalSpectrumForm
     Private Report As Object 'Reference to the Report component.
     Private TestSelection As Object
     Private vType As New ActiveTestData
-    Private rotEval As EMAX.belmemex.emax.calculations.RotEval
+    Private rotEval As Global.Emax.belmemex.emax.calculations.RotEval
     Private InputSpeed As Integer
     Private NPBars As Single
     Private CursorName As String
@@ -72,7 +72,7 @@ Public Class RotorEvalSpectrumForm
     Dim _altF4 As Boolean = False
 
     Dim IsModular As Boolean = False      ' This form is either modular or not
-    Private _chartZoom As EMAX.belmemex.emax.charts.ChartZoom
+    Private _chartZoom As Global.Emax.belmemex.emax.charts.ChartZoom
 
     Public Sub New(ByRef atd As ActiveTestData, ByRef refs As ReferenceObjects)
         MyBase.New(refs)
@@ -102,8 +102,8 @@ Public Class RotorEvalSpectrumForm
             Global.belmemex.util.Spreads.defaultGridSetup(gridTestData, OperationMode.ReadOnly)
 
             _chartingRef = _refs.GetComponentRef("Charting")
-            rotEval = New EMAX.belmemex.emax.calculations.RotEval(_refs, atd)
-            _chartZoom = New EMAX.belmemex.emax.charts.ChartZoom(_chartingRef)
+            rotEval = New Global.Emax.belmemex.emax.calculations.RotEval(_refs, atd)
+            _chartZoom = New Global.Emax.belmemex.emax.charts.ChartZoom(_chartingRef)
 
             NPBars = atd.com.m_NPBars
 
@@ -972,7 +972,7 @@ Public Class RotorEvalSpectrumForm
             r = dt.NewRow
             r("Name") = "Title"
             r("Display_Name") = ds.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim reportInfoTitle As String = Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
+            Dim reportInfoTitle As String = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
             r("Value") = reportInfoTitle + " (" + atd.com.m_AssetName + " - " + atd.com.m_GMTDisplayTestDateTime + ")"
             dt.Rows.Add(r)
 

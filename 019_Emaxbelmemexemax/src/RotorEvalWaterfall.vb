@@ -273,7 +273,7 @@ Public Class RotorEvalWaterfall
                 OpenDataFormForTest(dpItem.ATD)
             End If
         Catch ex As Exception
-            belmemex.emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     Private Sub OpenDataFormForTest(ByVal atd As ActiveTestData)

@@ -490,4 +490,55 @@ Partial Public Class SaveEccentricityData
             Return False
         End Try
     End Function
+    ''' <summary>
+    ''' The eccentricity results in the template's scalar table (mevent_num_data), under the codes the
+    ''' change_Eccen_ functions edit them by in a saved test; the speed (64) as FillDemodScalarData
+    ''' writes it; the class and tech type ids on every row.
+    ''' </summary>
+    Private Sub FillEccenScalarData(ByRef test_data_template_dataset As DataSet)
+        Const table As String = "mevent_num_data"
+        If ATD.eccen.Speed_lc_status = 0 Then
+            DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 64, ATD.eccen.Speed, 0, 0)
+        Else
+            DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 64, ATD.eccen.Speed, 1, 4)
+        End If
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 2, ATD.eccen.PctFLA)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 26, ATD.eccen.EccenFreq)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 36, ATD.eccen.MaxAmpFreq1)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 131, ATD.eccen.MaxAmpFreq2)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 132, ATD.eccen.MaxAmpFreq3)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 57, ATD.eccen.CurrentTotRMS1)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 145, ATD.eccen.CurrentTotRMS2)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 146, ATD.eccen.CurrentTotRMS3)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 1, ATD.eccen.CurrentTotRMSImbal)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 48, ATD.eccen.Peak1_NegThirdAmp)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 133, ATD.eccen.Peak2_NegFirstAmp)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 134, ATD.eccen.Peak3_PosFirstAmp)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 166, ATD.eccen.Peak4_PosThirdAmp)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 49, ATD.eccen.Peak1_NegThirdFreq)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 135, ATD.eccen.Peak2_NegFirstFreq)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 136, ATD.eccen.Peak3_PosFirstFreq)
+        DatasetValueSetter.SetDataValue(test_data_template_dataset, table, 167, ATD.eccen.Peak4_PosThirdFreq)
+        For Each row As DataRow In test_data_template_dataset.Tables(table).Rows
+            row("lc_belmemex_class_type_id") = 2
+            row("lc_belmemex_tech_type_id") = If(ATD.GetUIRef Is Nothing, 9, EmaxTechType.GetTechTypeId(ATD.GetUIRef))
+        Next
+    End Sub
+
+    ''' <summary>The speed of a saved eccentricity test (code 64 of its scalar data), with its status as FillEccenScalarData writes it.</summary>
+    Private Function change_Eccen_Speed() As Boolean
+        Try
+            If Not ATD.com.m_IsTestSaved Then Return False
+            Dim test_ds As Object = ATD.com.m_TestDataDataSet
+            If ATD.eccen.Speed_lc_status = 0 Then
+                DatasetValueSetter.SetDataValue(test_ds, "q_belmemex_test_scalar_data", 64, ATD.eccen.Speed, 0, 0)
+            Else
+                DatasetValueSetter.SetDataValue(test_ds, "q_belmemex_test_scalar_data", 64, ATD.eccen.Speed, 1, 4)
+            End If
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
 End Class
+

@@ -47,7 +47,7 @@ Partial Public Class SixChannelInRushForm
                 End If
             End If
         Catch ex As Exception
-            belmemex.emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
             ' The error is shown to the user and then rethrown, so the menu handler's caller also
             ' sees it.
             Throw (ex)
@@ -80,7 +80,7 @@ Partial Public Class SixChannelInRushForm
             End If
 
         Catch excep As Exception
-            belmemex.emax.Debug.DisplayError(excep, "")
+            Debug.DisplayError(excep, "")
         End Try
     End Sub
 
@@ -113,7 +113,7 @@ Partial Public Class SixChannelInRushForm
                 dtGraphInfo.Rows(0)("Scale") = combo.SelectedItem
             End If
         Catch ex As Exception
-            belmemex.emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -136,7 +136,7 @@ Partial Public Class SixChannelInRushForm
             ' The note is attached using the asset identifiers of the active test.
             compObjflag.methodInterface("composeDiagnosticMsg", sendObj)
         Catch ex As Exception
-            belmemex.emax.Debug.DisplayError(ex, "")
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 

@@ -1,5 +1,5 @@
 Partial Class SixChannelInRushForm
-    Inherits Emax.belmemex.emax.ClsFormControlUtil
+    Inherits Global.Emax.belmemex.emax.ClsFormControlUtil
     Implements ZenroLin.Simplified.IFormStackable, ISaveTestData
 
     'Form overrides dispose to clean up the component list.

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports ZenroLin
 Imports belmemex.util
 
-Public Class ClsFormControlUtil
+Partial Public Class ClsFormControlUtil
 
     Protected atd As ActiveTestData
     Public formManager As formAutoTestManager
@@ -106,7 +106,8 @@ Public Class ClsFormControlUtil
     ''' <summary>
     ''' Returns an empty string when the probe has no row or any lookup fails.
     ''' </summary>
-    Friend Function GetProbeIdDisplay(ui_obj As Object, probe_id As Int16) As String
+    Friend Function GetProbeIdDisplay(ui_obj As Object, probe_id As Int16, Optional ByRef server_probe_dataset As DataSet = Nothing) As String
+        If server_probe_dataset IsNot Nothing Then Return FormControlSharedMethods.GetProbeIdDisplay(ui_obj, probe_id, server_probe_dataset)
         Try
 
             Dim atd As ActiveTestData = ui_obj.getActiveTestData
@@ -122,6 +123,11 @@ Public Class ClsFormControlUtil
             Return ""
         End Try
 
+    End Function
+
+    ''' <summary>The probe's display name for this window's test (from the server probes when given).</summary>
+    Friend Function GetProbeIdDisplay(probe_id As Int16, Optional ByRef server_probe_dataset As DataSet = Nothing) As String
+        Return FormControlSharedMethods.GetProbeIdDisplay(Me, probe_id, server_probe_dataset)
     End Function
 
     Public Overridable Sub MenuShowAll()

@@ -263,7 +263,7 @@ Partial Public Class EmaxCalculations
                 ' template cleanup and setup row below run in either case.
                 If RawDataAdjustment.EAMAdjustCurrentDataSCM(tempRotEvalRawData, active_test_data.RotEval.m_AdjustedRawData, active_test_data.RotEval.CurrentScaleFactorA, active_test_data.RotEval.CurrentScaleFactorB, active_test_data.RotEval.CurrentScaleFactorC, active_test_data.RotEval.CurrentTransformer, active_test_data.RotEval.Current_OffSet, scm_config_dataset, belmemex_section_id, test_type_id, 1, active_test_data.com.m_Mode) = True Then
                     Dim calculation As New calculations.RotEval(ref_objs, active_test_data)
-                    calculation.CalculateRotEval()
+                    calculation.CalculateRotEval(False)
 
                     '== return the raw data back to what was originally read in
                     active_test_data.RotEval.rawData = Nothing

@@ -258,7 +258,7 @@ Public Class formBandAlarms
                 If Not VerifyAlarmData() Then Exit Sub
 
                 If _parentForm.AddNewBandAlarm(_alarmDS) = False Then
-                    emax.InformUser.Exception(MultiLang.Translate("An error occurred while attempting to add the band alarm"), Nothing, "Error")
+                    InformUser.Exception(MultiLang.Translate("An error occurred while attempting to add the band alarm"), Nothing, "Error")
                     Exit Sub
                 End If
             Case emax.AlarmFormType.Delete

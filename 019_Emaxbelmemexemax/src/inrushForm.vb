@@ -336,7 +336,7 @@ Partial Public Class InRushForm
         chart.Refresh()
     End Sub
 
-    Public Property ActiveTestData() As ActiveTestData Implements IFormControl.ActiveTestData
+    Public Property ActiveTestData() As ActiveTestData
         Get
             Return atd
         End Get
@@ -345,7 +345,7 @@ Partial Public Class InRushForm
         End Set
     End Property
 
-    ReadOnly Property ResizeGraphOnlyAllowed() As Boolean Implements IFormControl.ResizeGraphOnlyAllowed
+    ReadOnly Property ResizeGraphOnlyAllowed() As Boolean
         Get
             Return True
         End Get
@@ -355,7 +355,7 @@ Partial Public Class InRushForm
         SendFormToFront(atd, sender.text)
     End Sub
 
-    Public Sub formControlMenuButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Implements IFormControl.formControlMenuButton_Click
+    Public Sub formControlMenuButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         FormControlGuiGeneration.formControlMenuButton_Click(sender, e, atd)
     End Sub
     Private Sub Form_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
@@ -377,7 +377,7 @@ Partial Public Class InRushForm
     ' Function: InRushFormInitialize()
     ' Purpose: initializes the form
     '
-    Public Function FormInitialize() As Boolean Implements IForm.FormInitialize
+    Public Function FormInitialize() As Boolean
         Dim cnt As Integer
 
 
@@ -1068,7 +1068,7 @@ Partial Public Class InRushForm
         Close()
     End Sub
 
-    Public Shadows Sub Show()
+    Public Shadows Sub Show() Implements IFormStackable.Show
         MyBase.Show()
     End Sub
 

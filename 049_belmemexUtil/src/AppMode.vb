@@ -55,6 +55,18 @@ Namespace belmemex.util
         Emax = 20
         Developer = 21
 
+        ' The EMAX windows' modes (019): viewing a loaded or historic test, data history, manual
+        ' cursor entry, bump test, an offline report run; and the field tester working locally.
+        FTLocal = FieldTesterLocal
+        LoadVIEW = 40
+        Load = LoadVIEW
+        ViewHistoric = 41
+        view_mode = ViewHistoric
+        DataHistory = 42
+        Cursor_Defect_ManualEntry = 43
+        Bump = 44
+        TestRoutine_Connected_via_SQL_ReportDef_Offline_Report_via_XML = 45
+
         ' log-on modes stored in agent_info.logon_mode
         belmemex = 30
         ccom = 31

@@ -43,6 +43,12 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>Shows the form; as_mdi_child first makes it a child of the main window (UI.AddForm), as the constructor does.</summary>
+        Public Overloads Sub Show(ByVal as_mdi_child As Boolean)
+            If as_mdi_child AndAlso UI IsNot Nothing Then UI.AddForm(Me)
+            MyBase.Show()
+        End Sub
+
         ''' <summary>
         ''' Sizes and places the form from the workspace row named like the form (columns name,
         ''' is_percent, width, height, xlocation, ylocation). Percent values (0..1) are parts of

@@ -146,6 +146,13 @@ Namespace belmemex.util
             Dim texts As Dictionary(Of String, String) = Nothing
             If Not _translations.TryGetValue(_selected.Name, texts) OrElse texts.Count = 0 Then Return ds
             Dim names As New List(Of String)
+            Dim per_table As New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
+            If TypeOf column_names Is IEnumerable(Of TranslateDatasetOptOut) Then
+                For Each item As TranslateDatasetOptOut In DirectCast(column_names, IEnumerable(Of TranslateDatasetOptOut))
+                    per_table(item.tableName) = item.columns
+                Next
+                column_names = Nothing
+            End If
             If column_names IsNot Nothing Then
                 If TypeOf column_names Is String Then
                     names.Add(CStr(column_names))
@@ -156,6 +163,10 @@ Namespace belmemex.util
                 End If
             End If
             For Each table As DataTable In ds.Tables
+                If per_table.Count > 0 Then
+                    If Not per_table.ContainsKey(table.TableName) Then Continue For
+                    names = per_table(table.TableName)
+                End If
                 For Each column As DataColumn In table.Columns
                     If column.DataType IsNot GetType(String) OrElse column.ReadOnly Then Continue For
                     If names.Count > 0 AndAlso Not names.Contains(column.ColumnName, StringComparer.OrdinalIgnoreCase) Then Continue For
@@ -168,6 +179,52 @@ Namespace belmemex.util
             Next
             Return ds
         End Function
+
+        ''' <summary>A number as invariant-culture text ("1.5"), the form the data sets store numbers in.</summary>
+        Public Shared Function ParseNumberToString(ByVal value As Object) As String
+            Return ParseNumberToInvariantCulture(value).ToString(CultureInfo.InvariantCulture)
+        End Function
+
+        ''' <summary>A number typed by the user (current culture or invariant) as a Double.</summary>
+        Public Shared Function TVal(ByVal value As Object) As Double
+            Return ParseNumberToInvariantCulture(value)
+        End Function
+
+        ''' <summary>
+        ''' Compares two numbers given as text (either culture) rounded to decimals places: 0 when equal,
+        ''' -1 when the first is smaller, 1 when larger.
+        ''' </summary>
+        Public Shared Function CompareNumberString(ByVal first As Object, ByVal second As Object, ByVal decimals As Integer) As Integer
+            Dim a = Math.Round(ParseNumberToInvariantCulture(first), decimals)
+            Dim b = Math.Round(ParseNumberToInvariantCulture(second), decimals)
+            Return a.CompareTo(b)
+        End Function
+
+        ''' <summary>
+        ''' Translates the texts of a spread (FarPoint FpSpread, reached late-bound): each sheet's column and
+        ''' row header labels and its text cells.
+        ''' </summary>
+        Public Shared Sub TranslateSpreadSheet(ByVal spread As Object)
+            If spread Is Nothing OrElse spread.GetType().GetProperty("Sheets") Is Nothing Then Exit Sub
+            For Each sheet As Object In spread.Sheets
+                For c As Integer = 0 To sheet.ColumnCount - 1
+                    For r As Integer = 0 To sheet.ColumnHeader.RowCount - 1
+                        Dim cell = sheet.ColumnHeader.Cells(r, c)
+                        If Not String.IsNullOrEmpty(cell.Text) Then cell.Text = Translate(cell.Text)
+                    Next
+                Next
+                For r As Integer = 0 To sheet.RowCount - 1
+                    For c As Integer = 0 To sheet.RowHeader.ColumnCount - 1
+                        Dim cell = sheet.RowHeader.Cells(r, c)
+                        If Not String.IsNullOrEmpty(cell.Text) Then cell.Text = Translate(cell.Text)
+                    Next
+                    For c As Integer = 0 To sheet.ColumnCount - 1
+                        Dim value As Object = sheet.Cells(r, c).Value
+                        If TypeOf value Is String AndAlso value <> "" Then sheet.Cells(r, c).Value = Translate(value)
+                    Next
+                Next
+            Next
+        End Sub
 
         ''' <summary>
         ''' A number written in the current culture or invariantly ("1,5" or "1.5") as a Double.

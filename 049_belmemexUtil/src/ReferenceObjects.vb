@@ -57,6 +57,13 @@ Public Class ReferenceObjects
         End Get
     End Property
 
+    ''' <summary>The "Report" component (the one the main program hands the others through setReportRef).</summary>
+    Public ReadOnly Property Report As Object
+        Get
+            Return GetComponentRef("Report")
+        End Get
+    End Property
+
     Public ReadOnly Property AgentPreferences As Object
         Get
             If UI Is Nothing Then Return Nothing

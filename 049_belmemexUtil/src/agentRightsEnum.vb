@@ -8,6 +8,7 @@ Namespace belmemex.util
     Public Enum agentRightsEnum
         User_write = 1
         EditAsset = 2
+        rightsteststarting = 3
     End Enum
 
 End Namespace

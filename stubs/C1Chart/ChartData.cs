@@ -7,7 +7,7 @@ using System.Drawing;
 namespace C1.Win.C1Chart
 {
     /// <summary>The two chart groups of a chart: group 0 plots on AxisY, group 1 on AxisY2.</summary>
-    public class ChartGroups
+    public class ChartGroups : IEnumerable
     {
         internal readonly C1Chart Chart;
         private readonly ChartGroup[] _groups;
@@ -24,6 +24,7 @@ namespace C1.Win.C1Chart
         public ChartGroup Group0 => _groups[0];
         public ChartGroup Group1 => _groups[1];
         public ChartGroups ChartGroupsCollection => this;
+        public IEnumerator GetEnumerator() => _groups.GetEnumerator();
     }
 
     public class ChartGroup
@@ -127,6 +128,8 @@ namespace C1.Win.C1Chart
         private readonly List<ChartDataSeries> _list = new List<ChartDataSeries>();
 
         internal ChartDataSeriesCollection(C1Chart chart) { Chart = chart; }
+        /// <summary>An empty list not tied to a chart (the code fills one by hand to hand series around).</summary>
+        public ChartDataSeriesCollection() { }
 
         public ChartDataSeries this[int index] => _list[index];
         public int Count => _list.Count;
@@ -252,11 +255,18 @@ namespace C1.Win.C1Chart
     }
 
     /// <summary>The number of points of a series; setting it grows or cuts both value arrays.</summary>
-    public class PointData
+    public class PointData : IEnumerable
     {
         private readonly ChartDataSeries _s;
         internal PointData(ChartDataSeries s) { _s = s; }
         public int Length { get => _s.Length; set => _s.Length = value; }
+
+        /// <summary>The series' points as (X, Y).</summary>
+        public IEnumerator GetEnumerator()
+        {
+            for (int i = 0; i < _s.Length; i++)
+                yield return new PointF(Convert.ToSingle(_s.X[i] ?? 0.0), Convert.ToSingle(_s.Y[i] ?? 0.0));
+        }
     }
 
     /// <summary>The X or Y values of a series. Values are kept as given (numbers or dates).</summary>

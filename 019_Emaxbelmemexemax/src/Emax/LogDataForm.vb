@@ -242,5 +242,32 @@ Public Class LogDataForm
         LogDataBackgroundWorker.CancelAsync()
 
     End Sub
+    ''' <summary>
+    ''' Writes the capture as a data set file: DataSetName.csv in the temporary folder, one line a sample
+    ''' with V1, V2, V3, I1, I2, I3 (the raw counts, unscaled), reporting progress to the bar and
+    ''' stopping when the user cancels. False when cancelled or the file cannot be written.
+    ''' </summary>
+    Private Function LogPowerData() As Boolean
+        Try
+            Dim adjusted As Double() = Nothing
+            If Not AjdustedPowerRawData(RawData, adjusted, 1, 1, 1, 1, 1, 1, 1, 1, 0, 0, CShort(PowerType)) Then Return False
+            Dim v1, v2, v3, c1, c2, c3 As Double()
+            GetPowerChannelRawData(adjusted, v1, v2, v3, c1, c2, c3)
+            Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), DataSetName & ".csv")
+            Using writer As New IO.StreamWriter(path)
+                writer.WriteLine("V1,V2,V3,I1,I2,I3")
+                For i As Integer = 0 To v1.Length - 1
+                    If LogDataBackgroundWorker.CancellationPending Then Return False
+                    writer.WriteLine(String.Join(",", {v1(i), v2(i), v3(i), c1(i), c2(i), c3(i)}.Select(Function(x) x.ToString(Globalization.CultureInfo.InvariantCulture))))
+                    If SampNum > 0 Then LogDataBackgroundWorker.ReportProgress(CInt(Math.Min(i, SampNum)))
+                Next
+            End Using
+            Return True
+        Catch ex As Exception
+            Message = ex.Message
+            Return False
+        End Try
+    End Function
 End Class
+
 End Namespace

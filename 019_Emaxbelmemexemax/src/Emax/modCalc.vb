@@ -7,6 +7,24 @@ Public Enum LCStatus
     NotTested = 3
     ToBeDetermined = 4
     Tripped = 5
+    ' The statuses the speed and lookup-table steps set and read (AutoTest, Eccen, formBandAlarms).
+    OK = DataValid
+    LC_VALID = DataValid
+    Bad_No_Speed = 6
+    [Set] = 7
+    LC_Found = 8
+    LC_Not_Found = 9
+    LC_SPEED_INVALID = 10
+    LC_Master = 11
+    Calculated = 12
+    Entered = 13
+    Edit = 14
+    [Default] = 15
+    Complete = 16
+    Limited = 17
+    Absent = 18
+    Other = 19
+    None = 20
 
 End Enum
 

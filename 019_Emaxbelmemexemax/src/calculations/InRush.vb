@@ -10,6 +10,11 @@ Namespace calculations
 ''' save window and start-up estimates, all stored back into the active test data.
 ''' </summary>
 Public Class InRush
+    ''' <summary>The kinds of in-rush test ATDRetriever loads (motor restart, start-up); each is an AC capture, power type 1.</summary>
+    Public Enum Type As Short
+        Startup = 1
+        Restart = 1
+    End Enum
     Private atd_val As ZenroLin.belmemex.emax.ActiveTestData
     Private charting As Object
     'This dimension makes references to objects in the main application

@@ -11,6 +11,11 @@ Namespace calculations
     ''' asset type held in ATD.com.
     ''' </summary>
     Public Class Power
+        ''' <summary>The kinds of power test ATDRetriever loads (RMS current, power); each is an AC capture, power type 1.</summary>
+        Public Enum Type As Short
+            Power = 1
+            Current = 1
+        End Enum
 
         Dim _chartingRef As Object
 
@@ -111,6 +116,24 @@ Namespace calculations
             End If
 
             Return True
+        End Function
+
+        ''' <summary>
+        ''' Recalculates the power results after a correction (DisplayUpdater.UpdatePower): the probe's
+        ''' calibration when use_default_probe (the probe differs from the captured one), the swapped and
+        ''' inverted channels, the adjustment and the results. False when a step fails.
+        ''' </summary>
+        Public Function RecalculateCalcPower(ByVal use_default_probe As Boolean, Optional ByVal power_type As Short = 1) As Boolean
+            Dim cal_obj = New calibration.CalibrationValues(References)
+            If use_default_probe AndAlso Not cal_obj.LoadChangedPowerCalValuesIntoAtd(ATD.power, ATD.com) Then Return False
+            SignalModification.InvertSelectedSignals(CType(ATD.com.m_TestTypeId, Integer), ATD.power.RawData, ATD.com.PhaseInvertSignalIndex, ATD.com.m_Mode)
+            SignalModification.Swap2Signals(CType(ATD.com.m_TestTypeId, Integer), CType(ATD.com.PhaseSwapSignalIndex, Int32), ATD.power.RawData, ATD.com.m_Mode)
+            If Not RawDataAdjustment.AdjustPowerData(ATD.power.RawData, ATD.power.m_AdjustedRawData,
+                      ATD.power.VoltageScaleFactorA, ATD.power.VoltageScaleFactorB, ATD.power.VoltageScaleFactorC,
+                      ATD.power.CurrentScaleFactorA, ATD.power.CurrentScaleFactorB, ATD.power.CurrentScaleFactorC,
+                      ATD.power.CurrentTransformer, ATD.power.PotentialTransformer, ATD.power.Current_OffSet, ATD.power.Voltage_OffSet,
+                      power_type, ATD.com.m_Mode) Then Return False
+            Return Calc_PowerResults(power_type)
         End Function
 
         Public Function Calc_pw_FFT() As Boolean

@@ -3,6 +3,11 @@ Imports ZenroLin.belmemex.emax
 
 Namespace calculations
 Public Class RotEval
+    ''' <summary>The kinds of rotor evaluation ATDRetriever loads (standard, summary); each is an AC capture, power type 1.</summary>
+    Public Enum Type As Short
+        Standard = 1
+        Summary = 1
+    End Enum
     Private atd_val As ActiveTestData
     Private charting As Object
     Property References As ReferenceObjects

@@ -30,7 +30,7 @@ Namespace calibration
                 ' P-series and cable mode read the pre-modular calibration. Every other case reads
                 ' the modular calibration relative to the default probe setting.
                 If is_pseries Or common_atd.m_Mode = ZenroLin.belmemex.emax.Mode.Cable Then
-                    success = calibration.PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, demod_atd.ProbeSetting, demod_atd.CurrentScaleFactorA, offset_current_sf, offset_current_sf_offset, scale_current_sf_offset, included_in_cal)
+                    success = PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, demod_atd.ProbeSetting, demod_atd.CurrentScaleFactorA, offset_current_sf, offset_current_sf_offset, scale_current_sf_offset, included_in_cal)
                     If Not success Then Return False
                 Else
                     success = ModularCalValues.GetChangedCurrentValues(_refs.Location, demod_atd.ProbeSetting, common_atd.defProbeSetting, demod_atd.CurrentScaleFactorA, offset_current_sf, offset_current_sf_offset, scale_current_sf_offset, False)
@@ -65,7 +65,7 @@ Namespace calibration
                 Dim success As Boolean
                 If is_pseries Or common_atd.m_Mode = ZenroLin.belmemex.emax.Mode.Cable Then
                     Dim scale_sf! = 1.0F, included_in_cal As Boolean = False
-                    success = calibration.PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, eccent_atd.ProbeSetting, eccent_atd.CurrentScaleFactorA, eccent_atd.CurrentScaleFactorB, eccent_atd.CurrentScaleFactorC, scale_sf, included_in_cal)
+                    success = PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, eccent_atd.ProbeSetting, eccent_atd.CurrentScaleFactorA, eccent_atd.CurrentScaleFactorB, eccent_atd.CurrentScaleFactorC, scale_sf, included_in_cal)
                     If Not success Then Return False
                 Else
                     Dim scale_sf! = 1.0F
@@ -91,18 +91,18 @@ Namespace calibration
                     If EmaxInterface.GetHadwareCapabilities.IsModularSeries Then
                         Dim included_in_cal As Boolean = False
                         With inrush_atd
-                            success = calibration.PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, .ProbeSetting, .VoltageScaleFactorA, .VoltageScaleFactorB, .VoltageScaleFactorC, .CurrentScaleFactorA, .CurrentScaleFactorB, .CurrentScaleFactorC, .Current_OffSet, .Voltage_OffSet, included_in_cal)
+                            success = PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, .ProbeSetting, .VoltageScaleFactorA, .VoltageScaleFactorB, .VoltageScaleFactorC, .CurrentScaleFactorA, .CurrentScaleFactorB, .CurrentScaleFactorC, .Current_OffSet, .Voltage_OffSet, included_in_cal)
                             If Not success Then Return False
                         End With
                     Else
-                        success = calibration.PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, inrush_atd.ProbeSetting, inrush_atd.CurrentScaleFactorA, inrush_atd.CurrentScaleFactorB, inrush_atd.CurrentScaleFactorC, inrush_atd.Current_OffSet, True)
+                        success = PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, inrush_atd.ProbeSetting, inrush_atd.CurrentScaleFactorA, inrush_atd.CurrentScaleFactorB, inrush_atd.CurrentScaleFactorC, inrush_atd.Current_OffSet, True)
                         If Not success Then Return False
                     End If
                 Else
                     ' Non-modular units choose between pre-modular and modular calibration the
                     ' same way as the other test types.
                     If is_pseries Or common_atd.m_Mode = ZenroLin.belmemex.emax.Mode.Cable Then
-                        success = calibration.PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, inrush_atd.ProbeSetting, inrush_atd.CurrentScaleFactorA, inrush_atd.CurrentScaleFactorB, inrush_atd.CurrentScaleFactorC, -1.0F, True)
+                        success = PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, inrush_atd.ProbeSetting, inrush_atd.CurrentScaleFactorA, inrush_atd.CurrentScaleFactorB, inrush_atd.CurrentScaleFactorC, -1.0F, True)
                         If Not success Then Return False
                     Else
                         Dim scale_sf! = 1.0F
@@ -127,11 +127,11 @@ Namespace calibration
                     If EmaxInterface.GetHadwareCapabilities.IsModularSeries Then
                         Dim included_in_cal As Boolean = False
                         With inrush_atd
-                            success = calibration.PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, .ProbeSetting, .VoltageScaleFactorA, .VoltageScaleFactorB, .VoltageScaleFactorC, .CurrentScaleFactorA, .CurrentScaleFactorB, .CurrentScaleFactorC, .Current_OffSet, .Voltage_OffSet, included_in_cal)
+                            success = PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, .ProbeSetting, .VoltageScaleFactorA, .VoltageScaleFactorB, .VoltageScaleFactorC, .CurrentScaleFactorA, .CurrentScaleFactorB, .CurrentScaleFactorC, .Current_OffSet, .Voltage_OffSet, included_in_cal)
                             If Not success Then Return False
                         End With
                     Else
-                        success = calibration.PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, inrush_atd.ProbeSetting, inrush_atd.CurrentScaleFactorA, inrush_atd.CurrentScaleFactorB, inrush_atd.CurrentScaleFactorC, inrush_atd.Current_OffSet, True)
+                        success = PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, inrush_atd.ProbeSetting, inrush_atd.CurrentScaleFactorA, inrush_atd.CurrentScaleFactorB, inrush_atd.CurrentScaleFactorC, inrush_atd.Current_OffSet, True)
                         If Not success Then Return False
                     End If
                 Else
@@ -160,7 +160,7 @@ Namespace calibration
             If probe_changed Then
                 If is_pseries Or common_atd.m_Mode = ZenroLin.belmemex.emax.Mode.Cable Then
                     Dim included_in_cal As Boolean = False
-                    success = calibration.PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, rotEval_atd.ProbeSetting, rotEval_atd.CurrentScaleFactorA, rotEval_atd.CurrentScaleFactorB, rotEval_atd.CurrentScaleFactorC, rotEval_atd.Current_OffSet, included_in_cal)
+                    success = PreModularCalValues.getCurrentCalValue(_refs.UI, _refs.Location, is_pseries, rotEval_atd.ProbeSetting, rotEval_atd.CurrentScaleFactorA, rotEval_atd.CurrentScaleFactorB, rotEval_atd.CurrentScaleFactorC, rotEval_atd.Current_OffSet, included_in_cal)
                     If Not success Then Return False
                 Else
                     Dim scale_sf! = 1.0F
@@ -195,7 +195,7 @@ Namespace calibration
                 Dim included_in_cal As Boolean = False
                 ' Loads voltage and current scale factors for all three channels plus both
                 ' offsets.
-                If Not calibration.PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, power_atd.ProbeSetting, power_atd.VoltageScaleFactorA, power_atd.VoltageScaleFactorB, power_atd.VoltageScaleFactorC, power_atd.CurrentScaleFactorA, power_atd.CurrentScaleFactorB, power_atd.CurrentScaleFactorC, power_atd.Current_OffSet, power_atd.Voltage_OffSet, included_in_cal) Then Return False
+                If Not PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, power_atd.ProbeSetting, power_atd.VoltageScaleFactorA, power_atd.VoltageScaleFactorB, power_atd.VoltageScaleFactorC, power_atd.CurrentScaleFactorA, power_atd.CurrentScaleFactorB, power_atd.CurrentScaleFactorC, power_atd.Current_OffSet, power_atd.Voltage_OffSet, included_in_cal) Then Return False
             Else
                 If Not LoadChangedPowerCalValuesIntoAtd(power_atd, common_atd) Then Return False
             End If

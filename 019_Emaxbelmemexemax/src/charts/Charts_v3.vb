@@ -332,8 +332,8 @@ Public Class ExportToExcel
                                     ByVal Title As String, _
                                    ByVal NewGrid As FpSpread, _
                                   ByVal seriesOne As ChartDataSeriesCollection, _
-                                    ByVal StartSeries As Integer, _
-                                      ByVal NumOfSeries As Integer, _
+                                    Optional ByVal StartSeries As Integer = 0, _
+                                      Optional ByVal NumOfSeries As Integer = Integer.MaxValue, _
                                         Optional ByVal seriesTwo As ChartDataSeriesCollection = Nothing, _
                                            Optional ByVal StartSeries2 As Integer = -1, _
                                            Optional ByVal NumOfSeries2 As Integer = 0)

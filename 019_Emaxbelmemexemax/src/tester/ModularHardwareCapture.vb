@@ -401,5 +401,32 @@ Partial Public Class ModularHardwareCapture
             Return False
         End Try
     End Function
+    ''' <summary>
+    ''' The in-rush capture on the modular tester (Online.CaptureInRush, with the arguments the P-series
+    ''' board takes: channel area, trigger, calibration, CT and pre-trigger), tried up to three times as
+    ''' the other captures are; powerType is 1 for AC and 2 for DC. A success turns the 16-bit samples
+    ''' into 32-bit ones, as CaptureDemod does.
+    ''' </summary>
+    Public Function CaptureInrush(ByRef inrushAtd As ZenroLin.belmemex.emax.ActiveTestData.clsInRushStartUp, ByRef commonATD As ZenroLin.belmemex.emax.ActiveTestData.clsCommon, CalValue As Single, ByRef message As String, powerType As Short) As eCaptureStatus
+        SetDriverHybridProperty()
+        SetDriverWyeConnectionProperty(commonATD)
+        Dim statusValue As eCaptureStatus
+        Dim area As Short = CShort(inrushAtd.Channel + 1)
+        For retryCount As Integer = 1 To 3
+            statusValue = _onlineObj.CaptureInRush(inrushAtd.SampNum, inrushAtd.CarrierFreq, inrushAtd.SampFreqFactor, inrushAtd.RawData,
+                                                   inrushAtd.SampFreq, commonATD.m_TestDataQuality, area, inrushAtd.TriggerType,
+                                                   inrushAtd.TriggerCurrent, CalValue, inrushAtd.CurrentTransformer, inrushAtd.PreTriggerLengthIndex,
+                                                   message, _refs.location, _refs.ActiveSelection.isPractice, powerType)
+            If statusValue = BelmemexHardwareCaptureStatus.CaptureSuccess Or statusValue = BelmemexHardwareCaptureStatus.CancleCapture Then
+                If statusValue = BelmemexHardwareCaptureStatus.CancleCapture Then Return statusValue
+                If TypeOf inrushAtd.RawData Is Short() Then
+                    inrushAtd.RawData = Array.ConvertAll(Of Short, Integer)(CType(inrushAtd.RawData, Short()), Function(a) CInt(a))
+                End If
+                Exit For
+            End If
+        Next
+        Return statusValue
+    End Function
 End Class
+
 End Namespace

@@ -14,6 +14,9 @@ Namespace belmemex.util.selection
         Public site As New Site
         Public segment As New Segment
         Public test As New Test
+        Public testHistory As New TestHistory
+        ''' <summary>The assets list (getAssetsList) of the asset in use.</summary>
+        Public assetsList As DataSet
         Public hardware As New Hardware
         Public TimeZone As New TimeZone
         Public DateTimeFormat As New DateTimeFormat

@@ -11,6 +11,8 @@ Namespace belmemex.util.selection
         Public test_type_id As String = ""
         Public test_name As String = ""
         Public testSelectionMethodCall As String = ""
+        ''' <summary>The channel test set-up of the selected test (SCM tests), when the selection holds one.</summary>
+        Public test_setup As DataSet
     End Class
 
 End Namespace

@@ -1,0 +1,120 @@
+Namespace belmemex.util
+
+    ''' <summary>Helpers the result windows and test savers call: raw-data byte forms, file names, health and baseline lookups.</summary>
+    Partial Public Class General
+
+        ''' <summary>The date formats convertTestDateTimeStandardFormat takes (Std: the global standard form).</summary>
+        Public Class DateFormats
+            Public Const Std As BELMEMEX_GlobalDateTimeFormatEnum = BELMEMEX_GlobalDateTimeFormatEnum.GlobalStandard
+        End Class
+
+        ''' <summary>Raw samples as IEEE single-precision bytes (4 a value, little-endian), the form raw data is stored in.</summary>
+        Public Shared Function IEEEtoBinary(ByVal values As Object, ByRef bytes As Byte()) As Boolean
+            If values Is Nothing Then
+                bytes = New Byte() {}
+                Return False
+            End If
+            Dim source As Array = CType(values, Array)
+            Dim result(source.Length * 4 - 1) As Byte
+            For i As Integer = 0 To source.Length - 1
+                Dim b = BitConverter.GetBytes(CSng(source.GetValue(i)))
+                Array.Copy(b, 0, result, i * 4, 4)
+            Next
+            bytes = result
+            Return True
+        End Function
+
+        ''' <summary>The same as IEEEtoBinary: 32-bit IEEE values.</summary>
+        Public Shared Function IEEE32toBinary(ByVal values As Object, ByRef bytes As Byte()) As Boolean
+            Return IEEEtoBinary(values, bytes)
+        End Function
+
+        ''' <summary>One value as its four IEEE single-precision bytes.</summary>
+        Public Shared Sub NumberToieee(ByVal value As Single, ByRef bytes As Byte())
+            bytes = BitConverter.GetBytes(value)
+        End Sub
+
+        ''' <summary>A file name with the characters a path may not hold replaced by "_".</summary>
+        Public Shared Function RemoveIllegalFilePaths(ByVal file_name As String) As String
+            If file_name Is Nothing Then Return ""
+            Dim result As New System.Text.StringBuilder(file_name)
+            For Each c In IO.Path.GetInvalidFileNameChars()
+                result.Replace(c, "_"c)
+            Next
+            Return result.ToString
+        End Function
+
+        ''' <summary>
+        ''' The asset's health (condition) level from the data layer's assets list: its level id, name and
+        ''' "r,g,b" colour. False when the asset is not found.
+        ''' </summary>
+        Public Shared Function GetHealthLevel(ByVal pdo As Object, ByVal asset_org_site As String, ByVal asset_uuid As String,
+                                              ByRef health_level As Integer, ByRef health_name As String, ByRef health_color As String,
+                                              Optional ByVal section_id As Integer = -1) As Boolean
+            Try
+                Dim ds As DataSet = pdo.getAssetsList(asset_org_site, asset_uuid)
+                If ds Is Nothing OrElse ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then Return False
+                Dim row As DataRow = ds.Tables(0).Rows(0)
+                If row.Table.Columns.Contains("lc_health_level_id") AndAlso Not IsDBNull(row("lc_health_level_id")) Then health_level = CInt(row("lc_health_level_id"))
+                If row.Table.Columns.Contains("belmemex_health_name") AndAlso Not IsDBNull(row("belmemex_health_name")) Then health_name = CStr(row("belmemex_health_name"))
+                If row.Table.Columns.Contains("lc_color_code") AndAlso Not IsDBNull(row("lc_color_code")) Then health_color = CStr(row("lc_color_code"))
+                Return True
+            Catch ex As Exception
+                Debug.DisplayError(ex, "GetHealthLevel")
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Whether the asset section has a baseline test of the test type (the data layer's
+        ''' getBelmeMexBaselineTestDataDataSet); the baseline's data set comes back in baseline_dataset.
+        ''' </summary>
+        Public Shared Function isTestEventBaselineExist(ByVal pdo As Object, ByVal asset_org_site As String, ByVal asset_uuid As String,
+                                                        ByVal asset_name As String, ByVal section_id As String, ByVal test_type_id As String,
+                                                        ByVal min_gmt_event As String, ByVal max_gmt_event As String, ByVal count_only As Boolean,
+                                                        ByVal test_name As String, ByRef message As String, ByRef baseline_dataset As DataSet) As Boolean
+            Try
+                baseline_dataset = pdo.getBelmeMexBaselineTestDataDataSet(asset_org_site, asset_uuid, section_id, test_type_id, min_gmt_event)
+                If baseline_dataset Is Nothing Then Return False
+                For Each table As DataTable In baseline_dataset.Tables
+                    If table.Rows.Count > 0 Then Return True
+                Next
+                Return False
+            Catch ex As Exception
+                message = ex.Message
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>The first public method of obj whose name is in names (case-insensitive when ignore_case).</summary>
+        Public Shared Function getMember(ByVal obj As Object, ByVal names() As String, ByVal ignore_case As Boolean) As Reflection.MethodInfo
+            If obj Is Nothing Then Return Nothing
+            Dim type As Type = If(TypeOf obj Is Type, CType(obj, Type), obj.GetType())
+            Dim flags = Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
+            If ignore_case Then flags = flags Or Reflection.BindingFlags.IgnoreCase
+            For Each name In names
+                Dim method = type.GetMethod(name, flags)
+                If method IsNot Nothing Then Return method
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' The channel items (rows of channel_items) of the section that serve the test type: those whose
+        ''' test_type_id is the test's (or not set) and whose belmemex_as_sect_id is the section's (or not set).
+        ''' </summary>
+        Public Shared Function hasValidApplicationType(ByVal test_type_id As Object, ByVal section_id As Object, ByVal channel_items As DataTable,
+                                                       Optional ByVal scm_config_dataset As DataSet = Nothing) As DataTable
+            Dim result As DataTable = channel_items.Clone()
+            result.TableName = "BELMEMEXChannels"
+            For Each row As DataRow In channel_items.Rows
+                Dim fits As Boolean = True
+                If channel_items.Columns.Contains("test_type_id") AndAlso Not IsDBNull(row("test_type_id")) Then fits = CStr(row("test_type_id")) = CStr(test_type_id)
+                If fits AndAlso channel_items.Columns.Contains("belmemex_as_sect_id") AndAlso Not IsDBNull(row("belmemex_as_sect_id")) Then fits = CStr(row("belmemex_as_sect_id")) = CStr(section_id)
+                If fits Then result.ImportRow(row)
+            Next
+            Return result
+        End Function
+    End Class
+
+End Namespace
