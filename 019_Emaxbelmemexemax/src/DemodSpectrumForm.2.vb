@@ -39,6 +39,9 @@ Partial Public Class DemodSpectrumForm
         ActiveTestData = atd
 
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
         _demodGraphs = New DemodGraphs(_refs)
 
         _chartingObj = _refs.GetComponentRef("Charting")

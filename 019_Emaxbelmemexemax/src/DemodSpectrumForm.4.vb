@@ -490,4 +490,16 @@ Partial Public Class DemodSpectrumForm
     End Sub
 #End Region
 
+    ''' <summary>Snaps the vertical cursor to the spectrum's peak within the Tolerance box's lines of it, then shows its values.</summary>
+    Private Sub cmdSnaper_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles cmdSnaper.MouseDown
+        Try
+            Dim series As C1.Win.C1Chart.ChartDataSeries = chart.ChartGroups(atd.demod.Spec.chGroup_Prm).ChartData.SeriesList(0)
+            Dim x As Double = _chartingObj.GetPeakAtX(series, _chartLineChart_VLine.X(0), cboTol.SelectedIndex + 2)
+            _chartingObj.MoveVerticle(_chartLineChart_VLine, x)
+            MoveCursor("")
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
 End Class
+

@@ -113,6 +113,9 @@ Partial Public Class EccentricitySpectrumForm
 
         ''This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
         ''Add any initialization after the InitializeComponent() call.
 

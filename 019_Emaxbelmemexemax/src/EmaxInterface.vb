@@ -12,7 +12,7 @@ Imports belmemex.util
 ''' a fresh ActiveTestData for each run. The references it uses must be set through the setter
 ''' members before any test runs.
 ''' </summary>
-Public Class EmaxInterface
+Partial Public Class EmaxInterface
     Inherits ClsFormControlUtil
     Implements ISaveTestData
 

@@ -72,6 +72,9 @@ Partial Public Class FormCurrentSpectrum
         MyBase.New(refs)
         _refs = refs
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
         ConditionCodeControl1.Initialize(_refs, _refs.ActiveAsset, Nothing)
         _rotEvalGraphs = New RotorEvaluationGraphs(_refs)

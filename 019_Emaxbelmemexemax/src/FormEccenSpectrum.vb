@@ -197,6 +197,9 @@ Partial Public Class FormEccenSpectrum
         ' _refs must be set before EccentricityGraphs is built from it below.
         _refs = refs
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
         ' Created after InitializeComponent, so the designer controls already exist when the
         ' graphs object is built.
         _eccenGraphs = New EccentricityGraphs(_refs)

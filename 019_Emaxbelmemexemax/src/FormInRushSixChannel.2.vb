@@ -19,6 +19,9 @@ Partial Public Class FormInRushSixChannel
         Try
             ' This call is required by designer.
             InitializeComponent()
+            ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+            AddHandler chart.MouseDown, AddressOf chart_MouseDown
+            AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
             initMenu()
             InitializeNameplate()

@@ -9,6 +9,9 @@ Partial Class FormVCFFT
         MyBase.New(refs)
         _refs = refs
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
         _powerGraphs = New PowerGraphs(_refs)
         _chartingRef = _refs.GetComponentRef("Charting")
     End Sub

@@ -80,6 +80,9 @@ Public Class RotorEvalSpectrumForm
         _refs = refs
         Me.atd = atd
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
         _rotEvalGraphs = New RotorEvaluationGraphs(_refs)
         _chartingRef = _refs.GetComponentRef("Charting")
     End Sub

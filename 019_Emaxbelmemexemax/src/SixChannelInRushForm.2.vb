@@ -27,6 +27,9 @@ Partial Public Class SixChannelInRushForm
     Public Function FormInitialize() As Boolean
         Try
             InitializeComponent()
+            ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+            AddHandler chart.MouseDown, AddressOf chart_MouseDown
+            AddHandler chart.MouseMove, AddressOf chart_MouseMove
             Application.DoEvents()
 
             _charting = UI.getComponentRef("Charting")

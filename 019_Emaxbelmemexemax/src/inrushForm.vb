@@ -22,6 +22,9 @@ Partial Public Class InRushForm
         _refs = refs
         atd = activeTestData
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
         ' InRushGraphs is built from _refs, which must already be assigned above.
         _inrushGraphs = New InRushGraphs(_refs)

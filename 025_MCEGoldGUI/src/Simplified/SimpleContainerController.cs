@@ -447,12 +447,7 @@ namespace MCEGoldGUI.Simplified
                         if (testData.CaptureStatus == eCaptureStatus.eCaptureStatus_Captured)
                         {
                             //Only allow a test that was recorded to continue
-#if EMAX019
                             IFormStackable formToDisplay = Emax.Simplified.TestResultsFormRepository.GetTestResultsForm(ref testData, ref this.References, this);
-#else
-                            // The result viewers need 019 (Emax.belmemex.emax), which is not in this build.
-                            IFormStackable formToDisplay = null;
-#endif
                             categoryController.AddForm(formToDisplay, DisplayCategory.Emax);
                         }
                         else
@@ -522,12 +517,7 @@ namespace MCEGoldGUI.Simplified
                     if (completeAutoTest == true)
                     {
                         ActiveTestData td = testExecutor.RunEmaxTest(testSetup, true);
-#if EMAX019
                         IFormStackable formToDisplay = Emax.Simplified.TestResultsFormRepository.GetTestResultsForm(ref td, ref this.References, this);
-#else
-                        // The result viewers need 019 (Emax.belmemex.emax), which is not in this build.
-                        IFormStackable formToDisplay = null;
-#endif
                         categoryController.AddForm(formToDisplay, DisplayCategory.FaultZone);
                     }
                 }

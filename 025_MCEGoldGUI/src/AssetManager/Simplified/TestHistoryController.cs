@@ -120,12 +120,7 @@ namespace MCEGoldGUI.AssetManager.Simplified
                 ZenroLin.belmemex.emax.ActiveTestData activeTestData = GetDataATD(dataArgs);
 
                 // Pass the ATD to the repository in order to obtain the correct form and then add it for display
-#if EMAX019
                 IFormStackable formInterfaceToShow = Emax.Simplified.TestResultsFormRepository.GetTestResultsForm(ref activeTestData,ref references, container);
-#else
-                // The result viewers need 019 (Emax.belmemex.emax), which is not in this build.
-                IFormStackable formInterfaceToShow = null;
-#endif
 
                 AddForm(formInterfaceToShow, DisplayCategory.TestHistory);
             }
@@ -185,17 +180,12 @@ namespace MCEGoldGUI.AssetManager.Simplified
             //For consistency
             ci.belmemex_as_sect_id = ((int)dataArgs.SectionType).ToString();        
 
-#if EMAX019
             global::Emax.belmemex.emax.ATDRetriever atdRetriever = new global::Emax.belmemex.emax.ATDRetriever(ref references);
 
             // On failure the ATD is still returned with whatever was filled, and the failure is
             // only logged.
             if (!atdRetriever.GetCommonActiveData(ATD, ci, false))            
                 Debug.Danger("Failed to get the common active data");
-#else
-            // 019's ATDRetriever reads the stored test; 019 is not in this build.
-            Debug.Danger("Failed to get the common active data");
-#endif
 
             return ATD;
         }

@@ -3,7 +3,7 @@ using MCEGoldGUI.AssetManager.Simplified;
 using MCEGoldGUI.Emax.Simplified.CurrentForms;
 using MCEGoldGUI.Emax.Simplified.PowerForms;
 using MCEGoldGUI.Simplified;
-using MCEGoldMCE.Core.Test;
+using ZenroLin;
 using ZenroLin.belmemex.emax;
 using System;
 using System.Linq;
@@ -54,7 +54,7 @@ namespace MCEGoldGUI.Emax.Simplified
                         }
                         else
                         {
-                            InRushForm form = new SixChannelInRushForm(ref testData, ref references);
+                            SixChannelInRushForm form = new SixChannelInRushForm(ref testData, ref references);
                             form.FormInitialize();
                             return form;
                         }
@@ -87,7 +87,7 @@ namespace MCEGoldGUI.Emax.Simplified
                         }
                         else
                         {
-                            InRushForm form = new SixChannelInRushForm(ref testData, ref references);
+                            SixChannelInRushForm form = new SixChannelInRushForm(ref testData, ref references);
                             form.FormInitialize();
                             return form;
                         }

@@ -4,8 +4,8 @@ using Emax;
 using Emax.belmemex.emax;
 using Emax.belmemex.emax.calculations;
 using ZenroLin.Emax;
+using ZenroLin;
 using ZenroLin.belmemex.emax;
-using Util;
 using belmemex.util;
 
 namespace MCEGoldGUI.Emax.Simplified.CurrentForms {

@@ -129,8 +129,8 @@ namespace MCEGoldGUI.Emax.Simplified.PowerForms {
         /// <returns></returns>
         private Form InitPowerResults() {
             PowerResultsForm f = new PowerResultsForm(ref references, ref testResults);
-            // The results form is the only one initialized with the thread count label hidden.
-            f.FormInitialize(threadCountLabelVisible: false);
+            // The simplified results form has no test-count label to hide (only the classic one does).
+            f.FormInitialize();
             formDictionary.Add(BelmemexPowerTestTypes.POWER_RESULTS, f);
             return f;
         }

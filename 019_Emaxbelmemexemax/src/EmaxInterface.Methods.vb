@@ -1,0 +1,41 @@
+''' <summary>
+''' The verbs the main program and the other components call on component "2" through
+''' methodInterface (its registry name): "testpower" (a power test's Retest), "setassetaa" /
+''' "setmodelaa" (an asset's or model's alert/alarm template, handed as an object with
+''' asset_dataset and global_aa_dataSet) and "setassetts" / "setmodelts" (their test set-up).
+''' Any other verb does nothing and gives Nothing.
+''' </summary>
+Partial Public Class EmaxInterface
+
+    Public Function methodInterface(ByVal interface_name As String, Optional ByRef interface_object As Object = Nothing) As Object
+        Select Case interface_name.ToLower
+            Case "testpower"
+                Return RunPowerRetest()
+            Case "setassetaa"
+                setAssetAA(interface_object.asset_dataset, interface_object.global_aa_dataSet)
+            Case "setmodelaa"
+                setModelAA(interface_object.asset_dataset, interface_object.global_aa_dataSet)
+            Case "setassetts"
+                setAssetTS(interface_object)
+            Case "setmodelts"
+                setModelTS(interface_object)
+        End Select
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' A new power test of the selected asset with its stored test set-up, calculated and shown in the
+    ''' power phasor window (as a Retest does). Nothing when the capture or calculation fails.
+    ''' </summary>
+    Private Function RunPowerRetest() As ActiveTestData
+        Dim site As String = UI.activeSelection.asset.asset_org_site
+        Dim uuid As String = UI.activeSelection.asset.asset_UUID
+        Dim test_setup As DataSet = _pdoObj.getTestSetupDatasetByAsset(site, uuid)
+        Dim power_test As New PowerTest(Nothing, _refs)
+        Dim atd As ActiveTestData = power_test.RunPowerTestInternal("PowerPhasor", "Power", test_setup, True, BelmemexTestTypes.PowerTest, CaptureDesign.ACPowerSix, False)
+        If atd Is Nothing Then Return Nothing
+        Dim form = FormInitializer.InitForm(atd, "PowerPhasor")
+        form.show()
+        Return atd
+    End Function
+End Class
