@@ -1,0 +1,66 @@
+''' <summary>
+''' The calculation step of a power test (calculations.Power.CalcPower, as PowerTest.RunPowerTestInternal runs it
+''' after the capture): the captured counts, the probe's scale factors and the transformers give the results the
+''' power windows show and SavePowerData stores.
+''' </summary>
+Public Class PowerTestTests
+    Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
+    Private Shared ReadOnly References As Type = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects")
+    Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
+
+    ''' <summary>A captured power test: 120 V RMS and 10 A RMS lagging 30 degrees a phase, in counts of 0.1 V and 0.01 A.</summary>
+    Private Shared Function CapturedPowerTest() As Object
+        Dim atd As Object = Activator.CreateInstance(TestData)
+        Const samples As Integer = 4096, samples_a_cycle As Integer = 128
+        Dim raw(samples * 6 - 1) As Integer
+        For n = 0 To samples - 1
+            Dim t = 2 * Math.PI * n / samples_a_cycle
+            For p = 0 To 2
+                Dim phase = -p * 2 * Math.PI / 3
+                raw(n * 6 + 2 * p) = CInt(Math.Round(1200 * Math.Sqrt(2) * Math.Cos(t + phase)))
+                raw(n * 6 + 2 * p + 1) = CInt(Math.Round(1000 * Math.Sqrt(2) * Math.Cos(t + phase - Math.PI / 6)))
+            Next
+        Next
+        With atd.power
+            .RawData = raw
+            .SampNum = samples
+            .SampFreq = CSng(samples_a_cycle * 60)
+            .CarrierFreq = 60
+            .VoltageScaleFactorA = 0.1 : .VoltageScaleFactorB = 0.1 : .VoltageScaleFactorC = 0.1
+            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .CurrentTransformer = 1
+            .PotentialTransformer = 1
+            .BelmemexTechTypeId = 2
+        End With
+        ' The asset: an AC drive (type 3) with an empty nameplate summary.
+        Dim summary As New DataSet
+        Dim t_sum = summary.Tables.Add("q_belmemex_as_sum")
+        For Each column In {"eu_db_site", "eu_db_id", "belmemex_as_nc_type_id", "data_value"}
+            t_sum.Columns.Add(column)
+        Next
+        atd.com.m_AssetSummary = summary
+        atd.com.m_AssetTypeID = "3"
+        Return atd
+    End Function
+
+    <Fact>
+    Public Sub CapturedCounts_AreCalculatedIntoVoltsAmpsAndPower()
+        Dim program As New ProgramComponents(ProgramComponents.EmaxRow)
+        Dim refs As Object = References.GetMethod("CreateReferenceObject").Invoke(Nothing, {program})
+        Dim atd = CapturedPowerTest()
+        Dim calculation As Object = Activator.CreateInstance(PowerCalculation, refs, atd)
+
+        Assert.True(calculation.CalcPower(True, CShort(1)))
+
+        Dim r As Object = atd.com.vType
+        Assert.Equal(120.0, r.VoltLtNTotRMS1_18, 1)
+        Assert.Equal(120 * Math.Sqrt(3), r.VoltLtLTotRMSavg_102, 1)
+        Assert.Equal(10.0, r.CurrentTotRMSavg_44, 2)
+        ' 3 x 120 V x 10 A x cos 30 = 3.118 kW; the power factor of each phase is cos 30.
+        Assert.Equal(3.6 * Math.Cos(Math.PI / 6), r.KW_PhaseTotal_69, 2)
+        Assert.Equal(Math.Cos(Math.PI / 6), r.PF_PhaseAverage_72, 3)
+        ' Rescaled by the calculation itself: the derating factors in percent (no unbalance or harmonics: 100 %).
+        Assert.Equal(100.0, r.VoltUnbalDeratFact_15, 1)
+        Assert.Equal(100.0, r.HarmonicDeratingFactor_16, 1)
+    End Sub
+End Class
