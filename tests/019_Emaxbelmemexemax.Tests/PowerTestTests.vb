@@ -6,6 +6,7 @@
 Public Class PowerTestTests
     Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
     Private Shared ReadOnly References As Type = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects")
+    Private Shared ReadOnly Test As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ClsTest")
     Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
 
     ''' <summary>A captured power test: 120 V RMS and 10 A RMS lagging 30 degrees a phase, in counts of 0.1 V and 0.01 A.</summary>
@@ -62,5 +63,45 @@ Public Class PowerTestTests
         ' Rescaled by the calculation itself: the derating factors in percent (no unbalance or harmonics: 100 %).
         Assert.Equal(100.0, r.VoltUnbalDeratFact_15, 1)
         Assert.Equal(100.0, r.HarmonicDeratingFactor_16, 1)
+    End Sub
+    ''' <summary>One table of one row: the columns and their values.</summary>
+    Private Shared Function OneRow(table As String, ParamArray columns_and_values As Object()) As DataSet
+        Dim ds As New DataSet
+        Dim t = ds.Tables.Add(table)
+        For i = 0 To columns_and_values.Length - 1 Step 2
+            t.Columns.Add(CStr(columns_and_values(i)), columns_and_values(i + 1).GetType)
+        Next
+        t.Rows.Add(Enumerable.Range(0, columns_and_values.Length \ 2).Select(Function(i) columns_and_values(2 * i + 1)).ToArray)
+        Return ds
+    End Function
+
+    <Fact>
+    Public Sub PowerTest_CapturedOnThePSeriesBoard_IsCalculatedFromItsSamples()
+        ' The main window with component "2" and the board (EmaxRun); what the licence check would have given: a
+        ' P-series EMAX (Modular 0) of board type 214.
+        Dim program As New ProgramComponents(ProgramComponents.EmaxRow, ProgramComponents.EmaxRunRow)
+        program.activeSelection.TechComponent = OneRow("emax", "Modular", 0)
+        program.activeSelection.AppSecurity = OneRow("emax", "BoardType", 214)
+        program.activeSelection.isPractice = CByte(0)
+        Dim refs As Object = References.GetMethod("CreateReferenceObject").Invoke(Nothing, {program})
+
+        Dim atd As Object = CapturedPowerTest()
+        atd.power.RawData = Nothing
+        atd.com.m_TestTypeId = 13
+        Dim capture As Object = Activator.CreateInstance(Test, refs)
+        Assert.True(capture.PowerCapture(atd, CShort(1)))
+        ' The power test's definition (Req\EmaxDef.xml): 4096 samples, 128 a line cycle.
+        Assert.Equal(4096L, CLng(atd.power.SampNum))
+        Assert.Equal(7680.0F, CSng(atd.power.SampFreq))
+        Assert.Equal(4096 * 6, CType(atd.power.RawData, Array).Length)
+
+        Dim calculation As Object = Activator.CreateInstance(PowerCalculation, refs, atd)
+        Assert.True(calculation.CalcPower(True, CShort(1)))
+        Dim r As Object = atd.com.vType
+        ' The board's motor: 460 V line to line, 20 A lagging 25 degrees with a 3 % 5th harmonic.
+        Assert.Equal(460.0, r.VoltLtLFundRMS1_0, 0)
+        Assert.InRange(CDbl(r.CurrentFundRMS1_31), 19.9, 20.1)
+        Assert.InRange(CDbl(r.CurrentTHD1_34), 2.95, 3.05)
+        Assert.InRange(CDbl(r.PF_Phase1_60), 0.904, 0.908)
     End Sub
 End Class

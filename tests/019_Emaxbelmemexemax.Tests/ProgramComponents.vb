@@ -11,6 +11,9 @@ Public Class ProgramComponents
     ''' <summary>The EMAX component's row in Req\mcegold.reg.</summary>
     Public Shared ReadOnly EmaxRow As String() = {"2", "Emax.belmemex.emax.EmaxInterface", "Emax.belmemex.emax.dll"}
 
+    ''' <summary>The P-series board's row (component "EmaxRun", its stand-in).</summary>
+    Public Shared ReadOnly EmaxRunRow As String() = {"EmaxRun", "EmaxHW.ClsEmaxRun", "EmaxHW.dll"}
+
     Private ReadOnly _components As New Dictionary(Of String, Object)
 
     ''' <summary>The main window's selection (belmemex.util.selection.ActiveSelection from bin/).</summary>
