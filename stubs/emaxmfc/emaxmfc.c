@@ -50,24 +50,56 @@ static double window_value(int w, int n, int count)
     }
 }
 
-/* Single-sided peak-amplitude spectrum of x[0..n-1] (window w): out[k], k = 0..n/2-1 (k/n cycles a sample). */
+/* In-place radix-2 FFT of n (a power of two) complex values. */
+static void fft(double *re, double *im, int n)
+{
+    for (int i = 1, j = 0; i < n; i++) {
+        int bit = n >> 1;
+        for (; j & bit; bit >>= 1) j ^= bit;
+        j ^= bit;
+        if (i < j) { double t = re[i]; re[i] = re[j]; re[j] = t; t = im[i]; im[i] = im[j]; im[j] = t; }
+    }
+    for (int len = 2; len <= n; len <<= 1) {
+        double ang = -2 * M_PI / len, wr = cos(ang), wi = sin(ang);
+        for (int i = 0; i < n; i += len) {
+            double cr = 1, ci = 0;
+            for (int k = 0; k < len / 2; k++) {
+                int a = i + k, b = i + k + len / 2;
+                double tr = re[b] * cr - im[b] * ci, ti = re[b] * ci + im[b] * cr;
+                re[b] = re[a] - tr; im[b] = im[a] - ti; re[a] += tr; im[a] += ti;
+                double t = cr * wr - ci * wi; ci = cr * wi + ci * wr; cr = t;
+            }
+        }
+    }
+}
+
+/* Single-sided peak-amplitude spectrum of x[0..n-1] (window w): out[k], k = 0..n/2-1 (k/n cycles a sample).
+ * A power-of-two length goes through the FFT, any other through the direct transform. */
 static void amplitude_spectrum(const double *x, int n, int w, double *out)
 {
     double gain = 0.0;
-    double *wx = (double *)malloc(sizeof(double) * (size_t)n);
-    for (int i = 0; i < n; i++) { double v = window_value(w, i, n); gain += v; wx[i] = x[i] * v; }
+    double *re = (double *)malloc(sizeof(double) * (size_t)n), *im = (double *)calloc((size_t)n, sizeof(double));
+    for (int i = 0; i < n; i++) { double v = window_value(w, i, n); gain += v; re[i] = x[i] * v; }
     if (gain == 0.0) gain = n;
-    for (int k = 0; k < n / 2; k++) {
-        double re = 0.0, im = 0.0, step = 2.0 * M_PI * k / n;
-        double c1 = cos(step), s1 = sin(step), c = 1.0, s = 0.0;   /* e^(-j step i), turned one step a sample */
-        for (int i = 0; i < n; i++) {
-            re += wx[i] * c; im -= wx[i] * s;
-            double t = c * c1 - s * s1; s = s * c1 + c * s1; c = t;
+    if ((n & (n - 1)) == 0) {
+        fft(re, im, n);
+        for (int k = 0; k < n / 2; k++) {
+            double a = sqrt(re[k] * re[k] + im[k] * im[k]) / gain;
+            out[k] = (k == 0) ? a : 2.0 * a;
         }
-        double a = sqrt(re * re + im * im) / gain;
-        out[k] = (k == 0) ? a : 2.0 * a;
+    } else {
+        for (int k = 0; k < n / 2; k++) {
+            double sr = 0.0, si = 0.0, step = 2.0 * M_PI * k / n;
+            double c1 = cos(step), s1 = sin(step), c = 1.0, s = 0.0;   /* e^(-j step i), turned one step a sample */
+            for (int i = 0; i < n; i++) {
+                sr += re[i] * c; si -= re[i] * s;
+                double t = c * c1 - s * s1; s = s * c1 + c * s1; c = t;
+            }
+            double a = sqrt(sr * sr + si * si) / gain;
+            out[k] = (k == 0) ? a : 2.0 * a;
+        }
     }
-    free(wx);
+    free(re); free(im);
 }
 
 static double mean_of(const double *x, int n) { double s = 0; for (int i = 0; i < n; i++) s += x[i]; return n ? s / n : 0.0; }

@@ -64,26 +64,9 @@ Public Class PowerTestTests
         Assert.Equal(100.0, r.VoltUnbalDeratFact_15, 1)
         Assert.Equal(100.0, r.HarmonicDeratingFactor_16, 1)
     End Sub
-    ''' <summary>One table of one row: the columns and their values.</summary>
-    Private Shared Function OneRow(table As String, ParamArray columns_and_values As Object()) As DataSet
-        Dim ds As New DataSet
-        Dim t = ds.Tables.Add(table)
-        For i = 0 To columns_and_values.Length - 1 Step 2
-            t.Columns.Add(CStr(columns_and_values(i)), columns_and_values(i + 1).GetType)
-        Next
-        t.Rows.Add(Enumerable.Range(0, columns_and_values.Length \ 2).Select(Function(i) columns_and_values(2 * i + 1)).ToArray)
-        Return ds
-    End Function
-
     <Fact>
     Public Sub PowerTest_CapturedOnThePSeriesBoard_IsCalculatedFromItsSamples()
-        ' The main window with component "2" and the board (EmaxRun); what the licence check would have given: a
-        ' P-series EMAX (Modular 0) of board type 214.
-        Dim program As New ProgramComponents(ProgramComponents.EmaxRow, ProgramComponents.EmaxRunRow)
-        program.activeSelection.TechComponent = OneRow("emax", "Modular", 0)
-        program.activeSelection.AppSecurity = OneRow("emax", "BoardType", 214)
-        program.activeSelection.isPractice = CByte(0)
-        Dim refs As Object = References.GetMethod("CreateReferenceObject").Invoke(Nothing, {program})
+        Dim refs As Object = ProgramComponents.WithPSeriesBoard().References()
 
         Dim atd As Object = CapturedPowerTest()
         atd.power.RawData = Nothing

@@ -35,6 +35,34 @@ Public Class ProgramComponents
         Next
     End Sub
 
+    ''' <summary>
+    ''' The main window with component "2" and the P-series board (EmaxRun), and what the licence check would
+    ''' have given: a P-series EMAX (emax.Modular 0) of board type 214.
+    ''' </summary>
+    Public Shared Function WithPSeriesBoard() As ProgramComponents
+        Dim program As New ProgramComponents(EmaxRow, EmaxRunRow)
+        program.activeSelection.TechComponent = OneRow("emax", "Modular", 0)
+        program.activeSelection.AppSecurity = OneRow("emax", "BoardType", 214)
+        program.activeSelection.isPractice = CByte(0)
+        Return program
+    End Function
+
+    ''' <summary>The references a component builds from this main window (ReferenceObjects.CreateReferenceObject).</summary>
+    Public Function References() As Object
+        Return LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {Me})
+    End Function
+
+    ''' <summary>One table of one row: the columns and their values.</summary>
+    Public Shared Function OneRow(table As String, ParamArray columns_and_values As Object()) As DataSet
+        Dim ds As New DataSet
+        Dim t = ds.Tables.Add(table)
+        For i = 0 To columns_and_values.Length - 1 Step 2
+            t.Columns.Add(CStr(columns_and_values(i)), columns_and_values(i + 1).GetType)
+        Next
+        t.Rows.Add(Enumerable.Range(0, columns_and_values.Length \ 2).Select(Function(i) columns_and_values(2 * i + 1)).ToArray)
+        Return ds
+    End Function
+
     ''' <summary>A type of one of the program's libraries in bin/ (file name without .dll).</summary>
     Public Shared Function LibraryType(library As String, type_name As String) As Type
         Return Reflection.Assembly.LoadFrom(Path.Combine(ProgramBin, library & ".dll")).GetType(type_name, True)

@@ -13,6 +13,8 @@ Namespace belmemex.util.selection
         Public testSelectionMethodCall As String = ""
         ''' <summary>The channel test set-up of the selected test (SCM tests), when the selection holds one.</summary>
         Public test_setup As DataSet
+        ''' <summary>Set while the toolbar's auto test runs: the calculations then hand the current chart on to it.</summary>
+        Public isToolbarAutoTest As Boolean
     End Class
 
 End Namespace

@@ -1,0 +1,38 @@
+''' <summary>
+''' The current tests (rotor evaluation) captured on the P-series board's stand-in through ClsTest and calculated
+''' (calculations.RotEval), as EmaxInterface runs them.
+''' </summary>
+Public Class CurrentTestTests
+    Private Shared ReadOnly Test As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ClsTest")
+    Private Shared ReadOnly RotorCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.RotEval")
+    Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
+
+    <Fact>
+    Public Sub RotorEvaluation_CapturedOnTheBoard_GivesEachPhasesCurrentAndItsLineFrequency()
+        Dim program = ProgramComponents.WithPSeriesBoard()
+        Dim refs As Object = program.References()
+        Dim atd As Object = Activator.CreateInstance(TestData)
+        atd.setUiRef(program)
+        atd.com.m_TestTypeId = 14
+        ' The asset's nameplate summary (none given).
+        atd.com.m_AssetSummary = ProgramComponents.OneRow("q_belmemex_as_sum", "eu_db_site", "", "eu_db_id", "", "belmemex_as_nc_type_id", "", "data_value", "")
+        With atd.RotEval
+            .CarrierFreq = 60
+            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .CurrentTransformer = 1
+            .WindowsFunction = CShort(0)
+        End With
+        Dim capture As Object = Activator.CreateInstance(Test, refs)
+        Assert.True(capture.RotEvalCurrentCapture(atd, CShort(1)))
+        ' The rotor evaluation's definition: 32768 samples, 64 a cycle, so 3840 samples a second.
+        Assert.Equal(3840.0F, CSng(atd.RotEval.SampFreq))
+
+        Dim calculation As Object = Activator.CreateInstance(RotorCalculation, refs, atd)
+        Assert.True(calculation.CalcSpectrum(False, True, CShort(1)))
+        ' The board's load: 20 A with a 3 % 5th harmonic and a 1 % ripple, the same on each phase.
+        Assert.InRange(CSng(atd.RotEval.Spec.CurrentTotRMS1_Spectrum), 19.95, 20.05)
+        Assert.InRange(CSng(atd.RotEval.Spec.CurrentTotRMS3_Spectrum), 19.95, 20.05)
+        Assert.Equal(60.0, CDbl(atd.RotEval.Spec.MaxAmpFreq1_Spectrum), 2)
+        Assert.InRange(CDbl(atd.RotEval.Spec.MaxAmp1_Spectrum), 20 * Math.Sqrt(2) * 0.99, 20 * Math.Sqrt(2) * 1.01)
+    End Sub
+End Class
