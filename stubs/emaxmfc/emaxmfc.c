@@ -229,6 +229,7 @@ static channel_stats stats(const double *x, int n, double f, double *harm_voltag
     channel_stats s; double peak = 0, h2 = 0, hvf = 0;
     for (int i = 0; i < n; i++) if (fabs(x[i]) > peak) peak = fabs(x[i]);
     s.tot = rms_of(x, n);
+    if (f <= 0) { s.amp = 0; s.ang = 0; s.fund = 0; s.crest = s.tot > 0 ? peak / s.tot : 0; s.thd = 0; if (harm_voltage_factor) *harm_voltage_factor = 0; return s; }
     phasor(x, n, f, &s.amp, &s.ang);
     s.fund = s.amp / sqrt(2.0);
     s.crest = s.tot > 0 ? peak / s.tot : 0;
@@ -243,12 +244,12 @@ static channel_stats stats(const double *x, int n, double f, double *harm_voltag
 }
 
 /* The power results (chart type 14) into r[0..113] from six interleaved channels. */
-static int power_results(const double *raw, double *r, int seq, int config, int missing, int n, double fs, int w)
+static int power_results(const double *raw, double *r, int seq, int config, int missing, int n, double fs, int w, int dc)
 {
     double *ch[6];
     for (int c = 0; c < 6; c++) { ch[c] = (double *)malloc(sizeof(double) * (size_t)n); for (int i = 0; i < n; i++) ch[c][i] = raw[i * 6 + c]; }
     double *v[3] = { ch[0], ch[2], ch[4] }, *cur[3] = { ch[1], ch[3], ch[5] };
-    for (int c = 0; c < 6; c++) RemoveDC(ch[c], n);
+    if (!dc) for (int c = 0; c < 6; c++) RemoveDC(ch[c], n);   /* a DC test (power type 2) keeps its levels */
     if (missing >= 1 && missing <= 3) {                 /* a missing current is the negative sum of the others */
         int k = missing - 1;
         for (int i = 0; i < n; i++) cur[k][i] = -(cur[(k + 1) % 3][i] + cur[(k + 2) % 3][i]);
@@ -256,8 +257,8 @@ static int power_results(const double *raw, double *r, int seq, int config, int 
     if (config != 0) {                                  /* single phase: only phase 1 is wired */
         for (int i = 0; i < n; i++) { v[1][i] = v[2][i] = 0; cur[1][i] = cur[2][i] = 0; }
     }
-    double f = crossing_frequency(v[0], n);
-    if (f == 0) f = crossing_frequency(cur[0], n);
+    double f = dc ? 0 : crossing_frequency(v[0], n);
+    if (f == 0 && !dc) f = crossing_frequency(cur[0], n);
     double *ll[3];
     for (int p = 0; p < 3; p++) { ll[p] = (double *)malloc(sizeof(double) * (size_t)n); for (int i = 0; i < n; i++) ll[p][i] = v[p][i] - v[(p + 1) % 3][i]; }
 
@@ -337,7 +338,8 @@ static int power_results(const double *raw, double *r, int seq, int config, int 
 }
 
 /* The power calculations of a capture (six interleaved channels, NumSamples samples at SampFreq).
- * Chart type 14 fills the power results (the ClsVariableType slots); chart type 1 gives the
+ * Chart type 14 fills the power results (the ClsVariableType slots; for a DC test, PowerType 2, the levels
+ * are kept and there is no fundamental); chart type 1 gives the
  * instantaneous power of each phase and their sum (4 values a sample, in kW); chart type 15 the same
  * per-phase power; chart type 16 the fundamental phasors (RMS, degrees) of V1, V2, V3, I1, I2, I3
  * (12 values). Any other chart type is not calculated (returns 0). */
@@ -348,7 +350,7 @@ int CalcPowerItems(double *arr, double *arr2, int ChartType, short PhaseSeq, sho
     if (n < 2 || SampFreq <= 0) return 0;
     switch (ChartType) {
     case 14:
-        return power_results(arr, arr2, PhaseSeq, PhaseConfig, missingCurrent, n, SampFreq, Windowf);
+        return power_results(arr, arr2, PhaseSeq, PhaseConfig, missingCurrent, n, SampFreq, Windowf, PowerType == 2);
     case 1:
     case 15:
         for (int i = 0; i < n; i++) {

@@ -87,4 +87,22 @@ Public Class PowerTestTests
         Assert.InRange(CDbl(r.CurrentTHD1_34), 2.95, 3.05)
         Assert.InRange(CDbl(r.PF_Phase1_60), 0.904, 0.908)
     End Sub
+    <Fact>
+    Public Sub DcPowerTest_CapturedOnTheBoard_IsCalculatedFromItsLevels()
+        Dim refs As Object = ProgramComponents.WithPSeriesBoard().References()
+        Dim atd As Object = CapturedPowerTest()
+        atd.power.RawData = Nothing
+        atd.com.m_TestTypeId = 19
+        Dim capture As Object = Activator.CreateInstance(Test, refs)
+        Assert.True(capture.PowerCapture(atd, CShort(2)))
+
+        Dim calculation As Object = Activator.CreateInstance(PowerCalculation, refs, atd)
+        Assert.True(calculation.CalcPower(True, CShort(2)))
+        Dim r As Object = atd.com.vType
+        ' The board's DC supply: 460 V and 20 A on the first channels, so 9.2 kW, and no fundamental.
+        Assert.Equal(460.0, r.VoltLtNTotRMS1_18, 3)
+        Assert.Equal(20.0, r.CurrentTotRMS1_32, 3)
+        Assert.Equal(9.2, r.KW_PhaseTotal_69, 3)
+        Assert.Equal(0.0, r.VoltLtNFundRMS1_17, 3)
+    End Sub
 End Class
