@@ -5,6 +5,7 @@
 Public Class CurrentTestTests
     Private Shared ReadOnly Test As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ClsTest")
     Private Shared ReadOnly RotorCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.RotEval")
+    Private Shared ReadOnly EccentricityCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Eccen")
     Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
 
     <Fact>
@@ -34,5 +35,29 @@ Public Class CurrentTestTests
         Assert.InRange(CSng(atd.RotEval.Spec.CurrentTotRMS3_Spectrum), 19.95, 20.05)
         Assert.Equal(60.0, CDbl(atd.RotEval.Spec.MaxAmpFreq1_Spectrum), 2)
         Assert.InRange(CDbl(atd.RotEval.Spec.MaxAmp1_Spectrum), 20 * Math.Sqrt(2) * 0.99, 20 * Math.Sqrt(2) * 1.01)
+    End Sub
+    <Fact>
+    Public Sub Eccentricity_CapturedOnTheBoard_GivesItsCurrentsAndTheirBalance()
+        Dim program = ProgramComponents.WithPSeriesBoard()
+        Dim refs As Object = program.References()
+        Dim atd As Object = Activator.CreateInstance(TestData)
+        atd.setUiRef(program)
+        atd.com.m_TestTypeId = 11
+        atd.com.m_AssetSummary = ProgramComponents.OneRow("q_belmemex_as_sum", "eu_db_site", "", "eu_db_id", "", "belmemex_as_nc_type_id", "", "data_value", "")
+        With atd.eccen
+            .CarrierFreq = 60
+            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .CurrentTransformer = 1
+            .WindowsFunction = CShort(0)
+        End With
+        Dim capture As Object = Activator.CreateInstance(Test, refs)
+        Assert.True(capture.EccenCurrentCapture(atd))
+
+        Dim calculation As Object = Activator.CreateInstance(EccentricityCalculation, refs, atd)
+        Assert.True(calculation.CalcSpectrum(False, True))
+        Assert.InRange(CSng(atd.eccen.CurrentTotRMS1), 19.95, 20.05)
+        Assert.InRange(CSng(atd.eccen.CurrentTotRMS2), 19.95, 20.05)
+        Assert.InRange(CSng(atd.eccen.CurrentTotRMSImbal), 0.0, 0.05)
+        Assert.Equal(60.0, CDbl(atd.eccen.MaxAmpFreq1), 2)
     End Sub
 End Class
