@@ -1,0 +1,39 @@
+''' <summary>A power capture that cannot run: the user is told, and no test comes of it.</summary>
+Public Class CaptureErrorTests
+    Private Shared ReadOnly Test As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ClsTest")
+    Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
+
+    Private Shared Function PowerTestData() As Object
+        Dim atd As Object = Activator.CreateInstance(TestData)
+        atd.com.m_TestTypeId = 13
+        atd.com.m_TestName = "Power"
+        atd.power.CarrierFreq = 60
+        Return atd
+    End Function
+
+    <Fact>
+    Public Sub WithoutTheBoardTypeTheLicenceGives_TheCaptureIsRefused()
+        Dim program = ProgramComponents.WithPSeriesBoard()
+        program.activeSelection.AppSecurity = New DataSet   ' no "emax" licence information
+        Dim refs As Object = program.References()
+        Dim atd = PowerTestData()
+        Dim captured As Boolean = True
+        Dim boxes = MessageBoxAnswerer.Run(Sub() captured = Activator.CreateInstance(Test, refs).PowerCapture(atd, CShort(1)), Function(caption, text) System.Windows.Forms.DialogResult.OK)
+        Assert.False(captured)
+        Assert.Contains(boxes, Function(b) b.EndsWith("|Invalid CD Key EMAX Info"))
+        Assert.Null(atd.power.RawData)
+    End Sub
+
+    <Fact>
+    Public Sub WithNoBoardConnected_TheCaptureFails_WithInvalidTestData()
+        Dim program As New ProgramComponents(ProgramComponents.EmaxRow)   ' no EmaxRun component
+        program.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 0)
+        program.activeSelection.AppSecurity = ProgramComponents.OneRow("emax", "BoardType", 214)
+        Dim refs As Object = program.References()
+        Dim atd = PowerTestData()
+        Dim captured As Boolean = True
+        Dim boxes = MessageBoxAnswerer.Run(Sub() captured = Activator.CreateInstance(Test, refs).PowerCapture(atd, CShort(1)), Function(caption, text) System.Windows.Forms.DialogResult.OK)
+        Assert.False(captured)
+        Assert.Contains(boxes, Function(b) b.EndsWith("|Invalid Test Data"))
+    End Sub
+End Class
