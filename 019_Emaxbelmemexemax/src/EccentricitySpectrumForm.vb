@@ -113,6 +113,9 @@ Partial Public Class EccentricitySpectrumForm
 
         ''This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
         ''Add any initialization after the InitializeComponent() call.
 
@@ -179,7 +182,7 @@ Partial Public Class EccentricitySpectrumForm
     Friend WithEvents cmdClearTables As Button
     Friend WithEvents cmdFindPeak As Button
     Friend WithEvents cboTolerance As ComboBox
-    Friend WithEvents lblTolerance As Label
+    Friend WithEvents lblTolerance As System.Windows.Forms.Label
     Friend WithEvents cmdRight As Button
     Friend WithEvents cmdLeft As Button
 

@@ -27,8 +27,6 @@ Partial Public Class FormCurrentSpectrum
     Private componentResourceManager As System.Resources.ResourceManager
     Private _isConditionControlIntialized As Boolean = False
 
-    Private ctxtMenuShowGraphOnly As New System.Windows.Forms.MenuItem
-    Private ctxtMenuShowAll As New System.Windows.Forms.MenuItem
 
     Public ReadOnly Property funcBlackmanMenu As System.Windows.Forms.ToolStripMenuItem
         Get
@@ -74,6 +72,9 @@ Partial Public Class FormCurrentSpectrum
         MyBase.New(refs)
         _refs = refs
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
         ConditionCodeControl1.Initialize(_refs, _refs.ActiveAsset, Nothing)
         _rotEvalGraphs = New RotorEvaluationGraphs(_refs)

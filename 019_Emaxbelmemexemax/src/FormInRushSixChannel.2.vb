@@ -19,6 +19,9 @@ Partial Public Class FormInRushSixChannel
         Try
             ' This call is required by designer.
             InitializeComponent()
+            ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+            AddHandler chart.MouseDown, AddressOf chart_MouseDown
+            AddHandler chart.MouseMove, AddressOf chart_MouseMove
 
             initMenu()
             InitializeNameplate()
@@ -122,7 +125,7 @@ Partial Public Class FormInRushSixChannel
 
             Return True
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             ' The error is shown and then rethrown, so this function either returns True or throws
             ' and never returns False.
             Throw ex
@@ -157,7 +160,7 @@ Partial Public Class FormInRushSixChannel
             ' The RMS cursor is placed at the X of the first point of that peak series.
             _charting.MoveVerticle(_verticalCursorRMS, aDataSeries.X(0))
         Catch ex As Exception
-            DisplayError(ex, "An error occurred while attempting to move the vertical cursor to the peak")
+            Debug.DisplayError(ex, "An error occurred while attempting to move the vertical cursor to the peak")
         End Try
 
         UpdateRMSCursorPointData()
@@ -191,7 +194,7 @@ Partial Public Class FormInRushSixChannel
             UpdateRMSCursorPointData()
             RefreshTimeDomainChannelAmplitudes()
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
 
@@ -360,7 +363,7 @@ Partial Public Class FormInRushSixChannel
                 columns.Remove(4, num2)
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
             InformUser.Exception(MultiLang.Translate("Unable to clear the data."), Nothing, "Error")
         End Try
     End Sub
@@ -412,7 +415,7 @@ Partial Public Class FormInRushSixChannel
                 setDataSaved(atd, False)
             End If
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
 
@@ -429,7 +432,7 @@ Partial Public Class FormInRushSixChannel
                 .Cells(3, 1).Text = Format(atd.inrush.Duration, "0.##")
             End With
         Catch ex As Exception
-            DisplayError(ex)
+            Debug.DisplayError(ex)
         End Try
     End Sub
 #End Region

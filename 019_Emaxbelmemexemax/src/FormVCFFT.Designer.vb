@@ -3,14 +3,15 @@ Partial Class FormVCFFT
     Implements ISaveTestData
 
     Private menuBar As New System.Windows.Forms.MenuStrip()
-    Private ctxtMenuShowGraphOnly As New System.Windows.Forms.MenuItem()
-    Private ctxtMenuShowAll As New System.Windows.Forms.MenuItem()
     Private LastWindowState As System.Windows.Forms.FormWindowState = System.Windows.Forms.FormWindowState.Minimized
 
     Public Sub New(ByRef refs As ReferenceObjects)
         MyBase.New(refs)
         _refs = refs
         InitializeComponent()
+        ' A click on the chart puts the cursor there, a drag moves it (ClsFormControlUtil).
+        AddHandler chart.MouseDown, AddressOf chart_MouseDown
+        AddHandler chart.MouseMove, AddressOf chart_MouseMove
         _powerGraphs = New PowerGraphs(_refs)
         _chartingRef = _refs.GetComponentRef("Charting")
     End Sub

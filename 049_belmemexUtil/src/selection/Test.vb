@@ -11,6 +11,10 @@ Namespace belmemex.util.selection
         Public test_type_id As String = ""
         Public test_name As String = ""
         Public testSelectionMethodCall As String = ""
+        ''' <summary>The channel test set-up of the selected test (SCM tests), when the selection holds one.</summary>
+        Public test_setup As DataSet
+        ''' <summary>Set while the toolbar's auto test runs: the calculations then hand the current chart on to it.</summary>
+        Public isToolbarAutoTest As Boolean
     End Class
 
 End Namespace
