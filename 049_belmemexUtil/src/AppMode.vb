@@ -59,6 +59,10 @@ Namespace belmemex.util
         belmemex = 30
         ccom = 31
         pdmp = 32
+
+        ' data modes: a test saved as the asset's baseline, a view opened from a report
+        Baseline = 50
+        REPORT = 51
     End Enum
 
 End Namespace

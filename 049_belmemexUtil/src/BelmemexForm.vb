@@ -9,15 +9,21 @@ Namespace belmemex.util
 
         Private _ui As Object
         Private _pdo As Object
+        Private _report As Object
 
         Public Property References As ReferenceObjects
 
+        ''' <summary>The folder of the form's component (its Req\ beside it); the component may set another.</summary>
+        Public AssemblyLocation As String = ""
+
         Public Sub New()
+            AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
         End Sub
 
         ''' <summary>Keeps the references; as_mdi_child makes the form a child of the main window (UI.AddForm).</summary>
         Public Sub New(ByRef refs As ReferenceObjects, Optional ByVal as_mdi_child As Boolean = False)
             References = refs
+            AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
             If as_mdi_child AndAlso refs IsNot Nothing AndAlso refs.UI IsNot Nothing Then refs.UI.AddForm(Me)
         End Sub
 
@@ -32,6 +38,17 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>The report component; the main window's "Report" component when not set directly.</summary>
+        Public Property Report As Object
+            Get
+                If _report Is Nothing AndAlso References IsNot Nothing Then Return References.GetComponentRef("Report")
+                Return _report
+            End Get
+            Set(value As Object)
+                _report = value
+            End Set
+        End Property
+
         ''' <summary>The data layer; from the references when not set directly.</summary>
         Public Property PdO As Object
             Get
@@ -42,6 +59,18 @@ Namespace belmemex.util
                 _pdo = value
             End Set
         End Property
+
+        ''' <summary>Shows the form; as an MDI child of the main window (its AddForm) when as_mdi_child is True.</summary>
+        Public Overloads Sub Show(ByVal as_mdi_child As Boolean)
+            If as_mdi_child AndAlso UI IsNot Nothing AndAlso Me.MdiParent Is Nothing Then
+                Try
+                    UI.AddForm(Me)
+                Catch ex As Exception
+                    Debug.DisplayError(ex, "Show " & Me.Name)
+                End Try
+            End If
+            MyBase.Show()
+        End Sub
 
         ''' <summary>
         ''' Sizes and places the form from the workspace row named like the form (columns name,

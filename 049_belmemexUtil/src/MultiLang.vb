@@ -188,6 +188,13 @@ Namespace belmemex.util
         End Function
 
 
+            ''' <summary>Gives a new thread the program's selected language (culture and UI culture).</summary>
+        Public Shared Sub SetThreadsCulture(ByVal thread As System.Threading.Thread)
+            If thread Is Nothing Then Exit Sub
+            thread.CurrentCulture = SelectedCulture
+            thread.CurrentUICulture = SelectedCulture
+        End Sub
+
     End Class
 
 End Namespace

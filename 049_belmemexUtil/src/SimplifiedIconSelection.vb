@@ -20,6 +20,24 @@ Namespace belmemex.util
         test_history
         test_selection
         [exit]
+        ' The names the technology forms give the same icons.
+        Up = arrow_up
+        moveCursorUp = arrow_up
+        Down = arrow_down
+        moveCursorDown = arrow_down
+        Forward = arrow_right
+        Run = begin_test
+        Start = begin_test
+        Start_Test = begin_test
+        startTest = begin_test
+        BeginTestForm = begin_test
+        TEST_BEGIN_TEST = begin_test
+        TEST_START = begin_test
+        [Stop] = stop_test
+        stopTest = stop_test
+        TEST_STOP = stop_test
+        repeatTest = retest
+        Save = save_button
     End Enum
 
 End Namespace

@@ -8,6 +8,8 @@ Namespace belmemex.util
     Public Enum agentRightsEnum
         User_write = 1
         EditAsset = 2
+        CreateStandardData = 20
+        PerformTests = 21
     End Enum
 
 End Namespace

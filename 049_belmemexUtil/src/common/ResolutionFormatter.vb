@@ -17,6 +17,31 @@ Namespace belmemex.common
             End Try
         End Function
 
+        ''' <summary>
+        ''' The value with decimal_point decimals (the measurement type's resolution); a negative
+        ''' decimal_point takes default_decimals. reference_value is the frequency or voltage the
+        ''' value was measured at, which does not change the decimals. 12.3456 with 2 gives "12.35".
+        ''' </summary>
+        Public Shared Function FormatValueForResolution(ByVal value As Single, ByVal belmemex_mloc_type_id As Integer, ByVal decimal_point As Integer,
+                                                        Optional ByVal reference_value As Single = -1, Optional ByVal default_decimals As Integer = 3) As String
+            Dim decimals As Integer = If(decimal_point >= 0, decimal_point, default_decimals)
+            Return value.ToString("F" & Math.Min(decimals, 15))
+        End Function
+
+        ''' <summary>
+        ''' As FormatValueForResolution, with the decimals of the measurement type's row in
+        ''' reference_table (columns belmemex_mloc_type_id and decimal_point) when it has one.
+        ''' </summary>
+        Public Shared Function FormatValueForResolutionWithRefLookup(ByVal value As Single, ByVal belmemex_mloc_type_id As Integer, ByVal decimal_point As Integer,
+                                                                     ByVal reference_table As DataTable, Optional ByVal default_decimals As Integer = 3) As String
+            If reference_table IsNot Nothing AndAlso reference_table.Columns.Contains("belmemex_mloc_type_id") AndAlso reference_table.Columns.Contains("decimal_point") Then
+                For Each row As DataRow In reference_table.Select("belmemex_mloc_type_id = " & belmemex_mloc_type_id)
+                    If Not row.IsNull("decimal_point") Then Return FormatValueForResolution(value, belmemex_mloc_type_id, CInt(row("decimal_point")), -1, default_decimals)
+                Next
+            End If
+            Return FormatValueForResolution(value, belmemex_mloc_type_id, decimal_point, -1, default_decimals)
+        End Function
+
     End Class
 
 End Namespace
