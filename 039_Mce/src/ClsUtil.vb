@@ -256,7 +256,7 @@ Public Class ClsUtil
             myRow("index") = CurrentRows
 
             ' Date and Time of test record
-            myRow("DATE_TIME") = belmemex.util.General.convertTestDateTime(CStr(Now.ToUniversalTime), 0) 'UTC time
+            myRow("DATE_TIME") = Global.belmemex.util.General.convertTestDateTime(CStr(Now.ToUniversalTime), 0) 'UTC time
             ' CalValue needs at least 21 entries. Any failure here or in reading or writing is
             ' caught silently, and then no row is saved.
             For N As Integer = 0 To 20
@@ -413,7 +413,7 @@ Public Class ClsUtil
     ''' </summary>
     Public Shared Sub SetUpForDragChart(ByRef ui As Object, ChartDragged As C1Chart, ChartID As String, asset_org_site As String, asset_UUID As String,
                                                    test_type_id As String, gmt_event As String, as_section_id As String)
-        Dim ad As New belmemex.util.methodInterfaceObjects.BelmemexRefType
+        Dim ad As New Global.belmemex.util.methodInterfaceObjects.BelmemexRefType
         ad.ObjectID = ChartID
         ad.SiteID = asset_org_site
         ad.AssetUUID = asset_UUID
@@ -461,7 +461,7 @@ Public Class ClsUtil
                 belmemex_mloc_over_id = CInt(datapoints(0).Item("belmemex_mloc_ovr_id"))
                 DataStatus = 2
                 displayText = CStr(datapoints(0).Item("display"))
-                displayColor = belmemex.util.General.convertRGBStringToInteger(CStr(datapoints(0).Item("display_color")))
+                displayColor = Global.belmemex.util.General.convertRGBStringToInteger(CStr(datapoints(0).Item("display_color")))
                 Exit Sub
             End If
         End If
@@ -483,7 +483,7 @@ Public Class ClsUtil
                 belmemex_mloc_over_id = CInt(datapoints(0).Item("belmemex_mloc_ovr_id"))
                 DataStatus = 2
                 displayText = CStr(datapoints(0).Item("display"))
-                displayColor = belmemex.util.General.convertRGBStringToInteger(CStr(datapoints(0).Item("display_color")))
+                displayColor = Global.belmemex.util.General.convertRGBStringToInteger(CStr(datapoints(0).Item("display_color")))
                 Exit Sub
             End If
         End If

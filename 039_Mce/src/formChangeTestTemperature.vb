@@ -105,4 +105,25 @@ Public Class FormChangeTestTemperature
         End If
     End Sub
 
+    ''' <summary>
+    ''' Corrects the selected test's resistances to the temperature typed and saves them, through
+    ''' the standard test data handler of the test (asset, section, test type, test time). False
+    ''' with err_string when that fails.
+    ''' </summary>
+    Private Function changeTemperature(ByRef err_string As String) As Boolean
+        Try
+            Dim args As New ZenroLin.TestDataIdentifierArgs
+            args.Selection = New ZenroLin.SelectionIdentifier(_asset_org_site, _asset_UUID)
+            args.SectionType = CInt(Val(_belmemex_as_sect_id))
+            args.TestType = CInt(Val(_test_type_id))
+            args.TestDate = _min_gmt_event
+            Dim handler As New StandardTestDataHandler(_ui, _pdo, args)
+            Dim controller As New StandardTestData(_ui, _pdo, handler)
+            Return controller.ChangeTemperature(tboxTemp.Text, err_string) = ChangeResult.Success
+        Catch ex As Exception
+            err_string = ex.Message
+            Return False
+        End Try
+    End Function
+
 End Class

@@ -12,6 +12,18 @@ Public Class ReferenceObjects
     Public Property Location As String = ""
     Public Property isMSeries As Boolean
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>The references of the main window ui_ref (as CreateReferenceObject gives them).</summary>
+    Public Sub New(ByVal ui_ref As Object)
+        Dim refs As ReferenceObjects = CreateReferenceObject(ui_ref)
+        UI = refs.UI
+        Pdo = refs.Pdo
+        Location = refs.Location
+        isMSeries = refs.isMSeries
+    End Sub
+
     ''' <summary>References taken from the main window (its pdo, activeSelection, Licensing and folder).</summary>
     Public Shared Function CreateReferenceObject(ByVal ui_ref As Object) As ReferenceObjects
         Dim refs As New ReferenceObjects

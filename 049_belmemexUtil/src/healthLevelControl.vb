@@ -34,6 +34,13 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>The condition as shown: the level's name.</summary>
+        Public ReadOnly Property ConditionText As String
+            Get
+                Return If(_healthName, "")
+            End Get
+        End Property
+
         Public Property HealthColor As System.Drawing.Color
             Get
                 Return _healthColor

@@ -869,6 +869,7 @@ namespace FarPoint.Win.Spread
         }
         public void SetViewportTopRow(int rowViewportIndex, int row) { topRow = Math.Max(0, row); UpdateScrollBars(); Invalidate(); }
         public void SetViewportTopRow(int row) { SetViewportTopRow(0, row); }
+        public void SetViewportTopRow(int rowViewportIndex, int columnViewportIndex, int row) { SetViewportTopRow(rowViewportIndex, row); }
         public int GetViewportTopRow(int rowViewportIndex) { return topRow; }
         public void SetViewportLeftColumn(int columnViewportIndex, int column) { leftColumn = Math.Max(0, column); UpdateScrollBars(); Invalidate(); }
         public int GetViewportLeftColumn(int columnViewportIndex) { return leftColumn; }

@@ -78,13 +78,12 @@ Namespace belmemex.util
         Public Const MaximumTemperature As Single = 200
 
         ''' <summary>
-        ''' The temperature typed (°C, -40 to 200). Text that is no number, or a value out of range,
-        ''' sets error_message and gives 0; a valid value is also written to the test setup's point
-        ''' (q_belmemex_ts_list_values: ts_list_id = point_id of test type test_type_id) when the
-        ''' setup holds one.
+        ''' The temperature typed (°C, -40 to 200), rounded to decimals places. Text that is no
+        ''' number, or a value out of range, sets error_message and gives 0. The test setup and the
+        ''' setting id the callers pass name where the value belongs; the callers keep it.
         ''' </summary>
         Public Shared Function CheckTemperatureFromUserInput(ByVal text As String, ByRef error_message As String, Optional ByVal test_setup As DataSet = Nothing,
-                                                             Optional ByVal test_type_id As Integer = 1, Optional ByVal point_id As Integer = 17) As Single
+                                                             Optional ByVal decimals As Integer = 1, Optional ByVal setting_id As Integer = 17) As Single
             Dim value As Double
             If Not Double.TryParse(If(text, "").Trim, Globalization.NumberStyles.Float, Globalization.CultureInfo.CurrentCulture, value) AndAlso
                Not Double.TryParse(If(text, "").Trim, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then
@@ -95,17 +94,7 @@ Namespace belmemex.util
                 error_message = MultiLang.TranslateFormat("The temperature must be between {0} and {1}.", MinimumTemperature, MaximumTemperature)
                 Return 0
             End If
-            If test_setup IsNot Nothing AndAlso test_setup.Tables.Contains("q_belmemex_ts_list_values") Then
-                Dim table As DataTable = test_setup.Tables("q_belmemex_ts_list_values")
-                If table.Columns.Contains("ts_list_id") AndAlso table.Columns.Contains("ts_list_value") Then
-                    Dim filter As String = "ts_list_id = " & point_id
-                    If table.Columns.Contains("test_type_id") Then filter &= " AND test_type_id = " & test_type_id
-                    For Each row As DataRow In table.Select(filter)
-                        row("ts_list_value") = value.ToString(Globalization.CultureInfo.InvariantCulture)
-                    Next
-                End If
-            End If
-            Return CSng(value)
+            Return CSng(Math.Round(value, Math.Max(decimals, 0)))
         End Function
 
     End Class

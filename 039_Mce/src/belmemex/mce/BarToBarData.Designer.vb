@@ -2,7 +2,7 @@ Namespace belmemex.mce
 Partial Class BarToBarData
     Inherits Global.belmemex.util.BelmemexForm
 
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
 
     Public Sub New(ByRef referenceObject As ReferenceObjects)
         MyBase.New(referenceObject)
@@ -58,7 +58,7 @@ Partial Class BarToBarData
         Me.DataGrid_Sheet1 = New FarPoint.Win.Spread.SheetView()
         Me.PanelNamePlate = New System.Windows.Forms.Panel()
         Me.PanelTop = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.lblValSpan = New System.Windows.Forms.Label()
         Me.lblSpan = New System.Windows.Forms.Label()
         Me.lblValMotSect = New System.Windows.Forms.Label()

@@ -45,7 +45,7 @@ Partial Class BarToBarTest
         Me.lblValMotSect = New System.Windows.Forms.Label()
         Me.lblMotSect = New System.Windows.Forms.Label()
         Me.PanelTop = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New belmemex.mce.healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.PanelBottom.SuspendLayout()
         Me.PanelMain.SuspendLayout()
         Me.PanelChart.SuspendLayout()
@@ -379,6 +379,6 @@ Partial Class BarToBarTest
     Friend WithEvents PanelChartSelections As System.Windows.Forms.Panel
     Friend WithEvents chkTestAndContinue As System.Windows.Forms.CheckBox
     Friend WithEvents ButtonExit As System.Windows.Forms.Button
-    Friend WithEvents ConditionCodeControl1 As belmemex.mce.healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
 End Class
 End Namespace

@@ -243,7 +243,7 @@ Partial Public Class BarToBarTest
 
     Private _measurement As Double
     Private _debugMessage As String
-    Private _calValue As Double
+    Private _calValue() As Single
     Private _assetName As String
     Private _testName As String
     Private _assetEquipment As String

@@ -386,7 +386,7 @@ Namespace belmemex.mce
         Friend WithEvents BackgroundWorker1 As System.ComponentModel.BackgroundWorker
         Friend WithEvents LeadCheckResistanceLabel As System.Windows.Forms.Label
         Friend WithEvents LeadCheckResistance As System.Windows.Forms.Label
-        Friend WithEvents ConditionCodeControl1 As healthLevelControl
+        Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
         Friend WithEvents lblLead2 As System.Windows.Forms.Label
         Friend WithEvents lblLead1 As System.Windows.Forms.Label
         Private WithEvents imageList1 As System.Windows.Forms.ImageList

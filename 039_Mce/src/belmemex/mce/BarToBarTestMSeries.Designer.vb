@@ -5,7 +5,7 @@ Partial Class BarToBarTestMSeries
     Friend WithEvents BackgroundWorker1 As System.ComponentModel.BackgroundWorker
     Friend WithEvents LeadCheckResistanceLabel As Label
     Friend WithEvents LeadCheckResistance As Label
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
     Friend WithEvents lblLead2 As System.Windows.Forms.Label
     Friend WithEvents lblLead1 As System.Windows.Forms.Label
     'Form overrides dispose to clean up the component list.
@@ -77,7 +77,7 @@ Partial Class BarToBarTestMSeries
         Me.lblValMotSect = New System.Windows.Forms.Label()
         Me.lblMotSect = New System.Windows.Forms.Label()
         Me.PanelTop = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New Mce.belmemex.mce.healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.BackgroundWorker1 = New System.ComponentModel.BackgroundWorker()
         Me.PanelBottom.SuspendLayout()
         Me.PanelMain.SuspendLayout()

@@ -21,7 +21,7 @@ Partial Public Class BarToBarTestMSeries
     Private _viewMenu As ToolStripMenuItem
     Private _gridNamePlate As FarPoint.Win.Spread.FpSpread
     Public MessageText As String = ""
-    Private _CalValue As Integer
+    Private _CalValue() As Single
     Private _openFormData As OpenFormData
     Private DoubleSpeak As Integer = 0
 

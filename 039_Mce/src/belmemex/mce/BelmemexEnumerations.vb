@@ -24,6 +24,8 @@ Public Enum MotorSectionType As Int32
     WoundRotor
     WoundResisterBank
     WoundStator
+    DCSeries
+    DCInterpoles
 End Enum
 
 End Namespace

@@ -35,6 +35,31 @@ Public Class DCStandardTest
         Return updated_temp_val
     End Function
 
+    ''' <summary>
+    ''' The DC standard test of one section: the lead checks (field sections use leads 1, 3 and 4,
+    ''' the armature 1, 2 and 4), then the resistance to ground (with PI when the charge time asks
+    ''' for it). The result is the last step's; it fails at the first lead that fails.
+    ''' </summary>
+    Public Overrides Function RunTest(ByRef data As MceTestDataStore, ByRef mceRun As Object) As TestResult
+        _data = data
+        _mceRun = mceRun
+        _valueChecker = New CheckValues(_data, _refs)
+        Dim isComboFieldTest As Boolean = Not (data.BelmemexAssetSectionId = 4 OrElse data.BelmemexAssetSectionId = 20)
+        Dim leadChecker As New LeadChecker(mceRun, data)
+        _teststatus.TestStatusUpdate(MultiLang.Translate("Checking Leads"))
+        If Not TestAllLeads(mceRun, leadChecker, isComboFieldTest) OrElse UserHasStoppedTest(data, mceRun) Then
+            Dim failed As New TestResult(Me, MultiLang.Translate("Lead Check"), "LeadCheck", 1, 4, Nothing, "", MultiLang.Translate("Lead check failed"), data.BelmemexAssetSectionId)
+            failed.TestSuccess = False
+            Return failed
+        End If
+        _teststatus.UpdateTestProgressChanged(50)
+        Dim calculator As New ResistanceCalculator(data, _refs, mceRun, _teststatus)
+        Dim resistanceOk As Boolean = calculator.TestResisToGnd(1)
+        Dim result As New TestResult(Me, MultiLang.Translate("Resistance to Ground"), "ResToGnd", 1, 4, data.CorrRes, MultiLang.Translate("Mohm"), data.StatusMessage, data.BelmemexAssetSectionId)
+        result.TestSuccess = resistanceOk AndAlso Not data.UserStopTest
+        Return result
+    End Function
+
     Public Overloads Overrides Property TestEvents() As TestStatusUpdater
         Get
             Return _teststatus

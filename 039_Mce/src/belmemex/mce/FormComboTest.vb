@@ -630,7 +630,7 @@ Public Class FormComboTest
             ' headers, rows 1-10 hold the armature results and rows 12-21 the field results. An
             ' unmatched title leaves the row at 0.
             _currentRow = 0
-            Select Case result.TestPerformedTitle()
+            Select Case result.TestPerformedTitle
                 Case "Res. Lead 1"
                     _currentRow = 1
                 Case "Res. Lead 2"
@@ -665,7 +665,7 @@ Public Class FormComboTest
                 Case "Res. Lead 4 to Gnd"
                     _currentRow = 21
                 Case Else
-                    Debug.WriteLine(String.Format("For some reason ::{0}:: fell through", result.TestPerformedTitle()))
+                    Debug.WriteLine(String.Format("For some reason ::{0}:: fell through", result.TestPerformedTitle))
             End Select
 
             ' A result whose Tag is the Integer 1 moves down six rows, into the second set of lead

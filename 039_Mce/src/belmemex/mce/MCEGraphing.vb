@@ -718,5 +718,69 @@ Public Class MCEGraphing
 
     End Function
 
+    ''' <summary>
+    ''' Puts the chart's cursor line (line, or the series labelled "VerticleLine" of the first chart
+    ''' group, made when missing) upright at x across the Y axis.
+    ''' </summary>
+    Friend Shared Sub MoveVerticalLine(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal x As Double, Optional ByVal line As C1.Win.C1Chart.ChartDataSeries = Nothing)
+        If chart Is Nothing OrElse chart.ChartGroups.Count = 0 Then Exit Sub
+        If line Is Nothing Then
+            Dim series As C1.Win.C1Chart.ChartDataSeriesCollection = chart.ChartGroups(0).ChartData.SeriesList
+            For i As Integer = 0 To series.Count - 1
+                If series(i).Label = "VerticleLine" Then line = series(i)
+            Next
+            If line Is Nothing Then
+                line = series.AddNewSeries()
+                line.Label = "VerticleLine"
+                line.LineStyle.Color = Drawing.Color.Red
+            End If
+        End If
+        line.X.CopyDataIn(New Double() {x, x})
+        line.Y.CopyDataIn(New Double() {chart.ChartArea.AxisY.Min, chart.ChartArea.AxisY.Max})
+    End Sub
+
+    ''' <summary>Prints the chart's picture on one page under title, or shows it in a print preview first.</summary>
+    Friend Shared Sub PrintChart(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal title As String, ByVal preview As Boolean)
+        If chart Is Nothing Then Exit Sub
+        Dim image As Drawing.Image = chart.GetImage()
+        Dim document As New Drawing.Printing.PrintDocument
+        document.DocumentName = title
+        AddHandler document.PrintPage, Sub(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+                                           Dim area As Drawing.Rectangle = e.MarginBounds
+                                           e.Graphics.DrawString(title, New Drawing.Font("Arial", 12), Drawing.Brushes.Black, area.Left, area.Top)
+                                           Dim scale As Double = Math.Min(area.Width / image.Width, (area.Height - 30) / image.Height)
+                                           e.Graphics.DrawImage(image, area.Left, area.Top + 30, CInt(image.Width * scale), CInt(image.Height * scale))
+                                       End Sub
+        If preview Then
+            Using dialog As New PrintPreviewDialog
+                dialog.Document = document
+                dialog.ShowDialog()
+            End Using
+        Else
+            document.Print()
+        End If
+    End Sub
+
+    ''' <summary>Adds count points after the last one of each series of the chart group: X one step further each, Y empty (0).</summary>
+    Friend Shared Sub AddEmptyPoints(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal group As Integer, ByVal count As Integer, ByVal x_step As Double)
+        If chart Is Nothing OrElse count <= 0 OrElse chart.ChartGroups.Count <= group Then Exit Sub
+        Dim series As C1.Win.C1Chart.ChartDataSeriesCollection = chart.ChartGroups(group).ChartData.SeriesList
+        For i As Integer = 0 To series.Count - 1
+            Dim s As C1.Win.C1Chart.ChartDataSeries = series(i)
+            Dim n As Integer = s.X.Length
+            Dim xs(n + count - 1) As Double
+            Dim ys(n + count - 1) As Double
+            For j As Integer = 0 To n - 1
+                xs(j) = CDbl(s.X(j))
+                ys(j) = CDbl(s.Y(j))
+            Next
+            For j As Integer = n To n + count - 1
+                xs(j) = If(j > 0, xs(j - 1) + x_step, 0)
+            Next
+            s.X.CopyDataIn(xs)
+            s.Y.CopyDataIn(ys)
+        Next
+    End Sub
+
 End Class
 End Namespace

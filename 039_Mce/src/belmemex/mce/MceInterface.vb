@@ -476,7 +476,7 @@ Public Class MceInterface
                 Dim dataSync = ui.getComponentRef("DataSync")
                 ' This needs setLocation to be called first. If assemblyLocation is Nothing,
                 ' Path.Combine throws, and the error is only displayed by the Catch below.
-                Dim calibFile As New Mce.belmemex.mce.calibraton.MceLocalCalibrationFile(System.IO.Path.Combine(assemblyLocation, "Req"))
+                Dim calibFile As New Global.Mce.belmemex.mce.calibraton.MceLocalCalibrationFile(System.IO.Path.Combine(assemblyLocation, "Req"))
                 dataSync.methodinterface("SynchMceCalFileWithDatabase", calibFile)
 
             End If
@@ -488,8 +488,8 @@ Public Class MceInterface
         'DeEnergized check is required only in 3-Series
         If ui.isMseries Then
             Try
-                Dim mcirun = ui.getComponentRef("mcirun")
-                mcirun.GuiDeEnergizedCheck(, assemblyLocation)
+                Dim mcirun = ui.getComponentRef("MCIRunM")
+                mcirun.GuiDeEnergizedCheck()
             Catch ex As Exception
                 Call Debug.DisplayError(ex, "Error when performing de-energized check")
             End Try

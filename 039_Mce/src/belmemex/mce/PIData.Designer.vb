@@ -41,7 +41,7 @@ Partial Class PIData
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(PIData))
         Dim TextCellType1 As FarPoint.Win.Spread.CellType.TextCellType = New FarPoint.Win.Spread.CellType.TextCellType
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.ConditionCodeControl1 = New healthLevelControl
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl
         Me.RawDataCheckBox = New System.Windows.Forms.CheckBox
         Me.lblEUVoltage = New System.Windows.Forms.Label
         Me.AveragedDataCheckBox = New System.Windows.Forms.CheckBox
@@ -307,6 +307,6 @@ Partial Class PIData
     Friend WithEvents AveragedDataCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents lblAveragedDataPi As System.Windows.Forms.Label
     Friend WithEvents lblAveragedDataDA As System.Windows.Forms.Label
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
 End Class
 End Namespace

@@ -521,7 +521,7 @@ Merr:
         If e.Button = MouseButtons.Left Then
             ' A left-button drag starts when Ctrl is held or the pointer is inside the plot area.
             If Control.ModifierKeys = Keys.Control Or Me.Chart.ChartRegionFromCoord(e.X, e.Y) = ChartRegionEnum.PlotArea Then
-                Dim dragObj As BelmemexDragDropGraphObject = MCEGraphing.SetDragDropGraphInUI(UI, Me.Chart, "100201", AssetSiteId, AssetUUID, _
+                Dim dragObj As String = MCEGraphing.SetDragDropGraphInUI(UI, Me.Chart, "100201", AssetSiteId, AssetUUID, _
                                                                                     CStr(_testTypeId), _gmtDateTime, _
                                                                                     CStr(_belmemexAssetSectionId), pdo, _formatedDisDT, _assetName, "Polarization Index Test")
                 ' DoDragDrop blocks until the drop completes or is cancelled.

@@ -54,7 +54,7 @@ Partial Class PITest
         Me.DataGrid = New FarPoint.Win.Spread.FpSpread
         Me.DataGrid_Sheet1 = New FarPoint.Win.Spread.SheetView
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.ConditionCodeControl1 = New healthLevelControl
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl
         Me.lblRawDataPI = New System.Windows.Forms.Label
         Me.lblRawDataDA = New System.Windows.Forms.Label
         Me.RawData = New System.Windows.Forms.CheckBox
@@ -431,7 +431,7 @@ Partial Class PITest
     Friend WithEvents AveragedData As System.Windows.Forms.CheckBox
     Friend WithEvents FlowLayoutPanel1 As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents btnExit As System.Windows.Forms.Button
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
 
 End Class
 End Namespace

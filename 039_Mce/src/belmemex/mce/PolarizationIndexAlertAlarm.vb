@@ -27,5 +27,15 @@ Namespace belmemex.mce
             End Try
         End Function
 
-    End Class
+    
+    ''' <summary>
+    ''' Keeps the test's polarization index (text, or its data status) in the data store and reports
+    ''' it with its alert/alarm colour (measurement type 56).
+    ''' </summary>
+    Public Function AddAlarm(ByVal data As MceTestDataStore, ByVal ratio_text As String) As AlarmDisplay
+        data.FinalPolarIndex = ratio_text
+        Dim detection As New AlarmDetection(_refs)
+        Return detection.RatioAlarm(data, ratio_text, data.PIDataStatus, 56, data.PILCStatus)
+    End Function
+End Class
 End Namespace

@@ -276,6 +276,80 @@ Partial Public Class PolarizationIndexTest
 
     End Sub
 
+    ''' <summary>
+    ''' The PI run: the supply at data.DefVolt1, then a reading every 5 s (TimerRun) until
+    ''' data.MaxTests readings are in, the user stops or the tester stops answering; EndTest works
+    ''' out DA and PI. The result carries the polarization index.
+    ''' </summary>
+    Public Overrides Function RunTest(ByRef data As MceTestDataStore, ByRef mceRun As Object) As TestResult
+        _data = data
+        MCERun = mceRun
+        ReDim _data.TestResults(1, Math.Max(_data.MaxTests, 120) - 1)
+        _data.TestsCompleted = 0
+        _data.PIAvgCount = 0
+        _data.PIAvgStarted = False
+        _data.PIMCENotRespond = False
+        _data.PIDataStatus = DataStatus.CompletedTest
+        _data.DADataStatus = DataStatus.CompletedTest
+        Dim result As New TestResult(Me, MultiLang.Translate("Polarization Index"), "PI", 1, 4, Nothing, "", "", _data.BelmemexAssetSectionId)
+        If Not StartHighVoltage() Then
+            TestStartError()
+            result.TestSuccess = False
+            Return result
+        End If
+        continueTest = _data.MaxTests > 0
+        TimerRun()
+        EndTest()
+        result.n = _data.FinalPolarIndex
+        result.TestSuccess = Not _data.UserStopTest AndAlso Not _data.PIMCENotRespond
+        Return result
+    End Function
+
+    ''' <summary>Opens the high-voltage port, sets the measuring function and ramps the supply to data.DefVolt1 within tolerance.</summary>
+    Private Function StartHighVoltage() As Boolean
+        If _data.isPractice Then Return True
+        Dim quality As Short = 0
+        Dim status As Integer = MCERun.OpenHVCommport(CShort(1), _data.Location, _data.isPractice)
+        If status = 1 Then status = MCERun.SetFunction("02", _data.Location, _data.isPractice)
+        If status = 1 Then status = MCERun.SetUISOWithRamping(CShort(0), _data.Location, _data.isPractice)
+        If status = 1 Then status = MCERun.SetHVPowerSupplyOn(_data.Location, _data.isPractice)
+        If status = 1 Then status = MCERun.SetUISOWithRamping(CShort(_data.DefVolt1), _data.Location, _data.isPractice)
+        If status = 1 Then status = MCERun.HVPowerToleranceCheck(CShort(_data.DefVolt1), quality, _data.Location, _data.isPractice)
+        Return status = 1 AndAlso quality = eDataQuality.HVON_NO_RDGS
+    End Function
+
+    ''' <summary>One PI reading: kept raw (row 0) and smoothed (row 1); the run stops when all are in or on a stop or no answer.</summary>
+    Private Sub ReadResistance()
+        If _data.UserStopTest Then
+            continueTest = False
+            Exit Sub
+        End If
+        Dim reading As Single
+        If _data.isPractice Then
+            reading = einvalidReadingNumber.PracticeModeResValue
+        Else
+            Dim quality As Short = 0
+            Dim status As Integer = MCERun.ReadResistance(quality, reading, _data.Location, _data.isPractice)
+            If status <> 1 OrElse reading = einvalidReadingNumber.einvalidRead Then
+                _data.PIMCENotRespond = True
+                _data.PIDataStatus = DataStatus.NotTested
+                _data.DADataStatus = DataStatus.NotTested
+                continueTest = False
+                Exit Sub
+            End If
+        End If
+        _data.TestResults(0, _data.TestsCompleted) = reading
+        PiDaAveraging()
+        _data.TestsCompleted += 1
+        If _data.TestsCompleted >= _data.MaxTests Then continueTest = False
+    End Sub
+
+    Private Sub AddAlertAlarm(ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String, ByRef DisplayColor As Integer,
+                              ByVal DataStatus As Integer, ByVal BelmeMexMlocTypeID As Integer, Optional ByRef LCStatus As Integer = 0)
+        Dim detection As New AlarmDetection(_refs)
+        detection.AddAlertAlarm(_data, RawData, belmemex_mloc_over_id, DisplayText, DisplayColor, DataStatus, BelmeMexMlocTypeID, LCStatus)
+    End Sub
+
     Public Overrides Function SaveTest(ByRef references As ReferenceObjects) As Boolean
         Dim savemce As New ClsSaveMCEData(_refs)
         savemce.setParentForm = _data

@@ -12,7 +12,7 @@ Partial Class RICData
         MyBase.Dispose(disposing)
     End Sub
 
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
     Friend WithEvents chk12 As System.Windows.Forms.CheckBox
     Friend WithEvents chk13 As System.Windows.Forms.CheckBox
     Friend WithEvents chk23 As System.Windows.Forms.CheckBox
@@ -59,7 +59,7 @@ Partial Class RICData
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(RICData))
         Me.Panel1 = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.lblTestError = New System.Windows.Forms.Label()
         Me.chk23 = New System.Windows.Forms.CheckBox()
         Me.chk13 = New System.Windows.Forms.CheckBox()

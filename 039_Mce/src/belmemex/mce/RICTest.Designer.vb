@@ -51,7 +51,7 @@ Partial Public Class RICTest
         Me.ChartLegend = New C1.Win.C1Chart.C1Chart()
         Me.PanelNamePlate = New System.Windows.Forms.Panel()
         Me.PanelTop = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.cboxFrequency = New System.Windows.Forms.ComboBox()
         Me.lblIndvTests = New System.Windows.Forms.Label()
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
@@ -796,7 +796,7 @@ Partial Public Class RICTest
     End Sub
     Friend WithEvents lblIndvTests As System.Windows.Forms.Label
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
     Friend WithEvents cboxFrequency As System.Windows.Forms.ComboBox
     Friend WithEvents PanelNamePlate As System.Windows.Forms.Panel
     Friend WithEvents chk23 As System.Windows.Forms.CheckBox

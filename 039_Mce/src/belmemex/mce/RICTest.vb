@@ -281,11 +281,11 @@ Partial Public Class RICTest
         ' Define the File menu
         _fileMenu = CType(_menuBar.Items.Add("&" & MultiLang.Translate("File")), System.Windows.Forms.ToolStripMenuItem)
 
-        Dim SaveDataMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Save Data"), Nothing, New EventHandler(AddressOf saveMenu_Click), Keys.Control + Keys.S)
+        Dim SaveDataMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Save Data"), Nothing, New EventHandler(AddressOf saveMenu_Click), Keys.Control Or Keys.S)
         Dim SaveBitmapMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, New EventHandler(AddressOf saveBitmapMenu_Click))
         Dim PrintPreviewMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, New EventHandler(AddressOf printPreviewMenu_Click))
         Dim PrintMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, New EventHandler(AddressOf printMenu_Click))
-        Dim ExitMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Exit"), Nothing, New EventHandler(AddressOf exitMenu_Click), Keys.Control + Keys.X)
+        Dim ExitMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Exit"), Nothing, New EventHandler(AddressOf exitMenu_Click), Keys.Control Or Keys.X)
         _fileMenu.DropDownItems.Add(SaveBitmapMenu)
         _fileMenu.DropDownItems.Add(SaveDataMenu)
         _fileMenu.DropDownItems.Add(New ToolStripSeparator)
@@ -296,7 +296,7 @@ Partial Public Class RICTest
         ' Define the View menu
         _viewMenu = CType(_menuBar.Items.Add(MultiLang.Translate("Edit")), System.Windows.Forms.ToolStripMenuItem)
 
-        Dim ComposeMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Compose Message"), Nothing, New EventHandler(AddressOf NotesMenu_Click), Keys.Control + Keys.M)
+        Dim ComposeMenu As New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Compose Message"), Nothing, New EventHandler(AddressOf NotesMenu_Click), Keys.Control Or Keys.M)
         _viewMenu.DropDownItems.Add(ComposeMenu)
         'end adding menu items
 

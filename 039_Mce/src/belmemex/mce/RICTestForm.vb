@@ -256,7 +256,7 @@ Public Class RICTestForm
     UI.openFormData.selectedForm = Me.GetHashCode
     UI.activeFormSelectionGroup = Mce.name
   End Sub
-  Protected Overrides Sub OnClosing(e As ComponentModel.CancelEventArgs)
+  Protected Overrides Sub OnClosing(e As System.ComponentModel.CancelEventArgs)
     ' Closing is cancelled until SaveTest succeeds. The form is removed from the open-form list
     ' only after that.
     If Not SaveTest() Then
@@ -1379,7 +1379,7 @@ Public Class RICTestForm
     Me.Close()
   End Sub
 
-  Public Shadows Sub Show()
+  Public Shadows Sub Show() Implements Simplified.IFormStackable.Show
     MyBase.Show()
   End Sub
 

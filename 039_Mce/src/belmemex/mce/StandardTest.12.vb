@@ -207,7 +207,7 @@ Partial Public Class StandardTest
     ''' <summary>
     ''' Each timer tick reads one resistance sample.
     ''' </summary>
-    Private Sub tmrTestTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmrTestTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrTestTime.Tick
         ReadResistance()
     End Sub
 
@@ -275,7 +275,7 @@ Partial Public Class StandardTest
             ' The PI is the averaged sample at index 119 divided by the one at index 11, formatted
             ' to the display resolution.
             Dim tempValue As Single = _PITestResults(lastTestRun, 119) / _PITestResults(lastTestRun, 11)
-            _finalPolarIndex = FormatValueForResolution(tempValue, 56, 3, -1, 3)
+            _finalPolarIndex = ResolutionFormatter.FormatValueForResolution(tempValue, 56, 3, -1, 3)
             _MCERun.LogPI(_finalPolarIndex, -1, -1, _finalPolarIndex, Me.AssemblyLocation, UI.ActiveSelection.isPractice)
         Else
             _finalPolarIndex = _PIDataStatus
@@ -572,7 +572,7 @@ endSub:
     End Sub
 
 #Region "Save Test Click"
-    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 
         ' The retest buttons are hidden before saving so that a retest cannot start while the save
         ' is running.
@@ -596,7 +596,7 @@ endSub:
 
 #End Region
 
-    Private Sub BtnExit_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BtnExit_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnExit.Click
         Me.Close()
     End Sub
 

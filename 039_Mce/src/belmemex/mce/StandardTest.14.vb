@@ -161,7 +161,7 @@ Partial Public Class StandardTest
                     ' value.
                     tboxTemp.Text = _ambTemp
                 Case ZenroLin.SpecialTemps.DISPLAY_DEGREES_F
-                    tboxTemp.Text = ConvertCelsiusToFahrenheit(Convert.ToDouble(_ambTemp.ToString)).ToString
+                    tboxTemp.Text = Global.belmemex.util.General.ConvertCelsiusToFahrenheit(Convert.ToDouble(_ambTemp.ToString)).ToString
                 ' An unknown display preference falls back to Celsius.
                 Case Else
                     tboxTemp.Text = _ambTemp

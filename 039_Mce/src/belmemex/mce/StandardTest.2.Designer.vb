@@ -43,7 +43,7 @@ Partial Class StandardTest
         Me.tmrAutoButton = New System.Windows.Forms.Timer(Me.components)
         Me.ComboBox1 = New System.Windows.Forms.ComboBox()
         Me.RTGTimer = New System.Windows.Forms.Timer(Me.components)
-        Me.ConditionCodeControl1 = New healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.gbVoltage.SuspendLayout()
         Me.gbTemp.SuspendLayout()
         Me.PanelBottom.SuspendLayout()

@@ -420,6 +420,7 @@ Namespace belmemex.mce
 
 #Region "   E v e n t s    "
 
+        Private Delegate Sub TestStatusChangedEventHandler(ByVal o As Object)
         Private Event TestStatusChanged As TestStatusChangedEventHandler
 
 #End Region

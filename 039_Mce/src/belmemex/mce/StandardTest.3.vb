@@ -382,7 +382,7 @@ Partial Public Class StandardTest
     ''' this one at once. Controls are disabled before RunTest so nothing else can be started during
     ''' it.
     ''' </summary>
-    Private Sub ButtonTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ButtonTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonTest.Click
         _userStopTest = False
         DisplayExitButton(False)
         DisplaySaveButton(False)
@@ -414,7 +414,7 @@ Partial Public Class StandardTest
     ''' This only raises _userStopTest and updates the display. Nothing here halts a running
     ''' measurement directly.
     ''' </summary>
-    Private Sub ButtonStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ButtonStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonStop.Click
         _userStopTest = True
         DisplayStopTestButton(False)
         ' This processes pending window messages so the hidden stop button and the new status
@@ -449,7 +449,7 @@ Partial Public Class StandardTest
         End If
     End Sub
 
-    Private Sub DataGrid_ButtonClicked(ByVal sender As System.Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs)
+    Private Sub DataGrid_ButtonClicked(ByVal sender As System.Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs) Handles DataGrid.ButtonClicked
         Retest(e.Row)
     End Sub
 
@@ -564,7 +564,7 @@ Partial Public Class StandardTest
 
     End Sub
 
-    Private Sub tmrAutoButton_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmrAutoButton_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrAutoButton.Tick
         ' The timer turns itself off first, so it starts the test only once.
         tmrAutoButton.Enabled = False
 
@@ -576,7 +576,7 @@ Partial Public Class StandardTest
     ''' This runs on every close. The port is closed and the backlight switched off before
     ''' FinishTest is called with the current time stamp and _logTestCompleted.
     ''' </summary>
-    Private Sub StandardTest_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub StandardTest_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         _MCERun.CloseCommport(UI.ActiveSelection.isPractice)
         _MCERun.TurnOnReadyForTestingBacklight("", False)
         _MCERun.FinishTest(_gmtDateTime, _logTestCompleted)
@@ -633,7 +633,7 @@ Partial Public Class StandardTest
         Next
     End Sub
 
-    Private Sub cboxVoltage_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cboxVoltage_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboxVoltage.SelectedIndexChanged
         ' CInt(Nothing) gives 0, so with no selection the voltage becomes 0.
         _selectedVoltage = CInt(cboxVoltage.SelectedItem)
     End Sub

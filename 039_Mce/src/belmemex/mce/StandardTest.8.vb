@@ -2,7 +2,6 @@ Imports Microsoft.VisualBasic
 Imports System.Threading
 Imports Mce.belmemex.main
 Imports belmemex.util
-Imports System.Diagnostics
 Imports ZenroLin
 Namespace belmemex.mce
   Partial Public Class StandardTest
@@ -19,7 +18,7 @@ Namespace belmemex.mce
       RTGTimer.Stop()
       '** Turn Off
       _readingResistance = True
-      Dim Timer3 As Stopwatch = Stopwatch.StartNew()
+      Dim Timer3 As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
       Debug.WriteLine("==================================================> Tick Count: " & _tickCount.ToString())
       Debug.WriteLine("Timer Stopped at: " & DateTime.Now())
       Dim GoTo_RTG_exit As Boolean = False
@@ -28,7 +27,7 @@ Namespace belmemex.mce
       ' Only the first tick sets up high voltage. Any quality other than HVON_NO_RDGS ends the
       ' test without a reading.
       If _tickCount = 0 Then                   '<-- Handles setting up the high-voltage for both actual 5 kV and practice test 1 kV.
-        Dim timer1 As Stopwatch = Stopwatch.StartNew()
+        Dim timer1 As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
         Debug.Info("Starting High Voltage Tolerance Check")
         executionStatusHVToleranceCheck = CType(_MCERun.HVPowerToleranceCheck(_selectedVoltage, _dataQuality, AssemblyLocation, UI.ActiveSelection.isPractice), eCaptureStatus)
         timer1.Stop()
@@ -81,7 +80,7 @@ Namespace belmemex.mce
         End If
 
         _tickExecutionStatus = eCaptureStatus.Reading ' clear executionStatus so we don't repeat the same logic until a successful capture has occurred.
-        Dim timer2 As Stopwatch = Stopwatch.StartNew()
+        Dim timer2 As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
         Debug.WriteLine("About to read resistance...")
         Dim executionStatusReadResistance = _MCERun.ReadResistancePlus(_dataQuality, RawDataRes, PIEOut, AssemblyLocation, IsPractice)
         _tickExecutionStatus = CType(executionStatusReadResistance, eCaptureStatus)

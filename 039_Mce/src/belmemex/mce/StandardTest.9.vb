@@ -475,7 +475,7 @@ DeEnergized:
         ' The start button comes back only if the test has not finished and the error did not come
         ' from the HV resistance step.
         If Not _testDone And Not InHVResis Then
-            DisplayTestButton()
+            DisplayTestButton(True)
         End If
 
         _logTestCompleted = False

@@ -25,7 +25,7 @@ Partial Class StandardTest
     Friend WithEvents gbTemp As System.Windows.Forms.GroupBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents RTGTimer As System.Windows.Forms.Timer
-    Friend WithEvents ConditionCodeControl1 As healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
     Friend WithEvents PanelBottom As System.Windows.Forms.Panel
     Friend WithEvents lblTestProgress As System.Windows.Forms.Label
     Friend WithEvents ButtonTest As System.Windows.Forms.Button

@@ -120,7 +120,7 @@ Partial Public Class StandardTest
     Private _continuousReadMode As eContinuousReadMode = 0
     Private _rtgDisplayRowIndex As Integer = 0
     Private _readingResistance As Boolean = False
-    Public DoubleMagneticDischarge As Boolean = False
+    Private _DoubleMagneticDischarge As Boolean = False
 
 End Class
 End Namespace

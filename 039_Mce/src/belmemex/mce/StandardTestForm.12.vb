@@ -196,7 +196,7 @@ Partial Public Class StandardTestForm
     ''' </summary>
     Private Sub ReadResistanceToGround2(sender As Object, e As EventArgs)
         RTGTimer.Stop()
-        Dim iterationStopwatch As Stopwatch = Stopwatch.StartNew()
+        Dim iterationStopwatch As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
         Debug.WriteLine("==================================================> Tick Count: " & _tickCount.ToString())
         Debug.WriteLine("Timer Stopped at: " & DateTime.Now)
         Dim stopCurrentTest = False
@@ -207,7 +207,7 @@ Partial Public Class StandardTestForm
         ' Only the first tick after _tickCount is reset checks the supply voltage. A DataQuality
         ' other than 2 afterwards ends the test before any reading is taken.
         If _tickCount = 0 Then
-            Dim tickSetVoltageWatch As Stopwatch = Stopwatch.StartNew()
+            Dim tickSetVoltageWatch As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew()
 
             Debug.Info("Starting High Voltage Tolerance Check")
             tickExecutionStatus = _MCERun.HVPowerToleranceCheck(_selectedVoltage, DataQuality, AssemblyLocation, UI.ActiveSelection.isPractice)
@@ -257,7 +257,7 @@ Partial Public Class StandardTestForm
             ' it.
             _tickExecutionStatus = eCaptureStatus.MCERunning
 
-            Dim tickReadResistanceWatch As Stopwatch = Stopwatch.StartNew
+            Dim tickReadResistanceWatch As System.Diagnostics.Stopwatch = System.Diagnostics.Stopwatch.StartNew
             Debug.WriteLine("About to read resistance...")
             _tickExecutionStatus = _MCERun.ReadResistancePlus(DataQuality, testSvMeasured, testCcMeasured, AssemblyLocation, IsPractice)
 

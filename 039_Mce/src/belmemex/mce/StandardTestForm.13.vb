@@ -361,7 +361,7 @@ Partial Public Class StandardTestForm
         DCInterpoles
     End Enum
 
-    Private Delegate Sub TestStatusChangedEventHandler(ByVal o As Object)
+    Public Delegate Sub TestStatusChangedEventHandler(ByVal o As Object)
 
 End Class
 End Namespace

@@ -380,7 +380,7 @@ Partial Public Class StandardTestForm
                 NoDischarge()
                 Return False 'unable to open com port
             End If
-            If PauseIsOn() Then pause(1000)
+            If PauseIsOn Then pause(1000)
 
             status = _MCERun.SetFunction("02", AssemblyLocation, IsPractice)
             If status <> eCaptureStatus.Normal Then
@@ -388,7 +388,7 @@ Partial Public Class StandardTestForm
                 NoDischarge()
                 Return False ' unable to set measuring function
             End If
-            If PauseIsOn() Then pause(1000)
+            If PauseIsOn Then pause(1000)
 
             ' The supply is set to 0 V before the HV power is switched on. It is ramped to
             ' _selectedVoltage only after power-on has succeeded.
@@ -398,7 +398,7 @@ Partial Public Class StandardTestForm
                 NoDischarge()
                 Return False ' unable to set UISO
             End If
-            If PauseIsOn() Then pause(1000)
+            If PauseIsOn Then pause(1000)
 
             status = _MCERun.SetHVPowerSupplyOn(AssemblyLocation, IsPractice)    ' Turn on
             If status <> eCaptureStatus.Normal Then
@@ -408,7 +408,7 @@ Partial Public Class StandardTestForm
             End If
 
             AddToTestText(MultiLang.Translate("5KV Module Power Supply On"))
-            If PauseIsOn() Then pause(1000)
+            If PauseIsOn Then pause(1000)
 
             status = _MCERun.SetUISOWithRamping(_selectedVoltage, AssemblyLocation, IsPractice)
             If status <> eCaptureStatus.Normal Then

@@ -41,7 +41,7 @@ Namespace belmemex.mce
         Friend WithEvents lblEUStart As System.Windows.Forms.Label
         Friend WithEvents lblMotSect As System.Windows.Forms.Label
         Friend WithEvents PanelNamePlate As System.Windows.Forms.Panel
-        Friend WithEvents ConditionCodeControl1 As healthLevelControl
+        Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
         'NOTE: The following procedure is required by the Component Designer
         'It can be modified using the Component Designer.
         'Do not modify it using the code editor.
@@ -49,7 +49,7 @@ Namespace belmemex.mce
         Private Sub InitializeComponent()
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(StepVoltageData))
             Panel1 = New System.Windows.Forms.Panel()
-            ConditionCodeControl1 = New healthLevelControl()
+            ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
             chkSyncCont = New System.Windows.Forms.CheckBox()
             lblEUIncr = New System.Windows.Forms.Label()
             lblEUFinal = New System.Windows.Forms.Label()

@@ -1475,7 +1475,7 @@ ErrorTrap:
             Me.Close()
         End Sub
 
-        Public Overloads Sub Show()
+        Public Overloads Sub Show() Implements IFormStackable.Show
             MyBase.Show()
         End Sub
 

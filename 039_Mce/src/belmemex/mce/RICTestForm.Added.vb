@@ -1,0 +1,82 @@
+Namespace belmemex.mce
+''' <summary>The simplified RIC test's members that its other files call and none of them holds (as in RICTest).</summary>
+Partial Class RICTestForm
+
+    Public Sub FormInitialize()
+        GetBelmemexTechTypeId.UiRef = UI
+        MCERun = CType(UI.getComponentRef("MCERunNet"), IMCERun)
+        charting = UI.getComponentRef("Charting")
+        AssetSiteId = UI.activeSelection.asset.asset_org_site
+        AssetUUID = UI.activeSelection.asset.asset_UUID
+        AssetName = UI.activeSelection.asset.name
+        AgentName = UI.activeSelection.agent.agent_name
+        BelmemexAssetSectionId = UI.activeSelection.test.belmemex_as_sect_id
+        TestTypeId = ZenroLin.BelmemexTestTypes.RIC
+        DisplayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
+        GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
+        ClsUtil.GetCalValues(ASsemblyLocation, CalValue, UI.ActiveSelection.hardWare.ZNumber)
+        OverRangeDataSet = pdo.getMlocOverRangeList()
+        If RIC <= 0 Then RIC = 90
+        If deg <= 0 Then deg = 5
+        DefRICIncrement = deg
+        TestFreq = 1200
+        FirstTest = True
+        FillIncrBox()
+        FillFrequencyComboBox()
+        FillOutDataGrid()
+        InitiateChartLegend()
+        If UI.runningInSimplified Then AddInitialSimplifiedControls()
+    End Sub
+
+    ''' <summary>Reads the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance) and moves on.</summary>
+    Private Sub RunTest()
+        Dim isPractice As Boolean = UI.ActiveSelection.isPractice
+        InTest = True
+        Try
+            Dim phases() As Short = {12, 13, 23}
+            For p As Integer = 0 To 2
+                Dim value As Single = 0
+                Dim quality As Short = 0
+                Dim message As String = ""
+                Dim resistance As Single = 0
+                If MCERun.CaptureIndPhToPh(CalValue, resistance, phases(p), CShort(TestFreq), value, quality, ASsemblyLocation, message, isPractice) <> 1 Then
+                    TestStartError()
+                    Exit Sub
+                End If
+                TestValues(p, TestRow) = value
+                DataGrid.ActiveSheet.Cells(TestRow + 1, p + 1).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
+            Next
+            TestValues(3, TestRow) = ClsCalc.calc_imbalance(TestValues(0, TestRow), TestValues(1, TestRow), TestValues(2, TestRow))
+            DataGrid.ActiveSheet.Cells(TestRow + 1, 4).Text = TestValues(3, TestRow).ToString("F2")
+            Tested(TestRow) = True
+            TestsCompleted += 1
+            If TestRow >= MaxRow - 1 Then
+                EndTest()
+            Else
+                TestRow += 1
+                HighLightRow()
+                MoveVerticleLineForBothGraphs()
+            End If
+        Finally
+            InTest = False
+        End Try
+    End Sub
+
+    Private Sub AddAdditionlTestPoints(ByVal count As Integer)
+        MCEGraphing.AddEmptyPoints(ChartInductance, ChGroup_Prm, count, CDbl(deg))
+        MCEGraphing.AddEmptyPoints(ChartImbalance, ChGroup_Prm, count, CDbl(deg))
+    End Sub
+
+    Private Sub MoveVerticleLine(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal line As C1.Win.C1Chart.ChartDataSeries, ByVal x As Single,
+                                 ByVal slider As Object, ByVal scale_index As Integer)
+        MCEGraphing.MoveVerticalLine(chart, x, line)
+    End Sub
+
+    Private Sub AddAlertAlarm(ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String, ByRef DisplayColor As Integer,
+                              ByVal DataStatus As Integer, ByVal BelmeMexMlocTypeID As Integer, Optional ByRef LCStatus As Integer = 0, Optional ByVal table_name As String = "mevent_num_data")
+        Dim detection As New AlarmDetection(references)
+        detection.AddAlertAlarm(Nothing, RawData, belmemex_mloc_over_id, DisplayText, DisplayColor, DataStatus, BelmeMexMlocTypeID, LCStatus)
+    End Sub
+
+End Class
+End Namespace

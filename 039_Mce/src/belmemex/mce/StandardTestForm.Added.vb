@@ -1,0 +1,171 @@
+Namespace belmemex.mce
+''' <summary>
+''' The simplified standard test's members that its other files call and none of them holds: the
+''' set-up run before the form is stacked, the PI run and the alarm display of its readings.
+''' </summary>
+Partial Public Class StandardTestForm
+
+    ''' <summary>
+    ''' Reads the selected asset and its test setup (TestSetupDS), lays out the grid for the test
+    ''' type and takes the tester. LoadStatus tells whether it succeeded.
+    ''' </summary>
+    Public Sub FormInitialize(Optional ByVal auto_button As Boolean = False)
+        _LoadStatus = False
+        Try
+            GetBelmemexTechTypeId.UiRef = UI
+            _MCERun = CType(UI.getComponentRef("MCERunNet"), IMCERun)
+            _AA = UI.getComponentRef("Alert Alarm")
+            _charting = UI.getComponentRef("Charting")
+            _assetManager = UI.getComponentRef("AssetManager")
+            _overRangeDataSet = pdo.getMlocOverRangeList()
+            _autoTestButton = auto_button
+
+            Dim selection As Object = UI.activeSelection
+            _assetOrgSite = selection.asset.asset_org_site
+            _assetUUID = selection.asset.asset_UUID
+            _assetName = selection.asset.name
+            _agentName = selection.agent.agent_name
+            _assetLocation = selection.asset.asset_location
+            _asDBSite = selection.asset.as_db_site
+            _asDBId = selection.asset.as_db_id
+            _asTypeCode = selection.asset.as_type_code
+            _healthLevelID = Val(selection.asset.lc_health_level_id)
+            _belmemexAssetSectionId = selection.test.belmemex_as_sect_id
+            _belmemexAssetSectionName = selection.test.belmemex_as_sect_name
+            _belmemexTechClassName = selection.test.belmemex_class_name
+            _testTypeId = selection.test.test_type_id
+            _doAutoTest = auto_button OrElse _testTypeId = ZenroLin.BelmemexTestTypes.AUTO
+
+            Dim startTime As Date = Now.ToUniversalTime
+            _displayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(startTime)
+            _gmtDateTime = Global.belmemex.util.General.convertTestDateTime(startTime, _testTypeId)
+            _piDisplayDateTime = _displayDateTime
+            _piGMTDateTime = Global.belmemex.util.General.convertTestDateTime(startTime, 2)
+
+            Dim setup As DataSet = TestSetupDS
+            _selectedVoltage = SetupValue(setup, 15, 500)
+            _testFreq = SetupValue(setup, 18, 1200)
+            _ambTemp = SetupValue(setup, 16, 40)
+            _chargeTime = StandardTest.ChargeTimeFromTestSetup(setup, _belmemexAssetSectionId, _testTypeId)
+            _lowLimitEnabled = (SetupValue(setup, 11, 2) = 1)
+            _defLowLimResis = If(_lowLimitEnabled, SetupValue(setup, 14, 1.5F), -1.0F)
+            tboxTemp.Text = _ambTemp.ToString
+
+            ClsUtil.GetCalValues(AssemblyLocation, _calValue, UI.ActiveSelection.hardWare.ZNumber)
+            Dim assetSummary As DataSet = pdo.getBelmeMexAssetSummaryList(_assetOrgSite, _assetUUID)
+            If assetSummary IsNot Nothing AndAlso assetSummary.Tables.Count > 0 Then
+                Dim rv = assetSummary.Tables(0).Select("belmemex_as_nc_type_id = '9'")
+                Dim rc = assetSummary.Tables(0).Select("belmemex_as_nc_type_id = '8'")
+                Dim rf = assetSummary.Tables(0).Select("belmemex_as_nc_type_id = '10'")
+                If rv.Length > 0 AndAlso rc.Length > 0 AndAlso rf.Length > 0 Then
+                    ClsCalc.CalcScalingFactor(_scaleFactor, CSng(rv(0)("data_value")), CSng(rc(0)("data_value")), CSng(rf(0)("data_value")))
+                End If
+            End If
+            _belmemexMlocTypeID_DA = 24
+            _belmemexMlocTypeID_PI = 56
+
+            FillOutDataGrid()
+            PopulateVoltageBox()
+            If UI.runningInSimplified Then AddInitialSimplifiedControls()
+            _LoadStatus = True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "StandardTestForm.FormInitialize")
+        End Try
+    End Sub
+
+    ''' <summary>A numeric setting of the test setup for this section and test type; default_value without one.</summary>
+    Private Function SetupValue(ByVal setup As DataSet, ByVal ts_nc_id As Integer, ByVal default_value As Single) As Single
+        If setup Is Nothing OrElse Not setup.Tables.Contains("q_belmemex_ts_num_data_by_asset") Then Return default_value
+        Dim rows() As DataRow = setup.Tables("q_belmemex_ts_num_data_by_asset").Select(
+            String.Format("belmemex_as_sect_id = '{0}' and test_type_id = '{1}' and ts_nc_id = '{2}'", _belmemexAssetSectionId, _testTypeId, ts_nc_id))
+        If rows.Length = 0 OrElse Not IsNumeric(rows(0)("data_value")) Then Return default_value
+        Return CSng(rows(0)("data_value"))
+    End Function
+
+    ''' <summary>Starts the PI run: the supply at the selected voltage, then one reading every 5 s for the charge time.</summary>
+    Private Sub PITest()
+        _MaxTests = Math.Max(CInt(_chargeTime / 5), 1)
+        ReDim _TestResults(1, Math.Max(_MaxTests, 120) - 1)
+        _TestsCompleted = 0
+        _PIAvgCount = 0
+        _PIAvgStarted = False
+        _PIMCENotRespond = False
+        _PIDataStatus = DataStatus.CompletedTest
+        _DADataStatus = DataStatus.CompletedTest
+        _resCorrLoc = _rtgDisplayRowIndex
+        AddToTestText(MultiLang.Translate("Polarization Index Test"))
+        If Not IsPractice Then
+            Dim quality As Short = 0
+            Dim result As Short = _MCERun.OpenHVCommport(1, AssemblyLocation, IsPractice)
+            If result = eReturnValues.noErrors Then result = _MCERun.SetFunction("02", AssemblyLocation, IsPractice)
+            If result = eReturnValues.noErrors Then result = _MCERun.SetUISOWithRamping(0, AssemblyLocation, IsPractice)
+            If result = eReturnValues.noErrors Then result = _MCERun.SetHVPowerSupplyOn(AssemblyLocation, IsPractice)
+            If result = eReturnValues.noErrors Then result = _MCERun.SetUISOWithRamping(CShort(_selectedVoltage), AssemblyLocation, IsPractice)
+            If result = eReturnValues.noErrors Then result = _MCERun.HVPowerToleranceCheck(CShort(_selectedVoltage), quality, AssemblyLocation, IsPractice)
+            If result <> eReturnValues.noErrors OrElse quality <> eDataQuality.HVON_NO_RDGS Then
+                TestStartError()
+                Exit Sub
+            End If
+        End If
+        AddToTestText(MultiLang.TranslateFormat("Testing at {0} volts", _selectedVoltage))
+        ProgressBar1.Maximum = _MaxTests
+        ProgressBar1.Value = 0
+        tmrTestTime.Start()
+    End Sub
+
+    ''' <summary>One PI reading (tmrTestTime), kept raw (row 0) and smoothed (row 1); EndTest works out DA and PI at the end.</summary>
+    Private Sub ReadResistance()
+        If _userStopTest OrElse _TestsCompleted >= _MaxTests Then
+            tmrTestTime.Stop()
+            EndTest()
+            Exit Sub
+        End If
+        Dim reading As Single
+        If IsPractice Then
+            reading = einvalidReadingNumber.PracticeModeResValue
+        Else
+            Dim quality As Short = 0
+            Dim status As Short = _MCERun.ReadResistance(quality, reading, AssemblyLocation, IsPractice)
+            If status <> eReturnValues.noErrors OrElse reading = einvalidReadingNumber.einvalidRead Then
+                _PIMCENotRespond = True
+                _PIDataStatus = DataStatus.NotTested
+                _DADataStatus = DataStatus.NotTested
+                tmrTestTime.Stop()
+                EndTest()
+                Exit Sub
+            End If
+        End If
+        _TestResults(0, _TestsCompleted) = reading
+        PiDaAveraging()
+        _TestsCompleted += 1
+        ProgressBar1.Value = Math.Min(_TestsCompleted, ProgressBar1.Maximum)
+        lblTestProgress.Text = MultiLang.TranslateFormat("Read Resistance For {0} seconds", _TestsCompleted * 5)
+        If _TestsCompleted >= _MaxTests Then
+            tmrTestTime.Stop()
+            EndTest()
+        End If
+    End Sub
+
+    ''' <summary>A reading's text and colour with its alert/alarm state (AlarmDetection).</summary>
+    Private Sub AddAlertAlarm(ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String, ByRef DisplayColor As Integer,
+                              ByVal DataStatus As Integer, ByVal BelmeMexMlocTypeID As Integer, Optional ByRef LCStatus As Integer = 0)
+        Dim detection As New AlarmDetection(references)
+        detection.AddAlertAlarm(Nothing, RawData, belmemex_mloc_over_id, DisplayText, DisplayColor, DataStatus, BelmeMexMlocTypeID, LCStatus)
+    End Sub
+
+    Private Sub AddPIAlertAlarm(ByVal polar_index As String)
+        Dim lc As Integer = _PILCStatus
+        Dim alarm As AlarmDisplay = New AlarmDetection(references).RatioAlarm(Nothing, polar_index, _PIDataStatus, _belmemexMlocTypeID_PI, lc)
+        _IndexDisplayColor = alarm.DisplayColor
+        AddToTestText(MultiLang.TranslateFormat("Polarization Index = {0}", alarm.DisplayValue))
+    End Sub
+
+    Private Sub AddDAAlertAlarm(ByVal da_ratio As String)
+        Dim lc As Integer = _DALCStatus
+        Dim alarm As AlarmDisplay = New AlarmDetection(references).RatioAlarm(Nothing, da_ratio, _DADataStatus, _belmemexMlocTypeID_DA, lc)
+        _ratioDisplayColor = alarm.DisplayColor
+        AddToTestText(MultiLang.TranslateFormat("Dielectric Absorption Ratio = {0}", alarm.DisplayValue))
+    End Sub
+
+End Class
+End Namespace

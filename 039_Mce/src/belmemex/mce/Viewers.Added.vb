@@ -1,0 +1,229 @@
+Imports belmemex.util
+
+Namespace belmemex.mce
+
+''' <summary>
+''' Reads a saved MCE test for the data viewers: the test data set of the data layer
+''' (getBelmeMexTestDataDataSet) for an asset, section, test type and test time, and the test
+''' selected in the asset manager's history.
+''' </summary>
+Friend Class MceTestDataLoader
+
+    Public Shared Function Load(ByVal pdo As Object, ByVal args As ZenroLin.TestDataIdentifierArgs) As DataSet
+        Dim queryDate As String = Global.belmemex.util.General.ConvertDateToStandardFormat(args.TestDate)
+        Dim testDate As String = Global.belmemex.util.General.convertTestDateTimeStandardFormat(queryDate, CInt(args.TestType))
+        Dim baseDate As String = Global.belmemex.util.General.convertTestDateTimeStandardFormat(queryDate, 17)
+        Return pdo.getBelmeMexTestDataDataSet(args.Selection.AssetOrgSite, args.Selection.AssetUUID, CInt(args.SectionType), CInt(args.TestType), testDate, baseDate, False)
+    End Function
+
+    ''' <summary>The test selected in the asset manager's test history (activeSelection.testhistory).</summary>
+    Public Shared Function SelectedTest(ByVal ui As Object) As ZenroLin.TestDataIdentifierArgs
+        Dim history As Object = ui.activeSelection.testhistory
+        Dim args As New ZenroLin.TestDataIdentifierArgs
+        args.Selection = New ZenroLin.SelectionIdentifier(CStr(history.asset_org_site), CStr(history.asset_UUID))
+        args.SectionType = CInt(history.belmemex_as_sect_id)
+        args.TestType = CInt(history.test_type_id)
+        args.TestDate = CDate(history.gmt_date_time)
+        Return args
+    End Function
+
+    ''' <summary>The readings (raw_data) of measurement type mloc_type_id in the test's raw data; an empty array without them.</summary>
+    Public Shared Function RawValues(ByVal test_data As DataSet, ByVal mloc_type_id As Integer) As Single()
+        If test_data Is Nothing OrElse Not test_data.Tables.Contains("q_belmemex_test_raw_data") Then Return New Single() {}
+        For Each row As DataRow In test_data.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = " & mloc_type_id)
+            Dim value As Object = row("raw_data")
+            If TypeOf value Is Single() Then Return DirectCast(value, Single())
+            If TypeOf value Is Byte() Then
+                Dim bytes = DirectCast(value, Byte())
+                Dim result(bytes.Length \ 4 - 1) As Single
+                Buffer.BlockCopy(bytes, 0, result, 0, result.Length * 4)
+                Return result
+            End If
+        Next
+        Return New Single() {}
+    End Function
+
+End Class
+
+''' <summary>The classic PI data viewer's set-up from the test selected in the test history.</summary>
+Partial Class PIData
+
+    Public Function FormInitialize(ByVal mode As Byte) As Boolean
+        Try
+            Dim args As ZenroLin.TestDataIdentifierArgs = MceTestDataLoader.SelectedTest(UI)
+            _assetSiteId = args.Selection.AssetOrgSite
+            _assetUUID = args.Selection.AssetUUID
+            _belmemexAssetSectionId = CInt(args.SectionType)
+            _testTypeId = CInt(args.TestType).ToString
+            _testName = CStr(UI.activeSelection.testhistory.test_name)
+            _assetName = CStr(UI.activeSelection.asset.name)
+            _gmtDateTime = CStr(UI.activeSelection.testhistory.gmt_date_time)
+            _formatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(args.TestDate)
+            _chartingObj = UI.getComponentRef("Charting")
+            _testDataDS = MceTestDataLoader.Load(PdO, args)
+            If _testDataDS Is Nothing OrElse Not _testDataDS.Tables.Contains("q_belmemex_test_scalar_data") Then Return False
+            Me.Text = MultiLang.TranslateFormat(If(mode = 1, "Data History | {0} ({1} - {2})", "Test Results | {0} ({1} - {2})"), _testName, _assetName, _formatedDisDT)
+            SetPIDATextBoxes()
+            ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
+            Return True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "PIData.FormInitialize")
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The DA ratio and polarization index of the test, in their boxes.</summary>
+    Private Sub SetPIDATextBoxes()
+        CalculateDaRatioAndPiIndex()
+        SetDADisplayValue()
+        SetPIDisplayValue()
+    End Sub
+
+    Private Sub print(Optional ByVal preview As Boolean = False)
+        MCEGraphing.PrintChart(Chart, Me.Text, preview)
+    End Sub
+
+End Class
+
+''' <summary>The simplified PI data viewer's set-up from its test identity.</summary>
+Partial Public Class PIDataForm
+
+    Public Sub FormInitialize()
+        Try
+            _chartingObj = UI.getComponentRef("Charting")
+            _testDataDS = MceTestDataLoader.Load(pdo, _testDataArgs)
+            _belmemexAssetSectionId = CInt(_testDataArgs.SectionType)
+            _testTypeId = CInt(_testDataArgs.TestType)
+            _formatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(_testDataArgs.TestDate)
+            SetPIDATextBoxes()
+        Catch ex As Exception
+            Debug.DisplayError(ex, "PIDataForm.FormInitialize")
+        End Try
+    End Sub
+
+    Private Sub SetPIDATextBoxes()
+        CalculateDaRatioAndPiIndex()
+        SetDADisplayValue()
+        SetPIDisplayValue()
+    End Sub
+
+End Class
+
+''' <summary>The classic step voltage data viewer's set-up from the test selected in the test history.</summary>
+Partial Class StepVoltageData
+
+    Public Function FormInitialize(ByVal mode As Byte) As Boolean
+        Try
+            Dim args As ZenroLin.TestDataIdentifierArgs = MceTestDataLoader.SelectedTest(UI)
+            AssetSiteId = args.Selection.AssetOrgSite
+            AssetUUID = args.Selection.AssetUUID
+            BelmemexAssetSectionId = CInt(args.SectionType)
+            TestTypeId = CInt(args.TestType)
+            TestName = CStr(UI.activeSelection.testhistory.test_name)
+            AssetName = CStr(UI.activeSelection.asset.name)
+            GMTDateTime = CStr(UI.activeSelection.testhistory.gmt_date_time)
+            FormatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(args.TestDate)
+            charting = UI.getComponentRef("Charting")
+            Dim testData As DataSet = MceTestDataLoader.Load(PdO, args)
+            If testData Is Nothing Then Return False
+            Text = MultiLang.Translate(If(mode = 1, "Data History | ", "Test Results | ")) & TestName & " (" & AssetName & " - " & FormatedDisDT & ")"
+            initMenu()
+            InitiateChartLegend()
+            ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
+            Return True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "StepVoltageData.FormInitialize")
+            Return False
+        End Try
+    End Function
+
+    Private Sub ShowPatternsMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ShowPatternsMenu.Checked = Not ShowPatternsMenu.Checked
+        charting.SetPatternUse(ChartVoltage, 0, ShowPatternsMenu.Checked)
+        charting.SetPatternUse(ChartTime, 0, ShowPatternsMenu.Checked)
+    End Sub
+
+    Private Sub ShowMarkersMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ShowMarkersMenu.Checked = Not ShowMarkersMenu.Checked
+        charting.SetMarkerUse(ChartVoltage, 0, 0, 3, ShowMarkersMenu.Checked)
+        charting.SetMarkerUse(ChartTime, 0, 0, 3, ShowMarkersMenu.Checked)
+    End Sub
+
+End Class
+
+Partial Public Class StepVoltageDataForm
+
+    Public Sub FormInitialize()
+        Try
+            AssetSiteId = selectedTest.Selection.AssetOrgSite
+            AssetUUID = selectedTest.Selection.AssetUUID
+            FormatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(selectedTest.TestDate)
+            m_TestData = MceTestDataLoader.Load(references.Pdo, selectedTest)
+            InitiateChartLegend()
+        Catch ex As Exception
+            Debug.DisplayError(ex, "StepVoltageDataForm.FormInitialize")
+        End Try
+    End Sub
+
+End Class
+
+''' <summary>The classic bar-to-bar data viewer's set-up: the bars and resistances of the selected test.</summary>
+Partial Class BarToBarData
+
+    Private _testData As DataSet
+
+    Public Function FormInitialize(ByVal mode As Byte) As Boolean
+        Try
+            Dim args As ZenroLin.TestDataIdentifierArgs = MceTestDataLoader.SelectedTest(UI)
+            AssetOrgSite = args.Selection.AssetOrgSite
+            AssetUUID = args.Selection.AssetUUID
+            BelmemexAssetSectionId = CInt(args.SectionType)
+            TestTypeId = CInt(args.TestType)
+            TestName = CStr(UI.activeSelection.testhistory.test_name)
+            AssetName = CStr(UI.activeSelection.asset.name)
+            GMTDateTime = CStr(UI.activeSelection.testhistory.gmt_date_time)
+            FormatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(args.TestDate)
+            charting = UI.getComponentRef("Charting")
+            _testData = MceTestDataLoader.Load(PdO, args)
+            If _testData Is Nothing Then Return False
+            Me.Text = Translate(If(mode = 1, "Data History | ", "Test Results | ")) & TestName & " (" & AssetName & " - " & FormatedDisDT & ")"
+            initMenu()
+            Dim bars As Single() = MceTestDataLoader.RawValues(_testData, 63)
+            Dim resistances As Single() = MceTestDataLoader.RawValues(_testData, 106)
+            FillOutDataGrid(1, Math.Min(bars.Length, resistances.Length), bars, resistances)
+            ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
+            Return True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "BarToBarData.FormInitialize")
+            Return False
+        End Try
+    End Function
+
+    Private Sub print(Optional ByVal preview As Boolean = False)
+        MCEGraphing.PrintChart(Chart, Me.Text, preview)
+    End Sub
+
+End Class
+
+Partial Public Class BarToBarDataForm
+
+    Public Sub FormInitialize()
+        Try
+            AssetSiteId = selectedTest.Selection.AssetOrgSite
+            AssetUUID = selectedTest.Selection.AssetUUID
+            Dim testData As DataSet = MceTestDataLoader.Load(references.Pdo, selectedTest)
+            Dim bars As Single() = MceTestDataLoader.RawValues(testData, 63)
+            Dim resistances As Single() = MceTestDataLoader.RawValues(testData, 106)
+            FillOutDataGrid(1, Math.Min(bars.Length, resistances.Length), bars, resistances)
+        Catch ex As Exception
+            Debug.DisplayError(ex, "BarToBarDataForm.FormInitialize")
+        End Try
+    End Sub
+
+    Private Sub MoveVerticleLine(ByVal x As Double)
+        MCEGraphing.MoveVerticalLine(Chart, x)
+    End Sub
+
+End Class
+
+End Namespace
