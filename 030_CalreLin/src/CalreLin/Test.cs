@@ -363,7 +363,7 @@ namespace CalreLin
 
     #region BatteryStatus_Cls
 
-    public class BatteryStatus
+    public partial class BatteryStatus
     {
         public BatteryStatus()
         {

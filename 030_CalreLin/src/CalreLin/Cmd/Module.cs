@@ -8,7 +8,7 @@ namespace CalreLin.Cmd
     /// Dispose holds no resources here; derived classes override Dispose(bool) to release their
     /// own.
     /// </summary>
-    public class Module : IDisposable
+    public partial class Module : IDisposable
     {
 
         #region IDisposable Members
