@@ -31,7 +31,7 @@ Public Class ModularTesterBatteryMonitor
 
         ' _uiRef is typed Object, so this call is late-bound and only fails at run time if the
         ' member is missing.
-        Dim MCEAssemblyLoc As String = _uiRef.getComponentAssemblyLocation("1")
+        Dim MCEAssemblyLoc As String = _uiRef.getComponentAssemblyLocation("MCIRunM")
         _mcePath = Path.Combine(MCEAssemblyLoc, "Req", "mcecfg.xml")
 
         'This call is required by the designer.
