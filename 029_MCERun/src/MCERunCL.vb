@@ -126,7 +126,7 @@ Public Class PSeriesMCERunImpl
     ''' <summary>
     ''' Must be called before Setup. Setup throws when no UI reference has been set.
     ''' </summary>
-    Sub setUiRef(ByRef UI As Object)
+    Sub setUiRef(ByRef UI As Object) Implements ZenroLin.IMCERun.setUiRef
         Me.uiReference = UI
     End Sub
 
@@ -134,7 +134,7 @@ Public Class PSeriesMCERunImpl
     ''' Only the exact name "Setup" is acted on. Any other name is ignored without an error, and o
     ''' is not read.
     ''' </summary>
-    Sub methodinterface(ByVal interfaceName As String, ByVal o As Object)
+    Sub methodinterface(ByVal interfaceName As String, ByVal o As Object) Implements ZenroLin.IMCERun.methodinterface
         Select Case interfaceName
             Case "Setup"
                 Setup()
@@ -222,13 +222,13 @@ Public Class PSeriesMCERunImpl
         End Set
     End Property
 
-    ReadOnly Property MagneticDischargeOn_R() As Boolean
+    ReadOnly Property MagneticDischargeOn_R() As Boolean Implements ZenroLin.IMCERun.MagneticDischargeOn_R
         Get
             Return False
         End Get
     End Property
 
-    ReadOnly Property MagneticDischargeTime_R() As Integer
+    ReadOnly Property MagneticDischargeTime_R() As Integer Implements ZenroLin.IMCERun.MagneticDischargeTime_R
         Get
             Return 0
         End Get
@@ -247,7 +247,7 @@ Public Class PSeriesMCERunImpl
         End Get
     End Property
 
-    Sub Setup()
+    Sub Setup() Implements ZenroLin.IMCERun.Setup
         Try
             If uiReference IsNot Nothing Then
                 ' uiReference is an Object, so getcomponentref is resolved at run time. A UI
@@ -441,7 +441,7 @@ Public Class PSeriesMCERunImpl
 
     ' verson 2 with the time argument going out
     Public Function FinishTest(ByVal gmtTestTime As String, ByVal testCompleted As Boolean) As Boolean Implements ZenroLin.IMCERun.FinishTest
-        FinishTest()
+        Return FinishTest()
     End Function
 
     Public Function UpdateBatteryStatus(Optional ByRef IsPractice As Boolean = False) As Boolean Implements ZenroLin.IMCERun.UpdateBatteryStatus
@@ -699,8 +699,8 @@ Public Class PSeriesMCERunImpl
         Return
     End Sub
 
-    Function ModSetupCheckBar(ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
-        Return ModSetupCheckBar(DataQuality, FilePath, IsPractice)
+    Function ModSetupCheckBar(ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.ModSetupCheckBar
+        Return ModLowLevel.ModSetupCheckBar(DataQuality, FilePath, IsPractice)
 
     End Function
 

@@ -36,7 +36,7 @@ Public Class ModularMCERunImpl
         Me.pdo = pdo
     End Sub
 
-    Public Sub setUiRef(ByRef UI As Object)
+    Public Sub setUiRef(ByRef UI As Object) Implements ZenroLin.IMCERun.setUiRef
         Me.ui = UI
     End Sub
 
@@ -221,7 +221,7 @@ Public Class ModularMCERunImpl
     End Function
 
     Public Function FinishTest(gmtTestTime As String, testCompleted As Boolean) As Boolean Implements ZenroLin.IMCERun.FinishTest
-        FinishTest()
+        Return FinishTest()
     End Function
 
     ' consider these pass-throughs instead 
@@ -443,7 +443,7 @@ Public Class ModularMCERunImpl
         Return _mciRunM.MCEPowerOff(IsPractice)
     End Function
 
-    Public Function UnitIDCheck(ByRef zChipID As Long, Optional ByRef IsPractice As Boolean = False) As Short
+    Public Function UnitIDCheck(ByRef zChipID As Long, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.UnitIDCheck
         Dim result As Short
         result = _mciRunM.UnitIDCheck(zChipID, IsPractice)
         _mciRunM.UpdateBatteryStatus() '5/13/2014
@@ -547,6 +547,11 @@ Public Class ModularMCERunImpl
     End Function
 
     'Generic Resistance Capture Function
+    ''' <summary>The lead check of MCIRunM, which takes the check mode first; the calibration values are not passed on.</summary>
+    Public Function LeadCheck(ByRef CalValue() As Single, ByRef Lead As Short, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False, Optional ByVal CaptureMode As eLeadCheckMode = eLeadCheckMode.NotDefined) As Short Implements ZenroLin.IMCERun.LeadCheck
+        Return _mciRunM.LeadCheck(CShort(CaptureMode), Lead, TestValue, DataQuality, FilePath, MessageText, IsPractice)
+    End Function
+
     Public Function CaptureResPhToPh(ByRef CalValue() As Single, ByVal ResistanceMode As Short, ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String,
                       ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.CaptureResPhToPh
         Dim result As Short

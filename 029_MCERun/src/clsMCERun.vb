@@ -619,6 +619,10 @@ Partial Public Class clsMCERun
         Return FinishTest(Nothing, True)
     End Function
 
+    Public Function FinishTest(gmtTestTime As String, testCompleted As Boolean) As Boolean Implements ZenroLin.IMCERun.FinishTest
+        Return internalMCERun.FinishTest(gmtTestTime, testCompleted)
+    End Function
+
     ''' <summary>
     ''' This interface overload does not forward logName, assetLocation or assetOrgSite. The log
     ''' name and location are rebuilt from the UI selection in the other StartTest.
