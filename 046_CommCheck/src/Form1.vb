@@ -127,22 +127,22 @@ Public Class Form1
     End Sub
 
     Private Sub btnRtgSelfCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRtgSelfCheck.Click
-        RunDiagnosticEvent(AddressOf _commCheck.TesterDiagnostics)
+        RunDiagnosticEvent(AddressOf _commCheck.RunResistanceToGroundSelfTest)
     End Sub
 
     Private Sub btnSwitchMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSwitchMove.Click
-        RunDiagnosticEvent(AddressOf _commCheck.MotorTest)
+        RunDiagnosticEvent(AddressOf _commCheck.RunSwitchMoveTest)
     End Sub
 
     Private Sub btnMceLeadCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMceLeadCheck.Click
-        RunDiagnosticEvent(AddressOf _commCheck.LedTest)
+        RunDiagnosticEvent(AddressOf _commCheck.RunMceLeadCheckTest)
     End Sub
 
     Private Sub btnManifest_Click(sender As System.Object, e As System.EventArgs) Handles btnManifest.Click
-        RunDiagnosticEvent(AddressOf _commCheck.SerialNumberManifest)
+        RunDiagnosticEvent(AddressOf _commCheck.GetTesterManifest)
     End Sub
 
     Private Sub btnEmaxSelfTest_Click(sender As System.Object, e As System.EventArgs) Handles btnEmaxSelfTest.Click
-        RunDiagnosticEvent(AddressOf _commCheck.EnhancedSelfTest)
+        RunDiagnosticEvent(AddressOf _commCheck.RunEmaxSelfTest)
     End Sub
 End Class
