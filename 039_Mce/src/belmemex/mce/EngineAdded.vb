@@ -14,11 +14,21 @@ Partial Public Class LeadChecker
         Dim value As Single = 0
         Dim quality As Short = 0
         Dim message As String = ""
-        Dim status As Short = _mceRun.LeadCheck(_data.CalValue, CShort(lead_number), value, quality, _data.Location, message, _data.isPractice, ZenroLin.eLeadCheckMode.Normal)
+        Dim calibration() As Single = _data.CalValue
+        Dim lead As Short = CShort(lead_number)
+        Dim location As String = _data.Location
+        Dim isPractice As Boolean = _data.isPractice
+        Dim tester As ZenroLin.IMCERun = TryCast(_mceRun, ZenroLin.IMCERun)
+        Dim status As Short
+        If tester IsNot Nothing Then
+            status = tester.LeadCheck(calibration, lead, value, quality, location, message, isPractice, ZenroLin.eLeadCheckMode.Normal)
+        Else
+            status = _mceRun.LeadCheck(calibration, lead, value, quality, location, message, isPractice, ZenroLin.eLeadCheckMode.Normal)
+        End If
         Dim passed As Boolean = (status = eCaptureStatus.Complete AndAlso quality = eDataQuality.Good)
         If passed Then
             Try
-                Dim maximum As Single = _mceRun.MaximumLeadCheckImpedance
+                Dim maximum As Single = If(tester IsNot Nothing, tester.MaximumLeadCheckImpedance, CSng(_mceRun.MaximumLeadCheckImpedance))
                 If maximum > 0 AndAlso value > maximum Then passed = False
             Catch ex As Exception
             End Try
