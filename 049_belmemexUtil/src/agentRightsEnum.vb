@@ -9,6 +9,8 @@ Namespace belmemex.util
         User_write = 1
         EditAsset = 2
         rightsteststarting = 3
+        CreateStandardData = 20
+        PerformTests = 21
     End Enum
 
 End Namespace
