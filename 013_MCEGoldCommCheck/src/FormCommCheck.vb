@@ -197,7 +197,7 @@ Public Class FormCommCheck
         Try
             ' These are late-bound calls on MCERun. A failure is reported with its stack trace,
             ' and the form still opens.
-            MCERun.setuiref = Me
+            MCERun.setUiRef(Me)
             MCERun.methodinterface("setup", Nothing)
         Catch ex As Exception
             Dim stackTrace As String = System.Environment.NewLine + ex.StackTrace
@@ -210,10 +210,14 @@ Public Class FormCommCheck
         Dim mcegoldRunningCount As Integer = 0
         Dim aProc As Process
         For Each aProc In allprocess
-            ' ProcessName carries no ".exe", and the name is compared in lower case.
-            If LCase(aProc.ProcessName.ToString) = "ui" Then
-                mcegoldRunningCount += 1
-            End If
+            ' ProcessName carries no ".exe", and the name is compared in lower case. Mono reads a process's
+            ' name when it is asked for; a process that has ended since the list was taken has none and is not counted.
+            Try
+                If LCase(aProc.ProcessName.ToString) = "ui" Then
+                    mcegoldRunningCount += 1
+                End If
+            Catch ex As InvalidOperationException
+            End Try
         Next
         ' Exits only when two or more processes named "ui" are running, so a single one is let
         ' through.
