@@ -248,8 +248,7 @@ Public Class ModularMCERunImpl
 
     Public ReadOnly Property PSeriesUnitID As Short Implements ZenroLin.IMCERun.PSeriesUnitID
         Get
-            ' Exposed to callers as PSeriesUnitID but read from TesterID.
-            Return _mciRunM.TesterID
+            Return _mciRunM.PSeriesUnitID
         End Get
     End Property
 

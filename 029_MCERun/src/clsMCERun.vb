@@ -631,16 +631,16 @@ Partial Public Class clsMCERun
         Return StartTest(assemblyLocation, AssetUUID, TestName, assetName)
     End Function
     Public Function TurnOnEmaxTestingBacklight(ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.TurnOnEmaxTestingBacklight
-        internalMCERun.TurnOnEmaxTestingBacklight(FilePath, IsPractice)
+        Return internalMCERun.TurnOnEmaxTestingBacklight(FilePath, IsPractice)
     End Function
     Public Function TurnOnMceTestingBacklight(ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.TurnOnMceTestingBacklight
-        internalMCERun.TurnOnMceTestingBacklight(FilePath, IsPractice)
+        Return internalMCERun.TurnOnMceTestingBacklight(FilePath, IsPractice)
     End Function
     Public Function TurnOnPowerOnBacklight(ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.TurnOnPowerOnBacklight
-        internalMCERun.TurnOnPowerOnBacklight(FilePath, IsPractice)
+        Return internalMCERun.TurnOnPowerOnBacklight(FilePath, IsPractice)
     End Function
 
     Public Function UpdateBatteryStatus(Optional ByRef IsPractice As Boolean = False) As Boolean Implements ZenroLin.IMCERun.UpdateBatteryStatus
-        internalMCERun.UpdateBatteryStatus(IsPractice)
+        Return internalMCERun.UpdateBatteryStatus(IsPractice)
     End Function
 End Class

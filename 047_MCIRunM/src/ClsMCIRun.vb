@@ -962,13 +962,23 @@ Public Class ClsMCIRun
         End Set
     End Property
 
-    Public Function MinimumLeadCheckImpedance() As Single
-        Return _offline.MinimumLeadCheckImpedance
-    End Function
+    Public Property MinimumLeadCheckImpedance() As Single
+        Get
+            Return _offline.MinimumLeadCheckImpedance
+        End Get
+        Set(value As Single)
+            _offline.MinimumLeadCheckImpedance = value
+        End Set
+    End Property
 
-    Public Function MaximumLeadCheckImpedance() As Single
-        Return _offline.MaximumLeadCheckImpedance
-    End Function
+    Public Property MaximumLeadCheckImpedance() As Single
+        Get
+            Return _offline.MaximumLeadCheckImpedance
+        End Get
+        Set(value As Single)
+            _offline.MaximumLeadCheckImpedance = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' Any exception becomes return code 3, so backlight calls never throw to callers. Other codes

@@ -56,6 +56,23 @@ Public Class MCERunTests
     End Sub
 
     <Fact>
+    Public Sub MSeriesLeadCheckKeepsToTheLeadImpedanceLimits()
+        Dim mceRun = SetUp(True)
+        Dim port As Short = 1, unit As Short = 0, lead As Short = 1, quality As Short
+        Dim ohms As Single, message As String = "", calibration(0) As Single
+        mceRun.MCEPowerOn(port, unit, _log)
+
+        Assert.Equal(1S, mceRun.LeadCheck(calibration, lead, ohms, quality, _log, message, False, eLeadCheckMode.LC_NO_CAL))
+        Assert.Equal(2S, quality)
+        Assert.Equal(0.675, ohms, 3)
+
+        mceRun.MaximumLeadCheckImpedance = 0.5
+        Assert.Equal(0S, mceRun.LeadCheck(calibration, lead, ohms, quality, _log, message, False, eLeadCheckMode.LC_NO_CAL))
+        Assert.Equal(4S, quality)
+        mceRun.MCEPowerOff(False)
+    End Sub
+
+    <Fact>
     Public Sub PSeriesPowersOnStepsReadsAndDischargesOverTheSerialLink()
         Dim mceRun = SetUp(False)
         Assert.Equal("MCEmax", CObj(mceRun).GetHardwareType(False))
