@@ -506,7 +506,7 @@ Public Class ClsMCIRun
         Dim TestName = "TesterManifest"
         Dim FilePath = IO.Path.Combine(TestLocation, "Req", TestName & ".xml")
 
-        _online.GetTesterManifest(TestLocation, TestName, Message)
+        _online.GetTesterManifest(IO.Path.Combine(TestLocation, "Req") & IO.Path.DirectorySeparatorChar, TestName, Message)
         Return DisplayTestResults(FilePath, Message)
 
     End Function
@@ -542,7 +542,7 @@ Public Class ClsMCIRun
         Dim TestName = "PowerBatteryStatus"
         Dim FilePath = IO.Path.Combine(TestLocation, "Req", TestName & ".xml")
 
-        _offline.PowerBatteryStatus(TestLocation, TestName, Message)
+        _offline.PowerBatteryStatus(IO.Path.Combine(TestLocation, "Req") & IO.Path.DirectorySeparatorChar, TestName, Message)
 
 
         Return DisplayTestResults(FilePath, Message)
@@ -555,7 +555,7 @@ Public Class ClsMCIRun
         Dim TestName = "MCELeadCheck"
         Dim FilePath = IO.Path.Combine(TestLocation, "Req", TestName & ".xml")
 
-        _offline.MCELeadCheck(TestLocation, TestName, Message)
+        _offline.MCELeadCheck(IO.Path.Combine(TestLocation, "Req") & IO.Path.DirectorySeparatorChar, TestName, Message)
 
         Return DisplayTestResults(FilePath, Message)
 
@@ -567,7 +567,7 @@ Public Class ClsMCIRun
         Dim TestName = "SwitchMoveTest"
         Dim FilePath = IO.Path.Combine(TestLocation, "Req", TestName & ".xml")
 
-        _offline.SwitchMoveTest(TestLocation, TestName, Message)
+        _offline.SwitchMoveTest(IO.Path.Combine(TestLocation, "Req") & IO.Path.DirectorySeparatorChar, TestName, Message)
 
         Return DisplayTestResults(FilePath, Message)
 
