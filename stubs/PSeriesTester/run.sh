@@ -4,11 +4,11 @@
 #   stubs/PSeriesTester/run.sh [link]   start (link: argument, else $PSERIES_PORT, else /tmp/PSeriesTester/COM1)
 #   stubs/PSeriesTester/run.sh stop     stop the one this script started
 # Point MCERun's setting SerialPortName at the link with {0} for the port number (/tmp/PSeriesTester/COM{0}).
-# Log: bin/PSeriesTester/tester.log. PID: bin/PSeriesTester/tester.pid
+# Log: out/PSeriesTester/tester.log. PID: out/PSeriesTester/tester.pid
 set -euo pipefail
 here="$(cd "$(dirname "$0")" && pwd)"
 root="$(cd "$here/../.." && pwd)"
-out="$root/bin/PSeriesTester"
+out="$root/out/PSeriesTester"
 pidfile="$out/tester.pid"
 
 if [ "${1:-}" = "stop" ]; then

@@ -1,5 +1,5 @@
 ''' <summary>
-''' MCEGold Comm Check (bin/MCEGoldCommCheck.exe): started as installed it stops at its licence check; behind the check
+''' MCEGold Comm Check (install/Utility/MCEGoldCommCheck.exe): started as installed it stops at its licence check; behind the check
 ''' (the licence data it would have read built here) its Check button powers the P-series tester on over the serial link.
 ''' </summary>
 Public Class CommCheckProgramTests
@@ -29,9 +29,10 @@ Public Class CommCheckProgramTests
         Directory.CreateDirectory(Path.Combine(root, "Utility"))
         File.Copy(Path.Combine(TesterProgram.ProgramBin, "mcegold.reg"), Path.Combine(root, "UI", "mcegold.reg"))
         ' With the libraries it and the component it loads use (the registry names the component by its folder and "\<file>").
+        Dim utility As String = Path.Combine(TesterProgram.ProgramBin, "..", "Utility")
         For Each name In {"MCEGoldCommCheck.exe", "MCEGoldCommCheck.exe.config", "belmemex.util.dll", "ZenroLin.belmemex.dll"}.
-                         Concat(Directory.GetFiles(TesterProgram.ProgramBin, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
-            File.Copy(Path.Combine(TesterProgram.ProgramBin, name), Path.Combine(root, "Utility", name))
+                         Concat(Directory.GetFiles(utility, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
+            File.Copy(Path.Combine(utility, name), Path.Combine(root, "Utility", name))
         Next
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(root, "Utility", "MCEGoldCommCheck.exe") & """") With {.UseShellExecute = False}
         Using program = Process.Start(start)
@@ -57,7 +58,7 @@ Public Class CommCheckProgramTests
     ''' <summary>The window with what its start-up gives once the licence check has passed: the registry file read, MCERunNet
     ''' loaded from it, the licence data (a P-series MCE tester, not modular) and the component set up on the window.</summary>
     Private Function BehindTheCheck(serialPortPattern As String) As Form
-        Dim program = Assembly.LoadFrom(Path.Combine(TesterProgram.ProgramBin, "MCEGoldCommCheck.exe"))
+        Dim program = Assembly.LoadFrom(Path.Combine(TesterProgram.ProgramBin, "..", "Utility", "MCEGoldCommCheck.exe"))
         Dim formType = program.GetType("MCEGold_Comm_Check.FormCommCheck", True)
         Dim form As Object = Activator.CreateInstance(formType)
         Dim registry As New DataSet

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Starts the P-series tester stand-in (bin/PSeriesTester/PSeriesTester.exe, under mono) on a pseudo-terminal linked in a
+''' Starts the P-series tester stand-in (out/PSeriesTester/PSeriesTester.exe, under mono) on a pseudo-terminal linked in a
 ''' temporary folder, and points MCERun's setting SerialPortName at it.
 ''' </summary>
 Public NotInheritable Class PSeriesTesterStandIn
@@ -11,7 +11,7 @@ Public NotInheritable Class PSeriesTesterStandIn
     Public Sub New()
         Directory.CreateDirectory(Folder)
         Dim link As String = Path.Combine(Folder, "COM1")
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(TesterProgram.ProgramBin, "PSeriesTester", "PSeriesTester.exe") & """ """ & link & """")
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(TesterProgram.ProgramBin, "..", "..", "out", "PSeriesTester", "PSeriesTester.exe") & """ """ & link & """")
         start.UseShellExecute = False
         start.RedirectStandardOutput = True
         _process = Process.Start(start)

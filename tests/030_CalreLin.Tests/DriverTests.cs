@@ -7,12 +7,12 @@ namespace CalreLin.Tests
 {
     /// <summary>
     /// The driver as its programs use it: Req\MCI.dll loaded by file name, OnLine / OffLine created by type name and called
-    /// late bound, against the simulated tester (stubs/McDriver) and its settings in bin/Req/McTesterStandIn.xml.
+    /// late bound, against the simulated tester (stubs/McDriver) and its settings in install/UI/Req/McTesterStandIn.xml.
     /// </summary>
     public class DriverTests
     {
         public static readonly string ProgramBin =
-            Path.GetFullPath(Path.Combine(Path.GetDirectoryName(new Uri(typeof(DriverTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"));
+            Path.GetFullPath(Path.Combine(Path.GetDirectoryName(new Uri(typeof(DriverTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI"));
 
         private static readonly Assembly Driver = Assembly.LoadFrom(Path.Combine(ProgramBin, "Req", "MCI.dll"));
 

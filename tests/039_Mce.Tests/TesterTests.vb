@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The MCE tests' lead check through component MCERunNet as the main program loads it, over the P-series tester
-''' stand-in (bin/PSeriesTester, on a pseudo-terminal that MCERun's SerialPortName setting points at).
+''' stand-in (out/PSeriesTester, on a pseudo-terminal that MCERun's SerialPortName setting points at).
 ''' </summary>
 Public Class TesterTests
     Implements IDisposable
@@ -12,7 +12,7 @@ Public Class TesterTests
     Public Sub New()
         Directory.CreateDirectory(_folder)
         Dim link As String = Path.Combine(_folder, "COM1")
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "PSeriesTester", "PSeriesTester.exe") & """ """ & link & """")
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "..", "..", "out", "PSeriesTester", "PSeriesTester.exe") & """ """ & link & """")
         start.UseShellExecute = False
         start.RedirectStandardOutput = True
         _tester = Process.Start(start)

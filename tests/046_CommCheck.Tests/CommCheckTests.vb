@@ -1,11 +1,11 @@
 ''' <summary>
-''' The CommCheck program's window (Form1 of bin/CommCheck.exe) against the simulated M-series tester: the communication
-''' tab reads serial number and battery; the diagnostics buttons write their XML results to bin/Req and hand them to the
-''' viewer (bin/iexplore.exe, started from the program folder).
+''' The CommCheck program's window (Form1 of install/UI/CommCheck.exe) against the simulated M-series tester: the communication
+''' tab reads serial number and battery; the diagnostics buttons write their XML results to install/UI/Req and hand them to the
+''' viewer (install/UI/iexplore.exe, started from the program folder).
 ''' </summary>
 Public Class CommCheckTests
     Public Shared ReadOnly ProgramBin As String =
-        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(CommCheckTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"))
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(CommCheckTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI"))
 
     Private Shared Function Control(form As Form, name As String) As Control
         Return form.Controls.Find(name, True).Single()

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Plays the main program for the tester components: reads the registry file bin/Req/mcegold.reg as the main program's
+''' Plays the main program for the tester components: reads the registry file install/UI/Req/mcegold.reg as the main program's
 ''' ComponentInitialization does (decoded with belmemex.util.General), loads each named component with Assembly.LoadFrom +
 ''' CreateInstance, and hands it setUiRef(Me), setpdoRef, setReportRef and setLocation. Its members are those of the main
 ''' window that the tester components read and set (isPractice, isMSeries, serialid, znumber, testerfound, Licensing,
@@ -7,7 +7,7 @@
 ''' </summary>
 Public Class TesterProgram
     Public Shared ReadOnly ProgramBin As String =
-        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(TesterProgram).Assembly.CodeBase).LocalPath), "..", "..", "..", "bin"))
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(TesterProgram).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI"))
 
     Private ReadOnly _components As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly _locations As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
@@ -52,7 +52,7 @@ Public Class TesterProgram
         Me.isMSeries = isMSeries
         Dim registry As New DataSet
         If Not belmemex.util.General.getEncodedXMLFile(Path.Combine(ProgramBin, "Req", "mcegold.reg"), registry) Then
-            Throw New InvalidOperationException("bin/Req/mcegold.reg cannot be read")
+            Throw New InvalidOperationException("install/UI/Req/mcegold.reg cannot be read")
         End If
         For Each row As DataRow In registry.Tables("assembly").Rows
             Dim name As String = row("ComponentName").ToString()
@@ -92,7 +92,7 @@ Public Class TesterProgram
         Return location
     End Function
 
-    ''' <summary>Runs action with the simulated tester's settings changed by edit (a copy of bin/Req/McTesterStandIn.xml
+    ''' <summary>Runs action with the simulated tester's settings changed by edit (a copy of install/UI/Req/McTesterStandIn.xml
     ''' named by MCI_TESTER_STANDIN, the setting the stand-in reads).</summary>
     Public Shared Sub WithTesterSettings(edit As Func(Of String, String), action As Action)
         Dim file As String = Path.Combine(Path.GetTempPath(), "McTesterStandIn-" & Guid.NewGuid().ToString("N") & ".xml")

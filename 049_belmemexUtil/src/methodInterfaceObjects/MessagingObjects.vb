@@ -5,7 +5,7 @@ Namespace belmemex.util.methodInterfaceObjects
         Public AssetOrgSite As String = ""
         Public AssetUUID As String = ""
         Public AssetName As String = ""
-        Public MsgTypeId As String
+        Public Property MsgTypeId As String
         Public BelmemexAssetSectionId As String
         Public TestTypeID As String
     End Class
