@@ -31,8 +31,8 @@ Public Class CommCheckProgramTests
         ' With the libraries it and the component it loads use (the registry names the component by its folder and "\<file>").
         Dim utility As String = Path.Combine(TesterProgram.ProgramBin, "..", "Utility")
         For Each name In {"MCEGoldCommCheck.exe", "MCEGoldCommCheck.exe.config", "belmemex.util.dll", "ZenroLin.belmemex.dll"}.
-                         Concat(Directory.GetFiles(utility, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
-            File.Copy(Path.Combine(utility, name), Path.Combine(root, "Utility", name))
+                         Concat(Directory.GetFiles(TesterProgram.ProgramBin, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
+            File.Copy(Path.Combine(If(name.StartsWith("MCEGoldCommCheck"), utility, TesterProgram.ProgramBin), name), Path.Combine(root, "Utility", name))
         Next
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(root, "Utility", "MCEGoldCommCheck.exe") & """") With {.UseShellExecute = False}
         Using program = Process.Start(start)

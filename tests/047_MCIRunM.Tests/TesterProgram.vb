@@ -57,8 +57,8 @@ Public Class TesterProgram
         For Each row As DataRow In registry.Tables("assembly").Rows
             Dim name As String = row("ComponentName").ToString()
             If Not componentNames.Contains(name) Then Continue For
-            ' ServiceLocation is "\<file>" under the base folder, which is the program folder (as REGFile joins them).
-            Dim file As String = Path.Combine(ProgramBin, row("ServiceLocation").ToString().TrimStart("\"c))
+            ' ServiceLocation is "\UI\<file>" under the base folder, the registry's basedir (as REGFile joins them).
+            Dim file As String = registry.Tables("globals").Rows(0)("basedir").ToString() & row("ServiceLocation").ToString().Replace("\"c, Path.DirectorySeparatorChar)
             Dim asm As Reflection.Assembly
             Try
                 asm = Reflection.Assembly.LoadFrom(file)
