@@ -136,6 +136,82 @@ Public Class FormAudit
         Me.pdo = pdo
     End Sub
 
+    ''' <summary>
+    ''' Readies the audit of schedule scheduleID: the tester and asset labels, the message template,
+    ''' the attachment table, the audit types offered and the schedule's tests.
+    ''' </summary>
+    Public Sub forminitialize()
+        Try
+            lblTester.Text = _ui.activeSelection.agent.agent_name
+            lblAsset.Text = _assetName
+            setMsgTemplate()
+            _tempNotesBlobDataSet.ReadXml(System.IO.Path.Combine(_assemblyLocation, "Req", "msg_blob_temp_data.xsd"))
+            loadAuditTypes()
+            _dsSchedule = pdo.getAssetScheduleList(_scheduleID)
+            If util.General.isValidDatatable(_dsSchedule, "q_belmemex_as_schedule") Then loadTests()
+        Catch ex As Exception
+            util.Debug.DisplayError(ex, "FormAudit.forminitialize")
+        End Try
+    End Sub
+
+    ''' <summary>The note of the audit, with its attachments, saved to the asset (class msgClassID, type ScheduleAudit).</summary>
+    Private Sub SaveNotesInfo()
+        Try
+            Dim return_ds As New DataSet
+            _dateCreated = Date.Now.ToUniversalTime.ToString("s") + ".000000000"
+            _content = rtbMessage.Text
+            Global.Messaging.clsMsgUtil.InsertMessageRow(_msgTemplateDataSet, _ui.activeSelection.appMode, _ui.activeSelection.agent.agent_org_site, _ui.activeSelection.agent.agent_uuid, _msgClassID, CInt(messageTypes.ScheduleAudit), rtbMessage.Text, txtSubject.Text, _dateCreated)
+            Global.Messaging.clsMsgUtil.InsertAssetMsgRow(_msgTemplateDataSet, _ui.activeSelection.appMode, _assetOrgSite, _assetUUID)
+            For Each rowBlob As DataRow In _tempNotesBlobDataSet.Tables("item").Rows
+                Global.Messaging.clsMsgUtil.InsertMsgBlobRow(_msgTemplateDataSet, _ui.activeSelection.appMode, rowBlob)
+            Next
+            _isMsgSaved = pdo.CreateAssetMsg(_msgTemplateDataSet, return_ds, _ui.activeSelection.site.site_code)
+            If _isMsgSaved Then
+                _msgUUID = FindMsgUUID(return_ds)
+            Else
+                MessageBox.Show(util.MultiLang.Translate("Creating Asset Message Failed!"))
+                _tempNotesBlobDataSet.Tables("item").Rows.Clear()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(util.MultiLang.Translate("Failed to save message info!"))
+            _isMsgSaved = False
+        End Try
+    End Sub
+
+    ''' <summary>The UUID the new note was given: from the insert's reply, else the asset's newest note.</summary>
+    Private Function FindMsgUUID(ByVal return_ds As DataSet) As String
+        If return_ds IsNot Nothing Then
+            For Each table As DataTable In return_ds.Tables
+                For Each column_name As String In {"msg_UUID", "UUID"}
+                    If table.Columns.Contains(column_name) AndAlso table.Rows.Count > 0 Then Return table.Rows(0)(column_name).ToString
+                Next
+            Next
+        End If
+        Dim list As DataSet = pdo.getAssetMsgList(_assetOrgSite, , _assetUUID)
+        If util.General.isValidDatatable(list, "q_belmemex_asset_msg_list") Then
+            Dim rows = list.Tables("q_belmemex_asset_msg_list").Select("", "gmt_created DESC")
+            Return rows(0)("msg_UUID").ToString
+        End If
+        Return ""
+    End Function
+
+    ''' <summary>One audit row in the template: the schedule, its asset, the chosen audit type, the agent, the time and the note.</summary>
+    Private Sub fillAuditTemplate(ByRef ds As DataSet)
+        Dim audit_type As DataRow = CType(CBAuditTypes.SelectedItem, ComboBox).Tag
+        Dim table As DataTable = ds.Tables("as_schedule_audit")
+        Dim values As New Dictionary(Of String, Object) From {
+            {"as_sched_id", _scheduleID}, {"as_schedule_id", _scheduleID},
+            {"asset_UUID", _assetUUID}, {"asset_org_site", _assetOrgSite},
+            {"as_sched_audit_type_code", audit_type("sched_audit_type_code")},
+            {"by_agent_uuid", _ui.activeSelection.agent.agent_uuid}, {"by_agent_site", _ui.activeSelection.agent.agent_org_site},
+            {"gmt_audit", Date.Now.ToUniversalTime.ToString("s")}, {"msg_UUID", _msgUUID}}
+        Dim row As DataRow = table.NewRow
+        For Each pair In values
+            If table.Columns.Contains(pair.Key) Then row(pair.Key) = pair.Value
+        Next
+        table.Rows.Add(row)
+    End Sub
+
     Private Sub loadTests()
         Dim ds As New DataSet
         Dim ms As New MemoryStream

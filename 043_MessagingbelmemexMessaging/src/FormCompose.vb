@@ -324,6 +324,38 @@ Partial Public Class FormCompose
     End Sub
 
 
+    ''' <summary>
+    ''' The message template of the class and chosen type (pdo.getMsgTemplate): the tables the save
+    ''' fills, and the title and body definitions whose "max" the key handlers read.
+    ''' </summary>
+    Private Sub setMsgTemplate()
+        Dim drs() As DataRow
+        Try
+            _messageDefDS = New DataSet
+            _msgTemplateDS = Me.PdO.getMsgTemplate(_msgClassID, _msgTypeID, _messageDefDS)
+            drs = _messageDefDS.Tables("msg").Select("name='title'")
+            txtSubject.Tag = drs(0)
+            drs = _messageDefDS.Tables("msg").Select("name='data_value'")
+            rtbMessage.Tag = drs(0)
+            txtSubject.Enabled = True
+            rtbMessage.Enabled = True
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>A message type chosen from the list: its id, and the template for it.</summary>
+    Private Sub cbMsgType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            If cbMsgType.SelectedItem Is Nothing Then Exit Sub
+            Dim tag As ComposeTagData = CType(cbMsgType.SelectedItem, ComboBox).Tag
+            _msgTypeID = tag.msg_type_id
+            _msgTypeSelected = True
+            setMsgTemplate()
+        Catch ex As Exception
+            Debug.DisplayError(ex, "cbMsgType_SelectedIndexChanged")
+        End Try
+    End Sub
+
     Private Function setSection(ByVal section_id As String, ByVal dsAssetSections As DataSet) As String
         Dim rowsFromSection() As DataRow
         Dim strResponse As String

@@ -256,6 +256,37 @@ Public Class FormComposeScheduleMessage
     End Sub
 #End Region
 
+#Region "Save"
+    ''' <summary>
+    ''' Saves the schedule note on the asset (CreateAssetMsg) with the attachments listed; attach_file
+    ''' first asks for a file to attach (the silent save of composeScheduleMsg). The saved template
+    ''' stays in MsgTemplateDataSet and isSaved tells the caller.
+    ''' </summary>
+    Public Sub SaveNotesInfo(ByVal attach_file As Boolean)
+        Try
+            If attach_file Then AttachFile()
+            Dim app_mode = _ui.activeSelection.appMode
+            _dateCreated = Date.Now.ToUniversalTime.ToString("s") + ".000000000"
+            _content = rtbMessage.Text
+            Global.Messaging.clsMsgUtil.InsertMessageRow(_msgTemplateDataSet, app_mode, _ui.activeSelection.agent.agent_org_site, _ui.activeSelection.agent.agent_uuid, _msgClassID, _msgTypeID, rtbMessage.Text, txtSubject.Text, _dateCreated)
+            Global.Messaging.clsMsgUtil.InsertAssetMsgRow(_msgTemplateDataSet, app_mode, _assetOrgSite, _assetUUID)
+            For Each rowBlob As DataRow In _tempNotesBlobDataSet.Tables("item").Rows
+                Global.Messaging.clsMsgUtil.InsertMsgBlobRow(_msgTemplateDataSet, app_mode, rowBlob)
+            Next
+            _isSaved = pdo.CreateAssetMsg(_msgTemplateDataSet, , _ui.activeSelection.site.site_code)
+            If _isSaved Then
+                _saveDateCreated = _dateCreated
+            Else
+                MessageBox.Show(Multilang.Translate("Creating Asset Message Failed!"))
+                _tempNotesBlobDataSet.Tables("item").Rows.Clear()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(Multilang.Translate("Failed to save message info!"))
+            _isSaved = False
+        End Try
+    End Sub
+#End Region
+
 #Region "Fill Test Listbox"
     ''' <summary>
     ''' Sorted by test_type_id. If the table is absent, the list stays empty. If _testsDS was never

@@ -464,7 +464,7 @@ Partial Public Class FormNotes : Inherits BelmemexForm
         _allMessagesTSM.Checked = False
     End Sub
     ' destructor - this is closing event on this form!!!
-    Private Sub FormNotes_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub FormNotes_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
             ' The directory is removed before the form is marked closed.
             DeleteDirectory()
@@ -509,7 +509,7 @@ Partial Public Class FormNotes : Inherits BelmemexForm
         End Try
     End Sub
 
-    Private Sub FormNotes_Activated(sender As Object, e As EventArgs)
+    Private Sub FormNotes_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
         Try
             clsFormRef.MessageForm = Me
         Catch ex As Exception

@@ -44,7 +44,7 @@ Partial Public Class FormNotes
 
     End Function
 
-    Private Sub SubjectListView_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SubjectListView_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubjectListView.SelectedIndexChanged
         Try
             Cursor.Current = Cursors.WaitCursor
             ' Only zero or one selected item is handled. With several selected, the menu state and

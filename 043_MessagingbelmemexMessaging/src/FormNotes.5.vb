@@ -169,7 +169,7 @@ Partial Public Class FormNotes
 
     End Sub
 
-    Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
 
         ' Every exit path sets the cursor back to AppStarting.
         Cursor.Current = Cursors.WaitCursor

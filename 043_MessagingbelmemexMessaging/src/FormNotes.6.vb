@@ -17,7 +17,7 @@ Partial Public Class FormNotes
     ''' Routes a click on the message menu by category. Any exception is swallowed so a failed load
     ''' never stops the form, and the cursor is reset at the end.
     ''' </summary>
-    Private Sub MenuListView_Click1(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MenuListView_Click1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuListView.Click
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         checkRights()
 

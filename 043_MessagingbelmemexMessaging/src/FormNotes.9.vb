@@ -108,7 +108,7 @@ Partial Public Class FormNotes
         End Try
     End Sub
 
-    Private Sub SubjectListView_ColumnClick(sender As Object, e As System.Windows.Forms.ColumnClickEventArgs)
+    Private Sub SubjectListView_ColumnClick(sender As Object, e As System.Windows.Forms.ColumnClickEventArgs) Handles SubjectListView.ColumnClick
         Try
 
             ' e.Column is an Integer, so "2" is converted and compared as a number. Only

@@ -81,6 +81,11 @@ Partial Public Class FormNotes
     Private _msgBlobTempDataXSDDS As DataSet = New DataSet
     Private _notesMenuListButtonsDS As DataSet = New DataSet
     Private _blobDirPath As String = ""
+    ''' <summary>The Temp folder the attachments of the shown message are written to (createBlobDataDirectory).</summary>
+    Private _blobDirectoryInfo As System.IO.DirectoryInfo
+    Private _scheduleAuditTypesDS As DataSet
+    ''' <summary>Win32 error 1155: no program is associated with the file for the operation.</summary>
+    Private Const ERROR_NO_APPLICATION_IS_ASSOCIATED_WITH_THE_SPECIFIED_FILE_FOR_THIS_OPERATION As Integer = 1155
     ''' <summary>
     ''' Translated once when the form is built; a later language change does not update these names.
     ''' </summary>
@@ -142,11 +147,4 @@ Partial Public Class FormNotes
     ''' </summary>
     Public Shared FormOpen As Boolean = False
 
-    Private Sub FormNotes_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-
-    End Sub
-
-    Private Sub FormNotes_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-
-    End Sub
 End Class

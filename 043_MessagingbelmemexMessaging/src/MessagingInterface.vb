@@ -546,7 +546,7 @@ Public Class MessagingInterface
                 Dim data_ds_copy As DataSet
                 Dim data_row, data_row_new As DataRow
 
-                FormCMD.setMsgClassID = "1"
+                FormCMD.msgClassID = "1"
                 FormCMD.asset_UUID = ui.activeselection.asset.asset_UUID
                 FormCMD.asset_org_site = ui.activeselection.asset.asset_org_site
                 FormCMD.asset_name = ui.activeselection.asset.name

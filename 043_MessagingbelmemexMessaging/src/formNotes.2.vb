@@ -107,7 +107,7 @@ Partial Public Class FormNotes
                SubjectListView.SuspendLayout()
 
                ' Sorting is turned off so rows keep the newest-first order they are added in.
-               SubjectListView.Sorting = SortOrder.None
+               SubjectListView.Sorting = Windows.Forms.SortOrder.None
 			AddtoListView(name_array, msg_class_id, msg_type_id, menu_name)
                SubjectListView.Update()
 		Catch ex As Exception

@@ -59,6 +59,15 @@ Namespace belmemex.util
         belmemex = 30
         ccom = 31
         pdmp = 32
+
+        ' modes the Message Center and asset manager test (no licence gives them)
+        offline = 40
+        AssetManagement = 41
+        Administrator = 42
+        lifeCycle = 43
+        msg_inbox = 44
+        SentTrash = 45
+        plain_no_asset_no_segment_no_site = 46
     End Enum
 
 End Namespace

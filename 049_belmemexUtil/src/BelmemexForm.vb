@@ -12,12 +12,17 @@ Namespace belmemex.util
 
         Public Property References As ReferenceObjects
 
+        ''' <summary>The folder of the form's component (its Req\ beside it); the component may set another.</summary>
+        Public AssemblyLocation As String = ""
+
         Public Sub New()
+            AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
         End Sub
 
         ''' <summary>Keeps the references; as_mdi_child makes the form a child of the main window (UI.AddForm).</summary>
         Public Sub New(ByRef refs As ReferenceObjects, Optional ByVal as_mdi_child As Boolean = False)
             References = refs
+            AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
             If as_mdi_child AndAlso refs IsNot Nothing AndAlso refs.UI IsNot Nothing Then refs.UI.AddForm(Me)
         End Sub
 
@@ -42,6 +47,15 @@ Namespace belmemex.util
                 _pdo = value
             End Set
         End Property
+
+        ''' <summary>Shows the form as a dialog when modal, else modeless.</summary>
+        Public Overloads Sub Show(ByVal modal As Boolean)
+            If modal Then
+                Me.ShowDialog()
+            Else
+                Me.Show()
+            End If
+        End Sub
 
         ''' <summary>
         ''' Sizes and places the form from the workspace row named like the form (columns name,

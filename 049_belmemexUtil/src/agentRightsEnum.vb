@@ -8,6 +8,13 @@ Namespace belmemex.util
     Public Enum agentRightsEnum
         User_write = 1
         EditAsset = 2
+        UserCanComposeAssetMsg = 3
+        composeMsgs = 4
+        MessageCreate = 5
+        MessageDelete = 6
+        AssetScheduleManage = 7
+        AssetScheduleUpdate = 8
+        agentAssetUpdate = 9
     End Enum
 
 End Namespace

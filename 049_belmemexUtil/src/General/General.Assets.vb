@@ -74,6 +74,24 @@ Namespace belmemex.util
             Return String.Join("\", names)
         End Function
 
+        ''' <summary>
+        ''' Makes the asset the main window's active asset: its row from the data layer
+        ''' (getAssetsListbySite) fills the fields of UI.activeSelection.asset that its columns name.
+        ''' </summary>
+        Public Shared Sub setAssetActiveSelection(ByVal ui As Object, ByVal pdo As Object, ByVal asset_org_site As String, ByVal asset_UUID As String)
+            Dim assets As DataSet = pdo.getAssetsListbySite("", asset_UUID)
+            If Not isValidDataset(assets) Then Exit Sub
+            Dim row As DataRow = assets.Tables(0).Rows(0)
+            Dim asset As selection.Asset = ui.activeSelection.asset
+            For Each field In GetType(selection.Asset).GetFields
+                If row.Table.Columns.Contains(field.Name) AndAlso Not IsDBNull(row(field.Name)) Then
+                    field.SetValue(asset, Convert.ChangeType(row(field.Name), field.FieldType))
+                End If
+            Next
+            asset.asset_org_site = asset_org_site
+            asset.asset_UUID = asset_UUID
+        End Sub
+
     End Class
 
 End Namespace

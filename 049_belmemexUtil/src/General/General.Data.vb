@@ -3,6 +3,13 @@ Namespace belmemex.util
     ''' <summary>Dataset checks, copies and conversions the data layer and the screens share.</summary>
     Partial Public Class General
 
+        ''' <summary>A detached copy of the row, in a new row of its table.</summary>
+        Public Shared Function copyDataRow(ByVal row As DataRow) As DataRow
+            Dim copy As DataRow = row.Table.NewRow
+            copy.ItemArray = row.ItemArray
+            Return copy
+        End Function
+
         ''' <summary>True when ds has a first table with at least one row.</summary>
         Public Shared Function isValidDataset(ByVal ds As DataSet) As Boolean
             Return ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0

@@ -407,6 +407,28 @@ Partial Public Class PDL
     End Function
 
     ''' <summary>
+    ''' One segment schedule with its schedule_detail decoded, for the Message Center's schedule
+    ''' messages of type SegmentSchedule. Its rows come back in table "q_belmemex_as_schedule",
+    ''' the table the asset schedules use, which is the one the caller reads.
+    ''' </summary>
+    Public Function getSegmentScheduleList(ByVal sg_schedule_id As String,
+                                           Optional ByRef row_count As String = "", Optional ByRef data_definition_dataset As DataSet = Nothing) As DataSet
+        Try
+            Dim p_names() = {"sConnectToken", "sg_schedule_id"}
+            Dim p_values() = {_connectToken.GetSqlAuthenticationConnectionString, sg_schedule_id}
+            Dim ds As DataSet
+            ds = getList("getSegmentScheduleList", p_names, p_values, row_count, data_definition_dataset)
+            If isValidDataset(ds) Then
+                asciiDecodeDataColumn(ds, "schedule_detail", "q_belmemex_as_schedule")
+                ds.AcceptChanges()
+            End If
+            Return ds
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Calls the same service function as getAssetScheduleList, with only the structure and count
     ''' flags set.
     ''' </summary>

@@ -1,0 +1,162 @@
+Imports UI.belmemex.ui
+
+''' <summary>
+''' Component "Messaging" as the main program loads it (Req\mcegold.reg), behind the licence check,
+''' over the data layer and the SQL Server stand-in.
+''' </summary>
+Public Class MessagingTests
+
+    Private Shared Sub ReferenceRows(w As MainWindow)
+        w.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (1, 'Asset')")
+        w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (1, 'Diagnostic')")
+    End Sub
+
+    Private Shared Function Answer(caption As String, text As String) As DialogResult
+        Return If(text.Contains("Are you sure") OrElse text.Contains("permanently"), DialogResult.Yes, DialogResult.OK)
+    End Function
+
+    ''' <summary>The open Message Center (clsFormRef.MessageForm of the loaded component).</summary>
+    Private Shared Function MessageCenter(messaging As Object) As Form
+        Return messaging.GetType.Assembly.GetType("Messaging.belmemex.Messaging.clsFormRef").GetField("MessageForm").GetValue(Nothing)
+    End Function
+
+    Private Shared Sub ClickFolder(notes As Form, name As String)
+        Dim folders As ListView = MainWindow.Member(notes, "MenuListView")
+        Dim folder = folders.Items.Cast(Of ListViewItem).First(Function(i) i.ToolTipText = name)
+        folders.SelectedItems.Clear()
+        folder.Selected = True
+        folder.Focused = True
+        MainWindow.Invoke(notes, "MenuListView_Click1", folders, EventArgs.Empty)
+    End Sub
+
+    Private Shared Sub ClickMenu(notes As Form, top As String, item As String)
+        Dim strip As MenuStrip = MainWindow.Member(notes, "messageMenuStrip")
+        Dim menu = strip.Items.Cast(Of ToolStripItem).OfType(Of ToolStripMenuItem).First(Function(m) m.Text = top)
+        menu.DropDownItems.Cast(Of ToolStripItem).First(Function(m) m.Text = item).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub DiagnosticMessage_IsComposedWithAnAttachment_Listed_ItsAttachmentFetched_AndMovedToTheTrash()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Pump 4")
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.UserCanComposeAssetMsg, Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
+            Dim attachment = Path.Combine(Path.GetTempPath, "bearing-" & Guid.NewGuid.ToString("N") & ".txt")
+            File.WriteAllText(attachment, "spectrum at 3 kHz")
+            Dim messaging As Object = w.Component("Messaging")
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormCompose",
+                Sub(compose)
+                    MainWindow.Member(compose, "txtSubject").Text = "Bearing noise"
+                    MainWindow.Member(compose, "rtbMessage").Text = "Noise at 3 kHz on the drive end."
+                    ' What the Add Attachment button does once its file dialog returns the file.
+                    MainWindow.Member(compose, "attachbox").Items.Add(Path.GetFileName(attachment))
+                    MainWindow.Invoke(compose, "AddDataToTEMPBlob", messaging.GetType.GetMethod("attach").Invoke(Nothing, {attachment}), attachment)
+                    MainWindow.Member(compose, "btnSave").PerformClick()
+                End Sub)
+            Dim question_asked As String = Nothing
+            screen.WhenShown("FormQuestionBox",
+                Sub(question)
+                    question_asked = MainWindow.Member(question, "txtFileName").Text
+                    MainWindow.Member(question, "ButtonCancel").PerformClick()
+                End Sub)
+            Dim listed As New List(Of String)
+            Dim body As String = Nothing
+            Dim attachments As New List(Of String)
+            Dim status_after_trash As Object = Nothing
+            Dim temp_copy As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.Show()
+                    Dim request As New Global.belmemex.util.methodInterfaceObjects.composeDiagnosticMsg With {
+                        .AssetOrgSite = MainWindow.Site, .AssetUUID = asset_uuid, .AssetName = "Pump 4"}
+                    messaging.methodInterface("composeDiagnosticMsg", request)
+
+                    ' The Message Center, from the main program's menu command.
+                    messaging.methodInterface("showinterfaceselection", Nothing)
+                    Dim notes = MessageCenter(messaging)
+                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
+                    listed.AddRange(list.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+                    list.Items(0).Selected = True
+                    Application.DoEvents()
+                    body = MainWindow.Member(notes, "rtbMessage").Text
+                    Dim files As ComboBox = MainWindow.Member(notes, "ComboBox1")
+                    attachments.AddRange(files.Items.Cast(Of Object).Select(Function(i) i.Text.ToString))
+                    ' Choosing the attachment fetches it from the database into the Temp folder and asks Open or Save.
+                    files.SelectedIndex = 0
+                    temp_copy = File.ReadAllText(Path.Combine(MainWindow.ProgramFolder, "Temp", Path.GetFileName(attachment)))
+
+                    ClickMenu(notes, "Edit", "Delete Message")
+                    status_after_trash = w.Scalar("SELECT rstat_type_code FROM messages WHERE title = 'Bearing noise'")
+                End Sub, AddressOf Answer)
+
+            Assert.Contains("Delete Message|Are you sure you want to send this message to the trash can.", shown)
+            Assert.Equal({"Bearing noise"}, listed)
+            Assert.Equal("Noise at 3 kHz on the drive end.", body)
+            Assert.Equal({Path.GetFileName(attachment)}, attachments)
+            Assert.Equal("spectrum at 3 kHz", temp_copy)
+            Assert.Equal(Path.GetFileName(attachment), question_asked)
+            Assert.Equal(3, CInt(status_after_trash))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Composing_IsRefusedWithoutTheRight_AndForAnAssetDeletedMeanwhile()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Fan 2")
+            Dim messaging As Object = w.Component("Messaging")
+            Dim composed As Boolean = False
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormCompose", Sub(compose)
+                                                composed = True
+                                                compose.Close()
+                                            End Sub)
+            Dim request As New Global.belmemex.util.methodInterfaceObjects.composeDiagnosticMsg With {
+                .AssetOrgSite = MainWindow.Site, .AssetUUID = asset_uuid, .AssetName = "Fan 2"}
+
+            ' The agent's groups give no right to compose asset messages.
+            Dim refused = MessageBoxAnswerer.Run(Sub()
+                                                     screen.Watch()
+                                                     messaging.methodInterface("composeDiagnosticMsg", request)
+                                                 End Sub, AddressOf Answer)
+            Assert.Equal({"Authorization Required|Not authorized to compose messages for assets in this site."}, refused)
+
+            ' With the right, but the selected asset was deleted by someone else.
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.UserCanComposeAssetMsg)
+            w.Exec("DELETE FROM asset_on_segment WHERE asset_UUID = @p0", asset_uuid)
+            w.Exec("DELETE FROM asset WHERE UUID = @p0", asset_uuid)
+            Dim deleted = MessageBoxAnswerer.Run(Sub()
+                                                     screen.Watch()
+                                                     messaging.methodInterface("composeDiagnosticMsg", request)
+                                                 End Sub, AddressOf Answer)
+            Assert.Equal({"Deleted Asset|This Asset has been deleted"}, deleted)
+            Assert.False(composed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MessageCenter_OpensFromTheMainProgramsMenu()
+        Using w As New MainWindow
+            w.SelectNewAsset("Pump 7")
+            Dim notes As Form = Nothing
+            Dim folders As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.ConstructUIMenus()
+                    w.Form.Show()
+                    Dim messages = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Messages")
+                    messages.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Message Center").PerformClick()
+                    Application.DoEvents()
+                    notes = MessageCenter(w.Component("Messaging"))
+                    folders.AddRange(CType(MainWindow.Member(notes, "MenuListView"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.ToolTipText))
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.NotNull(notes)
+            ' The folders of Req\MsgMenuListButtons.xml; Schedules needs the "scheduler" component, which is not installed.
+            Assert.Equal({"Asset Diagnostic", "Health Level Change", "Warning Settings Change", "Pretest Notes", "Event Messages", "Trash", "Compose"}, folders)
+        End Using
+    End Sub
+
+End Class
