@@ -77,8 +77,13 @@ Namespace belmemex.util
         ''' <summary>
         ''' Makes the asset the main window's active asset: its row from the data layer
         ''' (getAssetsListbySite) fills the fields of UI.activeSelection.asset that its columns name.
+        ''' Without an asset, no asset is selected.
         ''' </summary>
-        Public Shared Sub setAssetActiveSelection(ByVal ui As Object, ByVal pdo As Object, ByVal asset_org_site As String, ByVal asset_UUID As String)
+        Public Shared Sub setAssetActiveSelection(ByVal ui As Object, ByVal pdo As Object, Optional ByVal asset_org_site As String = "", Optional ByVal asset_UUID As String = "")
+            If asset_UUID = "" Then
+                ui.activeSelection.asset = New selection.Asset
+                Exit Sub
+            End If
             Dim assets As DataSet = pdo.getAssetsListbySite("", asset_UUID)
             If Not isValidDataset(assets) Then Exit Sub
             Dim row As DataRow = assets.Tables(0).Rows(0)

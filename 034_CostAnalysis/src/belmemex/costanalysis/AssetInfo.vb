@@ -69,7 +69,7 @@ Public Class AssetInfo
         Catch e As Exception
         End Try
         Try
-            MeasuredValues.Torque = calcEstimated_Torque(MeasuredValues.OutputShaftHP, MeasuredValues.Speed)
+            MeasuredValues.Torque = AssetCalculations.calcEstimated_Torque(MeasuredValues.OutputShaftHP, MeasuredValues.Speed)
         Catch e As Exception
         End Try
 

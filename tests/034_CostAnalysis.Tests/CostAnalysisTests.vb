@@ -1,0 +1,131 @@
+''' <summary>
+''' Component "CostAnalysis" as the main program loads it (Req\mcegold.reg), behind the licence check,
+''' over the data layer and the SQL Server stand-in. Expected values are worked out by hand from the
+''' formulas the motor calculations name (shaft kW = 0.746 x HP, input kW = shaft kW / efficiency,
+''' energy cost = kWh x price + kW x demand charge x peak months).
+''' </summary>
+Public Class CostAnalysisTests
+
+    ''' <summary>
+    ''' The nameplate of a motor as the data layer keeps it: asset_num_data rows whose an_type_code
+    ''' the value types (ref_belmemex_as_nc_type) map to the nameplate ids the screen reads.
+    ''' </summary>
+    Private Shared Sub Nameplate(w As MainWindow, asset_uuid As String, values As Dictionary(Of Integer, Double))
+        For Each value In values
+            w.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) VALUES (@p0, @p1, @p2, 'R', 0, @p3, @p4, 1)",
+                   Guid.NewGuid.ToString, asset_uuid, NameplateCodes(value.Key), MainWindow.Site, value.Value)
+        Next
+    End Sub
+
+    ''' <summary>Nameplate id (belmemex_as_nc_type_id) and the an_type_code it is stored under.</summary>
+    Private Shared ReadOnly NameplateCodes As New Dictionary(Of Integer, Integer) From {
+        {9, 98}, {8, 96}, {7, 61}, {10, 115}, {13, 123}, {11, 118}, {12, 119}, {6, 120}, {4, 4}}
+
+    Private Shared Sub ReferenceRows(w As MainWindow)
+        w.Exec("INSERT INTO ref_belmemex_groups (group_id, np_ordering_seq, group_name) VALUES (1, 1, 'Nameplate')")
+        For Each code In NameplateCodes
+            w.Exec("INSERT INTO ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr, list_style) VALUES (@p0, @p1, 'R', 0, 'N', '1')", code.Key, code.Value)
+            w.Exec("INSERT INTO ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, belmemex_as_type_id) VALUES (@p0, 1, 'R', 0, 901, @p0, 1)", code.Key)
+        Next
+        ' The motor's sections and tests; the screen takes the section of its power test (test type 13).
+        w.Exec("INSERT INTO ref_belmemex_section (ref_belmemex_as_sect_id, belmemex_as_sect_name) VALUES (1, 'Motor')")
+        w.Exec("INSERT INTO ref_belmemex_as_sect_type (belmemex_as_sect_id, belmemex_as_type_id, ref_belmemex_as_sect_id, ref_belmemex_as_sect_name) VALUES (3, 1, 1, 'Motor')")
+        w.Exec("INSERT INTO ref_belmemex_tech_class (belmemex_tech_class_id, name) VALUES (2, 'EMAX')")
+        w.Exec("INSERT INTO ref_belmemex_test_type (test_type_id, test_name) VALUES (13, 'Power')")
+        w.Exec("INSERT INTO ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) VALUES (2, 13, 3, 1, 1, 1)")
+    End Sub
+
+    Private Shared Function OpenCostAnalysis(w As MainWindow, screen As FormsOnScreen) As Form
+        Dim form As Form = Nothing
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                screen.Watch()
+                w.Form.Show()
+                w.Component("CostAnalysis").methodInterface("showcostanalysis", Nothing)
+                form = w.Form.MdiChildren.FirstOrDefault(Function(f) f.GetType.Name = "FormCostAnalysis")
+            End Sub, Function(caption, text) DialogResult.OK)
+        Assert.Empty(shown)
+        Return form
+    End Function
+
+    <Fact>
+    Public Sub CalculateEfficiency_GivesTheNameplateEfficiencyAtNameplateSpeedAndVoltage_AndFollowsSpeedAndVoltage()
+        Using w As New MainWindow
+            Dim cost_analysis As Object = w.Component("CostAnalysis")
+            ' 60 Hz, 1750 rpm nameplate (4 poles, 1800 rpm synchronous), 93.6 %, 460 V.
+            Assert.Equal(0.936, CDbl(cost_analysis.CalculateEfficiency(60, 1750.0F, 1750.0F, 0.936F, 460.0F, 460.0F)), 4)
+            ' 5 % over nameplate voltage: the voltage term 0.0791v - 2.1103v^2 - 1.342v^3 + 31.169v^4 + 2.2312v^5 at v = 0.05.
+            Assert.Equal(0.9348, CDbl(cost_analysis.CalculateEfficiency(60, 1750.0F, 1750.0F, 0.936F, 460.0F, 483.0F)), 4)
+            ' Running at 1740 rpm: 0.936 x base(1740) / base(1750), base(1740) = 0.90493, base(1750) = 0.92581.
+            Assert.Equal(0.9149, CDbl(cost_analysis.CalculateEfficiency(60, 1750.0F, 1740.0F, 0.936F, 460.0F, 460.0F)), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CostAnalysisOfAMotor_TakesItsNameplate_AndGivesItsInputPowerAndYearlyEnergyCost()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim motor = w.SelectNewAsset("Pump motor 50 HP")
+            ' 460 V, 50 HP, 60 A, 1750 rpm, 93.6 % efficient, service factor 1.15, power factor 0.85, 60 Hz.
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Dim existing As Object = Nothing
+            Dim voltage, efficiency, input_kw As Double
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.Show()
+                    w.Component("CostAnalysis").methodInterface("showcostanalysis", Nothing)
+                    Dim form = w.Form.MdiChildren.First(Function(f) f.GetType.Name = "FormCostAnalysis")
+                    existing = MainWindow.GetField(form, "CAO").ExistingAsset
+                    voltage = existing.Asset.NameplateValues.Voltage
+                    efficiency = existing.Asset.NameplateValues.Efficiency
+                    input_kw = existing.Asset.NameplateValues.TotalInputKW
+                    ' Around the clock at 0.08 per kWh, with a demand charge of 10 per kW in each of 12 months.
+                    existing.EnergyProfile.HoursDay = 24
+                    existing.EnergyProfile.DaysYear = 365
+                    existing.EnergyProfile.EnergyPrice = 0.08
+                    existing.EnergyProfile.MonthlyDemand = 10
+                    existing.EnergyProfile.PeakDemandMonths = 12
+                    Dim tabs As TabControl = MainWindow.Member(form, "tc_MotorReplacementTabControl")
+                    tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).First(Function(p) p.Name = "tp_costanalysis")
+                End Sub, Function(c, t) DialogResult.OK)
+            Assert.Empty(shown)
+            Assert.Equal(460.0, voltage)
+            Assert.Equal(0.936, efficiency, 5)
+            ' Input power: 50 HP x 0.746 = 37.3 kW at the shaft, / 0.936 = 39.850 kW.
+            Assert.Equal(39.8504, input_kw, 3)
+            ' 39.850 kW x 8760 h = 349,091 kWh x 0.08 = 27,927.27, plus 39.850 x 10 x 12 = 4,782.05.
+            Assert.Equal(32709.23, CDbl(existing.Accounting.TotalAnnualEnergyCost), 1)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CostAnalysis_IsRefusedForAnAssetThatIsNoInductionMotor()
+        Using w As New MainWindow
+            w.SelectNewAsset("Gearbox")
+            w.Form.activeSelection.asset.belmemex_as_type_id = "4"
+            Dim shown = MessageBoxAnswerer.Run(Sub() w.Component("CostAnalysis").methodInterface("showcostanalysis", Nothing), Function(c, t) DialogResult.OK)
+            Assert.Equal(1, shown.Count)
+            Assert.StartsWith("Not an AC Induction Motor|Energy Cost Analysis is only available for AC Induction Motors", shown(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MissingNameplateData_IsAskedFor_AndCancellingClosesTheAnalysis()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim motor = w.SelectNewAsset("Old motor")
+            ' No efficiency, service factor or power factor on the nameplate.
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {13, 1750}, {4, 60}})
+            Dim asked As Boolean = False
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormInsufficientData", Sub(ask)
+                                                          asked = True
+                                                          MainWindow.Member(ask, "btnCancel").PerformClick()
+                                                      End Sub)
+            Dim form = OpenCostAnalysis(w, screen)
+            Assert.True(asked)
+            Assert.True(form Is Nothing OrElse form.IsDisposed)
+        End Using
+    End Sub
+
+End Class
