@@ -11,6 +11,10 @@ Namespace belmemex.util
         Private _pdo As Object
 
         Public Property References As ReferenceObjects
+        ''' <summary>The Report component the main program hands in (setReportRef).</summary>
+        Public Property Report As Object
+        ''' <summary>The component's folder (setLocation).</summary>
+        Public Property AssemblyLocation As String = ""
 
         Public Sub New(ByVal references As ReferenceObjects)
             Me.References = references

@@ -11,6 +11,8 @@ Namespace belmemex.util
         Private _pdo As Object
 
         Public Property References As ReferenceObjects
+        ''' <summary>The Report component of the main program, when the form's component was handed one.</summary>
+        Public Property Report As Object
 
         ''' <summary>The folder of the form's component (its Req\ beside it); the component may set another.</summary>
         Public AssemblyLocation As String = ""
@@ -47,6 +49,25 @@ Namespace belmemex.util
                 _pdo = value
             End Set
         End Property
+
+        ''' <summary>Prints the form as it shows on screen, or shows the print preview first.</summary>
+        Public Sub print(ByVal preview As Boolean)
+            Dim image As New Drawing.Bitmap(Me.ClientSize.Width, Me.ClientSize.Height)
+            Me.DrawToBitmap(image, New Drawing.Rectangle(0, 0, image.Width, image.Height))
+            Dim document As New Drawing.Printing.PrintDocument With {.DocumentName = Me.Text}
+            AddHandler document.PrintPage,
+                Sub(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+                    Dim scale = Math.Min(e.MarginBounds.Width / image.Width, e.MarginBounds.Height / image.Height)
+                    e.Graphics.DrawImage(image, e.MarginBounds.Left, e.MarginBounds.Top, CSng(image.Width * Math.Min(scale, 1)), CSng(image.Height * Math.Min(scale, 1)))
+                End Sub
+            If preview Then
+                Using dialog As New PrintPreviewDialog With {.Document = document}
+                    dialog.ShowDialog(Me)
+                End Using
+            Else
+                document.Print()
+            End If
+        End Sub
 
         ''' <summary>Shows the form as a dialog when modal, else modeless.</summary>
         Public Overloads Sub Show(ByVal modal As Boolean)

@@ -97,6 +97,35 @@ Namespace belmemex.util
             asset.asset_UUID = asset_UUID
         End Sub
 
+        ''' <summary>
+        ''' The asset's health level (asset lc_health_level_id) with its name and colour as "r,g,b" from
+        ''' the data layer's health levels (health_level_type). False when it cannot be read; the level
+        ''' is then default_level when one is given.
+        ''' </summary>
+        Public Shared Function GetHealthLevel(ByVal pdo As Object, ByVal asset_org_site As String, ByVal asset_UUID As String,
+                                              ByRef health_level As Integer, ByRef health_name As String, ByRef health_rgb_color As String,
+                                              Optional ByVal default_level As Integer = -1) As Boolean
+            Try
+                health_level = CInt(pdo.getAssetHealthLevelID(asset_org_site, asset_UUID))
+                Dim levels As DataSet = pdo.getHealthLevel()
+                If isValidDataset(levels) Then
+                    For Each row As DataRow In levels.Tables(0).Rows
+                        If row("health_lev_type_code").ToString <> health_level.ToString Then Continue For
+                        health_name = If(row.Table.Columns.Contains("belmemex_health_name") AndAlso Not IsDBNull(row("belmemex_health_name")), row("belmemex_health_name").ToString, row("name").ToString)
+                        If row.Table.Columns.Contains("lc_color_code") AndAlso Not IsDBNull(row("lc_color_code")) Then
+                            Dim color As Integer = CInt(row("lc_color_code"))
+                            health_rgb_color = (color And &HFF) & "," & ((color >> 8) And &HFF) & "," & ((color >> 16) And &HFF)
+                        End If
+                        Return True
+                    Next
+                End If
+            Catch ex As Exception
+                Debug.DisplayError(ex, "GetHealthLevel")
+            End Try
+            If default_level <> -1 Then health_level = default_level
+            Return False
+        End Function
+
     End Class
 
 End Namespace

@@ -5,6 +5,8 @@ Namespace belmemex.diagnostic
 Public Class DiagnosticInterface
 	Inherits Global.belmemex.util.BelmemexController
 
+	Private openFormData As OpenFormData
+
 	Sub New(ByRef ref_objects As ReferenceObjects)
 		MyBase.New(ref_objects)
 		openFormData = OpenFormData.GetInstance()

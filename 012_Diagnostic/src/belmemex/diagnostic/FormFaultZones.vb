@@ -30,6 +30,8 @@ Public Class FormFaultZones
     Private _healthName As String
     Private _isFormInitialized As Boolean
     Private _dsFaultZones As New DataSet
+    ''' <summary>The nameplate spread inside the nameplate panel (InitializeNamePlateData).</summary>
+    Private gridNamePlate As FarPoint.Win.Spread.FpSpread
     ''' <summary>
     ''' Shared singleton; OnGotFocus records this form in it.
     ''' </summary>
@@ -1527,7 +1529,7 @@ Public Class FormFaultZones
     ''' <summary>
     ''' Declared Shadows, so a call through a Form-typed reference runs Form.Show instead of this.
     ''' </summary>
-    Public Shadows Sub Show() Implements ZenroLin.Simplified.IFormStackable.Show
+    Public Overloads Sub Show() Implements ZenroLin.Simplified.IFormStackable.Show
         MyBase.Show(False)
     End Sub
 #End Region

@@ -1,0 +1,34 @@
+Namespace belmemex.util.methodInterfaceObjects
+
+    ''' <summary>"FaultZonesByAsset": the fault zones of an asset, shown as a report (showreport) or returned as a dataset.</summary>
+    Public Class FaultZonesByAsset
+        Public showreport As Boolean
+        Public AssetUUID As String = ""
+        Public AssetOrgSite As String = ""
+        Public BelmeMexAssetTypeID As String = ""
+        Public AssetName As String = ""
+        Public AssetLocation As String = ""
+        Public as_db_site As String = ""
+        Public as_db_id As String = ""
+        Public as_Type_Code As String = ""
+        Public UserAssetTag As String = ""
+    End Class
+
+    ''' <summary>"setTestHistoryActiveSelection" / "showTestRawData": one test of an asset, for its history or its raw data.</summary>
+    Public Class TestHistoryActiveSelection
+        Public AssetOrgSite As String = ""
+        Public AssetUUID As String = ""
+        Public as_db_site As String = ""
+        Public as_db_id As String = ""
+        Public as_Type_Code As String = ""
+        Public date_time As String = ""
+        Public belmemex_as_sect_id As String = ""
+        Public belmemex_as_sect_name As String = ""
+        Public belmemex_class_name As String = ""
+        Public test_name As String = ""
+        Public test_type_id As String = ""
+        Public techTypeId As String = ""
+        Public dataMethodCall As String = ""
+    End Class
+
+End Namespace

@@ -1,0 +1,108 @@
+Imports ProcessLayerDef.Diagnostic
+
+''' <summary>
+''' Component "Diagnostic" as the main program loads it (Req\mcegold.reg), behind the licence check.
+''' Its fault zones come from component "ProcessLayer" (017), which is not in the build: where a
+''' test needs them, the test hands the main window a ProcessLayer that answers with the fault-zone
+''' entities of 018 (ProcessLayerDef.Diagnostic.FaultZone), as 017's getFaultZone returns them.
+''' </summary>
+Public Class FaultZoneTests
+
+    ''' <summary>What the tests need of component "ProcessLayer": Diagnostic.getFaultZone and Test.getLastTestEvents.</summary>
+    Public Class ProcessLayerOfTheTest
+        Public Property Diagnostic As New DiagnosticData
+        Public Property FaultZone As Object
+        Public Property Test As New TestData
+        Public Property LastTestClassEvent As Object
+    End Class
+
+    Public Class DiagnosticData
+        Public Result As FaultZone
+        Public Sub setRefObjects(ByVal refs As Object)
+        End Sub
+        Public Function getFaultZone(ByVal asset_org_site As String, ByVal asset_UUID As String) As Object
+            Return Result
+        End Function
+    End Class
+
+    Public Class TestData
+        Public Class LastTests
+            Public Property oMeasurement As New List(Of Object)
+        End Class
+        Public Function getLastTestEvents(ByVal asset_org_site As String, ByVal asset_UUID As String) As Object
+            Return New LastTests
+        End Function
+    End Class
+
+    Private Shared Sub AddProcessLayer(w As MainWindow, process_layer As ProcessLayerOfTheTest)
+        Dim refs = CType(MainWindow.GetField(w.Form, "_componentRefArrayList"), List(Of UI.belmemex.ui.ComponentRefAttributes))
+        refs.Add(New UI.belmemex.ui.ComponentRefAttributes With {.componentName = "ProcessLayer", .ref = process_layer})
+    End Sub
+
+    Private Shared Function Zone(name As String, id As String, rank As String, condition As String, win32_color As Integer) As Abstract
+        Return New Abstract With {.FaultZone = name, .FaultZone_ID = id, .SeverityRank = rank, .Condition = condition,
+                                  .BackColor = win32_color.ToString, .ForeColor = "0", .Bold = False}
+    End Function
+
+    <Fact>
+    Public Sub FaultZonesOfTheSelectedAsset_AreGivenByZone_WithTheirCaptionsConditionsAndColours()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Fan motor 3")
+            Dim process_layer As New ProcessLayerOfTheTest
+            process_layer.Diagnostic.Result = New FaultZone With {
+                .Abstract = New List(Of Abstract) From {
+                    Zone("Power Quality", "1", "0", "Normal", Drawing.ColorTranslator.ToWin32(Drawing.Color.Lime)),
+                    Zone("Stator", "3", "10", "Severe", Drawing.ColorTranslator.ToWin32(Drawing.Color.Red)),
+                    Zone("Rotor", "4", "5", "Caution", Drawing.ColorTranslator.ToWin32(Drawing.Color.Yellow))},
+                .Details = New List(Of Details) From {
+                    New Details With {.FaultZone = "Stator", .FaultZoneId = "3", .TestTypeName = "Insulation", .TestTypeLabel = "IR", .Value = "0.8",
+                                      .BackColor = Drawing.ColorTranslator.ToWin32(Drawing.Color.Red).ToString, .ForeColor = "0", .Bold = "false", .SubZone = "",
+                                      .TestDate = "2024-03-01T10:00:00", .TestTypeID = "1", .belmemex_mloc_base_type_id = "12", .tech_class_name = "MCE"}},
+                .AssetInfo = New AssetInfo With {.AssetName = "Fan motor 3", .AssetLocation = "Plant 4", .AssetOrgSite = MainWindow.Site, .AssetUUID = motor,
+                                                 .AssetTypeId = "1", .AsDbId = "0", .AsDbSite = "R", .AsTypeCode = "901", .UserAssetId = ""}}
+            AddProcessLayer(w, process_layer)
+
+            ' The fault zones of the asset as a dataset (the list screen and other components read it); the doughnut
+            ' window (showreport) needs System.Windows.Forms.DataVisualization, whose Chart Mono does not implement.
+            Dim request As New Global.belmemex.util.methodInterfaceObjects.FaultZonesByAsset With {.AssetUUID = motor, .AssetOrgSite = MainWindow.Site, .showreport = False}
+            Dim result As DataSet = Nothing
+            Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("FaultZonesByAsset", request), Function(c, t) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Dim zones = result.Tables("Abstract").Rows.Cast(Of DataRow).ToList
+            Assert.Equal({"Power Quality", "Stator", "Rotor"}, zones.Select(Function(r) r("FaultZone").ToString))
+            Assert.Equal({"Normal", "Severe", "Caution"}, zones.Select(Function(r) r("Condition").ToString))
+            Assert.Equal({Drawing.Color.Lime.ToArgb, Drawing.Color.Red.ToArgb, Drawing.Color.Yellow.ToArgb},
+                         zones.Select(Function(r) Drawing.ColorTranslator.FromWin32(CInt(r("backcolor"))).ToArgb))
+            Dim reading = result.Tables("Details").Rows(0)
+            Assert.Equal({"Stator", "3", "IR", "0.8"}, {reading("FaultZone"), reading("FaultZone_ID"), reading("TestTypeLabel"), reading("Value")}.Select(Function(v) v.ToString))
+            Assert.Equal("Fan motor 3", result.Tables("AssetInfo").Rows(0)("AssetName"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WithoutFaultZoneData_TheSelectionGetsTheNoDataNotice_AndNothing()
+        Using w As New MainWindow
+            w.SelectNewAsset("New motor")
+            ' The process layer has no fault zones for the asset.
+            AddProcessLayer(w, New ProcessLayerOfTheTest)
+            Dim result As Object = "unset"
+            Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("ShowFaultZonesByActiveSelection", Nothing), Function(c, t) DialogResult.OK)
+            Assert.Equal({"No Data|No FaultZone information exists for this asset."}, shown)
+            Assert.Null(result)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WithoutTheProcessLayerComponent_FaultZonesByAssetGivesNothing()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Pump motor")
+            Dim request As New Global.belmemex.util.methodInterfaceObjects.FaultZonesByAsset With {.AssetUUID = motor, .AssetOrgSite = MainWindow.Site, .showreport = False}
+            Dim result As Object = "unset"
+            Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("FaultZonesByAsset", request), Function(c, t) DialogResult.OK)
+            Assert.Empty(shown)
+            Assert.Null(result)
+        End Using
+    End Sub
+
+End Class
