@@ -90,7 +90,7 @@ Public Class DBUpdateTests
         document.ReadXml(New StringReader(text))
         Assert.Equal("1", document.Tables("seats").Rows(0)("licensed"))
         Assert.Equal("0", document.Tables("integration_info").Rows(0)("alotted_accounts"))
-        Assert.Equal({"1", "2"}, document.Tables("user_right_def").Rows.Cast(Of DataRow).Select(Function(r) r("right_id").ToString).ToArray)
+        Assert.Equal({"1", "2", "3", "4", "5", "6", "7", "8", "9"}, document.Tables("user_right_def").Rows.Cast(Of DataRow).Select(Function(r) r("right_id").ToString).ToArray)
     End Sub
 
     <Fact>
