@@ -75,6 +75,14 @@ Namespace belmemex.util
         ' data modes: a test saved as the asset's baseline, a view opened from a report
         Baseline = 50
         REPORT = 51
+        ' modes the Message Center and asset manager test (no licence gives them)
+        offline = 40
+        AssetManagement = 41
+        Administrator = 42
+        lifeCycle = 43
+        msg_inbox = 44
+        SentTrash = 45
+        plain_no_asset_no_segment_no_site = 46
     End Enum
 
 End Namespace

@@ -9,6 +9,13 @@ Namespace belmemex.util
         User_write = 1
         EditAsset = 2
         rightsteststarting = 3
+        UserCanComposeAssetMsg = 4
+        composeMsgs = 5
+        MessageCreate = 6
+        MessageDelete = 7
+        AssetScheduleManage = 8
+        AssetScheduleUpdate = 9
+        agentAssetUpdate = 10
         CreateStandardData = 20
         PerformTests = 21
     End Enum

@@ -29,6 +29,8 @@ Namespace belmemex.util.methodInterfaceObjects
         Public Property belmemex_class_name As String = ""
         Public Property test_name As String = ""
         Public Property test_type_id As String = ""
+        Public Property techTypeId As String = ""
+        Public Property dataMethodCall As String = ""
     End Class
 
 End Namespace
