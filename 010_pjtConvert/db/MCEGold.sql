@@ -222,6 +222,8 @@ CREATE TABLE [dbo].[as_schedule] (
     [scheduled_date] datetime NULL,
     [as_sched_config_id] int NULL,
     [agent_uuid] uniqueidentifier NULL,
+    [schedule_detail] image NULL,
+    [lc_default_message] image NULL,
     CONSTRAINT [PK_as_schedule] PRIMARY KEY CLUSTERED ([as_schedule_id])
 ) ON [PRIMARY]
 GO
@@ -303,6 +305,7 @@ CREATE TABLE [dbo].[asset] (
     [lc_mtap_id] int NULL,
     [lc_model_id] int NULL,
     [lc_circuit] nvarchar(255) NULL,
+    [lc_location] nvarchar(255) NULL,
     [lc_gmt_last_health_level_chg] nvarchar(255) NULL,
     [model_number] nvarchar(255) NULL,
     [revision_number] nvarchar(255) NULL,
@@ -1386,6 +1389,12 @@ CREATE TABLE [dbo].[ref_belmemex_icon_type] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[ref_belmemex_exception] (
+    [belmemex_exc_id] int NULL,
+    [display] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[ref_belmemex_meas_loc] (
     [belmemex_mloc_id] int NULL,
     [belmemex_as_sect_id] int NULL,
@@ -1580,7 +1589,10 @@ CREATE TABLE [dbo].[ref_belmemex_tech_mloc_range] (
     [belmemex_tech_class_id] int NULL,
     [belmemex_tech_type_id] int NULL,
     [ref_value] nvarchar(255) NULL,
-    [ovr_value] nvarchar(255) NULL
+    [ovr_value] nvarchar(255) NULL,
+    [plot_value] nvarchar(255) NULL,
+    [display] nvarchar(255) NULL,
+    [display_color] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1615,6 +1627,13 @@ CREATE TABLE [dbo].[ref_belmemex_test_mloc] (
     [test_type_id] int NULL,
     [ordering_seq] int NULL,
     [mim_tech_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_text] (
+    [belmemex_test_text_id] int NULL,
+    [display] nvarchar(255) NULL,
+    [display_color] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
