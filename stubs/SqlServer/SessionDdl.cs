@@ -468,7 +468,7 @@ namespace SqlServerStandIn
             string key = name.ToLowerInvariant();
             switch (key)
             {
-                case "sys.databases": case "sysdatabases": case "sys.sysdatabases":
+                case "sys.databases": case "sysdatabases": case "sys.sysdatabases": case "sys.master_files":
                 case "sys.tables": case "sys.objects": case "sys.columns": case "sys.procedures": case "sys.views": case "sysobjects": case "sys.sysobjects":
                 case "sys.database_principals": case "sys.syslogins": case "sys.database_permissions": case "sys.database_role_members": case "sys.server_principals":
                 case "information_schema.columns": case "information_schema.tables": case "information_schema.table_constraints":
@@ -502,6 +502,11 @@ namespace SqlServerStandIn
                 case "sysdatabases": case "sys.sysdatabases":
                     cols = new List<string> { "name sysname", "dbid smallint", "filename nvarchar(260)", "crdate datetime", "cmptlevel tinyint", "status int" };
                     rows = Server.Databases().Select(d => new object[] { d.name, d.id, d.path, DateText(d.created), 110L, 0L });
+                    break;
+                case "sys.master_files":
+                    // Each database is one file here (its SQLite file), listed as its data file (type 0, ROWS); size in 8 KB pages.
+                    cols = new List<string> { "database_id int", "file_id int", "type tinyint", "type_desc nvarchar(60)", "name sysname", "physical_name nvarchar(260)", "state tinyint", "state_desc nvarchar(60)", "size int" };
+                    rows = Server.Databases().Select(d => new object[] { d.id, 1L, 0L, "ROWS", d.name, d.path, 0L, "ONLINE", File.Exists(d.path) ? (new FileInfo(d.path).Length + 8191) / 8192 : 0L });
                     break;
                 case "sys.tables": case "sys.objects": case "sysobjects": case "sys.sysobjects": case "sys.views": case "sys.procedures":
                     {
