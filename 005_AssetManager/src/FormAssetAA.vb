@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic
 Imports belmemex.util
 
 Public Class FormAssetAA
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     'Declaration of Variables for soft tech object pointers
     Private _assetOrgSite As String = ""
@@ -208,7 +208,7 @@ Public Class FormAssetAA
     End Sub
     Private Sub checkRights()
         ' Standalone mode always grants the right. Otherwise it depends on the agent's cLO right.
-        If UI.activeSelection.appMode <> belmemex.util.AppMode.Standalone Then
+        If UI.activeSelection.appMode <> Global.belmemex.util.AppMode.Standalone Then
             _AARight = UI.activeselection.agentrights.checkRights(agentRightsEnum.cLO)
         Else
             _AARight = True
@@ -265,7 +265,7 @@ Public Class FormAssetAA
         If _AARight Then
             ' In Admin mode, settings can be edited only while the pending flag is not "0". Other
             ' modes rely on the right alone.
-            If isPendingFlag = "0" And UI.activeselection.appmode = belmemex.util.AppMode.Admin Then
+            If isPendingFlag = "0" And UI.activeselection.appmode = Global.belmemex.util.AppMode.Admin Then
                 disableUserInput(True)
             Else
                 disableUserInput(False)
@@ -1025,7 +1025,7 @@ Public Class FormAssetAA
             ' A byte array from the caller replaces the form's edits. resetAssetAA uses this to
             ' store a model's settings as they are.
             If data_value_byte_array Is Nothing Then
-                datarow("data_value") = belmemex.util.General.DataSetToByteArray(_originalAADS)
+                datarow("data_value") = Global.belmemex.util.General.DataSetToByteArray(_originalAADS)
             Else
                 datarow("data_value") = data_value_byte_array
             End If
@@ -1048,12 +1048,12 @@ Public Class FormAssetAA
                 ' The snapshot is refreshed after every save, so the next Apply logs only changes
                 ' made since this one.
                 _comparisonDS = _originalAADS.Copy
-                _assetAADS.Tables(0).Rows(0).Item("data_value") = belmemex.util.General.DataSetToByteArray(_originalAADS)
+                _assetAADS.Tables(0).Rows(0).Item("data_value") = Global.belmemex.util.General.DataSetToByteArray(_originalAADS)
             Else
                 _assetAADS.Tables(0).Rows(0).Item("data_value") = data_value_byte_array
             End If
 
-            If UI.activeSelection.appMode = belmemex.util.AppMode.Admin Then
+            If UI.activeSelection.appMode = Global.belmemex.util.AppMode.Admin Then
                 _assetAADS.Tables(0).Rows(0).Item("lc_IsPending") = 2
 
             Else
@@ -1208,7 +1208,7 @@ Public Class FormAssetAA
         new_datarow("rstat_type_code") = 1
         new_datarow("asset_org_site") = _assetOrgSite
         ' In Admin mode this sets pending flag 1, while UpdateDataBase sets 2 in Admin mode.
-        If UI.activeSelection.appMode = belmemex.util.AppMode.Admin Then
+        If UI.activeSelection.appMode = Global.belmemex.util.AppMode.Admin Then
             new_datarow("lc_ispending") = 1
         Else
             new_datarow("lc_ispending") = 0
@@ -1227,11 +1227,11 @@ Public Class FormAssetAA
         If emaxComponent IsNot Nothing Then
             Dim globalAACopyDS As DataSet = New DataSet
             globalAACopyDS = _globalAATempDS.Copy
-            Dim emaxInterface As New belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
+            Dim emaxInterface As New Global.belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
             emaxInterface.asset_dataset = aa_asset_temp_dataset
             emaxInterface.global_aa_dataSet = globalAACopyDS
             Dim emaxResult As Object = emaxComponent.methodinterface("setassetaa", emaxInterface)
-            Dim emaxResultInterface As belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject = emaxResult
+            Dim emaxResultInterface As Global.belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject = emaxResult
             _globalAATempDS = emaxResultInterface.global_aa_dataSet
         End If
 
@@ -1384,7 +1384,7 @@ Public Class FormAssetAA
                 ' Without a messaging component the save still goes ahead and no change messages
                 ' are sent.
                 If Not _msgCenter Is Nothing Then
-                    Dim msgProperties = New belmemex.util.methodInterfaceObjects.composeWarningLevelChangeMsg
+                    Dim msgProperties = New Global.belmemex.util.methodInterfaceObjects.composeWarningLevelChangeMsg
                     msgProperties.msgText = sectMsg
                     msgProperties.AssetOrgSite = _assetOrgSite
                     msgProperties.asset_UUID = _assetUUID

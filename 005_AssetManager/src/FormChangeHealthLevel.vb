@@ -1,5 +1,5 @@
 Imports belmemex.util
-Public Class FormChangeHealthLevel : Inherits belmemex.util.BelmemexForm
+Public Class FormChangeHealthLevel : Inherits Global.belmemex.util.BelmemexForm
     Public Sub New(ByRef ref_object As ReferenceObjects)
         MyBase.New(ref_object, False)
 

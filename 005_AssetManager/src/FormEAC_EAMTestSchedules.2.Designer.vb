@@ -1,5 +1,5 @@
 Partial Class FormEAC_EAMTestSchedules
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Friend WithEvents Label9 As System.Windows.Forms.Label
     Friend WithEvents Label21 As System.Windows.Forms.Label

@@ -8,7 +8,7 @@ Imports C1.Util.Win.C1Theme
 Imports PdM_Enterprise_Settings_UI.AxForms
 Imports System.Configuration
 Partial Public Class FormEAC_EAMTestSchedules
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Private _schedExists As Boolean = False
     Private _eamModeTrioMode As Boolean = False

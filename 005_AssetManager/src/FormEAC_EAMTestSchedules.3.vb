@@ -5,7 +5,7 @@ Imports System.Resources
 
 
 Partial Public Class FormEAC_EAMTestSchedules
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Private Sub FormEAC_EAMTestSchedules_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If Not UI.isDiagnosticMode Then

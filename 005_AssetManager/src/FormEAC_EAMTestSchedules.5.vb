@@ -6,7 +6,7 @@ Imports Microsoft.SqlServer.Server
 Imports belmemex.util
 
 Partial Public Class FormEAC_EAMTestSchedules
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 #Region "UI EVENTS"
     ''' <summary>

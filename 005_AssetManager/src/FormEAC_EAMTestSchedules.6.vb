@@ -5,6 +5,6 @@ Imports System.Data.SqlClient
 Imports System.Net.Mail
 
 Partial Public Class FormEAC_EAMTestSchedules
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 End Class

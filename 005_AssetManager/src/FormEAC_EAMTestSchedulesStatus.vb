@@ -2,6 +2,6 @@
 ''' Base form must match the designer half; the grid and buttons are declared there.
 ''' </summary>
 Friend Class FormEAC_EAMTestSchedulesStatus
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 End Class

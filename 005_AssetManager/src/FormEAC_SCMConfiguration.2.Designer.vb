@@ -1,5 +1,5 @@
 Partial Class FormEAC_SCMConfiguration
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Friend WithEvents Panel9 As Panel
     Friend WithEvents lblSCMType_slot1 As Label

@@ -9,7 +9,7 @@ Imports belmemexVBTools.channel
 Imports System.Math
 
 Partial Public Class FormEAC_SCMConfiguration
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Private _fixedConversionFactor_slot1 As String = ""
     Private _fixedConversionFactor_slot2 As String = ""

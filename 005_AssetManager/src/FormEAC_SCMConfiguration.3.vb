@@ -5,7 +5,7 @@ Imports belmemex.util
 Imports belmemex.util.util
 Imports belmemex.Leveled_Util
 Partial Public Class FormEAC_SCMConfiguration
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Private Sub buildDevModePanelALL(slot_number As String)
 

@@ -8,14 +8,14 @@ Imports ScottPlot
 Imports System.Drawing.Imaging
 
 Partial Public Class FormEAC_SCMConfiguration
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 #Region "initSlots"
     ''' <summary>
     ''' Fills one slot's configuration combo box and its pre and post labels from the slot's channel
     ''' item rows. Blank slots are left as disableSlot set them.
     ''' </summary>
-    Private Sub fillSlotSCMCOnfigDropDownLists(slot_number As Integer, channel_items_datarow As DataRow(), ByRef combobox_scm_config As ComboBox, ByRef lbl_scm_config_pre_text As Label, ByRef lbl_scm_config_post_text As Label)
+    Private Sub fillSlotSCMCOnfigDropDownLists(slot_number As Integer, channel_items_datarow As DataRow(), ByRef combobox_scm_config As ComboBox, ByRef lbl_scm_config_pre_text As System.Windows.Forms.Label, ByRef lbl_scm_config_post_text As System.Windows.Forms.Label)
         If isSlotSCMBlank(slot_number) Then
             Return
         End If
@@ -113,7 +113,7 @@ Partial Public Class FormEAC_SCMConfiguration
     ''' Runs after disableSlot, so its text replaces "Blank" and "N/A" only where it writes. If no
     ''' channel item row exists, both labels show "N/A".
     ''' </summary>
-    Private Sub setBlankSlotHeaders(slot_number As Integer, ByRef label_scm_desc As Label, ByRef label_scm_type As Label)
+    Private Sub setBlankSlotHeaders(slot_number As Integer, ByRef label_scm_desc As System.Windows.Forms.Label, ByRef label_scm_type As System.Windows.Forms.Label)
         Dim desc As String
         Dim type As String
         Try
@@ -220,8 +220,8 @@ Partial Public Class FormEAC_SCMConfiguration
     ''' Only the first config row is used. An empty array leaves both labels unchanged, and a DBNull
     ''' physical name leaves the type label unchanged.
     ''' </summary>
-    Private Sub setSCMSlotHeaders(ByRef label_scm_desc As Label,
-                                  ByRef label_scm_type As Label,
+    Private Sub setSCMSlotHeaders(ByRef label_scm_desc As System.Windows.Forms.Label,
+                                  ByRef label_scm_type As System.Windows.Forms.Label,
                                   channel_config_datarow As DataRow())
         If channel_config_datarow.Length > 0 Then
             label_scm_desc.Text = CStr(channel_config_datarow(0)!scm_model_name)
@@ -240,11 +240,11 @@ Partial Public Class FormEAC_SCMConfiguration
     ''' Fills the rating text boxes and the phase labels of one non-blank slot. Labels with no
     ''' matching data keep the text they already had.
     ''' </summary>
-    Private Sub fillSlotFields(ByRef label_sensor As Label,
-                               ByRef label_phase_config As Label,
-                               ByRef label_phase_seq As Label,
-                               ByRef label_phase_angle As Label,
-                                ByRef label_missing_current As Label,
+    Private Sub fillSlotFields(ByRef label_sensor As System.Windows.Forms.Label,
+                               ByRef label_phase_config As System.Windows.Forms.Label,
+                               ByRef label_phase_seq As System.Windows.Forms.Label,
+                               ByRef label_phase_angle As System.Windows.Forms.Label,
+                                ByRef label_missing_current As System.Windows.Forms.Label,
                                 ByRef textbox_sensor_in_rating As TextBox,
                                ByRef textbox_sensor_out_rating As TextBox, slot_number As Integer, channel_config_datarow As DataRow())
         ' The first channel item row for the slot supplies both ratings, whatever the number of

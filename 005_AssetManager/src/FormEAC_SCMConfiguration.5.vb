@@ -228,7 +228,7 @@ Partial Public Class FormEAC_SCMConfiguration
             End If
             'here we check that there are no active use ratings or channel items that have an alarm value greater than the sensor rating.
             Dim slotOverrange As String = ""
-            Dim scmIF As New belmemex.util.SCMInterfaces(_pdl, _ui)
+            Dim scmIF As New Global.belmemex.util.SCMInterfaces(_pdl, _ui)
 
             ' This check runs after every visible slot has been written into _scmConfigDS and
             ' before anything is persisted. On overrange the dataset stays changed in memory, but

@@ -4,7 +4,7 @@ Imports belmemex.entities
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class FormEAC_SCMConfiguration
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -4,7 +4,7 @@ Imports FarPoint.Win.Spread
 Imports belmemex.util
 Imports ZenroLinVB
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     ''' <summary>
     ''' Records the whole configuration as XML in the history table. Any failure is reported through

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports BelteDor
-Partial Public Class FormEAC_SCMConfigurationAdvanced : Inherits belmemex.util.BelmemexForm
+Partial Public Class FormEAC_SCMConfigurationAdvanced : Inherits Global.belmemex.util.BelmemexForm
 
     Private Sub FormEAC_SCMConfigurationAdvanced_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try

@@ -11,7 +11,7 @@ Imports C1.Win.C1Chart
 Imports BelmeMex_Color_Definitions
 
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 #Region "Private Functions"
     ''' <summary>

@@ -3,7 +3,7 @@ Imports System.IO
 Imports ZenroLinVB
 
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     'this controls for the form and from an outside sources what object collection should be used
 
@@ -436,7 +436,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
         ' Ctrl+H only shows a message. It does not create the diagnostic flag file.
         If (e.Modifiers And Keys.Control) = Keys.Control Then
             If e.KeyCode = Keys.H Then
-                MessageBox.Show(belmemex.util.MultiLang.Translate("Entering Diagnostic Mode"))
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Entering Diagnostic Mode"))
             End If
         End If
     End Sub
@@ -455,13 +455,13 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' title toggles it: an existing file is deleted, otherwise it is created.
             If IO.File.Exists(fileLocation) Then
                 IO.File.Delete(fileLocation)
-                MessageBox.Show(belmemex.util.MultiLang.Translate("Diagnostic Mode Disabled...."))
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Diagnostic Mode Disabled...."))
             Else
                 Dim fs As System.IO.FileStream = System.IO.File.Create(fileLocation)
 
                 ' The handle is closed right away, so a later toggle can delete the file.
                 fs.Close()
-                MessageBox.Show(belmemex.util.MultiLang.Translate("Welcome to Diagnostic Mode!"), belmemex.util.MultiLang.Translate("Diagnositc Enabled"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Welcome to Diagnostic Mode!"), Global.belmemex.util.MultiLang.Translate("Diagnositc Enabled"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
         End If

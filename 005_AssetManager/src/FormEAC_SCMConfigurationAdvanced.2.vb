@@ -2,7 +2,7 @@ Imports belmemex.eac
 Imports belmemex.entities.broker
 
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 
 #Region "CONSTUCTOR"
@@ -88,7 +88,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' For test_name "Run1" and eam_test_queue_type "Full", this appends " - Run1 [Full] -
             ' " and then gmt_event shown in the _pdl time zone. If TimeZone is not a TimeZoneInfo,
             ' the cast throws and the catch below handles it.
-            Text = Text + " - " + test_name + " [" + eam_test_queue_type + "] - " + belmemex.util.General.getDisplayTimeViaTZ(gmt_event, CType(_pdl.TimeZone, TimeZoneInfo))
+            Text = Text + " - " + test_name + " [" + eam_test_queue_type + "] - " + Global.belmemex.util.General.getDisplayTimeViaTZ(gmt_event, CType(_pdl.TimeZone, TimeZoneInfo))
 
             'save info from form start
             _scmConfigDS = scm_config_dataset

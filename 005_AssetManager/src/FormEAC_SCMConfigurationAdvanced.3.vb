@@ -1,5 +1,5 @@
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     ''' <summary>
     ''' Fills each visible slot's ratio box and correction ratio, then rebuilds the panels. Any

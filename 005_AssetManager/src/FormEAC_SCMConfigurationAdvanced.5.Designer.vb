@@ -1,5 +1,5 @@
 Partial Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Friend WithEvents pnlSCMDescription_title As System.Windows.Forms.Panel
     Friend WithEvents lblSCMDescription As System.Windows.Forms.Label

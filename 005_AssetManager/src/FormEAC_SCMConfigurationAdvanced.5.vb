@@ -1,5 +1,5 @@
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     ''' <summary>
     ''' Hides each slot 4 phase combo and paints its panel cyan. If the slot 4 config list is empty,

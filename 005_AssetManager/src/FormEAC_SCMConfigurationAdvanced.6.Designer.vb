@@ -1,5 +1,5 @@
 Partial Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Friend WithEvents pnlComboMissingCurrent_slot4 As Panel
     Friend WithEvents Label31 As Label

@@ -1,5 +1,5 @@
 Partial Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Friend WithEvents Label54 As Label
     Friend WithEvents Button6 As Button

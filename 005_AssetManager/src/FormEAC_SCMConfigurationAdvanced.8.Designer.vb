@@ -1,5 +1,5 @@
 Partial Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     Friend WithEvents txtBoxSensorOutRating_slot4 As System.Windows.Forms.TextBox
     Friend WithEvents txtBoxSensorOutRating_slot2 As System.Windows.Forms.TextBox

@@ -9,7 +9,7 @@ Imports FarPoint.Win.Spread.CellType
 Imports belmemex.util
 Imports AssetManager.DefinitionProcessLayer
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 #Region "Build Combo Boxes"
 

@@ -7,7 +7,7 @@ Imports belmemex.Constants
 Imports belmemex.util
 
 Partial Public Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     ''' <summary>
     ''' Makes every slot-3 control visible with a white background and resets its description and
@@ -207,7 +207,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
 
         Try
             gmtAppliedDate = Date.Now.ToUniversalTime()
-            gmtAppliedStr = belmemex.util.General.convertTestDateTimeStandardFormat(gmtAppliedDate.ToString, 0)
+            gmtAppliedStr = Global.belmemex.util.General.convertTestDateTimeStandardFormat(gmtAppliedDate.ToString, 0)
 
             'add a sync status record.
             dsExistingQueue = _pdl.getEACTaskQueue(, , , , , , , , , True, )
@@ -398,7 +398,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
 
             'notify the user if the test setup has an overrange
             Dim strSelectedChannels As String = ""
-            Dim test_setup As New belmemex.util.SCMInterfaces(_pdl, _ui)
+            Dim test_setup As New Global.belmemex.util.SCMInterfaces(_pdl, _ui)
             ' This check runs before anything is saved. On over-range, nothing is persisted and
             ' the form stays open.
             If test_setup.doesEAMTestSetupHaveOverrange(_scmConfigDS, strSelectedChannels) Then

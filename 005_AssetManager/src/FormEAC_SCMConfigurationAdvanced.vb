@@ -19,7 +19,7 @@ Imports Util
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class FormEAC_SCMConfigurationAdvanced
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -7,7 +7,7 @@ Imports belmemex.util
 ''' building change notices.
 ''' </summary>
 Public Class FormModelAA
-    Inherits belmemex.util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
 #Region "declarations"
     Public isPassed As Boolean = False
@@ -54,7 +54,7 @@ Public Class FormModelAA
     ''' InitializeComponent must run before the data is loaded, because loading configures the
     ''' designer controls.
     ''' </summary>
-    Public Sub New(ByRef references As belmemex.common.ReferenceObjects)
+    Public Sub New(ByRef references As ReferenceObjects)
         MyBase.New(references, True)
         InitializeComponent()
     End Sub
@@ -719,7 +719,7 @@ Public Class FormModelAA
             Next
             If firstMsgFlag Then
                 If MsgCenter IsNot Nothing Then
-                    Dim mdl5 As New belmemex.util.methodInterfaceObjects.composeWarningLevelChangeMsg()
+                    Dim mdl5 As New Global.belmemex.util.methodInterfaceObjects.composeWarningLevelChangeMsg()
                     mdl5.msgText = msgcomplete
                     mdl5.AssetOrgSite = _modelDBSite
                     mdl5.asset_UUID = _modelID

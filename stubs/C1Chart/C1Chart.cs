@@ -72,6 +72,15 @@ namespace C1.Win.C1Chart
             }
         }
 
+        /// <summary>Raised once, when the chart is first created on its form.</summary>
+        public event EventHandler Load;
+
+        protected override void OnCreateControl()
+        {
+            base.OnCreateControl();
+            Load?.Invoke(this, EventArgs.Empty);
+        }
+
         public void BeginInit() { _initializing = true; }
         public void EndInit() { _initializing = false; Changed(); }
 

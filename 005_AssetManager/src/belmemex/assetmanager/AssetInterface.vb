@@ -743,7 +743,7 @@ Public Class AssetInterface
     Friend Sub showWatchList(ByVal Optional is_initial_start As Boolean = False)
         _formDisplayer.WatchList(is_initial_start)
     End Sub
-    Sub updateSiteActiveSelections(site_code As String, Optional site_name As String = Nothing, Optional update_forms As Boolean = False, Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none)
+    Sub updateSiteActiveSelections(site_code As String, Optional site_name As String = Nothing, Optional update_forms As Boolean = False, Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
 
         Dim site_list_ds As DataSet
         Dim virtual_segment_list_ds As DataSet
@@ -808,7 +808,7 @@ Public Class AssetInterface
         _segments.UpdateActiveSelections(segment_site, segment_uuid)
     End Sub
 
-    Sub updateAssetActiveSelections(asset_org_site As String, asset_uuid As String, Optional issue_selection_notification As Boolean = True, Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none, Optional segment_path As String = "", Optional site_path As String = "")
+    Sub updateAssetActiveSelections(asset_org_site As String, asset_uuid As String, Optional issue_selection_notification As Boolean = True, Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none, Optional segment_path As String = "", Optional site_path As String = "")
         ' The path is site then folder, joined by a backslash. "S" and "F" give "S\F", and two
         ' empty values give "\".
         _assets.UpdateActiveSelections(asset_org_site, asset_uuid, issue_selection_notification, update_from_form, site_path & "\" & segment_path)
@@ -844,7 +844,7 @@ Public Class AssetInterface
         _testHistory.SetActiveSelection(asset_org_site, asset_UUID, as_db_site, as_db_id, as_type_code, date_time, belmemex_as_sect_id, belmemex_as_sect_name, belmemex_class_name, test_name, test_type_id)
 
     End Sub
-    Friend Sub SiteChange(Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none)
+    Friend Sub SiteChange(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
         ' _inUpdate is set while the UI broadcasts the change, so any SiteSelectionNotification
         ' call made during the broadcast exits at once. The forms are then updated once, by the
         ' call below.
@@ -854,7 +854,7 @@ Public Class AssetInterface
         SiteSelectionNotification(update_from_form)
     End Sub
 
-    Friend Sub SiteSelectionNotification(Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none)
+    Friend Sub SiteSelectionNotification(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
         If _inUpdate Then Exit Sub
         Try
             ' DoEvents processes pending window messages, so other handlers may run before the
@@ -892,7 +892,7 @@ Public Class AssetInterface
             clsFormRef.FormSiteNavigator.ReloadFolderAndDisplayAsset(asset_org_site, asset_UUID, segment_site, segment_uuid)
         End If
     End Sub
-    Friend Sub AssetChange(Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none)
+    Friend Sub AssetChange(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
         Try
             ' Same guard as SiteChange. The handler also clears _inUpdate, so an exception from
             ' the UI broadcast does not leave every later notification blocked.
@@ -925,7 +925,7 @@ Public Class AssetInterface
             Return True
         End If
     End Function
-    Friend Sub AssetSelectionNotification(Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none)
+    Friend Sub AssetSelectionNotification(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
         ' ensure that real change in selection has actually occured.
         Dim asl As Global.belmemex.util.selection.Asset = activeSelection.asset
         If ActiveSelectionIsLastSelection() Then Exit Sub
@@ -996,7 +996,7 @@ Public Class AssetInterface
     End Sub
 
 
-    Friend Sub SegmentChange(Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none, Optional full_path As String = "")
+    Friend Sub SegmentChange(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none, Optional full_path As String = "")
         Try
             ' Same guard as SiteChange. While it is set, SegmentSelectionNotification only marks
             ' the selection type and returns.
@@ -1009,7 +1009,7 @@ Public Class AssetInterface
         End Try
     End Sub
 
-    Friend Sub SegmentSelectionNotification(Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none, Optional full_path As String = "")
+    Friend Sub SegmentSelectionNotification(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none, Optional full_path As String = "")
         If _inUpdate Then
             ' Setting selectionType to 1 makes ActiveSelectionIsLastSelection return False on the
             ' next asset notification, so reselecting the same asset after a folder selection
@@ -1098,7 +1098,7 @@ Public Class AssetInterface
                             Optional ByVal as_db_id As String = "",
                             Optional ByVal as_type_code As String = "",
                             Optional as_segment_uuid As String = "",
-                            Optional update_from_form As model.TagTree.TreeListClickControls.tree_form_type = model.TagTree.TreeListClickControls.tree_form_type.none)
+                            Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
         Dim selected_node_type As String = ""
         Try
             Dim show_loading_dialog_box As Boolean

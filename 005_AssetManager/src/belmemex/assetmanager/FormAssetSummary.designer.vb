@@ -26,7 +26,7 @@ Partial Class FormAssetSummary
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents PanelMotorInfo As System.Windows.Forms.Panel
     Friend WithEvents GroupBoxRight As System.Windows.Forms.GroupBox
-    Friend WithEvents ConditionCodeControl1 As AssetManager.belmemex.assetmanager.healthLevelControl
+    Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -18,7 +18,7 @@ Public Class FormConsolidatedView
     ''' </summary>
     Private _currentPaintingCode As Integer = -1
 
-    Public Sub New(ByRef reference_object As belmemex.assetmanager.ReferenceObjects, ByRef console_view_controller As belmemex.assetmanager.ConsolidatedViewController)
+    Public Sub New(ByRef reference_object As ReferenceObjects, ByRef console_view_controller As belmemex.assetmanager.ConsolidatedViewController)
         MyBase.New(reference_object, True)
 
         InitializeComponent()

@@ -1,6 +1,5 @@
 Imports System.Threading
 Imports EacDef = AssetManager.BELMEMEX_eac
-Imports ProcessMessageList = System.Collections.Generic.List(Of AMProcessStructures.ProcessMessageStruct)
 Imports System.Data.SqlClient
 Imports System.Configuration
 Imports AMLib = AssetManager.AssetManagerMasterLib

@@ -80,7 +80,7 @@ Partial Public Class FormEACSiteManager
     ''' <summary>
     ''' Returns Nothing on any load failure.
     ''' </summary>
-    Private Function getImageFromPath(file_name As String) As Image
+    Private Function getImageFromPath(file_name As String) As System.Drawing.Image
         Dim the_image As Image
         Try
             the_image = Image.FromFile(getIconsFullPathLocation(file_name))
@@ -94,7 +94,7 @@ Partial Public Class FormEACSiteManager
     ''' Unlisted status values fall through to the controller icon. The observe icon is loaded from
     ''' disk and has no key in the tree's image list.
     ''' </summary>
-    Private Function getImageForSCMStatus(incoming_eam_status As eam_status) As Image
+    Private Function getImageForSCMStatus(incoming_eam_status As eam_status) As System.Drawing.Image
         Dim the_image As Image
         Try
             Select Case incoming_eam_status

@@ -38,7 +38,6 @@ Partial Public Class FormEACTestHistory
         Return f_str
     End Function
 
-    Private ReadOnly Property _ui As Object
 
     ''' <summary>
     ''' Confirmation comes first, then showSelectedColumnGraph copies the selected column's

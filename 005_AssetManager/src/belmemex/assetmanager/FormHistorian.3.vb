@@ -18,7 +18,6 @@ Partial Public Class FormHistorian
     '#################################################################################
 
     ' Idle chrome colors
-    Private Const GAP_THRESHOLD_MINUTES_RAW As Double = 10
 
     ' Store current chart data for hover functionality
 

@@ -9,7 +9,7 @@ Partial Class FormHistoryGraph
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormHistoryGraph))
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.Panel3 = New System.Windows.Forms.Panel()
-        Me.ConditionCodeControl1 = New AssetManager.belmemex.assetmanager.healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.PanelRightTop = New System.Windows.Forms.Panel()
         Me.numberOfTestsNumLabel = New System.Windows.Forms.Label()
         Me.numberOfTestsLabel = New System.Windows.Forms.Label()

@@ -72,7 +72,7 @@ Namespace belmemex.assetmanager
 
 #Region "Members"
         Private _emaxTestSelect As FormTestSelection = Nothing
-        Private _mceTestSelect As FormTS_MCETestSelection = Nothing
+        Private _mceTestSelect As Form = Nothing
         ''' <summary>
         ''' Both rights start False, so neither is granted until it is set.
         ''' </summary>
@@ -103,7 +103,6 @@ Namespace belmemex.assetmanager
         ''' LightGray is the starting colour for restricted sites.
         ''' </summary>
         Private _restrictedSiteColour As Color = System.Drawing.Color.LightGray
-        Private contextMenu1 As New ContextMenu()
 
 #End Region
 

@@ -21,7 +21,6 @@ Partial Public Class FormTestHistory
 
     ' Keeps track of last view test type selected within each asset class - left tab number = array position - stores right tab number
 
-    Private _menuBar As New MenuStrip
 
     Public Sub New(ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal as_db_site As String, ByVal as_db_id As String, ByVal as_type_code As String, ByVal asset_name As String, Optional ByVal asset_location As String = "", Optional ByVal asset_summary_panel As Object = Nothing, Optional ByVal form_initialized_from_non_history_button As Boolean = False)
         InitializeComponent()
@@ -67,7 +66,7 @@ Partial Public Class FormTestHistory
         Me.btnBELMEMEX = New System.Windows.Forms.Button()
         Me.btnBack = New System.Windows.Forms.Button()
         Me.ComboBoxTestLocation = New System.Windows.Forms.ComboBox()
-        Me.ConditionCodeControl1 = New AssetManager.belmemex.assetmanager.healthLevelControl()
+        Me.ConditionCodeControl1 = New Global.belmemex.util.healthLevelControl()
         Me.btnEMAX = New System.Windows.Forms.Button()
         Me.btnMCE = New System.Windows.Forms.Button()
         Me.ContextMenu1 = New System.Windows.Forms.ContextMenu()

@@ -93,7 +93,7 @@ Namespace belmemex.assetmanager
 
         Friend _FpSpread1 As FarPoint.Win.Spread.FpSpread
         Friend _FpSpread1_Sheet1 As FarPoint.Win.Spread.SheetView
-        Friend WithEvents ConditionCodeControl1 As BELMEMEX.Common.healthLevelControl
+        Friend WithEvents ConditionCodeControl1 As Global.belmemex.util.healthLevelControl
         Friend WithEvents btnEMAX As System.Windows.Forms.Button
         Friend WithEvents btnMCE As System.Windows.Forms.Button
         Dim _belmemexASSectIDLocalCopy As String
@@ -108,7 +108,7 @@ Namespace belmemex.assetmanager
         Friend WithEvents btnBELMEMEX As System.Windows.Forms.Button
         Friend WithEvents maxDatePanel As Panel
         Friend WithEvents deleteMaxDateBtn As Button
-        Friend WithEvents maxDateLabel As Label
+        Friend WithEvents maxDateLabel As System.Windows.Forms.Label
         Private reportButton As ToolStripMenuItem
 
         Friend Shared formname As String = "formtesthistory"

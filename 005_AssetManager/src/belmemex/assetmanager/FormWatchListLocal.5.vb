@@ -9,21 +9,10 @@ Namespace belmemex.assetmanager
     Partial Public Class FormWatchListLocal
         Inherits BelmemexForm
 
-        Private _wlCreatorAgentUUID As String,
-            _wlSiteName As String,
-            _wlSiteCode As String,
-            _wlActiveTreeViewTag As WatchListTreeViewTag
-        Private _allAssetsAndWatchListIDDS As DataSet,
-                _selectedWatchListDS As DataSet,
-                _selectedWatchlistItemsDS As DataSet
-        Private _activeTreeViewTagDR As DataRow,
-            _isWLItemsChanged As Boolean,
-            _isFPlistChanging As Boolean
-        Private _sheetView As SheetView,
-            _colOrderSeq As Int16,
-            _colLastSortedColumn As Int16,
-            _colTag As Int16,
-            _lastSortedDirection As FarPoint.Win.Spread.Model.SortIndicator
+        Private _wlCreatorAgentUUID As String
+        Private _allAssetsAndWatchListIDDS As DataSet
+        Private _activeTreeViewTagDR As DataRow
+        Private _sheetView As SheetView
 
         '******************************************************************
         'Spreadsheet routine to update multi-select variables

@@ -7,7 +7,7 @@ Imports FarPoint.Win.Spread.Model
 
 Namespace belmemex.assetmanager
 Partial Public Class FormWatchListLocal
-    Inherits util.BelmemexForm
+    Inherits Global.belmemex.util.BelmemexForm
 
     ''' <summary>
     ''' Rebuilds the "data" table from the selected watch-list items in ordering_seq order. Each

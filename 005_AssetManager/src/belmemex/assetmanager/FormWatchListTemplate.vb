@@ -97,8 +97,8 @@ Public Class FormWatchListTemplate
         Cursor.Current = Cursors.AppStarting
     End Sub
     Private Sub SetUpForAdd()
-        Me.Text = belmemex.util.MultiLang.Translate("Watch List Create")
-        ButtonApply.Text = belmemex.util.MultiLang.Translate("Create")
+        Me.Text = Global.belmemex.util.MultiLang.Translate("Watch List Create")
+        ButtonApply.Text = Global.belmemex.util.MultiLang.Translate("Create")
         PanelCopy.Visible = False
 
         Dim strDate As String
@@ -108,9 +108,9 @@ Public Class FormWatchListTemplate
         tmpDate = tmpDate.ToUniversalTime
         strDate = tmpDate.ToString("yyyy-MM-dd HH:mm:ss")
 
-        strDate = belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(strDate)
+        strDate = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(strDate)
 
-        textName.Text = belmemex.util.MultiLang.TranslateFormat("List - {0}", strDate).Trim
+        textName.Text = Global.belmemex.util.MultiLang.TranslateFormat("List - {0}", strDate).Trim
         LabelDateCreatedVal.Text = strDate
         ' ui is late-bound and must be set through setUiRef before Add or Copy, or this line
         ' throws.
@@ -124,18 +124,18 @@ Public Class FormWatchListTemplate
     ''' PanelCopy is left visible here, showing the source list's name.
     ''' </summary>
     Private Sub SetUpForCopy()
-        Me.Text = belmemex.util.MultiLang.Translate("Watch List Copy")
-        ButtonApply.Text = belmemex.util.MultiLang.Translate("Create")
+        Me.Text = Global.belmemex.util.MultiLang.Translate("Watch List Copy")
+        ButtonApply.Text = Global.belmemex.util.MultiLang.Translate("Create")
 
         Dim strDate As String
         Dim tmpDate = GetDateCreated()
         tmpDate = tmpDate.ToUniversalTime
         strDate = tmpDate.ToString("yyyy-MM-dd HH:mm:ss")
 
-        strDate = belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(strDate)
+        strDate = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(strDate)
 
         LabelCopyOfVal.Text = m_tmpName
-        textName.Text = belmemex.util.MultiLang.TranslateFormat("Copy of {0}", m_tmpName).Trim
+        textName.Text = Global.belmemex.util.MultiLang.TranslateFormat("Copy of {0}", m_tmpName).Trim
         LabelDateCreatedVal.Text = strDate
         LabelCreatedByVal.Text = ui.activeSelection.agent.agent_name
         LabelSiteVal.Text = m_SiteName
@@ -154,8 +154,8 @@ Public Class FormWatchListTemplate
         Return _dateCreated
     End Function
     Private Sub SetUpForEdit()
-        Me.Text = belmemex.util.MultiLang.Translate("Watch List Edit")
-        ButtonApply.Text = belmemex.util.MultiLang.Translate("OK")
+        Me.Text = Global.belmemex.util.MultiLang.Translate("Watch List Edit")
+        ButtonApply.Text = Global.belmemex.util.MultiLang.Translate("OK")
         PanelCopy.Visible = False
 
         textName.Text = m_tmpName.Trim

@@ -19,7 +19,7 @@ Public Class Segments
     ''' </summary>
     Public Sub Edit()
         If (Not ActiveSelection.NodeType = "segment") Then
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Select an Active Folder."), belmemex.util.MultiLang.Translate("Edit Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Select an Active Folder."), Global.belmemex.util.MultiLang.Translate("Edit Folder"))
             Exit Sub
         End If
         Try
@@ -46,27 +46,27 @@ Public Class Segments
             Exit Sub
         End If
         If (Not ActiveSelection.NodeType = "segment") Then
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Select a Folder."), belmemex.util.MultiLang.Translate("Move Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Select a Folder."), Global.belmemex.util.MultiLang.Translate("Move Folder"))
             Exit Sub
         End If
         If Not clsFormRef.FormRemoveSegment Is Nothing Then
             clsFormRef.FormRemoveSegment.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Removing Folders."), belmemex.util.MultiLang.Translate("Move Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Removing Folders."), Global.belmemex.util.MultiLang.Translate("Move Folder"))
             Exit Sub
         End If
         If Not clsFormRef.FormAddSegment Is Nothing Then
             clsFormRef.FormAddSegment.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Adding Folders."), belmemex.util.MultiLang.Translate("Move Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Adding Folders."), Global.belmemex.util.MultiLang.Translate("Move Folder"))
             Exit Sub
         End If
         If Not clsFormRef.FormAddAsset Is Nothing Then
             clsFormRef.FormAddAsset.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Adding Assets."), belmemex.util.MultiLang.Translate("Move Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Adding Assets."), Global.belmemex.util.MultiLang.Translate("Move Folder"))
             Exit Sub
         End If
         If Not clsFormRef.FormMoveAsset Is Nothing Then
             clsFormRef.FormMoveAsset.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Moving Assets."), belmemex.util.MultiLang.Translate("Move Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Moving Assets."), Global.belmemex.util.MultiLang.Translate("Move Folder"))
             Exit Sub
         End If
 
@@ -98,36 +98,36 @@ Public Class Segments
         End If
 
         If (Not ActiveSelection.NodeType = "segment") Then
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Select a Folder."), belmemex.util.MultiLang.Translate("Delete Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Select a Folder."), Global.belmemex.util.MultiLang.Translate("Delete Folder"))
             Exit Sub
         End If
 
         If Not clsFormRef.FormMoveSegment Is Nothing Then
             clsFormRef.FormMoveSegment.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Moving Folders."), belmemex.util.MultiLang.Translate("Delete Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Moving Folders."), Global.belmemex.util.MultiLang.Translate("Delete Folder"))
             Exit Sub
         End If
 
         If Not clsFormRef.FormAddSegment Is Nothing Then
             clsFormRef.FormAddSegment.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Adding Folders."), belmemex.util.MultiLang.Translate("Delete Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Adding Folders."), Global.belmemex.util.MultiLang.Translate("Delete Folder"))
             Exit Sub
         End If
 
         If Not clsFormRef.FormAddAsset Is Nothing Then
             clsFormRef.FormAddAsset.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Adding Assets."), belmemex.util.MultiLang.Translate("Delete Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Adding Assets."), Global.belmemex.util.MultiLang.Translate("Delete Folder"))
             Exit Sub
         End If
 
         If Not clsFormRef.FormMoveAsset Is Nothing Then
             clsFormRef.FormMoveAsset.BringToFront()
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Finish Moving Assets."), belmemex.util.MultiLang.Translate("Delete Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Moving Assets."), Global.belmemex.util.MultiLang.Translate("Delete Folder"))
             Exit Sub
         End If
 
         If (Not ActiveSelection.NodeType = "segment") Then
-            InformUser.Warning(belmemex.util.MultiLang.Translate("Please Select a Folder."), belmemex.util.MultiLang.Translate("Delete Folder"))
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Select a Folder."), Global.belmemex.util.MultiLang.Translate("Delete Folder"))
             Exit Sub
         End If
 
@@ -188,7 +188,7 @@ Public Class Segments
             ActiveSelection.setSingleSelectMode()
         Catch ex As Exception
             Debug.DisplayError(ex, "")
-            InformUser.ProgramError(belmemex.util.MultiLang.Translate("Error with selecting folder."), belmemex.util.MultiLang.Translate("Select Folder"))
+            InformUser.ProgramError(Global.belmemex.util.MultiLang.Translate("Error with selecting folder."), Global.belmemex.util.MultiLang.Translate("Select Folder"))
             clsFormRef.FormSiteNavigator.refreshSite(segment_site, segment_uuid)
         End Try
 
