@@ -22,12 +22,12 @@ Public Class FormAddAssetFromModelSimplified : Inherits BelmemexForm : Implement
             Dim simpleControlPanelButtonsState As SimpleControlPanelButtonsState = New SimpleControlPanelButtonsState(True)
 
             With simpleControlPanelButtonsState
-                .ComposeNote.SetValues(enabled:=True, visible:=False)
-                .GoBack.SetValues(enabled:=True, visible:=True)
-                .TestSelection.SetValues(enabled:=False, visible:=False)
-                .FaultZone.SetValues(enabled:=True, visible:=False)
-                .TestHistory.SetValues(enabled:=True, visible:=False)
-                .MessageCenter.SetValues(enabled:=True, visible:=False)
+                .ComposeNote.SetValues(False, True)
+                .GoBack.SetValues(True, True)
+                .TestSelection.SetValues(False, False)
+                .FaultZone.SetValues(False, True)
+                .TestHistory.SetValues(False, True)
+                .MessageCenter.SetValues(False, True)
             End With
 
             Call UI.simplifiedmenucontroller.SetButtonEnabledState(simpleControlPanelButtonsState)
@@ -125,12 +125,12 @@ Public Class FormAddAssetFromModelSimplified : Inherits BelmemexForm : Implement
                 Dim simpleControlPanelButtonsState As SimpleControlPanelButtonsState = New SimpleControlPanelButtonsState(True)
 
                 With simpleControlPanelButtonsState
-                    .ComposeNote.SetValues(enabled:=True, visible:=False)
-                    .GoBack.SetValues(enabled:=True, visible:=False)
-                    .TestSelection.SetValues(enabled:=False, visible:=False)
-                    .FaultZone.SetValues(enabled:=True, visible:=False)
-                    .TestHistory.SetValues(enabled:=True, visible:=False)
-                    .MessageCenter.SetValues(enabled:=True, visible:=False)
+                    .ComposeNote.SetValues(False, True)
+                    .GoBack.SetValues(False, True)
+                    .TestSelection.SetValues(False, False)
+                    .FaultZone.SetValues(False, True)
+                    .TestHistory.SetValues(False, True)
+                    .MessageCenter.SetValues(False, True)
                 End With
 
                 Call UI.simplifiedmenucontroller.SetButtonEnabledState(simpleControlPanelButtonsState)
@@ -153,12 +153,12 @@ Public Class FormAddAssetFromModelSimplified : Inherits BelmemexForm : Implement
                 Dim simpleControlPanelButtonsState As SimpleControlPanelButtonsState = New SimpleControlPanelButtonsState(True)
 
                 With simpleControlPanelButtonsState
-                    .ComposeNote.SetValues(enabled:=True, visible:=False)
-                    .GoBack.SetValues(enabled:=True, visible:=True)
-                    .TestSelection.SetValues(enabled:=False, visible:=False)
-                    .FaultZone.SetValues(enabled:=True, visible:=False)
-                    .TestHistory.SetValues(enabled:=True, visible:=False)
-                    .MessageCenter.SetValues(enabled:=True, visible:=False)
+                    .ComposeNote.SetValues(False, True)
+                    .GoBack.SetValues(True, True)
+                    .TestSelection.SetValues(False, False)
+                    .FaultZone.SetValues(False, True)
+                    .TestHistory.SetValues(False, True)
+                    .MessageCenter.SetValues(False, True)
                 End With
 
                 Call UI.simplifiedmenucontroller.SetButtonEnabledState(simpleControlPanelButtonsState)

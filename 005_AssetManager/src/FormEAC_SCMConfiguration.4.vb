@@ -4,7 +4,6 @@ Imports belmemexErrorMessageLib
 Imports belmemex.database
 Imports belteDor
 Imports zenroLinVB
-Imports ScottPlot
 Imports System.Drawing.Imaging
 
 Partial Public Class FormEAC_SCMConfiguration

@@ -59,6 +59,53 @@ Namespace belmemex.util
         belmemex = 30
         ccom = 31
         pdmp = 32
+
+        ' The client of a network database keeps its own local copy (the field tester's local mode).
+        Client = 3
+        StationTester = 6
+
+        ' Data and screen modes the asset manager compares against: numbers of their own.
+        UPDATE = 40
+        Pending = 41
+        Plnedit = 42
+        Edit = 43
+        readwrite = 44
+        PENDING_EDIT = 45
+        DAQ_DataExplorer = 46
+        Asset_Select = 47
+        Admin = 48
+        [readOnly] = 49
+        projectEditing = 50
+        isSearching = 51
+        USER_MODE = 52
+        SUPER_USER_MODE = 53
+        SERVICE_AGENT_MODE = 54
+        Review = 55
+        LifeCycle = 56
+        Forwarding_StationTester = 57
+        Forwarding = 58
+        testing = 59
+        offline = 60
+        maintain = 61
+        equipment = 62
+        ep_Def_Table = 63
+        demo = 64
+        curveSelection = 65
+        adminPlus = 66
+        WebMode = 67
+        View = 68
+        TREND = 69
+        SERVICE_MANAGER_MODE = 70
+        ReportMode = 71
+        MonitorMode = 72
+        LOAD = 73
+        History = 74
+        EditMode = 75
+        ERM = 76
+        Advanced = 77
+        ASSET_MANAGER = 78
+        APPMODE_USERASSETVIEW = 79
+        ADMIN_MODE = 80
     End Enum
 
 End Namespace

@@ -38,6 +38,50 @@ Namespace belmemex.util
             Return result.ToArray
         End Function
 
+        ''' <summary>Assets handed to the data layer in one call: table MultiAssetDataset (asset_org_site, asset_UUID, asset_id).</summary>
+        Public Shared Function GetMultiAssetDataset() As DataSet
+            Dim ds As New DataSet("MultiAssetDataset")
+            Dim table = ds.Tables.Add("MultiAssetDataset")
+            For Each name In {"asset_org_site", "asset_UUID", "asset_id"}
+                table.Columns.Add(name)
+            Next
+            Return ds
+        End Function
+
+        ''' <summary>The rows a data-layer call takes, in a table named after the call (its key user_g_aa_id).</summary>
+        Public Shared Function GetMultiDataSetForPDOCall(ByVal call_name As String) As DataSet
+            Dim ds As New DataSet(call_name)
+            Dim table = ds.Tables.Add(call_name)
+            table.Columns.Add("user_g_aa_id")
+            table.Columns.Add("asset_org_site")
+            table.Columns.Add("asset_UUID")
+            Return ds
+        End Function
+
+        ''' <summary>An empty multi-selection of assets, as the active selection keeps it.</summary>
+        Public Shared Function GetMultiSelectDataset() As DataSet
+            Return New selection.ActiveSelection().UIMultiSelectionDataSet
+        End Function
+
+        ''' <summary>An empty set of warning limits of a user template (the inner data_value dataset, table User_AA_Mlocs).</summary>
+        Public Shared Function GetUserInnerAADataset() As DataSet
+            Return NewAAMlocsDataset("User_AA_Mlocs")
+        End Function
+
+        ''' <summary>An empty set of warning limits of an asset (the inner data_value dataset, table Asset_AA_Mlocs).</summary>
+        Public Shared Function GetAssetInnerAADataset() As DataSet
+            Return NewAAMlocsDataset("Asset_AA_Mlocs")
+        End Function
+
+        Private Shared Function NewAAMlocsDataset(ByVal table_name As String) As DataSet
+            Dim ds As New DataSet("NewDataSet")
+            Dim table = ds.Tables.Add(table_name)
+            For Each name In {"belmemex_mloc_id", "severity_rank_id", "calc_type_id", "belmemex_as_sect_id", "value", "lc_color_code", "additional_belmemex_mloc_id"}
+                table.Columns.Add(name)
+            Next
+            Return ds
+        End Function
+
         ''' <summary>An empty batch for the alert/alarm rating: table AABatchData with the columns its callers fill and read.</summary>
         Public Shared Function GetAlarmDataset() As DataSet
             Dim ds As New DataSet("DatasetAlertAlarm")

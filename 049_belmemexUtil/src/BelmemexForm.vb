@@ -43,6 +43,48 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>The asset of the active selection.</summary>
+        Public ReadOnly Property ActiveAsset As selection.Asset
+            Get
+                If References Is Nothing Then Return Nothing
+                Return References.ActiveAsset
+            End Get
+        End Property
+
+        ''' <summary>The bus component (AzureBus) the form registers with for its bus messages.</summary>
+        Public ReadOnly Property AzureBus As Object
+            Get
+                If References Is Nothing Then Return Nothing
+                Return References.AzureBus
+            End Get
+        End Property
+
+        Private _assemblyLocation As String
+
+        ''' <summary>The program folder the form reads its data files from; the references' folder unless set.</summary>
+        Public Property AssemblyLocation As String
+            Get
+                If _assemblyLocation Is Nothing AndAlso References IsNot Nothing Then Return References.Location
+                Return _assemblyLocation
+            End Get
+            Set(value As String)
+                _assemblyLocation = value
+            End Set
+        End Property
+
+        ''' <summary>Shows the form; bring_to_front also makes it the active window.</summary>
+        Public Overloads Sub Show(ByVal bring_to_front As Boolean)
+            MyBase.Show()
+            If bring_to_front Then
+                BringToFront()
+                Activate()
+            End If
+        End Sub
+
+        Protected Sub DisplayError(ByVal ex As Exception, Optional ByVal message As String = "")
+            Debug.DisplayError(ex, message)
+        End Sub
+
         ''' <summary>
         ''' Sizes and places the form from the workspace row named like the form (columns name,
         ''' is_percent, width, height, xlocation, ylocation). Percent values (0..1) are parts of

@@ -173,6 +173,24 @@ Namespace belmemex.util
         ''' A number written in the current culture or invariantly ("1,5" or "1.5") as a Double.
         ''' Empty or unreadable values give 0.
         ''' </summary>
+        ''' <summary>A number the user typed (any culture's form) as the invariant text the data layer stores.</summary>
+        Public Shared Function ParseNumberToString(ByVal value As Object) As String
+            Return ParseNumberToInvariantCulture(value).ToString(CultureInfo.InvariantCulture)
+        End Function
+
+        ''' <summary>The culture choices of the program (MultiLang.CultureSelections.SelectedCulture).</summary>
+        Public Shared ReadOnly Property CultureSelections As CultureSelection
+            Get
+                Return New CultureSelection()
+            End Get
+        End Property
+
+        Public Class CultureSelection
+            Public Function SelectedCulture() As CultureInfo
+                Return MultiLang.SelectedCulture
+            End Function
+        End Class
+
         Public Shared Function ParseNumberToInvariantCulture(ByVal value As Object) As Double
             If value Is Nothing OrElse value Is DBNull.Value Then Return 0
             If TypeOf value Is Double OrElse TypeOf value Is Single OrElse TypeOf value Is Integer OrElse TypeOf value Is Decimal OrElse TypeOf value Is Long OrElse TypeOf value Is Short OrElse TypeOf value Is Byte Then

@@ -19,6 +19,40 @@ Namespace belmemex.util.selection
         Public DateTimeFormat As New DateTimeFormat
 
         Public NodeType As String = ""
+        Public testHistory As New TestHistory
+        Public historian As New Historian
+        Public EAC As New Eac
+        Public reportitems_dragdrop As New ReportItemsDragDrop
+        ' The assets chosen in multi-select mode (one row per asset), and the asset list of the active asset.
+        Public UIMultiSelectionDataSet As DataSet = NewMultiSelectionDataSet()
+        Public assetsList As DataSet
+        Public EnterpriseID As String = ""
+        Public UISelectionMode As Integer
+
+        Public ReadOnly Property isSingleSelectMode As Boolean
+            Get
+                Return Not isMultiSelectMode
+            End Get
+        End Property
+
+        Public Sub setMultiSelectMode()
+            isMultiSelectMode = True
+            UISelectionMode = 1
+        End Sub
+
+        Public Sub setSingleSelectMode()
+            isMultiSelectMode = False
+            UISelectionMode = 0
+        End Sub
+
+        Private Shared Function NewMultiSelectionDataSet() As DataSet
+            Dim ds As New DataSet("UpdateUIMultiselect")
+            Dim t = ds.Tables.Add("asset")
+            For Each c In {"asset_org_site", "asset_UUID", "name", "as_db_site", "as_db_id", "as_type_code", "segment_site", "segment_uuid"}
+                t.Columns.Add(c, GetType(String))
+            Next
+            Return ds
+        End Function
         Public isMultiSelectMode As Boolean
         Public isPractice As Byte
         Public isValidation As Boolean

@@ -8,6 +8,12 @@ Namespace belmemex.util.selection
     ''' </summary>
     Public Class AgentRights
 
+        ''' <summary>The rights checked by name (AgentRights.Rights.X), with the numbers of agentRightsEnum.</summary>
+        Public Enum Rights
+            MODELS_CREATE = 60
+            MODELS_ASSIGNASSETS = 61
+        End Enum
+
         Private _enterpriseId As String = ""
         Private _activeSelection As ActiveSelection
         Private _pdo As Object

@@ -11,6 +11,10 @@ Namespace belmemex.util.selection
         Public test_type_id As String = ""
         Public test_name As String = ""
         Public testSelectionMethodCall As String = ""
+        Public test_setup As DataSet
+        Public assetsummary As DataSet
+        Public eacProgressDismissed As Boolean
+        Public parent_eam_info_index As Integer
     End Class
 
 End Namespace

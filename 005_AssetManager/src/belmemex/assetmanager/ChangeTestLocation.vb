@@ -186,7 +186,7 @@ Namespace belmemex.assetmanager
             Catch e As Exception
                 ' Any failure is rethrown with a translated prefix and the original message. The
                 ' original exception is not kept as an inner exception.
-                Throw New Exception(util.MultiLang.Translate("Failed to save the new test location: ") + e.Message())
+                Throw New Exception(Global.belmemex.util.MultiLang.Translate("Failed to save the new test location: ") + e.Message())
             End Try
         End Sub
 

@@ -11,7 +11,6 @@ Imports Newtonsoft.Json
 Imports belmemex.eac
 Imports belmemex.util
 
-Imports ScottPlot
 
 Namespace belmemex.assetmanager
 Partial Public Class FormAddAsset

@@ -1115,7 +1115,7 @@ Public Class FormAddModel
     Private Sub addControlsToStaticTabs(ByRef tab_page As TabPage, is_updatable As String, is_required As String, asset_field_name As String, text_label_value As String, text_box_value As String, row_position As Integer, group_id As String, ordering_seq As String,
 record_name As String, textbox_tag_row As DataRow)
         ' Identification is_updatable="1" is_required="1"
-        Dim label_temp As New Label
+        Dim label_temp As New System.Windows.Forms.Label
         label_temp.Text = text_label_value
 
         label_temp.Location = New Drawing.Point(30, row_position)
@@ -1166,7 +1166,7 @@ record_name As String, textbox_tag_row As DataRow)
     Private Sub addGMTReceivingToStaticTabs(ByRef tab_page As TabPage, is_updatable As String, is_required As String, asset_field_name As String, text_label_value As String, text_box_value As String, row_position As Integer, group_id As String, ordering_seq As String,
 record_name As String, date_picker_tag_row As DataRow)
 
-        Dim label_temp As New Label
+        Dim label_temp As New System.Windows.Forms.Label
         label_temp.Text = text_label_value
 
         label_temp.Location = New Drawing.Point(30, row_position)
@@ -1217,7 +1217,7 @@ record_name As String, date_picker_tag_row As DataRow)
 
     Private Sub addCopyToStaticTabs(ByRef tab_page As TabPage, text_label_value As String, text_box_value As String, row_position As Integer, group_id As String, ordering_seq As String, field_name As String)
         'add as stand alone label control
-        Dim label_temp As New Label
+        Dim label_temp As New System.Windows.Forms.Label
         label_temp.Text = text_label_value
 
         label_temp.Location = New Drawing.Point(30, row_position)
@@ -1253,7 +1253,7 @@ record_name As String, date_picker_tag_row As DataRow)
 record_name As String, combobox_tag_row As DataRow)
 
         'add as stand alone label control
-        Dim label_temp As New Label
+        Dim label_temp As New System.Windows.Forms.Label
         label_temp.Text = text_label_value
 
         label_temp.Location = New Drawing.Point(30, row_position)

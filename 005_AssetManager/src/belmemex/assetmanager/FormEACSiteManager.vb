@@ -145,16 +145,16 @@ Partial Public Class FormEACSiteManager
             SCMDGV.ReadOnly = True
 
             If IsNothing(reference_object.AzureBus) Then
-                Util.belmemex.util.Debug.Warning(String.Format("{0}.referenceObject.AzureBus Is Nothing", Me.Name))
+                Global.belmemex.util.Debug.Warning(String.Format("{0}.referenceObject.AzureBus Is Nothing", Me.Name))
             Else
-                Util.belmemex.util.Debug.WriteLine(String.Format("{0}.referenceObject.AzureBus Is NOT Nothing", Me.Name))
+                Global.belmemex.util.Debug.WriteLine(String.Format("{0}.referenceObject.AzureBus Is NOT Nothing", Me.Name))
             End If
-            Util.belmemex.util.Debug.WriteLine(String.Format("Adding Controller Management parentClass"))
+            Global.belmemex.util.Debug.WriteLine(String.Format("Adding Controller Management parentClass"))
             ' This registers the form to receive bus messages. When AzureBus is Nothing, the
             ' warning above is logged and this call throws into the Catch.
             reference_object.AzureBus.AddObjectToParentList(Me)
         Catch ex As Exception
-            Util.belmemex.util.Debug.DisplayError(ex, "Load Azure ERROR")
+            Global.belmemex.util.Debug.DisplayError(ex, "Load Azure ERROR")
         End Try
 
         removeFloatingSCMs()

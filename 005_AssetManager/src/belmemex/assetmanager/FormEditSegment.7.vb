@@ -2,7 +2,6 @@ Imports System.Drawing.Printing
 Imports System.Windows.Forms.ComponentModel.Com2Interop
 Imports belmemex.entities
 Imports belmemex.util
-Imports ScottPlot
 
 Namespace belmemex.assetmanager
 Partial Public Class FormEditSegment

@@ -1,7 +1,6 @@
 Imports System
 Imports System.ComponentModel
 Imports System.Data
-Imports System.Diagnostics
 Imports ScottPlot
 Imports ScottPlot.Plottables
 Imports ScottPlot.WinForms

@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
@@ -411,10 +410,10 @@ Partial Public Class FormHistorian
             End If
 
             ' A missing key returns Nothing.
-            _lineColor = Configuration.ConfigurationManager.AppSettings("formHistorian_LineColor")
-            _cursorLineColor = Configuration.ConfigurationManager.AppSettings("formHistorian_CursorLineColor")
-            Dim aggregateFuncConfig As String = Configuration.ConfigurationManager.AppSettings("formHistorian_Aggregation")
-            Dim kpiListConfig As String = Configuration.ConfigurationManager.AppSettings("formHistorian_KPIRelationJSON")
+            _lineColor = System.Configuration.ConfigurationManager.AppSettings("formHistorian_LineColor")
+            _cursorLineColor = System.Configuration.ConfigurationManager.AppSettings("formHistorian_CursorLineColor")
+            Dim aggregateFuncConfig As String = System.Configuration.ConfigurationManager.AppSettings("formHistorian_Aggregation")
+            Dim kpiListConfig As String = System.Configuration.ConfigurationManager.AppSettings("formHistorian_KPIRelationJSON")
 
             '' read from app.config, fill Kpi combo from resource file
             Dim swComboFill = Stopwatch.StartNew()

@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Data
-Imports System.Diagnostics
 Imports System.Drawing.Drawing2D
 Imports C1.Win.C1Chart
 Imports belmemex
@@ -453,7 +452,7 @@ Partial Public Class FormSiteCondition
         End Select
     End Sub
 
-    Private Sub SetPercentage(ByVal asset_count As Integer, ByVal value_count As Integer, ByRef line_percentage_label As Label, ByRef value_label As Label, ByRef tool_tip As ToolTip, ByVal label_back_color As Color)
+    Private Sub SetPercentage(ByVal asset_count As Integer, ByVal value_count As Integer, ByRef line_percentage_label As System.Windows.Forms.Label, ByRef value_label As System.Windows.Forms.Label, ByRef tool_tip As ToolTip, ByVal label_back_color As Color)
         tool_tip.RemoveAll()
         tool_tip.AutoPopDelay = 3276
 
@@ -560,7 +559,7 @@ Partial Public Class FormSiteCondition
         ' Tag must hold the color at index 0 and the fraction at index 1.
         If sender.tag IsNot Nothing Then
             drawLabelPercentLine(e.Graphics, sender, sender.tag(0), sender.tag(1))
-            Dim current_label As Label = CType(sender, Label)
+            Dim current_label As System.Windows.Forms.Label = CType(sender, System.Windows.Forms.Label)
             ' The handler detaches after its first paint, so the bar is drawn once. Later repaints
             ' do not redraw it.
             RemoveHandler current_label.Paint, AddressOf labelsPercent_Paint

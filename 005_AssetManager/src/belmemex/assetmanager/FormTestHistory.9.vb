@@ -4,7 +4,6 @@ Option Explicit On
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
 
-Imports ScottPlot
 Imports FarPoint.Win.Spread
 Imports FarPoint.Win.Spread.CellType
 Imports FarPoint.Win.Spread.Model
@@ -18,7 +17,6 @@ Imports BelmemexNet.AssetManagerClientSideMsg
 
 Imports System.Drawing.Printing
 Imports BelmemexNet.AssetViewer
-Imports ScottPlot.Renderable
 
 Imports belmemex.pblh.BLL
 Imports belmemex.entities

@@ -103,7 +103,7 @@ Partial Public Class FormWatchListLocal
                     ' When the asset has no test of this kind, a translated placeholder is shown
                     ' and the GMT column stays empty.
                     If testDateRows.Length = 0 Then
-                        latestTestDate = util.MultiLang.Translate("No Emax")
+                        latestTestDate = Global.belmemex.util.MultiLang.Translate("No Emax")
                         latestTestDateGMT = ""
                     Else
                         ' Only the first 19 characters are kept, so the stored text must be at
@@ -113,7 +113,7 @@ Partial Public Class FormWatchListLocal
                         latestTestDate = CStr(testDateRows(0).Item("Latest_Test_Date").Substring(0, 19))
                         latestTestDateGMT = CStr(testDateRows(0).Item("Latest_Test_Date").Substring(0, 19))
 
-                        latestTestDate = util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(latestTestDate))
+                        latestTestDate = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(latestTestDate))
                     End If
                     drWatchListDTO("LastEmaxTestDate") = latestTestDate
                     drWatchListDTO("LastEmaxTestDateGMT") = latestTestDateGMT
@@ -122,12 +122,12 @@ Partial Public Class FormWatchListLocal
                     testDateRows = dsLastTestDate.Tables("q_belmemex_last_test_date_by_asset_health").Select("asset_UUID = '" + drIndividualWatchListItem("asset_UUID").ToString + "' AND belmemex_tech_class_id = '1'")
                     If testDateRows.Length = 0 Then
                         latestTestDateGMT = ""
-                        latestTestDate = util.MultiLang.Translate("No MCE")
+                        latestTestDate = Global.belmemex.util.MultiLang.Translate("No MCE")
                     Else
                         latestTestDate = CStr(testDateRows(0).Item("Latest_Test_Date").Substring(0, 19))
                         latestTestDateGMT = CStr(testDateRows(0).Item("Latest_Test_Date").Substring(0, 19))
 
-                        latestTestDate = util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(latestTestDate))
+                        latestTestDate = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(latestTestDate))
                     End If
                     drWatchListDTO("LastMCETestDate") = latestTestDate
                     drWatchListDTO("LastMCETestDateGMT") = latestTestDateGMT
@@ -137,7 +137,7 @@ Partial Public Class FormWatchListLocal
                         latestTestDate = rowArray(0).Item("lc_gmt_last_health_level_chg").Substring(0, 19)
                         latestTestDateGMT = rowArray(0).Item("lc_gmt_last_health_level_chg").Substring(0, 19)
 
-                        latestTestDate = util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(latestTestDate))
+                        latestTestDate = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(latestTestDate))
                     Else
                         latestTestDateGMT = ""
                         latestTestDate = ""
@@ -149,7 +149,7 @@ Partial Public Class FormWatchListLocal
                     If Not rowArray(0).Item("criticality") Is DBNull.Value Then
                         latestTestDate = rowArray(0).Item("criticality")
                     Else
-                        latestTestDate = util.MultiLang.Translate("Un-Assigned")
+                        latestTestDate = Global.belmemex.util.MultiLang.Translate("Un-Assigned")
                     End If
                     drWatchListDTO("Criticality") = latestTestDate
 
@@ -201,7 +201,7 @@ Partial Public Class FormWatchListLocal
                     drWatchListDTO("AssetLocation") = NOT_AVAILABLE
                     ' This must come after the NOT_AVAILABLE assignment above, which it overwrites
                     ' for this column.
-                    drWatchListDTO("AssetType") = util.MultiLang.TranslateFormat("Site Changed To {0}", siteName)
+                    drWatchListDTO("AssetType") = Global.belmemex.util.MultiLang.TranslateFormat("Site Changed To {0}", siteName)
                     ' The value -100 marks a status row rather than a health level, so nothing
                     ' should treat it as an image index.
                     drWatchListDTO("ImageIndex") = -100   ' unique index to represent this status row condition

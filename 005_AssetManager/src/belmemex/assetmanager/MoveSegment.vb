@@ -75,7 +75,7 @@ Public Class MoveSegment
 			End If
 			toSegmentType = parentSegmentType
 			_toSegmentUUID = parentSegmentUUID
-			result = util.General.GetDisplayPathIncludingSegment(_refs.Pdo, segmentSite, _toSegmentUUID,
+			result = Global.belmemex.util.General.GetDisplayPathIncludingSegment(_refs.Pdo, segmentSite, _toSegmentUUID,
 															  parentName)
 
 		Catch ex As Exception

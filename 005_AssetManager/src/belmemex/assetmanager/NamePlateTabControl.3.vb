@@ -16,7 +16,7 @@ Partial Public Class NamePlateTabControl
         Dim sField As String = sender.tag.field
         rowOfDT(sField) = row(sField)
         ' Every edit path sets lc_IsPending the same way: 2 in EDIT mode, 0 otherwise.
-        If (_ui.activeSelection.appMode = util.AppMode.EDIT) Then
+        If (_ui.activeSelection.appMode = Global.belmemex.util.AppMode.EDIT) Then
             rowOfDT("lc_IsPending") = 2
         Else
             rowOfDT("lc_IsPending") = 0
@@ -46,7 +46,7 @@ Partial Public Class NamePlateTabControl
         If (_value Is DBNull.Value) Then
             If Not (rowOfDT(sField) Is DBNull.Value) Then
                 rowOfDT(sField) = DBNull.Value
-                If (_ui.activeSelection.appMode = util.AppMode.EDIT) Then
+                If (_ui.activeSelection.appMode = Global.belmemex.util.AppMode.EDIT) Then
                     rowOfDT("lc_IsPending") = 2
                 Else
                     rowOfDT("lc_IsPending") = 0
@@ -57,18 +57,18 @@ Partial Public Class NamePlateTabControl
             ' Picker values are converted to UTC before storing, from the machine's zone or from
             ' the zone chosen by name, so the row always holds UTC.
             If _ui.TimeZone.UseLocal Then
-                _value = util.BelmemexTimeZoneInformation.ConvertDateTimeToUtc(_value)
+                _value = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertDateTimeToUtc(_value)
             Else
                 'if not local use the selected time zone
                 Dim tz As TimeZoneInfo
-                tz = util.BelmemexTimeZoneInformation.GetTimeZoneByName(_ui.TimeZone.tzName)
-                _value = util.BelmemexTimeZoneInformation.ConvertDateTimeToUtc(_value, tz)
+                tz = Global.belmemex.util.BelmemexTimeZoneInformation.GetTimeZoneByName(_ui.TimeZone.tzName)
+                _value = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertDateTimeToUtc(_value, tz)
             End If
 
             ' This runs after the UTC conversion, so it receives the UTC value.
-            _value = util.General.convertTestDateTime(_value)
+            _value = Global.belmemex.util.General.convertTestDateTime(_value)
             rowOfDT(sField) = _value
-            If (_ui.activeSelection.appMode = util.AppMode.EDIT) Then
+            If (_ui.activeSelection.appMode = Global.belmemex.util.AppMode.EDIT) Then
                 rowOfDT("lc_IsPending") = 2
             Else
                 rowOfDT("lc_IsPending") = 0
@@ -89,8 +89,8 @@ Partial Public Class NamePlateTabControl
         Dim isUpdateable As String = "true"
         Dim rows() As DataRow
 
-        Me._tabPageIdentification = New TabPage(util.MultiLang.Translate("Identification"))
-        Me._tabPageManufacturer = New System.Windows.Forms.TabPage(util.MultiLang.Translate("Manufacturer"))
+        Me._tabPageIdentification = New TabPage(Global.belmemex.util.MultiLang.Translate("Identification"))
+        Me._tabPageManufacturer = New System.Windows.Forms.TabPage(Global.belmemex.util.MultiLang.Translate("Manufacturer"))
 
         ' Fields are locked only when lc_IsPending is "0" and the user lacks the modify right, so
         ' a pending record stays editable without that right.
@@ -108,7 +108,7 @@ Partial Public Class NamePlateTabControl
         ' an exception.
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageIdentification, isUpdateable, rows(0)("required"), "as_type_name",
-                                util.MultiLang.Translate("Asset Type"), elementValue, 30, 1, 1, "as_type_name",
+                                Global.belmemex.util.MultiLang.Translate("Asset Type"), elementValue, 30, 1, 1, "as_type_name",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
         'asset name
         rows = _dataDefDS.Tables("asset").Select("name='user_tag_ident'")
@@ -116,14 +116,14 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageIdentification, isUpdateable, rows(0)("required"), "user_tag_ident",
-                                util.MultiLang.Translate("Asset Name"), elementValue, 60, 1, 2, "user_tag_ident",
+                                Global.belmemex.util.MultiLang.Translate("Asset Name"), elementValue, 60, 1, 2, "user_tag_ident",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
         'asset location
         rows = _dataDefDS.Tables("asset").Select("name='asset_org_site'")
         elementValue = GetSegmentName(_segmentSite, _segmentUUID)
         ' Location is always read-only and shows the segment name rather than an asset column.
         addControlsToStaticTabs(_tabPageIdentification, "false", "false", "asset_org_site",
-                                util.MultiLang.Translate("Location"), elementValue, 90, 1, 3, "asset_org_site",
+                                Global.belmemex.util.MultiLang.Translate("Location"), elementValue, 90, 1, 3, "asset_org_site",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
         'user asset id
         rows = _dataDefDS.Tables("asset").Select("name='lc_user_as_tag'")
@@ -131,7 +131,7 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageIdentification, isUpdateable, rows(0)("required"), "lc_user_as_tag",
-                                util.MultiLang.Translate("User Asset ID"), elementValue, 120, 1, 4, "lc_user_as_tag",
+                                Global.belmemex.util.MultiLang.Translate("User Asset ID"), elementValue, 120, 1, 4, "lc_user_as_tag",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
         'criticality
         rows = _dataDefDS.Tables("asset").Select("name='criticality'")
@@ -139,7 +139,7 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageIdentification, isUpdateable, rows(0)("required"), "criticality",
-                                util.MultiLang.Translate("Criticality"), elementValue, 150, 1, 4, "criticality",
+                                Global.belmemex.util.MultiLang.Translate("Criticality"), elementValue, 150, 1, 4, "criticality",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
 
         'circuit
@@ -148,7 +148,7 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageIdentification, isUpdateable, rows(0)("required"), "circuit",
-                                util.MultiLang.Translate("Circuit"), elementValue, 180, 1, 5, "circuit",
+                                Global.belmemex.util.MultiLang.Translate("Circuit"), elementValue, 180, 1, 5, "circuit",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
 
         ' Rows are 30 pixels apart starting at 30, so the first free slot after Circuit (180) is
@@ -162,7 +162,7 @@ Partial Public Class NamePlateTabControl
             If dsM IsNot Nothing Then
                 If dsM.Tables(0).Rows.Count > 0 Then
                     addControlsToStaticTabs(_tabPageIdentification, "false", "false", "",
-                                            util.MultiLang.Translate("Created From Model"), dsM.Tables(0).Rows(0).Item("user_tag_ident"), yValue, "", "", "", Nothing, False, 1, True, "", "")
+                                            Global.belmemex.util.MultiLang.Translate("Created From Model"), dsM.Tables(0).Rows(0).Item("user_tag_ident"), yValue, "", "", "", Nothing, False, 1, True, "", "")
                     ' When a source model is found, MTap ID moves down one row, from 210 to 240.
                     yValue += 30
                 End If
@@ -173,12 +173,12 @@ Partial Public Class NamePlateTabControl
         elementValue = GetAssetFieldValue("lc_mtap_id")
         ' MTap ID is always read-only, whatever the user's rights.
         addControlsToStaticTabs(_tabPageIdentification, "false", "false", "lc_mtap_id",
-                                util.MultiLang.Translate("MTap ID"), elementValue, yValue, 1, 6, "lc_mtap_id",
+                                Global.belmemex.util.MultiLang.Translate("MTap ID"), elementValue, yValue, 1, 6, "lc_mtap_id",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
 
 
         'manufacturer name
-        addManuControlsToStaticTabs(_tabPageManufacturer, "lc_manu_id", util.MultiLang.Translate("Manufacturer Name"), 30, 2, 1, "lc_manu_id",
+        addManuControlsToStaticTabs(_tabPageManufacturer, "lc_manu_id", Global.belmemex.util.MultiLang.Translate("Manufacturer Name"), 30, 2, 1, "lc_manu_id",
                                 _assetDS.Tables("asset").Select()(0))
 
 
@@ -188,7 +188,7 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageManufacturer, isUpdateable, rows(0)("required"), "model_number",
-                                util.MultiLang.Translate("Manufacturer Model Number"), elementValue, 60, 2, 2, "model_number",
+                                Global.belmemex.util.MultiLang.Translate("Manufacturer Model Number"), elementValue, 60, 2, 2, "model_number",
                                 _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
 
         'revision number
@@ -197,7 +197,7 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageManufacturer, isUpdateable, rows(0)("required"), "revision_number",
-                            util.MultiLang.Translate("Revision Number"), elementValue, 90, 2, 3, "revision_number",
+                            Global.belmemex.util.MultiLang.Translate("Revision Number"), elementValue, 90, 2, 3, "revision_number",
                             _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
 
         'serial number
@@ -206,7 +206,7 @@ Partial Public Class NamePlateTabControl
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
         addControlsToStaticTabs(_tabPageManufacturer, isUpdateable, rows(0)("required"), "serial_number",
-                            util.MultiLang.Translate("Serial Number"), elementValue, 120, 2, 4, "serial_number",
+                            Global.belmemex.util.MultiLang.Translate("Serial Number"), elementValue, 120, 2, 4, "serial_number",
                             _assetDS.Tables("asset").Select()(0), False, 1, True, "", "")
 
         'date received
@@ -214,7 +214,7 @@ Partial Public Class NamePlateTabControl
         elementValue = GetGMTAssetFieldValue("lc_gmt_receiving")
         isUpdateable = "false"
         If blnEnabled Then isUpdateable = rows(0)("isupdateable")
-        addGMTReceivingToStaticTabs(_tabPageManufacturer, isUpdateable, rows(0)("required"), "lc_gmt_receiving", util.MultiLang.Translate("Asset Recieved Date"), elementValue, 150, 2, 5, "lc_gmt_receiving",
+        addGMTReceivingToStaticTabs(_tabPageManufacturer, isUpdateable, rows(0)("required"), "lc_gmt_receiving", Global.belmemex.util.MultiLang.Translate("Asset Recieved Date"), elementValue, 150, 2, 5, "lc_gmt_receiving",
                             _assetDS.Tables("asset").Select()(0))
 
         If _assetDS.Tables("asset").Rows(0).Item("drive") = 1 Then

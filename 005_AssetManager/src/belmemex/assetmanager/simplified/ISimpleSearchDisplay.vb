@@ -42,7 +42,7 @@ Public Interface ISimpleSearchDisplay
     ''' <param name="assetFromModel">True will disable the button to create asset from template. False will enable it.</param>
     ''' <param name="singleAsset">True will disable the botton thta creates an asset. False will enable it.</param>
     ''' <remarks></remarks>
-    Sub DisableAssetCreation(assetFromModel As Boolean, singleAsset As Boolean)
+    Sub DisableAssetCreation(addAssetFromModel As Boolean, addSingleAsset As Boolean)
 
     ''' <summary>
     ''' Asset from Templage and Asset creation are an administrative task which only a few users can perform.
@@ -50,7 +50,7 @@ Public Interface ISimpleSearchDisplay
     ''' account if permitted to do so.
     ''' </summary>
     ''' <remarks></remarks>
-    Sub EnableAssetCreation(assetFromModel As Boolean, singleAsset As Boolean)
+    Sub EnableAssetCreation(addAssetFromModel As Boolean, addSingleAsset As Boolean)
 
     ''' <summary>
     ''' Whenever a search is performed and an Asset from the given Resulsts gets selected, the UI displays the 

@@ -265,12 +265,12 @@ Namespace belmemex.assetmanager.simplified
 
         Public Sub EnableButtonsForAssetSelection() Implements ISearchController.EnableButtonsForAssetSelection
             Dim mb As SimpleControlPanelButtonsState = New SimpleControlPanelButtonsState(True)
-            mb.ComposeNote.SetValues(showbutton:=True, enablebutton:=True)
-            mb.GoBack.SetValues(showbutton:=False, enablebutton:=False)
-            mb.TestSelection.SetValues(showbutton:=True, enablebutton:=True)
-            mb.FaultZone.SetValues(showbutton:=True, enablebutton:=True)
-            mb.TestHistory.SetValues(showbutton:=True, enablebutton:=True)
-            mb.MessageCenter.SetValues(showbutton:=True, enablebutton:=True)
+            mb.ComposeNote.SetValues(True, True)
+            mb.GoBack.SetValues(False, False)
+            mb.TestSelection.SetValues(True, True)
+            mb.FaultZone.SetValues(True, True)
+            mb.TestHistory.SetValues(True, True)
+            mb.MessageCenter.SetValues(True, True)
 
             References.UI.SimplifiedMenuController.SetButtonEnabledState(mb)
         End Sub
@@ -283,12 +283,12 @@ Namespace belmemex.assetmanager.simplified
             End If
 
             Dim mb As SimpleControlPanelButtonsState = New SimpleControlPanelButtonsState(True)
-            mb.ComposeNote.SetValues(showbutton:=True, enablebutton:=False)
-            mb.GoBack.SetValues(showbutton:=False, enablebutton:=False)
-            mb.TestSelection.SetValues(showbutton:=True, enablebutton:=False)
-            mb.FaultZone.SetValues(showbutton:=True, enablebutton:=False)
-            mb.TestHistory.SetValues(showbutton:=True, enablebutton:=False)
-            mb.MessageCenter.SetValues(showbutton:=True, enablebutton:=False)
+            mb.ComposeNote.SetValues(True, False)
+            mb.GoBack.SetValues(False, False)
+            mb.TestSelection.SetValues(True, False)
+            mb.FaultZone.SetValues(True, False)
+            mb.TestHistory.SetValues(True, False)
+            mb.MessageCenter.SetValues(True, False)
 
             References.UI.SimplifiedMenuController.SetButtonEnabledState(mb)
         End Sub
@@ -337,12 +337,12 @@ Namespace belmemex.assetmanager.simplified
 
                 ' While adding, testing is hidden and Go Back is the only enabled button.
                 Dim ds As New SimpleControlPanelButtonsState(True)
-                ds.ComposeNote.SetValues(showbutton:=True, enablebutton:=False)
-                ds.GoBack.SetValues(showbutton:=True, enablebutton:=True)
-                ds.TestSelection.SetValues(showbutton:=False, enablebutton:=False)
-                ds.FaultZone.SetValues(showbutton:=True, enablebutton:=False)
-                ds.TestHistory.SetValues(showbutton:=True, enablebutton:=False)
-                ds.MessageCenter.SetValues(showbutton:=True, enablebutton:=False)
+                ds.ComposeNote.SetValues(True, False)
+                ds.GoBack.SetValues(True, True)
+                ds.TestSelection.SetValues(False, False)
+                ds.FaultZone.SetValues(True, False)
+                ds.TestHistory.SetValues(True, False)
+                ds.MessageCenter.SetValues(True, False)
                 UI.simplifiedmenucontroller.SetButtonEnabledState(ds)
 
             Catch ex As Exception
