@@ -76,7 +76,7 @@ Public Class FormAssetAA
             _assetUUID = Value
         End Set
     End Property
-    Public WriteOnly Property asset_org_site() As String
+    Public WriteOnly Property asset_org_site As String
         Set(ByVal Value As String)
             _assetOrgSite = Value
         End Set

@@ -32,7 +32,7 @@ Public Class FormSearchOptions
     Public Sub SetupSites()
         Dim siteList = _controller.GetSiteList
 
-        For Each site In siteList
+        For Each site As Object In siteList
             cbSiteList.Items.Add(site)
         Next
         ' Setting SelectedIndex to 0 throws when GetSiteList returns no sites. _controller must be

@@ -28,6 +28,11 @@ Namespace belmemex.util
             Info(MultiLang.Translate("Please select an asset first."), MultiLang.Translate("No Asset Selected"))
         End Sub
 
+        ''' <summary>The notice with the caller's caption.</summary>
+        Public Shared Sub NoAssetSelected(ByVal caption As String)
+            Info(MultiLang.Translate("Please select an asset first."), MultiLang.Translate(caption))
+        End Sub
+
         ''' <summary>The same notice with the caller's caption and text.</summary>
         Public Shared Sub NoAssetSelected(ByVal caption As String, ByVal message As String)
             Info(MultiLang.Translate(message), MultiLang.Translate(caption))

@@ -4,6 +4,17 @@ Namespace belmemex.util
     Public Class SimplifiedButtonTag
         Public Property SelectedIcon As SimplifiedIconSelection
         Public Property ToolTipText As String = ""
+        ''' <summary>What the button acts on (for example the technology a test button starts).</summary>
+        Public Property Tag As Object
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal tool_tip_text As String, ByVal selected_icon As SimplifiedIconSelection, Optional ByVal tag As Object = Nothing)
+            ToolTipText = tool_tip_text
+            SelectedIcon = selected_icon
+            Me.Tag = tag
+        End Sub
     End Class
 
 End Namespace

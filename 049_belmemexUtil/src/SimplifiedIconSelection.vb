@@ -20,6 +20,8 @@ Namespace belmemex.util
         test_history
         test_selection
         [exit]
+        okay
+        green_go
     End Enum
 
 End Namespace

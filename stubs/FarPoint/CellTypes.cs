@@ -26,11 +26,15 @@ namespace FarPoint.Win.Spread.CellType
         public virtual object Clone() { return MemberwiseClone(); }
     }
 
-    public class GeneralCellType : BaseCellType
+    /// <summary>Base of the editable text cell types: they may show a picture at the left of the cell, before its text.</summary>
+    public abstract class EditBaseCellType : BaseCellType
+    {
+        public Picture BackgroundImage { get; set; }
+    }
+
+    public class GeneralCellType : EditBaseCellType
     {
         public AcceptsArrowKeys AcceptsArrowKeys { get; set; }
-        /// <summary>Picture drawn at the left of the cell, before its text.</summary>
-        public Picture BackgroundImage { get; set; }
         internal override object Parse(string text)
         {
             double d;
@@ -44,7 +48,7 @@ namespace FarPoint.Win.Spread.CellType
         internal override string Format(object value) { return ""; }
     }
 
-    public class TextCellType : BaseCellType
+    public class TextCellType : EditBaseCellType
     {
         public AcceptsArrowKeys AcceptsArrowKeys { get; set; }
         public bool Multiline { get; set; }
@@ -62,7 +66,7 @@ namespace FarPoint.Win.Spread.CellType
         }
     }
 
-    public class NumberCellType : BaseCellType
+    public class NumberCellType : EditBaseCellType
     {
         public int DecimalPlaces { get; set; } = -1;
         public string DecimalSeparator { get; set; }

@@ -452,7 +452,7 @@ namespace FarPoint.Win.Spread
             else
             {
                 var text = area.TextAt(r, c);
-                var gen = ct as GeneralCellType;
+                var gen = ct as EditBaseCellType;
                 if (gen != null && gen.BackgroundImage != null && gen.BackgroundImage.Image != null)
                 {
                     var img = gen.BackgroundImage.Image;

@@ -9,7 +9,7 @@ Namespace belmemex.util
         ''' down (the data layer's getBelmeMexSegmentParentsList, deepest level first), "\"-separated, then
         ''' display_name when one is given.
         ''' </summary>
-        Public Shared Function GetDisplayPathIncludingSegment(ByRef pdl As Object, ByVal segment_site As String, ByVal segment_uuid As String, ByVal display_name As String) As String
+        Public Shared Function GetDisplayPathIncludingSegment(ByRef pdl As Object, ByVal segment_site As String, ByVal segment_uuid As String, Optional ByVal display_name As String = "") As String
             Dim names As New List(Of String)
             Try
                 If Not String.IsNullOrEmpty(segment_uuid) Then

@@ -11,7 +11,7 @@ Namespace belmemex.util.selection
         Public isFolder As Boolean
         Public isDriveSegment As Boolean
         Public hasEAMAttached As Boolean
-        Public eamUUID As String = ""
+        Public eamUUID As Guid = Guid.Empty
         Public channelUUID As String = ""
         ' PdMAEYE tasks queued for this segment (bus task ids) and the one waited for.
         Public taskList As New List(Of Guid)

@@ -104,7 +104,7 @@ Namespace belmemex.assetmanager
 
             ' Needs a selected item. Its location id is passed to the picker as the current
             ' location.
-            testLocations = CType(_formChangeTestLocation.testLocations.SelectedItem, belmemex.assetmanager.FormChangeTestLocation.cboBoxItemTestLocation)
+            testLocations = CType(_formChangeTestLocation.testLocations.SelectedItem, Global.AssetManager.FormChangeTestLocation.cboBoxItemTestLocation)
             ' Set data and display the form
             '========================================================
             Call formSelectTestLocation.formInitialize(_setupDS, _testTypeId, CInt(_assetSectionId), CInt(_belmeMexTechTypeID), CInt(drv_on_asset), CInt(excite_type), False, testLocations.getTestLocItemID, False)

@@ -98,7 +98,7 @@ Partial Public Class FormAddAsset
             For Each newTab As TabPage In TabControl1.Controls
                 For Each ctl As Object In newTab.Controls
                     If TypeOf ctl Is TextBox Then
-                        Dim id_tag As belmemex.assetmanager.NamePlateTag
+                        Dim id_tag As NamePlateTag
                         id_tag = ctl.tag
                         If id_tag.row IsNot Nothing Then
                             If id_tag.row.Table.TableName = "asset_num_tmp" Then
@@ -117,7 +117,7 @@ Partial Public Class FormAddAsset
         End Try
     End Function
     Private Sub UpdateCalculatedNamePlateField(ByVal control_ptr As TextBox, ByVal new_val As Single)
-        Dim id_tag As belmemex.assetmanager.NamePlateTag
+        Dim id_tag As NamePlateTag
         Dim field As String
         Dim decimal_point As Integer
         Dim min_val As Single

@@ -100,7 +100,7 @@ Public Class FormAssetSummary
             _asset_UUIDVal = Value
         End Set
     End Property
-    Public Property asset_org_site() As String
+    Public Property asset_org_site As String
         Get
             Return _asset_org_siteVal
         End Get

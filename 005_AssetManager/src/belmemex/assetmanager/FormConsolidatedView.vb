@@ -246,7 +246,7 @@ Public Class FormConsolidatedView
                 Exit Sub
             End If
             Dim rowsToDelete As List(Of DataRow) = New List(Of DataRow)
-            For Each selection In selections
+            For Each selection As Short In selections
                 Dim dr As DataRow = CType(fpList_Sheet1.Cells(selection, Me.TAG_COLUMN).Value, DataRow)
                 rowsToDelete.Add(dr)
             Next

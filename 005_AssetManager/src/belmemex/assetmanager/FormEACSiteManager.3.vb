@@ -81,7 +81,7 @@ Partial Public Class FormEACSiteManager
     ''' Returns Nothing on any load failure.
     ''' </summary>
     Private Function getImageFromPath(file_name As String) As System.Drawing.Image
-        Dim the_image As Image
+        Dim the_image As System.Drawing.Image
         Try
             the_image = Image.FromFile(getIconsFullPathLocation(file_name))
             Return the_image
@@ -95,7 +95,7 @@ Partial Public Class FormEACSiteManager
     ''' disk and has no key in the tree's image list.
     ''' </summary>
     Private Function getImageForSCMStatus(incoming_eam_status As eam_status) As System.Drawing.Image
-        Dim the_image As Image
+        Dim the_image As System.Drawing.Image
         Try
             Select Case incoming_eam_status
                 Case eam_status.normal

@@ -312,7 +312,7 @@ Namespace belmemex.assetmanager
             End Set
         End Property
 
-        WriteOnly Property asset_org_site() As String
+        WriteOnly Property asset_org_site As String
             Set(ByVal value As String)
                 ' Both values are set so the local copy matches until setActiveSelection next
                 ' replaces it.

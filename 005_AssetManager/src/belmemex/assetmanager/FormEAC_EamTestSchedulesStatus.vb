@@ -579,7 +579,7 @@ Public Class FormEAC_EAMTestSchedulesStatus
 
         'gets Segment EAM UUID from serial
         Dim Eam_UUID_On_Segment = _refs.Pdo.getEAMOnEACList("", _eacUUID, selectedEam, "", False, "")
-        Dim Dt_eam = Eam_UUID_On_Segment.Tables(0)
+        Dim Dt_eam As DataTable = Eam_UUID_On_Segment.Tables(0)
         Dim row As DataRow = (From column In Dt_eam.Rows Where column("eam_serial").ToString.Trim() = selectedEam).FirstOrDefault()
 
 

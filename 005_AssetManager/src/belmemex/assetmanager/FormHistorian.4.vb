@@ -359,7 +359,7 @@ Partial Public Class FormHistorian
 
             ' The image goes through BMP bytes at quality 100 because Clipboard.SetImage needs a
             ' System.Drawing image.
-            Using ms As New IO.MemoryStream(image.GetImageBytes(ScottPlot.ImageFormat.Bmp, 100))
+            Using ms As New System.IO.MemoryStream(image.GetImageBytes(ScottPlot.ImageFormat.Bmp, 100))
                 Dim bmp As New Bitmap(ms)
                 Clipboard.SetImage(bmp)
             End Using

@@ -6,9 +6,6 @@ Imports System.Data.SqlClient
 Imports System.ComponentModel
 Imports System.Drawing.Printing
 Imports FarPoint.Win.Spread
-Imports ScottPlot
-Imports ScottPlot.Plottable
-Imports ScottPlot.Drawing
 Imports System.Reflection.Emit
 Imports System.Drawing.Drawing2D
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement.ProgressBar

@@ -340,7 +340,7 @@ Partial Public Class FormTestHistory
         End Set
     End Property
 
-    Public WriteOnly Property asset_org_site() As String
+    Public WriteOnly Property asset_org_site As String
         Set(ByVal value As String)
             _assetOrgSiteVal = value
             ' Both fields always receive the same value when set through this property.

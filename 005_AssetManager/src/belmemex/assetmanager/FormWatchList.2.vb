@@ -374,7 +374,7 @@ Partial Public Class FormWatchList
     ''' asset_org_site and asset_name pass values straight through to their backing fields, with no
     ''' validation.
     ''' </summary>
-    Public Property asset_org_site() As String
+    Public Property asset_org_site As String
         Get
             Return _assetOrgSiteVal
         End Get

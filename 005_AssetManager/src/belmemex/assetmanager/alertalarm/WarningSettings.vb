@@ -577,6 +577,16 @@ Namespace belmemex.assetmanager.alertalarm
 
         End Sub
 
+        ''' <summary>Assigns the warnings to the asset of the active selection.</summary>
+        Public Sub AssignToAsset()
+            If ActiveSelection.NodeType <> "asset" Then
+                InformUser.NoAssetSelected(MultiLang.Translate("Warning Settings"))
+                Exit Sub
+            End If
+            Dim asset = ActiveAsset
+            AssignToAsset(asset.asset_org_site, asset.asset_UUID, asset.as_db_site, asset.as_db_id, asset.as_type_code)
+        End Sub
+
         Public Sub AssignToAsset(ByVal asset_org_site As String, ByVal asset_UUID As String, ByVal as_db_site As String, ByVal as_db_id As String, ByVal as_type_code As String)
             Dim drc_delete_model As DataRow
             Dim dst_delete_model As DataSet

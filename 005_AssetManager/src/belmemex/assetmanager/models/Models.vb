@@ -19,19 +19,19 @@ Public Class Models
 
             ' Only one Add Model form is kept. A repeat call brings the existing form to the front
             ' instead of opening another.
-            If Not FormAddModel Is Nothing Then
-                CType(FormAddModel, Form).BringToFront()
+            If Not clsFormRef.FormAddModel Is Nothing Then
+                CType(clsFormRef.FormAddModel, Form).BringToFront()
             Else
                 Try
 
-                    FormAddModel = New FormAddModel(_refs)
-                    FormAddModel.formInitialize()
-                    FormAddModel.Show()
+                    clsFormRef.FormAddModel = New FormAddModel(_refs)
+                    clsFormRef.FormAddModel.formInitialize()
+                    clsFormRef.FormAddModel.Show()
                 Catch ex As Exception
                     Debug.DisplayError(ex, "")
                     ' The reference is cleared on failure so the next call builds a new form
                     ' instead of reusing a broken one.
-                    FormAddModel = Nothing
+                    clsFormRef.FormAddModel = Nothing
                 End Try
             End If
 
@@ -46,25 +46,25 @@ Public Class Models
         Try
 
             ' A new nameplate form is created on every call, unlike Add and Manager.
-            FormModelNamePlate = New FormAddModel(_refs)
+            clsFormRef.FormModelNamePlate = New FormAddModel(_refs)
 
             Dim dr As Object = o.tables(0).rows(0)
-            FormModelNamePlate.setModelID = dr.item("model_id")
-            FormModelNamePlate.setModelDBSite = dr.item("model_db_site")
-            FormModelNamePlate.setModelDBID = dr.item("model_db_id")
-            FormModelNamePlate.setAssetDBSite = dr.item("as_db_site")
-            FormModelNamePlate.setAssetDBID = dr.item("as_db_id")
-            FormModelNamePlate.setAssetTypeCode = dr.item("as_type_code")
+            clsFormRef.FormModelNamePlate.setModelID = dr.item("model_id")
+            clsFormRef.FormModelNamePlate.setModelDBSite = dr.item("model_db_site")
+            clsFormRef.FormModelNamePlate.setModelDBID = dr.item("model_db_id")
+            clsFormRef.FormModelNamePlate.setAssetDBSite = dr.item("as_db_site")
+            clsFormRef.FormModelNamePlate.setAssetDBID = dr.item("as_db_id")
+            clsFormRef.FormModelNamePlate.setAssetTypeCode = dr.item("as_type_code")
             dr = Nothing
 
             ' The read-only flag and keys are assigned before formInitialize.
-            FormModelNamePlate.setReadOnly = True
-            FormModelNamePlate.formInitialize()
-            FormModelNamePlate.Text = Translate("Model Nameplate")
-            FormModelNamePlate.Show()
+            clsFormRef.FormModelNamePlate.setReadOnly = True
+            clsFormRef.FormModelNamePlate.formInitialize()
+            clsFormRef.FormModelNamePlate.Text = Translate("Model Nameplate")
+            clsFormRef.FormModelNamePlate.Show()
         Catch ex As Exception
             Debug.DisplayError(ex, "")
-            FormModelNamePlate = Nothing
+            clsFormRef.FormModelNamePlate = Nothing
         End Try
     End Sub
     Public Sub Manager()
@@ -79,31 +79,31 @@ Public Class Models
             InformUser.Info(Translate("Not authorized to manage models for this site."), Translate("Not Authorized"))
         Else
 
-            If Not FormModelManager Is Nothing Then
-                CType(FormModelManager, Form).BringToFront()
+            If Not clsFormRef.FormModelManager Is Nothing Then
+                CType(clsFormRef.FormModelManager, Form).BringToFront()
             Else
                 Try
 
-                    FormModelManager = New FormManageModels(_refs)
-                    FormModelManager.setUiRef(_refs.UI)
-                    _refs.UI.addform(FormModelManager)
-                    FormModelManager.setpdoRef(_refs.Pdo)
-                    FormModelManager.setAssetInterface = AssetInterface.GetInstance
+                    clsFormRef.FormModelManager = New FormManageModels(_refs)
+                    clsFormRef.FormModelManager.setUiRef(_refs.UI)
+                    _refs.UI.addform(clsFormRef.FormModelManager)
+                    clsFormRef.FormModelManager.setpdoRef(_refs.Pdo)
+                    clsFormRef.FormModelManager.setAssetInterface = AssetInterface.GetInstance
                     ' A model id is passed only when the active asset has one. Otherwise the
                     ' manager opens without a preselected model.
                     If IsNothing(ActiveAsset.model.model_id) = False Then
-                        FormModelManager.set_external_model_id = ActiveAsset.model.model_id
+                        clsFormRef.FormModelManager.set_external_model_id = ActiveAsset.model.model_id
                     End If
 
-                    FormModelManager.formInitialize(False)
-                    FormModelManager.Show()
+                    clsFormRef.FormModelManager.formInitialize(False)
+                    clsFormRef.FormModelManager.Show()
                     ' The form is registered under its hash code so it can be found among the open
                     ' forms.
-                    _refs.UI.openFormData.addForm(FormModelManager.GetHashCode, "Manage Models", FormModelManager)
+                    _refs.UI.openFormData.addForm(clsFormRef.FormModelManager.GetHashCode, "Manage Models", clsFormRef.FormModelManager)
 
                 Catch ex As Exception
                     Debug.DisplayError(ex, "")
-                    FormModelManager = Nothing
+                    clsFormRef.FormModelManager = Nothing
                 End Try
             End If
         End If
@@ -162,22 +162,22 @@ Public Class Models
             asTypeCode = as_type_code
         End If
 
-        ModelAA = New FormModelAA(_refs)
-        ModelAA.model_db_site = modelDbSite
-        ModelAA.model_id = modelIdent
-        ModelAA.model_db_id = modelDbId
-        ModelAA.Setas_db_id = asDbId
-        ModelAA.Setas_db_site = asDbSite
-        ModelAA.Setas_type_code = asTypeCode
+        clsFormRef.ModelAA = New FormModelAA(_refs)
+        clsFormRef.ModelAA.model_db_site = modelDbSite
+        clsFormRef.ModelAA.model_id = modelIdent
+        clsFormRef.ModelAA.model_db_id = modelDbId
+        clsFormRef.ModelAA.Setas_db_id = asDbId
+        clsFormRef.ModelAA.Setas_db_site = asDbSite
+        clsFormRef.ModelAA.Setas_type_code = asTypeCode
 
 
         ' The asset name is appended to the form's title.
-        ModelAA.Text = ModelAA.Text & "  -  " & assetName
-        ModelAA.init()
-        _refs.UI.addform(ModelAA)
-        ModelAA.Show()
+        clsFormRef.ModelAA.Text = clsFormRef.ModelAA.Text & "  -  " & assetName
+        clsFormRef.ModelAA.init()
+        _refs.UI.addform(clsFormRef.ModelAA)
+        clsFormRef.ModelAA.Show()
 
-        _refs.UI.openFormData.addForm(ModelAA.GetHashCode, Translate("Warning Settings"), ModelAA)
+        _refs.UI.openFormData.addForm(clsFormRef.ModelAA.GetHashCode, Translate("Warning Settings"), clsFormRef.ModelAA)
 
     End Sub
 

@@ -44,7 +44,7 @@ Public Class EACTestHistory
                                MultiLang.Translate("Test History"))
             Exit Sub
         End If
-        Dim asset_org_site As String = ActiveAsset.asset_org_site()
+        Dim asset_org_site As String = ActiveAsset.asset_org_site
         Dim asset_UUID As String = ActiveAsset.asset_UUID
         ' If the segment returns no rows, Rows(0) throws here and no window opens. The exception
         ' is not caught in this method.
@@ -78,11 +78,11 @@ Public Class EACTestHistory
         clsFormRef.EACTestHistory.as_db_site = ActiveAsset.as_db_site
         clsFormRef.EACTestHistory.as_db_id = ActiveAsset.as_db_id
         clsFormRef.EACTestHistory.as_type_code = ActiveAsset.as_type_code
-        clsFormRef.EACTestHistory.AssetName = ActiveAsset.name()
+        clsFormRef.EACTestHistory.AssetName = ActiveAsset.name
         clsFormRef.EACTestHistory.setAssetInterface = AssetInterface.GetInstance()
         ' Appends to the form's existing caption. For example, name P-101, site S1 and UUID abc
         ' add "P-101   S1 : abc".
-        clsFormRef.EACTestHistory.Text &= ActiveAsset.name() & "   " & asset_org_site & " : " & asset_UUID
+        clsFormRef.EACTestHistory.Text &= ActiveAsset.name & "   " & asset_org_site & " : " & asset_UUID
         clsFormRef.EACTestHistory.assetLocation = ActiveAsset.asset_location
         clsFormRef.EACTestHistory.assetSummaryPanel = ActiveAsset.assetSummaryPanel
         ' The asset fields above must all be set before FormInitialize, init and Show, which run
@@ -107,7 +107,7 @@ Public Class EACTestHistory
             InformUser.Warning(MultiLang.Translate("Please Select only ONE Asset."), MultiLang.Translate("Test History"))
             Exit Sub
         End If
-        Dim asset_org_site As String = ActiveAsset.asset_org_site()
+        Dim asset_org_site As String = ActiveAsset.asset_org_site
         Dim asset_UUID As String = ActiveAsset.asset_UUID
         If ActiveSelection.NodeType <> "asset" Then
             InformUser.NoAssetSelected(MultiLang.Translate("Test History"), "You must first select an asset!")
@@ -121,9 +121,9 @@ Public Class EACTestHistory
             clsFormRef.TestHistory.as_db_site = ActiveAsset.as_db_site
             clsFormRef.TestHistory.as_db_id = ActiveAsset.as_db_id
             clsFormRef.TestHistory.as_type_code = ActiveAsset.as_type_code
-            clsFormRef.TestHistory.AssetName = ActiveAsset.name()
+            clsFormRef.TestHistory.AssetName = ActiveAsset.name
             clsFormRef.TestHistory.setAssetInterface = AssetInterface.GetInstance()
-            clsFormRef.TestHistory.Text &= ActiveAsset.name() & "   " & asset_org_site & " : " & asset_UUID
+            clsFormRef.TestHistory.Text &= ActiveAsset.name & "   " & asset_org_site & " : " & asset_UUID
             clsFormRef.TestHistory.assetLocation = ActiveAsset.asset_location
             clsFormRef.TestHistory.assetSummaryPanel = ActiveAsset.assetSummaryPanel
             clsFormRef.TestHistory.FormInitialize(_refs)
