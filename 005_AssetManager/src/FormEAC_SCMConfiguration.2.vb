@@ -80,7 +80,7 @@ Partial Public Class FormEAC_SCMConfiguration
             _formInitialized = True
 
         Catch ex As Exception
-            belmemexVB6Tools.Debug.DisplayError(ex, "error loading azure")
+            Debug.DisplayError(ex, "error loading azure")
         End Try
     End Sub
 

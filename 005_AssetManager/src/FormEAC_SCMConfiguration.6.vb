@@ -35,7 +35,7 @@ Partial Public Class FormEAC_SCMConfiguration
             Dim eam_uuid As String = PdO.getEAMOnSegment(UI.activeSelection.segment.segment_uuid).Tables(0).Rows(0).Item("eam_uuid").ToString()
 
             'then ask for the channel configurations based on that channel UUID
-            _scmConfigDS = PdL.getChannelSCMAndCorrectionsConfigDatasetByChannel(_channelUUID)
+            _scmConfigDS = _pdl.getChannelSCMAndCorrectionsConfigDatasetByChannel(_channelUUID)
             ' Accepting first makes the trio edits below act on Unchanged rows.
             _scmConfigDS.AcceptChanges()
             _dtDroplist = _scmConfigDS.Tables("q_belmemex_scm_config_drop_list_by_channel")

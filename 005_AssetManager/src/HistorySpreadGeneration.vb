@@ -240,4 +240,45 @@ Public Class HistorySpreadGeneration
         Next
     End Sub
 
+    ''' <summary>
+    ''' Fills a history sheet from the tests' numeric data (table q_belmemex_test_event_num_data: one
+    ''' column a test by gmt_event, one row a measurement by belmemex_mloc_type_id with its RowTag);
+    ''' the first row holds the test times. update_test_loc refills the test-location list.
+    ''' </summary>
+    Public Sub addDataToWorkBook(ByRef fp_spread As FpSpread, ByRef scalar_dataset As DataSet, ByVal asset_org_site As String, ByVal asset_uuid As String,
+                                 ByRef right_tab_attribs As belmemex.assetmanager.belmemexTechSummaryAttribs, ByVal update_test_loc As Boolean, ByVal is_baseline_calculated As Boolean,
+                                 ByRef combobox_test_location As ComboBox)
+        If scalar_dataset Is Nothing OrElse Not scalar_dataset.Tables.Contains("q_belmemex_test_event_num_data") Then Exit Sub
+        Dim table = scalar_dataset.Tables("q_belmemex_test_event_num_data")
+        Dim events As New List(Of String)
+        Dim mlocs As New List(Of String)
+        For Each row As DataRow In table.Rows
+            Dim gmt = row("gmt_event").ToString
+            Dim mloc = row("belmemex_mloc_type_id").ToString
+            If Not events.Contains(gmt) Then events.Add(gmt)
+            If Not mlocs.Contains(mloc) Then mlocs.Add(mloc)
+        Next
+        Dim sheet = fp_spread.Sheets(0)
+        sheet.ColumnCount = events.Count
+        sheet.RowCount = mlocs.Count + 1
+        For c = 0 To events.Count - 1
+            sheet.Cells(0, c).Value = General.convertTestDateTime(events(c))
+            sheet.Cells(0, c).Tag = events(c)
+        Next
+        For r = 0 To mlocs.Count - 1
+            sheet.Rows(r + 1).Tag = New RowTag With {.AllowHide = True, .belmemex_mloc_type_id = mlocs(r), .rowType = RowType.test_scalar}
+        Next
+        For Each row As DataRow In table.Rows
+            sheet.Cells(mlocs.IndexOf(row("belmemex_mloc_type_id").ToString) + 1, events.IndexOf(row("gmt_event").ToString)).Value = row("data_value")
+        Next
+        right_tab_attribs.numberOfTests = events.Count
+        right_tab_attribs.ScalarDataset = scalar_dataset
+        If update_test_loc AndAlso combobox_test_location IsNot Nothing AndAlso table.Columns.Contains("test_loc_name") Then
+            combobox_test_location.Items.Clear()
+            For Each name In table.AsEnumerable().Select(Function(x) x("test_loc_name").ToString).Distinct()
+                combobox_test_location.Items.Add(name)
+            Next
+        End If
+    End Sub
+
 End Class

@@ -53,10 +53,14 @@ Namespace belmemex.util
         userQA = 1
     End Enum
 
-    ''' <summary>System preference names.</summary>
-    Public Enum syspref
-        TempUnits = 0
-    End Enum
+    ''' <summary>System preference values.</summary>
+    Public Class syspref
+        ''' <summary>SpecialTempDisplay: the unit temperatures are shown in.</summary>
+        Public Enum TempUnits
+            Fahrenheit = 0
+            Celcius = 1
+        End Enum
+    End Class
 
     ''' <summary>The navigation components whose layout is kept per user.</summary>
     Public Enum navComponents

@@ -122,6 +122,8 @@ Namespace belmemex.util
         Public Class lastMceTestDateArgs
             Inherits EventArgs
             Public Property TestDate As String
+            Public Property AssetOrgSite As String
+            Public Property AssetUUID As String
         End Class
         Public Shared Event LastMceTestDateChanged(sender As Object, e As lastMceTestDateArgs)
         Public Shared Sub RaiseLastMCeTestDatePreviewPane(test_date As String)
@@ -134,6 +136,8 @@ Namespace belmemex.util
         Public Class lastEmaxTestDateArgs
             Inherits EventArgs
             Public Property TestDate As String
+            Public Property AssetOrgSite As String
+            Public Property AssetUUID As String
         End Class
         Public Shared Event LastEmaxTestDateChanged(sender As Object, e As lastEmaxTestDateArgs)
         Public Shared Sub RaiseLastEmaxTestDatePreviewPane(test_date As String)

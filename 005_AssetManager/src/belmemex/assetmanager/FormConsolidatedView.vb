@@ -17,6 +17,12 @@ Public Class FormConsolidatedView
     ''' -1 paints nothing, 0 paints by lc_model_created, 1 paints by as_type_code.
     ''' </summary>
     Private _currentPaintingCode As Integer = -1
+    Private _controller As ConsolidatedViewController
+
+    ''' <summary>The references of the main window the list works against (the controller hands on its own).</summary>
+    Public Sub setReferences(ByRef reference_object As ReferenceObjects)
+        References = reference_object
+    End Sub
 
     Public Sub New(ByRef reference_object As ReferenceObjects, ByRef console_view_controller As belmemex.assetmanager.ConsolidatedViewController)
         MyBase.New(reference_object, True)

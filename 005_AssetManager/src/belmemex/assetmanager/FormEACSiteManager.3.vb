@@ -83,7 +83,7 @@ Partial Public Class FormEACSiteManager
     Private Function getImageFromPath(file_name As String) As System.Drawing.Image
         Dim the_image As System.Drawing.Image
         Try
-            the_image = Image.FromFile(getIconsFullPathLocation(file_name))
+            the_image = System.Drawing.Image.FromFile(getIconsFullPathLocation(file_name))
             Return the_image
         Catch ex As Exception
             Return Nothing
@@ -99,13 +99,13 @@ Partial Public Class FormEACSiteManager
         Try
             Select Case incoming_eam_status
                 Case eam_status.normal
-                    the_image = Image.FromFile(getIconsFullPathLocation("condition_normal.ico"))
+                    the_image = System.Drawing.Image.FromFile(getIconsFullPathLocation("condition_normal.ico"))
                 Case eam_status.missing_on_local_system, eam_status.scm_mismatch, eam_status.ip_mismatch, eam_status.no_scm
-                    the_image = Image.FromFile(getIconsFullPathLocation("condition_warning.ico"))
+                    the_image = System.Drawing.Image.FromFile(getIconsFullPathLocation("condition_warning.ico"))
                 Case eam_status.eam_version_mismatch, eam_status.duplicate_serials, eam_status.duplicate_ip_address
-                    the_image = Image.FromFile(getIconsFullPathLocation("condition_observe.ico"))
+                    the_image = System.Drawing.Image.FromFile(getIconsFullPathLocation("condition_observe.ico"))
                 Case Else
-                    the_image = Image.FromFile(getIconsFullPathLocation("Controller.ico"))
+                    the_image = System.Drawing.Image.FromFile(getIconsFullPathLocation("Controller.ico"))
             End Select
 
             Return the_image

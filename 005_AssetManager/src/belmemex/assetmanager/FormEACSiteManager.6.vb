@@ -61,7 +61,7 @@ Namespace belmemex.assetmanager
                     gmt_date_time = gmt_date_time.AddHours(-filter_by_hours)
                     ' The Date's ToString output is converted to the standard layout the task
                     ' query expects.
-                    gmt_date_time_str = Global.belmemex.util.General.convertTestDateTimeStandardFormat(gmt_date_time.ToString, DataFormats.StandardFormat)
+                    gmt_date_time_str = Global.belmemex.util.General.convertTestDateTimeStandardFormat(gmt_date_time.ToString, Global.belmemex.util.General.BELMEMEX_GlobalDateTimeFormatEnum.GlobalStandard)
                 End If
                 ' Only the EAC UUID, the completed filter and the start time are passed; an empty
                 ' string leaves that filter unset.

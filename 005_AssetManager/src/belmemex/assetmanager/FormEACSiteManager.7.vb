@@ -20,7 +20,7 @@ Partial Public Class FormEACSiteManager
         Dim eacOnSegmentDS As New DataSet
         Dim eacOnSiteDS As New DataSet
         Try
-            eacOnSegmentDS = DBA.getEACEAMOnSegmentList(selNodeTag.UUID)
+            eacOnSegmentDS = PdO.getEACEAMOnSegmentList(selNodeTag.UUID)
             If eacOnSegmentDS.Tables(0).Rows.Count > 0 Then
                 For Each row As DataRow In eacOnSegmentDS.Tables(0).Rows
                     If String.IsNullOrEmpty(row("segment_uuid").ToString) = False Then

@@ -94,8 +94,8 @@ Namespace belmemex.assetmanager
         Private Sub checkRights()
             Try
                 If References.ActiveSelection.appMode <> AppMode.LOAD Then
-                    _baselineRight = References.ActiveSelection.agentrights.checkRights(Right.SETBASELINE, "")
-                    _deleteTestRight = References.ActiveSelection.agentrights.checkRights(Right.EXTRA, "")
+                    _baselineRight = References.ActiveSelection.agentrights.checkRights(agentRightsEnum.baseline, "")
+                    _deleteTestRight = References.ActiveSelection.agentrights.checkRights(agentRightsEnum.delete, "")
                 Else
                     _baselineRight = True
                     _deleteTestRight = True

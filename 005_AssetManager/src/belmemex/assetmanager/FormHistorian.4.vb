@@ -428,7 +428,7 @@ Partial Public Class FormHistorian
             Dim swCustomConfig = Stopwatch.StartNew()
             Dim configFilePath As String
             '' read from user's configuration file in the Required folder
-            configFilePath = IO.Directory.GetParent(
+            configFilePath = System.IO.Directory.GetParent(
             System.Reflection.Assembly.GetExecutingAssembly().Location).ToString
             ' The file lives in a Req folder beside the executing assembly. If that folder is
             ' missing, File.Create throws and the form closes.

@@ -28,7 +28,7 @@ Partial Public Class FormHistorian
     ''' </summary>
     Private Function TryLoadHistorianCsvData(filePath As String) As Boolean
         Try
-            If String.IsNullOrWhiteSpace(filePath) OrElse Not IO.File.Exists(filePath) Then
+            If String.IsNullOrWhiteSpace(filePath) OrElse Not System.IO.File.Exists(filePath) Then
                 Return False
             End If
 

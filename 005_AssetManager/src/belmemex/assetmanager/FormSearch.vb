@@ -397,7 +397,7 @@ Partial Public Class FormSearch
 
 
                 ' The asset summary is refreshed only when it is open.
-                If Not Me.clsFormRef.AssetSummary Is Nothing Then
+                If Not clsFormRef.AssetSummary Is Nothing Then
                     _assetInterface.assetSummary(False, False)
                 End If
             Else

@@ -442,7 +442,7 @@ Partial Public Class FormTempWarningSettings
             ' If loading fails, a message is shown and the tabs below are still rebuilt.
             loadGlobalDataSets()
 
-            Dim selectedTemplateList As New UserTemplateList
+            Dim selectedTemplateList As New FormEditTempWarningSettings.UserTemplateList
             selectedTemplateList = ComboBoxTemplate.SelectedItem
             _currentlySelectedValues = selectedTemplateList
         Catch ex As Exception
@@ -506,7 +506,7 @@ Partial Public Class FormTempWarningSettings
     End Function
 
     Private Sub loadGlobalDataSets()
-        Dim selectedTemplateList As New UserTemplateList
+        Dim selectedTemplateList As New FormEditTempWarningSettings.UserTemplateList
 
         selectedTemplateList = ComboBoxTemplate.SelectedItem
 

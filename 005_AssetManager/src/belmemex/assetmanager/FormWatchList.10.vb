@@ -187,7 +187,7 @@ Partial Public Class FormWatchList
                         dataItm.lc_color_code = CStr(rowLatestChg(0)("lc_color_code"))
                         dataItm.lc_aa_tmp_id = CStr(rowLatestChg(0)("lc_aa_tmp_id"))
                         dataItm.lc_aa_local_as = CStr(rowLatestChg(0)("lc_aa_local_as"))
-                        dataItm.rowStatus = e_RowStatus.normal
+                        dataItm.rowStatus = TagDataTreeList.AssetRowStatus.AccessGranted
                         dataItm.healthImage = getImageForWatchListHealthLevel(rowLatestChg(0)("lc_health_level_id"))
 
                     Else
@@ -207,7 +207,7 @@ Partial Public Class FormWatchList
                         new_row("Health") = NOT_AVAILABLE
                         new_row("AssetLocation") = NOT_AVAILABLE
 
-                        dataItm.rowStatus = e_RowStatus.deleted
+                        dataItm.rowStatus = TagDataTreeList.AssetRowStatus.Deleted
                     End If
                     new_row("Tag") = dataItm
 

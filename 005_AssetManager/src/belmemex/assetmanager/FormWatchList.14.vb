@@ -328,6 +328,8 @@ Partial Public Class FormWatchList
         MyList = 5
         OtherList = 6
         Invalid = 7
+        asset = 8
+        sensor_num = 9
     End Enum
     Public Structure WatchListTreeViewTag
         Dim row As DataRow

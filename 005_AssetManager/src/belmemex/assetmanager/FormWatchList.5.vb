@@ -212,7 +212,7 @@ Partial Public Class FormWatchList
                     If drs.Length = 1 Then
                         drs(0).Delete()
                         _selectedWatchListDS.AcceptChanges()
-                        _selectedWatchListAssetTag.rowStatus = rowAction.dropit
+                        _selectedWatchListAssetTag.rowStatus = TagDataTreeList.AssetRowStatus.Deleted
                         listChanged(True)
                     End If
 

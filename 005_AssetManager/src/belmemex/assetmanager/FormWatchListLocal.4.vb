@@ -128,7 +128,7 @@ Partial Public Class FormWatchListLocal
         ' Returns True only if the schema was read from Req\WatchList.xsd next to the assembly.
         ' The dataset passed in must already exist.
         loadWatchListXSD = False
-        Dim watchListXsdPath As String = IO.Path.Combine(_assemblyLocation, "Req", "WatchList.xsd")
+        Dim watchListXsdPath As String = System.IO.Path.Combine(_assemblyLocation, "Req", "WatchList.xsd")
 
         Try
             watchList_template_dataset.ReadXmlSchema(watchListXsdPath)

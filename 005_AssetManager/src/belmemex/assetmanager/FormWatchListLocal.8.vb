@@ -303,7 +303,7 @@ Partial Public Class FormWatchListLocal
                         If (listItemDRarray.Length = 1) Then
                             listItemDRarray(0).Delete()
                             _selectedWatchlistItemsDS.AcceptChanges()
-                            _activeTag.rowStatus = rowStatuses.Deleted
+                            _activeTag.rowStatus = TagDataTreeList.AssetRowStatus.Deleted
                             listChanged(True)
                         End If
                     End If

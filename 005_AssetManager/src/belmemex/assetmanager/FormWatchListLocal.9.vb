@@ -149,6 +149,9 @@ Partial Public Class FormWatchListLocal
         MyList = 5
         OtherList = 6
         Invalid = 7
+        ' The same lists under the names the tree handlers use.
+        UserList = MyList
+        PublicList = OtherList
     End Enum
 
 End Class

@@ -43,6 +43,13 @@ Public Class TagDataTreeList
     Public healthImage As Image
     Public ordering_seq As String
     Public rowStatus As Integer = 1 'used to determine if row has already been assigned to asset segment site
+
+    ''' <summary>The values of rowStatus: 1 the asset is available, 2 it is not (moved away or no rights), 3 the row was removed from its list.</summary>
+    Public Enum AssetRowStatus
+        AccessGranted = 1
+        AccessDenied = 2
+        Deleted = 3
+    End Enum
     Public criticality As String
     Public asset_available As Boolean 'false if asset has field reading_available set to 0 in database
 

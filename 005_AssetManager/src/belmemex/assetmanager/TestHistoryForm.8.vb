@@ -534,7 +534,7 @@ Partial Public Class TestHistoryForm
     ''' getHiddenColumnCount, it shows "9/12". If there is no sender grid, the label is left as it
     ''' was.
     ''' </summary>
-    Private Sub setCurrentTestTypeCount()
+    Private Sub setCurrentTestTypeCount(Optional ByVal right_tab_attribs As belmemexTechSummaryAttribs = Nothing, Optional ByVal number_of_test As Integer = 0)
 
         If _memberSpreadSender Is Nothing Then Return
 

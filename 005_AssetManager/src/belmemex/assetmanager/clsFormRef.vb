@@ -39,5 +39,7 @@ Public Class clsFormRef
     ''' </summary>
     Public Shared FormModelNamePlate As FormAddModel
     Public Shared FormEACSiteManager As FormEACSiteManager
+    Public Shared FormAddAssetFromModel As Object
+    Public Shared SimpleSearchController As simplified.SimpleSearchController
 End Class
 End Namespace

@@ -50,6 +50,53 @@ Public Class Assets
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Opens the add-asset window at the selected site, folder or asset's folder, with the name given
+    ''' (the simplified search hands on what the user typed). An open add window is brought forward;
+    ''' open folder remove or move windows block adding, as they block copying.
+    ''' </summary>
+    Public Sub Add(Optional ByVal asset_name As String = Nothing)
+        If clsFormRef.FormAddAsset IsNot Nothing Then
+            clsFormRef.FormAddAsset.BringToFront()
+            Exit Sub
+        End If
+        If clsFormRef.FormRemoveSegment IsNot Nothing Then
+            InformUser.Warning(MultiLang.Translate("Please Finish Removing Folders."), MultiLang.Translate("Add Asset"))
+            Exit Sub
+        End If
+        If clsFormRef.FormMoveSegment IsNot Nothing Then
+            InformUser.Warning(MultiLang.Translate("Please Finish Moving Folders."), MultiLang.Translate("Add Asset"))
+            Exit Sub
+        End If
+
+        Try
+            Dim myForm = New FormAddAsset(_refs, asset_name)
+            clsFormRef.FormAddAsset = myForm
+            myForm.formInitialize()
+            myForm.Show(False)
+        Catch ex As Exception
+            clsFormRef.FormAddAsset = Nothing
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
+
+    ''' <summary>Opens the add-asset-from-model window for the selected site or folder.</summary>
+    Public Sub AddFromModel()
+        If clsFormRef.FormAddAssetFromModel IsNot Nothing Then
+            clsFormRef.FormAddAssetFromModel.BringToFront()
+            Exit Sub
+        End If
+        Try
+            Dim controller As New models.ControllerAddAssetFromModel(_refs, New models.AddAssetFromModelView(_refs, Nothing))
+            controller.setSegmentSite(ActiveSelection.site.site_code)
+            controller.FormInitialize()
+            controller.DisplayView()
+        Catch ex As Exception
+            clsFormRef.FormAddAssetFromModel = Nothing
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
+
     Public Sub Delete()
         ' Rights are checked first, against the asset's segment site, before an open remove form
         ' is reused.
@@ -268,7 +315,7 @@ Public Class Assets
 
     Public Sub NamePlate(ByVal asset_org_site As String, ByVal as_db_site As String, ByVal as_db_id As String, ByVal as_type_code As String, ByVal asset_uuid As String)
         Dim frm_np_child = New FormNamePlateChild(_refs)
-        frm_np_child.setAssetInterface = AssetManager.AssetInterface.GetInstance()
+        frm_np_child.setAssetInterface = Global.AssetManager.belmemex.assetmanager.AssetInterface.GetInstance()
         frm_np_child.setUiRef(_refs.UI)
         frm_np_child.setpdoRef(_refs.Pdo)
         frm_np_child.constructTab(asset_org_site, as_db_site, as_db_id, as_type_code, asset_uuid)

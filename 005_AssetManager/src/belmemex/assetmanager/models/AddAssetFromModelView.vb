@@ -239,12 +239,12 @@ Namespace belmemex.assetmanager.models
                 ' Every value comes from the model row, including the asset site, id and type
                 ' code; the asset-type row is not read. A model row missing any of these columns
                 ' throws.
-                Return New AssetFromModelCreatorParams With {.model_id = .Item("model_id"),
-                                                             .model_db_id = .Item("model_db_id"),
-                                                             .model_db_site = .Item("model_db_site"),
-                                                             .as_db_site = .Item("as_db_site"),
-                                                             .as_db_id = .Item("as_db_id"),
-                                                             .as_type_code = .Item("as_type_code"),
+                Return New AssetFromModelCreatorParams With {.model_id = models_selected_item_datarow.Item("model_id"),
+                                                             .model_db_id = models_selected_item_datarow.Item("model_db_id"),
+                                                             .model_db_site = models_selected_item_datarow.Item("model_db_site"),
+                                                             .as_db_site = models_selected_item_datarow.Item("as_db_site"),
+                                                             .as_db_id = models_selected_item_datarow.Item("as_db_id"),
+                                                             .as_type_code = models_selected_item_datarow.Item("as_type_code"),
                                                              .asset_name = asset_name}
             End With
         End Function

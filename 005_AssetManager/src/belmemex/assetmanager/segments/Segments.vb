@@ -147,6 +147,43 @@ Public Class Segments
 
     End Sub
 
+    ''' <summary>
+    ''' Opens the add window for a segment or a folder (FormAddSegment.setupType, as
+    ''' ReferenceObjects.SegmentTypeConstants gives it) under the selected site or segment. An open add
+    ''' window is brought forward; open remove or move windows block adding, as they block moving.
+    ''' </summary>
+    Public Sub Add(ByVal setup_segment_type As Integer)
+        If Not clsFormRef.FormAddSegment Is Nothing Then
+            clsFormRef.FormAddSegment.BringToFront()
+            Exit Sub
+        End If
+        If Not (ActiveSelection.NodeType = "segment" OrElse ActiveSelection.NodeType = "site") Then
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Select a Site or a Folder."), Global.belmemex.util.MultiLang.Translate("Add Folder"))
+            Exit Sub
+        End If
+        If Not clsFormRef.FormRemoveSegment Is Nothing Then
+            clsFormRef.FormRemoveSegment.BringToFront()
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Removing Folders."), Global.belmemex.util.MultiLang.Translate("Add Folder"))
+            Exit Sub
+        End If
+        If Not clsFormRef.FormMoveSegment Is Nothing Then
+            clsFormRef.FormMoveSegment.BringToFront()
+            InformUser.Warning(Global.belmemex.util.MultiLang.Translate("Please Finish Moving Folders."), Global.belmemex.util.MultiLang.Translate("Add Folder"))
+            Exit Sub
+        End If
+
+        Try
+            Dim frm As New FormAddSegment(_refs)
+            clsFormRef.FormAddSegment = frm
+            _refs.UI.addForm(frm)
+            frm.formInitialize(setup_segment_type)
+            frm.Show(False)
+        Catch ex As Exception
+            clsFormRef.FormAddSegment = Nothing
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
+
     Public Sub UpdateActiveSelections(ByVal segment_site As String, ByVal segment_uuid As String)
         Try
             Dim pData As DataSet = _refs.Pdo.getSegment(segment_uuid)
