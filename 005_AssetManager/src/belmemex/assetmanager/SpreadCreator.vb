@@ -1021,5 +1021,38 @@ Public Class SpreadCreator
 
         End Select
     End Sub
+    ''' <summary>
+    ''' The test history of one test type and section of an asset (chart_info: AssetOrgSite, AssetUUID,
+    ''' TestTypeID, belmemex_as_sect_id) for a detailed report: its tests from the process layer, laid
+    ''' out by HistorySpreadGenerationObj.
+    ''' </summary>
+    Public Sub CreatTestHistorySpreadForDetailedReport(ByRef fp_spread As FpSpread, ByVal chart_info_args As Object)
+        Dim chart_info As ChartInfoForReport = chart_info_args
+        Dim process_layer As Object = ui.getComponentRef("ProcessLayer")
+        Dim package As Object = process_layer.TestHistory.getTestHistoryTestEvents_local(chart_info.AssetOrgSite, chart_info.AssetUUID, chart_info.belmemex_as_sect_id,
+                                                                                       chart_info.TestTypeID, "1", chart_info.min_gmt, chart_info.max_gmt, "")
+        Dim generator As New HistorySpreadGenerationObj(ReferenceObjects.CreateReferenceObject(ui))
+        generator.CreatTestHistorySpreadForDetailedReport(fp_spread, package, chart_info)
+    End Sub
+
+    ''' <summary>
+    ''' The history spread of a report item: the detailed history, with only the rows the user dropped on
+    ''' the report (DragDrop table, id: the measurement ids of the rows' RowTag) kept after the header rows.
+    ''' </summary>
+    Public Sub CreatTestHistorySpreadForReport(ByRef fp_spread As FpSpread, ByVal chart_info_args As Object, ByVal drag_drop_dataset As DataSet)
+        CreatTestHistorySpreadForDetailedReport(fp_spread, chart_info_args)
+        If drag_drop_dataset Is Nothing OrElse Not drag_drop_dataset.Tables.Contains("DragDrop") OrElse Not drag_drop_dataset.Tables("DragDrop").Columns.Contains("id") Then Exit Sub
+        Dim wanted As New HashSet(Of String)
+        For Each row As DataRow In drag_drop_dataset.Tables("DragDrop").Rows
+            wanted.Add(row("id").ToString)
+        Next
+        If wanted.Count = 0 Then Exit Sub
+        Dim sheet = fp_spread.Sheets(0)
+        For r = sheet.RowCount - 1 To 7 Step -1
+            Dim tag = TryCast(sheet.Rows(r).Tag, RowTag)
+            If tag IsNot Nothing AndAlso Not wanted.Contains(tag.belmemex_mloc_id) Then sheet.Rows(r).Visible = False
+        Next
+    End Sub
+
 End Class
 End Namespace

@@ -222,7 +222,7 @@ Namespace belmemex.assetmanager
         Private Sub MenuItemReport_Click(ByVal sender As Object, ByVal e As EventArgs)
 
             Try
-                Dim rptRef As ReportEx = _ui.getcomponentref("Report")
+                Dim rptRef As Object = _ui.getcomponentref("Report")
                 rptRef.showSinglePageHistoryReport(_memberSpreadSender)
             Catch ex As Exception
 
