@@ -84,7 +84,7 @@ Public Class FormCopyTemplate
             Dim keys As New DataSet
             _pdo.CreateUserAA(template, keys, ui.activeSelection.site.site_code)
 
-            Dim messages As New userAAMessageInterfaceObject
+            Dim messages As New methodInterfaceObjects.userAAMessageInterfaceObject
             messages.belmemex_as_type_id = new_rec("belmemex_as_type_id").ToString
             messages.user_g_aa_id = keys.Tables("keys").Rows(0).Item("value").ToString
             ui.getComponentRef("Messaging").methodInterface("insertNewUserAATmpMsgs", messages)

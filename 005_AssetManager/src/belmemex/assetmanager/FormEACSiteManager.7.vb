@@ -32,7 +32,7 @@ Partial Public Class FormEACSiteManager
                 Next
             End If
 
-            eacOnSiteDS = DBA.getEACOnSiteList(selNodeTag.UUID)
+            eacOnSiteDS = PdO.getEACOnSiteList(selNodeTag.UUID)
             If MessageBox.Show(MultiLang.Translate("Are you sure you want to unlink this Controller?"), MultiLang.Translate("Unlink Controller"), MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) = Windows.Forms.DialogResult.Yes Then
                 If eacOnSiteDS.Tables(0).Rows.Count > 0 Then
                     ' Site links are removed only when some exist, but the unlink task below is

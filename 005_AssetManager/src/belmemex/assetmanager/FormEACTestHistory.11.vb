@@ -41,5 +41,24 @@ Partial Public Class FormEACTestHistory
         End If
     End Sub
 
+    ''' <summary>The awaited history task has come in (receiveBusMessage set _finishedTask): both task timers stop.</summary>
+    Private Sub _timerCheckTaskCompleted_Tick(sender As Object, e As EventArgs) Handles _timerCheckTaskCompleted.Tick
+        If _finishedTask Then
+            _timerCheckTaskCompleted.Stop()
+            If _timerWaitingForTaskTimeout IsNot Nothing Then _timerWaitingForTaskTimeout.Stop()
+            Cursor = Cursors.Default
+        End If
+    End Sub
+
+    ''' <summary>The controller did not answer in time: both timers stop and the user is told.</summary>
+    Private Sub _timerWaitingForTaskTimeout_Tick(sender As Object, e As EventArgs) Handles _timerWaitingForTaskTimeout.Tick
+        _timerWaitingForTaskTimeout.Stop()
+        If _timerCheckTaskCompleted IsNot Nothing Then _timerCheckTaskCompleted.Stop()
+        Cursor = Cursors.Default
+        If Not _finishedTask Then
+            InformUser.Warning(MultiLang.Translate("The PdMAEYE controller did not answer in time. Please try again later."), MultiLang.Translate("Test History"))
+        End If
+    End Sub
+
 End Class
 End Namespace

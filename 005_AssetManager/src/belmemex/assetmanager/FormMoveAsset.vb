@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports belmemex.util
 
 Namespace belmemex.assetmanager
-Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
+Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
 
     Private _assetUUID As String
     Private _assetBelmeMexAsTypeID As String

@@ -1,7 +1,7 @@
 Imports belmemex.util
 
 Namespace belmemex.assetmanager
-Public Class FormMoveSegment
+Partial Public Class FormMoveSegment
   Inherits BelmemexForm
 
   Private _segmentUUID As String
