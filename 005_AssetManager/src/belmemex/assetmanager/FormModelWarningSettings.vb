@@ -6,7 +6,7 @@ Imports AssetManager.belmemex.assetmanager
 
 
 Namespace belmemex.assetmanager
-Public Class FormModelWarningSettings
+Partial Public Class FormModelWarningSettings
     Inherits BelmemexForm
 
 #Region "Declarations"

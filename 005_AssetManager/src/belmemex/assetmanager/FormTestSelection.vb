@@ -3,7 +3,7 @@ Imports belmemex.util.formatting
 Imports belmemex.util.selection
 
 Namespace belmemex.assetmanager
-Public Class FormTestSelection
+Partial Public Class FormTestSelection
     Inherits Global.belmemex.util.BelmemexForm
 
     Private _aa As Object
