@@ -51,6 +51,32 @@ Public Class FormChangeHealthLevel : Inherits Global.belmemex.util.BelmemexForm
     End Sub
     Private Sub SetCurrentConditionCode(code_number As Integer)
     End Sub
+
+    ''' <summary>
+    ''' Saves the chosen health level for the asset (the buttons' tags are severity ranks: 0 normal,
+    ''' 1 observe, 5 caution, 10 severe; stored as health levels 5, 4, 3, 2) and closes with OK.
+    ''' </summary>
+    Private Sub btnUpdateHealth_Click(sender As Object, e As EventArgs)
+        If lblSelectedCC.Tag Is Nothing Then
+            InformUser.Warning(MultiLang.Translate("Please select a health level."), MultiLang.Translate("Health Level"))
+            Exit Sub
+        End If
+        Dim level_by_rank As New Dictionary(Of String, Integer) From {{"0", 5}, {"1", 4}, {"5", 3}, {"10", 2}}
+        Try
+            Dim level As Integer = level_by_rank(lblSelectedCC.Tag.ToString)
+            If PdO.editAssetHealthLevel(ActiveAsset.asset_org_site, ActiveAsset.asset_UUID, level, UI.activeSelection.agent.agent_org_site,
+                                        UI.activeSelection.agent.agent_uuid, UI.activeSelection.site.site_code) Then
+                ActiveAsset.lc_health_level_id = level.ToString
+                DialogResult = DialogResult.OK
+                Close()
+            Else
+                MessageBox.Show(MultiLang.Translate("The health level could not be changed."), MultiLang.Translate("Health Level"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("The health level could not be changed."), MultiLang.Translate("Health Level"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         DialogResult = DialogResult.Cancel
     End Sub

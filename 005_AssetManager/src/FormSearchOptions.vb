@@ -216,6 +216,43 @@ Public Class FormSearchOptions
         End If
 
     End Function
+    ''' <summary>
+    ''' Writes the choices back into the program's preferences (station tester and system rows of the
+    ''' system preferences, the agent's search and system rows) and saves them through the main window.
+    ''' False when saving failed (the user is told).
+    ''' </summary>
+    Private Function SavePreferences() As Boolean
+        Try
+            Dim system_preferences As SystemPreferencesDS = UI.SystemPreferences()
+            With system_preferences.StationTester(0)
+                .IdPartialSearch = rbAssetId.Checked OrElse rbBoth.Checked
+                .NamePartialSearch = rbAssetName.Checked OrElse rbBoth.Checked
+                If cbSiteList.SelectedItem IsNot Nothing Then .DefaultSiteCode = CType(cbSiteList.SelectedItem, SiteInfo).SiteCode
+                .AllowPartialSearch = Not cbLimitToExact.Checked
+                .DisplayOnScreenKeyboard = cbOnScreenKeyboard.Checked
+            End With
+            With system_preferences.SystemPrefs(0)
+                .DetachDatabaseOnCloseOptions = GetSelectedDetachOptionValue()
+                .CreateMessageAfterSaveTest = GetSelectedTestMessageOptionValue()
+                .ShowAllSites = GetSelectedShowAllSitesOptionValue()
+                .SpecialTempDisplay = GetTempDisplayOptionValue()
+            End With
+            Dim agent_preferences As AgentPreferences = UI.AgentPreferences()
+            agent_preferences.System(0).DefaultSaveLocation = tboxDefaultSaveLocation.Text
+            With agent_preferences.SearchOptions(0)
+                .LimitResults = cbLimitResults.Checked
+                Dim limit As Integer
+                If Integer.TryParse(cbResultsCount.Text, limit) Then .ResultLimit = limit
+            End With
+            _controller.SavePreferences()
+            Return True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "SavePreferences")
+            MessageBox.Show(MultiLang.Translate("The preferences could not be saved."), MultiLang.Translate("Preferences"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         ' The form stays open when saving reports failure, so the entered values are not lost.
         If SavePreferences() = True Then
