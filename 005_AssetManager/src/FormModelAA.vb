@@ -6,7 +6,7 @@ Imports belmemex.util
 ''' limit per calc type. Edits change originalDS in memory; compareDS holds the stored values for
 ''' building change notices.
 ''' </summary>
-Public Class FormModelAA
+Partial Public Class FormModelAA
     Inherits Global.belmemex.util.BelmemexForm
 
 #Region "declarations"

@@ -4,7 +4,7 @@ Imports belteDor
 Imports belmemex
 Imports belmemex.util
 Namespace belmemex.assetmanager
-Public Class FormNamePlateChild
+Partial Public Class FormNamePlateChild
   Dim _tabControl As NamePlateTabControl
   Dim _assetInterface As AssetInterface
   Dim _editRights As Boolean = False

@@ -52,7 +52,7 @@ Namespace belmemex.assetmanager.models
         ''' <param name="model_controller"></param>
         ''' <param name="asset_types_list"></param>
         ''' <param name="asset_creation_info"></param>
-        Public Sub FormInitialize(ByRef model_controller As ControllerAddAssetFromModel, asset_types_list As List(Of GuiItem), asset_creation_info As AssetCreationInformation)
+        Public Sub FormInitialize(ByRef model_controller As ControllerAddAssetFromModel, asset_types_list As List(Of GuiItem), asset_creation_info As AssetCreationInformation) Implements IAddAssetFromModelView.FormInitialize
             Try
                 _controller = model_controller
                 _assetCreationInfo = asset_creation_info

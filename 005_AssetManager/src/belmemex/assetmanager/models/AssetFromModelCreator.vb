@@ -312,5 +312,32 @@ Public Class AssetFromModelCreator
         End If
     End Sub
 
+    ''' <summary>
+    ''' Creates the asset from the model: the model's asset template (nameplate, test setup, warning
+    ''' settings) named as the user typed, installed on the folder, written by the data layer's
+    ''' createAssetByModel; then its history entry and, on a PdMAEYE folder, the controller's install
+    ''' task. The site navigator shows the new asset. False when the model gives no template or the save fails.
+    ''' </summary>
+    Public Function CreateNewAssetFromModel(ByVal params As AssetFromModelCreatorParams, ByVal segment_site As String, ByVal segment_uuid As String, ByVal segment_name As String) As Boolean
+        Try
+            Dim template As DataSet = _refs.Pdo.getAssetTemplateByModel(params.model_id)
+            If template Is Nothing OrElse Not template.Tables.Contains("asset") OrElse template.Tables("asset").Rows.Count = 0 Then Return False
+            template.Tables("asset").Rows(0)("user_tag_ident") = params.asset_name
+            FillOutAssetOnSegment(template, segment_site, segment_uuid)
+            Dim keys As New DataSet
+            _refs.Pdo.createAssetByModel(template, "", params.model_db_site, params.model_db_id, params.model_id, segment_site, keys)
+            Dim new_asset_uuid As String = keys.Tables("keys").Rows(0)("value").ToString
+            addToAssetSegmentHistory(new_asset_uuid, params.asset_name)
+            If _refs.Pdo.getEAMOnSegment(segment_uuid).Tables(0).Rows.Count > 0 Then addToEACTaskQueue(segment_site, segment_uuid, segment_site, new_asset_uuid)
+            If clsFormRef.FormSiteNavigator IsNot Nothing Then
+                clsFormRef.FormSiteNavigator.ReloadFolderAndDisplayAsset(segment_site, new_asset_uuid, segment_site, segment_uuid)
+            End If
+            Return True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "CreateNewAssetFromModel")
+            Return False
+        End Try
+    End Function
+
 End Class
 End Namespace

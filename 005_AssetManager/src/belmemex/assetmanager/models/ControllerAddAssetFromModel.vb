@@ -274,5 +274,25 @@ Public Class ControllerAddAssetFromModel
     Private _listOfAssetTypes As Generic.List(Of GuiItem)
 
 #End Region
+    ''' <summary>True when an asset of that name is already on the folder; warning_message then tells the user.</summary>
+    Public Function DoesAssetNameExist(ByVal asset_name As String, ByRef warning_message As String) As Boolean
+        warning_message = ""
+        Try
+            Dim assets As DataSet = References.Pdo.getAssetsOnSegmentList(_segmentSite, _segmentUUID)
+            For Each table As DataTable In assets.Tables
+                If Not table.Columns.Contains("user_tag_ident") Then Continue For
+                For Each row As DataRow In table.Rows
+                    If String.Equals(row("user_tag_ident").ToString.Trim, asset_name.Trim, StringComparison.OrdinalIgnoreCase) Then
+                        warning_message = MultiLang.TranslateFormat("An asset named {0} already exists in this folder.{1}Do you want to keep this name?", asset_name, Environment.NewLine)
+                        Return True
+                    End If
+                Next
+            Next
+        Catch ex As Exception
+            Debug.DisplayError(ex, "DoesAssetNameExist")
+        End Try
+        Return False
+    End Function
+
 End Class
 End Namespace

@@ -9,5 +9,7 @@ Public Interface IAddAssetFromModelView
     Sub UpdateAssetLocation(location As String)
     Sub BringToForeground()
     Sub Show()
+    ''' <summary>Sets the window up with its controller, the asset types to choose from and the new asset's creation details.</summary>
+    Sub FormInitialize(ByRef model_controller As ControllerAddAssetFromModel, asset_types_list As List(Of GuiItem), asset_creation_info As AssetCreationInformation)
 End Interface
 End Namespace
