@@ -11,7 +11,7 @@ Namespace belmemex.assetmanager
 ''' Dialog that builds a new model from a chosen class and type, or fills the same fields from
 ''' _dsCopyModel or _dsEditModel when _isCopy or _isEdit is set.
 ''' </summary>
-Public Class FormAddModel
+Partial Public Class FormAddModel
     Inherits BelmemexForm
 
 #Region "Field Members"

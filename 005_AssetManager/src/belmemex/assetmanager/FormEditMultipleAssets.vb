@@ -43,6 +43,42 @@ Namespace belmemex.assetmanager
 
 #Region "public methods"
 
+        ''' <summary>
+        ''' Lists the assets that use the user warning template being deleted (asset_ds, table asset) so each
+        ''' can be set to its own limits or to another template of its type; modal. True when every asset
+        ''' was changed and saved, so the template may go.
+        ''' </summary>
+        Public Function InitChangeFromUserAA(ByVal user_g_aa_id As String, ByVal asset_ds As DataSet, ByVal user_aa_ds As DataSet) As Boolean
+            EditType = ManipType.ChangeFromGlobalTemp
+            R_user_g_aa_idVal = user_g_aa_id
+            dsAssetListVal = asset_ds
+            ChangesDone = False
+            Dim template_row As DataRow = user_aa_ds.Tables(0).Rows(0)
+            TemplateName = template_row("tmp_name").ToString
+            Dim first_asset As DataRow = asset_ds.Tables("asset").Rows(0)
+            as_db_siteVal = first_asset("as_db_site").ToString
+            as_db_idVal = first_asset("as_db_id").ToString
+            as_type_codeVal = first_asset("as_type_code").ToString
+            belmemex_as_type_idVal = template_row("belmemex_as_type_id").ToString
+            dsUserAAList = pdo.getUserAAByAsTypeList(as_db_siteVal, as_db_idVal, as_type_codeVal)
+
+            Text = MultiLang.TranslateFormat("Assets using {0}", TemplateName)
+            LoadToolBarButton(0, MultiLang.Translate("Select All"), "selectall")
+            LoadToolBarButton(1, MultiLang.Translate("Set to Local"), "settolocal")
+            LoadToolBarButton(2, MultiLang.Translate("Set to User Template"), "settouser")
+            ListView1.Items.Clear()
+            For Each row As DataRow In asset_ds.Tables("asset").Rows
+                Dim item As New ListViewItem(row("user_tag_ident").ToString)
+                item.SubItems.Add(TemplateName)
+                item.Tag = New ListRowTag With {.row = row, .IsUpdated = False}
+                ListView1.Items.Add(item)
+            Next
+            btnApply.Enabled = False
+            btnOk.Enabled = False
+            ShowDialog()
+            Return ChangesDone
+        End Function
+
         Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
 
             Dim success As Boolean = UpdateSelectedAssets()
