@@ -47,8 +47,10 @@ Namespace belmemex.util.selection
 
         Private Shared Function NewMultiSelectionDataSet() As DataSet
             Dim ds As New DataSet("UpdateUIMultiselect")
-            Dim t = ds.Tables.Add("asset")
-            For Each c In {"asset_org_site", "asset_UUID", "name", "as_db_site", "as_db_id", "as_type_code", "segment_site", "segment_uuid"}
+            Dim t = ds.Tables.Add("item")
+            For Each c In {"asset_org_site", "asset_UUID", "name", "lc_user_as_tag", "as_db_site", "as_db_id", "as_type_code", "belmemex_as_type_id",
+                           "asset_segmentsite", "asset_segment_uuid", "ordering_seq", "lc_health_level_id", "belmemex_health_name", "lc_color_code",
+                           "lc_aa_tmp_id", "lc_aa_local_as", "lc_model_created", "circuit", "watch_list_id"}
                 t.Columns.Add(c, GetType(String))
             Next
             Return ds

@@ -1,9 +1,127 @@
+Imports System.IO
 Imports belmemex.util
 
 Namespace belmemex.assetmanager
 Partial Public Class FormManageModels
 
     ''' <summary>What a limit box of the model's warning settings edits: the global row and the model's row of its point.</summary>
+    ''' <summary>What a note box of the model edits: its data row and the row of its definition (length limits).</summary>
+    Private Class UserNoteRTBTag
+        Public dataRow As DataRow
+        Public defRow As DataRow
+    End Class
+
+    ''' <summary>The icons of the model tree (folder closed, open, template), as the template manager loads them.</summary>
+    Private Sub loadNavigationImageList()
+        Dim inames(2) As String
+        inames(0) = "closed.ico"
+        inames(1) = "open.ico"
+        inames(2) = "icon_template.ico"
+        _navigationIL = New ImageList
+
+        For i As Integer = 0 To inames.Length - 1
+            Try
+                ' Looks for each icon first in the component's Icons folder, then in the ui
+                ' assembly's folder, and finally uses the default icon.
+                Dim icoName = Path.Combine(CStr(UI.getcomponentAssemblyLocation("AssetManager")), "Icons", inames(i))
+
+                If Not System.IO.File.Exists(icoName) Then
+                    icoName = Path.Combine(CStr(UI.getcomponentAssemblyLocation("ui")), inames(i))
+                    If Not System.IO.File.Exists(icoName) Then
+                        icoName = UI.returnDefaultIcon()
+                    End If
+                End If
+
+                Dim icon As Icon = New Icon(icoName, New Size(16, 16))
+
+                _navigationIL.ColorDepth = ColorDepth.Depth32Bit
+                _navigationIL.ImageSize = New Size(16, 16)
+                _navigationIL.Images.Add(icon.ToBitmap())
+            Catch ex As Exception
+
+            End Try
+        Next
+
+        Me.TreeViewLeft.ImageList = _navigationIL
+
+    End Sub
+
+    ''' <summary>The assets selected in the model's asset list become the main window's multi-selection.</summary>
+    Private Sub UpdateMultiSelectDataSet()
+
+        ' Copying keeps the table schema of the current multi-select set; clearing drops its old
+        ' rows so only the new selection remains.
+        Dim dsMultiAsset As DataSet = UI.activeSelection.UIMultiSelectionDataSet.copy()
+        dsMultiAsset.Tables(0).Clear()
+
+
+        Try
+            Dim i As Int16
+
+            'loop through the selected items
+            For i = 0 To lvAssetList.SelectedItems.Count - 1
+
+                Dim r = DirectCast(lvAssetList.SelectedItems(i).Tag, DataRow)
+                If Not r Is Nothing Then
+
+                    'populate the multi-select dataset
+                    Dim row = dsMultiAsset.Tables("item").NewRow
+
+                    row("asset_org_site") = r("asset_org_site")
+                    row("asset_UUID") = r("asset_UUID").ToString
+                    row("name") = r("user_tag_ident")
+                    row("lc_user_as_tag") = r("lc_user_as_tag")
+                    row("lc_model_created") = r("lc_model_created")
+                    row("circuit") = r("circuit")
+                    row("lc_health_level_id") = r("lc_health_level_id")
+                    row("lc_aa_tmp_id") = r("lc_aa_tmp_id")
+                    row("lc_aa_local_as") = r("lc_aa_local_as")
+                    row("belmemex_as_type_id") = r("belmemex_as_type_id")
+                    ' All three fields are taken from the same source, from the row or from the
+                    ' active asset, so values from both are never mixed.
+                    If Not ((r("as_db_site") Is DBNull.Value) Or (r("as_db_id") Is DBNull.Value) Or (r("as_type_code") Is DBNull.Value)) Then
+                        row("as_db_site") = r("as_db_site")
+                        row("as_db_id") = r("as_db_id")
+                        row("as_type_code") = r("as_type_code")
+                    Else 'these fields were often not populated in older records
+                        row("as_db_site") = ActiveAsset.as_db_site
+                        row("as_db_id") = ActiveAsset.as_db_id
+                        row("as_type_code") = ActiveAsset.as_type_code
+                    End If
+
+                    dsMultiAsset.Tables("item").Rows.Add(row)
+                End If
+            Next
+
+
+        Catch ex As Exception
+            Debug.DisplayError(ex, "update multiselect")
+            MessageBox.Show(MultiLang.Translate("MultiSelect has Failed!"))
+            Exit Sub
+        End Try
+
+        Try
+            If dsMultiAsset.Tables("item").Rows.Count > 0 Then
+                Dim activeselection = References.ActiveSelection
+                activeselection.site.site_name = "" ' must be "" for multiselect to work
+                activeselection.site.site_code = _siteCode
+                activeselection.UIMultiSelectionDataSet = dsMultiAsset.Copy
+                ' Accepting changes makes the new rows count as unchanged in the handed-over
+                ' dataset.
+                activeselection.UIMultiSelectionDataSet.AcceptChanges()
+                activeselection.setMultiSelectMode()
+                activeselection.NodeType = "asset"
+                activeselection = Nothing
+
+                UI.AssetSelectionNotification()
+            End If
+
+        Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("There is nothing selected for MultiSelect."))
+        End Try
+
+    End Sub
+
     Private Structure UserAATextBoxTag
         Public RowGlobal As DataRow
         Public RowAsset As DataRow
