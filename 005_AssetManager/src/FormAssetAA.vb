@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports Microsoft.VisualBasic
 Imports belmemex.util
 
-Public Class FormAssetAA
+Partial Public Class FormAssetAA
     Inherits Global.belmemex.util.BelmemexForm
 
     'Declaration of Variables for soft tech object pointers

@@ -12,7 +12,7 @@ Namespace belmemex.assetmanager
 ''' publishes the row selection into UI.activeSelection. In Unsaved mode, selection is published
 ''' only by double-click.
 ''' </summary>
-Public Class FormAssetHealth
+Partial Public Class FormAssetHealth
 
     Public IsLoading As Boolean = True
     ''' <summary>
