@@ -1,7 +1,7 @@
 Imports eacDefinitions
 
 Namespace belmemex.assetmanager
-Public Class FormEAMChannelTestSelection
+Partial Public Class FormEAMChannelTestSelection
     Inherits Global.belmemex.util.BelmemexForm
 
     Private _openFormData As Object
