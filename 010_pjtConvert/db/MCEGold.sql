@@ -2216,11 +2216,15 @@ GO
 
 -- Reference rows the test setup reads (032 getTestSetupDatasetByAsset, the section and technology summary lists):
 -- the induction motor (belmemex_as_type_id 1) with its stator, the MCE and EMax tests offered on it, the
--- test voltage of the polarization index test and the test location of each tech class.
+-- test voltage of the polarization index test and the test location of each tech class; the asset lists
+-- (032 query_as) also join its asset type and class and the health levels (005 site condition colours).
 INSERT INTO [dbo].[ref_belmemex_tech_class] ([belmemex_tech_class_id], [name]) VALUES (1, 'MCE'), (2, 'EMAX')
 INSERT INTO [dbo].[ref_belmemex_tech_type] ([belmemex_tech_class_id], [belmemex_tech_type_id]) VALUES (1, 1), (2, 2)
 INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_as_sect_name]) VALUES (1, 'Stator')
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
+INSERT INTO [dbo].[asset_type] ([as_db_site], [as_db_id], [as_type_code]) VALUES ('BELMEMEX', 1, 1)
+INSERT INTO [dbo].[ref_belmemex_asset_class] ([belmemex_as_class_id], [belmemex_as_class_name]) VALUES (1, 'Motor')
+INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], [belmemex_health_name], [name]) VALUES (0, 16777215, 'Not Assigned', 'Not Assigned'), (2, 255, 'Severe', 'Severe'), (3, 33023, 'Caution', 'Caution'), (4, 65535, 'Observe', 'Observe'), (5, 32768, 'Good', 'Good')
 INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name]) VALUES (1, 1, 1, 'Stator')
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto')
