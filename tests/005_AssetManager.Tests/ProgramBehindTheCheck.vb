@@ -43,8 +43,13 @@ Public NotInheritable Class ProgramBehindTheCheck
         Dim registry_stream = CType(Invoke(Form, "getRegistryToMemoryStream", ProgramFolder, GetField(Form, "_regFileName")), MemoryStream)
         Dim components = Invoke(Form, "LoadComponentList", registry_stream)
         SetField(Form, "_componentArrayList", components)
+        registry_stream.Position = 0
+        Dim registry As New DataSet
+        registry.ReadXml(registry_stream)
+        SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
         Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
         SetField(Form, "_pdo", Form.getComponentRef("PDL"))
+        SetField(Form, "_openformdata", New OpenFormData(Form))
 
         ' What the licence check gives: network desktop allowed and every module activated.
         Dim dss As New DataSet
@@ -69,6 +74,8 @@ Public NotInheritable Class ProgramBehindTheCheck
         Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
                             New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
                                                                      False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        ' The sites the agent logged in to (the login's logon site list).
+        Form.activeSelection.belmemexLogonSiteList = Pdl.getSitesList()
     End Sub
 
     Public ReadOnly Property Pdl As Object

@@ -145,6 +145,7 @@ Partial Public Class FormSiteNavigator
     ''' </summary>
     Public Sub New(ByRef references As ReferenceObjects)
         MyBase.New(references, True)
+        _assemblyLocation = references.Location
         InitializeComponent()
     End Sub
 
