@@ -4,6 +4,34 @@ Imports belmemex.util
 Namespace belmemex.assetmanager
 Partial Public Class FormManageModels
 
+    ''' <summary>
+    ''' A node chosen in the model tree: the boxes of the previous selection are checked and cleared, the
+    ''' chosen asset class and type are kept, and for a model its nameplate, warning-setting tabs, test
+    ''' setup tabs and the assets made from it are loaded. An asset type folder shows nothing more.
+    ''' </summary>
+    Private Sub TreeViewLeft_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeViewLeft.AfterSelect
+        If TreeViewLeft.SelectedNode Is Nothing OrElse TreeViewLeft.SelectedNode.Tag Is Nothing Then Exit Sub
+        Dim selected_tag As TreeViewTag = CType(TreeViewLeft.SelectedNode.Tag, TreeViewTag)
+        Dim row As DataRow = selected_tag.row
+        _treeViewSelectedNodeTag = selected_tag
+        Change_Refresh_Selection()
+        If row.Table.Columns.Contains("belmemex_as_class_id") Then _belmemexASClassID = row("belmemex_as_class_id").ToString
+        If row.Table.Columns.Contains("belmemex_as_type_id") Then _belmemexASTypeID = row("belmemex_as_type_id").ToString
+        _isSelected = True
+        If selected_tag.type <> "model" Then Exit Sub
+        Cursor = Cursors.WaitCursor
+        Try
+            loadNamePlateInfo(row("model_db_site").ToString, row("model_db_id").ToString, row("model_id").ToString)
+            loadMotorSelectionTabs(row)
+            loadTestSetupTabs()
+            setAssetList()
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+        Finally
+            Cursor = Cursors.Default
+        End Try
+    End Sub
+
     ''' <summary>What a limit box of the model's warning settings edits: the global row and the model's row of its point.</summary>
     ''' <summary>What a note box of the model edits: its data row and the row of its definition (length limits).</summary>
     Private Class UserNoteRTBTag

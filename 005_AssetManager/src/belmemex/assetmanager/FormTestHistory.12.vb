@@ -4,6 +4,11 @@ Imports FarPoint.Win.Spread
 Namespace belmemex.assetmanager
 Partial Public Class FormTestHistory
 
+    ''' <summary>Back returns to the screen the history was opened from: the history closes.</summary>
+    Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
+        Close()
+    End Sub
+
     Private Sub SetAsBaseline()
         TestHistoryActions.SetBaseline(_ui, _pdo, 1)
     End Sub
