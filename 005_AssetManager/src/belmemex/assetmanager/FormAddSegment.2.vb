@@ -34,8 +34,6 @@ Partial Public Class FormAddSegment
             If clsFormRef.FormSiteNavigator IsNot Nothing Then
                 clsFormRef.FormSiteNavigator.ReloadFolderAndDisplaySegment(_siteCode, new_segment_uuid, _parentSegmentUUID)
             End If
-            ' A template with fresh rows for the next Apply.
-            InitSegment()
             Return True
         Catch ex As Exception
             Debug.DisplayError(ex, "AddSegment")
