@@ -59,6 +59,22 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>The asset of the active selection.</summary>
+        Public ReadOnly Property ActiveAsset As selection.Asset
+            Get
+                If References Is Nothing Then Return Nothing
+                Return References.ActiveAsset
+            End Get
+        End Property
+
+        ''' <summary>The bus component (AzureBus) the form registers with for its bus messages.</summary>
+        Public ReadOnly Property AzureBus As Object
+            Get
+                If References Is Nothing Then Return Nothing
+                Return References.AzureBus
+            End Get
+        End Property
+
         ''' <summary>Prints the form as it shows on screen, or shows the print preview first.</summary>
         Public Sub print(ByVal preview As Boolean)
             Dim image As New Drawing.Bitmap(Me.ClientSize.Width, Me.ClientSize.Height)
@@ -82,6 +98,10 @@ Namespace belmemex.util
         Public Overloads Sub Show(ByVal as_mdi_child As Boolean)
             If as_mdi_child AndAlso UI IsNot Nothing Then UI.AddForm(Me)
             MyBase.Show()
+        End Sub
+
+        Protected Sub DisplayError(ByVal ex As Exception, Optional ByVal message As String = "")
+            Debug.DisplayError(ex, message)
         End Sub
 
         ''' <summary>

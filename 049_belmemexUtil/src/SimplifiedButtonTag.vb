@@ -5,14 +5,16 @@ Namespace belmemex.util
         Public Property SelectedIcon As SimplifiedIconSelection
         Public Property ToolTipText As String = ""
         Public Property Image As Object
+        ''' <summary>What the button acts on (for example the technology a test button starts).</summary>
+        Public Property Tag As Object
 
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal tool_tip_text As String, ByVal selected_icon As SimplifiedIconSelection, Optional ByVal image As Object = Nothing)
+        Public Sub New(ByVal tool_tip_text As String, ByVal selected_icon As SimplifiedIconSelection, Optional ByVal tag As Object = Nothing)
             ToolTipText = tool_tip_text
             SelectedIcon = selected_icon
-            Me.Image = image
+            Me.Tag = tag
         End Sub
     End Class
 

@@ -38,6 +38,8 @@ Namespace belmemex.util
         TEST_STOP = stop_test
         repeatTest = retest
         Save = save_button
+        okay
+        green_go
     End Enum
 
 End Namespace

@@ -18,6 +18,31 @@ Namespace belmemex.util
         agentAssetUpdate = 10
         CreateStandardData = 20
         PerformTests = 21
+        CreateAsset = 40
+        performTest = 41
+        AA_WARNING_SETTINGS = 42
+        CanSave = 43
+        EAC_TS_CHANNEL = 44
+        EAC_TS_CHANNEL_RUN_TESTS = 45
+        LimitedAdmin = 46
+        MODEL_ASSIGN = 47
+        MODEL_DIRECT_ASSIGN = 48
+        MotorESI = 49
+        acnode_group_insert = 50
+        asset_duplicate = 51
+        asset_maint = 52
+        baseline = 53
+        cLO = 54
+        changeOptions = 55
+        createWatchlist = 56
+        delete = 57
+        manageAsset = 58
+        newAsset = 59
+        procstruct_layout = 60
+        setcc = 61
+        testSetup = 62
+        testSetupEdit = 63
+        writeasset = 64
     End Enum
 
 End Namespace

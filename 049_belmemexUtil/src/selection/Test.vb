@@ -15,6 +15,9 @@ Namespace belmemex.util.selection
         Public test_setup As DataSet
         ''' <summary>Set while the toolbar's auto test runs: the calculations then hand the current chart on to it.</summary>
         Public isToolbarAutoTest As Boolean
+        Public assetsummary As DataSet
+        Public eacProgressDismissed As Boolean
+        Public parent_eam_info_index As Integer
     End Class
 
 End Namespace
