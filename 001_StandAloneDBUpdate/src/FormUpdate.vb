@@ -533,7 +533,7 @@ Public Class FormUpdate
     Public Function testServerConnection() As Boolean
         Dim return_value As Boolean = False
         Dim credentialTest As Boolean = True
-        Dim connectionToken As ConnectionToken.connectionType = ConnectionToken.connectionType.sql_authentication
+        Dim connectionToken As ConnectionToken.connectionType = belmemex.util.ConnectionToken.connectionType.sql_authentication
         Try
             If secSqlRB.Checked Then
                 If Not (logInTB.Text.Length > 0 And passwordTB.Text.Length > 0) Then
@@ -543,11 +543,11 @@ Public Class FormUpdate
             If serverTB.Text.Length > 0 And databaseTB.Text.Length > 0 And credentialTest Then
                 Dim testConn As New SqlClient.SqlConnection
                 If secWinRB.Checked Then
-                    connectionToken = ConnectionToken.connectionType.direct_from_current_windows_user_without_token
+                    connectionToken = belmemex.util.ConnectionToken.connectionType.direct_from_current_windows_user_without_token
                 End If
                 ' Every later step uses the _connectToken built here. The arguments match
                 ' buildConnToken except the last one: 15 here, 900 there.
-                _connectToken = New ConnectionToken(connectionToken, logInTB.Text, passwordTB.Text, serverTB.Text, databaseTB.Text, True, "1433", "", ConnectionToken.security_mode.unencrypted, Nothing, Nothing, 1, 15)
+                _connectToken = New ConnectionToken(connectionToken, logInTB.Text, passwordTB.Text, serverTB.Text, databaseTB.Text, True, "1433", "", belmemex.util.ConnectionToken.security_mode.unencrypted, Nothing, Nothing, 1, 15)
                 testConn.ConnectionString = _connectToken.GetSqlAuthenticationConnectionString
                 ' The connection is opened and closed only to prove that the server, database and
                 ' credentials work.
@@ -1267,7 +1267,7 @@ Public Class FormUpdate
     Public Function buildConnToken(ByRef return_conn_token As ConnectionToken) As Boolean
         Dim return_value As Boolean = False
         Dim credentialTest As Boolean = True
-        Dim connectionToken As ConnectionToken.connectionType = ConnectionToken.connectionType.sql_authentication
+        Dim connectionToken As ConnectionToken.connectionType = belmemex.util.ConnectionToken.connectionType.sql_authentication
         Try
             return_conn_token = Nothing
             'a few tests kept to ensure that we are able to continue
@@ -1279,9 +1279,9 @@ Public Class FormUpdate
             If serverTB.Text.Length > 0 And databaseTB.Text.Length > 0 And credentialTest Then
                 Dim testConn As New SqlClient.SqlConnection
                 If secWinRB.Checked Then
-                    connectionToken = ConnectionToken.connectionType.direct_from_current_windows_user_without_token
+                    connectionToken = belmemex.util.ConnectionToken.connectionType.direct_from_current_windows_user_without_token
                 End If
-                return_conn_token = New ConnectionToken(connectionToken, logInTB.Text, passwordTB.Text, serverTB.Text, databaseTB.Text, True, "1433", "", ConnectionToken.security_mode.unencrypted, Nothing, Nothing, 1, 900)
+                return_conn_token = New ConnectionToken(connectionToken, logInTB.Text, passwordTB.Text, serverTB.Text, databaseTB.Text, True, "1433", "", belmemex.util.ConnectionToken.security_mode.unencrypted, Nothing, Nothing, 1, 900)
                 return_value = True
             End If
         Catch ex As Exception

@@ -17,6 +17,7 @@ Namespace belmemex.util
         Local = 1
         Tester = 1
         STAND_ALONE_LOCAL = 1
+        AppMode_Stand_Alone = 1
 
         FieldTesterNetwork = 2
         HandHeldNetwork = 2

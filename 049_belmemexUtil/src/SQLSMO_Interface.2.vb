@@ -42,6 +42,17 @@ Namespace belmemex.util
             End Try
         End Function
 
+        ''' <summary>Attaches the data file and its log file (001's queue).</summary>
+        Public Function attachDB(ByVal database As String, ByVal data_file As String, ByVal log_file As String, ByVal show_errors As Boolean, ByRef last_error As Exception) As Boolean
+            Dim error_text As String = ""
+            Dim result = attachDB(database, data_file, log_file, error_text)
+            If Not result Then
+                last_error = New Exception(error_text)
+                If show_errors Then InformUser.ProgramError(error_text)
+            End If
+            Return result
+        End Function
+
         ''' <summary>Attaches the data file alone (the server makes a new log file).</summary>
         Public Function attachDB(ByVal database As String, ByVal data_file As String, ByVal with_log As Boolean, ByRef last_error As Exception) As Boolean
             Dim error_text As String = ""
@@ -50,13 +61,13 @@ Namespace belmemex.util
             Return result
         End Function
 
-        ''' <summary>Adds (action 0) or changes (action 1) a column of a table: type(size), NULL or NOT NULL.</summary>
-        Public Function modify_db(ByVal database As String, ByVal action As Integer, ByVal table_name As String, ByVal column_name As String, ByVal type As String, ByVal size As Integer, ByVal nullable As Boolean) As Boolean
+        ''' <summary>Adds (action 0) or changes (action 1) a column of a table: type(size), NULL or NOT NULL. A failure's reason is added to log (001 and 011 keep their trace there).</summary>
+        Public Function modify_db(ByVal database As String, ByVal action As Integer, ByVal table_name As String, ByVal column_name As String, ByVal type As String, ByVal size As Integer, ByVal nullable As Boolean, Optional ByRef log As String = "") As Boolean
             Dim definition = Quote(column_name) & " " & type & If(size > 0, "(" & size & ")", "") & If(nullable, " NULL", " NOT NULL")
-            If action = 0 Then
-                Return modify_db(database, "ALTER TABLE " & Quote(table_name) & " ADD " & definition)
-            End If
-            Return modify_db(database, "ALTER TABLE " & Quote(table_name) & " ALTER COLUMN " & definition)
+            Dim error_text As String = ""
+            Dim result = SMOScriptExecute(database, "ALTER TABLE " & Quote(table_name) & If(action = 0, " ADD ", " ALTER COLUMN ") & definition, error_text)
+            If Not result Then log &= error_text & Environment.NewLine
+            Return result
         End Function
 
         ''' <summary>Runs a script; show_errors shows a failure to the user.</summary>

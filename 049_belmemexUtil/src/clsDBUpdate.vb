@@ -169,6 +169,48 @@ Namespace belmemex.util
             Return changed
         End Function
 
+        ''' <summary>
+        ''' The debug test of one interface's special update case (001's debug mode): runs the deltas of the
+        ''' list marked kind="special" interface="name" (in list order; with both versions given, only those whose
+        ''' version lies above current_version up to target_version). message tells what ran or failed; True
+        ''' when at least one ran and none failed.
+        ''' </summary>
+        Public Function runSpecialUpdateCases(ByVal current_version As String, ByVal target_version As String, ByVal status_label As Control,
+                                              ByRef message As String, ByVal debug_mode As Boolean, ByVal interface_name As String) As Boolean
+            message = ""
+            Dim ran As Boolean = False
+            Try
+                Dim file_path = Path.Combine(_reqPath, DELTA_FILE)
+                If Not File.Exists(file_path) Then
+                    message = DELTA_FILE & " not found"
+                    Return False
+                End If
+                Dim current = ParseVersion(current_version)
+                Dim target = ParseVersion(target_version)
+                Dim document As New XmlDocument
+                document.Load(file_path)
+                For Each node As XmlElement In document.SelectNodes("//delta")
+                    If node.GetAttribute("kind").Trim.ToLower <> "special" OrElse Not node.GetAttribute("interface").Trim.Equals(interface_name, StringComparison.OrdinalIgnoreCase) Then Continue For
+                    Dim delta As New Delta With {.Kind = "special", .Description = node.GetAttribute("description"), .Script = node.InnerText,
+                                                 .Version = ParseVersion(node.GetAttribute("version")), .VersionText = node.GetAttribute("version")}
+                    If current IsNot Nothing AndAlso target IsNot Nothing AndAlso delta.Version IsNot Nothing AndAlso
+                       (CompareVersions(delta.Version, current) <= 0 OrElse CompareVersions(delta.Version, target) > 0) Then Continue For
+                    ShowText(status_label, MultiLang.Translate("Status: Testing interface") & " - " & interface_name)
+                    If Not RunDelta(delta, DBNull.Value) Then
+                        message &= "failed: " & delta.Description & Environment.NewLine
+                        Return False
+                    End If
+                    message &= "ran: " & delta.Description & Environment.NewLine
+                    ran = True
+                Next
+                If Not ran Then message = "No update case for interface " & interface_name
+            Catch ex As Exception
+                message &= ex.Message
+                Return False
+            End Try
+            Return ran
+        End Function
+
         ''' <summary>Stores the version in db_info's version row (the row whose version_id is neither -1 nor 0).</summary>
         Public Function setDBInfoDBVersion(ByVal db_version As String) As Boolean
             Try

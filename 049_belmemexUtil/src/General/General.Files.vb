@@ -16,6 +16,20 @@ Namespace belmemex.util
             Return result.ToString
         End Function
 
+        ''' <summary>Copies the file over any file of that name and gives the copy the source's access rights (where the file system keeps them).</summary>
+        Public Shared Function CopyFileAndRights(ByVal original_file_path As String, ByVal destination_file_path As String) As Boolean
+            File.Copy(original_file_path, destination_file_path, True)
+            Try
+                Dim file_rights = New FileInfo(original_file_path).GetAccessControl()
+                file_rights.SetAccessRuleProtection(True, True)
+                Dim copied_file_info As New FileInfo(destination_file_path)
+                copied_file_info.SetAccessControl(file_rights)
+            Catch ex As PlatformNotSupportedException
+                ' No access-control lists on this file system: the copy keeps the folder's rights.
+            End Try
+            Return True
+        End Function
+
     End Class
 
 End Namespace
