@@ -21,14 +21,14 @@ Module ModStart
         Dim retString As String = "" 'stores error messages
 
         For Each p As Process In processes
-            ' Each copy of this program adds 1, including the current one, while the main
+            ' Each copy of this program (counted by program name, which under Mono is not the process name) adds 1, including the current one, while the main
             ' application adds 2. So cnt > 1 means the main application or a second copy is
             ' running.
-            If LCase(p.ProcessName.ToString.ToLower) = "mcegold" Then
+            If LCase(belmemex.util.General.GetProgramName(p)) = "mcegold" Then
                 retString = retString & "An instance of MCEGold is running, please shutdown MCEGold and run uninstaller again"
                 cnt += 2
             End If
-            If LCase(p.ProcessName.ToString) = "uninstaller" Then
+            If LCase(belmemex.util.General.GetProgramName(p)) = "uninstaller" Then
                 ' The second-copy message is added only when this match takes cnt from 1 to 2, so
                 ' it appears once.
                 If cnt = 1 Then retString = retString & "Only one instance of Uninstaller can be started"
