@@ -210,14 +210,10 @@ Public Class FormCommCheck
         Dim mcegoldRunningCount As Integer = 0
         Dim aProc As Process
         For Each aProc In allprocess
-            ' ProcessName carries no ".exe", and the name is compared in lower case. Mono reads a process's
-            ' name when it is asked for; a process that has ended since the list was taken has none and is not counted.
-            Try
-                If LCase(aProc.ProcessName.ToString) = "ui" Then
-                    mcegoldRunningCount += 1
-                End If
-            Catch ex As InvalidOperationException
-            End Try
+            ' ProcessName carries no ".exe", and the name is compared in lower case.
+            If LCase(belmemex.util.General.GetProgramName(aProc)) = "ui" Then
+                mcegoldRunningCount += 1
+            End If
         Next
         ' Exits only when two or more processes named "ui" are running, so a single one is let
         ' through.

@@ -33,7 +33,7 @@ Public Class InterfaceDefinitionTests
 
     <Fact>
     Public Sub EveryInterfaceTheDataLayerSendsIsAnswered()
-        Dim req As String = Path.Combine(_f.Root, "bin", "Req")
+        Dim req As String = Path.Combine(_f.Root, "install", "UI", "Req")
         Dim pds As Type = _f.PdlAssembly.GetType("PDL.belmemex.pdl.PDS", True)
         Dim process As Type = _f.PdlAssembly.GetType("PDL.clsPDSProcess", True)
         Dim any_method As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic
