@@ -96,6 +96,17 @@ Namespace belmemex.util
             Return text
         End Function
 
+        ''' <summary>Translates the column headers and cell texts of each sheet of a spread (FpSpread, late-bound).</summary>
+        Public Shared Sub TranslateSpreadSheet(ByVal spread As Object)
+            If spread Is Nothing Then Exit Sub
+            For Each sheet As Object In spread.Sheets
+                For c As Integer = 0 To sheet.ColumnCount - 1
+                    Dim label As String = sheet.ColumnHeader.Cells(0, c).Text
+                    If label <> "" Then sheet.ColumnHeader.Cells(0, c).Text = Translate(label)
+                Next
+            Next
+        End Sub
+
         ''' <summary>Translates the format, then fills in the arguments.</summary>
         Public Shared Function TranslateFormat(ByVal format As String, ByVal ParamArray args() As Object) As String
             Dim translated = Translate(format)

@@ -64,6 +64,33 @@ Public Class ReferenceObjects
         End Get
     End Property
 
+    ''' <summary>The bus component ("AzureBus") when the main program has loaded one.</summary>
+    Public ReadOnly Property AzureBus As Object
+        Get
+            If UI Is Nothing Then Return Nothing
+            Try
+                Return UI.getComponentRef("AzureBus")
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Get
+    End Property
+
+    ''' <summary>The site code of the active selection.</summary>
+    Public ReadOnly Property ActiveSiteCode As String
+        Get
+            Dim current = ActiveSelection
+            If current Is Nothing Then Return ""
+            Return current.site.site_code
+        End Get
+    End Property
+
+    ''' <summary>The segment kinds FormAddSegment sets up (its setupType): a segment or a folder.</summary>
+    Public Class SegmentTypeConstants
+        Public Const standard_segment As Integer = 0
+        Public Const folder As Integer = 1
+    End Class
+
     ''' <summary>The loaded component of that name (through the main window); Nothing when there is none.</summary>
     Public Function GetComponentRef(ByVal component_name As String) As Object
         If UI Is Nothing Then Return Nothing

@@ -36,6 +36,23 @@ namespace FarPoint.Win.Spread
         public void ResetBorder() { props.Border = null; }
     }
 
+    /// <summary>Colours and font of an area, set where a caller gives a header its look (it becomes that header's default style).</summary>
+    public class StyleInfo
+    {
+        public Color BackColor { get; set; }
+        public Color ForeColor { get; set; }
+        public Font Font { get; set; }
+        public static implicit operator NamedStyle(StyleInfo info)
+        {
+            if (info == null) return null;
+            var style = new NamedStyle();
+            if (!info.BackColor.IsEmpty) style.BackColor = info.BackColor;
+            if (!info.ForeColor.IsEmpty) style.ForeColor = info.ForeColor;
+            if (info.Font != null) style.Font = info.Font;
+            return style;
+        }
+    }
+
     /// <summary>A set of colors and grid lines applied to a sheet at once.</summary>
     public class SheetSkin
     {

@@ -86,6 +86,15 @@ Namespace belmemex.accountmanager
             frmWizard.StartPosition = FormStartPosition.CenterScreen
             frmWizard.ShowDialog()
         End Sub
+        ''' <summary>
+        ''' Where the database has no global administrator (role type 0) yet, opens the create-account wizard so that the
+        ''' first administrator is made, with the password its user types.
+        ''' </summary>
+        Public Sub createDefaultAdminAgent()
+            Dim agents As DataSet = clsAccountManagerUtil.pdo.getBelmeMexAgentList()
+            If General.isValidDataset(agents) AndAlso agents.Tables(0).Select("ag_role_type_code='0'").Length > 0 Then Exit Sub
+            createAgentWizard()
+        End Sub
         Public Sub createAgentWizard()
             Dim frmWizard As New frmCreateAgentWizard
             frmWizard.FormInitialize()

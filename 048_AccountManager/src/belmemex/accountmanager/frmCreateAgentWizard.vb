@@ -823,6 +823,49 @@ Public Class frmCreateAgentWizard
         Return dsPassworddata.GetXml
     End Function
 
+    ''' <summary>
+    ''' Creates the account: its BelmeMex agent row (the data layer returns its uuid in the keys table), its agent row
+    ''' and its role; adds it to the selected site, or to the sites and groups of the account copied; then shows the
+    ''' last panel (sites and groups) and refreshes the navigator's account list.
+    ''' </summary>
+    Private Sub btnCreate_click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            If checkForDuplicateLogonID() = False OrElse checkPW() = False Then Exit Sub
+            FillBELMEMEXAgentTemplate()
+            _dsNewBelmeMexAgentID = New DataSet
+            If pdo.createBelmeMexAgent(_dsBelmeMexAgentTemplate, _dsNewBelmeMexAgentID, , ui.activeSelection.site.site_code) = False Then
+                MessageBox.Show(MultiLang.Translate("The account could not be created."), MultiLang.Translate("Account Status"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            _agentUUID = _dsNewBelmeMexAgentID.Tables("keys").Rows(0).Item("value").ToString
+            _strNewBelmeMexAgentUUID = _agentUUID
+
+            FillAgentTemplate()
+            pdo.createAgent(_dsAgentTemplate, , , ui.activeSelection.site.site_code)
+            fillAgentRoleTemplate()
+            pdo.createAgentRole(_dsAgentRoleTemplate, ui.activeSelection.site.site_code)
+
+            _dsBelmeMexAgentSelection = pdo.getBelmeMexAgentList(_agentUUID)
+            If _isCopy Then
+                copySitesAndGroupsToNewAccount()
+            ElseIf ASI.sSiteCode IsNot Nothing AndAlso ASI.sSiteCode <> "" Then
+                AddNewAgentToSite()
+            End If
+
+            _selectedPanel = 2
+            activatepanel()
+
+            UpdateListManagerDataSetList(ListTypes.BelmeMexAgent)
+            Dim refresh_object As New accountInterfaceObject
+            refresh_object.refreshInterfaceName = "agent"
+            refresh_object.agentID = _agentUUID
+            Dim account_manager As New AccountManager
+            account_manager.internalMethodInterface("refresh", refresh_object)
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
+
     Private Sub btnCommands_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         moveButtons()
     End Sub

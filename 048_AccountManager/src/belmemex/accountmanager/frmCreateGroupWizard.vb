@@ -593,6 +593,43 @@ Public Class frmCreateGroupWizard
 
     End Sub
 
+    ''' <summary>
+    ''' Creates the group (the data layer returns its id in the keys table), with the rights of the group cloned where it
+    ''' is a copy; puts it on the site (or, for an enterprise group, on every site); then shows the last panel (sites and
+    ''' accounts) and refreshes the navigator's group list.
+    ''' </summary>
+    Private Sub btnCreate_click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            If checkForDuplicateLogonID() = False Then Exit Sub
+            If _isClone AndAlso _rightsXMLStr = "" AndAlso _dsGroupToClone IsNot Nothing AndAlso _dsGroupToClone.Tables(0).Columns.Contains("rights") Then
+                _rightsXMLStr = _dsGroupToClone.Tables(0).Rows(0)("rights").ToString
+            End If
+            _dsAgentGroupTemplate = pdo.getAgentGroupTemplate
+            fillAgentGroupTemplate()
+            Dim keys_dataset As New DataSet
+            If pdo.createAgentGroup(_dsAgentGroupTemplate, keys_dataset, ui.activeSelection.site.site_code) = False Then
+                MessageBox.Show(MultiLang.Translate("The group could not be created."), MultiLang.Translate("Group Status"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            _agentGroupID = keys_dataset.Tables(0).Rows(0).Item(0).ToString
+            _dsAgentGroupTemplate.Tables("q_belmemex_agent_group_list").Rows(0)("agent_group_id") = _agentGroupID
+            createAgentGroupOnSite()
+            If Me.IsDisposed Then Exit Sub
+
+            _selectedPanel = 2
+            activatepanel()
+
+            UpdateListManagerDataSetList(ListTypes.AgentGroup)
+            Dim refresh_object As New accountInterfaceObject
+            refresh_object.refreshInterfaceName = "group"
+            refresh_object.agentGroupID = _agentGroupID
+            Dim account_manager As New AccountManager
+            account_manager.internalMethodInterface("refresh", refresh_object)
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
+
     Private Sub btnCommands_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         moveButtons()
     End Sub

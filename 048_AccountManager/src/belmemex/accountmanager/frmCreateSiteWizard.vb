@@ -355,6 +355,30 @@ Public Class frmCreateSiteWizard
 
         End Try
     End Sub
+    ''' <summary>
+    ''' Creates the site (with its databases, through the data layer; the code and id given to the wizard are kept where
+    ''' set), puts the enterprise groups and their members on it, then shows the panel that assigns groups and accounts.
+    ''' </summary>
+    Private Sub btnCreate_click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            ValidateSiteInfo()
+            If Not _isSiteInfoValid Then Exit Sub
+            Dim new_site_code As String = ""
+            Dim new_site_id As Integer = 0
+            pdo.createSiteByAccountManager(txtBoxDisplayName.Text.Trim(" "c), new_site_code, new_site_id, _siteCode, _siteID)
+            _siteCode = new_site_code
+            _siteID = new_site_id
+            _siteCreated = True
+            createGlobalAgentGroupOnSite(new_site_code, True)
+            ASI.dsSiteList = Nothing
+            _dsSiteList = pdo.getSitesList
+
+            _selectedPanel = 1
+            activatepanel()
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+        End Try
+    End Sub
     Private Sub btnCommands_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         moveButtons()
     End Sub

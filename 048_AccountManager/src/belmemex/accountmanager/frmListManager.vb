@@ -337,7 +337,7 @@ Namespace belmemex.accountmanager
         Private Sub setInternalMode()
             Dim ms As New MemoryStream
             Try
-                If getEncodedXMLFile(Path.Combine(Application.StartupPath.ToString, "MCEGold.dss"), ms) Then
+                If General.getEncodedXMLFile(Path.Combine(Application.StartupPath.ToString, "MCEGold.dss"), ms) Then
                     Dim ds As New DataSet
 
                     ds.ReadXml(ms)
@@ -1859,7 +1859,7 @@ Namespace belmemex.accountmanager
                     UpdateListManagerDataSetList(ListTypes.ALL)
                     ASI.dsAgentGroupOnSiteList = pdo.getAgentGroupOnSiteList
                     Dim wAM As New AccountManager
-                    wAM.internalMethodInterface("refresh_data")
+                    wAM.internalMethodInterface("refresh_data", Nothing)
                 End If
             Catch ex As Exception
             End Try
@@ -2120,6 +2120,24 @@ Namespace belmemex.accountmanager
             Public selection_type As selectiontypes
             Public itemid As String
         End Class
+
+        ''' <summary>
+        ''' The attribute's value on the reader's current element, or "" when the element does not have it.
+        ''' </summary>
+        Private Function getAttributeValueFromReader(ByVal xml_reader As XmlTextReader, ByVal attribute_name As String) As String
+            Dim value As String = xml_reader.GetAttribute(attribute_name)
+            If value Is Nothing Then Return ""
+            Return value
+        End Function
+
+        ''' <summary>
+        ''' Appends to dest_table a copy of each row of source_table that the filter selects (all rows for "").
+        ''' </summary>
+        Private Sub copySelectionToTable(ByVal filter As String, ByVal source_table As DataTable, ByVal dest_table As DataTable)
+            For Each source_row As DataRow In source_table.Select(filter)
+                dest_table.ImportRow(source_row)
+            Next
+        End Sub
 
     End Class
 End Namespace

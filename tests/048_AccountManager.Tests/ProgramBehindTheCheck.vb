@@ -1,0 +1,145 @@
+Imports System.Data.SqlClient
+Imports SqlServerStandIn
+Imports UI.belmemex.ui
+
+''' <summary>
+''' The main program started in its account-manager mode (MCEGold.exe -am) as it stands once its licence check has
+''' passed, with its data layer logged in to a database of the SQL Server stand-in (the schema of
+''' 010_pjtConvert/db/MCEGold.sql). The main window is built without its constructor (which runs the check and ends
+''' without a licence); then the program's own steps follow: its registry file Req\mcegoldam.reg loads the components
+''' by reflection, the licence and modules the check would have given are built here, and the data layer gets the
+''' connection token the login would hand it.
+''' </summary>
+Public NotInheritable Class ProgramBehindTheCheck
+    Implements IDisposable
+
+    ''' <summary>The program folder (the installed layout at the root).</summary>
+    Public Shared ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "install", "UI"))
+
+    Public Const DatabaseName As String = "accountmanager_tests"
+    Public Const SiteCode As String = "000003F000000001"
+    Public Const RoleSite As String = "000003F0066FD34F"
+    Public ReadOnly AgentUuid As Guid = Guid.NewGuid
+    Public ReadOnly Form As MainForm
+    Private ReadOnly _server As New StandInFixture
+    Private ReadOnly _registryStream As MemoryStream
+
+    ''' <summary>password_policy: the server's password requirements (db_info.acm_data_value), "" for none.</summary>
+    Public Sub New(Optional password_policy As String = "")
+        _server.CreateDatabaseWithSchema(DatabaseName)
+        ' The logged-in administrator, the site, the account roles and the server's settings.
+        Exec("insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, '1040.0.0', @info, @acm);" &
+             "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
+             "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 3), ('0000000000000000', 1, 3);" &
+             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', @site, 0, 3, @site, 1, 1);" &
+             "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'Administrator', 'Ada', 'Admin', 1, '', '1', 1);" &
+             "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (0, @uuid, @role_site, 0, @site);" &
+             "insert into agent_role_type (ag_role_type_code, ag_role_db_site, ag_role_db_id, name) values (0, @role_site, 0, 'Global Administrator'), (1, @role_site, 0, 'Administrator'), (2, @role_site, 0, 'User');" &
+             "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)",
+             "@info", "<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise><seats><licensed>5</licensed></seats><sites><licensed>5</licensed></sites></db_info>",
+             "@acm", password_policy, "@site", SiteCode, "@sg", Guid.NewGuid.ToString, "@uuid", AgentUuid, "@role_site", RoleSite)
+
+        Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
+        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
+        Form.activeSelection = New Global.belmemex.util.selection.ActiveSelection
+        Invoke(Form, "InitializeComponent")
+        SetField(Form, "_frmSplash", New Global.UI.SplashScreen)
+        SetField(Form, "_uiAssemblyLocation", ProgramFolder)
+        SetField(Form, "_timeZone", New Global.belmemex.util.selection.TimeZone)
+        SetField(Form, "_dateTimeFormat", New Global.belmemex.util.selection.DateTimeFormat)
+        SetField(Form, "_menuItemRefArrayList", New ArrayList)
+        SetField(Form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
+        SetField(Form, "_toolBar1", New ToolBar)
+        ' The command line -am (ParseCommandLineArgs).
+        SetField(Form, "_startMode", UIMode.AccountManager)
+
+        ' The registry file and the component loading, as the constructor does them before the check.
+        Invoke(Form, "LoadRegistryFile", UIMode.AccountManager)
+        Assert.True(Form.VerifyPathsExistenceInRegFile())
+        _registryStream = CType(Invoke(Form, "getRegistryToMemoryStream", ProgramFolder, GetField(Form, "_regFileName")), MemoryStream)
+        Dim components = Invoke(Form, "LoadComponentList", _registryStream)
+        SetField(Form, "_componentArrayList", components)
+        _registryStream.Position = 0
+        Dim registry As New DataSet
+        registry.ReadXml(_registryStream)
+        SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
+        Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
+        SetField(Form, "_pdo", Form.getComponentRef("PDL"))
+
+        ' What the licence check gives: the account-manager mode allowed and every module activated.
+        Dim dss As New DataSet
+        dss.Tables.Add("appmode").Columns.Add("mode")
+        dss.Tables("appmode").Rows.Add(CInt(Global.belmemex.util.AppMode.AccountManager))
+        SetField(Form, "_licensing", New Global.belmemex.util.Licensing(dss))
+        Dim modules = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.UI.MakComponent)), Global.UI.MakComponent)
+        Dim access As New DataSet
+        Dim table = access.Tables.Add("component")
+        table.Columns.Add("id")
+        table.Columns.Add("name")
+        table.Columns.Add("enable", GetType(Integer))
+        SetField(modules, "_componentAccessDS", access)
+        SetField(Form, "_makComponent", modules)
+        Form.activeSelection.appMode = Global.belmemex.util.AppMode.AccountManager
+        SetField(Form, "_appmode", Global.belmemex.util.AppMode.AccountManager)
+
+        ' What the login gives: the agent and the data layer's connection to the database.
+        Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
+        Form.activeSelection.agent.agent_org_site = SiteCode
+        Form.activeSelection.site.site_code = SiteCode
+        Pdl.inititializePDO(Global.belmemex.util.AppMode.AccountManager, Nothing, Nothing, ProgramFolder,
+                            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
+                                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+    End Sub
+
+    ''' <summary>The start-up components of the registry file, as the constructor starts them after the log-in.</summary>
+    Public Sub StartUpComponents()
+        Invoke(Form, "InitializeStartUpComponent", _registryStream)
+    End Sub
+
+    Public ReadOnly Property Pdl As Object
+        Get
+            Return Form.getComponentRef("PDL")
+        End Get
+    End Property
+
+    Public ReadOnly Property AccountManager As Object
+        Get
+            Return Form.getComponentRef("AccountManager")
+        End Get
+    End Property
+
+    Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
+        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand(sql, c)
+            For i = 0 To name_values.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
+            Next
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Public Sub Exec(sql As String, ParamArray name_values() As Object)
+        Scalar(sql, name_values)
+    End Sub
+
+    Friend Shared Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
+        Return target.GetType.GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
+    End Function
+
+    Friend Shared Function GetField(target As Object, name As String) As Object
+        Return target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
+    End Function
+
+    Friend Shared Sub SetField(target As Object, name As String, value As Object)
+        target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Closed, not only disposed: the component forgets its navigator when the navigator closes.
+        For Each f As Form In Form.MdiChildren
+            f.Close()
+        Next
+        Form.Dispose()
+        _server.Dispose()
+    End Sub
+End Class
