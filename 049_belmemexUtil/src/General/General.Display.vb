@@ -78,10 +78,10 @@ Namespace belmemex.util
             Return text
         End Function
 
-        ''' <summary>The size a text takes when drawn with the font.</summary>
-        Public Shared Function MeasureDisplayStringWidth(ByVal graphics As Graphics, ByVal text As String, ByVal font As Font) As SizeF
-            If String.IsNullOrEmpty(text) Then Return SizeF.Empty
-            Return graphics.MeasureString(text, font)
+        ''' <summary>The size a text takes when drawn with the font (whole pixels, rounded up; it widens to SizeF where a caller keeps one).</summary>
+        Public Shared Function MeasureDisplayStringWidth(ByVal graphics As Graphics, ByVal text As String, ByVal font As Font) As Size
+            If String.IsNullOrEmpty(text) Then Return Size.Empty
+            Return Size.Ceiling(graphics.MeasureString(text, font))
         End Function
 
         ''' <summary>The selection's asset from the first row of an asset list (getAssetsList's columns); an empty asset without one.</summary>
