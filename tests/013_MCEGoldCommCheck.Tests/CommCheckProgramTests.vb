@@ -32,7 +32,7 @@ Public Class CommCheckProgramTests
         Dim utility As String = Path.Combine(TesterProgram.ProgramBin, "..", "Utility")
         For Each name In {"MCEGoldCommCheck.exe", "MCEGoldCommCheck.exe.config", "belmemex.util.dll", "ZenroLin.belmemex.dll"}.
                          Concat(Directory.GetFiles(TesterProgram.ProgramBin, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
-            File.Copy(Path.Combine(If(name.StartsWith("MCEGoldCommCheck"), utility, TesterProgram.ProgramBin), name), Path.Combine(root, "Utility", name))
+            File.Copy(Path.Combine(If(name.StartsWith("System."), TesterProgram.ProgramBin, utility), name), Path.Combine(root, "Utility", name))
         Next
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(root, "Utility", "MCEGoldCommCheck.exe") & """") With {.UseShellExecute = False}
         Using program = Process.Start(start)
