@@ -45,6 +45,74 @@ Namespace belmemex.util
             result.Controls.Add(list)
             Return result
         End Function
+
+        ''' <summary>
+        ''' A picture of the grid with all the cells of its active sheet, drawn at the given size (the grid's
+        ''' full size when none is given); with keep_ratio the picture keeps the grid's proportions inside it.
+        ''' </summary>
+        Public Shared Function getImage(ByVal grid As Object, Optional ByVal size As Drawing.Size = Nothing, Optional ByVal keep_ratio As Boolean = False) As Drawing.Image
+            Dim control As Control = CType(grid, Control)
+            Dim full As Drawing.Size = realSize(grid)
+            If full.Width <= 0 OrElse full.Height <= 0 Then full = New Drawing.Size(1, 1)
+            Dim shot As New Drawing.Bitmap(full.Width, full.Height)
+            Dim old_size As Drawing.Size = control.Size
+            control.Size = full
+            control.DrawToBitmap(shot, New Drawing.Rectangle(Drawing.Point.Empty, full))
+            control.Size = old_size
+            If size.IsEmpty Then Return shot
+            Dim target As Drawing.Size = size
+            If keep_ratio Then
+                Dim ratio As Double = Math.Min(size.Width / full.Width, size.Height / full.Height)
+                target = New Drawing.Size(Math.Max(1, CInt(full.Width * ratio)), Math.Max(1, CInt(full.Height * ratio)))
+            End If
+            Dim result As New Drawing.Bitmap(target.Width, target.Height)
+            Using g As Drawing.Graphics = Drawing.Graphics.FromImage(result)
+                g.Clear(Drawing.Color.White)
+                g.DrawImage(shot, New Drawing.Rectangle(Drawing.Point.Empty, target))
+            End Using
+            shot.Dispose()
+            Return result
+        End Function
+
+        ''' <summary>The grid's picture at the given width and height.</summary>
+        Public Shared Function getImage(ByVal grid As Object, ByVal width As Integer, ByVal height As Integer, Optional ByVal keep_ratio As Boolean = False) As Drawing.Image
+            Return getImage(grid, New Drawing.Size(width, height), keep_ratio)
+        End Function
+
+        ''' <summary>Takes the selection off every sheet, so a picture of the grid shows no highlight.</summary>
+        Public Shared Sub clearSelection(ByVal grid As Object)
+            If grid Is Nothing Then Exit Sub
+            For Each sheet As Object In grid.Sheets
+                sheet.ClearSelection()
+            Next
+        End Sub
+
+        ''' <summary>The size the grid needs to show all cells of its active sheet, headers included.</summary>
+        Public Shared Function realSize(ByVal grid As Object) As Drawing.Size
+            Dim sheet As Object = grid.ActiveSheet
+            Dim width As Integer = 0
+            Dim height As Integer = 0
+            If sheet.RowHeaderVisible Then width += CInt(sheet.RowHeader.Columns(0).Width)
+            If sheet.ColumnHeaderVisible Then height += CInt(sheet.ColumnHeader.Rows(0).Height)
+            For c As Integer = 0 To sheet.ColumnCount - 1
+                If sheet.Columns(c).Visible Then width += CInt(sheet.Columns(c).Width)
+            Next
+            For r As Integer = 0 To sheet.RowCount - 1
+                If sheet.Rows(r).Visible Then height += CInt(sheet.Rows(r).Height)
+            Next
+            Return New Drawing.Size(width + 4, height + 4)
+        End Function
+
+        ''' <summary>The nameplate panel, its text in the report's colours (black on white).</summary>
+        Public Shared Function CreateNamePlatePanelChangeTextColor(ByVal ui As Object, ByVal asset_summary As DataSet, ByVal show_name As Boolean,
+                                                                   ByVal show_location As Boolean, ByVal show_nameplate As Boolean, ByVal owner As Object) As Panel
+            Dim panel As Panel = CreateNamePlatePanel(ui, asset_summary, show_name, show_location, show_nameplate, owner)
+            For Each control As Control In panel.Controls
+                control.ForeColor = Drawing.Color.Black
+                control.BackColor = Drawing.Color.White
+            Next
+            Return panel
+        End Function
     End Class
 
 End Namespace

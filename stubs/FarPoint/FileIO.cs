@@ -16,6 +16,31 @@ namespace FarPoint.Win.Spread
         public bool SaveExcel(string fileName) { return WriteWorkbook(fileName, true, true); }
         public bool SaveExcel(string fileName, object flags) { return WriteWorkbook(fileName, true, true); }
         public bool Save(string fileName, bool dataOnly) { return WriteWorkbook(fileName, !dataOnly, !dataOnly); }
+        /// <summary>Writes the workbook to a stream (through a temporary file).</summary>
+        public bool Save(Stream stream, bool dataOnly)
+        {
+            var tmp = Path.GetTempFileName();
+            try
+            {
+                if (!WriteWorkbook(tmp, !dataOnly, !dataOnly)) return false;
+                var bytes = File.ReadAllBytes(tmp);
+                stream.Write(bytes, 0, bytes.Length);
+                return true;
+            }
+            finally { File.Delete(tmp); }
+        }
+
+        /// <summary>Reads a workbook from a stream (through a temporary file).</summary>
+        public bool Open(Stream stream)
+        {
+            var tmp = Path.GetTempFileName();
+            try
+            {
+                using (var f = File.Create(tmp)) stream.CopyTo(f);
+                return Open(tmp);
+            }
+            finally { File.Delete(tmp); }
+        }
 
         private bool WriteWorkbook(string fileName, bool headers, bool styles)
         {

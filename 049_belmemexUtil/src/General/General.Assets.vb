@@ -34,6 +34,47 @@ Namespace belmemex.util
         ''' of its template lc_aa_tmp_id. asset_dataset is the asset's getAssetsList result (read when not given).
         ''' An empty DataSet when neither gives limits.
         ''' </summary>
+        ''' <summary>
+        ''' The alert/alarm settings of every asset in the list's table, in one data set: each table of each
+        ''' asset's settings, its rows marked with the asset's asset_UUID (GetAAFromDataSet takes one back).
+        ''' </summary>
+        Public Shared Function GetAASettingsDataSet(ByRef pdl As Object, ByVal asset_list As DataSet, ByVal table_name As String) As DataSet
+            Dim all As New DataSet
+            If Not isValidDatatable(asset_list, table_name) Then Return all
+            For Each row As DataRow In asset_list.Tables(table_name).Rows
+                Dim tmp_id As String = If(row.Table.Columns.Contains("lc_aa_tmp_id"), row("lc_aa_tmp_id").ToString, "")
+                Dim settings As DataSet = GetAASettingsDataSet(pdl, row("asset_org_site").ToString, row("asset_UUID").ToString, tmp_id)
+                For Each table As DataTable In settings.Tables
+                    Dim copy As DataTable = table.Copy()
+                    If Not copy.Columns.Contains("asset_UUID") Then
+                        copy.Columns.Add("asset_UUID", GetType(String))
+                        For Each r As DataRow In copy.Rows
+                            r("asset_UUID") = row("asset_UUID").ToString
+                        Next
+                    End If
+                    all.Merge(copy, False, MissingSchemaAction.Add)
+                Next
+            Next
+            Return all
+        End Function
+
+        ''' <summary>One asset's alert/alarm settings, taken from the set GetAASettingsDataSet made for a list.</summary>
+        Public Shared Function GetAAFromDataSet(ByVal all As DataSet, ByVal asset_org_site As String, ByVal asset_uuid As String,
+                                                ByVal lc_aa_local_as As Object, ByVal lc_aa_tmp_id As Object) As DataSet
+            Dim result As New DataSet
+            If all Is Nothing Then Return result
+            For Each table As DataTable In all.Tables
+                Dim copy As DataTable = table.Clone()
+                If table.Columns.Contains("asset_UUID") Then
+                    For Each r As DataRow In table.Select("asset_UUID = '" & asset_uuid.Replace("'", "''") & "'")
+                        copy.ImportRow(r)
+                    Next
+                End If
+                result.Tables.Add(copy)
+            Next
+            Return result
+        End Function
+
         Public Shared Function GetAASettingsDataSet(ByRef pdl As Object, ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal lc_aa_tmp_id As String, Optional ByVal asset_dataset As DataSet = Nothing) As DataSet
             Dim settings As DataSet = GetInnerDataSet(pdl.getAssetAA(asset_uuid), "data_value")
             If settings.Tables.Contains("user_aa_mlocs") Then settings.Tables("user_aa_mlocs").TableName = "asset_aa_mlocs"

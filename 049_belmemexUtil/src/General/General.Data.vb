@@ -54,14 +54,16 @@ Namespace belmemex.util
         ''' Adds the rows of source that match the filter to target, filling the columns both
         ''' tables have.
         ''' </summary>
-        Public Shared Sub copySelectionToTable(ByVal filter As String, ByVal source As DataTable, ByVal target As DataTable)
-            If source Is Nothing OrElse target Is Nothing Then Exit Sub
+        Public Shared Function copySelectionToTable(ByVal filter As String, ByVal source As DataTable, ByVal target As DataTable) As DataTable
+            If source Is Nothing Then Return target
+            If target Is Nothing Then target = source.Clone()
             For Each row As DataRow In source.Select(filter)
                 Dim new_row = target.NewRow
                 CopyMatchingColumns(row, new_row)
                 target.Rows.Add(new_row)
             Next
-        End Sub
+            Return target
+        End Function
 
         ''' <summary>
         ''' For every row of target, copies the other shared columns from the source row whose

@@ -5,6 +5,17 @@ Namespace belmemex.util.methodInterfaceObjects
     ''' site, section and test it shows, the component that draws it ("2" for EMAX), its id and kind.
     ''' </summary>
     Public Class BelmemexRefType
+        Public Sub New()
+        End Sub
+
+        ''' <summary>From its key string "site|asset|event|test type|section|object type|object|component|display event".</summary>
+        Public Sub New(ByVal key As String)
+            Dim parts() As String = If(key, "").Split("|"c)
+            If parts.Length < 9 Then Exit Sub
+            SiteID = parts(0) : AssetUUID = parts(1) : GMTEvent = parts(2) : TestTypeID = parts(3) : SectionID = parts(4)
+            ObjectType = parts(5) : ObjectID = parts(6) : ComponentID = parts(7) : DisplayEventType = parts(8)
+        End Sub
+
         Public Property ObjectID As String = ""
         Public Property ObjectType As String = ""
         Public Property export_type As String = ""
@@ -18,6 +29,9 @@ Namespace belmemex.util.methodInterfaceObjects
         Public Property minGMTEvent As String = ""
         Public Property ComponentID As String = ""
         Public Property DisplayEventType As String = ""
+        Public Property maxGMTEvent As String = ""
+        Public Property Metadata As String = ""
+        Public Property StateDataSet As DataSet
     End Class
 
 End Namespace

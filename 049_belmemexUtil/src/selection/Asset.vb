@@ -20,6 +20,8 @@ Namespace belmemex.util.selection
         Public belmemex_health_name As String = ""
         Public lc_user_as_tag As String = ""
         Public lc_aa_tmp_id As String = ""
+        Public lc_aa_local_as As String = ""
+        Public circuit As String = ""
         Public drive_on_asset As Integer
         Public excite_type As Integer
     End Class

@@ -100,6 +100,7 @@ namespace GrapeCity.ActiveReports.Document
 
         public void Add(Page page) { _list.Add(page); }
         public void Insert(int index, Page page) { _list.Insert(Math.Min(Math.Max(index, 0), _list.Count), page); }
+        public void InsertRange(int index, PagesCollection pages) { _list.InsertRange(Math.Min(Math.Max(index, 0), _list.Count), pages._list.ToArray()); }
         public void Remove(Page page) { _list.Remove(page); }
         public void Clear() { _list.Clear(); }
         public IEnumerator GetEnumerator() { return _list.ToArray().GetEnumerator(); }

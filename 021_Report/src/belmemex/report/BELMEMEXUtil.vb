@@ -85,7 +85,7 @@ Namespace belmemex.report
 
                 child.forminitialize()
 
-                openFormData.addForm(child.GetHashCode(), name, child)
+                openFormData.addForm(child.GetHashCode(), Report.name, child)
                 ui.addform(child)
                 child.Show()
                 tChild = CType(child, Object)
@@ -109,7 +109,7 @@ Namespace belmemex.report
             child.setOpenFormData(openFormData)
 
             child.forminitialize()
-            openFormData.addForm(child.GetHashCode(), name, child)
+            openFormData.addForm(child.GetHashCode(), Report.name, child)
 
             child.show()
 

@@ -41,6 +41,8 @@ Partial Public Class DesignerForm
         PanelEditPictureOnly = 5
         PanelEditTextBoxOnly = 6
         PanelEditNothingSelected = 7
+        PanelEditFont = 8
+        PanelEditRTFtextbox = 9
     End Enum
 
     Public Delegate Sub updateUIProgressBar(ByVal text As String, ByVal increment As Integer, ByVal maxCount As Integer)
@@ -301,7 +303,7 @@ Partial Public Class DesignerForm
                 assetUUID = _currentSelection.s_assetUUID
             End If
 
-            Dim prtRef As New BelmemexRefType
+            Dim prtRef As New methodInterfaceObjects.BelmemexRefType
             prtRef.SiteID = siteID
             prtRef.AssetUUID = assetUUID
             prtRef.ObjectType = "nameplate information"

@@ -21,7 +21,7 @@ Namespace belmemex.report
 
             Dim proceed As Boolean
             Dim updateProgressBar As updateUIProgressBar = Nothing
-            Dim status As belmemex.report.formPrintstatus = Nothing
+            Dim status As Global.Report.formPrintstatus = Nothing
 
             ' A cancel requested before anything starts jumps straight to b1. The Finally block is
             ' not run on this path, so the button reset at b1 is the only cleanup.

@@ -552,7 +552,7 @@ Partial Public Class DesignerForm
 
     End Sub
 
-    Public Function dropChart(ByVal screen_pt As Point, ByVal key_object As BelmemexRefType) As Boolean
+    Public Function dropChart(ByVal screen_pt As Point, ByVal key_object As methodInterfaceObjects.BelmemexRefType) As Boolean
 
         Dim shape_obj As GrapeCity.ActiveReports.SectionReportModel.Picture = CType(CurrentDesigner.controlAt(screen_pt), GrapeCity.ActiveReports.SectionReportModel.Picture)
 

@@ -67,7 +67,7 @@ Partial Public Class DesignerForm
 						loadBlankTemplate(add_new_page)
 
 
-					Case clsReportDetails.TemplateTypes.UserDefinedTemplates, clsReportDetails.TemplateTypes.SystemDefinedTemplates
+					Case clsReportDetails.TemplateTypes.UserDefinedTemplates, clsReportDetails.TemplateTypes.SystemDefaultTemplates
 						' A batch that is not for a single motor loads the template with no asset
 						' data. A single motor passes its site and UUID. If neither flag is set,
 						' nothing is loaded.
@@ -347,7 +347,7 @@ Partial Public Class DesignerForm
 
 			ii = 1
 			For Each cd As belmemexDesigner In DesignerCollection
-				Dim rtb As RichTextBox = cd.Report.Sections(Section.SectionType.PageFooter).Controls("RichTextBox_PageNumber")
+				Dim rtb As RichTextBox = cd.Report.Sections(Document.Section.SectionType.PageFooter).Controls("RichTextBox_PageNumber")
 
 				' For three pages, the second page reads "Page 2 of 3".
 				rtb.Text = MultiLang.Translate("Page ") & ii & MultiLang.Translate(" of ") & DesignerCollection.Length

@@ -170,11 +170,6 @@ Partial Public Class DesignerForm
     ''' One instance is created per form, so it is never Nothing until reassigned.
     ''' </summary>
     Private _lastSelectedARCKeyObject As New methodInterfaceObjects.BelmemexRefType
-    Private Enum editPanelTypes
-        PanelEditFont
-        PanelEditRTFtextbox
-        PanelEditNothingSelected
-    End Enum
     ''' <summary>
     ''' Opens with no edit panel, matching an empty selection when the designer first shows.
     ''' </summary>

@@ -35,7 +35,7 @@ Public Class FormDeleteTemplate
         enumerateLBs(Me)
         Try
             t.ReadXml(fpath & System.IO.Path.DirectorySeparatorChar & "TemplateDef.xml")
-            If Not belmemex.util.General.isValidDatatable(t, "UserDefinedTemplates") Then Throw New Exception
+            If Not Global.belmemex.util.General.isValidDatatable(t, "UserDefinedTemplates") Then Throw New Exception
             Dim r As DataRow
             For Each r In t.Tables("UserDefinedTemplates").Rows()
                 rtr = New ReportTemplateRef(r)
@@ -62,7 +62,7 @@ Public Class FormDeleteTemplate
         TabControl1.TabPages.Add(pg)
         Try
             t.ReadXml(fpath & System.IO.Path.DirectorySeparatorChar & "TemplateDef.xml")
-            If Not belmemex.util.General.isValidDatatable(t, "UserDefinedTemplates") Then Throw New Exception
+            If Not Global.belmemex.util.General.isValidDatatable(t, "UserDefinedTemplates") Then Throw New Exception
             ' Only rows whose asset_type matches AssetTypeCode are listed. The code is written
             ' into the filter expression as given.
             For Each r As DataRow In t.Tables("UserDefinedTemplates").Select("asset_type = " & AssetTypeCode)

@@ -135,6 +135,21 @@ Public Class FormMultiPageReportPreview : Inherits System.Windows.Forms.Form
         End Try
     End Sub
 
+    ''' <summary>
+    ''' "Add Comment" (shown for the watch list, setWatchAction 1): the comment typed in the remarks dialog
+    ''' goes into the watch list report's remarks box, and the report is run again to show it.
+    ''' </summary>
+    Private Sub remarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles remarks.Click
+        Dim d As New RemarksDialog
+        d.forminitialize()
+        d.ShowDialog(Me)
+        If d.DialogResult = DialogResult.OK AndAlso _myReportWatch IsNot Nothing Then
+            _myReportWatch.remarksLabel(d.Remarks)
+            _myReportWatch.Run()
+            Viewer1.Report = _myReportWatch
+        End If
+    End Sub
+
     Private Sub closeMI_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles closeMI.Click
         Me.Close()
     End Sub

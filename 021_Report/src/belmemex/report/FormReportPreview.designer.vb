@@ -25,7 +25,7 @@ partial class FormReportPreview
 	Public WithEvents Viewer1 As belmemexViewer
     Friend WithEvents closeMI As System.Windows.Forms.MenuItem
 
-    <DebuggerStepThrough()> Private Sub InitializeComponent(Optional ByVal IsDetailReport As Boolean = False)
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent(Optional ByVal IsDetailReport As Boolean = False)
         Me.components = New System.ComponentModel.Container()
         Dim resources As ComponentResourceManager = New ComponentResourceManager(GetType(FormReportPreview))
         Me.MainMenu1 = New System.Windows.Forms.MainMenu(Me.components)

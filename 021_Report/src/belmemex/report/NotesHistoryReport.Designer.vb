@@ -4,7 +4,7 @@ Option Explicit On
 Imports belmemex.util
 Namespace belmemex.report
 Partial Public Class NotesHistoryReport
-    Inherits Report.belmemex.report.BaseReport
+    Inherits Global.Report.belmemex.report.BaseReport
 
     Public Sub New()
         MyBase.New()

@@ -4,7 +4,7 @@ Imports belmemex
 Imports AR = GrapeCity.ActiveReports
 Namespace belmemex.report
 Partial Public Class NotesHistoryReport
-    Inherits Report.belmemex.report.BaseReport
+    Inherits Global.Report.belmemex.report.BaseReport
     ''' <summary>
     ''' This is the running Y position in inches within Detail. Every add method places controls at
     ''' it, but only some advance it.

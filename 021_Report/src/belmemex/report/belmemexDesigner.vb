@@ -55,7 +55,7 @@ Partial Public Class belmemexDesigner
                     IMShape = ARControl.Parent.Controls(rtb_name)
 
                     If spreadRef.ObjectType = "chart" Then
-                        renderChart = New Chart(_ui.activeselection.reportitems_dragdrop.chart)
+                        renderChart = New Chart(CType(_ui.activeselection.reportitems_dragdrop.chart, C1.Win.C1Chart.C1Chart))
                         renderChart.keyObject = spreadRef
                         IMShape.Image = renderChart.chart.GetImage(IMSize)
                         IMShape.Tag = renderChart
@@ -114,7 +114,7 @@ Partial Public Class belmemexDesigner
                             renderSpread.Name = SpreadName
                             IMShape.Tag = renderSpread
                         Else
-                            renderChart = New Chart(_ui.activeselection.reportitems_dragdrop.chart)
+                            renderChart = New Chart(CType(_ui.activeselection.reportitems_dragdrop.chart, C1.Win.C1Chart.C1Chart))
                             renderChart.keyObject = spreadRef
                             IMShape.Image = renderChart.chart.GetImage(IMSize)
                             IMShape.Tag = renderChart

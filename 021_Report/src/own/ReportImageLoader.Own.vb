@@ -1,0 +1,100 @@
+Imports System.Drawing
+''' <summary>
+''' The Word template loader's other half: the images (charts and grids from the technology components)
+''' and the text fields (nameplate, test values, last message) that fill a template's content controls.
+''' </summary>
+Partial Public Class ReportImageLoader
+
+    ''' <summary>Asks the tag's technology component for the chart and draws it at the tag's size.</summary>
+    Private Function loadChartFromBelmeMexWordImageTag(ByRef template_image As Image, ByVal tag As BelmeMexWordImageTag, ByVal asset_org_site As String, ByVal asset_uuid As String) As Boolean
+        Dim chart As C1.Win.C1Chart.C1Chart = Nothing
+        Dim data As DataSet = Nothing
+        Dim spread As Object = Nothing
+        If Not getReportObject(tag, chart, data, spread) OrElse chart Is Nothing Then Return False
+        If _reloadfromdata Then setChartLineType(chart)
+        template_image = chart.GetImage(pixelSize(CInt(Val(tag.image_width)), CInt(Val(tag.image_height))))
+        Return template_image IsNot Nothing
+    End Function
+
+    ''' <summary>Asks the tag's technology component for the grid and draws it at the tag's size.</summary>
+    Private Function LoadSpreadFromBelmeMexWordImageTag(ByRef template_image As Image, ByVal tag As BelmeMexWordImageTag, ByVal asset_org_site As String, ByVal asset_uuid As String) As Boolean
+        Dim chart As C1.Win.C1Chart.C1Chart = Nothing
+        Dim data As DataSet = Nothing
+        Dim spread As Object = Nothing
+        If Not getReportObject(tag, chart, data, spread) OrElse spread Is Nothing Then Return False
+        Spreads.clearSelection(spread)
+        template_image = Spreads.getImage(spread, pixelSize(CInt(Val(tag.image_width)), CInt(Val(tag.image_height))), True)
+        Return template_image IsNot Nothing
+    End Function
+
+    Private Function getReportObject(ByVal tag As BelmeMexWordImageTag, ByRef chart As C1.Win.C1Chart.C1Chart, ByRef data As DataSet, ByRef spread As Object) As Boolean
+        Dim component As Object = _refObjects.UI.getComponentRef(CStr(CInt(tag.component_id)))
+        If component Is Nothing Then Return False
+        Dim info As New methodInterfaceObjects.ChartInfoForReport With {
+            .AssetOrgSite = tag.asset_org_site, .AssetUUID = tag.asset_UUID, .TestTypeID = tag.belmemex_as_test_type,
+            .GMTTestDateTime = tag.gmt_event, .belmemex_as_sect_id = tag.belmemex_as_sect_id, .GraphID = tag.object_id,
+            .ComponentID = CStr(CInt(tag.component_id))}
+        Integer.TryParse(tag.image_scale_index, info.image_scale_index)
+        Dim result As Object = component.methodinterface("getchartforreport", info)
+        If result Is Nothing Then Return False
+        Dim has_message, message_flag As Boolean
+        Dim message As String = ""
+        breakDownReportChartObject(result, chart, data, spread, has_message, message_flag, message)
+        Return chart IsNot Nothing OrElse spread IsNot Nothing
+    End Function
+
+    ''' <summary>The nameplate value named by the tag, from the asset's summary list.</summary>
+    Private Sub getNameplateFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
+        Try
+            Dim summary As DataSet = _refObjects.Pdo.getBelmeMexAssetSummaryList(word_text_object.asset_org_site, word_text_object.asset_UUID)
+            word_text = firstValue(summary, word_text_object.tag, word_text)
+        Catch ex As Exception
+            Debug.DisplayError(ex, "getNameplateFieldValue in Report Image Loader Failed")
+            word_text = "Failed To get nameplate info"
+        End Try
+    End Sub
+
+    ''' <summary>The test value named by the tag (the measurement type), from the test's scalar data.</summary>
+    Private Sub getTestFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
+        Try
+            Dim scalar As DataSet = _refObjects.Pdo.getBelmeMexTestScalarDataDataSet(word_text_object.asset_org_site, word_text_object.asset_UUID,
+                word_text_object.belmemex_as_sect_id, CStr(word_text_object.test_type_id), word_text_object.gmt_event, word_text_object.gmt_event)
+            If General.isValidDataset(scalar) Then
+                For Each table As DataTable In scalar.Tables
+                    If table.Columns.Contains("belmemex_ml_type_id") AndAlso table.Columns.Contains("value") Then
+                        For Each row As DataRow In table.Select("belmemex_ml_type_id = '" & word_text_object.tag.Replace("'", "''") & "'")
+                            word_text = row("value").ToString
+                            Exit Sub
+                        Next
+                    End If
+                Next
+            End If
+        Catch ex As Exception
+            Debug.DisplayError(ex, "getTestFieldValue in Report Image Loader Failed")
+            word_text = "Failed To get test info"
+        End Try
+    End Sub
+
+    ''' <summary>The asset's last message (its subject and text).</summary>
+    Private Sub getMessageFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
+        Try
+            Dim messages As DataSet = _refObjects.Pdo.getAssetLastMsgListByAsList(False, word_text_object.asset_org_site, word_text_object.asset_UUID, Nothing, "", "", "", True)
+            Dim text As String = firstValue(messages, word_text_object.tag, Nothing)
+            If text Is Nothing Then text = firstValue(messages, "msg_body", firstValue(messages, "msg_subject", word_text))
+            word_text = text
+        Catch ex As Exception
+            Debug.DisplayError(ex, "getMessageFieldValue in Report Image Loader Failed")
+            word_text = "Failed To get message"
+        End Try
+    End Sub
+
+    Private Shared Function firstValue(ByVal ds As DataSet, ByVal column_name As String, ByVal default_value As String) As String
+        If Not General.isValidDataset(ds) OrElse String.IsNullOrEmpty(column_name) Then Return default_value
+        For Each table As DataTable In ds.Tables
+            If table.Columns.Contains(column_name) AndAlso table.Rows.Count > 0 AndAlso Not IsDBNull(table.Rows(0)(column_name)) Then
+                Return table.Rows(0)(column_name).ToString
+            End If
+        Next
+        Return default_value
+    End Function
+End Class
