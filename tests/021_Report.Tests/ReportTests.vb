@@ -1,0 +1,68 @@
+Imports C1.Win.C1Chart
+Imports FarPoint.Win.Spread
+
+Public Class ReportTests
+
+    ''' <summary>The labels the test screens put on their reports' header fields (88 callers read row 0).</summary>
+    <Fact>
+    Public Sub ReportLabelDefinitionsGiveTheHeaderAndScaleLabels()
+        Dim report As New ReportComponent()
+        Dim labels As DataSet = report.Ref.getReportLabelDef()
+        Assert.NotNull(labels)
+        Dim header As DataRow = labels.Tables("DataAnalysis_Header").Rows(0)
+        For Each field In {"Title", "TestName", "TestDate", "AssetName", "AssetLocation", "Reporter", "CreatedDate"}
+            Assert.False(String.IsNullOrEmpty(CStr(header(field))), field)
+        Next
+        Assert.Equal("Scale", CStr(labels.Tables("DataAnalysis_Report").Rows(0)("GraphScale")))
+    End Sub
+
+    ''' <summary>
+    ''' A PI test report as the MCE test screen asks for it: its chart and grid become pictures in the report, the
+    ''' header and values come from the data set, the preview opens and its document is written as a PDF.
+    ''' </summary>
+    <Fact>
+    Public Sub TestReportFromAChartAndAGridIsPreviewedAndExportedToPdf()
+        Dim report As New ReportComponent()
+        Dim chart As New C1Chart() With {.Size = New Drawing.Size(400, 300)}
+        Dim series As ChartDataSeries = chart.ChartGroups(0).ChartData.SeriesList.AddNewSeries()
+        series.X.CopyDataIn(New Double() {1, 2, 3, 4})
+        series.Y.CopyDataIn(New Double() {1.2, 2.5, 3.1, 4.8})
+        Dim grid As New FpSpread()
+        grid.Sheets.Add(New SheetView())
+        grid.ActiveSheet.RowCount = 2
+        grid.ActiveSheet.ColumnCount = 2
+        grid.ActiveSheet.SetValue(0, 0, "PI")
+        grid.ActiveSheet.SetValue(0, 1, "4.8")
+
+        Dim data As New DataSet()
+        Dim info As DataTable = data.Tables.Add("ReportInfo")
+        For Each column In {"Name", "Display_Name", "Value"}
+            info.Columns.Add(column)
+        Next
+        info.Rows.Add("Title", "Title", "Polarization Index")
+        info.Rows.Add("TestName", "Test Name", "PI")
+        Dim values As DataTable = data.Tables.Add("ChartInfo")
+        For Each column In {"Name", "Display_Name", "Value", "Display_EU_Type", "Color", "Color_isTransparent"}
+            values.Columns.Add(column)
+        Next
+        values.Rows.Add("PI", "PI", "4.8", "", "FFFFFF", "True")
+        data.Tables.Add("GraphInfo")
+
+        Dim pdf As String = Path.Combine(Path.GetTempPath(), "021_pi_report.pdf")
+        If File.Exists(pdf) Then File.Delete(pdf)
+        Assert.True(CBool(report.Ref.showPIReport(chart, grid, data, True)))
+        Dim preview As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType().Name = "FormReportPreview")
+        Try
+            Dim shown As Object = CallByName(preview, "Report", CallType.Get)
+            Assert.True(shown.Document.Pages.Count > 0)
+            shown.exportPDF(pdf)
+        Finally
+            preview.Close()
+        End Try
+        Dim bytes As Byte() = File.ReadAllBytes(pdf)
+        Dim text As String = System.Text.Encoding.ASCII.GetString(bytes)
+        Assert.StartsWith("%PDF", text)
+        ' The chart's and the grid's pictures are in the page.
+        Assert.True(System.Text.RegularExpressions.Regex.Matches(text, "/Subtype\s*/Image").Count >= 2)
+    End Sub
+End Class
