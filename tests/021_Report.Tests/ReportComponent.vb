@@ -11,7 +11,7 @@ Public Class ReportComponent
     Public Shared ReadOnly ProgramBin As String = Path.Combine(RepoRoot, "install", "UI")
 
     Public ReadOnly Ref As Object
-    Public ReadOnly MainWindow As New Form()
+    Public ReadOnly MainWindow As New MainWindow()
 
     Public Sub New()
         Dim registry As New XmlDocument()
@@ -24,5 +24,27 @@ Public Class ReportComponent
         Ref = Activator.CreateInstance(asm.GetType(row("ClassName").InnerText, True))
         Ref.setLocation = Path.GetDirectoryName(service)
         Ref.setUiRef(MainWindow)
+    End Sub
+
+    ''' <summary>The data layer (component "PDL"), set up first as the main program does, handed to the component.</summary>
+    Public Function WithDataLayer() As ReportComponent
+        Dim pdl As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(ProgramBin, "PDL.dll")).GetType("PDL.belmemex.pdl.PDL", True))
+        pdl.setLocation = ProgramBin
+        pdl.inititializePDO(pdl_location:=ProgramBin)
+        pdl.setMCEGoldRef(MainWindow)
+        Ref.setpdoRef(pdl)
+        Return Me
+    End Function
+End Class
+
+''' <summary>The main window as the component sees it: its selection, date format, and the child windows it is given.</summary>
+Public Class MainWindow
+    Inherits Form
+    Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
+    Public datetimeformat As New Global.belmemex.util.selection.DateTimeFormat
+    Public ReadOnly Children As New List(Of Form)
+
+    Public Sub addform(child As Form)
+        Children.Add(child)
     End Sub
 End Class

@@ -65,4 +65,38 @@ Public Class ReportTests
         ' The chart's and the grid's pictures are in the page.
         Assert.True(System.Text.RegularExpressions.Regex.Matches(text, "/Subtype\s*/Image").Count >= 2)
     End Sub
+
+    ''' <summary>Reports > Report Selection... with an asset selected opens the Report Selection window with its reports.</summary>
+    <Fact>
+    Public Sub ReportSelectionOpensFromTheMenuCommand()
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim report As ReportComponent = New ReportComponent().WithDataLayer()
+                report.MainWindow.activeSelection.NodeType = "asset"
+                report.MainWindow.activeSelection.asset.name = "Motor 1"
+                report.Ref.methodInterface("showreportselection", Nothing)
+                Dim window As Form = report.MainWindow.Children.Single()
+                Try
+                    Assert.Equal("ReportSelection", window.GetType().Name)
+                    Assert.True(window.Visible)
+                    Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                    Assert.Equal(9, list.Items.Count)
+                    Assert.Equal("Notes History", CStr(list.Items(4)))
+                Finally
+                    window.Close()
+                End Try
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        Assert.Empty(shown)
+    End Sub
+
+    ''' <summary>Without an asset node selected the command is refused with a message and opens nothing.</summary>
+    <Fact>
+    Public Sub ReportSelectionNeedsAnAssetSelected()
+        Dim report As New ReportComponent()
+        report.MainWindow.activeSelection.NodeType = "site"
+        Dim shown = MessageBoxAnswerer.Run(Sub() report.Ref.methodInterface("showreportselection", Nothing), Function(caption, text) DialogResult.OK)
+        Assert.Equal({"Report|Please Select One or More Active Assets"}, shown)
+        Assert.Empty(report.MainWindow.Children)
+    End Sub
 End Class

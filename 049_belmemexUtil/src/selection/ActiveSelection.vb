@@ -23,6 +23,12 @@ Namespace belmemex.util.selection
 
         Public NodeType As String = ""
         Public isMultiSelectMode As Boolean
+        ''' <summary>One asset selected (the report component asks it in this form).</summary>
+        Public ReadOnly Property isSingleSelectMode As Boolean
+            Get
+                Return Not isMultiSelectMode
+            End Get
+        End Property
         Public isPractice As Byte
         Public isValidation As Boolean
         Public isEACEnabled As Boolean
