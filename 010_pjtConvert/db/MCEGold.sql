@@ -223,6 +223,8 @@ CREATE TABLE [dbo].[as_schedule] (
     [scheduled_date] datetime NULL,
     [as_sched_config_id] int NULL,
     [agent_uuid] uniqueidentifier NULL,
+    [schedule_detail] image NULL,
+    [lc_default_message] image NULL,
     CONSTRAINT [PK_as_schedule] PRIMARY KEY CLUSTERED ([as_schedule_id])
 ) ON [PRIMARY]
 GO
@@ -304,6 +306,7 @@ CREATE TABLE [dbo].[asset] (
     [lc_mtap_id] int NULL,
     [lc_model_id] int NULL,
     [lc_circuit] nvarchar(255) NULL,
+    [lc_location] nvarchar(255) NULL,
     [lc_gmt_last_health_level_chg] nvarchar(255) NULL,
     [model_number] nvarchar(255) NULL,
     [revision_number] nvarchar(255) NULL,
@@ -1387,6 +1390,12 @@ CREATE TABLE [dbo].[ref_belmemex_icon_type] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[ref_belmemex_exception] (
+    [belmemex_exc_id] int NULL,
+    [display] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[ref_belmemex_meas_loc] (
     [belmemex_mloc_id] int NULL,
     [belmemex_as_sect_id] int NULL,
@@ -1581,7 +1590,10 @@ CREATE TABLE [dbo].[ref_belmemex_tech_mloc_range] (
     [belmemex_tech_class_id] int NULL,
     [belmemex_tech_type_id] int NULL,
     [ref_value] nvarchar(255) NULL,
-    [ovr_value] nvarchar(255) NULL
+    [ovr_value] nvarchar(255) NULL,
+    [plot_value] nvarchar(255) NULL,
+    [display] nvarchar(255) NULL,
+    [display_color] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1616,6 +1628,13 @@ CREATE TABLE [dbo].[ref_belmemex_test_mloc] (
     [test_type_id] int NULL,
     [ordering_seq] int NULL,
     [mim_tech_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_test_text] (
+    [belmemex_test_text_id] int NULL,
+    [display] nvarchar(255) NULL,
+    [display_color] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -2217,11 +2236,15 @@ GO
 
 -- Reference rows the test setup reads (032 getTestSetupDatasetByAsset, the section and technology summary lists):
 -- the induction motor (belmemex_as_type_id 1) with its stator, the MCE and EMax tests offered on it, the
--- test voltage of the polarization index test and the test location of each tech class.
+-- test voltage of the polarization index test and the test location of each tech class; the asset lists
+-- (032 query_as) also join its asset type and class and the health levels (005 site condition colours).
 INSERT INTO [dbo].[ref_belmemex_tech_class] ([belmemex_tech_class_id], [name]) VALUES (1, 'MCE'), (2, 'EMAX')
 INSERT INTO [dbo].[ref_belmemex_tech_type] ([belmemex_tech_class_id], [belmemex_tech_type_id]) VALUES (1, 1), (2, 2)
 INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_as_sect_name]) VALUES (1, 'Stator')
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
+INSERT INTO [dbo].[asset_type] ([as_db_site], [as_db_id], [as_type_code]) VALUES ('BELMEMEX', 1, 1)
+INSERT INTO [dbo].[ref_belmemex_asset_class] ([belmemex_as_class_id], [belmemex_as_class_name]) VALUES (1, 'Motor')
+INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], [belmemex_health_name], [name]) VALUES (0, 16777215, 'Not Assigned', 'Not Assigned'), (2, 255, 'Severe', 'Severe'), (3, 33023, 'Caution', 'Caution'), (4, 65535, 'Observe', 'Observe'), (5, 32768, 'Good', 'Good')
 INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name]) VALUES (1, 1, 1, 'Stator')
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto')

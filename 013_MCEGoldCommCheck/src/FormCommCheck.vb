@@ -197,7 +197,7 @@ Public Class FormCommCheck
         Try
             ' These are late-bound calls on MCERun. A failure is reported with its stack trace,
             ' and the form still opens.
-            MCERun.setuiref = Me
+            MCERun.setUiRef(Me)
             MCERun.methodinterface("setup", Nothing)
         Catch ex As Exception
             Dim stackTrace As String = System.Environment.NewLine + ex.StackTrace
@@ -211,7 +211,7 @@ Public Class FormCommCheck
         Dim aProc As Process
         For Each aProc In allprocess
             ' ProcessName carries no ".exe", and the name is compared in lower case.
-            If LCase(aProc.ProcessName.ToString) = "ui" Then
+            If LCase(belmemex.util.General.GetProgramName(aProc)) = "ui" Then
                 mcegoldRunningCount += 1
             End If
         Next

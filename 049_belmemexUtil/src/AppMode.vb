@@ -17,6 +17,7 @@ Namespace belmemex.util
         Local = 1
         Tester = 1
         STAND_ALONE_LOCAL = 1
+        AppMode_Stand_Alone = 1
 
         FieldTesterNetwork = 2
         HandHeldNetwork = 2
@@ -71,6 +72,61 @@ Namespace belmemex.util
         belmemex = 30
         ccom = 31
         pdmp = 32
+
+        ' data modes: a test saved as the asset's baseline, a view opened from a report
+        Baseline = 50
+        REPORT = 51
+        ' modes the Message Center and asset manager test (no licence gives them)
+        offline = 40
+        AssetManagement = 41
+        Administrator = 42
+        lifeCycle = 43
+        msg_inbox = 44
+        SentTrash = 45
+        plain_no_asset_no_segment_no_site = 46
+        ' The client of a network database keeps its own local copy (the field tester's local mode).
+        Client = 3
+        StationTester = 6
+
+        ' Data and screen modes the asset manager compares against: numbers of their own.
+        UPDATE = 60
+        Pending = 61
+        Plnedit = 62
+        Edit = 63
+        readwrite = 64
+        PENDING_EDIT = 65
+        DAQ_DataExplorer = 66
+        Asset_Select = 67
+        Admin = 68
+        [readOnly] = 69
+        projectEditing = 70
+        isSearching = 71
+        USER_MODE = 72
+        SUPER_USER_MODE = 73
+        SERVICE_AGENT_MODE = 74
+        Review = 75
+        Forwarding_StationTester = 77
+        Forwarding = 78
+        testing = 79
+        maintain = 81
+        equipment = 82
+        ep_Def_Table = 83
+        demo = 84
+        curveSelection = 85
+        adminPlus = 86
+        WebMode = 87
+        View = 88
+        TREND = 89
+        SERVICE_MANAGER_MODE = 90
+        ReportMode = 91
+        MonitorMode = 92
+        History = 94
+        EditMode = 95
+        ERM = 96
+        Advanced = 97
+        ASSET_MANAGER = 98
+        APPMODE_USERASSETVIEW = 99
+        ADMIN_MODE = 100
     End Enum
 
 End Namespace

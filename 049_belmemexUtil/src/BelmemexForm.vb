@@ -9,15 +9,20 @@ Namespace belmemex.util
 
         Private _ui As Object
         Private _pdo As Object
+        Private _report As Object
 
         Public Property References As ReferenceObjects
+        ''' <summary>The folder of the form's component (its Req\ beside it); the component may set another.</summary>
+        Public AssemblyLocation As String = ""
 
         Public Sub New()
+            AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
         End Sub
 
         ''' <summary>Keeps the references; as_mdi_child makes the form a child of the main window (UI.AddForm).</summary>
         Public Sub New(ByRef refs As ReferenceObjects, Optional ByVal as_mdi_child As Boolean = False)
             References = refs
+            AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
             If as_mdi_child AndAlso refs IsNot Nothing AndAlso refs.UI IsNot Nothing Then refs.UI.AddForm(Me)
         End Sub
 
@@ -32,6 +37,17 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>The report component; the main window's "Report" component when not set directly.</summary>
+        Public Property Report As Object
+            Get
+                If _report Is Nothing AndAlso References IsNot Nothing Then Return References.GetComponentRef("Report")
+                Return _report
+            End Get
+            Set(value As Object)
+                _report = value
+            End Set
+        End Property
+
         ''' <summary>The data layer; from the references when not set directly.</summary>
         Public Property PdO As Object
             Get
@@ -43,10 +59,49 @@ Namespace belmemex.util
             End Set
         End Property
 
+        ''' <summary>The asset of the active selection.</summary>
+        Public ReadOnly Property ActiveAsset As selection.Asset
+            Get
+                If References Is Nothing Then Return Nothing
+                Return References.ActiveAsset
+            End Get
+        End Property
+
+        ''' <summary>The bus component (AzureBus) the form registers with for its bus messages.</summary>
+        Public ReadOnly Property AzureBus As Object
+            Get
+                If References Is Nothing Then Return Nothing
+                Return References.AzureBus
+            End Get
+        End Property
+
+        ''' <summary>Prints the form as it shows on screen, or shows the print preview first.</summary>
+        Public Sub print(ByVal preview As Boolean)
+            Dim image As New Drawing.Bitmap(Me.ClientSize.Width, Me.ClientSize.Height)
+            Me.DrawToBitmap(image, New Drawing.Rectangle(0, 0, image.Width, image.Height))
+            Dim document As New Drawing.Printing.PrintDocument With {.DocumentName = Me.Text}
+            AddHandler document.PrintPage,
+                Sub(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+                    Dim scale = Math.Min(e.MarginBounds.Width / image.Width, e.MarginBounds.Height / image.Height)
+                    e.Graphics.DrawImage(image, e.MarginBounds.Left, e.MarginBounds.Top, CSng(image.Width * Math.Min(scale, 1)), CSng(image.Height * Math.Min(scale, 1)))
+                End Sub
+            If preview Then
+                Using dialog As New PrintPreviewDialog With {.Document = document}
+                    dialog.ShowDialog(Me)
+                End Using
+            Else
+                document.Print()
+            End If
+        End Sub
+
         ''' <summary>Shows the form; as_mdi_child first makes it a child of the main window (UI.AddForm), as the constructor does.</summary>
         Public Overloads Sub Show(ByVal as_mdi_child As Boolean)
             If as_mdi_child AndAlso UI IsNot Nothing Then UI.AddForm(Me)
             MyBase.Show()
+        End Sub
+
+        Protected Sub DisplayError(ByVal ex As Exception, Optional ByVal message As String = "")
+            Debug.DisplayError(ex, message)
         End Sub
 
         ''' <summary>

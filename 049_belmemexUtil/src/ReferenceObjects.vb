@@ -12,6 +12,18 @@ Public Class ReferenceObjects
     Public Property Location As String = ""
     Public Property isMSeries As Boolean
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>The references of the main window ui_ref (as CreateReferenceObject gives them).</summary>
+    Public Sub New(ByVal ui_ref As Object)
+        Dim refs As ReferenceObjects = CreateReferenceObject(ui_ref)
+        UI = refs.UI
+        Pdo = refs.Pdo
+        Location = refs.Location
+        isMSeries = refs.isMSeries
+    End Sub
+
     ''' <summary>References taken from the main window (its pdo, activeSelection, Licensing and folder).</summary>
     Public Shared Function CreateReferenceObject(ByVal ui_ref As Object) As ReferenceObjects
         Dim refs As New ReferenceObjects
@@ -70,6 +82,33 @@ Public Class ReferenceObjects
             Return UI.AgentPreferences
         End Get
     End Property
+
+    ''' <summary>The bus component ("AzureBus") when the main program has loaded one.</summary>
+    Public ReadOnly Property AzureBus As Object
+        Get
+            If UI Is Nothing Then Return Nothing
+            Try
+                Return UI.getComponentRef("AzureBus")
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Get
+    End Property
+
+    ''' <summary>The site code of the active selection.</summary>
+    Public ReadOnly Property ActiveSiteCode As String
+        Get
+            Dim current = ActiveSelection
+            If current Is Nothing Then Return ""
+            Return current.site.site_code
+        End Get
+    End Property
+
+    ''' <summary>The segment kinds FormAddSegment sets up (its setupType): a segment or a folder.</summary>
+    Public Class SegmentTypeConstants
+        Public Const standard_segment As Integer = 0
+        Public Const folder As Integer = 1
+    End Class
 
     ''' <summary>The loaded component of that name (through the main window); Nothing when there is none.</summary>
     Public Function GetComponentRef(ByVal component_name As String) As Object

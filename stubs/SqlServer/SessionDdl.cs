@@ -499,14 +499,14 @@ namespace SqlServerStandIn
                     cols = new List<string> { "name sysname", "database_id int", "create_date datetime", "compatibility_level tinyint", "state_desc nvarchar(60)", "state tinyint", "user_access_desc nvarchar(60)", "physical_database_name sysname" };
                     rows = Server.Databases().Select(d => new object[] { d.name, d.id, DateText(d.created), 110L, "ONLINE", 0L, "MULTI_USER", d.name });
                     break;
-                case "sys.master_files":
-                    // one data file (type 0, ROWS) a database: the file the stand-in keeps it in
-                    cols = new List<string> { "database_id int", "file_id int", "type tinyint", "type_desc nvarchar(60)", "name sysname", "physical_name nvarchar(260)", "state_desc nvarchar(60)" };
-                    rows = Server.Databases().Select(d => new object[] { d.id, 1L, 0L, "ROWS", d.name, d.path, "ONLINE" });
-                    break;
                 case "sysdatabases": case "sys.sysdatabases":
                     cols = new List<string> { "name sysname", "dbid smallint", "filename nvarchar(260)", "crdate datetime", "cmptlevel tinyint", "status int" };
                     rows = Server.Databases().Select(d => new object[] { d.name, d.id, d.path, DateText(d.created), 110L, 0L });
+                    break;
+                case "sys.master_files":
+                    // Each database is one file here (its SQLite file), listed as its data file (type 0, ROWS); size in 8 KB pages.
+                    cols = new List<string> { "database_id int", "file_id int", "type tinyint", "type_desc nvarchar(60)", "name sysname", "physical_name nvarchar(260)", "state tinyint", "state_desc nvarchar(60)", "size int" };
+                    rows = Server.Databases().Select(d => new object[] { d.id, 1L, 0L, "ROWS", d.name, d.path, 0L, "ONLINE", File.Exists(d.path) ? (new FileInfo(d.path).Length + 8191) / 8192 : 0L });
                     break;
                 case "sys.tables": case "sys.objects": case "sysobjects": case "sys.sysobjects": case "sys.views": case "sys.procedures":
                     {

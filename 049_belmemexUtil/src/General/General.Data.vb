@@ -3,6 +3,13 @@ Namespace belmemex.util
     ''' <summary>Dataset checks, copies and conversions the data layer and the screens share.</summary>
     Partial Public Class General
 
+        ''' <summary>A detached copy of the row, in a new row of its table.</summary>
+        Public Shared Function copyDataRow(ByVal row As DataRow) As DataRow
+            Dim copy As DataRow = row.Table.NewRow
+            copy.ItemArray = row.ItemArray
+            Return copy
+        End Function
+
         ''' <summary>True when ds has a first table with at least one row.</summary>
         Public Shared Function isValidDataset(ByVal ds As DataSet) As Boolean
             Return ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0
@@ -56,6 +63,7 @@ Namespace belmemex.util
         ''' </summary>
         Public Shared Function copySelectionToTable(ByVal filter As String, ByVal source As DataTable, ByVal target As DataTable) As DataTable
             If source Is Nothing Then Return target
+            ' Without a target the rows go into an empty copy of the source table.
             If target Is Nothing Then target = source.Clone()
             For Each row As DataRow In source.Select(filter)
                 Dim new_row = target.NewRow

@@ -34,26 +34,6 @@ Namespace belmemex.util
             bytes = BitConverter.GetBytes(value)
         End Sub
 
-        ''' <summary>
-        ''' The asset's health (condition) level from the data layer's assets list: its level id, name and
-        ''' "r,g,b" colour. False when the asset is not found.
-        ''' </summary>
-        Public Shared Function GetHealthLevel(ByVal pdo As Object, ByVal asset_org_site As String, ByVal asset_uuid As String,
-                                              ByRef health_level As Integer, ByRef health_name As String, ByRef health_color As String,
-                                              Optional ByVal section_id As Integer = -1) As Boolean
-            Try
-                Dim ds As DataSet = pdo.getAssetsList(asset_org_site, asset_uuid)
-                If ds Is Nothing OrElse ds.Tables.Count = 0 OrElse ds.Tables(0).Rows.Count = 0 Then Return False
-                Dim row As DataRow = ds.Tables(0).Rows(0)
-                If row.Table.Columns.Contains("lc_health_level_id") AndAlso Not IsDBNull(row("lc_health_level_id")) Then health_level = CInt(row("lc_health_level_id"))
-                If row.Table.Columns.Contains("belmemex_health_name") AndAlso Not IsDBNull(row("belmemex_health_name")) Then health_name = CStr(row("belmemex_health_name"))
-                If row.Table.Columns.Contains("lc_color_code") AndAlso Not IsDBNull(row("lc_color_code")) Then health_color = CStr(row("lc_color_code"))
-                Return True
-            Catch ex As Exception
-                Debug.DisplayError(ex, "GetHealthLevel")
-                Return False
-            End Try
-        End Function
 
         ''' <summary>
         ''' Whether the asset section has a baseline test of the test type (the data layer's

@@ -14,18 +14,5 @@ Namespace belmemex.util.methodInterfaceObjects
         multi_test_chart = 2
     End Enum
 
-    ''' <summary>What a technology component returns for "getchartforreport": the chart or grid and its state.</summary>
-    Public Class ChartReportReturnObject
-        Public Property TechClassID As String = ""
-        Public Property ReturnObject As Object
-        Public Property ReturnDataSet As DataSet
-        Public Property HasReturnMessage As Boolean
-
-        ''' <summary>"1" when the object returned is a grid (FarPoint spread), "0" for a chart.</summary>
-        Public Function getReturnObjectID() As String
-            If ReturnObject IsNot Nothing AndAlso ReturnObject.GetType().Name = "FpSpread" Then Return "1"
-            Return "0"
-        End Function
-    End Class
 
 End Namespace

@@ -22,13 +22,41 @@ Namespace belmemex.util.selection
         Public DateTimeFormat As New DateTimeFormat
 
         Public NodeType As String = ""
-        Public isMultiSelectMode As Boolean
-        ''' <summary>One asset selected (the report component asks it in this form).</summary>
+        Public historian As New Historian
+        Public EAC As New Eac
+        Public reportitems_dragdrop As New ReportItemsDragDrop
+        ' The assets chosen in multi-select mode (one row per asset), and the asset list of the active asset.
+        Public UIMultiSelectionDataSet As DataSet = NewMultiSelectionDataSet()
+        Public EnterpriseID As String = ""
+        Public UISelectionMode As Integer
+
         Public ReadOnly Property isSingleSelectMode As Boolean
             Get
                 Return Not isMultiSelectMode
             End Get
         End Property
+
+        Public Sub setMultiSelectMode()
+            isMultiSelectMode = True
+            UISelectionMode = 1
+        End Sub
+
+        Public Sub setSingleSelectMode()
+            isMultiSelectMode = False
+            UISelectionMode = 0
+        End Sub
+
+        Private Shared Function NewMultiSelectionDataSet() As DataSet
+            Dim ds As New DataSet("UpdateUIMultiselect")
+            Dim t = ds.Tables.Add("item")
+            For Each c In {"asset_org_site", "asset_UUID", "name", "lc_user_as_tag", "as_db_site", "as_db_id", "as_type_code", "belmemex_as_type_id",
+                           "asset_segmentsite", "asset_segment_uuid", "ordering_seq", "lc_health_level_id", "belmemex_health_name", "lc_color_code",
+                           "lc_aa_tmp_id", "lc_aa_local_as", "lc_model_created", "circuit", "watch_list_id"}
+                t.Columns.Add(c, GetType(String))
+            Next
+            Return ds
+        End Function
+        Public isMultiSelectMode As Boolean
         Public isPractice As Byte
         Public isValidation As Boolean
         Public isEACEnabled As Boolean

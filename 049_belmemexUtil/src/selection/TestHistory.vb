@@ -28,6 +28,10 @@ Namespace belmemex.util.selection
         Public test_type_id As Integer
         Public tech_type_id As Integer
         Public assetSummaryPanel As Object
+        Public lc_aa_tmp_id As String = ""
+        Public EAMLastTestEvent As Boolean
+        Public eacTestHistory As Object
+        Public testEventUUIDs As Object
     End Class
 
 End Namespace

@@ -17,8 +17,14 @@ Public Class FormConsolidatedView
     ''' -1 paints nothing, 0 paints by lc_model_created, 1 paints by as_type_code.
     ''' </summary>
     Private _currentPaintingCode As Integer = -1
+    Private _controller As ConsolidatedViewController
 
-    Public Sub New(ByRef reference_object As belmemex.assetmanager.ReferenceObjects, ByRef console_view_controller As belmemex.assetmanager.ConsolidatedViewController)
+    ''' <summary>The references of the main window the list works against (the controller hands on its own).</summary>
+    Public Sub setReferences(ByRef reference_object As ReferenceObjects)
+        References = reference_object
+    End Sub
+
+    Public Sub New(ByRef reference_object As ReferenceObjects, ByRef console_view_controller As belmemex.assetmanager.ConsolidatedViewController)
         MyBase.New(reference_object, True)
 
         InitializeComponent()
@@ -246,7 +252,7 @@ Public Class FormConsolidatedView
                 Exit Sub
             End If
             Dim rowsToDelete As List(Of DataRow) = New List(Of DataRow)
-            For Each selection In selections
+            For Each selection As Short In selections
                 Dim dr As DataRow = CType(fpList_Sheet1.Cells(selection, Me.TAG_COLUMN).Value, DataRow)
                 rowsToDelete.Add(dr)
             Next

@@ -20,7 +20,7 @@ Partial Public Class FormEACSiteManager
         Dim eacOnSegmentDS As New DataSet
         Dim eacOnSiteDS As New DataSet
         Try
-            eacOnSegmentDS = DBA.getEACEAMOnSegmentList(selNodeTag.UUID)
+            eacOnSegmentDS = PdO.getEACEAMOnSegmentList(selNodeTag.UUID)
             If eacOnSegmentDS.Tables(0).Rows.Count > 0 Then
                 For Each row As DataRow In eacOnSegmentDS.Tables(0).Rows
                     If String.IsNullOrEmpty(row("segment_uuid").ToString) = False Then
@@ -32,7 +32,7 @@ Partial Public Class FormEACSiteManager
                 Next
             End If
 
-            eacOnSiteDS = DBA.getEACOnSiteList(selNodeTag.UUID)
+            eacOnSiteDS = PdO.getEACOnSiteList(selNodeTag.UUID)
             If MessageBox.Show(MultiLang.Translate("Are you sure you want to unlink this Controller?"), MultiLang.Translate("Unlink Controller"), MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) = Windows.Forms.DialogResult.Yes Then
                 If eacOnSiteDS.Tables(0).Rows.Count > 0 Then
                     ' Site links are removed only when some exist, but the unlink task below is

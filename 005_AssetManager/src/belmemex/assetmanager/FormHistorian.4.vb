@@ -1,4 +1,3 @@
-Imports System.Diagnostics
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
@@ -360,7 +359,7 @@ Partial Public Class FormHistorian
 
             ' The image goes through BMP bytes at quality 100 because Clipboard.SetImage needs a
             ' System.Drawing image.
-            Using ms As New IO.MemoryStream(image.GetImageBytes(ScottPlot.ImageFormat.Bmp, 100))
+            Using ms As New System.IO.MemoryStream(image.GetImageBytes(ScottPlot.ImageFormat.Bmp, 100))
                 Dim bmp As New Bitmap(ms)
                 Clipboard.SetImage(bmp)
             End Using
@@ -411,10 +410,10 @@ Partial Public Class FormHistorian
             End If
 
             ' A missing key returns Nothing.
-            _lineColor = Configuration.ConfigurationManager.AppSettings("formHistorian_LineColor")
-            _cursorLineColor = Configuration.ConfigurationManager.AppSettings("formHistorian_CursorLineColor")
-            Dim aggregateFuncConfig As String = Configuration.ConfigurationManager.AppSettings("formHistorian_Aggregation")
-            Dim kpiListConfig As String = Configuration.ConfigurationManager.AppSettings("formHistorian_KPIRelationJSON")
+            _lineColor = System.Configuration.ConfigurationManager.AppSettings("formHistorian_LineColor")
+            _cursorLineColor = System.Configuration.ConfigurationManager.AppSettings("formHistorian_CursorLineColor")
+            Dim aggregateFuncConfig As String = System.Configuration.ConfigurationManager.AppSettings("formHistorian_Aggregation")
+            Dim kpiListConfig As String = System.Configuration.ConfigurationManager.AppSettings("formHistorian_KPIRelationJSON")
 
             '' read from app.config, fill Kpi combo from resource file
             Dim swComboFill = Stopwatch.StartNew()
@@ -429,7 +428,7 @@ Partial Public Class FormHistorian
             Dim swCustomConfig = Stopwatch.StartNew()
             Dim configFilePath As String
             '' read from user's configuration file in the Required folder
-            configFilePath = IO.Directory.GetParent(
+            configFilePath = System.IO.Directory.GetParent(
             System.Reflection.Assembly.GetExecutingAssembly().Location).ToString
             ' The file lives in a Req folder beside the executing assembly. If that folder is
             ' missing, File.Create throws and the form closes.
