@@ -6,6 +6,12 @@ Namespace belmemex.util.methodInterfaceObjects
         Public Property ReturnTypeID As String = ""
         Public Property ReturnObject As Object
         Public Property ReturnDataSet As DataSet
+        Public Property HasReturnMessage As Boolean
+
+        ''' <summary>The kind of object returned ("0" chart, "1" grid), as the report designer asks it.</summary>
+        Public Function getReturnObjectID() As String
+            Return ReturnTypeID
+        End Function
     End Class
 
     ''' <summary>The asset and alert/alarm data sets passed between the asset manager and the technologies.</summary>
