@@ -46,6 +46,7 @@ namespace SqlServerStandIn
         public string Translate(List<Token> input)
         {
             var t = input.Select(x => x.Clone()).ToList();
+            t = Pivots(t);
             t = Names(t);
             t = NestedJoins(t);
             t = DateLiterals(t);
@@ -55,6 +56,64 @@ namespace SqlServerStandIn
             t = Top(t);
             t = Adds(t);
             return Emit(t);
+        }
+
+        // ---------- (subquery) AS a PIVOT (agg(value) FOR key IN ([k1], ...)) AS p: SQLite has no PIVOT, so it becomes
+        // (SELECT a.c..., agg(CASE WHEN key = k1 THEN value END) AS [k1], ... FROM (subquery) AS a GROUP BY a.c...) AS p,
+        // grouped by every column of the subquery but the key and the value (the columns are read from the subquery).
+        List<Token> Pivots(List<Token> t)
+        {
+            for (int i = 0; i < t.Count; i++)
+            {
+                if (!t[i].Is("PIVOT") || i < 2 || t[i + 1].Kind != Tk.LParen) continue;
+                int aliasAt = i - 1, close = t[i - 2].Is("AS") ? i - 3 : i - 2;
+                if (close < 0 || t[close].Kind != Tk.RParen) continue;
+                int open = close;
+                for (int depth = 0; open >= 0; open--)
+                {
+                    if (t[open].Kind == Tk.RParen) depth++;
+                    else if (t[open].Kind == Tk.LParen && --depth == 0) break;
+                }
+                int spec = i + 1, specEnd = Match(t, spec);
+                // agg ( value ) FOR key IN ( keys )
+                var agg = t[spec + 1];
+                int valueEnd = Match(t, spec + 2);
+                var value = t.GetRange(spec + 3, valueEnd - spec - 3);
+                var key = t[valueEnd + 2];
+                var keys = Items(t, valueEnd + 5, Match(t, valueEnd + 4)).Select(r => t[r.start]).ToList();
+                var sub = t.GetRange(open + 1, close - open - 1);
+                var alias = t[aliasAt];
+                var columns = new List<string>();
+                using (var c = _s.Command("SELECT * FROM (" + new Translator(_s).Translate(sub) + ") LIMIT 0"))
+                using (var r = c.ExecuteReader())
+                    for (int k = 0; k < r.FieldCount; k++) columns.Add(r.GetName(k));
+                string valueName = value.Last().Text;
+                var grouped = columns.Where(n => !n.Equals(key.Text, StringComparison.OrdinalIgnoreCase) && !n.Equals(valueName, StringComparison.OrdinalIgnoreCase)).ToList();
+                var r2 = new List<Token> { new Token(Tk.LParen, "("), Token.Id("SELECT") };
+                foreach (var n in grouped) r2.AddRange(new[] { alias.Clone(), new Token(Tk.Dot, "."), Token.Id(n, true), new Token(Tk.Comma, ",") });
+                foreach (var k in keys)
+                {
+                    bool number = double.TryParse(k.Text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out _);
+                    r2.AddRange(new[] { agg.Clone(), new Token(Tk.LParen, "("), Token.Id("CASE"), Token.Id("WHEN"), alias.Clone(), new Token(Tk.Dot, "."), key.Clone(), Token.Op("="),
+                        number ? new Token(Tk.Number, k.Text) : Token.Str(k.Text), Token.Id("THEN"), alias.Clone(), new Token(Tk.Dot, "."), Token.Id(valueName, true), Token.Id("END"),
+                        new Token(Tk.RParen, ")"), Token.Id("AS"), Token.Id(k.Text, true), new Token(Tk.Comma, ",") });
+                }
+                r2.RemoveAt(r2.Count - 1);
+                r2.Add(Token.Id("FROM"));
+                r2.AddRange(t.GetRange(open, close - open + 1));
+                r2.AddRange(new[] { Token.Id("AS"), alias.Clone() });
+                if (grouped.Count > 0)
+                {
+                    r2.AddRange(new[] { Token.Id("GROUP"), Token.Id("BY") });
+                    foreach (var n in grouped) r2.AddRange(new[] { alias.Clone(), new Token(Tk.Dot, "."), Token.Id(n, true), new Token(Tk.Comma, ",") });
+                    r2.RemoveAt(r2.Count - 1);
+                }
+                r2.Add(new Token(Tk.RParen, ")"));
+                t.RemoveRange(open, specEnd - open + 1);
+                t.InsertRange(open, r2);
+                i = open + r2.Count - 1;
+            }
+            return t;
         }
 
         public List<Token> TranslateNames(List<Token> t) => Names(t.Select(x => x.Clone()).ToList());

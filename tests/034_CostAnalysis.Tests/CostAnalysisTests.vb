@@ -128,4 +128,32 @@ Public Class CostAnalysisTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ReplacementSearch_FindsTheMotorsWithinTheGivenRanges()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim spare = w.SelectNewAsset("Spare motor 60 HP")
+            Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}})
+            Dim small = w.SelectNewAsset("Fan motor 10 HP")
+            Nameplate(w, small, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 10}, {7, 7.5}, {10, 12}, {13, 1780}})
+            ' The motor to replace is the one selected last.
+            Dim motor = w.SelectNewAsset("Pump motor 50 HP")
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Dim form = OpenCostAnalysis(w, New FormsOnScreen)
+            ' 50 HP plus or minus 15 HP.
+            MainWindow.Member(form, "tbox_RepMtr_horsePower").Text = "50"
+            MainWindow.Member(form, "tbox_HPRange").Text = "15"
+            Dim shown = MessageBoxAnswerer.Run(Sub() MainWindow.Invoke(form, "btnFindAsset_Click", Nothing, EventArgs.Empty), Function(c, t) DialogResult.OK)
+            Assert.Empty(shown)
+            Dim results = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormSearchResults")
+            Dim sheet = MainWindow.GetField(results, "ssAssetList")
+            Dim names As New List(Of String)
+            For r = 0 To sheet.Rows.Count - 1
+                names.Add(CStr(sheet.Cells(r, 0).Text))
+            Next
+            Assert.Contains("Spare motor 60 HP", names)
+            Assert.DoesNotContain("Fan motor 10 HP", names)
+        End Using
+    End Sub
+
 End Class
