@@ -1475,7 +1475,8 @@ CREATE TABLE [dbo].[ref_belmemex_np_values] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_pre_test_msgs] (
-    [test_type_id] int NULL
+    [test_type_id] int NULL,
+    [message] nvarchar(max) NULL
 ) ON [PRIMARY]
 GO
 
