@@ -191,4 +191,20 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ScheduleMessage_IsSavedOnTheAssetWithoutBeingShown()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Compressor 3")
+            Dim saved As Object = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub() saved = w.Component("Messaging").methodInterface("composeScheduleMsg", New Global.belmemex.util.methodInterfaceObjects.composeScheduleMsg With {
+                    .TestsDS = New DataSet, .Subject = "Power test due", .Body = "Scheduled for the next shutdown.", .AgentID = w.AgentUuid,
+                    .AssetOrgSite = MainWindow.Site, .AssetUUID = asset_uuid, .MsgTypeId = "9", .show = False}), AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.NotNull(saved)
+            Assert.Equal("Power test due", w.Scalar("SELECT m.title FROM messages m JOIN asset_msgs a ON a.msg_UUID = m.UUID WHERE a.asset_UUID = @p0", asset_uuid))
+        End Using
+    End Sub
+
 End Class
