@@ -160,31 +160,39 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    ''' <summary>The pretest notes of a new asset, made as the asset manager makes them when it adds the asset.</summary>
+    Private Shared Function MakePretestNotes(w As MainWindow, asset_uuid As String, ByRef made As Object) As List(Of String)
+        ' Asset type 1 (code 901) has the power test (13) and the standard test (1); only the power test has a pretest note.
+        w.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 'AC Induction Motor')")
+        w.Exec("INSERT INTO ref_belmemex_section (ref_belmemex_as_sect_id, belmemex_as_sect_name) VALUES (1, 'Motor')")
+        w.Exec("INSERT INTO ref_belmemex_as_sect_type (belmemex_as_sect_id, belmemex_as_type_id, ref_belmemex_as_sect_id, ref_belmemex_as_sect_name) VALUES (3, 1, 1, 'Motor')")
+        w.Exec("INSERT INTO ref_belmemex_tech_class (belmemex_tech_class_id, name) VALUES (2, 'EMAX')")
+        For Each test In {13, 1}
+            w.Exec("INSERT INTO ref_belmemex_test_type (test_type_id, test_name) VALUES (@p0, 'Test')", test)
+            w.Exec("INSERT INTO ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) VALUES (2, @p0, 3, 1, 1, 1)", test)
+        Next
+        w.Exec("INSERT INTO ref_belmemex_pre_test_msgs (test_type_id, message) VALUES (13, 'Check the current clamps before the power test.')")
+        ' Pretest messages (type 8) of the asset class carry the test type as their text characteristic 2.
+        w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (8, 'Pretest Note')")
+        w.Exec("INSERT INTO ref_belmemex_msg_group (msg_type_id, msg_class_id) VALUES (8, 1)")
+        w.Exec("INSERT INTO eng_unit_type (eu_db_site, eu_type_code, eu_db_id, name) VALUES ('R', 1, 0, 'Text')")
+        w.Exec("INSERT INTO ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) VALUES (2, 'R', 0, 1, 'C')")
+        w.Exec("INSERT INTO ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) VALUES (2, 8)")
+        Dim result As Object = Nothing
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub() result = w.Component("Messaging").methodInterface("insertNewAssetMsgs", New Global.belmemex.util.methodInterfaceObjects.insertNewAssetMsgs With {
+                .as_db_site = "R", .as_db_id = "0", .As_Type_Code = "901", .segment_site = MainWindow.Site, .AssetUUID = asset_uuid}), AddressOf Answer)
+        made = result
+        Return shown
+    End Function
+
     <Fact>
     Public Sub PretestNotes_AreMadeForANewAsset_OneForEachOfItsTestsThatHasOne()
         Using w As New MainWindow
             ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("New motor")
-            ' Asset type 1 (code 901) has the power test (13) and the standard test (1); only the power test has a pretest note.
-            w.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 'AC Induction Motor')")
-            w.Exec("INSERT INTO ref_belmemex_section (ref_belmemex_as_sect_id, belmemex_as_sect_name) VALUES (1, 'Motor')")
-            w.Exec("INSERT INTO ref_belmemex_as_sect_type (belmemex_as_sect_id, belmemex_as_type_id, ref_belmemex_as_sect_id, ref_belmemex_as_sect_name) VALUES (3, 1, 1, 'Motor')")
-            w.Exec("INSERT INTO ref_belmemex_tech_class (belmemex_tech_class_id, name) VALUES (2, 'EMAX')")
-            For Each test In {13, 1}
-                w.Exec("INSERT INTO ref_belmemex_test_type (test_type_id, test_name) VALUES (@p0, 'Test')", test)
-                w.Exec("INSERT INTO ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) VALUES (2, @p0, 3, 1, 1, 1)", test)
-            Next
-            w.Exec("INSERT INTO ref_belmemex_pre_test_msgs (test_type_id, message) VALUES (13, 'Check the current clamps before the power test.')")
-            ' Pretest messages (type 8) of the asset class carry the test type as their text characteristic 2.
-            w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (8, 'Pretest Note')")
-            w.Exec("INSERT INTO ref_belmemex_msg_group (msg_type_id, msg_class_id) VALUES (8, 1)")
-            w.Exec("INSERT INTO eng_unit_type (eu_db_site, eu_type_code, eu_db_id, name) VALUES ('R', 1, 0, 'Text')")
-            w.Exec("INSERT INTO ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) VALUES (2, 'R', 0, 1, 'C')")
-            w.Exec("INSERT INTO ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) VALUES (2, 8)")
             Dim made As Object = Nothing
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub() made = w.Component("Messaging").methodInterface("insertNewAssetMsgs", New Global.belmemex.util.methodInterfaceObjects.insertNewAssetMsgs With {
-                    .as_db_site = "R", .as_db_id = "0", .As_Type_Code = "901", .segment_site = MainWindow.Site, .AssetUUID = asset_uuid}), AddressOf Answer)
+            Dim shown = MakePretestNotes(w, asset_uuid, made)
             Assert.Empty(shown)
             Assert.True(CBool(made))
             Assert.Equal(1, CInt(w.Scalar("SELECT COUNT(*) FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid)))

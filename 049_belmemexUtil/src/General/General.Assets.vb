@@ -131,7 +131,7 @@ Namespace belmemex.util
             Dim asset As selection.Asset = ui.activeSelection.asset
             For Each field In GetType(selection.Asset).GetFields
                 If row.Table.Columns.Contains(field.Name) AndAlso Not IsDBNull(row(field.Name)) Then
-                    field.SetValue(asset, Convert.ChangeType(row(field.Name), field.FieldType))
+                    field.SetValue(asset, If(field.FieldType Is GetType(String), row(field.Name).ToString, Convert.ChangeType(row(field.Name), field.FieldType)))
                 End If
             Next
             asset.asset_org_site = asset_org_site
