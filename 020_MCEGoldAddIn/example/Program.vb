@@ -13,7 +13,7 @@ Imports PIC = DocumentFormat.OpenXml.Drawing.Pictures
 ''' content controls and custom properties as a .docx, the Word template 021_Report fills.
 ''' Usage: mono MCEGoldAddInExample.exe [output.docx]
 ''' </summary>
-Module Program
+Public Module Program
 
     Function Main(ByVal args As String()) As Integer
         Dim output As String = IO.Path.GetFullPath(If(args.Length > 0, args(0), "MCEGoldTemplate.docx"))
