@@ -43,8 +43,19 @@ Public Class MainWindow
     Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
     Public datetimeformat As New Global.belmemex.util.selection.DateTimeFormat
     Public ReadOnly Children As New List(Of Form)
+    ''' <summary>The program's mode (1 stand-alone: templates and reports kept in the program folder).</summary>
+    Public AppMode As Integer = 1
 
     Public Sub addform(child As Form)
         Children.Add(child)
     End Sub
+
+    Public Function GetAppMode() As Integer
+        Return AppMode
+    End Function
+
+    ''' <summary>The folder of a loaded component (all of them in the program folder).</summary>
+    Public Function getComponentAssemblyLocation(component_name As String) As String
+        Return ReportComponent.ProgramBin
+    End Function
 End Class

@@ -1,0 +1,99 @@
+Imports System.IO.Compression
+
+Public Class WordTemplateTests
+
+    ''' <summary>
+    ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote (its example
+    ''' doing Word's part) is listed for the asset's type; Create Report asks where to save and fills it for the selected
+    ''' asset: the picture with the untested-asset image, the test date with N/A, the nameplate and user fields replaced.
+    ''' </summary>
+    <Fact>
+    Public Sub WordTemplateWrittenByTheAddInIsFilledForTheSelectedAsset()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
+        Directory.CreateDirectory(templates)
+        Dim template As String = Path.Combine(templates, "020_template.docx")
+        Dim example As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.RepoRoot, "install", "WordAddIn", "MCEGoldAddInExample.exe"))
+        Assert.Equal(0, CInt(example.EntryPoint.Invoke(Nothing, New Object() {New String() {template}})))
+        Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report.docx")
+        If File.Exists(saved) Then File.Delete(saved)
+        Try
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = New ReportComponent().WithDataLayer()
+                    With report.MainWindow.activeSelection
+                        .NodeType = "asset"
+                        .asset.name = "Motor 1"
+                        .asset.belmemex_as_type_id = 1
+                        .asset.belmemex_as_type_name = "Induction Motor"
+                        .asset.asset_org_site = "BELMEMEX"
+                        .asset.asset_UUID = Guid.NewGuid().ToString()
+                    End With
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                        list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
+                        Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
+                        Dim item As ListViewItem = templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "020_template.docx")
+                        item.Selected = True
+                        SaveDialogAnswer(saved)
+                        CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
+                    Finally
+                        window.Close()
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.No)
+            Assert.Equal({"Report Saved|View Report?"}, shown)
+        Finally
+            File.Delete(template)
+        End Try
+
+        Using package As ZipArchive = ZipFile.OpenRead(saved)
+            Dim body As String
+            Using reader As New StreamReader(package.GetEntry("word/document.xml").Open())
+                body = reader.ReadToEnd()
+            End Using
+            Dim picture As ZipArchiveEntry = package.Entries.Single(Function(e) e.FullName.EndsWith(".png"))
+            Using untested As New Drawing.Bitmap(Path.Combine(ReportComponent.ProgramBin, "Req", "belmemex-logo-no-text.png")),
+                  stream As New MemoryStream()
+                picture.Open().CopyTo(stream)
+                Using filled As New Drawing.Bitmap(stream)
+                    Assert.Equal(untested.GetPixel(0, 0), filled.GetPixel(0, 0))
+                End Using
+            End Using
+            Assert.Contains("<w:t>N/A</w:t>", body)
+            ' The asset has no PI test: its PI field keeps the template's text; the nameplate and user fields are replaced.
+            Assert.Contains("&lt;Polarization Index ; PI&gt;", body)
+            Assert.DoesNotContain("&lt;First Name&gt;", body)
+            Assert.DoesNotContain("&lt;Motor ; Rated Voltage&gt;", body)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next file dialog on this thread (Mono draws it as a managed form): types the path into its file name box
+    ''' and presses its Save button.
+    ''' </summary>
+    Private Shared Sub SaveDialogAnswer(path As String)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm" AndAlso f.Visible)
+                If dialog Is Nothing Then Exit Sub
+                timer.Stop()
+                Dim all = AllControls(dialog).ToList()
+                Dim nameBox As ComboBox = all.OfType(Of ComboBox)().First(Function(c) c.Text.StartsWith("Motor 1"))
+                nameBox.Text = path
+                all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+            End Sub
+        timer.Start()
+    End Sub
+
+    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+        For Each child As Control In parent.Controls
+            Yield child
+            For Each grandChild In AllControls(child)
+                Yield grandChild
+            Next
+        Next
+    End Function
+End Class
