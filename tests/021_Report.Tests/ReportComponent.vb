@@ -50,6 +50,13 @@ Public Class MainWindow
         Children.Add(child)
     End Sub
 
+    ''' <summary>The loaded components by name, as the main program hands them out (the data layer, "PDL").</summary>
+    Public ReadOnly Components As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+
+    Public Function getComponentRef(component_name As String) As Object
+        Return If(Components.ContainsKey(component_name), Components(component_name), Nothing)
+    End Function
+
     Public Function GetAppMode() As Integer
         Return AppMode
     End Function

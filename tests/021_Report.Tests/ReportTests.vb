@@ -100,3 +100,23 @@ Public Class ReportTests
         Assert.Empty(report.MainWindow.Children)
     End Sub
 End Class
+
+Public Class DeletedAssetTests
+    Implements IClassFixture(Of ReportDatabase)
+
+    Private ReadOnly _db As ReportDatabase
+
+    Public Sub New(db As ReportDatabase)
+        _db = db
+    End Sub
+
+    ''' <summary>An asset selected that the database no longer holds: the command says it was deleted and opens nothing.</summary>
+    <Fact>
+    Public Sub ReportSelectionRefusesADeletedAsset()
+        Dim report As ReportComponent = _db.Component()
+        report.MainWindow.activeSelection.asset.asset_UUID = Guid.NewGuid.ToString.ToUpper
+        Dim shown = MessageBoxAnswerer.Run(Sub() report.Ref.methodInterface("showreportselection", Nothing), Function(caption, text) DialogResult.OK)
+        Assert.Equal({"Deleted Asset|This Asset has been deleted"}, shown)
+        Assert.Empty(report.MainWindow.Children)
+    End Sub
+End Class

@@ -1,49 +1,26 @@
 Imports System.IO.Compression
 
 Public Class WordTemplateTests
+    Implements IClassFixture(Of ReportDatabase)
+
+    Private ReadOnly _db As ReportDatabase
+
+    Public Sub New(db As ReportDatabase)
+        _db = db
+    End Sub
 
     ''' <summary>
-    ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote (its example
-    ''' doing Word's part) is listed for the asset's type; Create Report asks where to save and fills it for the selected
-    ''' asset: the picture with the untested-asset image, the test date with N/A, the nameplate and user fields replaced.
+    ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote is listed for
+    ''' the motor's type; Create Report asks where to save and fills it for the motor: the picture with the untested-asset
+    ''' image, the test date with N/A, the nameplate and user fields replaced.
     ''' </summary>
     <Fact>
     Public Sub WordTemplateWrittenByTheAddInIsFilledForTheSelectedAsset()
-        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
-        Directory.CreateDirectory(templates)
-        Dim template As String = Path.Combine(templates, "020_template.docx")
-        Dim example As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.RepoRoot, "install", "WordAddIn", "MCEGoldAddInExample.exe"))
-        Assert.Equal(0, CInt(example.EntryPoint.Invoke(Nothing, New Object() {New String() {template}})))
+        Dim template As String = TemplateWrittenByTheAddIn()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report.docx")
         If File.Exists(saved) Then File.Delete(saved)
         Try
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim report As ReportComponent = New ReportComponent().WithDataLayer()
-                    With report.MainWindow.activeSelection
-                        .NodeType = "asset"
-                        .asset.name = "Motor 1"
-                        .asset.belmemex_as_type_id = 1
-                        .asset.belmemex_as_type_name = "Induction Motor"
-                        .asset.asset_org_site = "BELMEMEX"
-                        .asset.asset_UUID = Guid.NewGuid().ToString()
-                    End With
-                    report.Ref.methodInterface("showreportselection", Nothing)
-                    Dim window As Form = report.MainWindow.Children.Single()
-                    Try
-                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                        list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
-                        Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
-                        Dim item As ListViewItem = templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "020_template.docx")
-                        item.Selected = True
-                        SaveDialogAnswer(saved)
-                        CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
-                    Finally
-                        window.Close()
-                    End Try
-                End Sub,
-                Function(caption, text) DialogResult.No)
-            Assert.Equal({"Report Saved|View Report?"}, shown)
+            Assert.Equal({"Report Saved|View Report?"}, CreateReport(template, saved, Sub() Return))
         Finally
             File.Delete(template)
         End Try
@@ -62,12 +39,58 @@ Public Class WordTemplateTests
                 End Using
             End Using
             Assert.Contains("<w:t>N/A</w:t>", body)
-            ' The asset has no PI test: its PI field keeps the template's text; the nameplate and user fields are replaced.
+            ' The motor has no PI test: its PI field keeps the template's text.
             Assert.Contains("&lt;Polarization Index ; PI&gt;", body)
             Assert.DoesNotContain("&lt;First Name&gt;", body)
             Assert.DoesNotContain("&lt;Motor ; Rated Voltage&gt;", body)
         End Using
     End Sub
+
+    ''' <summary>A template gone from its folder after it was listed: the report ends with its error message and writes nothing.</summary>
+    <Fact>
+    Public Sub MissingTemplateEndsWithAnError()
+        Dim template As String = TemplateWrittenByTheAddIn()
+        Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report_missing.docx")
+        If File.Exists(saved) Then File.Delete(saved)
+        Dim shown = CreateReport(template, saved, Sub() File.Delete(template))
+        Assert.Equal({"Error Creating Template|Error Creating Microsoft Word Template"}, shown)
+        Assert.False(File.Exists(saved))
+    End Sub
+
+    ''' <summary>The template the Word add-in's example writes (Word's part), in the user-defined templates folder.</summary>
+    Private Shared Function TemplateWrittenByTheAddIn() As String
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
+        Directory.CreateDirectory(templates)
+        Dim template As String = Path.Combine(templates, "020_template.docx")
+        Dim example As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.RepoRoot, "install", "WordAddIn", "MCEGoldAddInExample.exe"))
+        Assert.Equal(0, CInt(example.EntryPoint.Invoke(Nothing, New Object() {New String() {template}})))
+        Return template
+    End Function
+
+    ''' <summary>
+    ''' Report Selection, "Word Report Templates": picks the template in the list, runs what is given, presses Create Report,
+    ''' answers the save dialog with the path, and returns the message boxes shown (answered No).
+    ''' </summary>
+    Private Function CreateReport(template As String, saved As String, beforeCreate As Action) As List(Of String)
+        Return MessageBoxAnswerer.Run(
+            Sub()
+                Dim report As ReportComponent = _db.Component()
+                report.Ref.methodInterface("showreportselection", Nothing)
+                Dim window As Form = report.MainWindow.Children.Single()
+                Try
+                    Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                    list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
+                    Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
+                    templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
+                    beforeCreate()
+                    SaveDialogAnswer(saved)
+                    CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
+                Finally
+                    window.Close()
+                End Try
+            End Sub,
+            Function(caption, text) DialogResult.No)
+    End Function
 
     ''' <summary>
     ''' Answers the next file dialog on this thread (Mono draws it as a managed form): types the path into its file name box

@@ -47,7 +47,7 @@ Partial Public Class ReportImageLoader
     Private Sub getNameplateFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
         Try
             Dim summary As DataSet = _refObjects.Pdo.getBelmeMexAssetSummaryList(word_text_object.asset_org_site, word_text_object.asset_UUID)
-            word_text = firstValue(summary, word_text_object.tag, word_text)
+            word_text = firstValue(summary, word_text_object.tag, "")
         Catch ex As Exception
             Debug.DisplayError(ex, "getNameplateFieldValue in Report Image Loader Failed")
             word_text = "Failed To get nameplate info"

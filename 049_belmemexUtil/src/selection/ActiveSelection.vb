@@ -92,6 +92,9 @@ Namespace belmemex.util.selection
             hours_left = remaining.Hours
             hours_abs = CInt(Math.Abs(Math.Truncate(remaining.TotalHours)))
         End Sub
+
+        ''' <summary>How many selected assets the summary reports hand the data layer in one call.</summary>
+        Public pdoDSCallSize As Integer = 100
     End Class
 
 End Namespace
