@@ -62,10 +62,12 @@ Public Module Program
     End Sub
 
     ''' <summary>
-    ''' Word's save: the body's text as paragraphs (a new line ends one), each content control as a run-level control with its
-    ''' title (alias), tag and id, a picture control with its picture, and the custom document properties.
+    ''' Word's save (the document's BeforeSave handlers first): the body's text as paragraphs (a new line ends one), each
+    ''' content control as a run-level control with its title (alias), tag and id, a picture control with its picture, and the
+    ''' custom document properties.
     ''' </summary>
     Public Sub SaveAsDocx(document As Word.Document, path As String)
+        document.Save()
         Using package As WordprocessingDocument = WordprocessingDocument.Create(path, WordprocessingDocumentType.Document)
             Dim main As MainDocumentPart = package.AddMainDocumentPart()
             Dim body As New Body()

@@ -1532,6 +1532,12 @@ Public Class MCEGoldRibbon
         'get the active word document
         Dim _activeDoc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument 'get the active word document
 
+        'refresh the property whenever the document is saved
+        If Not _preSaveHandlerAttached Then
+            AddHandler Globals.Factory.GetVstoObject(_activeDoc).BeforeSave, AddressOf ThisDocument_BeforeSave
+            _preSaveHandlerAttached = True
+        End If
+
         'OFFICE REQUIRES TO DELETE AN EXISTING CUSTOM PROPERTY BEFORE ADDING ONE WITH THE SAME NAME, THE WAY IT DOES YOU WOULD THINK IT WOULD JUST UPDATE THE EXISTING ONE
         'OR BE A TOUCH LESS AMBIGIOUS WITH THE VALUES FOR THE TYPE OF DOC. NUMBER OR LETTER??????
         'IT ALSO SEEMS TO NOT LIKE PUTTING SPACES IN THE PROPERTY NAME

@@ -48,6 +48,11 @@ namespace Microsoft.Office.Interop.Word
         public IReadOnlyList<object> Body => BodyItems.AsReadOnly();
 
         internal string NextId() => (++_lastId).ToString();
+
+        internal event System.EventHandler BeforeSave;
+
+        /// <summary>Word's save of the document: first tells the document's handlers (VSTO's BeforeSave); the host then writes the file.</summary>
+        public void Save() => BeforeSave?.Invoke(this, System.EventArgs.Empty);
     }
 
     /// <summary>The insertion point: typing and new controls go there, and it moves past what is put in.</summary>

@@ -22,9 +22,17 @@ namespace Microsoft.Office.Tools.Word
 
     public class Document
     {
-        internal Document(WordDoc.Document inner) { InnerObject = inner; Controls = new ControlCollection(); }
+        internal Document(WordDoc.Document inner)
+        {
+            InnerObject = inner;
+            Controls = new ControlCollection();
+            inner.BeforeSave += (sender, e) => BeforeSave?.Invoke(this, new SaveEventArgs());
+        }
         public WordDoc.Document InnerObject { get; }
         public ControlCollection Controls { get; }
+
+        /// <summary>Raised when Word saves the document.</summary>
+        public event SaveEventHandler BeforeSave;
     }
 
     public class ControlCollection
@@ -54,6 +62,8 @@ namespace Microsoft.Office.Tools.Word
             set => _inner.Picture = value;
         }
     }
+
+    public delegate void SaveEventHandler(object sender, SaveEventArgs e);
 
     public class SaveEventArgs : System.ComponentModel.CancelEventArgs
     {
