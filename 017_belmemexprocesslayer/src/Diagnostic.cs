@@ -132,7 +132,7 @@ namespace belmemex.processlayer
                     {
                         if (faultzone_dataset.Tables["AssetInfo"].Rows.Count > 0)
                         {
-                            AssetInfo asset_info = new AssetInfo();
+                            ProcessLayerDef.Diagnostic.AssetInfo asset_info = new ProcessLayerDef.Diagnostic.AssetInfo();
                             DataRow drAssetInfo = faultzone_dataset.Tables["AssetInfo"].Rows[row];
                             asset_info.AssetUUID = Convert.ToString(drAssetInfo["AssetUUID"]);
                             asset_info.AssetOrgSite = Convert.ToString(drAssetInfo["AssetOrgSite"]);

@@ -5,6 +5,7 @@ using Newtonsoft.Json;
 using ProcessLayerDef;
 using ProcessLayerDef.TestHistory;
 using belmemex.util;
+using belmemex.common;
 
 namespace belmemex.processlayer
 {

@@ -4,12 +4,9 @@ using System.Data;
 using System.Linq;
 using Newtonsoft.Json;
 using ProcessLayerDef.TimeSeries;
-using belmemex.processlayer.ProcessLayer;
 using belmemex.util;
 using System.IO;
 using System.Dynamic;
-using Traffic.FaultZone;
-using UtilCommon;
 using Microsoft.CSharp.RuntimeBinder;
 
 namespace belmemex.processlayer.timeseries
@@ -100,7 +97,7 @@ namespace belmemex.processlayer.timeseries
                 ts = new TimeSeries();
                 // The remote API is used only when web services are enabled and a connect token
                 // exists. Otherwise the local data path answers the request.
-                if (apiContext.isWebServices == true && !string.IsNullOrEmpty(apiContext.connectToken))
+                if (apiContext.connectToken.isWebServices)
                 {
                     // Null becomes the "NA" placeholder so it can fill its slot in the URL path
                     // and the Contains call below does not throw.
@@ -154,7 +151,7 @@ namespace belmemex.processlayer.timeseries
             try
             {
                 ts = new TimeSeries();
-                if (apiContext.isWebServices == true && !string.IsNullOrEmpty(apiContext.connectToken))
+                if (apiContext.connectToken.isWebServices)
                 {
                     
                     Int32 reqType = 1;

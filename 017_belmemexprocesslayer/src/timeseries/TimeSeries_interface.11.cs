@@ -1,8 +1,6 @@
-using ReportCS;
 using System;
 using System.Data;
 using System.IO;
-using TimeSeriesDef;
 using static ProcessLayerDef.TimeSeries.TimeSeries;
 
 namespace belmemex.processlayer.timeseries

@@ -87,7 +87,7 @@ namespace belmemex.processlayer.timeseries
                 // The remote route needs both web services enabled and a connect token. When web
                 // services are on but there is no token, neither branch runs and the method
                 // returns an empty TimeSeries.
-                if (apiContext.isWebServices && apiContext.connectToken!=null)
+                if (apiContext.connectToken.isWebServices)
                 {
                     // A missing lastEvent is sent as "NA" so the URL path segment is never empty.
                     if (lastEvent == null) {
@@ -116,7 +116,7 @@ namespace belmemex.processlayer.timeseries
                     // local path builds.
                     _result = JsonConvert.DeserializeObject<ProcessLayerDef.TimeSeries.TimeSeries>(jdata);
                 }
-                else if (!apiContext.isWebServices)
+                else if (!apiContext.connectToken.isWebServices)
                 {
                     // The local path takes string ids, and the interval and aggregateFunction
                     // arguments are not passed on to it.

@@ -20,7 +20,7 @@ namespace belmemex.processlayer.timeseries
 
             try
             {
-                if (apiContext.isWebServices && apiContext.connectToken)
+                if (apiContext.connectToken.isWebServices)
                 {
                     if (lastEvent == null)
                     {
@@ -143,7 +143,7 @@ namespace belmemex.processlayer.timeseries
             TimeSeries ts = new TimeSeries();
             try
             {
-                if (apiContext.isWebServices && apiContext.connectToken)
+                if (apiContext.connectToken.isWebServices)
                 {
                     if (firstEvent == null)
                     {
@@ -253,7 +253,7 @@ namespace belmemex.processlayer.timeseries
             TimeSeries ts = new TimeSeries();
             try
             {
-                if (apiContext.isWebServices && apiContext.connectToken)
+                if (apiContext.connectToken.isWebServices)
                 {
                     if (firstEvent == null)
                     {

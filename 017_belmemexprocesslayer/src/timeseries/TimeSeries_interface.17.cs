@@ -113,7 +113,7 @@ namespace belmemex.processlayer.timeseries
 
                 // The remote API is used only when web services are on and a connect token is
                 // present; otherwise the local path runs.
-                if (apiContext.isWebServices && apiContext.connectToken.Length > 0) {
+                if (apiContext.connectToken.isWebServices) {
 
                     int transType = 1;
                     // timeZoneOffset is appended to the route as it stands, so its format must
@@ -167,7 +167,7 @@ namespace belmemex.processlayer.timeseries
 				ans = new TimeSeries();
                 // Same gate as getInstallationByAsset: without a token the empty local result is
                 // returned.
-                if (apiContext.isWebServices && apiContext.connectToken.Length > 0) {
+                if (apiContext.connectToken.isWebServices) {
                     int transType = 1;
                     string strAPPEND = "api/timeseries/installationbysegment/segment/" + timeZoneOffset;
                     webAPIInterfaces _WAPI = new webAPIInterfaces();

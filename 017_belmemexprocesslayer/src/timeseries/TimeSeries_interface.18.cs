@@ -2,7 +2,6 @@
 
 using Newtonsoft.Json;
 using ProcessLayerDef.TimeSeries;
-using belmemex.processlayer.crud;
 using System.Security.Cryptography;
 
 namespace belmemex.processlayer.timeseries

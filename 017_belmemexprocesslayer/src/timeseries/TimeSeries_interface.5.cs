@@ -1,4 +1,3 @@
-using belmemex.processlayer.equipment;
 using System;
 using Newtonsoft.Json;
 using System.IO;

@@ -18,7 +18,7 @@ namespace belmemex.processlayer.timeseries
             // Exceptions are rethrown unchanged, and ts is returned only on success.
             try
             {
-                if (apiContext.isWebServices == true && apiContext.connectToken == true)
+                if (apiContext.connectToken.isWebServices)
                 {
                     // A null first event is sent as the literal segment "NA" so the route always
                     // has the same number of path parts.
@@ -144,7 +144,7 @@ namespace belmemex.processlayer.timeseries
 
             try
             {
-                if (apiContext.isWebServices == true && apiContext.connectToken == true)
+                if (apiContext.connectToken.isWebServices)
                 {
                     if (firstevent == null)
                         firstevent = "NA";
@@ -179,7 +179,7 @@ namespace belmemex.processlayer.timeseries
 
             try
             {
-                if (apiContext.isWebServices == true && apiContext.connectToken == true)
+                if (apiContext.connectToken.isWebServices)
                 {
                     int method = 1;
 

@@ -34,8 +34,7 @@ namespace belmemex.processlayer.timeseries
                 rtnData = new TimeSeries();
                 // The web service is used only when the flag is set and a token exists. Otherwise
                 // the call falls back to the local data layer even in web mode.
-                if (apiContext.isWebServices &&
-                    apiContext.connectToken!= null)
+                if (apiContext.connectToken.isWebServices)
                 {
                     int p_count = 1;
                     // The literal 1 and "NA" fill fixed route segments. Keep the segment order in
@@ -49,11 +48,11 @@ namespace belmemex.processlayer.timeseries
                 }
                 else
                 {
-                    rtnData = getRecentSeriesByDaysOnSegment_local(UUID,
+                    rtnData = getRecentSeriesByDays_local(UUID,
                         belmemexMlocTypeId, 
                         belmemexAsSectId,
-                        testTypeID,
                         days,
+                        testTypeID,
                         timeZoneOffset,
                         aggregateFunction,
                         true);
@@ -83,8 +82,7 @@ namespace belmemex.processlayer.timeseries
             try
             {
                 rtnData = new TimeSeries();
-                if (apiContext.isWebServices &&
-                    apiContext.connectToken != null)
+                if (apiContext.connectToken.isWebServices)
                 {
                     int p_count = 1;
                     string p1 = $"api/timeseries/previousseriesbydays/asset/{UUID}/{belmemexMlocTypeId}/{belmemexAsSectId}/{days}/{lastEvent}/{timeZoneOffset}/{aggregateFunction}";
@@ -205,8 +203,7 @@ namespace belmemex.processlayer.timeseries
             try
             {
                 rtnData = new TimeSeries();
-                if (apiContext.isWebServices &&
-                    apiContext.connectToken != null)
+                if (apiContext.connectToken.isWebServices)
                 {
                     int p_count = 1;
                     string p1 = $"api/timeseries/previousseriesbydays/segment/{UUID}/{belmemexMlocTypeId}/{belmemexAsSectId}/{days}/{lastEvent}/{timeZoneOffset}/{aggregateFunction}";
@@ -299,8 +296,7 @@ namespace belmemex.processlayer.timeseries
             try
             {
                 rtnData = new TimeSeries();
-                if (apiContext.isWebServices &&
-                    apiContext.connectToken != null)
+                if (apiContext.connectToken.isWebServices)
                 {
                     // A null first event becomes "NA" so the URL keeps all its segments; "NA" is
                     // the same placeholder the recent-series route uses.

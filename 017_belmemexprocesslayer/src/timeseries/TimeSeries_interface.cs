@@ -165,7 +165,7 @@ namespace belmemex.processlayer.timeseries
 
                 // The web service is used only when the context is in web-service mode and holds a
                 // connection token. Otherwise the series is read from local storage.
-                if (apiContext.isWebServices && apiContext.connectToken != null)
+                if (apiContext.connectToken.isWebServices)
                 {
                     int type = 1;
                     // Segments of the endpoint path are positional, with "NA" fixed between

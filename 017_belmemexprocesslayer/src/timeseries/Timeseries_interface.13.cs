@@ -97,7 +97,7 @@ namespace belmemex.processlayer.timeseries
 
                 // The remote call is made only when web services are enabled and connectToken
                 // equals 1; otherwise the local path runs.
-                if (apiContext.isWebServices && apiContext.connectToken == 1)
+                if (apiContext.connectToken.isWebServices)
                 {
                     
 
@@ -134,7 +134,7 @@ namespace belmemex.processlayer.timeseries
             {
                 rr = new ProcessLayerDef.TimeSeries.TimeSeries(); // test time series
 
-                if (apiContext.isWebServices && apiContext.connectToken == 1)
+                if (apiContext.connectToken.isWebServices)
                 {
 
                     int i = 1;

@@ -31,15 +31,21 @@ Namespace belmemex.common
         ''' <summary>
         ''' As FormatValueForResolution, with the decimals of the measurement type's row in
         ''' reference_table (columns belmemex_mloc_type_id and decimal_point) when it has one.
+        ''' default_decimals comes back as the number of decimals used (the spread's format).
         ''' </summary>
         Public Shared Function FormatValueForResolutionWithRefLookup(ByVal value As Single, ByVal belmemex_mloc_type_id As Integer, ByVal decimal_point As Integer,
-                                                                     ByVal reference_table As DataTable, Optional ByVal default_decimals As Integer = 3) As String
+                                                                     ByVal reference_table As DataTable, Optional ByRef default_decimals As Integer = 3) As String
             If reference_table IsNot Nothing AndAlso reference_table.Columns.Contains("belmemex_mloc_type_id") AndAlso reference_table.Columns.Contains("decimal_point") Then
                 For Each row As DataRow In reference_table.Select("belmemex_mloc_type_id = " & belmemex_mloc_type_id)
-                    If Not row.IsNull("decimal_point") Then Return FormatValueForResolution(value, belmemex_mloc_type_id, CInt(row("decimal_point")), -1, default_decimals)
+                    If Not row.IsNull("decimal_point") Then
+                        decimal_point = CInt(row("decimal_point"))
+                        Exit For
+                    End If
                 Next
             End If
-            Return FormatValueForResolution(value, belmemex_mloc_type_id, decimal_point, -1, default_decimals)
+            Dim text As String = FormatValueForResolution(value, belmemex_mloc_type_id, decimal_point, -1, default_decimals)
+            If decimal_point >= 0 Then default_decimals = decimal_point
+            Return text
         End Function
 
     End Class
