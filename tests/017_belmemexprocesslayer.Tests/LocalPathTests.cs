@@ -1,0 +1,70 @@
+using System;
+using System.Linq;
+using Xunit;
+
+namespace ProcessLayer.Tests
+{
+    /// <summary>
+    /// The process layer's calls on the local path (_local: the data layer over the SQL Server stand-in), as the site
+    /// navigator, site condition, watch lists, historian and diagnostics read them through component "ProcessLayer".
+    /// </summary>
+    [Collection("program")]
+    public class LocalPathTests
+    {
+        readonly ProgramComponents _p;
+        public LocalPathTests(ProgramComponents p) { _p = p; }
+
+        /// <summary>A site with a plant segment and under it a line segment with one motor, rows as the program writes them.</summary>
+        (string site, Guid plant, Guid line, Guid motor) NewSite(string site)
+        {
+            Guid plant = Guid.NewGuid(), line = Guid.NewGuid(), motor = Guid.NewGuid();
+            _p.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, 400, @p0, @p0, 1)", site);
+            _p.Exec("INSERT INTO segment_type (sg_db_site, sg_db_id, sg_type_code, name) SELECT 'R', 0, 3, 'Line' WHERE NOT EXISTS (SELECT 1 FROM segment_type WHERE sg_type_code = 3)");
+            foreach (var sg in new[] { (plant, "Plant"), (line, "Line 1") })
+            {
+                _p.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, @p1, @p1, 1, 0)", sg.Item1, sg.Item2);
+                _p.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", site, sg.Item1);
+            }
+            _p.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) VALUES (@p0, @p1, 1, 1)", plant, line);
+            _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Fan motor', 2, 1)", motor, site);
+            // One MCE test of the motor (the health counts take tested assets only).
+            _p.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source) VALUES (@p0, '2024-03-01 10:00:00', 13, 1, @p1, 1, 1)", motor, site);
+            _p.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, @p2)", motor, line, site);
+            return (site, plant, line, motor);
+        }
+
+        [Fact]
+        public void SiteLayout_GivesTheSegmentTreeOfTheSite()
+        {
+            var s = NewSite("L100");
+            var layout = _p.ProcessLayer.SiteLayout_interface.getSiteLayout(s.site);
+            Assert.Equal(1, (int)layout.Message.Success);
+            var segments = ((System.Collections.IEnumerable)layout.oSegment).Cast<dynamic>().ToList();
+            Assert.Single(segments);
+            Assert.Equal("Line 1", (string)segments[0].Tag);
+            Assert.Equal(s.line.ToString(), (string)segments[0].oChildLink.SegmentUUID, StringComparer.OrdinalIgnoreCase);
+        }
+
+        [Fact]
+        public void SiteCondition_CountsTheAssetsByClassAndHealthLevel()
+        {
+            var s = NewSite("C100");
+            var condition = _p.ProcessLayer.SiteCondition_interface.getSiteCondition(s.site, false);
+            var classes = ((System.Collections.IEnumerable)condition.AssetClasses).Cast<dynamic>().ToList();
+            Assert.Equal("1", (string)classes.Single(c => (string)c.Tag == "Motor").Count);
+            var bad = ((System.Collections.IEnumerable)condition.AssetConditions).Cast<dynamic>().Single(c => (string)c.HealthScale == "2");
+            Assert.Equal("1", (string)bad.Count);
+        }
+
+        [Fact]
+        public void FaultZones_OfAMotorWithoutTests_AreNotAvailable_WithTheAssetsInfo()
+        {
+            var s = NewSite("F100");
+            var zones = _p.ProcessLayer.Diagnostic.getFaultZone(s.site, s.motor.ToString());
+            Assert.Equal(1, (int)zones.Success);
+            Assert.Equal("Not Available", (string)zones.Abstract[0].FaultZone);
+            Assert.Equal("Fan motor", (string)zones.AssetInfo.AssetName);
+            Assert.Equal(s.motor.ToString(), (string)zones.AssetInfo.AssetUUID, StringComparer.OrdinalIgnoreCase);
+        }
+    }
+}
