@@ -28,7 +28,7 @@ namespace ProcessLayer.Tests
             _p.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) VALUES (@p0, @p1, 1, 1)", plant, line);
             _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Fan motor', 2, 1)", motor, site);
             // One MCE test of the motor (the health counts take tested assets only).
-            _p.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source) VALUES (@p0, '2024-03-01 10:00:00', 13, 1, @p1, 1, 1)", motor, site);
+            _p.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status) VALUES (@p0, '2024-03-01 10:00:00', 13, 1, @p1, 1, 1, 1)", motor, site);
             _p.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, @p2)", motor, line, site);
             return (site, plant, line, motor);
         }
@@ -65,6 +65,19 @@ namespace ProcessLayer.Tests
             Assert.Equal("Not Available", (string)zones.Abstract[0].FaultZone);
             Assert.Equal("Fan motor", (string)zones.AssetInfo.AssetName);
             Assert.Equal(s.motor.ToString(), (string)zones.AssetInfo.AssetUUID, StringComparer.OrdinalIgnoreCase);
+        }
+
+        [Fact]
+        public void LastTestEvents_GiveTheLastMceTest_AndNoEmaxTest()
+        {
+            var s = NewSite("T100");
+            _p.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status) VALUES (@p0, '2024-05-02 08:30:00', 13, 1, @p1, 1, 1, 1)", s.motor, s.site);
+            var last = _p.ProcessLayer.Test.getLastTestEvents(s.site, s.motor.ToString());
+            Assert.Equal(1, (int)last.oAPIMessage.Success);
+            var measurements = ((System.Collections.IEnumerable)last.oMeasurement).Cast<dynamic>().ToList();
+            var mce = measurements.Single(m => (string)m.oTechClassType.Tag == "MCE");
+            Assert.Equal(new DateTime(2024, 5, 2, 8, 30, 0), DateTime.Parse((string)mce.Recorded));
+            Assert.Null((string)measurements.Single(m => (string)m.oTechClassType.Tag == "EMAX").Recorded);
         }
     }
 }
