@@ -2,8 +2,8 @@ Imports ProcessLayerDef.Diagnostic
 
 ''' <summary>
 ''' Component "Diagnostic" as the main program loads it (Req\mcegold.reg), behind the licence check.
-''' Its fault zones come from component "ProcessLayer" (017), which is not in the build: where a
-''' test needs them, the test hands the main window a ProcessLayer that answers with the fault-zone
+''' Its fault zones come from component "ProcessLayer" (017, a registry row): where a test needs
+''' given fault zones, the test hands the main window, in its place, a ProcessLayer that answers with the fault-zone
 ''' entities of 018 (ProcessLayerDef.Diagnostic.FaultZone), as 017's getFaultZone returns them.
 ''' </summary>
 Public Class FaultZoneTests
@@ -35,8 +35,13 @@ Public Class FaultZoneTests
     End Class
 
     Private Shared Sub AddProcessLayer(w As MainWindow, process_layer As ProcessLayerOfTheTest)
+        RemoveProcessLayer(w)
         Dim refs = CType(MainWindow.GetField(w.Form, "_componentRefArrayList"), List(Of UI.belmemex.ui.ComponentRefAttributes))
         refs.Add(New UI.belmemex.ui.ComponentRefAttributes With {.componentName = "ProcessLayer", .ref = process_layer})
+    End Sub
+
+    Private Shared Sub RemoveProcessLayer(w As MainWindow)
+        CType(MainWindow.GetField(w.Form, "_componentRefArrayList"), List(Of UI.belmemex.ui.ComponentRefAttributes)).RemoveAll(Function(r) r.componentName = "ProcessLayer")
     End Sub
 
     Private Shared Function Zone(name As String, id As String, rank As String, condition As String, win32_color As Integer) As Abstract
@@ -97,6 +102,7 @@ Public Class FaultZoneTests
     Public Sub WithoutTheProcessLayerComponent_FaultZonesByAssetGivesNothing()
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Pump motor")
+            RemoveProcessLayer(w)
             Dim request As New Global.belmemex.util.methodInterfaceObjects.FaultZonesByAsset With {.AssetUUID = motor, .AssetOrgSite = MainWindow.Site, .showreport = False}
             Dim result As Object = "unset"
             Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("FaultZonesByAsset", request), Function(c, t) DialogResult.OK)
