@@ -215,4 +215,40 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DeletedMessage_GoesToTheTrash_AndIsRemovedForGoodFromThere()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Old motor")
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
+            Dim made As Object = Nothing
+            Assert.Empty(MakePretestNotes(w, asset_uuid, made))
+            Dim msg_uuid As String = w.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid).ToString
+            Dim messaging As Object = w.Component("Messaging")
+            Dim in_trash As Object = Nothing
+            Dim trash_listed As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.Show()
+                    messaging.methodInterface("showinterfaceselection", Nothing)
+                    Dim notes = MessageCenter(messaging)
+                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
+                    ClickFolder(notes, "Pretest Notes")
+                    list.Items(0).Selected = True
+                    MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
+                    in_trash = w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", msg_uuid)
+                    ClickFolder(notes, "Trash")
+                    trash_listed.AddRange(list.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+                    list.Items(0).Selected = True
+                    MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
+                    notes.Close()
+                End Sub, AddressOf Answer)
+            Assert.Equal({"Delete Message|Are you sure you want to send this message to the trash can.",
+                          "Delete Message|This will permanently delete this message." & Environment.NewLine & "Are you sure you want to continue?"}, shown)
+            Assert.Equal(3, CInt(in_trash))
+            Assert.Contains("Pretest Note", trash_listed)
+            Assert.Equal(0, CInt(w.Scalar("SELECT COUNT(*) FROM messages WHERE UUID = @p0", msg_uuid)))
+        End Using
+    End Sub
+
 End Class
