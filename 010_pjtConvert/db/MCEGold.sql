@@ -1593,7 +1593,8 @@ CREATE TABLE [dbo].[ref_belmemex_tech_mloc_range] (
     [ovr_value] nvarchar(255) NULL,
     [plot_value] nvarchar(255) NULL,
     [display] nvarchar(255) NULL,
-    [display_color] nvarchar(255) NULL
+    [display_color] nvarchar(255) NULL,
+    [boundary] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 

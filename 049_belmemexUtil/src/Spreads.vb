@@ -22,7 +22,7 @@ Namespace belmemex.util
         End Sub
 
         ''' <summary>
-        ''' A panel with the asset's nameplate: one line per column of the first row of the asset summary
+        ''' A panel with the asset's nameplate grid: one line per column of the first row of the asset summary
         ''' (the data set the test carries as m_AssetSummary). The given panel is filled when there is one.
         ''' </summary>
         Public Shared Function CreateNamePlatePanel(ByVal ui As Object, ByVal asset_summary As DataSet,
@@ -32,17 +32,8 @@ Namespace belmemex.util
             Dim result As Panel = TryCast(panel, Panel)
             If result Is Nothing Then result = New Panel()
             result.Controls.Clear()
-            Dim list As New ListView With {.View = View.Details, .Dock = DockStyle.Fill, .FullRowSelect = True, .HeaderStyle = ColumnHeaderStyle.None}
-            list.Columns.Add("", 140)
-            list.Columns.Add("", 200)
-            If asset_summary IsNot Nothing AndAlso asset_summary.Tables.Count > 0 AndAlso asset_summary.Tables(0).Rows.Count > 0 Then
-                Dim row As DataRow = asset_summary.Tables(0).Rows(0)
-                For Each column As DataColumn In asset_summary.Tables(0).Columns
-                    If IsDBNull(row(column)) Then Continue For
-                    list.Items.Add(New ListViewItem(New String() {MultiLang.Translate(column.ColumnName), row(column).ToString}))
-                Next
-            End If
-            result.Controls.Add(list)
+            ' The callers take Controls(0) as the nameplate's grid (FpSpread).
+            result.Controls.Add(CreateFieldSpread(asset_summary, False, read_only))
             Return result
         End Function
 

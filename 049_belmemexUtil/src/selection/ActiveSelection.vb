@@ -92,6 +92,8 @@ Namespace belmemex.util.selection
             hours_left = remaining.Hours
             hours_abs = CInt(Math.Abs(Math.Truncate(remaining.TotalHours)))
         End Sub
+        ''' <summary>The run log's file name the tester component gave the test that started last.</summary>
+        Public initialLogFileName As String = ""
     End Class
 
 End Namespace

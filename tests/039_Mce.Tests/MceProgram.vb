@@ -1,0 +1,141 @@
+Imports SqlServerStandIn
+Imports UI.belmemex.ui
+
+''' <summary>
+''' The main program behind its licence check (McePart) with its data layer logged in to a database of the
+''' SQL Server stand-in (schema 010_pjtConvert/db/MCEGold.sql), and the P-series tester stand-in
+''' (out/PSeriesTester) on the serial port that MCERunNet's SerialPortName setting points at.
+''' </summary>
+Friend NotInheritable Class MceProgram
+    Implements IDisposable
+
+    Public Const DatabaseName As String = "mce_tests"
+    Public Const SiteCode As String = "000003F000000001"
+    Public ReadOnly Part As New McePart(Global.belmemex.util.AppMode.NetworkDesktop)
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "mce-program-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _server As New StandInFixture
+    Private ReadOnly _tester As Process
+
+    Public Sub New()
+        _server.CreateDatabaseWithSchema(DatabaseName)
+        Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
+        Dim form As MainForm = Part.Form
+        ' What the licence gives the MCE: its voltage limit (5000 V: the tester's whole range).
+        form.activeSelection.AppSecurity = New DataSet
+        form.activeSelection.AppSecurity.Tables.Add("mce").Columns.Add("Voltage", GetType(Integer))
+        form.activeSelection.AppSecurity.Tables("mce").Rows.Add(5000)
+        SetField(form, "_openformdata", New OpenFormData(form))
+        form.activeSelection.agent.agent_uuid = Guid.NewGuid.ToString
+        form.activeSelection.agent.agent_org_site = SiteCode
+        form.activeSelection.agent.agent_name = "Tester"
+        form.activeSelection.site.site_code = SiteCode
+        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
+                            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
+                                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        form.activeSelection.belmemexLogonSiteList = Pdl.getSitesList()
+        ' The agent's and the program's preferences, as the program loads them after the login.
+        form.ReloadPreferences()
+
+        ' The tester on a pseudo-terminal named COM1 in the test's folder; MCERunNet set up on it.
+        Directory.CreateDirectory(Folder)
+        Dim link As String = Path.Combine(Folder, "COM1")
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "..", "..", "out", "PSeriesTester", "PSeriesTester.exe") & """ """ & link & """")
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        _tester = Process.Start(start)
+        _tester.BeginOutputReadLine()
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do Until File.Exists(link) OrElse DateTime.Now > until OrElse _tester.HasExited
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.True(File.Exists(link), "the P-series tester stand-in did not start")
+        Dim mceRun As Object = form.getComponentRef("MCERunNet")
+        Dim settingsType As Type = mceRun.GetType().Assembly.GetType("MCERun.My.MySettings", True)
+        Dim settings = CType(settingsType.GetProperty("Default", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings("SerialPortName") = Path.Combine(Folder, "COM{0}")
+        ' The start-up method the registry's startup row and the interface file name (the tester's Z number).
+        Dim startup As String = form.getStartUpMethodName(Path.Combine(ProgramFolder, "Req", "Mce.xml"))
+        Part.Component.methodInterface(startup, Nothing)
+    End Sub
+
+    Public ReadOnly Property Pdl As Object
+        Get
+            Return Part.Form.getComponentRef("PDL")
+        End Get
+    End Property
+
+    ''' <summary>A new motor on a folder of the site, made through the data layer as the add-asset window makes it, and selected with its section and test type.</summary>
+    Public Function SelectNewAsset(name As String, section_id As Integer, test_type_id As Integer) As String
+        Dim template As DataSet = Pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
+        Dim asset_row As DataRow = template.Tables("asset").NewRow
+        asset_row("as_type_code") = 1
+        asset_row("as_db_site") = "BELMEMEX"
+        asset_row("as_db_id") = 1
+        asset_row("user_tag_ident") = name
+        asset_row("lc_health_level_id") = 5
+        asset_row("asset_org_site") = SiteCode
+        template.Tables("asset").Rows.Add(asset_row)
+        Dim place As DataRow = template.Tables("asset_on_segment").NewRow
+        place("asset_org_site") = SiteCode
+        place("segment_site") = SiteCode
+        place("segment_uuid") = Guid.NewGuid.ToString.ToUpper
+        place("gmt_installed") = "2024-01-01T00:00:00"
+        place("lc_ordering_seq") = 1
+        place("lc_status") = 1
+        place("rstat_type_code") = 1
+        template.Tables("asset_on_segment").Rows.Add(place)
+        Dim keys As New DataSet
+        Pdl.createAsset(template, "", SiteCode, keys)
+        Dim uuid As String = keys.Tables("keys").Rows(0)("value").ToString
+        ' Its nameplate (rated volts 9, amps 8, frequency 10, as the asset window keeps them) and the test
+        ' location of the test type on the section (its test setup).
+        For Each plate In {New Object() {9, 460.0}, New Object() {8, 50.0}, New Object() {10, 60.0}}
+            Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) select @id, @id, 'BELMEMEX', 1, 'N' where not exists (select 1 from ref_belmemex_as_nc_type where belmemex_as_nc_type_id = @id);" &
+                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq) select @id, 1, 'BELMEMEX', 1, 1, @id, @id where not exists (select 1 from ref_belmemex_grp_as_nc_type where belmemex_as_nc_type_id = @id);" &
+                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, 1)",
+                 "@id", plate(0), "@asset", uuid, "@site", SiteCode, "@value", plate(1))
+        Next
+        Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) select 1, 1, 'Nameplate' where not exists (select 1 from ref_belmemex_groups where group_id = 1)")
+        Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, @type, @section, 1, 1, 1)",
+             "@asset", uuid, "@site", SiteCode, "@type", test_type_id, "@section", section_id)
+        Dim selection = Part.Form.activeSelection
+        selection.nodeType = "asset"
+        selection.asset.asset_UUID = uuid
+        selection.asset.asset_org_site = SiteCode
+        selection.asset.name = name
+        selection.asset.belmemex_as_type_id = 1
+        selection.asset.lc_health_level_id = "5"
+        selection.asset.belmemex_health_name = "Good"
+        selection.asset.lc_color_code = "0,128,0"
+        selection.test.belmemex_as_sect_name = "Stator"
+        selection.test.belmemex_as_sect_id = section_id
+        selection.test.test_type_id = test_type_id
+        selection.test.belmemex_class_name = "MCE"
+        Return uuid
+    End Function
+
+    Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
+        Using c As New SqlClient.SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlClient.SqlCommand(sql, c)
+            For i = 0 To name_values.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
+            Next
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Public Sub Exec(sql As String, ParamArray name_values() As Object)
+        Scalar(sql, name_values)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not _tester.HasExited Then _tester.Kill()
+        _tester.WaitForExit(5000)
+        _tester.Dispose()
+        _server.Dispose()
+        Try
+            Directory.Delete(Folder, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
