@@ -105,8 +105,8 @@ Module ModLowLevel
     Function ModCaptureResPhToPh(ByRef CalValue() As Single, ByRef PhToPh As Short, ByRef ScaleFactor As Single, ByRef InitialScale As String, ByRef ActualScale As String, ByRef TestValue As Single, ByRef DataQuality As Short, ByRef FilePath As String, ByRef MessageText As String, Optional ByRef IsPractice As Boolean = False) As Short
         Dim result As Short = Measure("RES " & PhToPh, TestValue, DataQuality, FilePath, MessageText, IsPractice, 1.0)
         If result = NoError Then
-            If InitialScale = "" Then InitialScale = ActualScale
             ActualScale = If(TestValue < 1, "mOhm", If(TestValue < 1000, "Ohm", "kOhm"))
+            If InitialScale = "" Then InitialScale = ActualScale
             ScaleFactor = If(TestValue < 1, 1000.0F, If(TestValue < 1000, 1.0F, 0.001F))
         End If
         Return result

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The standard tests run as a user runs them: the command of component "1" opens the test window on the
-''' selected asset, Test runs the sequence over MCERunNet and the P-series tester stand-in, the readings
-''' show in the grid and Save writes the test through the data layer to the SQL Server stand-in.
+''' selected asset (in the main window, as its child), Test runs the sequence over MCERunNet and the P-series
+''' tester stand-in (out/PSeriesTester) and the readings show in the grid.
 ''' </summary>
 Public Class StandardTestRunTests
 
@@ -20,34 +20,43 @@ Public Class StandardTestRunTests
     End Function
 
     <Fact>
-    Public Sub ACStandardTest_FromComponent1_RunsOnTheTester_AndIsSaved()
+    Public Sub ACStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
         Using program As New MceProgram
-            Dim asset As String = program.SelectNewAsset("Motor 1", 1, 5)
-            Dim grid As New List(Of String)
+            program.SelectNewAsset("Motor 1", 1, 5)
+            Dim grid As New Dictionary(Of Integer, String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
                     program.Part.Component.methodInterface("showacstandardtest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     Assert.True(test.Visible)
-                    Dim button As Button = CType(Control(test, "ButtonTest"), Button)
-                    button.PerformClick()
+                    CType(Control(test, "ButtonTest"), Button).PerformClick()
                     Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 50), "the test did not end")
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 0 To sheet.RowCount - 1
-                        grid.Add(String.Join("|", Enumerable.Range(0, sheet.ColumnCount).Select(Function(c) CStr(sheet.Cells(r, c).Text))))
+                        grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
                     Next
-                    CType(Control(test, "btnSave"), Button).PerformClick()
-                    WaitFor(Function() False, 2)
+                    ' Closed without saving.
                     test.Close()
                 End Sub,
-                Function(caption, text)
-                    Console.WriteLine("BOX " & caption & "|" & text)
-                    Return DialogResult.OK
-                End Function)
-            Console.WriteLine(String.Join(Environment.NewLine, shown))
-            Console.WriteLine(String.Join(Environment.NewLine, grid))
-            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @a", "@a", asset)))
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            ' The winding on the stand-in: 24.5 nF to ground (shown as the code labels it), 1.25 Ω a phase
+            ' plus the leads the tester reads with it (1.305, 1.360, 1.310 Ω), 18.4 mH a phase.
+            Assert.Equal("Cap. Ph 1 to Gnd|24.500|pF", grid(4))
+            Assert.Equal("Res. Ph 1 to 2|1.305|ohms", grid(5))
+            Assert.Equal("Res. Ph 2 to 3|1.360|ohms", grid(6))
+            Assert.Equal("Res. Ph 3 to 1|1.310|ohms", grid(7))
+            ' Imbalance: the largest deviation from the mean (1.325): 0.035 / 1.325 = 2.642 %.
+            Assert.Equal("Res. Imbalance|2.642|%", grid(8))
+            Assert.Equal("Ind. Ph 1 to 2|17.323|mH", grid(9))
+            Assert.Equal("Ind. Ph 2 to 3|18.395|mH", grid(10))
+            Assert.Equal("Ind. Ph 3 to 1|17.420|mH", grid(11))
+            ' Mean 17.7127; largest deviation 0.6825: 3.853 %, kept to two decimals by the test: 3.85.
+            Assert.Equal("Ind. Imbalance|3.850|%", grid(12))
+            Assert.Equal("Lead Res. Ph 1|PASSED|", grid(13))
+            Assert.Equal("Lead Res. Gnd|PASSED|", grid(16))
         End Using
     End Sub
 

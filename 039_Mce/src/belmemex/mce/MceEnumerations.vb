@@ -18,7 +18,7 @@ Public Enum ePhases As Integer
     InductanceLead2_3 = 10
     InductanceLead3_1 = 11
     InductanceLIndImblStatus = 12
-    AverageInductanceStatus = 12
+    AverageInductanceStatus = 0
     Phase1LeadCheck = 13
     Phase2LeadCheck = 14
     Phase3LeadCheck = 15

@@ -393,9 +393,10 @@ Partial Public Class StandardTest
             Debug.WriteLine("       Going to use belmemex_mloc_over_id: " & belmemex_mloc_over_id)
         End If
 
-        ' Only calls that pass a row write to the grid: the text goes to column 1 and the colour
-        ' is read as a Win32 colour value.
-        If IsRow = True Then
+        ' Only calls that pass a row write to the grid (IsRow, or a row other than 0 as the test
+        ' steps give their ePhases row): the text goes to column 1 and the colour is read as a
+        ' Win32 colour value.
+        If IsRow = True OrElse Row <> 0 Then
             DataGrid.ActiveSheet.Cells(Row, 1).Text = DisplayText
             DataGrid.ActiveSheet.Rows(Row).BackColor = ColorTranslator.FromWin32(BkColor)
             DeHighLightRow(Row)
