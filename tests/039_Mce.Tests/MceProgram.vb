@@ -53,7 +53,7 @@ Friend NotInheritable Class MceProgram
         Dim settingsType As Type = mceRun.GetType().Assembly.GetType("MCERun.My.MySettings", True)
         Dim settings = CType(settingsType.GetProperty("Default", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Configuration.ApplicationSettingsBase)
         settings("SerialPortName") = Path.Combine(Folder, "COM{0}")
-        ' The start-up method the registry's startup row and the interface file name (the tester's Z number).
+        ' The technology's start-up on a tester (TesterStartup): the method its interface file names (the tester's Z number).
         Dim startup As String = form.getStartUpMethodName(Path.Combine(ProgramFolder, "Req", "Mce.xml"))
         Part.Component.methodInterface(startup, Nothing)
     End Sub

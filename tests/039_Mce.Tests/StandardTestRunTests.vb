@@ -60,4 +60,34 @@ Public Class StandardTestRunTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DCStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
+        Using program As New MceProgram
+            ' A DC motor's armature (section 4), the DC standard test (type 6).
+            program.SelectNewAsset("DC Motor 1", 4, 6)
+            Dim grid As New Dictionary(Of Integer, String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showdcstandardtest", Nothing)
+                    Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
+                    CType(Control(test, "ButtonTest"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    For r As Integer = 0 To sheet.RowCount - 1
+                        grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
+                    Next
+                    test.Close()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            ' Two leads and ground, one winding: leads, capacitance, resistance and inductance of leads 1 to 2.
+            Assert.Equal("Lead Res. Ph 2|PASSED|", grid(1))
+            Assert.Equal("Lead Res. Gnd|PASSED|", grid(2))
+            Assert.Equal("Cap. Ph 1 to Gnd|24.500|pF", grid(3))
+            Assert.Equal("Res. Ph 1 to 2|1.305|ohms", grid(4))
+            Assert.Equal("Ind. Ph 1 to 2|17.323|mH", grid(5))
+        End Using
+    End Sub
+
 End Class
