@@ -128,6 +128,12 @@ Friend NotInheritable Class MceProgram
         Scalar(sql, name_values)
     End Sub
 
+    ''' <summary>The tester switched off (its stand-in ended, the port gone).</summary>
+    Public Sub StopTester()
+        If Not _tester.HasExited Then _tester.Kill()
+        _tester.WaitForExit(5000)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not _tester.HasExited Then _tester.Kill()
         _tester.WaitForExit(5000)

@@ -90,4 +90,33 @@ Public Class StandardTestRunTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StandardTest_WithTheTesterOff_TellsTheUser_AndShowsNoReading()
+        Using program As New MceProgram
+            program.SelectNewAsset("Motor 2", 1, 5)
+            Dim grid As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showacstandardtest", Nothing)
+                    Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
+                    program.StopTester()
+                    CType(Control(test, "ButtonTest"), Button).PerformClick()
+                    WaitFor(Function() False, 3)
+                    Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    For r As Integer = 0 To sheet.RowCount - 1
+                        grid.Add(sheet.Cells(r, 1).Text)
+                    Next
+                    Assert.False(CType(Control(test, "btnSave"), Button).Visible)
+                    test.Close()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+            ' The tester does not answer its power-on: the test ends with the tester component's status,
+            ' every reading left as none taken and nothing to save.
+            Assert.Equal(New String() {"Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?",
+                                       "Test Cancelled|Cancelled by application"}, shown.ToArray)
+            Assert.All(grid, Sub(reading) Assert.Equal("none taken", reading))
+        End Using
+    End Sub
+
 End Class
