@@ -95,6 +95,8 @@ Namespace belmemex.util.selection
 
         ''' <summary>How many selected assets the summary reports hand the data layer in one call.</summary>
         Public pdoDSCallSize As Integer = 100
+        ''' <summary>The run log's file name the tester component gave the test that started last.</summary>
+        Public initialLogFileName As String = ""
     End Class
 
 End Namespace
