@@ -46,7 +46,7 @@ Partial Public Class clsconvert
 				lc_gmt_now = GetNowGMT()
 
 				lc_gmt_last_updated = ConvertToGMT(.Item("Date"))
-				lc_gmt_last_updated = FormatDate(lc_gmt_last_updated, DateFormat.yyyyMMdd)
+				lc_gmt_last_updated = FormatDate(lc_gmt_last_updated, clsUtil.DateFormats.yyyyMMdd)
 
 				' Get the default probe type from test setup
 
@@ -93,7 +93,7 @@ Partial Public Class clsconvert
 
 					If Not IsDBNull(.Item("DateMan")) Then
 						lc_manu_date = ConvertToGMT(.Item("DateMan"))
-						lc_manu_date = FormatDate(lc_manu_date, DateFormat.yyyyMMdd)
+						lc_manu_date = FormatDate(lc_manu_date, clsUtil.DateFormats.yyyyMMdd)
 					Else
 						lc_manu_date = ""
 					End If
@@ -105,7 +105,7 @@ Partial Public Class clsconvert
 							lc_gmt_receiving = ""
 						Else
 							lc_gmt_receiving = ConvertToGMT(.Item("DateInst"))
-							lc_gmt_receiving = FormatDate(lc_gmt_receiving, DateFormat.yyyyMMdd)
+							lc_gmt_receiving = FormatDate(lc_gmt_receiving, clsUtil.DateFormats.yyyyMMdd)
 						End If
 					End If
 

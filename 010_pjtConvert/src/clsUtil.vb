@@ -78,8 +78,8 @@ Public Class clsUtil
         Dim is_compdata As Boolean = False
 
         ' "C:\x\recon\tools\bin" climbs to "C:\x\recon" and yields
-        ' "C:\x\recon\Datasync\bin\db\default". "C:\y\mcegold\app" yields
-        ' "C:\y\mcegold\Datasync\db\default".
+        ' "C:\x\recon\DataSync\bin\db\default". "C:\y\mcegold\app" yields
+        ' "C:\y\mcegold\DataSync\db\default".
         If default_db_path.EndsWith("bin") Then
             is_compdata = True
             last_folder = "recon" 'redevelop.. when building in Recon Designator.. there is a seperate mcegold folder in compdata.. bin folder parent is redevelop
@@ -92,7 +92,7 @@ Public Class clsUtil
             default_db_path = System.IO.Directory.GetParent(default_db_path).FullName
         Loop While (Not default_db_path.ToLower.EndsWith(last_folder))
 
-        default_db_path = System.IO.Path.Combine(default_db_path, "Datasync")
+        default_db_path = System.IO.Path.Combine(default_db_path, "DataSync")
         If is_compdata Then
             default_db_path = System.IO.Path.Combine(default_db_path, "bin")
         End If
@@ -159,6 +159,12 @@ Public Class clsUtil
         Dim strDate As String = ConversionToGMTFormat.ToString("s") & ".000000000"
         Return strDate
     End Function
+
+    ''' <summary>The fractions FormatDate is asked for by name: none for plain dates, the sync test's type (6) for its events.</summary>
+    Public Enum DateFormats
+        yyyyMMdd = 0
+        PRECEDENCE = 6
+    End Enum
 
     Public Shared Function FormatDate(ByVal PassedDateTime As DateTime, Optional ByVal TestTypeID As Integer = 0) As String
 

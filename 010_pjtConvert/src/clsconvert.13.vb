@@ -334,7 +334,7 @@ Partial Public Class clsconvert
                    Dim dTime As Single
                    ' The start time round-trips through a string, so dTime counts whole seconds
                    ' only.
-                   dTime = DateDiff(DateInterval.Second, sOrigRawData, Now)
+                   dTime = DateDiff(DateInterval.Second, CDate(sOrigRawData), Now)
 
                    If MEventRow("belmemex_as_sect_id") <> 12 Then
                        For ipos = 0 To UBound(vscalars, 1)

@@ -150,7 +150,7 @@ Partial Public Class clsconvert
 
             ' Raw2Base64 fills slot 0, which is later read into byteArray as the raw_data bytes.
             ReDim raw_data_array(0)
-            Call Raw2Base64(sspdmaDataset, raw_data_array)
+            Call Raw2Base64(sspdmaDataset, raw_data_array, False, False)
 
             Dim sSQLMeasLoc2 As String
             Dim MeasEventDataAdapter2 As SqlDataAdapter

@@ -183,4 +183,64 @@ Partial Public Class clsconvert
         Return bRet
     End Function
 
+    ''' <summary>
+    ''' Writes the machine's numeric nameplate values (the ref_BelmeMex_as_num spec of its motor type, numeric
+    ''' characteristics) as asset_num_data rows, as InsertAsChr writes the character ones; npValues comes back
+    ''' with each WinVis field name and the value written.
+    ''' </summary>
+    Function InsertAsNum(ByRef AccessOleConnection As OleDbConnection, ByVal MachineNum As String, ByVal AssetUUId As String, ByVal ifilenum As Short, ByRef npValues(,) As String) As Boolean
+        Dim bRet As Boolean = False
+        Try
+            Dim rMachine As New DataSet
+            Dim machineAdapter As New OleDbDataAdapter("Select * from [" & mGlobal_sOrigDB & "].machine where KEYVAL = ?", AccessOleConnection)
+            machineAdapter.SelectCommand.Parameters.AddWithValue("@keyval", If(MachineNum, ""))
+            machineAdapter.Fill(rMachine, "MachineNum")
+
+            Dim specSql As String = "Select ref_BelmeMex_as_num.*, ref_BelmeMex_as_nc_type.belmemex_as_nc_type_id" & " from ref_BelmeMex_as_num inner join ref_BelmeMex_as_nc_type" & " on ref_BelmeMex_as_num.an_db_site = ref_BelmeMex_as_nc_type.anc_db_site" & " and ref_BelmeMex_as_num.an_db_id = ref_BelmeMex_as_nc_type.anc_db_id" & " and ref_BelmeMex_as_num.an_type_code = ref_BelmeMex_as_nc_type.anc_type_code" & " where belmemex_as_type_id = @type and ref_BelmeMex_as_nc_type.num_or_chr = 'N'"
+            Dim specAdapter As New SqlDataAdapter(specSql, _sqlConnection)
+            specAdapter.SelectCommand.Parameters.AddWithValue("@type", rMachine.Tables(0).Rows(0).Item("mtrtype"))
+            Dim rSpec As New DataSet
+            specAdapter.Fill(rSpec, "AsNum")
+
+            Dim numAdapter As New SqlDataAdapter("select * from asset_num_data where 0 = 1", _sqlConnection)
+            Dim rAssetNum As New DataSet
+            numAdapter.Fill(rAssetNum, "AssetNum")
+            Dim sLastUpdated As String = clsUtil.GetNowGMT()
+            Dim machineRow As DataRow = rMachine.Tables(0).Rows(0)
+            ReDim npValues(1, Math.Max(rSpec.Tables(0).Rows.Count - 1, 0))
+            Dim iCount As Integer = 0
+            For Each rWork As DataRow In rSpec.Tables(0).Rows
+                Dim field As String = rWork.Item("wv_name")
+                If rMachine.Tables(0).Columns.Contains(field) AndAlso Not IsDBNull(machineRow(field)) AndAlso IsNumeric(machineRow(field)) Then
+                    Dim rNewrow As DataRow = rAssetNum.Tables(0).NewRow
+                    rNewrow.Item("UUID") = Guid.NewGuid
+                    rNewrow.Item("asset_UUID") = AssetUUId
+                    rNewrow.Item("asset_org_site") = mGlobal_iSiteCode
+                    rNewrow.Item("an_db_site") = rWork.Item("an_db_site")
+                    rNewrow.Item("an_db_id") = rWork.Item("an_db_id")
+                    rNewrow.Item("an_type_code") = rWork.Item("an_type_code")
+                    rNewrow.Item("eu_db_site") = rWork.Item("eu_db_site")
+                    rNewrow.Item("eu_db_id") = rWork.Item("eu_db_id")
+                    rNewrow.Item("eu_type_code") = rWork.Item("eu_type_code")
+                    rNewrow.Item("data_value") = CDbl(machineRow(field))
+                    rNewrow.Item("gmt_last_updated") = sLastUpdated
+                    rNewrow.Item("last_upd_db_site") = mGlobal_iSiteCode
+                    rNewrow.Item("last_upd_db_id") = mGlobal_iDbId
+                    rNewrow.Item("rstat_type_code") = 1
+                    rAssetNum.Tables(0).Rows.Add(rNewrow)
+                    npValues(0, iCount) = field
+                    npValues(1, iCount) = CStr(machineRow(field))
+                    iCount += 1
+                End If
+            Next
+            Dim cb As New SqlCommandBuilder(numAdapter)
+            numAdapter.Update(rAssetNum, "AssetNum")
+            bRet = True
+        Catch ex As Exception
+            bRet = False
+            PrintLine(ifilenum, Now & vbNewLine & "Error Occurred In Function InsertAsNum: " & Err.Description & vbNewLine & "Number: " & Err.Number & vbNewLine & "Source: " & Err.Source & vbNewLine)
+        End Try
+        Return bRet
+    End Function
+
 End Class

@@ -363,6 +363,72 @@ Public Class frmProgress
         End If
     End Sub
 
+    ''' <summary>
+    ''' The conversion driver: opens the WinVis database (mGlobal_sOrigDB, chosen on frmSite, or asked for here),
+    ''' builds its KeyRefs rows, converts each machine and runs the data diagnostic.
+    ''' </summary>
+    Private Sub startBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles startBtn.Click
+        If _conversionInProgress Then Return
+        Dim AccessOleConnection As OleDb.OleDbConnection = Nothing
+        Dim dsAccess As New DataSet
+        Dim oConvert As New clsconvert
+        Dim tcount As Short = 1
+        Dim int1 As Short = Get_ifilenum()
+        Dim iNoErrors As Short = 0
+        Dim bNoErrors As Boolean = True
+        Dim aryNPValues(,) As String = Nothing
+
+        If String.IsNullOrEmpty(mGlobal.mGlobal_sOrigDB) Then
+            Dim db_path As String = ""
+            If Not clsUtil.GetConversionDatabase(clsUtil.GetPath(), "Database", "mdb", db_path, Me) Then Return
+            mGlobal.mGlobal_sOrigDB = db_path
+            Text1.Text = db_path
+        End If
+
+        _conversionInProgress = True
+        startBtn.Enabled = False
+        exitBtn.Visible = False
+        Text3.Text = Now
+        Try
+            ' runConversion writes to the log by its number and closes it at the end.
+            FileOpen(int1, mGlobal.mGlobal_logFilePath, OpenMode.Append)
+            AccessOleConnection = New OleDb.OleDbConnection("PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlobal.mGlobal_sOrigDB)
+            AccessOleConnection.Open()
+
+            oConvert.set_sqlConnection = _sqlConnection
+            oConvert.set_progressFormInstance(Me)
+            oConvert.CallingForm = Me
+
+            BeginConversion(dsAccess, AccessOleConnection, mGlobal.mGlobal_sOrigDB, mGlobal.mGlobal_sOrigDB, Me)
+
+            ' The machines BeginConversion gave keys to, with their motor types.
+            Dim keyRefs As New OleDb.OleDbDataAdapter("Select keyval, asset_UUID, motor_type from KeyRefs order by keyval", AccessOleConnection)
+            dsAccess = New DataSet
+            keyRefs.Fill(dsAccess, "KeyRefs")
+            getAssetUUIDs(dsAccess)
+
+            runConversion(AccessOleConnection, dsAccess, oConvert, tcount, int1, iNoErrors, bNoErrors, aryNPValues)
+        Catch ex As Exception
+            Label1.Text = MultiLang.Translate("Conversion Terminated")
+            StatusBar1.Text = MultiLang.Translate("Conversion Terminated")
+            Try
+                PrintLine(int1, MultiLang.Translate("Error During Conversion: ") & ex.Message)
+                FileClose(int1)
+            Catch
+            End Try
+            MessageBox.Show(MultiLang.Translate("Database conversion encountered a problem. Please restart conversion."), MultiLang.Translate("Database Conversion"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Finally
+            If AccessOleConnection IsNot Nothing Then
+                Try
+                    AccessOleConnection.Close()
+                Catch
+                End Try
+            End If
+            _conversionInProgress = False
+            exitBtn.Visible = True
+        End Try
+    End Sub
+
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' Stop first: the conversion pumps messages through DoEvents, so a running timer could
         ' tick again and start a second conversion inside the first.

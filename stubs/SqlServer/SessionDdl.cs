@@ -355,10 +355,15 @@ namespace SqlServerStandIn
 
         // ---------------- databases
 
-        static string FileNameOption(List<Token> t, int from, int to)
+        string FileNameOption(List<Token> t, int from, int to)
         {
             for (int i = from; i < to - 2; i++)
-                if (t[i].Is("FILENAME") && t[i + 1].IsOp("=") && t[i + 2].Kind == Tk.String) return t[i + 2].Text;
+                if (t[i].Is("FILENAME") && t[i + 1].IsOp("="))
+                {
+                    if (t[i + 2].Kind == Tk.String) return t[i + 2].Text;
+                    // FILENAME = @parameter (the attach helpers pass the file as a parameter).
+                    if (t[i + 2].Kind == Tk.Var && _scope.Vars.TryGetValue(t[i + 2].Text, out var v)) return Convert.ToString(v.Value);
+                }
             return null;
         }
 

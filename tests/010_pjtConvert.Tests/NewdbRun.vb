@@ -1,0 +1,49 @@
+''' <summary>
+''' pjtConvert's Newdb behind its licence check, run in a process of its own started from a copy of the installed
+''' Utility folder (the tool finds its Req files and the DataSync default database from the folder it starts from).
+''' Arguments: server, sa password, site name. What follows the check is the tool's own: mGlobal.Main's steps for
+''' "Newdb server password" (stand-alone, a new location), then the site window filled and started as a user does.
+''' </summary>
+Public Module NewdbRun
+
+    <STAThread>
+    Public Function Main(ByVal args() As String) As Integer
+        Dim program = Assembly.LoadFrom(Path.Combine(Application.StartupPath, "pjtConvert.exe"))
+        Dim globals = program.GetType("pjtConvert.mGlobal")
+        ' What the licence check gives: the site and enterprise numbers and the company.
+        globals.GetField("mGlobal_SiteID").SetValue(Nothing, 1234)
+        globals.GetField("mGlobal_EnterpriseID").SetValue(Nothing, 77)
+        globals.GetField("mGlobal_sCompanyName").SetValue(Nothing, "Test Company")
+        ' Main's steps for "Newdb <server> <password>".
+        globals.GetField("mGlobal_iDbId").SetValue(Nothing, 1)
+        globals.GetField("mGlobal_ConvType").SetValue(Nothing, 0)
+        globals.GetField("mGlobal_NewConversion").SetValue(Nothing, True)
+        Dim log_folder = Path.Combine(Application.StartupPath, "LOG")
+        Directory.CreateDirectory(log_folder)
+        Dim convert As Object = Activator.CreateInstance(program.GetType("pjtConvert.clsconvert"))
+        Dim log_path As String = ""
+        Dim log_number = convert.ErrFile(log_folder, "start", log_path)
+        globals.GetField("mGlobal_logFilePath").SetValue(Nothing, log_path)
+        Dim token As New ConnectionToken(ConnectionToken.connectionType.sql, "sa", args(1), args(0), "MCEGold_Local", True, "1433", "",
+                                         ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15)
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim site As Form = CType(Activator.CreateInstance(program.GetType("pjtConvert.frmSite")), Form)
+                CObj(site).formInitalize(Nothing, token, log_number, False, True, True)
+                site.Show()
+                ' The user's choices: the new database's location (as the location button's dialog gives it), the site
+                ' name, a time zone where the computer's own is not in the list.
+                site.GetType.GetField("_dbPathName", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(site, Path.Combine(Application.StartupPath, "belmemex_db"))
+                site.Controls.Find("txtSiteName", True)(0).Text = args(2)
+                Dim zones = CType(site.Controls.Find("cmbTimeZone", True)(0), ComboBox)
+                If zones.SelectedIndex < 0 AndAlso zones.Items.Count > 0 Then zones.SelectedIndex = 0
+                site.GetType.GetMethod("Command1_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(site, New Object() {site, EventArgs.Empty})
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        For Each box In shown
+            Console.WriteLine(box)
+        Next
+        Return 0
+    End Function
+
+End Module

@@ -1,0 +1,116 @@
+Imports System.Data.SqlClient
+Imports SqlServerStandIn
+
+''' <summary>
+''' pjtConvert.exe (install/Utility/), the database creation tool Utility.exe starts as "pjtConvert.exe Newdb server
+''' password": it stops without the licence file; behind the check Newdb makes the new database on the SQL Server
+''' stand-in from the DataSync default database, with its enterprise, site and administrator rows.
+''' </summary>
+Public Class PjtConvertTests
+    Implements IClassFixture(Of StandInFixture)
+
+    ''' <summary>The installed program folders, in one place.</summary>
+    Private Shared ReadOnly InstallFolder As String =
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(PjtConvertTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install"))
+
+    Private ReadOnly _server As StandInFixture
+
+    Public Sub New(ByVal server As StandInFixture)
+        _server = server
+    End Sub
+
+    ''' <summary>An installation in a folder the test made: MCEGold\UI (no licence file), Utility with the tool, DataSync's default database.</summary>
+    Private Shared Function Installation() As String
+        Dim root = Path.Combine(Path.GetTempPath(), "pjtconvert-" & Guid.NewGuid.ToString("N"), "MCEGold")
+        Directory.CreateDirectory(Path.Combine(root, "UI"))
+        Directory.CreateDirectory(Path.Combine(root, "Utility", "Req"))
+        Directory.CreateDirectory(Path.Combine(root, "DataSync", "db", "default"))
+        For Each name In {"pjtConvert.exe", "belmemex.util.dll", Path.Combine("Req", "conv.xml")}
+            File.Copy(Path.Combine(InstallFolder, "Utility", name), Path.Combine(root, "Utility", name))
+        Next
+        For Each name In {"default.mdf", "default.ldf"}
+            File.Copy(Path.Combine(InstallFolder, "DataSync", "db", "default", name), Path.Combine(root, "DataSync", "db", "default", name))
+        Next
+        Return root
+    End Function
+
+    Private Function Scalar(ByVal sql As String) As Object
+        Using c As New SqlConnection(_server.ConnectionString("MCEGold_Local")), command As New SqlCommand(sql, c)
+            c.Open()
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Function DatabaseExists() As Boolean
+        Using c As New SqlConnection(_server.ConnectionString("master")), command As New SqlCommand("select count(*) from sys.databases where name = 'MCEGold_Local'", c)
+            c.Open()
+            Return CInt(command.ExecuteScalar()) > 0
+        End Using
+    End Function
+
+    ''' <summary>Window titles on the X display the tests run on.</summary>
+    Private Shared Function WindowTitles() As String
+        Using xwininfo = Process.Start(New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text = xwininfo.StandardOutput.ReadToEnd()
+            xwininfo.WaitForExit()
+            Return text
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub StartedAsUtilityStartsItItStopsWithoutTheLicenceFile()
+        Dim root = Installation()
+        Dim arguments = """" & Path.Combine(root, "Utility", "pjtConvert.exe") & """ Newdb 127.0.0.1," & _server.Port & " " & StandInFixture.Password
+        Using program = Process.Start(New ProcessStartInfo("mono", arguments) With {.UseShellExecute = False})
+            Try
+                Dim titles = ""
+                Dim until = DateTime.Now.AddSeconds(60)
+                Do Until titles.Contains("""MCEGold"":") OrElse program.HasExited OrElse DateTime.Now > until
+                    Threading.Thread.Sleep(300)
+                    titles = WindowTitles()
+                Loop
+                ' Its licence message (caption MCEGold) waits for the user; no site window, no database.
+                Assert.Contains("""MCEGold"":", titles)
+                Assert.DoesNotContain("Create New Database", titles)
+                Assert.False(program.HasExited)
+                Assert.False(DatabaseExists())
+            Finally
+                If Not program.HasExited Then program.Kill()
+                program.WaitForExit()
+                Directory.Delete(Path.GetDirectoryName(root), True)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewdbCreatesTheDatabaseWithItsEnterpriseSiteAndAdministrator()
+        Dim root = Installation()
+        ' The run behind the check starts from the copied Utility folder, with this test assembly and its libraries beside the tool.
+        Dim here = Path.GetDirectoryName(New Uri(GetType(PjtConvertTests).Assembly.CodeBase).LocalPath)
+        For Each file_path In Directory.GetFiles(here).Where(Function(f) f.EndsWith(".dll") OrElse f.EndsWith(".exe"))
+            Dim target = Path.Combine(root, "Utility", Path.GetFileName(file_path))
+            If Not File.Exists(target) Then File.Copy(file_path, target)
+        Next
+        Dim arguments = """" & Path.Combine(root, "Utility", "010_pjtConvert.Tests.exe") & """ 127.0.0.1," & _server.Port & " " & StandInFixture.Password & " ""North Plant"""
+        Using program = Process.Start(New ProcessStartInfo("mono", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output = program.StandardOutput.ReadToEndAsync()
+            Dim ended = program.WaitForExit(120000)
+            If Not ended Then program.Kill()
+            Assert.True(ended, "the run did not end: " & output.Result)
+            Assert.Equal("", output.Result.Trim())
+        End Using
+
+        ' Site code: the enterprise (77) and site (1234) numbers in hexadecimal, 8 digits each.
+        Const site_code = "0000004D000004D2"
+        Assert.Equal("Test Company", Scalar("select name from enterprise where enterprise_id = 77"))
+        Assert.Equal("North Plant", Scalar("select user_tag_ident from site where site_code = '" & site_code & "'"))
+        Assert.Equal(2, CInt(Scalar("select count(*) from site_database where db_site = '" & site_code & "'")))
+        Assert.Equal(1, CInt(Scalar("select count(*) from segment_on_site where site_code = '" & site_code & "'")))
+        Assert.Equal("ADMINISTRATOR", CStr(Scalar("select name from agent")).ToUpper())
+        Assert.Equal(1, CInt(Scalar("select count(*) from agent_on_site where site_code = '" & site_code & "'")))
+        ' Its data file is the copy of the default database at the chosen location.
+        Assert.True(File.Exists(Path.Combine(root, "Utility", "belmemex_db.mdf")))
+        Directory.Delete(Path.GetDirectoryName(root), True)
+    End Sub
+
+End Class
