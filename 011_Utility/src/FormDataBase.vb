@@ -491,7 +491,7 @@ Public Class FormDataBase
                     validDbf = False
             End Select
         Catch ex As Exception
-            DisplayError(ex, "check DB/SQL allowance")
+            Debug.DisplayError(ex, "check DB/SQL allowance")
             'there was an error gathering information about the db
             msg = MultiLang.TranslateFormat("An error ooccurred while trying to gather the database information.{0}Database cannot be attached.", Environment.NewLine)
             caption = MultiLang.Translate("Error")

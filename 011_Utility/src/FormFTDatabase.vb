@@ -1967,4 +1967,23 @@ Public Class FormFTDatabase
         ClassEvents.LoadNextForm(MainForm, Me, security)
     End Sub
 
+    ''' <summary>
+    ''' Applies a downloaded auto-configuration: its configuration document (encoded, as the connection file is) takes
+    ''' the place of the tables of the same names in the connection file.
+    ''' </summary>
+    Private Sub AutoConfigurationOverwrites(ByVal configuration As AutoConfigWebApiModel, ByVal product_type As String, ByVal dbc_path As String)
+        If configuration Is Nothing OrElse configuration.autoConfig Is Nothing OrElse configuration.autoConfig.Configurations Is Nothing Then Return
+        Dim text As String = ""
+        If Not belmemex.util.General.getEncodedXMLFile(configuration.autoConfig.Configurations, text) Then Return
+        Dim downloaded As New DataSet
+        downloaded.ReadXml(New IO.StringReader(text))
+        Dim dbc = belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_path)
+        If dbc Is Nothing Then dbc = New DataSet("connection")
+        For Each table As DataTable In downloaded.Tables
+            If dbc.Tables.Contains(table.TableName) Then dbc.Tables.Remove(table.TableName)
+            dbc.Tables.Add(table.Copy())
+        Next
+        belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml(), dbc_path)
+    End Sub
+
 End Class

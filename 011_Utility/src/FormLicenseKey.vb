@@ -852,8 +852,8 @@ Public Class FormLicenseKey
     End Function
 
     Public Function isProcessRunning(ByVal process_name As String) As Boolean
-        Dim processList() As Process = Process.GetProcesses
-        Dim processInst As Process
+        Dim processList() As Diagnostics.Process = Diagnostics.Process.GetProcesses
+        Dim processInst As Diagnostics.Process
         Dim bolProcessRunning As Boolean = False
 
         For Each processInst In processList

@@ -5509,5 +5509,45 @@ Public Class installations
 
 #End Region
 
+    ''' <summary>
+    ''' How many copies of the program run (by its name without ".exe", any case; under Mono the .exe its command
+    ''' line names), this one included.
+    ''' </summary>
+    Public Function numberOfProcessRunning(ByVal program_name As String) As Integer
+        Dim count As Integer = 0
+        For Each running In Process.GetProcesses()
+            If String.Equals(belmemex.util.General.GetProgramName(running), program_name, StringComparison.OrdinalIgnoreCase) Then count += 1
+        Next
+        Return count
+    End Function
+
+    ''' <summary>Whether the licence mode keeps a local database on this machine's SQL instance (attach, detach, backup).</summary>
+    Public Shared Function doesAppModeReqSMO(ByVal app_mode As Integer) As Boolean
+        Select Case app_mode
+            Case belmemex.util.AppMode.StandAlone, belmemex.util.AppMode.FieldTesterNetwork, belmemex.util.AppMode.FieldTesterLocal, belmemex.util.AppMode.doubleLocalDBEE
+                Return True
+            Case Else
+                Return False
+        End Select
+    End Function
+
+    ''' <summary>The free space (bytes) of the drive with the root folder; -1 when it cannot be read.</summary>
+    Public Shared Function getAvailableSpaceInDrives(ByVal drive_root As String) As Long
+        Try
+            Return New DriveInfo(drive_root).AvailableFreeSpace
+        Catch ex As Exception
+            Return -1
+        End Try
+    End Function
+
+    ''' <summary>Whether the licence file gives more than one mode (a hybrid installation); False when it cannot be read.</summary>
+    Public Function isHybrid(ByVal dss_path As String) As Boolean
+        Try
+            Dim licence = encoder.getEncodedXMLFileWithUnknownEncoding(dss_path)
+            Return licence IsNot Nothing AndAlso licence.Tables.Contains("appmode") AndAlso licence.Tables("appmode").Rows.Count > 1
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
 
 End Class

@@ -127,6 +127,37 @@ Namespace belmemex.util
         ASSET_MANAGER = 98
         APPMODE_USERASSETVIEW = 99
         ADMIN_MODE = 100
+
+        ' The configuration tool's names (011) for the licence modes: its local database (1 stand alone, 2 field
+        ' tester), the network ones without a local database (4, 6), the page modes of its server connection page,
+        ' and the licence kinds of its features key.
+        Desktop = 1
+        Manager = 1
+        Localdb = 1
+        DÉJÀ_VU = 1
+        MobileFieldTester = 2
+        Tablet = 2
+        FTdb = 2
+        Standard_Database_Mode = 2
+        DIAGNOSTIC = 2
+        Tablet_Viewer = 3
+        DesktopNetwork = 4
+        Clouddb = 4
+        Read_Only_Mode = 4
+        SANDBOX = 4
+        MobileDesktopNetwork = 6
+        Classic_Client_Mode = 6
+        OEM = 6
+        Live_Mode = 0
+        Invalid = -1
+        ' Its own modes: the local database pages (also DualMode), the database update's db_info check, the
+        ' KIMSS licence, the connection page's development modes.
+        doubleLocalDBEE = 103
+        DualMode = 103
+        DBInfoOpen = 104
+        KIMSS = 105
+        Bypassed_Dev_Mode = 106
+        External_Dev_Mode = 107
     End Enum
 
 End Namespace

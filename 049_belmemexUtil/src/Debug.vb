@@ -78,6 +78,11 @@ Namespace belmemex.util
             End If
         End Sub
 
+        ''' <summary>Checks a condition in debug builds, as System.Diagnostics.Debug.Assert does.</summary>
+        Public Shared Sub Assert(ByVal condition As Boolean)
+            Diagnostics.Debug.Assert(condition)
+        End Sub
+
     End Class
 
 End Namespace

@@ -115,6 +115,53 @@ Namespace belmemex.util
             End Using
         End Sub
 
+        ''' <summary>isDBFValidForSQLAttachment with the configuration tool's error argument (the status as DBFStatus).</summary>
+        Public Function isDBFValidForSQLAttachment(ByVal data_file As String, ByRef mdf_version As String, ByRef server_version As String, ByRef last_error As Exception) As Integer
+            Return isDBFValidForSQLAttachment(data_file, mdf_version, server_version)
+        End Function
+
+        ''' <summary>Whether the server of the token answers (initialize must have run).</summary>
+        Public Function testConnection() As Boolean
+            Try
+                If _connection Is Nothing Then Return False
+                Using command As New SqlCommand("select 1", _connection)
+                    command.ExecuteScalar()
+                End Using
+                Return True
+            Catch ex As Exception
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>The name (label) of the site the database holds; "" when it holds none.</summary>
+        Public Function siteLabel(ByVal database As String) As String
+            Using command As New SqlCommand("select top 1 user_tag_ident from " & Quote(database) & ".dbo.site", _connection)
+                Dim value = command.ExecuteScalar()
+                Return If(value Is Nothing OrElse IsDBNull(value), "", CStr(value))
+            End Using
+        End Function
+
+        ''' <summary>Ends every other connection to the database (single user and back).</summary>
+        Public Sub KillAllConnections(ByVal database As String)
+            Execute("ALTER DATABASE " & Quote(database) & " SET SINGLE_USER WITH ROLLBACK IMMEDIATE")
+            Execute("ALTER DATABASE " & Quote(database) & " SET MULTI_USER")
+        End Sub
+
+        ''' <summary>The parts of text between the separator (a service's path split at its file name).</summary>
+        Public Shared Sub tokenizer(ByVal text As String, ByVal separator As String, ByRef parts() As String)
+            parts = If(text, "").Split(New String() {separator}, StringSplitOptions.None)
+        End Sub
+
     End Class
+
+    ''' <summary>isDBFValidForSQLAttachment's answers: the file cannot be read, no server, older, same, newer; Unknown is never answered.</summary>
+    Public Enum DBFStatus
+        Error_Getting_Version = -3
+        [Default] = -2
+        Older_Version = -1
+        Matching_Version = 0
+        Newer_Version = 1
+        Unknown = 2
+    End Enum
 
 End Namespace
