@@ -1,0 +1,102 @@
+Imports System.Data.SqlClient
+Imports SqlServerStandIn
+
+''' <summary>
+''' The configuration tool's server connection page (FormFTDatabase, shown in its main window FormMain for a network
+''' licence): the server, database and SQL log-in the user types are tested against the server (the SQL Server
+''' stand-in) and saved in the connection file UI\Req\mcegold.dbc.
+''' </summary>
+Public Class ConnectionPageTests
+    Implements IClassFixture(Of StandInFixture)
+
+    Private Shared ReadOnly ProgramFolder As String =
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(ConnectionPageTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "Utility"))
+
+    Private ReadOnly _server As StandInFixture
+
+    Public Sub New(ByVal server As StandInFixture)
+        _server = server
+    End Sub
+
+    ''' <summary>An installation's UI\Req folder in a folder the test made: the main program's registry file, beside which the connection file lies.</summary>
+    Private Shared Function ConnectionFolder() As String
+        Dim folder = Path.Combine(Path.GetTempPath(), "utility-dbc-" & Guid.NewGuid.ToString("N"), "UI", "Req")
+        Directory.CreateDirectory(folder)
+        File.Copy(Path.Combine(ProgramFolder, "..", "UI", "Req", "mcegold.reg"), Path.Combine(folder, "mcegold.reg"))
+        Return folder
+    End Function
+
+    <Fact>
+    Public Sub SubmitSavesTheTestedConnectionInTheConnectionFile()
+        Dim database = "utilityconn" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        _server.CreateDatabaseWithSchema(database)
+        ' The server's db_info row: its version and its licence document (SQL log-in, authentication mode 0).
+        Dim document As Byte() = Nothing
+        belmemex.util.General.WriteEncodedXMLFile("<db_info><login_method><authentication_mode>0</authentication_mode></login_method></db_info>", document)
+        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("insert into db_info (version_id, db_version, data_value) values (1039, '1040.0.0', @d)", c)
+            c.Open()
+            insert.Parameters.Add("@d", SqlDbType.Image).Value = document
+            insert.ExecuteNonQuery()
+        End Using
+        Dim folder = ConnectionFolder()
+        Dim dbc = Path.Combine(folder, "mcegold.dbc")
+        belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
+
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
+                    CObj(main).dbcFullPath = dbc
+                    page.GetType.GetField("MainForm").SetValue(page, main)
+                    page.GetType.GetField("MyParent").SetValue(page, main)
+                    ' A network desktop licence (mode 4): the page without local database tools.
+                    CObj(page).formInitialize(Nothing, Nothing, dbc, "", CType(4, belmemex.util.AppMode))
+                    page.Show()
+                    page.Controls.Find("serverTB", True)(0).Text = "127.0.0.1," & _server.Port
+                    page.Controls.Find("databaseTB", True)(0).Text = database
+                    page.Controls.Find("logInTB", True)(0).Text = "sa"
+                    page.Controls.Find("passwordTB", True)(0).Text = StandInFixture.Password
+                    CType(page.Controls.Find("secSqlRB", True)(0), RadioButton).Checked = True
+                    page.GetType.GetMethod("submit_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                End Using
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+
+        Dim saved As DataSet = belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc)
+        Dim row = saved.Tables("connectionstring").Rows(0)
+        Assert.True("127.0.0.1," & _server.Port = CStr(row("server")), "boxes: " & String.Join(" / ", shown))
+        Assert.Equal(database, row("database"))
+        Assert.Equal("1", CStr(row("isSQL")))
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(folder)), True)
+    End Sub
+
+    <Fact>
+    Public Sub AnUnreachableServerIsReportedAndNotSaved()
+        Dim folder = ConnectionFolder()
+        Dim dbc = Path.Combine(folder, "mcegold.dbc")
+        belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
+                    CObj(main).dbcFullPath = dbc
+                    page.GetType.GetField("MainForm").SetValue(page, main)
+                    CObj(page).formInitialize(Nothing, Nothing, dbc, "", CType(4, belmemex.util.AppMode))
+                    page.Show()
+                    page.Controls.Find("serverTB", True)(0).Text = "127.0.0.1,1"
+                    page.Controls.Find("databaseTB", True)(0).Text = "nowhere"
+                    page.Controls.Find("logInTB", True)(0).Text = "sa"
+                    page.Controls.Find("passwordTB", True)(0).Text = "x"
+                    CType(page.Controls.Find("secSqlRB", True)(0), RadioButton).Checked = True
+                    page.GetType.GetMethod("submit_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                End Using
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        Assert.Contains(shown, Function(s) s.StartsWith("Connection failed|"))
+        Assert.Equal("old-server", CStr(belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc).Tables("connectionstring").Rows(0)("server")))
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(folder)), True)
+    End Sub
+
+End Class
