@@ -1,0 +1,55 @@
+Imports System.Data.SqlClient
+Imports SqlServerStandIn
+
+''' <summary>
+''' The configuration tool's local database diagnostics (FormDiagnostics, opened from the database page for the local
+''' database) on a database of the SQL Server stand-in: the scan goes through the database's sites and assets and finds nothing to repair in a clean one.
+''' </summary>
+Public Class DatabasePageTests
+    Implements IClassFixture(Of StandInFixture)
+
+    Private Shared ReadOnly ProgramFolder As String =
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(DatabasePageTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "Utility"))
+
+    Private ReadOnly _server As StandInFixture
+
+    Public Sub New(ByVal server As StandInFixture)
+        _server = server
+    End Sub
+
+    ''' <summary>Runs the diagnostics page's scan on the database as the database page opens it (local database mode).</summary>
+    Private Function Scan(ByVal database As String) As String
+        Dim status As String = ""
+        MessageBoxAnswerer.Run(
+            Sub()
+                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormDiagnostics")), Form)
+                    page.GetType.GetField("MainForm").SetValue(page, main)
+                    Dim token As New belmemex.util.ConnectionToken(belmemex.util.ConnectionToken.connectionType.sql, "sa", StandInFixture.Password,
+                                                                   "127.0.0.1," & _server.Port, database, True, "1433", "",
+                                                                   belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15)
+                    CObj(page).formInitialize(belmemex.util.AppMode.doubleLocalDBEE, token)
+                    page.Show()
+                    page.GetType.GetMethod("runScanPB_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                    status = page.Controls.Find("statusLabel", True)(0).Text
+                End Using
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        Return status
+    End Function
+
+    <Fact>
+    Public Sub AScanOfACleanDatabaseFindsNoFaultyData()
+        Dim database = "utilitydiag" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        _server.CreateDatabaseWithSchema(database)
+        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("insert into site (site_code, user_tag_ident) values (@code, @name)", c)
+            c.Open()
+            insert.Parameters.AddWithValue("@code", "0000004D000004D2")
+            insert.Parameters.AddWithValue("@name", "North Plant")
+            insert.ExecuteNonQuery()
+        End Using
+        Assert.Equal("No faulty data was found.", Scan(database))
+    End Sub
+
+End Class
