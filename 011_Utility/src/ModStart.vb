@@ -91,9 +91,12 @@ Module ModStart
                 'check attribute of sys 32 directory and if read only switch that info, though this may throw an error
 
                 'if code sited in xp VM then this throws an error because we do not have permissions to set the read only parameter for sys32 on that platform
-                Dim dinSys32 As New DirectoryInfo(_sys32Path)
-                If (dinSys32.Attributes And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
-                    installs.setReadOnly(_sys32Path, False)
+                ' A system without a Windows system folder (SystemDirectory empty) has none to check.
+                If _sys32Path <> "" Then
+                    Dim dinSys32 As New DirectoryInfo(_sys32Path)
+                    If (dinSys32.Attributes And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
+                        installs.setReadOnly(_sys32Path, False)
+                    End If
                 End If
             End If
 
