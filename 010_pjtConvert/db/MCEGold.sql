@@ -458,6 +458,9 @@ CREATE TABLE [dbo].[belmemex_agent] (
     [default_ag_role_type_code] int NULL,
     [lc_IsPending] bit NULL,
     [email] nvarchar(255) NULL,
+    [title] nvarchar(255) NULL,
+    [description] nvarchar(255) NULL,
+    [data_value] image NULL,
     CONSTRAINT [PK_belmemex_agent] PRIMARY KEY CLUSTERED ([agent_uuid])
 ) ON [PRIMARY]
 GO

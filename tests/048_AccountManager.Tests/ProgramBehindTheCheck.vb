@@ -28,8 +28,11 @@ Public NotInheritable Class ProgramBehindTheCheck
     Public Sub New(Optional password_policy As String = "")
         _server.CreateDatabaseWithSchema(DatabaseName)
         ' The logged-in administrator, the site, the account roles and the server's settings.
+        Dim virtual_segment = Guid.NewGuid
         Exec("insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, '1040.0.0', @info, @acm);" &
              "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
+             "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
+             "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg);" &
              "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 3), ('0000000000000000', 1, 3);" &
              "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', @site, 0, 3, @site, 1, 1);" &
              "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'Administrator', 'Ada', 'Admin', 1, '', '1', 1);" &
@@ -37,7 +40,7 @@ Public NotInheritable Class ProgramBehindTheCheck
              "insert into agent_role_type (ag_role_type_code, ag_role_db_site, ag_role_db_id, name) values (0, @role_site, 0, 'Global Administrator'), (1, @role_site, 0, 'Administrator'), (2, @role_site, 0, 'User');" &
              "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)",
              "@info", "<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise><seats><licensed>5</licensed></seats><sites><licensed>5</licensed></sites></db_info>",
-             "@acm", password_policy, "@site", SiteCode, "@sg", Guid.NewGuid.ToString, "@uuid", AgentUuid, "@role_site", RoleSite)
+             "@acm", password_policy, "@site", SiteCode, "@sg", virtual_segment, "@uuid", AgentUuid, "@role_site", RoleSite)
 
         Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
         GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
@@ -65,6 +68,13 @@ Public NotInheritable Class ProgramBehindTheCheck
         SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
         Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
         SetField(Form, "_pdo", Form.getComponentRef("PDL"))
+        ' The component keeps its open windows and its selection in shared fields, one account manager a process: a
+        ' further main window in this test process starts them afresh, as a new process would.
+        Dim component = Form.getComponentRef("AccountManager").GetType().Assembly
+        For Each list In component.GetType("AccountManager.belmemex.accountmanager.clsFormRef").GetFields(BindingFlags.Public Or BindingFlags.Static)
+            CType(list.GetValue(Nothing), ArrayList).Clear()
+        Next
+        component.GetType("AccountManager.belmemex.accountmanager.clsAccountManagerUtil").GetField("ASI").SetValue(Nothing, Activator.CreateInstance(component.GetType("AccountManager.belmemex.accountmanager.ActiveSelection")))
 
         ' What the licence check gives: the account-manager mode allowed and every module activated.
         Dim dss As New DataSet
@@ -136,8 +146,8 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Closed, not only disposed: the component forgets its navigator when the navigator closes.
-        For Each f As Form In Form.MdiChildren
-            f.Close()
+        For Each f As Form In Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)()).Distinct().ToArray()
+            If f IsNot Form Then f.Close()
         Next
         Form.Dispose()
         _server.Dispose()

@@ -1,0 +1,91 @@
+''' <summary>
+''' The account manager's jobs through its component as the main program loads it (account-manager mode, behind the
+''' licence check), its windows driven as their user drives them, over the data layer and the SQL Server stand-in.
+''' </summary>
+Public Class AccountJobTests
+
+    Private Shared Function Navigator(program As ProgramBehindTheCheck) As Form
+        program.StartUpComponents()
+        Return program.Form.MdiChildren.Single(Function(f) f.GetType().Name = "frmListManager")
+    End Function
+
+    ''' <summary>Fills the create-account wizard's first page and asks for the next.</summary>
+    Private Shared Sub FillAccount(wizard As Form, logon As String, password As String)
+        Find(Of TextBox)(wizard, "txtBoxLogonID").Text = logon
+        Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Bo Tester"
+        Find(Of TextBox)(wizard, "txtBoxFirstName").Text = "Bo"
+        Find(Of TextBox)(wizard, "txtBoxLastName").Text = "Tester"
+        Find(Of TextBox)(wizard, "txtBoxPWord").Text = password
+        Find(Of TextBox)(wizard, "txtBoxConfPWord").Text = password
+        Assert.True(Find(Of Button)(wizard, "btnNext").Visible, "Next hidden")
+        Click(wizard, "btnNext")
+    End Sub
+
+    <Fact>
+    Public Sub TheCreateAccountWizardRefusesALogonInUse()
+        Using program As New ProgramBehindTheCheck()
+            SelectNode(Navigator(program), "Sites", "Plant")
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+                Sub(wizard)
+                    FillAccount(wizard, "Administrator", "Secret123")
+                    ' Still on the first page: no account type to choose, no Create.
+                    Assert.True(Find(Of Control)(wizard, "PanelAgentInformation").Visible)
+                    Click(wizard, "btnCancel")
+                End Sub)
+            Assert.Equal(1, boxes.Count)
+            Assert.StartsWith("|Sorry, the logon ID that you have chosen is already in use.", boxes(0))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_agent")))
+        End Using
+    End Sub
+
+    ''' <summary>Opens the server settings from the component's command, as its menu does.</summary>
+    Private Shared Function ServerSettings(program As ProgramBehindTheCheck, handler As Action(Of Form)) As List(Of String)
+        Navigator(program)
+        Return Dialogs.Run(Sub() program.AccountManager.methodInterface("pdmaserversettingsmanager", Nothing), handler)
+    End Function
+
+    <Fact>
+    Public Sub AServerKeyIsRefusedAndTheServersLicenceLeftAsItWas()
+        Using program As New ProgramBehindTheCheck()
+            Dim before = program.Scalar("select data_value from db_info")
+            Dim boxes = ServerSettings(program,
+                Sub(settings)
+                    Find(Of TextBox)(settings, "serverInfoCoNameTB").Text = "Plant Co"
+                    For i = 1 To 6
+                        Find(Of TextBox)(settings, "textSeg" & i).Text = "A1B2C"
+                    Next
+                    Click(settings, "submitServerInfoBtn")
+                    settings.Close()
+                End Sub)
+            Assert.Equal({"MCEGold|Please check your License information and click the 'Submit' button again."}, boxes)
+            Assert.Equal(before, program.Scalar("select data_value from db_info"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ThePasswordPolicySetInTheServerSettingsIsSavedInDbInfoAndRefusesWhatItForbids()
+        Using program As New ProgramBehindTheCheck()
+            Dim boxes = ServerSettings(program,
+                Sub(settings)
+                    Find(Of TextBox)(settings, "minLengthTB").Text = "9"
+                    Find(Of TextBox)(settings, "minNumbersTB").Text = "2"
+                    Click(settings, "applyPasswordBtn")
+                    settings.Close()
+                End Sub)
+            Assert.Equal({"Password Status|Password requirements updated successfully"}, boxes)
+
+            ' The create-account wizard reads the policy back from db_info and refuses a password outside it.
+            SelectNode(Navigator(program), "Sites", "Plant")
+            boxes = Dialogs.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+                Sub(wizard)
+                    FillAccount(wizard, "newbie", "secret1")
+                    Assert.True(Find(Of Control)(wizard, "PanelAgentInformation").Visible)
+                    Click(wizard, "btnCancel")
+                End Sub)
+            Assert.Equal({"Invalid Password|At least 9 characters" & Environment.NewLine & "At least 2 numbers"}, boxes)
+        End Using
+    End Sub
+
+End Class
