@@ -88,4 +88,22 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheWindowsAccountImportFindsNoAccountWhereNoDomainAnswers()
+        Using program As New ProgramBehindTheCheck()
+            SelectNode(Navigator(program), "Sites", "Plant")
+            ' As the navigator's "import Windows accounts" link sends it, for user accounts.
+            Dim import As New Global.belmemex.util.accountInterfaceObject With {.formManagerAccountType = "2"}
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.internalMethodInterface("formwindowsaccountmanager", import),
+                Sub(window)
+                    Click(window, "searchDomainBtn")
+                    Assert.Equal(0, Find(Of CheckedListBox)(window, "accountsCLB").Items.Count)
+                    window.Close()
+                End Sub)
+            Assert.Empty(boxes)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_agent")))
+        End Using
+    End Sub
+
 End Class
