@@ -696,7 +696,31 @@ GO
 
 CREATE TABLE [dbo].[drive_on_segment] (
     [segment_UUID] uniqueidentifier NULL,
-    [belmemex_as_type_id] int NULL
+    [belmemex_as_type_id] int NULL,
+    [manufacturer] nvarchar(255) NULL,
+    [model] nvarchar(255) NULL,
+    [serial] nvarchar(255) NULL,
+    [asset_identification] nvarchar(255) NULL,
+    [stator_voltage] nvarchar(255) NULL,
+    [stator_current] nvarchar(255) NULL,
+    [stator_horse_power] nvarchar(255) NULL,
+    [vf_mode] nvarchar(255) NULL,
+    [stator_min_frequency] nvarchar(255) NULL,
+    [stator_max_frequency] nvarchar(255) NULL,
+    [armature_voltage] nvarchar(255) NULL,
+    [armature_current] nvarchar(255) NULL,
+    [armature_kilowatts] nvarchar(255) NULL,
+    [armature_horse_power] nvarchar(255) NULL,
+    [field_voltage] nvarchar(255) NULL,
+    [field_current] nvarchar(255) NULL,
+    [field_reg_voltage] nvarchar(255) NULL,
+    [field_reg_current] nvarchar(255) NULL,
+    [field_reg_type] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_isPending] bit NULL
 ) ON [PRIMARY]
 GO
 
@@ -1765,6 +1789,9 @@ CREATE TABLE [dbo].[segment] (
     [is_virtual] bit NULL,
     [Segment_site] varchar(32) NULL,
     [Segment_id] int NULL,
+    [has_drive] int NULL,
+    [severity_rank] int NULL,
+    [lc_IsPending] bit NULL,
     CONSTRAINT [PK_segment] PRIMARY KEY CLUSTERED ([segment_UUID])
 ) ON [PRIMARY]
 GO
@@ -1781,6 +1808,8 @@ CREATE TABLE [dbo].[segment_child] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
+    [lc_top_sg] int NULL,
+    [lc_ispending] bit NULL,
     CONSTRAINT [PK_segment_child] PRIMARY KEY CLUSTERED ([segment_uuid], [child_segment_uuid])
 ) ON [PRIMARY]
 GO
@@ -1832,6 +1861,7 @@ CREATE TABLE [dbo].[segment_on_site] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
     CONSTRAINT [PK_segment_on_site] PRIMARY KEY CLUSTERED ([site_code], [segment_UUID])
 ) ON [PRIMARY]
 GO

@@ -18,6 +18,8 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     Public Const DatabaseName As String = "assetmanager_tests"
     Public Const SiteCode As String = "000003F000000001"
+    ''' <summary>The site's virtual segment, the root its folders hang from.</summary>
+    Public ReadOnly SiteRoot As String = Guid.NewGuid.ToString.ToUpper
     Public ReadOnly AgentUuid As Guid = Guid.NewGuid
     Public ReadOnly Form As MainForm
     Private ReadOnly _server As New StandInFixture
@@ -25,6 +27,8 @@ Public NotInheritable Class ProgramBehindTheCheck
     Public Sub New()
         _server.CreateDatabaseWithSchema(DatabaseName)
         Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
+        Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, 'BELMEMEX', 1, 1, 'Plant', 'Plant', 1, 1)", "@uuid", SiteRoot)
+        Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @uuid, 1)", "@site", SiteCode, "@uuid", SiteRoot)
 
         Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
         GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
@@ -114,6 +118,101 @@ Public NotInheritable Class ProgramBehindTheCheck
         Pdl.createAsset(template, "", SiteCode, keys)
         Return keys.Tables("keys").Rows(0)("value").ToString
     End Function
+
+    ''' <summary>The site navigator as the Assets menu opens it, the user right-clicking the site in its site tree (the site becomes the selection).</summary>
+    Public Function OpenNavigatorAtSite() As Form
+        Form.Show()
+        AssetManager.methodInterface("showSiteNavigator")
+        Application.DoEvents()
+        Dim navigator = OpenForm("FormSiteNavigator")
+        Dim sites = CType(Member(navigator, "TreeViewRS"), TreeView)
+        Dim site = sites.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Plant")
+        sites.SelectedNode = site
+        RaiseOn(sites, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(site, MouseButtons.Right, 1, 0, 0))
+        Application.DoEvents()
+        Return navigator
+    End Function
+
+    ''' <summary>
+    ''' The rights the signed-in agent's groups give, as AgentRights holds them after the login
+    ''' (getAgentOnGroupList rows with the rights XML); the schema keeps no rights column, so the rows are built here.
+    ''' </summary>
+    Public Sub GrantRights(ParamArray rights() As Global.belmemex.util.agentRightsEnum)
+        Dim groups As New DataTable("q_belmemex_agent_on_group")
+        groups.Columns.Add("rights")
+        Dim xml As New Text.StringBuilder("<rights>")
+        For Each granted In rights
+            xml.Append("<user_right_def><right_id>" & CInt(granted) & "</right_id><isAllowed>1</isAllowed></user_right_def>")
+        Next
+        groups.Rows.Add(xml.Append("</rights>").ToString)
+        SetField(Form.activeSelection.agentrights, "_groups", groups)
+    End Sub
+
+    Public Shared Sub RaiseOn(target As Control, on_method As String, args As EventArgs)
+        target.GetType.GetMethod(on_method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, {args})
+    End Sub
+
+    Public Shared Sub ClickMenu(window As Form, item_name As String)
+        CType(Member(window, item_name), MenuItem).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Chooses a folder as a click in the navigator's folder tree does (the component's own selection
+    ''' update); the tree itself is filled by component "ProcessLayer", which the registry does not list yet.
+    ''' </summary>
+    Public Sub SelectFolder(segment_uuid As String)
+        Dim asset_interface = GetField(AssetManager, "_assetInterface")
+        asset_interface.GetType.GetMethod("updateSegmentActiveSelections", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(asset_interface, {SiteCode, segment_uuid})
+    End Sub
+
+    ''' <summary>A folder under the site's root, saved through the data layer as the add-folder window saves it.</summary>
+    Public Function NewFolder(name As String) As String
+        Dim uuid = Guid.NewGuid.ToString.ToUpper
+        Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, 'BELMEMEX', 1, 2, @name, @name, 1, 0)", "@uuid", uuid, "@name", name)
+        Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @uuid, 1)", "@site", SiteCode, "@uuid", uuid)
+        Exec("insert into segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) values (@root, @uuid, 1, 1)", "@root", SiteRoot, "@uuid", uuid)
+        Return uuid
+    End Function
+
+    Public Shared Function OpenForm(type_name As String) As Form
+        Return Application.OpenForms.Cast(Of Form)().SingleOrDefault(Function(f) f.GetType.Name = type_name)
+    End Function
+
+    Public Shared Function Member(target As Object, name As String) As Object
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim p = target.GetType.GetProperty(name, flags)
+        If p IsNot Nothing Then Return p.GetValue(target)
+        Return target.GetType.GetField(name, flags).GetValue(target)
+    End Function
+
+    ''' <summary>The nameplate box of a window bound to a field (the boxes carry the field in their tag).</summary>
+    Public Shared Function FieldBox(window As Control, field As String) As TextBox
+        For Each c As Control In window.Controls
+            If TypeOf c Is TextBox AndAlso c.Tag IsNot Nothing AndAlso HasField(c.Tag, field) Then Return CType(c, TextBox)
+            Dim found = FieldBox(c, field)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function HasField(tag As Object, field As String) As Boolean
+        Dim f = tag.GetType.GetField("field")
+        If f Is Nothing Then Return False
+        Return String.Equals(CStr(f.GetValue(tag)), field, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    ''' <summary>Types a value into a box and presses Enter, as the user does.</summary>
+    Public Shared Sub TypeInto(box As TextBox, text As String)
+        box.Text = text
+        GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(box, {New KeyEventArgs(Keys.Enter)})
+        GetType(Control).GetMethod("OnLostFocus", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(box, {EventArgs.Empty})
+    End Sub
+
+    Public Shared Sub Click(window As Form, button_name As String)
+        CType(Member(window, button_name), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand(sql, c)
