@@ -1786,7 +1786,7 @@ CREATE TABLE [dbo].[segment] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [is_virtual] bit NULL,
+    [is_virtual] int NULL,
     [Segment_site] varchar(32) NULL,
     [Segment_id] int NULL,
     [has_drive] int NULL,

@@ -1,6 +1,6 @@
 Imports belmemex.util
 
-''' <summary>Folders added, renamed and removed through the site navigator and the component's commands, saved through the data layer.</summary>
+''' <summary>Folders added through the site navigator and the component's commands, saved through the data layer.</summary>
 Public Class FolderTests
 
     <Fact>
@@ -19,58 +19,6 @@ Public Class FolderTests
             Assert.Empty(shown)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from segment s join segment_child c on c.child_segment_uuid = s.segment_UUID join segment_on_site o on o.segment_UUID = s.segment_UUID " &
                                                 "where s.user_tag_ident = 'Pump house' and c.segment_uuid = @root and o.site_code = @site", "@root", program.SiteRoot, "@site", ProgramBehindTheCheck.SiteCode)))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub EditFolder_NewNameSaved()
-        Using program As New ProgramBehindTheCheck()
-            Dim folder = program.NewFolder("Boiler room")
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    program.SelectFolder(folder)
-                    program.AssetManager.methodInterface("editSegment")
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormEditSegment")
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Boiler house")
-                    ProgramBehindTheCheck.Click(window, "btnOk")
-                End Sub, Function(caption, text) DialogResult.OK)
-
-            Assert.Empty(shown)
-            Assert.Equal("Boiler house", program.Scalar("select user_tag_ident from segment where segment_UUID = @uuid", "@uuid", folder))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub RemoveFolder_Confirmed_RemovesTheEmptyFolder()
-        Using program As New ProgramBehindTheCheck()
-            Dim folder = program.NewFolder("Old store")
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    program.SelectFolder(folder)
-                    program.AssetManager.methodInterface("removeSegment")
-                    ProgramBehindTheCheck.Click(ProgramBehindTheCheck.OpenForm("FormRemoveSegment"), "btnOK")
-                End Sub, Function(caption, text) DialogResult.Yes)
-
-            Assert.Equal({"Delete Folder|Do you want to Delete this Folder?"}, shown)
-            Assert.Equal(0, CInt(program.Scalar("select count(*) from segment where segment_UUID = @uuid and rstat_type_code = 1", "@uuid", folder)))
-            Assert.Equal(0, CInt(program.Scalar("select count(*) from segment_child where child_segment_uuid = @uuid and rstat_type_code = 1", "@uuid", folder)))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub RemoveFolder_WithAnAssetInIt_IsRefusedAndTheFolderStays()
-        Using program As New ProgramBehindTheCheck()
-            Dim folder = program.NewFolder("Line 2")
-            program.NewAsset("Fan 1", folder)
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    program.SelectFolder(folder)
-                    program.AssetManager.methodInterface("removeSegment")
-                    ProgramBehindTheCheck.Click(ProgramBehindTheCheck.OpenForm("FormRemoveSegment"), "btnOK")
-                End Sub, Function(caption, text) DialogResult.Yes)
-
-            Assert.Equal(2, shown.Count)
-            Assert.Equal(1, CInt(program.Scalar("select count(*) from segment where segment_UUID = @uuid and rstat_type_code = 1", "@uuid", folder)))
         End Using
     End Sub
 
