@@ -1,6 +1,6 @@
 Imports belmemex.util
 
-''' <summary>Folders added through the site navigator and the component's commands, saved through the data layer.</summary>
+''' <summary>Folders added and removed through the site navigator and the component's commands, saved through the data layer.</summary>
 Public Class FolderTests
 
     <Fact>
@@ -19,6 +19,42 @@ Public Class FolderTests
             Assert.Empty(shown)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from segment s join segment_child c on c.child_segment_uuid = s.segment_UUID join segment_on_site o on o.segment_UUID = s.segment_UUID " &
                                                 "where s.user_tag_ident = 'Pump house' and c.segment_uuid = @root and o.site_code = @site", "@root", program.SiteRoot, "@site", ProgramBehindTheCheck.SiteCode)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveFolder_Confirmed_RemovesTheEmptyFolder()
+        Using program As New ProgramBehindTheCheck()
+            Dim folder = program.NewFolder("Old store")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.SelectFolder(folder)
+                    program.AssetManager.methodInterface("removeSegment")
+                    ProgramBehindTheCheck.Click(ProgramBehindTheCheck.OpenForm("FormRemoveSegment"), "btnOK")
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Equal({"Delete Folder|Do you want to Delete this Folder?"}, shown)
+            Assert.Equal(0, CInt(program.Scalar("select count(*) from segment where segment_UUID = @uuid and rstat_type_code = 1", "@uuid", folder)))
+            Assert.Equal(0, CInt(program.Scalar("select count(*) from segment_child where child_segment_uuid = @uuid and rstat_type_code = 1", "@uuid", folder)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveFolder_WithAnAssetInIt_IsRefusedAndTheFolderStays()
+        Using program As New ProgramBehindTheCheck()
+            Dim folder = program.NewFolder("Line 2")
+            program.NewAsset("Fan 1", folder)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.SelectFolder(folder)
+                    program.AssetManager.methodInterface("removeSegment")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormRemoveSegment")
+                    ProgramBehindTheCheck.Click(window, "btnOK")
+                    ProgramBehindTheCheck.Click(window, "btnCancel")
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Equal("Delete Cancelled|This folder contains either Assets or other Folders." & Environment.NewLine & "You must delete them first.", shown.Last())
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from segment where segment_UUID = @uuid and rstat_type_code = 1", "@uuid", folder)))
         End Using
     End Sub
 

@@ -157,6 +157,25 @@ Public NotInheritable Class ProgramBehindTheCheck
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Chooses a folder as a click in the navigator's folder tree does (the component's own selection
+    ''' update); the tree itself is filled by component "ProcessLayer", which the registry does not list yet.
+    ''' </summary>
+    Public Sub SelectFolder(segment_uuid As String)
+        Form.Show()
+        Dim asset_interface = GetField(AssetManager, "_assetInterface")
+        asset_interface.GetType.GetMethod("updateSegmentActiveSelections", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(asset_interface, {SiteCode, segment_uuid})
+    End Sub
+
+    ''' <summary>A folder under the site's root, with the rows the add-folder window saves (segment, its place under the root, its site).</summary>
+    Public Function NewFolder(name As String) As String
+        Dim uuid = Guid.NewGuid.ToString.ToUpper
+        Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, 'BELMEMEX', 1, 2, @name, @name, 1, 0)", "@uuid", uuid, "@name", name)
+        Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @uuid, 1)", "@site", SiteCode, "@uuid", uuid)
+        Exec("insert into segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) values (@root, @uuid, 1, 1)", "@root", SiteRoot, "@uuid", uuid)
+        Return uuid
+    End Function
+
     Public Shared Function OpenForm(type_name As String) As Form
         Return Application.OpenForms.Cast(Of Form)().SingleOrDefault(Function(f) f.GetType.Name = type_name)
     End Function
@@ -224,7 +243,7 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' The windows this test opened close, as the user closes them (the component's form slots clear on closing).
-        For Each window In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each window In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             window.Close()
             window.Dispose()
         Next

@@ -376,7 +376,7 @@ Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
             _dsAssetOnSegmentList = PdO.getAssetsOnSegmentList(_fromSiteCode, _fromSegmentUUID)
             ' Select(...)(0) throws if the asset is not listed on its own segment; the catch then
             ' disables OK.
-            row = _dsAssetOnSegmentList.Tables("asset_on_segment").Select("asset_UUID ='" & _assetUUID & "' and segment_uuid ='" & _fromSegmentUUID & "'")(0)
+            row = _dsAssetOnSegmentList.Tables(0).Select("asset_UUID ='" & _assetUUID & "' and segment_uuid ='" & _fromSegmentUUID & "'")(0)
 
             ' The installer fields keep "" when null. The session and install time below are
             ' assigned directly, so a null there fails init and disables OK.
@@ -500,7 +500,7 @@ Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
 
         Try
             _dsAssetOnSegmentList = PdO.getAssetsOnSegmentList(segment_site_id, segment_uuid)
-            Dim rows = _dsAssetOnSegmentList.Tables("asset_on_segment").Select("")
+            Dim rows = _dsAssetOnSegmentList.Tables(0).Select("")
 
             Dim countBeforeOrNew As Integer = 0
 

@@ -229,7 +229,7 @@ Public Class FormRemoveSegment
             tmpDataSet = Pdo.getSegmentChildrenList(SegmentSite, segment_uuid)
             tmpDataset2 = Pdo.getAssetsOnSegmentList(SegmentSite, segment_uuid)
             SegmentChildrenCnt = tmpDataSet.Tables("segment_children").Rows.Count
-            AssetsCnt = tmpDataset2.Tables("asset_on_segment").Rows.Count
+            AssetsCnt = tmpDataset2.Tables(0).Rows.Count
 
             If (SegmentChildrenCnt > 0) Or (AssetsCnt > 0) Then
 
