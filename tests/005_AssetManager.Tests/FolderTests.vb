@@ -1,6 +1,6 @@
 Imports belmemex.util
 
-''' <summary>Folders added and removed through the site navigator and the component's commands, saved through the data layer.</summary>
+''' <summary>Folders added, renamed and removed through the site navigator and the component's commands, saved through the data layer.</summary>
 Public Class FolderTests
 
     <Fact>
@@ -55,6 +55,24 @@ Public Class FolderTests
 
             Assert.Equal("Delete Cancelled|This folder contains either Assets or other Folders." & Environment.NewLine & "You must delete them first.", shown.Last())
             Assert.Equal(1, CInt(program.Scalar("select count(*) from segment where segment_UUID = @uuid and rstat_type_code = 1", "@uuid", folder)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditFolder_NewNameSaved()
+        Using program As New ProgramBehindTheCheck()
+            Dim folder = program.NewFolder("Boiler room")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.SelectFolder(folder)
+                    program.AssetManager.methodInterface("editSegment")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormEditSegment")
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Boiler house")
+                    ProgramBehindTheCheck.Click(window, "btnOk")
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Equal({"Edit Segment|Segment Information has been Updated"}, shown)
+            Assert.Equal("Boiler house", program.Scalar("select user_tag_ident from segment where segment_UUID = @uuid", "@uuid", folder))
         End Using
     End Sub
 
