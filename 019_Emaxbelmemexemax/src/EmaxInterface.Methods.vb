@@ -28,8 +28,8 @@ Partial Public Class EmaxInterface
     ''' power phasor window (as a Retest does). Nothing when the capture or calculation fails.
     ''' </summary>
     Private Function RunPowerRetest() As ActiveTestData
-        Dim site As String = UI.activeSelection.asset.asset_org_site
-        Dim uuid As String = UI.activeSelection.asset.asset_UUID
+        Dim site As String = _refs.UI.activeSelection.asset.asset_org_site
+        Dim uuid As String = _refs.UI.activeSelection.asset.asset_UUID
         Dim test_setup As DataSet = _pdoObj.getTestSetupDatasetByAsset(site, uuid)
         Dim power_test As New PowerTest(Nothing, _refs)
         Dim atd As ActiveTestData = power_test.RunPowerTestInternal("PowerPhasor", "Power", test_setup, True, BelmemexTestTypes.PowerTest, CaptureDesign.ACPowerSix, False)

@@ -10,7 +10,7 @@ Public Class PowerTestTests
     Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
 
     ''' <summary>A captured power test: 120 V RMS and 10 A RMS lagging 30 degrees a phase, in counts of 0.1 V and 0.01 A.</summary>
-    Private Shared Function CapturedPowerTest() As Object
+    Friend Shared Function CapturedPowerTest() As Object
         Dim atd As Object = Activator.CreateInstance(TestData)
         Const samples As Integer = 4096, samples_a_cycle As Integer = 128
         Dim raw(samples * 6 - 1) As Integer

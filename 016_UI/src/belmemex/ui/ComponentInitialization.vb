@@ -125,8 +125,9 @@ Namespace belmemex.ui
                 Dim asm As System.Reflection.Assembly
 
                 ' LoadFrom takes the assembly file path; url and ServiceLocation carry the same
-                ' value from loadAssemblies.
-                asm = System.Reflection.Assembly.LoadFrom(url)
+                ' value from loadAssemblies. The registry's "\" separators are made this system's, so
+                ' the component's folder (where its native libraries are found) is a real one.
+                asm = System.Reflection.Assembly.LoadFrom(url.Replace("\"c, IO.Path.DirectorySeparatorChar))
                 ' GetType returns Nothing for an unknown class name, so CreateInstance throws and
                 ' the entry is reported and never added.
                 Dim obj As Object = Activator.CreateInstance(asm.GetType(className))

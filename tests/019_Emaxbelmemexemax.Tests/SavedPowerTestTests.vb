@@ -1,0 +1,54 @@
+''' <summary>
+''' The saving of a power test through the data layer over the SQL Server stand-in, with component "2" loaded by the main
+''' program behind the licence check: the test template the component asks the data layer for (getBelmeMexTestTemplate,
+''' as PowerTest.RunPowerTestInternal does), filled by SavePowerData from a captured and calculated test.
+''' </summary>
+Public Class SavedPowerTestTests
+    Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
+    Private Shared ReadOnly SavePower As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData")
+
+    <Fact>
+    Public Sub PowerTest_CalculatedFromItsCounts_FillsTheTemplateOfTheAssetsMeasurementLocations()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = program.NewAsset("Motor 1")
+            program.AddMeasurementLocations(uuid)
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+            End With
+            Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
+
+            ' The template of the asset's power test (type 13, motor section 1): the event row, the set-up values,
+            ' a scalar result on each of the asset's measurement locations and the six raw channels.
+            Dim template As DataSet = refs.Pdo.getBelmeMexTestTemplate("13", "1", uuid, ProgramBehindTheCheck.SiteCode)
+            Assert.Equal(1, template.Tables("belmemex_test_event").Rows.Count)
+            Assert.Equal(18, template.Tables("belmemex_test_event_num_data").Rows.Count)
+            Assert.Equal(82, template.Tables("mevent_num_data").Rows.Count)
+            Assert.Equal(6, template.Tables("belmemex_sp_raw_data").Rows.Count)
+            Dim locations = program.Scalar("select count(*) from meas_location where asset_UUID = @asset", "@asset", New Guid(uuid))
+            Assert.Equal(CInt(locations), template.Tables("mevent_num_data").Rows.Cast(Of DataRow).Concat(template.Tables("belmemex_sp_raw_data").Rows.Cast(Of DataRow)).Select(Function(r) r("meas_loc_UUID").ToString).Where(Function(l) l <> "").Distinct.Count)
+
+            ' 120 V and 10 A a phase, calculated, then filled into the template as the power windows' Save does.
+            Dim atd As Object = PowerTestTests.CapturedPowerTest()
+            atd.setUiRef(program.Form)
+            atd.setpdoRef(refs.Pdo)
+            atd.com.m_TestDataTemplate = template
+            atd.com.m_AssetUUID = uuid
+            atd.com.m_AssetOrgSite = ProgramBehindTheCheck.SiteCode
+            atd.com.m_BelmemexAssetSectionId = "1"
+            atd.com.m_TestTypeId = 13
+            atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
+            Assert.True(Activator.CreateInstance(PowerCalculation, refs, atd).CalcPower(True, CShort(1)))
+            ' The fill steps of SavePowerData.Save (its later steps, the raw channels' conversion and the saved
+            ' peaks, and the create through the data layer are not reached yet: the template has no peak table).
+            Dim save As Object = Activator.CreateInstance(SavePower, atd)
+            save.FillPowerTestEventNumData(template, atd.com.m_GMTTestDateTime, uuid, ProgramBehindTheCheck.SiteCode)
+            save.FillPowerScalarData(template)
+
+            Dim line_to_neutral = template.Tables("mevent_num_data").Select("belmemex_mloc_type_id = '79'")(0)
+            Assert.Equal(120.0, CDbl(line_to_neutral("data_value")), 1)
+            Dim samples = template.Tables("belmemex_test_event_num_data").Select("belmemex_mloc_type_id = '45'")(0)
+            Assert.Equal(4096.0, CDbl(samples("data_value")))
+        End Using
+    End Sub
+End Class
