@@ -1995,7 +1995,17 @@ CREATE TABLE [dbo].[spa_alarm_reg] (
     [alarm_db_site] varchar(32) NULL,
     [alarm_db_id] int NULL,
     [ordering_seq] int NULL,
-    [gmt_alarm_start] datetime NULL
+    [gmt_alarm_start] datetime NULL,
+    [ml_db_site] varchar(32) NULL,
+    [ml_db_id] int NULL,
+    [ml_type_code] int NULL,
+    [mc_db_site] varchar(32) NULL,
+    [mc_db_id] int NULL,
+    [mc_type_code] int NULL,
+    [min_amplitude] float NULL,
+    [pst_sc_db_site] varchar(32) NULL,
+    [pst_sc_db_id] int NULL,
+    [pst_sc_type_code] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The saving of a power test through the data layer over the SQL Server stand-in, with component "2" loaded by the main
 ''' program behind the licence check: the test template the component asks the data layer for (getBelmeMexTestTemplate,
-''' as PowerTest.RunPowerTestInternal does), filled by SavePowerData from a captured and calculated test.
+''' as PowerTest.RunPowerTestInternal does) with its peak and alarm tables, filled by SavePowerData from a calculated test.
 ''' </summary>
 Public Class SavedPowerTestTests
     Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
@@ -25,6 +25,9 @@ Public Class SavedPowerTestTests
             Assert.Equal(18, template.Tables("belmemex_test_event_num_data").Rows.Count)
             Assert.Equal(82, template.Tables("mevent_num_data").Rows.Count)
             Assert.Equal(6, template.Tables("belmemex_sp_raw_data").Rows.Count)
+            ' The peak and alarm rows seeded from the first raw channel, which the save posts after the test.
+            Assert.Equal(template.Tables("belmemex_sp_raw_data").Rows(0)("meas_loc_UUID").ToString, template.Tables("q_belmemex_spa_peak").Rows(0)("meas_loc_UUID").ToString)
+            Assert.Equal(template.Tables("belmemex_sp_raw_data").Rows(0)("meas_loc_UUID").ToString, template.Tables("q_belmemex_spa_alarm_reg").Rows(0)("meas_loc_UUID").ToString)
             Dim locations = program.Scalar("select count(*) from meas_location where asset_UUID = @asset", "@asset", New Guid(uuid))
             Assert.Equal(CInt(locations), template.Tables("mevent_num_data").Rows.Cast(Of DataRow).Concat(template.Tables("belmemex_sp_raw_data").Rows.Cast(Of DataRow)).Select(Function(r) r("meas_loc_UUID").ToString).Where(Function(l) l <> "").Distinct.Count)
 
@@ -39,12 +42,11 @@ Public Class SavedPowerTestTests
             atd.com.m_TestTypeId = 13
             atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
             Assert.True(Activator.CreateInstance(PowerCalculation, refs, atd).CalcPower(True, CShort(1)))
-            ' The fill steps of SavePowerData.Save (its later steps, the raw channels' conversion and the saved
-            ' peaks, and the create through the data layer are not reached yet: the template has no peak table).
+            ' The fill steps of SavePowerData.Save (the create through the data layer that follows does not store
+            ' the test yet).
             Dim save As Object = Activator.CreateInstance(SavePower, atd)
             save.FillPowerTestEventNumData(template, atd.com.m_GMTTestDateTime, uuid, ProgramBehindTheCheck.SiteCode)
             save.FillPowerScalarData(template)
-
             Dim line_to_neutral = template.Tables("mevent_num_data").Select("belmemex_mloc_type_id = '79'")(0)
             Assert.Equal(120.0, CDbl(line_to_neutral("data_value")), 1)
             Dim samples = template.Tables("belmemex_test_event_num_data").Select("belmemex_mloc_type_id = '45'")(0)

@@ -87,7 +87,7 @@ Partial Public Class clsDBTestQrys
                  + "INNER JOIN eng_unit_type ON spa_alarm_reg.eu_db_site = eng_unit_type.eu_db_site AND " _
                  + "     spa_alarm_reg.eu_db_id = eng_unit_type.eu_db_id And spa_alarm_reg.eu_type_code = eng_unit_type.eu_type_code "
         Else
-            sql = "SELECT distinct" + _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM spa_alarm_reg INNER JOIN meas_location " _
+            sql = "SELECT distinct " + _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM spa_alarm_reg INNER JOIN meas_location " _
                 + "ON spa_alarm_reg.meas_loc_site = meas_location.meas_loc_site AND " _
                 + "spa_alarm_reg.meas_loc_UUID = meas_location.UUID INNER JOIN " _
                  + "eng_unit_type ON spa_alarm_reg.eu_db_site = eng_unit_type.eu_db_site AND " _
