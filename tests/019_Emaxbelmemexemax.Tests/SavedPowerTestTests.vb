@@ -1,20 +1,24 @@
 ''' <summary>
 ''' The saving of a power test through the data layer over the SQL Server stand-in, with component "2" loaded by the main
 ''' program behind the licence check: the test template the component asks the data layer for (getBelmeMexTestTemplate,
-''' as PowerTest.RunPowerTestInternal does) with its peak and alarm tables, filled by SavePowerData from a calculated test.
+''' as PowerTest.RunPowerTestInternal does) with its peak and alarm tables, filled by SavePowerData from a calculated test
+''' and created.
 ''' </summary>
 Public Class SavedPowerTestTests
     Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
     Private Shared ReadOnly SavePower As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData")
 
     <Fact>
-    Public Sub PowerTest_CalculatedFromItsCounts_FillsTheTemplateOfTheAssetsMeasurementLocations()
+    Public Sub PowerTest_CalculatedFromItsCounts_IsSavedOnTheAssetsMeasurementLocations()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 1")
             program.AddMeasurementLocations(uuid)
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                ' The tester the tester finder found (its serial and Z number).
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
             End With
             Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
 
@@ -42,11 +46,18 @@ Public Class SavedPowerTestTests
             atd.com.m_TestTypeId = 13
             atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
             Assert.True(Activator.CreateInstance(PowerCalculation, refs, atd).CalcPower(True, CShort(1)))
-            ' The fill steps of SavePowerData.Save (the create through the data layer that follows does not store
-            ' the test yet).
+            ' The fill steps of SavePowerData.Save.
             Dim save As Object = Activator.CreateInstance(SavePower, atd)
             save.FillPowerTestEventNumData(template, atd.com.m_GMTTestDateTime, uuid, ProgramBehindTheCheck.SiteCode)
             save.FillPowerScalarData(template)
+
+            ' Saved (SavePowerData.Save: the create through the data layer; its reload of the saved test,
+            ' getBelmeMexTestDataDataSet, does not answer yet, so Save still reports a failure): the test event and the
+            ' results on the asset's measurement locations are in the database.
+            save.Save()
+            Assert.Equal("13", CStr(program.Scalar("select test_type_id from belmemex_test_event")))
+            Assert.Equal(82, CInt(program.Scalar("select count(*) from mevent_num_data")))
+            Assert.Equal(120.0, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 79")), 1)
             Dim line_to_neutral = template.Tables("mevent_num_data").Select("belmemex_mloc_type_id = '79'")(0)
             Assert.Equal(120.0, CDbl(line_to_neutral("data_value")), 1)
             Dim samples = template.Tables("belmemex_test_event_num_data").Select("belmemex_mloc_type_id = '45'")(0)
