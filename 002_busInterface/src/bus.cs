@@ -439,7 +439,7 @@ namespace busInterface
 
             // The first retry has no backoff, later ones back off exponentially up to 30 seconds,
             // and there are at most 10 retries per operation.
-            RetryPolicy policy = new RetryExponential(minimumBackoff: TimeSpan.Zero, maximumBackoff:TimeSpan.FromSeconds(30), maxRetryCount: 10);
+            RetryPolicy policy = new RetryExponential(minimumBackoff: TimeSpan.Zero, maximumBackoff:TimeSpan.FromSeconds(30), maximumRetryCount: 10);
 
             // Create topic client for each sender, need to intialize publisher
             
