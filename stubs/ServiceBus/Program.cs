@@ -7,7 +7,8 @@
 //    "<topic>/Subscriptions/<subscription>".
 // The real client takes only the host from the connection string (Endpoint=sb://127.0.0.1/); the ports 5671 and 443 and
 // TLS are fixed in it, and it checks the server certificate against the machine's trust store. The stand-in writes its
-// self-signed certificate for 127.0.0.1 as ServiceBus.cer beside it; the machine (the user's Mono store) must trust it.
+// self-signed certificate for 127.0.0.1 as ServiceBus.pem beside it; the machine must trust it (under Mono:
+// `cert-sync --user out/ServiceBus/ServiceBus.pem`).
 // Settings: appsettings.json "Topics" (the topics that exist from the start) and "SharedAccessKeyName".
 using System;
 using System.Collections.Concurrent;
@@ -47,6 +48,8 @@ namespace ServiceBusStandIn
             }
 
             X509Certificate2 certificate = LoadOrCreateCertificate(folder);
+            // SB_TRACE set: every AMQP frame is written to the console.
+            if (Environment.GetEnvironmentVariable("SB_TRACE") != null) { Amqp.Trace.TraceLevel = Amqp.TraceLevel.Frame; Amqp.Trace.TraceListener = (l, f, a) => Console.WriteLine(string.Format(f, a)); }
 
             var host = new ContainerHost(new List<Address> { new Address("amqps://127.0.0.1:" + amqp_port) }, certificate);
             host.Listeners[0].SASL.EnableMechanism(new Symbol("MSSBCBS"), new CbsSaslProfile());
@@ -64,7 +67,7 @@ namespace ServiceBusStandIn
             host.Close();
         }
 
-        /// <summary>The TLS certificate for 127.0.0.1, made once and kept beside the program (ServiceBus.pfx, ServiceBus.cer).</summary>
+        /// <summary>The TLS certificate for 127.0.0.1, made once and kept beside the program (ServiceBus.pfx, ServiceBus.pem).</summary>
         static X509Certificate2 LoadOrCreateCertificate(string folder)
         {
             string pfx = Path.Combine(folder, "ServiceBus.pfx");
@@ -81,7 +84,7 @@ namespace ServiceBusStandIn
                 request.CertificateExtensions.Add(new X509EnhancedKeyUsageExtension(new OidCollection { new Oid("1.3.6.1.5.5.7.3.1") }, false));
                 using var made = request.CreateSelfSigned(DateTimeOffset.UtcNow.AddDays(-1), DateTimeOffset.UtcNow.AddYears(5));
                 File.WriteAllBytes(pfx, made.Export(X509ContentType.Pfx));
-                File.WriteAllBytes(Path.Combine(folder, "ServiceBus.cer"), made.Export(X509ContentType.Cert));
+                File.WriteAllText(Path.Combine(folder, "ServiceBus.pem"), made.ExportCertificatePem());
             }
             return X509CertificateLoader.LoadPkcs12FromFile(pfx, null, X509KeyStorageFlags.Exportable);
         }
@@ -253,6 +256,7 @@ namespace ServiceBusStandIn
             bool ok = request.ApplicationProperties != null && (string)request.ApplicationProperties["operation"] == "put-token" && _ns.TokenValid(token);
             var response = new Message
             {
+                BodySection = new AmqpValue { Value = null }, // a message has a body section, here an empty one
                 Properties = new Properties { CorrelationId = request.Properties?.MessageId },
                 ApplicationProperties = new ApplicationProperties()
             };
