@@ -1,0 +1,99 @@
+using System;
+using Xunit;
+
+namespace busInterface.Tests
+{
+    /// <summary>A form of the program as the bus sees it: its BUS_GUID_UUID and receiveBusMessage.</summary>
+    public class BusForm
+    {
+        public string BUS_GUID_UUID;
+        public string Received = "";
+
+        public void receiveBusMessage(string message, ref string response)
+        {
+            Received = message;
+        }
+    }
+
+    public class BusTests : IClassFixture<BusStandIn>
+    {
+        /// <summary>
+        /// The main program's bus start after log-in (MainForm.initializeMCEGoldBus): InitializeBus with the address,
+        /// both topics and the agent, the listener (which creates the agent's subscription on the receiver topic) and the
+        /// sender; the subscription check it then makes finds it. Closing the component removes it.
+        /// </summary>
+        [Fact]
+        public void BusStartCreatesTheAgentsSubscriptionAndClosingRemovesIt()
+        {
+            string agent = Guid.NewGuid().ToString();
+            dynamic bus = BusStandIn.NewBus();
+            bus.InitializeBus(BusStandIn.Address, BusStandIn.ReceiverTopic, BusStandIn.SenderTopic, agent, true);
+            bus.InitializeBusListener(120);
+            bus.InitializeBusSender();
+
+            Assert.True(bus.CheckIfTopicSubscriptionExists(BusStandIn.Address, BusStandIn.ReceiverTopic, agent));
+            string error = "";
+            Assert.True(bus.CheckIfSenderTopicExists(ref error));
+            Assert.True(bus.CheckIfReceiverTopicExists(ref error));
+
+            ((System.Threading.Tasks.Task)bus.CloseComponent()).Wait();
+            Assert.False(bus.CheckIfTopicSubscriptionExists(BusStandIn.Address, BusStandIn.ReceiverTopic, agent));
+        }
+
+        /// <summary>The sender side's own subscription (InitializeBusSender(True)) is made on the sender topic.</summary>
+        [Fact]
+        public void SenderSubscriptionIsCreatedOnTheSenderTopic()
+        {
+            string agent = Guid.NewGuid().ToString();
+            dynamic bus = BusStandIn.NewBus();
+            bus.InitializeBus(BusStandIn.Address, BusStandIn.ReceiverTopic, BusStandIn.SenderTopic, agent, true);
+            Assert.False(bus.CheckIfTopicSubscriptionExists());
+            ((System.Threading.Tasks.Task)bus.InitializeBusSender(true)).Wait();
+            Assert.True(bus.CheckIfTopicSubscriptionExists());
+            Assert.False(bus.CheckIfTopicSubscriptionExists(BusStandIn.Address, BusStandIn.ReceiverTopic, agent));
+            bus.DeleteTopicSubscriptions();
+            Assert.False(bus.CheckIfTopicSubscriptionExists());
+        }
+
+        /// <summary>
+        /// A wrong bus address (nothing answers there): the topic check says no and gives the reason; a topic the
+        /// namespace does not hold is no error, just absent.
+        /// </summary>
+        [Fact]
+        public void WrongBusAddressOrTopicIsReported()
+        {
+            dynamic wrong = BusStandIn.NewBus();
+            wrong.InitializeBus("Endpoint=sb://127.0.0.2/;SharedAccessKeyName=RootManageSharedAccessKey;SharedAccessKey=c3RhbmQtaW4ta2V5", BusStandIn.ReceiverTopic, BusStandIn.SenderTopic, "agent", true);
+            string error = "";
+            Assert.False(wrong.CheckIfSenderTopicExists(ref error));
+            Assert.NotEqual("", error);
+
+            dynamic bus = BusStandIn.NewBus();
+            bus.InitializeBus(BusStandIn.Address, "no-such-topic", BusStandIn.SenderTopic, "agent", true);
+            error = "";
+            Assert.False(bus.CheckIfReceiverTopicExists(ref error));
+            Assert.Equal("", error);
+        }
+
+        /// <summary>
+        /// A form registered with the bus (AddObjectToParentList, as 048's server settings do) gets its BUS_GUID_UUID and
+        /// is found by it; a removed one is not, and the others stay.
+        /// </summary>
+        [Fact]
+        public void RegisteredFormsAreFoundByTheirBusId()
+        {
+            dynamic bus = BusStandIn.NewBus();
+            object first = new BusForm(), second = new BusForm();
+            bus.AddObjectToParentList(ref first);
+            bus.AddObjectToParentList(ref second);
+            string first_id = ((BusForm)first).BUS_GUID_UUID, second_id = ((BusForm)second).BUS_GUID_UUID;
+            Assert.NotEqual(first_id, second_id);
+            Assert.Same(first, bus.GetObjectFromParentList(first_id));
+
+            bus.RemoveObjectFromParentList(first_id);
+            Assert.Null(bus.GetObjectFromParentList(first_id));
+            Assert.Same(second, bus.GetObjectFromParentList(second_id));
+            bus.RemoveObjectFromParentList(second_id);
+        }
+    }
+}
