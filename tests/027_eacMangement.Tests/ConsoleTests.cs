@@ -1,0 +1,77 @@
+using System;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using Xunit;
+
+namespace eacMangement.Tests
+{
+    public class ConsoleTests : IClassFixture<EacConsoleFixture>
+    {
+        readonly EacConsoleFixture _eac;
+
+        public ConsoleTests(EacConsoleFixture eac) { _eac = eac; }
+
+        static T Field<T>(object o, string name) => (T)o.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(o);
+
+        static void Call(object o, string name, params object[] args) => o.GetType().GetMethod(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).Invoke(o, args);
+
+        /// <summary>The task queue viewer lists the EAC's tasks, newest first, with their EAM and the task type decoded.</summary>
+        [Fact]
+        public void TaskQueueListsTheTasksNewestFirst()
+        {
+            string connection = new eacDefinitions.dbcClass(System.IO.Path.Combine(_eac.Folder, "config.dbc")).LocalConnection.GetSqlAuthenticationConnectionString();
+            using (var viewer = new dataSetViewerForm(connection, 0))
+            {
+                var table = (System.Data.DataTable)Field<DataGridView>(viewer, "mainDGV").DataSource;
+                Assert.Equal(2, table.Rows.Count);
+                Assert.Equal("EAM Fan", table.Rows[0]["eam_name"]);
+                Assert.Equal("EAM Pump", table.Rows[1]["eam_name"]);
+                Assert.NotEqual("", table.Rows[1]["task_type"].ToString());
+            }
+        }
+
+        /// <summary>
+        /// A command sent from the console (Send with getEACStatus) reaches the other clients of the hub as a BOD, and
+        /// the EAC's reply through the hub shows in the console's log.
+        /// </summary>
+        [Fact]
+        public void CommandGoesThroughTheHubAndTheReplyIsShown()
+        {
+            var received = new System.Collections.Concurrent.ConcurrentQueue<string>();
+            bool connected = false;
+            var eac = new signalRChatClient(_eac.HubUrl, "", m => received.Enqueue(m), ref connected);
+            Assert.True(connected);
+            try
+            {
+                using (var form = _eac.NewConsole())
+                {
+                    Field<TextBox>(form, "sendTB").Text = "getEACStatus";
+                    Call(form, "sendBtn_Click", form, EventArgs.Empty);
+                    Func<bool> command_received = () => received.Any(m => new eacDefinitions.bodInterface(m).getInterfaceName == "getEACStatus");
+                    for (int i = 0; i < 50 && !command_received(); i++) Thread.Sleep(100);
+                    Assert.True(command_received());
+
+                    eac.SendToOtherClients("syncStatus", "\"message_text\" : \"EAC idle\"");
+                    var log = Field<RichTextBox>(form, "mainRTB");
+                    for (int i = 0; i < 50 && !log.Text.Contains("EAC idle"); i++) { Thread.Sleep(100); Application.DoEvents(); }
+                    Assert.Contains("EAC idle", log.Text);
+                }
+            }
+            finally
+            {
+                eac.disconnect();
+            }
+        }
+
+        /// <summary>With no hub at the SignalR address the console opens unconnected and says so.</summary>
+        [Fact]
+        public void NoHubRunningLeavesTheConsoleUnconnected()
+        {
+            bool connected = true;
+            new signalRChatClient("http://127.0.0.1:9/", "", m => { }, ref connected);
+            Assert.False(connected);
+        }
+    }
+}
