@@ -60,6 +60,64 @@ Public Class StandardTestRunTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The reference rows of the AC standard test (type 5) on a motor's stator (section 1), as ClsSaveMCEData fills them:
+    ''' its set-up values (charge time 13, voltage 71, motor temperature 39, frequency 32) and its scalar results
+    ''' (resistance 50, corrected resistance 15, capacitance 88, resistances 29/117/118, inductances 38/119/120,
+    ''' mean inductance 7, imbalances 4 and 3, corrected resistance details 46); and the asset's measurement
+    ''' location of each result.
+    ''' </summary>
+    Private Shared Sub AddStandardTestLocations(program As MceProgram, asset_uuid As String)
+        Dim setup = {13, 71, 39, 32}
+        Dim results = {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46}
+        For Each mloc In setup.Concat(results)
+            program.Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
+                         "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
+                         "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 1, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
+                         "@id", mloc, "@name", "MCE " & mloc)
+        Next
+        For i As Integer = 0 To setup.Length - 1
+            program.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, 1, 5)", "@id", setup(i), "@seq", i + 1)
+        Next
+        For i As Integer = 0 To results.Length - 1
+            program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 1, 5, @seq, 8);" &
+                         "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 1, 'BELMEMEX', 1, @id, @site, 1)",
+                         "@id", results(i), "@seq", i + 1, "@site", MceProgram.SiteCode, "@asset", New Guid(asset_uuid))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ACStandardTest_SavedWithTheSaveButton_IsInTheDatabase()
+        Using program As New MceProgram
+            Dim uuid = program.SelectNewAsset("Motor 3", 1, 5)
+            AddStandardTestLocations(program, uuid)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showacstandardtest", Nothing)
+                    Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
+                    CType(Control(test, "ButtonTest"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 50), "the test did not end")
+                    CType(Control(test, "btnSave"), Button).PerformClick()
+                    WaitFor(Function() False, 1)
+                    test.Close()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+
+            Assert.Contains("Save Completed|Save Completed!", shown)
+            ' The test event of the asset's AC standard test, its set-up values and its results on the asset's locations.
+            Assert.Equal(5, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+            Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
+            Assert.Equal(13, CInt(program.Scalar("select count(*) from mevent_num_data")))
+            Dim result As Func(Of Integer, Double) = Function(mloc) CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = @mloc", "@mloc", mloc))
+            ' Resistances 1-2, 1-3 (the grid's 3 to 1), 2-3 and the imbalance, as the grid shows them.
+            Assert.Equal(1.305, result(29), 3)
+            Assert.Equal(1.31, result(117), 3)
+            Assert.Equal(1.36, result(118), 3)
+            Assert.Equal(2.642, result(4), 3)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DCStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
         Using program As New MceProgram
