@@ -39,6 +39,34 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnAccountCreatedThroughTheWizardIsSavedWithItsSite()
+        Using program As New ProgramBehindTheCheck()
+            SelectNode(Navigator(program), "Sites", "Plant")
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+                Sub(wizard)
+                    FillAccount(wizard, "newbie", "Secret123")
+                    Find(Of Control)(wizard, "PanelAccountTypes").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "User").Checked = True
+                    Click(wizard, "btnCreate")
+                    ' The last page (sites and groups) follows the creation; its Finish closes the wizard.
+                    Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible)
+                    Click(wizard, "btnCancel")
+                End Sub)
+            Assert.Empty(boxes)
+            Dim uuid = program.Scalar("select agent_uuid from belmemex_agent where logon = 'newbie' and first_name = 'Bo' and last_name = 'Tester'")
+            Assert.NotNull(uuid)
+            Assert.Equal("newbie", program.Scalar("select name from agent where agent_uuid = @u", "@u", uuid))
+            Assert.Equal(2, CInt(program.Scalar("select ag_role_type_code from agent_role where agent_uuid = @u", "@u", uuid)))
+            Assert.Equal(ProgramBehindTheCheck.SiteCode, program.Scalar("select site_code from agent_on_site where agent_uuid = @u", "@u", uuid))
+            ' The log-in dialog's look-up finds the account on its site with the password typed, not with another.
+            Dim logon As DataSet = program.Pdl.getBelmeMexLogonSiteList(1008, "newbie", "Secret123", "0")
+            Assert.Equal(uuid.ToString, logon.Tables("q_belmemex_agent_on_site_list").Rows.Cast(Of DataRow)().Single()("agent_uuid").ToString, ignoreCase:=True)
+            Dim wrong As DataSet = program.Pdl.getBelmeMexLogonSiteList(1008, "newbie", "Secret124", "0")
+            Assert.True(wrong Is Nothing OrElse Not wrong.Tables.Contains("q_belmemex_agent_on_site_list") OrElse wrong.Tables("q_belmemex_agent_on_site_list").Rows.Count = 0)
+        End Using
+    End Sub
+
     ''' <summary>Opens the server settings from the component's command, as its menu does.</summary>
     Private Shared Function ServerSettings(program As ProgramBehindTheCheck, handler As Action(Of Form)) As List(Of String)
         Navigator(program)

@@ -479,7 +479,9 @@ Partial Public Class clsPDSProcess
 
             _clsDBAgent.q_belmemex_agent_list(my_connection, incoming_params, params, my_dataset)
 
-            If Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
+            ' A structure-only request (a template) answers with the empty table.
+            Dim structure_only As Boolean = Enumerable.Range(0, incoming_params.GetLength(0)).Any(Function(k) UCase(RTrim(incoming_params(k, 0))) = "STRUCTURE_ONLY" AndAlso incoming_params(k, 1) = "1")
+            If Not structure_only AndAlso Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
 
         Catch ex As Exception
             DisplayError(ex, "Error pdo 9201")
@@ -513,7 +515,9 @@ Partial Public Class clsPDSProcess
 
             _clsDBAgent.q_belmemex_agent_on_site_list(my_connection, incoming_params, params, my_dataset)
 
-            If Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
+            ' A structure-only request (a template) answers with the empty table.
+            Dim structure_only As Boolean = Enumerable.Range(0, incoming_params.GetLength(0)).Any(Function(k) UCase(RTrim(incoming_params(k, 0))) = "STRUCTURE_ONLY" AndAlso incoming_params(k, 1) = "1")
+            If Not structure_only AndAlso Not Global.belmemex.util.General.isValidDataset(my_dataset) Then Return Nothing
 
         Catch ex As Exception
             DisplayError(ex, "Error pdo 9246")

@@ -571,13 +571,14 @@ Namespace PDL.belmemex.pdl
 
 #Region "getBelmeMexAgentTemplate"
         ''' <summary>
-        ''' Builds the agent template from getBelmeMexAgentList and adds a data_value text column to
+        ''' Builds the agent template from getBelmeMexAgentList and adds data_value and password text columns to
         ''' it. Errors are shown through Debug.DisplayError, and the caller gets Nothing.
         ''' </summary>
         Public Function getBelmeMexAgentTemplate() As DataSet
             Try
                 Dim ds As DataSet = getBelmeMexAgentList("", True, False, True, False, "")
                 createNewStringColumn(ds, "data_value", False)
+                createNewStringColumn(ds, "password", False)
                 Return ds
             Catch ex As Exception
                 Debug.DisplayError(ex, "Error pdo 3036")
