@@ -67,6 +67,26 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnAccountEditedInItsWindowIsSaved()
+        Using program As New ProgramBehindTheCheck()
+            Navigator(program)
+            ' As the navigator's "edit account" link sends it: the account's own list.
+            Dim edit As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
+            program.AccountManager.internalMethodInterface("editpdmaagent", edit)
+            Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "formEditBelmeMexAgent")
+            Dim boxes = Dialogs.Run(
+                Sub()
+                    Find(Of TextBox)(window, "txtBoxFirstName").Text = "Adele"
+                    Click(window, "btnOK")
+                End Sub,
+                Sub(f) f.Close())
+            Assert.Empty(boxes)
+            Assert.Equal("Adele", program.Scalar("select first_name from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+            Assert.Equal("Administrator", program.Scalar("select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+        End Using
+    End Sub
+
     ''' <summary>Opens the server settings from the component's command, as its menu does.</summary>
     Private Shared Function ServerSettings(program As ProgramBehindTheCheck, handler As Action(Of Form)) As List(Of String)
         Navigator(program)
