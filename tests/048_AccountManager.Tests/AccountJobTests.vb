@@ -87,6 +87,26 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnAccountDeactivatedInItsStatusWindowIsSavedInactive()
+        Using program As New ProgramBehindTheCheck()
+            Navigator(program)
+            Dim account As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_status", account),
+                Sub(prompt)
+                    Dim active = Find(Of CheckBox)(prompt, "CheckBoxActive")
+                    Assert.True(active.Checked)
+                    ' Clicked as its user clicks it.
+                    GetType(CheckBox).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(active, {EventArgs.Empty})
+                    Assert.True(Find(Of Button)(prompt, "ButtonApply").Enabled, "Apply not enabled")
+                    Click(prompt, "ButtonOK")
+                End Sub)
+            Assert.Empty(boxes)
+            Assert.Equal(0, CInt(program.Scalar("select status from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid)))
+        End Using
+    End Sub
+
     ''' <summary>Opens the server settings from the component's command, as its menu does.</summary>
     Private Shared Function ServerSettings(program As ProgramBehindTheCheck, handler As Action(Of Form)) As List(Of String)
         Navigator(program)
