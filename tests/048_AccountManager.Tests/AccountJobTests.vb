@@ -39,6 +39,74 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnAccountCreatedThroughTheWizardIsSavedWithItsSite()
+        Using program As New ProgramBehindTheCheck()
+            SelectNode(Navigator(program), "Sites", "Plant")
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+                Sub(wizard)
+                    FillAccount(wizard, "newbie", "Secret123")
+                    Find(Of Control)(wizard, "PanelAccountTypes").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "User").Checked = True
+                    Click(wizard, "btnCreate")
+                    ' The last page (sites and groups) follows the creation; its Finish closes the wizard.
+                    Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible)
+                    Click(wizard, "btnCancel")
+                End Sub)
+            Assert.Empty(boxes)
+            Dim uuid = program.Scalar("select agent_uuid from belmemex_agent where logon = 'newbie' and first_name = 'Bo' and last_name = 'Tester'")
+            Assert.NotNull(uuid)
+            Assert.Equal("newbie", program.Scalar("select name from agent where agent_uuid = @u", "@u", uuid))
+            Assert.Equal(2, CInt(program.Scalar("select ag_role_type_code from agent_role where agent_uuid = @u", "@u", uuid)))
+            Assert.Equal(ProgramBehindTheCheck.SiteCode, program.Scalar("select site_code from agent_on_site where agent_uuid = @u", "@u", uuid))
+            ' The log-in dialog's look-up finds the account on its site with the password typed, not with another.
+            Dim logon As DataSet = program.Pdl.getBelmeMexLogonSiteList(1008, "newbie", "Secret123", "0")
+            Assert.Equal(uuid.ToString, logon.Tables("q_belmemex_agent_on_site_list").Rows.Cast(Of DataRow)().Single()("agent_uuid").ToString, ignoreCase:=True)
+            Dim wrong As DataSet = program.Pdl.getBelmeMexLogonSiteList(1008, "newbie", "Secret124", "0")
+            Assert.True(wrong Is Nothing OrElse Not wrong.Tables.Contains("q_belmemex_agent_on_site_list") OrElse wrong.Tables("q_belmemex_agent_on_site_list").Rows.Count = 0)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnAccountEditedInItsWindowIsSaved()
+        Using program As New ProgramBehindTheCheck()
+            Navigator(program)
+            ' As the navigator's "edit account" link sends it: the account's own list.
+            Dim edit As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
+            program.AccountManager.internalMethodInterface("editpdmaagent", edit)
+            Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "formEditBelmeMexAgent")
+            Dim boxes = Dialogs.Run(
+                Sub()
+                    Find(Of TextBox)(window, "txtBoxFirstName").Text = "Adele"
+                    Click(window, "btnOK")
+                End Sub,
+                Sub(f) f.Close())
+            Assert.Empty(boxes)
+            Assert.Equal("Adele", program.Scalar("select first_name from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+            Assert.Equal("Administrator", program.Scalar("select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnAccountDeactivatedInItsStatusWindowIsSavedInactive()
+        Using program As New ProgramBehindTheCheck()
+            Navigator(program)
+            Dim account As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_status", account),
+                Sub(prompt)
+                    Dim active = Find(Of CheckBox)(prompt, "CheckBoxActive")
+                    Assert.True(active.Checked)
+                    ' Clicked as its user clicks it.
+                    GetType(CheckBox).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(active, {EventArgs.Empty})
+                    Assert.True(Find(Of Button)(prompt, "ButtonApply").Enabled, "Apply not enabled")
+                    Click(prompt, "ButtonOK")
+                End Sub)
+            Assert.Empty(boxes)
+            Assert.Equal(0, CInt(program.Scalar("select status from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid)))
+        End Using
+    End Sub
+
     ''' <summary>Opens the server settings from the component's command, as its menu does.</summary>
     Private Shared Function ServerSettings(program As ProgramBehindTheCheck, handler As Action(Of Form)) As List(Of String)
         Navigator(program)
