@@ -511,7 +511,8 @@ CREATE TABLE [dbo].[belmemex_sp_raw_data] (
     [win_db_site] varchar(32) NULL,
     [win_type_code] int NULL,
     [meas_loc_site] varchar(32) NULL,
-    [meas_loc_UUID] uniqueidentifier NULL
+    [meas_loc_UUID] uniqueidentifier NULL,
+    [raw_data] image NULL
 ) ON [PRIMARY]
 GO
 

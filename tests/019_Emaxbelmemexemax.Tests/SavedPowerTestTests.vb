@@ -7,6 +7,8 @@
 Public Class SavedPowerTestTests
     Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
     Private Shared ReadOnly SavePower As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData")
+    Private Shared ReadOnly ValueRetriever As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.DatasetValueRetriever")
+    Private Shared ReadOnly RawDataFormatter As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.RawDataFormatter")
 
     <Fact>
     Public Sub PowerTest_CalculatedFromItsCounts_IsSavedOnTheAssetsMeasurementLocations()
@@ -44,17 +46,22 @@ Public Class SavedPowerTestTests
             atd.com.m_AssetOrgSite = ProgramBehindTheCheck.SiteCode
             atd.com.m_BelmemexAssetSectionId = "1"
             atd.com.m_TestTypeId = 13
+            ' The EMAX technology class, as ATDRetriever sets it for the active selection.
+            atd.com.m_BelmemexTechClassId = 2
             atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
             Assert.True(Activator.CreateInstance(PowerCalculation, refs, atd).CalcPower(True, CShort(1)))
+            ' The signed-in agent on the test event, as EmaxCalculations sets it on the template.
+            template.Tables("belmemex_test_event").Rows(0)("org_agent_site") = program.Form.activeSelection.Agent.agent_org_site
+            template.Tables("belmemex_test_event").Rows(0)("agent_uuid") = program.Form.activeSelection.Agent.agent_uuid
             ' The fill steps of SavePowerData.Save.
             Dim save As Object = Activator.CreateInstance(SavePower, atd)
             save.FillPowerTestEventNumData(template, atd.com.m_GMTTestDateTime, uuid, ProgramBehindTheCheck.SiteCode)
             save.FillPowerScalarData(template)
 
-            ' Saved (SavePowerData.Save: the create through the data layer; its reload of the saved test,
-            ' getBelmeMexTestDataDataSet, does not answer yet, so Save still reports a failure): the test event and the
-            ' results on the asset's measurement locations are in the database.
-            save.Save()
+            ' Saved (SavePowerData.Save: the create through the data layer, then the reload of the saved test,
+            ' getBelmeMexTestDataDataSet): the test event, the results on the asset's measurement locations and
+            ' the six raw channels are in the database.
+            Assert.True(save.Save())
             Assert.Equal("13", CStr(program.Scalar("select test_type_id from belmemex_test_event")))
             Assert.Equal(82, CInt(program.Scalar("select count(*) from mevent_num_data")))
             Assert.Equal(120.0, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 79")), 1)
@@ -62,6 +69,23 @@ Public Class SavedPowerTestTests
             Assert.Equal(120.0, CDbl(line_to_neutral("data_value")), 1)
             Dim samples = template.Tables("belmemex_test_event_num_data").Select("belmemex_mloc_type_id = '45'")(0)
             Assert.Equal(4096.0, CDbl(samples("data_value")))
+            Assert.Equal(6, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data")))
+
+            ' Read back as the program reads a saved test: the reloaded test (m_TestDataDataSet) with its
+            ' event, its set-up values read through DatasetValueRetriever, and the raw channels
+            ' rebuilt into the captured counts by RawDataFormatter, as the power windows do.
+            Dim saved As DataSet = atd.com.m_TestDataDataSet
+            Assert.Equal(1, saved.Tables("q_belmemex_test_event_by_asset").Rows.Count)
+            Assert.Equal("13", saved.Tables("q_belmemex_test_event_by_asset").Rows(0)("test_type_id").ToString)
+            Dim values As Object = Activator.CreateInstance(ValueRetriever, saved)
+            Dim sample_count As Double
+            Assert.True(values.GetEventNumData(45, sample_count))
+            Assert.Equal(4096.0, sample_count)
+            Assert.Equal(6, saved.Tables("q_belmemex_test_raw_data").Rows.Count)
+            Dim counts As Integer() = Nothing
+            Dim args As Object() = {saved, counts, 13}
+            RawDataFormatter.GetMethod("FomatPowerRawData").Invoke(Nothing, args)
+            Assert.Equal(CType(atd.power.RawData, Integer()), CType(args(1), Integer()))
         End Using
     End Sub
 End Class
