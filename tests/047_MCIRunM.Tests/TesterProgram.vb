@@ -51,9 +51,13 @@ Public Class TesterProgram
     Public Sub New(isMSeries As Boolean, ParamArray componentNames As String())
         Me.isMSeries = isMSeries
         Dim registry As New DataSet
-        If Not belmemex.util.General.getEncodedXMLFile(Path.Combine(ProgramBin, "Req", "mcegold.reg"), registry) Then
-            Throw New InvalidOperationException("install/UI/Req/mcegold.reg cannot be read")
-        End If
+        ' A program an earlier test started may still be writing the registry file: it is read again for a few seconds.
+        For attempt As Integer = 1 To 50
+            registry = New DataSet
+            If belmemex.util.General.getEncodedXMLFile(Path.Combine(ProgramBin, "Req", "mcegold.reg"), registry) Then Exit For
+            If attempt = 50 Then Throw New InvalidOperationException("install/UI/Req/mcegold.reg cannot be read")
+            Threading.Thread.Sleep(100)
+        Next
         For Each row As DataRow In registry.Tables("assembly").Rows
             Dim name As String = row("ComponentName").ToString()
             If Not componentNames.Contains(name) Then Continue For
