@@ -32,7 +32,6 @@ Partial Public Class FormManageModels
         End Try
     End Sub
 
-    ''' <summary>What a limit box of the model's warning settings edits: the global row and the model's row of its point.</summary>
     ''' <summary>What a note box of the model edits: its data row and the row of its definition (length limits).</summary>
     Private Class UserNoteRTBTag
         Public dataRow As DataRow
