@@ -136,9 +136,10 @@ Public Class CostAnalysisTests
             Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}})
             Dim small = w.SelectNewAsset("Fan motor 10 HP")
             Nameplate(w, small, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 10}, {7, 7.5}, {10, 12}, {13, 1780}})
-            ' The motor to replace is the one selected last.
+            ' The motor to replace is the one selected last. Every listed motor has its kW and FLA: the results window stops
+            ' filling at the first row without them, and the search gives its rows in no set order.
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {7, 37.3}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             ' 50 HP plus or minus 15 HP.
             MainWindow.Member(form, "tbox_RepMtr_horsePower").Text = "50"
