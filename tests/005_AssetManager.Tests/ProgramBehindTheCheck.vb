@@ -247,6 +247,14 @@ Public NotInheritable Class ProgramBehindTheCheck
             window.Close()
             window.Dispose()
         Next
+        ' The component took the static selection event when the program created it. The program's process ends with it,
+        ' the test host does not: a later test's event would reach this closed program and its stopped database (where
+        ' ProcessLayer's site layout asks again without end).
+        GetType(ZenroLin.Events.AssetSelectionEvents).GetField("Changed", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
+        ' So are its window slots: a window the test's UI thread left open would take the next test's selection.
+        For Each slot In AssetManager.GetType.Assembly.GetType("AssetManager.belmemex.assetmanager.clsFormRef").GetFields(BindingFlags.Static Or BindingFlags.Public)
+            slot.SetValue(Nothing, Nothing)
+        Next
         _server.Dispose()
     End Sub
 End Class
