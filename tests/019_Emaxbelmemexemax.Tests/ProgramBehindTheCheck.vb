@@ -74,6 +74,8 @@ Public NotInheritable Class ProgramBehindTheCheck
         Form.activeSelection.agent.agent_uuid = Guid.NewGuid.ToString
         Form.activeSelection.agent.agent_org_site = SiteCode
         Form.activeSelection.site.site_code = SiteCode
+        ' The program's step after the login that hands its data layer the signed-in agent (this mode has no local one).
+        Invoke(Form, "InitializeLocalPdo", Global.belmemex.util.AppMode.NetworkDesktop, Nothing)
         Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
                             New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
                                                                      False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))

@@ -50,9 +50,6 @@ Public Class SavedPowerTestTests
             atd.com.m_BelmemexTechClassId = 2
             atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
             Assert.True(Activator.CreateInstance(PowerCalculation, refs, atd).CalcPower(True, CShort(1)))
-            ' The signed-in agent on the test event, as EmaxCalculations sets it on the template.
-            template.Tables("belmemex_test_event").Rows(0)("org_agent_site") = program.Form.activeSelection.Agent.agent_org_site
-            template.Tables("belmemex_test_event").Rows(0)("agent_uuid") = program.Form.activeSelection.Agent.agent_uuid
             ' The fill steps of SavePowerData.Save.
             Dim save As Object = Activator.CreateInstance(SavePower, atd)
             save.FillPowerTestEventNumData(template, atd.com.m_GMTTestDateTime, uuid, ProgramBehindTheCheck.SiteCode)
@@ -63,6 +60,8 @@ Public Class SavedPowerTestTests
             ' the six raw channels are in the database.
             Assert.True(save.Save())
             Assert.Equal("13", CStr(program.Scalar("select test_type_id from belmemex_test_event")))
+            ' By the signed-in agent, whom the data layer puts on the test event.
+            Assert.Equal(program.Form.activeSelection.agent.agent_uuid, program.Scalar("select agent_uuid from belmemex_test_event").ToString, ignoreCase:=True)
             Assert.Equal(82, CInt(program.Scalar("select count(*) from mevent_num_data")))
             Assert.Equal(120.0, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 79")), 1)
             Dim line_to_neutral = template.Tables("mevent_num_data").Select("belmemex_mloc_type_id = '79'")(0)
@@ -81,6 +80,11 @@ Public Class SavedPowerTestTests
             Dim sample_count As Double
             Assert.True(values.GetEventNumData(45, sample_count))
             Assert.Equal(4096.0, sample_count)
+            ' The scalar results, read by their measurement-location type as the result windows read them.
+            Assert.Equal(82, saved.Tables("q_belmemex_test_scalar_data").Rows.Count)
+            Dim line_to_neutral_saved As Double
+            Assert.True(values.GetScalarNumData(79, line_to_neutral_saved))
+            Assert.Equal(120.0, line_to_neutral_saved, 1)
             Assert.Equal(6, saved.Tables("q_belmemex_test_raw_data").Rows.Count)
             Dim counts As Integer() = Nothing
             Dim args As Object() = {saved, counts, 13}

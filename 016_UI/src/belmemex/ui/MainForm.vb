@@ -3491,6 +3491,8 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
     Private Sub InitializeLocalPdo(ByVal app_mode As Global.belmemex.util.AppMode, ByRef local_pdo As Object)
 
+        ' The data layer puts the signed-in agent on the tests it is given to save (its AgentId).
+        _pdo.setAgent = activeSelection.agent
         ' Only Technician gets a local pdo. It is taken from the login dialog and initialized in
         ' Tester mode, and every other mode clears it.
         If app_mode = Global.belmemex.util.AppMode.Technician Then
