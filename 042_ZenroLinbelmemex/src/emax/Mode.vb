@@ -58,7 +58,8 @@ Public Enum Mode
     ViewingData = 52
     Wave = 53
     debug = 54
-    demand = 55
+    ' A test taken on demand is of the asset the main window has selected: one mode under two names.
+    demand = ActiveSelection
     eLive = 56
     eOffline = 57
     eReview = 58

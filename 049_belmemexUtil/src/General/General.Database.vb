@@ -109,7 +109,8 @@ Namespace belmemex.util
         ''' Turns name/value rows into columns: for each definition row, the rows of source_table
         ''' are grouped by key_columns (comma separated) into one row of target_table, whose
         ''' columns are the key columns plus one column per value of name_column holding
-        ''' value_column. The other tables stay as they are. Without a definition ds comes back
+        ''' value_column (without a name_column, the key columns alone: the rows under another
+        ''' table name). The other tables stay as they are. Without a definition ds comes back
         ''' unchanged.
         ''' </summary>
         Public Shared Function transformUsingDataDefinition(ByVal ds As DataSet, ByVal definition As DataSet) As DataSet
@@ -139,7 +140,7 @@ Namespace belmemex.util
                         target.Rows.Add(target_row)
                         rows_by_key.Add(key_text, target_row)
                     End If
-                    Dim column_name = row(name_column).ToString
+                    Dim column_name = If(name_column = "", "", row(name_column).ToString)
                     If column_name = "" Then Continue For
                     If Not target.Columns.Contains(column_name) Then target.Columns.Add(column_name, GetType(String))
                     target_row(column_name) = row(value_column)
