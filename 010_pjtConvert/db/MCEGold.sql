@@ -1528,7 +1528,8 @@ CREATE TABLE [dbo].[ref_belmemex_schedule_audit_type] (
     [sched_audit_db_id] int NULL,
     [sched_audit_type_code] int NULL,
     [name] nvarchar(255) NULL,
-    [user_tag_ident] nvarchar(255) NULL
+    [user_tag_ident] nvarchar(255) NULL,
+    [lc_isUsed] bit NULL
 ) ON [PRIMARY]
 GO
 

@@ -195,14 +195,23 @@ Public Class FormAudit
         Return ""
     End Function
 
-    ''' <summary>One audit row in the template: the schedule, its asset, the chosen audit type, the agent, the time and the note.</summary>
+    ''' <summary>
+    ''' One audit row in the template: the schedule (scheduleID, or where none was given, as by
+    ''' "composeScheduleAudit", the schedule whose tests the window lists), its asset, the chosen
+    ''' audit type (its code, site and id, which the audit list joins on), the agent, the time and the note.
+    ''' </summary>
     Private Sub fillAuditTemplate(ByRef ds As DataSet)
         Dim audit_type As DataRow = CType(CBAuditTypes.SelectedItem, ComboBox).Tag
         Dim table As DataTable = ds.Tables("as_schedule_audit")
+        Dim schedule_id As String = _scheduleID
+        If schedule_id = "" AndAlso util.General.isValidDatatable(_dsSchedule, "q_belmemex_as_schedule") Then
+            schedule_id = _dsSchedule.Tables("q_belmemex_as_schedule").Rows(0).Item("as_schedule_id").ToString
+        End If
         Dim values As New Dictionary(Of String, Object) From {
-            {"as_sched_id", _scheduleID}, {"as_schedule_id", _scheduleID},
+            {"as_sched_id", schedule_id}, {"as_schedule_id", schedule_id},
             {"asset_UUID", _assetUUID}, {"asset_org_site", _assetOrgSite},
             {"as_sched_audit_type_code", audit_type("sched_audit_type_code")},
+            {"as_sched_audit_db_site", audit_type("sched_audit_db_site")}, {"as_sched_audit_db_id", audit_type("sched_audit_db_id")},
             {"by_agent_uuid", _ui.activeSelection.agent.agent_uuid}, {"by_agent_site", _ui.activeSelection.agent.agent_org_site},
             {"gmt_audit", Date.Now.ToUniversalTime.ToString("s")}, {"msg_UUID", _msgUUID}}
         Dim row As DataRow = table.NewRow

@@ -216,6 +216,76 @@ Public Class MessagingTests
     End Sub
 
     <Fact>
+    Public Sub ScheduleAudit_ListsTheSchedulesTests_AndSavesItsNoteAndTheAuditOfTheSchedule()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Pump 9")
+            ' The asset's type (901) is the induction motor of the schema's reference rows, whose stator section (1) has the
+            ' EMAX (2) power test (13).
+            w.Exec("INSERT INTO ref_belmemex_mim_as_type (belmemex_as_type_id, as_type_code, as_db_id, as_db_site) VALUES (1, 901, 0, 'R')")
+            ' Schedule audit notes (message type 11) and the audit states, one no longer in use.
+            w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (11, 'Schedule Audit')")
+            w.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name, lc_isUsed) VALUES ('R', 0, 12, 'Pending', 1)")
+            w.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name, lc_isUsed) VALUES ('R', 0, 13, 'Completed', 1)")
+            w.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name, lc_isUsed) VALUES ('R', 0, 14, 'Obsolete', 0)")
+            ' The asset's schedule: the power test, its detail stored as the data layer stores it (ASCII bytes).
+            Dim detail = "<NewDataSet><actions><belmemex_tech_class_id>2</belmemex_tech_class_id><belmemex_as_sect_id>1</belmemex_as_sect_id><test_type_id>13</test_type_id></actions></NewDataSet>"
+            w.Exec("INSERT INTO as_schedule (asset_UUID, asset_org_site, user_tag_ident, gmt_created, gmt_scheduled, by_agent_uuid, assigned_agent_uuid, schedule_detail) VALUES (@p0, @p1, 'Quarterly', '2026-12-01', '2026-12-20', @p2, @p2, @p3)",
+                   asset_uuid, MainWindow.Site, w.AgentUuid, Text.Encoding.ASCII.GetBytes(detail))
+            Dim schedule_id = CInt(w.Scalar("SELECT as_schedule_id FROM as_schedule WHERE asset_UUID = @p0", asset_uuid))
+
+            Dim tester As String = Nothing, asset As String = Nothing
+            Dim offered As New List(Of String), tests As New List(Of String)
+            Dim result As DialogResult
+            Dim screen As New FormsOnScreen
+            Dim failure As String = Nothing
+            screen.WhenShown("FormAudit",
+                Sub(audit)
+                    Try
+                        tester = MainWindow.Member(audit, "lblTester").Text
+                        asset = MainWindow.Member(audit, "lblAsset").Text
+                        Dim states As ComboBox = MainWindow.Member(audit, "CBAuditTypes")
+                        offered.AddRange(states.Items.Cast(Of Object).Select(Function(i) i.Text.ToString))
+                        tests.AddRange(CType(MainWindow.Member(audit, "LBtests"), ListBox).Items.Cast(Of Object).Select(Function(i) i.Text.ToString))
+                        MainWindow.Member(audit, "txtSubject").Text = "Power test done"
+                        MainWindow.Member(audit, "rtbMessage").Text = "Currents balanced within 2 %."
+                        states.SelectedIndex = offered.IndexOf("Completed")
+                        MainWindow.Invoke(audit, "ToolBar1_ButtonClick", MainWindow.Member(audit, "ToolBar1"), New ToolBarButtonClickEventArgs(MainWindow.Member(audit, "savebutton")))
+                        result = audit.DialogResult
+                    Catch ex As Exception
+                        failure = ex.ToString
+                    End Try
+                    ' A save that failed leaves the window open: closed here so that the test reports it.
+                    If audit.Visible Then audit.Close()
+                End Sub)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.Show()
+                    w.Component("Messaging").methodInterface("composeScheduleAudit", Nothing)
+                End Sub, AddressOf Answer)
+
+            Assert.Null(failure)
+            Assert.Empty(shown)
+            Assert.Equal("Ann Lee", tester)
+            Assert.Equal("Pump 9", asset)
+            Assert.Equal({"Pending", "Completed"}, offered)
+            Assert.Equal({"Power"}, tests)
+            Assert.Equal(DialogResult.OK, result)
+            ' The note of the audit on the asset (message type 11, schedule audit) ...
+            Dim note_uuid = w.Scalar("SELECT m.UUID FROM messages m JOIN asset_msgs a ON a.msg_UUID = m.UUID WHERE a.asset_UUID = @p0 AND m.msg_type_id = 11 AND m.title = 'Power test done'", asset_uuid)
+            Assert.NotNull(note_uuid)
+            ' ... and the audit of the schedule, read back through the data layer's audit list with its state's name.
+            Dim audits As DataSet = w.Pdl.getAssetScheduleAuditList(CStr(schedule_id))
+            Dim row = audits.Tables("q_belmemex_as_sched_audit").Rows.Cast(Of DataRow).Single
+            Assert.Equal("Completed", row("name").ToString)
+            Assert.Equal(asset_uuid, row("asset_UUID").ToString.ToUpper)
+            Assert.Equal(w.AgentUuid, row("by_agent_uuid").ToString.ToUpper)
+            Assert.Equal(note_uuid.ToString.ToUpper, row("msg_UUID").ToString.ToUpper)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeletedMessage_GoesToTheTrash_AndIsRemovedForGoodFromThere()
         Using w As New MainWindow
             ReferenceRows(w)
