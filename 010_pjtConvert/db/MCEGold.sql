@@ -1255,7 +1255,8 @@ CREATE TABLE [dbo].[ref_belmemex_asset_class] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_asset_faultzone_type] (
-    [faultzone_id] int NULL
+    [faultzone_id] int NULL,
+    [belmemex_as_type_id] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1963,6 +1964,19 @@ CREATE TABLE [dbo].[site_database] (
     [name] nvarchar(255) NULL,
     [rstat_type_code] int NULL,
     CONSTRAINT [PK_site_database] PRIMARY KEY CLUSTERED ([db_site], [db_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[site_type] (
+    [st_db_site] varchar(32) NOT NULL,
+    [st_db_id] int NOT NULL,
+    [st_type_code] int NOT NULL,
+    [name] nvarchar(255) NULL,
+    [mobile_yn] varchar(1) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    CONSTRAINT [PK_site_type] PRIMARY KEY CLUSTERED ([st_db_site], [st_db_id], [st_type_code])
 ) ON [PRIMARY]
 GO
 
