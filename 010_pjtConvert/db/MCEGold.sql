@@ -1387,6 +1387,21 @@ CREATE TABLE [dbo].[ref_belmemex_faultzone] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[ref_belmemex_faultzone_desc] (
+    [faultzone_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [description] nvarchar(max) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_faultzone_rec] (
+    [faultzone_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [severity_rank] nvarchar(255) NULL,
+    [recommendation] nvarchar(max) NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[ref_belmemex_groups] (
     [group_id] int NULL,
     [np_ordering_seq] int NULL,
@@ -1467,6 +1482,13 @@ GO
 CREATE TABLE [dbo].[ref_belmemex_mloc_base_type] (
     [belmemex_mloc_base_type_id] int NULL,
     [belmemex_mloc_type_name] nvarchar(255) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_mloc_base_type_desc] (
+    [belmemex_mloc_base_type_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [description] nvarchar(max) NULL
 ) ON [PRIMARY]
 GO
 
@@ -2187,6 +2209,49 @@ GO
 
 CREATE TABLE [dbo].[ts_user_test_location] (
     [user_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[user_faultzone_desc] (
+    [user_g_aa_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [faultzone_id] int NULL,
+    [description] nvarchar(max) NULL,
+    [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[user_faultzone_rec] (
+    [user_g_aa_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [faultzone_id] int NULL,
+    [severity_rank] nvarchar(255) NULL,
+    [recommendation] nvarchar(max) NULL,
+    [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[user_mloc_base_type_desc] (
+    [user_g_aa_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [belmemex_mloc_base_type_id] int NULL,
+    [description] nvarchar(max) NULL,
+    [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -209,7 +209,8 @@ Public Class Messaging
                 Return componentInterface.removeAssetMsgs(interface_object(0), interface_object(1))
 
             Case "insertNewUserAATmpMsgs".ToLower
-                Return componentInterface.insertNewUserAATmpMsgs(interface_object(0), interface_object(1))
+                Dim params As userAAMessageInterfaceObject = interface_object
+                Return componentInterface.insertNewUserAATmpMsgs(params.belmemex_as_type_id, params.user_g_aa_id)
 
             Case "composeHealthLevelChangeMsg".ToLower
                 Dim params As assethealthlevelchange = interface_object

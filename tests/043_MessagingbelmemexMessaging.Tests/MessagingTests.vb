@@ -286,6 +286,31 @@ Public Class MessagingTests
     End Sub
 
     <Fact>
+    Public Sub NewWarningTemplate_GetsItsOwnCopyOfTheAssetTypesFaultZoneAndMeasurementTexts()
+        Using w As New MainWindow
+            ' The texts of asset type 1 (and one of type 2, which the template of type 1 does not take).
+            w.Exec("INSERT INTO ref_belmemex_faultzone_desc (faultzone_id, belmemex_as_type_id, description) VALUES (1, 1, 'Bearing wear')")
+            w.Exec("INSERT INTO ref_belmemex_faultzone_desc (faultzone_id, belmemex_as_type_id, description) VALUES (1, 2, 'Gear wear')")
+            w.Exec("INSERT INTO ref_belmemex_faultzone_rec (faultzone_id, belmemex_as_type_id, severity_rank, recommendation) VALUES (1, 1, '3', 'Replace the bearing')")
+            w.Exec("INSERT INTO ref_belmemex_mloc_base_type_desc (belmemex_mloc_base_type_id, belmemex_as_type_id, description) VALUES (97, 1, 'Line voltage')")
+
+            ' What 005's new-template and copy-template windows send once the template (here id 42) is stored.
+            Dim made As Object = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub() made = w.Component("Messaging").methodInterface("insertNewUserAATmpMsgs",
+                    New Global.belmemex.util.methodInterfaceObjects.userAAMessageInterfaceObject With {.belmemex_as_type_id = "1", .user_g_aa_id = "42"}), AddressOf Answer)
+
+            Assert.Empty(shown)
+            Assert.True(CBool(made))
+            Assert.Equal("Bearing wear", w.Scalar("SELECT description FROM user_faultzone_desc WHERE user_g_aa_id = 42 AND faultzone_id = 1"))
+            Assert.Equal(1, CInt(w.Scalar("SELECT COUNT(*) FROM user_faultzone_desc WHERE user_g_aa_id = 42")))
+            Assert.Equal("Replace the bearing", w.Scalar("SELECT recommendation FROM user_faultzone_rec WHERE user_g_aa_id = 42 AND severity_rank = '3'"))
+            Assert.Equal("Line voltage", w.Scalar("SELECT description FROM user_mloc_base_type_desc WHERE user_g_aa_id = 42 AND belmemex_mloc_base_type_id = 97"))
+            Assert.Equal(w.AgentUuid, w.Scalar("SELECT agent_uuid FROM user_mloc_base_type_desc WHERE user_g_aa_id = 42").ToString.ToUpper)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeletedMessage_GoesToTheTrash_AndIsRemovedForGoodFromThere()
         Using w As New MainWindow
             ReferenceRows(w)

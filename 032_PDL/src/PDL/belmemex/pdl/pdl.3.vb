@@ -123,7 +123,7 @@ Partial Public Class PDL
         End If
         Try
             change_dataset.DataSetName = "insert_user_faultzone_text"
-            rtnval = insertIntoDB(mthd_nm, incoming_dataset, Nothing, , , True, 1, selected_site)
+            rtnval = insertIntoDB(mthd_nm, change_dataset, Nothing, , , True, 1, selected_site)
         Catch ex As Exception
             rtnval = False
         End Try
@@ -317,7 +317,7 @@ Partial Public Class PDL
         End If
         Try
             change_dataset.DataSetName = "insert_user_mloc_base_type_desc"
-            rtnval = insertIntoDB(mthd_nm, incoming_dataset, Nothing, , , True, 1, selected_site)
+            rtnval = insertIntoDB(mthd_nm, change_dataset, Nothing, , , True, 1, selected_site)
         Catch ex As Exception
             rtnval = False
         End Try
