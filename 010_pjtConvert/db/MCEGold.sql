@@ -18,7 +18,8 @@ GO
 
 CREATE TABLE [dbo].[aa_belmemex_global] (
     [belmemex_as_type_id] int NULL,
-    [by_agent_uuid] uniqueidentifier NULL
+    [by_agent_uuid] uniqueidentifier NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -5,7 +5,8 @@
 ''' (editAssetOperatingSpeed: getAssetNumDataEntry, then update_asset_num_data) and the site type
 ''' the main program adds at its start (016 MainForm: getSiteTypeTemplate, createSiteType with
 ''' insert_site_type, getSiteTypeList) and the controller of a segment that 005's asset windows
-''' look up (getEACEAMOnSegmentList: the segment's EAM and the EAC it is on).
+''' look up (getEACEAMOnSegmentList: the segment's EAM and the EAC it is on), and the global warning
+''' settings of an asset type that 005's new-template window starts from (getAAPDMAGlobalByAsTypeList).
 ''' </summary>
 <Collection("pdl")>
 Public Class CallerDefinitionTests
@@ -79,5 +80,21 @@ Public Class CallerDefinitionTests
         Assert.Equal(eam_uuid, found.Tables(0).Rows(0)("eam_uuid").ToString().ToUpper())
         Dim none As DataSet = _f.Pdl.getEACEAMOnSegmentList("", Guid.NewGuid().ToString())
         Assert.Equal(0, none.Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub GlobalWarningSettingsOfAnAssetType_GiveItsTypeAndState()
+        Dim agent_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO agent (agent_uuid, name, org_agent_site) VALUES ('" & agent_uuid & "', 'Ann', 'S300')")
+        _f.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (981, 'R', 0, 81, 'Pump')")
+        _f.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (982, 'R', 0, 82, 'Fan')")
+        _f.Exec("INSERT INTO aa_belmemex_global (belmemex_as_type_id, by_agent_uuid, rstat_type_code) VALUES (81, '" & agent_uuid & "', 1)")
+        _f.Exec("INSERT INTO aa_belmemex_global (belmemex_as_type_id, by_agent_uuid, rstat_type_code) VALUES (82, '" & agent_uuid & "', 1)")
+
+        ' As 005 FormAddTemplate asks for the chosen asset type (site, id and code of its row).
+        Dim found As DataSet = _f.Pdl.getAAPDMAGlobalByAsTypeList("R", "0", "981", "")
+        Assert.Equal(1, found.Tables(0).Rows.Count)
+        Assert.Equal(81, CInt(found.Tables(0).Rows(0)("belmemex_as_type_id")))
+        Assert.Equal(1, CInt(found.Tables(0).Rows(0)("rstat_type_code")))
     End Sub
 End Class
