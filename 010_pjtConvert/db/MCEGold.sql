@@ -817,7 +817,13 @@ GO
 CREATE TABLE [dbo].[eam_on_segment] (
     [segment_UUID] uniqueidentifier NULL,
     [eam_uuid] uniqueidentifier NULL,
-    [segment_id] int NULL
+    [segment_id] int NULL,
+    [segment_site] varchar(32) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL
 ) ON [PRIMARY]
 GO
 

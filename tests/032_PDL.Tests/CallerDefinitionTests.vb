@@ -6,7 +6,8 @@
 ''' the main program adds at its start (016 MainForm: getSiteTypeTemplate, createSiteType with
 ''' insert_site_type, getSiteTypeList) and the controller of a segment that 005's asset windows
 ''' look up (getEACEAMOnSegmentList: the segment's EAM and the EAC it is on), and the global warning
-''' settings of an asset type that 005's new-template window starts from (getAAPDMAGlobalByAsTypeList).
+''' settings of an asset type that 005's new-template window starts from (getAAPDMAGlobalByAsTypeList), and
+''' the EAM linked to a new segment as 005's FormAddSegment links it (getEAMOnSegmentTemplate, createEAMOnSegment).
 ''' </summary>
 <Collection("pdl")>
 Public Class CallerDefinitionTests
@@ -96,5 +97,26 @@ Public Class CallerDefinitionTests
         Assert.Equal(1, found.Tables(0).Rows.Count)
         Assert.Equal(81, CInt(found.Tables(0).Rows(0)("belmemex_as_type_id")))
         Assert.Equal(1, CInt(found.Tables(0).Rows(0)("rstat_type_code")))
+    End Sub
+
+    <Fact>
+    Public Sub EamIsLinkedToANewSegment()
+        Dim segment_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim eam_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        ' As 005 FormAddSegment fills the template for the chosen EAM.
+        Dim link As DataSet = _f.Pdl.getEAMOnSegmentTemplate()
+        Dim row As DataRow = link.Tables(0).NewRow
+        row("eam_UUID") = eam_uuid
+        row("segment_site") = "S300"
+        row("segment_uuid") = segment_uuid
+        row("gmt_last_updated") = General.convertTestDateTime(Now.ToUniversalTime, 0)
+        row("last_upd_db_site") = "S300"
+        row("last_upd_db_id") = 1
+        row("rstat_type_code") = 1
+        row("lc_IsPending") = 0
+        link.Tables(0).Rows.Add(row)
+        Assert.True(_f.Pdl.createEAMOnSegment(link))
+
+        Assert.Equal(eam_uuid, _f.Scalar("SELECT eam_uuid FROM eam_on_segment WHERE segment_UUID = '" & segment_uuid & "' AND segment_site = 'S300' AND rstat_type_code = 1").ToString().ToUpper())
     End Sub
 End Class
