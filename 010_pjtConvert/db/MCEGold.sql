@@ -18,7 +18,8 @@ GO
 
 CREATE TABLE [dbo].[aa_belmemex_global] (
     [belmemex_as_type_id] int NULL,
-    [by_agent_uuid] uniqueidentifier NULL
+    [by_agent_uuid] uniqueidentifier NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -816,7 +817,13 @@ GO
 CREATE TABLE [dbo].[eam_on_segment] (
     [segment_UUID] uniqueidentifier NULL,
     [eam_uuid] uniqueidentifier NULL,
-    [segment_id] int NULL
+    [segment_id] int NULL,
+    [segment_site] varchar(32) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL
 ) ON [PRIMARY]
 GO
 
@@ -1255,7 +1262,8 @@ CREATE TABLE [dbo].[ref_belmemex_asset_class] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_asset_faultzone_type] (
-    [faultzone_id] int NULL
+    [faultzone_id] int NULL,
+    [belmemex_as_type_id] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1386,6 +1394,21 @@ CREATE TABLE [dbo].[ref_belmemex_faultzone] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[ref_belmemex_faultzone_desc] (
+    [faultzone_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [description] nvarchar(max) NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_faultzone_rec] (
+    [faultzone_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [severity_rank] nvarchar(255) NULL,
+    [recommendation] nvarchar(max) NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[ref_belmemex_groups] (
     [group_id] int NULL,
     [np_ordering_seq] int NULL,
@@ -1469,6 +1492,13 @@ CREATE TABLE [dbo].[ref_belmemex_mloc_base_type] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[ref_belmemex_mloc_base_type_desc] (
+    [belmemex_mloc_base_type_id] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [description] nvarchar(max) NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[ref_belmemex_msg_class] (
     [msg_class_id] int NULL,
     [description] nvarchar(255) NULL
@@ -1528,7 +1558,8 @@ CREATE TABLE [dbo].[ref_belmemex_schedule_audit_type] (
     [sched_audit_db_id] int NULL,
     [sched_audit_type_code] int NULL,
     [name] nvarchar(255) NULL,
-    [user_tag_ident] nvarchar(255) NULL
+    [user_tag_ident] nvarchar(255) NULL,
+    [lc_isUsed] bit NULL
 ) ON [PRIMARY]
 GO
 
@@ -1965,6 +1996,19 @@ CREATE TABLE [dbo].[site_database] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[site_type] (
+    [st_db_site] varchar(32) NOT NULL,
+    [st_db_id] int NOT NULL,
+    [st_type_code] int NOT NULL,
+    [name] nvarchar(255) NULL,
+    [mobile_yn] varchar(1) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    CONSTRAINT [PK_site_type] PRIMARY KEY CLUSTERED ([st_db_site], [st_db_id], [st_type_code])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[sp_blk_num_data] (
     [sp_blk_db_id] int NULL,
     [sp_blk_db_site] varchar(32) NULL,
@@ -2172,6 +2216,49 @@ GO
 
 CREATE TABLE [dbo].[ts_user_test_location] (
     [user_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[user_faultzone_desc] (
+    [user_g_aa_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [faultzone_id] int NULL,
+    [description] nvarchar(max) NULL,
+    [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[user_faultzone_rec] (
+    [user_g_aa_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [faultzone_id] int NULL,
+    [severity_rank] nvarchar(255) NULL,
+    [recommendation] nvarchar(max) NULL,
+    [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[user_mloc_base_type_desc] (
+    [user_g_aa_id] int NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [belmemex_mloc_base_type_id] int NULL,
+    [description] nvarchar(max) NULL,
+    [rstat_type_code] int NULL,
+    [lc_ispending] bit NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL
 ) ON [PRIMARY]
 GO
 
