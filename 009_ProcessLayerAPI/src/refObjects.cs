@@ -9,8 +9,6 @@ using PDL;
 using PDL.belmemex.pdl;
 using belmemex.util;
 using belmemex.util.selection;
-using belmemex.util.security;
-using belmemex.util.database;
 
 /// <summary>
 /// Holds process-wide settings in static fields, loaded from the settings file under the install

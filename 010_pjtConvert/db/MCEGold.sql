@@ -1053,8 +1053,14 @@ CREATE TABLE [dbo].[mobile_session_tokens] (
     [token] nvarchar(255) NULL,
     [user_name] nvarchar(255) NULL,
     [agent_uuid] uniqueidentifier NULL,
-    [expiration_timestamp] nvarchar(255) NULL,
-    [updated_at] nvarchar(255) NULL
+    [expiration_timestamp] datetime NULL,
+    [created_at] datetime NULL,
+    [updated_at] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[mobile_api_keys] (
+    [apikey] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 

@@ -325,6 +325,17 @@ Namespace belmemex.util
             Return DirectCast(Me.MemberwiseClone(), ConnectionToken)
         End Function
 
+        ''' <summary>A row of the Web API's settings file (009, webServicesDBCSettings): no alias, no security, 15 s.</summary>
+        Public Sub New(ByVal connect_mode As connectionType, ByVal login As String, ByVal password As String,
+                       ByVal server As String, ByVal database As String, ByVal use_dynamic_port As Boolean, ByVal port As String)
+            Me.New(connect_mode, login, password, server, database, use_dynamic_port, port, "", security_mode.noSSL, Nothing, Nothing, 1, 15)
+        End Sub
+
+        ''' <summary>The connection string (GetSqlAuthenticationConnectionString), as the Web API's SQL calls (009) open it.</summary>
+        Public Overrides Function ToString() As String
+            Return GetSqlAuthenticationConnectionString()
+        End Function
+
     End Class
 
 End Namespace

@@ -1,12 +1,8 @@
-using DiagnosticLogger;
-using FCM;
 using Microsoft.CSharp.RuntimeBinder;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using NLog;
 using ProcessLayerAPI.Models;
 using ProcessLayerAPI.Utils;
-using ProjectLayerAPI.Utils;
 using System.Data.SqlClient;
 using System.Net.Http;
 using System.Runtime.CompilerServices;

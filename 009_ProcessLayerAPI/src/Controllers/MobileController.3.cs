@@ -7,7 +7,6 @@ using System.Security.Cryptography.X509Certificates;
 using System.Web;
 using System.Web.Http;
 using System.Web.Routing;
-using Microsoft.Owin.Security;
 using System.Security.Principal;
 using System.Net.Http.Formatting;
 using System.Data.SqlClient;

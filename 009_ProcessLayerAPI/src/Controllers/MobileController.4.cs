@@ -72,7 +72,8 @@ namespace ProcessLayerAPI.Controllers
                             if (reader.HasRows)
                             {
                                 reader.Read();
-                                string encodedXML = reader["password"].ToString();
+                                // The image column gives the stored Base64 text as its bytes.
+                                string encodedXML = reader["password"] is byte[] stored ? System.Text.Encoding.ASCII.GetString(stored) : reader["password"].ToString();
                                 name = reader["name"].ToString();
                                 agentUuid = reader["agent_uuid"].ToString();
 

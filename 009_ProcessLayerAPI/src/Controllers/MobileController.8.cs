@@ -8,7 +8,6 @@ using System.Web;
 using System.Web.Http;
 using belmemex.util;
 #region PDL_Components
-using ComponentReferences.componentRef;
 using PDL;
 #endregion
 

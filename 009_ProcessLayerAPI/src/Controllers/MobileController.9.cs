@@ -31,8 +31,6 @@ namespace ProcessLayerAPI.Controllers
         /// </summary>
         private static readonly object _logLock = new object();
 
-        public static readonly string SERVER_VERSION = "1.0.0";
-        public static readonly string MIN_SUPPORTED_APP_VERSION = "1.0.0";
 
         // Minimum mobile app version that understands the extended historian payload.
         public static readonly string HISTORIAN_MIN_APP_VERSION = "1.3.0";

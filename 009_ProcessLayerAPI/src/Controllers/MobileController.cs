@@ -10,29 +10,12 @@ using System.Text;
 using System.Threading.Tasks;
 using System.Web;
 using System.Web.Http;
-using ControlDesignerLibrary;
 using FCMHandler;
-using ImportControl;
-using Microsoft.Owin.Security.OAuth;
-using MobileHistorianCatalog.Windfarm;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using OfflineScheduling;
 using ProcessLayerAPI.Models;
 using PDL;
-using PdlOptimizerPackage.Classes;
-using PinnacleP2PInterface;
-using PQDB;
 using ProcessLayerAPI;
-using ProcessLayerAPI.APIPipe;
-using ProcessLayerAPI.APIPipe.BL;
-using ProcessLayerAPI.APIPipe.EF;
-using ProcessLayerAPI.APIPipe.ORACLE;
-using ProcessLayerAPI.APIPipe.STORPROC;
-using ProcessLayerAPI.Classes;
-using ProcessLayerAPI.Providers;
-using Util;
-using default1;
 
 namespace ProcessLayerAPI.Controllers
 {

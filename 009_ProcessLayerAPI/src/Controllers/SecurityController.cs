@@ -1,11 +1,7 @@
 using Microsoft.CSharp.RuntimeBinder;
 using Newtonsoft.Json;
-using DiagnosticLogger;
-using NLog;
 using ProcessLayerAPI.Models;
-using Microsoft.AspNet.Identity.Owin;
 using Microsoft.IdentityModel.Tokens;
-using Microsoft.Owin.Security.OAuth;
 using System;
 using System.Net.Http;
 using System.Net.Http.Headers;
@@ -19,7 +15,7 @@ namespace ProcessLayerAPI.Controllers
     [RoutePrefix("api/Security")]
     public class SecurityController : ApiController
     {
-        object Pdl = PdlClassSingleton.GetPdl();
+        dynamic Pdl = PdlClassSingleton.GetPdl();
 
         [Route("TokenRequest/{credentials}")]
         public string Get(string credentials)

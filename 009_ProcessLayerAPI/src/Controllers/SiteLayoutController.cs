@@ -1,7 +1,5 @@
 using Newtonsoft.Json;
-using DiagnosticLogger;
 using Microsoft.CSharp.RuntimeBinder;
-using NLog;
 using ProcessLayerAPI.Models;
 using System;
 using System.Net.Http;
@@ -23,9 +21,9 @@ namespace ProcessLayerAPI.Controllers {
             string jsonString= String.Empty;
             try
             {
-                dynamic webUI = Pdl.getComponentRef("processlayer");
-                dynamic obj = webUI.SiteLayout.getSiteLayout_local(siteCode);
-                jsonString= JsonConvert.SerializeObject(obj.SiteLayout_interface);
+                dynamic webUI = global::webUI.getComponentRef("processlayer");
+                dynamic obj = webUI.SiteLayout_interface.getSiteLayout_local(siteCode);
+                jsonString= JsonConvert.SerializeObject(obj);
 
             }
             catch (Exception)

@@ -4,6 +4,7 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Web.Http;
 using Newtonsoft.Json;
+using belmemex.common;
 
 
 namespace ProcessLayerAPI.Controllers
@@ -59,7 +60,7 @@ namespace ProcessLayerAPI.Controllers
                 object analyticsRef = mainReference.getUIRef();
                 // The formatter is initialized on every request with the current component
                 // references before the history query runs.
-                ReferenceObjects refObjects = ReferenceObjects.CreateReferenceObject(ref analyticsRef);
+                ReferenceObjects refObjects = ReferenceObjects.CreateReferenceObject(analyticsRef);
                 refObjects.Pdo = mainReference.gePDLRef();
                 ResolutionFormatter.Initialize(ref refObjects);
                 // Both bounds are normalized after the formatter is set up and before the query;

@@ -2,16 +2,10 @@ using System;
 using System.Net.Http;
 using System.Web.Http;
 
-using EntityModel.Enumerations;
-using EntityModel.PdlEntityModels;
 
 using Newtonsoft.Json;
 
-using ProcessLayerAPI.App_Start;
 using ProcessLayerAPI.Models;
-using ProcessLayerAPI.Models.Account;
-using ProcessLayerAPI.Models.DbManagers;
-using ProcessLayerAPI.ModelsDashboard.ResultsSummaries;
 
 namespace ProcessLayerAPI.Controllers
 {

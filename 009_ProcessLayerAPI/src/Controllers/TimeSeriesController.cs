@@ -1,14 +1,9 @@
 using System;
 using System.Linq;
 using System.Web;
-using Microsoft.AspNet.Identity;
-using Microsoft.AspNet.Identity.Owin;
-using Microsoft.Owin.Security;
 using System.Web.Http;
-using webservice01;
 
 using Newtonsoft.Json;
-using webservice01;
 using ProcessLayerAPI.Models;
 using System.Net.Http;
 using System.Web.Http.Controllers;

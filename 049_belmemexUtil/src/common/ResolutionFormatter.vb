@@ -48,6 +48,13 @@ Namespace belmemex.common
             Return text
         End Function
 
+        Private Shared _references As ReferenceObjects
+
+        ''' <summary>The program's references (data layer, main window) the formatter is used with (009's test history route).</summary>
+        Public Shared Sub Initialize(ByRef references As ReferenceObjects)
+            _references = references
+        End Sub
+
     End Class
 
 End Namespace

@@ -1,7 +1,6 @@
 using System;
 using System.Net.Http;
 using System.Web.Http;
-using Util;
 using Newtonsoft.Json;
 using ProcessLayerAPI.Models;
 

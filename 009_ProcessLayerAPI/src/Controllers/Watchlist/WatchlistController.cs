@@ -2,7 +2,6 @@ using System;
 using System.Net.Http;
 using System.Web.Http;
 using Newtonsoft.Json;
-using Util;
 
 namespace ProcessLayerAPI.Controllers.Watchlist
 {
@@ -31,7 +30,7 @@ namespace ProcessLayerAPI.Controllers.Watchlist
             {
                 // The component is looked up by name on every request, so a missing registration
                 // fails here and not at startup.
-                var PL = webUI.getComponentRef("processlayer");
+                dynamic PL = webUI.getComponentRef("processlayer");
                 dynamic t = PL.WatchlistFill;
                 t = PL.Watchlist_interface.getWatchlistFill_local(watchlistID);
 

@@ -2,7 +2,6 @@ using System;
 using System.Net.Http;
 using System.Web.Http;
 using Newtonsoft.Json;
-using Util;
 
 namespace ProcessLayerAPI.Controllers.Asset.Segment
 {
@@ -22,7 +21,7 @@ namespace ProcessLayerAPI.Controllers.Asset.Segment
             try
             {
 
-                var PL = webUI.getComponentRef("processlayer");
+                dynamic PL = webUI.getComponentRef("processlayer");
                 dynamic t = PL.AssetNameplateSummary;
                 // Only this call's result reaches the serializer.
                 t = PL.AssetNP.getAssetNPSummary_local(assetOrgId, assetUUID);

@@ -1,0 +1,1 @@
+<%@ Application Codebehind="App_Start/Global.asax.cs" Inherits="ProcessLayerAPI.WebApiApplication" Language="C#" %>

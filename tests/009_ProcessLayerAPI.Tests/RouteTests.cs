@@ -1,0 +1,42 @@
+using System;
+using System.Linq;
+using System.Net;
+using System.Net.Http;
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+using Xunit;
+
+namespace ProcessLayerAPI.Tests
+{
+    /// <summary>The data routes the desktop client reads in web-services mode, answered from the database through component "processlayer".</summary>
+    [Collection("site")]
+    public class RouteTests
+    {
+        readonly ApiSite _site;
+        public RouteTests(ApiSite site) { _site = site; }
+
+        /// <summary>The body of a data route: a JSON string that holds the serialized answer (the client reads it with ReadAsAsync&lt;string&gt;).</summary>
+        JObject Get(string route)
+        {
+            HttpResponseMessage response = _site.Client.GetAsync(route).Result;
+            Assert.Equal(HttpStatusCode.OK, response.StatusCode);
+            return JObject.Parse(JsonConvert.DeserializeObject<string>(response.Content.ReadAsStringAsync().Result));
+        }
+
+        [Fact]
+        public void SiteCondition_CountsTheSitesAssetsByClassAndHealthLevel()
+        {
+            Guid line = Guid.NewGuid(), motor = Guid.NewGuid();
+            _site.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES ('W100', 7, 401, 'W100', 'W100', 1)");
+            _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, 'Line 1', 'Line 1', 1, 0)", line);
+            _site.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('W100', @p0, 1)", line);
+            _site.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, 'W100', 'Fan motor', 2, 1)", motor);
+            _site.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status) VALUES (@p0, '2024-03-01 10:00:00', 13, 1, 'W100', 1, 1, 1)", motor);
+            _site.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, 'W100')", motor, line);
+
+            JObject condition = Get("api/Site/SiteCondition/W100/0");
+            Assert.Equal("1", (string)condition["AssetClasses"].Single(c => (string)c["Tag"] == "Motor")["Count"]);
+            Assert.Equal("1", (string)condition["AssetConditions"].Single(c => (string)c["HealthScale"] == "2")["Count"]);
+        }
+    }
+}
