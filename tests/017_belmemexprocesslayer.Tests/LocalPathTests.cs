@@ -79,5 +79,15 @@ namespace ProcessLayer.Tests
             Assert.Equal(new DateTime(2024, 5, 2, 8, 30, 0), DateTime.Parse((string)mce.Recorded));
             Assert.Null((string)measurements.Single(m => (string)m.oTechClassType.Tag == "EMAX").Recorded);
         }
+
+        [Fact]
+        public void NameplateSummary_GivesTheAssetsTagAndType()
+        {
+            var s = NewSite("N100");
+            var summary = _p.ProcessLayer.AssetNP.getAssetNPSummary(s.site, s.motor.ToString());
+            Assert.Equal(1, (int)summary.oMessage.Success);
+            Assert.Equal("Fan motor", (string)summary.oAsset.Tag);
+            Assert.Equal("1", (string)summary.oAsset.oAssetType.AssetTypeCode);
+        }
     }
 }
