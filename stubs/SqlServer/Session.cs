@@ -298,7 +298,12 @@ namespace SqlServerStandIn
                         return;
                     }
                 case "INSERT": ExecInsert(t, sink); return;
-                case "UPDATE": { long n = NonQuery(RewriteUpdate(t)); _rowCount = n; Done(sink, n); return; }
+                case "UPDATE":
+                    {
+                        int outAt = t.FindIndex(x => x.Is("OUTPUT"));
+                        if (outAt > 0) { ExecUpdateOutput(t, outAt, sink); return; }
+                        long n = NonQuery(RewriteUpdate(t)); _rowCount = n; Done(sink, n); return;
+                    }
                 case "DELETE": { long n = NonQuery(RewriteDelete(t)); _rowCount = n; Done(sink, n); return; }
                 case "TRUNCATE": { Run("DELETE FROM " + Translator.Text(t[2])); Done(sink, null); return; }
                 case "DECLARE": ExecDeclare(t); return;
@@ -751,6 +756,34 @@ namespace SqlServerStandIn
         }
 
         // ---------------- UPDATE / DELETE with FROM
+
+        /// <summary>
+        /// UPDATE table SET ... OUTPUT deleted.col, ... WHERE ...: the rows the update takes, with their values before it,
+        /// as a result set (read first with the same WHERE), then the update itself. inserted.* is not supported.
+        /// </summary>
+        void ExecUpdateOutput(List<Token> t, int outAt, IResultSink sink)
+        {
+            int setAt = t.FindIndex(x => x.Is("SET"));
+            int whereAt = t.FindIndex(outAt, x => x.Is("WHERE"));
+            int end = whereAt < 0 ? t.Count : whereAt;
+            if (t.Skip(setAt).Take(outAt - setAt).Any(x => x.Is("FROM")))
+                throw new SqlError(50000, "UPDATE ... FROM ... OUTPUT is not supported by the SQL Server stand-in.");
+            var select = new List<Token> { Token.Id("SELECT") };
+            for (int i = outAt + 1; i < end; i++)
+            {
+                if (t[i].Is("inserted")) throw new SqlError(50000, "OUTPUT inserted.* is not supported by the SQL Server stand-in.");
+                if (t[i].Is("deleted") && i + 1 < end && t[i + 1].Kind == Tk.Dot) { i++; continue; }
+                select.Add(t[i]);
+            }
+            select.Add(Token.Id("FROM"));
+            select.AddRange(t.GetRange(1, setAt - 1));
+            var where = whereAt < 0 ? new List<Token>() : t.GetRange(whereAt, t.Count - whereAt);
+            select.AddRange(where);
+            ExecSelect(select, sink);
+            var update = t.GetRange(0, outAt);
+            update.AddRange(where);
+            _rowCount = NonQuery(RewriteUpdate(update));
+        }
 
         List<Token> RewriteUpdate(List<Token> t)
         {

@@ -68,5 +68,29 @@ namespace ProcessLayerAPI.Tests
             Assert.False(MobileSessionTokenGenerator.IsTokenValid((string)body["sessionToken"] + "x"));
             Assert.False(string.IsNullOrEmpty((string)body["refreshToken"]));
         }
-    }
+    
+
+        HttpResponseMessage Refresh(string refreshToken) =>
+            _site.Client.PostAsync("api/Mobile/session-refresh", new StringContent(
+                JsonConvert.SerializeObject(new { RefreshToken = refreshToken }), Encoding.UTF8, "application/json")).Result;
+
+        [Fact]
+        public void SessionRefresh_RotatesTheRefreshToken_AndAnExpiredOrUsedOneEndsTheSession()
+        {
+            NewAgent("mobile2", "Pass-2");
+            string first = (string)JObject.Parse(SignIn("mobile2", "Pass-2").Content.ReadAsStringAsync().Result)["refreshToken"];
+
+            HttpResponseMessage renewed = Refresh(first);
+            Assert.Equal(HttpStatusCode.OK, renewed.StatusCode);
+            JObject body = JObject.Parse(renewed.Content.ReadAsStringAsync().Result);
+            string second = (string)body["refreshToken"];
+            Assert.NotEqual(first, second);
+            Assert.True(MobileSessionTokenGenerator.IsTokenValid((string)body["sessionToken"]));
+
+            Assert.Equal(HttpStatusCode.Unauthorized, Refresh(first).StatusCode);
+
+            _site.Exec("UPDATE mobile_session_tokens SET expiration_timestamp = @p1 WHERE token = @p0", second, new DateTime(2020, 1, 1));
+            Assert.Equal(HttpStatusCode.Unauthorized, Refresh(second).StatusCode);
+        }
+}
 }
