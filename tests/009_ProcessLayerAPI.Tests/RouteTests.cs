@@ -38,5 +38,26 @@ namespace ProcessLayerAPI.Tests
             Assert.Equal("1", (string)condition["AssetClasses"].Single(c => (string)c["Tag"] == "Motor")["Count"]);
             Assert.Equal("1", (string)condition["AssetConditions"].Single(c => (string)c["HealthScale"] == "2")["Count"]);
         }
-    }
+    
+
+        [Fact]
+        public void SiteLayout_GivesTheSegmentTreeOfTheSite()
+        {
+            Guid plant = Guid.NewGuid(), line = Guid.NewGuid();
+            _site.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES ('W200', 7, 402, 'W200', 'W200', 1)");
+            _site.Exec("INSERT INTO segment_type (sg_db_site, sg_db_id, sg_type_code, name) SELECT 'R', 0, 3, 'Line' WHERE NOT EXISTS (SELECT 1 FROM segment_type WHERE sg_type_code = 3)");
+            foreach (var sg in new[] { (plant, "Plant"), (line, "Line 1") })
+            {
+                _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, @p1, @p1, 1, 0)", sg.Item1, sg.Item2);
+                _site.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('W200', @p0, 1)", sg.Item1);
+            }
+            _site.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) VALUES (@p0, @p1, 1, 1)", plant, line);
+
+            JObject layout = Get("api/SiteLayout/W200");
+            Assert.Equal(1, (int)layout["Message"]["Success"]);
+            JToken segment = Assert.Single(layout["oSegment"]);
+            Assert.Equal("Line 1", (string)segment["Tag"]);
+            Assert.Equal(line.ToString(), (string)segment["oChildLink"]["SegmentUUID"], StringComparer.OrdinalIgnoreCase);
+        }
+}
 }
