@@ -89,5 +89,27 @@ namespace ProcessLayer.Tests
             Assert.Equal("Fan motor", (string)summary.oAsset.Tag);
             Assert.Equal("1", (string)summary.oAsset.oAssetType.AssetTypeCode);
         }
-    }
+    
+
+        [Fact]
+        public void WatchlistFill_GivesTheListAndItsAssetsInOrder()
+        {
+            var s = NewSite("L200");
+            // The database's version row, which the agent list reads (as in every database the program makes).
+            _p.Exec("INSERT INTO db_info (version_id, db_version) SELECT 1, '1040.0.0' WHERE NOT EXISTS (SELECT 1 FROM db_info WHERE version_id = 1)");
+            Guid pump = Guid.NewGuid(), agent = Guid.NewGuid();
+            _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Feed pump', 3, 1)", pump, s.site);
+            _p.Exec("INSERT INTO agent_type (agent_db_site, agent_db_id, agent_type_code) SELECT 'R', 0, 1 WHERE NOT EXISTS (SELECT 1 FROM agent_type WHERE agent_type_code = 1)");
+            _p.Exec("INSERT INTO agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, rstat_type_code) VALUES (@p0, 'Wendy Lister', 'R', 0, 1, 1)", agent);
+            _p.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code) VALUES (@p0, 'wl', 1)", agent);
+            string items = "<NewDataSet>" +
+                "<item><asset_org_site>" + s.site + "</asset_org_site><asset_UUID>" + s.motor + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>2</ordering_seq></item>" +
+                "<item><asset_org_site>" + s.site + "</asset_org_site><asset_UUID>" + pump + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>1</ordering_seq></item></NewDataSet>";
+            _p.Exec("INSERT INTO belmemex_watch_list (watch_list_id, belmemex_agent_uuid, name, is_shared, site_code, data_value, gmt_created, gmt_last_updated, rstat_type_code) VALUES (81, @p0, 'Line 1 motors', 1, @p1, @p2, '2024-04-01', '2024-04-02', 1)",
+                agent, s.site, System.Text.Encoding.ASCII.GetBytes(items));
+            var fill = _p.ProcessLayer.Watchlist_interface.getWatchlistFill("81");
+            Assert.Equal("Line 1 motors", (string)fill.oWatchlistBase.Name);
+            Assert.Equal(new[] { pump, s.motor }, ((System.Collections.IEnumerable)fill.oAssets).Cast<dynamic>().Select(a => (Guid)a.asset_UUID).ToArray());
+        }
+}
 }
