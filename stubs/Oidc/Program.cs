@@ -82,7 +82,7 @@ namespace OidcStandIn
         static X509Certificate2 MakeCertificate()
         {
             using RSA key = RSA.Create(2048);
-            var request = new CertificateRequest("CN=127.0.0.1", key, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1);
+            var request = new CertificateRequest("CN=127.0.0.1, O=MCEGold OIDC stand-in", key, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1);
             var san = new SubjectAlternativeNameBuilder();
             san.AddIpAddress(System.Net.IPAddress.Loopback);
             request.CertificateExtensions.Add(san.Build());
