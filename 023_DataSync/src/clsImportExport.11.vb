@@ -109,7 +109,7 @@ Partial Public Class clsImportExport
             newRow.Item("rstat_type_code") = 1
             ' Rows are marked pending only in Duplicate mode; this rule is repeated for every row
             ' type the template gets.
-            If _ui.activeSelection.appMode = belmemex.util.AppMode.Duplicate Then
+            If _ui.activeSelection.appMode = Global.belmemex.util.AppMode.Duplicate Then
                 newRow.Item("lc_IsPending") = 1
             Else
                 newRow.Item("lc_IsPending") = 0
@@ -141,7 +141,7 @@ Partial Public Class clsImportExport
                 newRow.Item("belmemex_as_sect_id") = row.Item("belmemex_as_sect_id")
                 newRow.Item("belmemex_tech_class_id") = row.Item("belmemex_tech_class_id")
                 newRow.Item("rstat_type_code") = 1
-                If _ui.activeSelection.appMode = belmemex.util.AppMode.Duplicate Then
+                If _ui.activeSelection.appMode = Global.belmemex.util.AppMode.Duplicate Then
                     newRow.Item("lc_IsPending") = 1
                 Else
                     newRow.Item("lc_IsPending") = 0
@@ -164,7 +164,7 @@ Partial Public Class clsImportExport
                 newRow.Item("belmemex_as_sect_id") = row.Item("belmemex_as_sect_id")
                 newRow.Item("belmemex_tech_class_id") = row.Item("belmemex_tech_class_id")
                 newRow.Item("test_loc_item_id") = 62 'Asset Test Locations HP Scr/Rot
-                If _ui.activeSelection.appMode = belmemex.util.AppMode.Duplicate Then
+                If _ui.activeSelection.appMode = Global.belmemex.util.AppMode.Duplicate Then
                     newRow.Item("lc_IsPending") = 1
                 Else
                     newRow.Item("lc_IsPending") = 0
@@ -185,14 +185,14 @@ Partial Public Class clsImportExport
 
         Dim global_base_mlocs_datarows As DataRow()
         Dim obj(1) As Object
-        Dim new_asset_aa_dataset As belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
-        Dim result As belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
+        Dim new_asset_aa_dataset As Global.belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
+        Dim result As Global.belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
         Dim result_obj As Object
         new_asset_aa_mlocs_datarow = asset_template_dataset.Tables("q_belmemex_aa_asset_tmp").NewRow
 
         new_asset_aa_mlocs_datarow.Item("rstat_type_code") = 1
         new_asset_aa_mlocs_datarow.Item("asset_org_site") = segment_site
-        If _ui.activeSelection.appMode = belmemex.util.AppMode.Duplicate Then
+        If _ui.activeSelection.appMode = Global.belmemex.util.AppMode.Duplicate Then
             new_asset_aa_mlocs_datarow.Item("lc_ispending") = 1
         Else
             new_asset_aa_mlocs_datarow.Item("lc_ispending") = 0
@@ -217,7 +217,7 @@ Partial Public Class clsImportExport
             ' From here the caller's global dataset has no tables until it is replaced by the
             ' wrapper's result below; the wrapper works on the copy.
             global_aa_dataset.Tables.Clear()
-            new_asset_aa_dataset = New belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
+            new_asset_aa_dataset = New Global.belmemex.util.methodInterfaceObjects.mceEmaxInterfaceObject
             new_asset_aa_dataset.asset_dataset = asset_template_dataset
             new_asset_aa_dataset.global_aa_dataSet = global_tmp_dataset
 
@@ -237,7 +237,7 @@ Partial Public Class clsImportExport
             Call AddRows(global_base_mlocs_datarow.Item("belmemex_mloc_base_type_id"), global_base_mlocs_datarow.Item("belmemex_as_sect_id"), global_base_mlocs_datarow.Item("calc_type"), global_base_mlocs_datarow.Item("value"), global_aa_dataset, new_aa_base_mlocs_dataset)
         Next
         'add base
-        new_asset_aa_mlocs_datarow.Item("data_value") = belmemex.util.General.DataSetToByteArray(new_aa_base_mlocs_dataset)
+        new_asset_aa_mlocs_datarow.Item("data_value") = Global.belmemex.util.General.DataSetToByteArray(new_aa_base_mlocs_dataset)
         ' The row comes from NewRow and is not added to any table here, so the caller must add
         ' aa_row itself.
         aa_row = new_asset_aa_mlocs_datarow
@@ -273,7 +273,7 @@ Partial Public Class clsImportExport
 
     Private Sub FillOutAssetOnSegment(ByRef asset_template_dataset As DataSet, segment_site As String, segment_uuid As String)
 		' The install time is the current UTC time.
-		Dim gmt_installed As String = belmemex.util.General.convertTestDateTime(Now.ToUniversalTime, 0)
+		Dim gmt_installed As String = Global.belmemex.util.General.convertTestDateTime(Now.ToUniversalTime, 0)
 
 		Dim asset_on_segment_dataset As DataSet = _pdo.getAssetsOnSegmentList(segment_site, segment_uuid)
 
@@ -291,7 +291,7 @@ Partial Public Class clsImportExport
         Dim asset_on_segment_row As DataRow
         Dim asset_row As DataRow
         Dim ispending As Integer
-		If _ui.activeSelection.appMode = belmemex.util.AppMode.Duplicate Then
+		If _ui.activeSelection.appMode = Global.belmemex.util.AppMode.Duplicate Then
 			ispending = 1
 		Else
 			ispending = 0

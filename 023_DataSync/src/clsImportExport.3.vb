@@ -249,7 +249,7 @@ Partial Public Class clsImportExport
 
         ' One timestamp is shared by the audit info and every import step. Nine zeros are appended
         ' as the fractional-second part.
-        Dim imported_measlocid_updated_ts As String = convertTestDateTime(Now.ToUniversalTime()) & ".000000000"
+        Dim imported_measlocid_updated_ts As String = General.convertTestDateTime(Now.ToUniversalTime()) & ".000000000"
 
         Dim override_last_data_tstmp As Boolean = False
 

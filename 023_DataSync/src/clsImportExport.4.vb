@@ -11,7 +11,7 @@ Partial Public Class clsImportExport
         Dim assetMgrComp = _ui.getComponentRef("AssetManager")
         ' CStr formats the UTC time using the current culture, so convertTestDateTime receives
         ' culture-dependent text. The fixed suffix is appended to whatever it returns.
-        Dim updatetime As String = belmemex.util.General.convertTestDateTime(CStr(Now().ToUniversalTime), 0) & "-000000000"
+        Dim updatetime As String = Global.belmemex.util.General.convertTestDateTime(CStr(Now().ToUniversalTime), 0) & "-000000000"
 
         Dim from_asset_org_site As String
         Dim from_asset_uuid As String
@@ -52,7 +52,7 @@ Partial Public Class clsImportExport
             _pdo.getTestEventsByAssetList(from_asset_org_site, from_asset_uuid,,,,,,, True, flagShowImportProgress)
 
             If progress_bar_container IsNot Nothing Then
-                progress_bar_container.Text = belmemex.util.MultiLang.Translate("Single Asset Merge - In Progress")
+                progress_bar_container.Text = Global.belmemex.util.MultiLang.Translate("Single Asset Merge - In Progress")
                 progress_bar_container.ProgressBar.Minimum = 0
                 progress_bar_container.ProgressBar.Maximum = flagShowImportProgress
                 Application.DoEvents()
@@ -70,7 +70,7 @@ Partial Public Class clsImportExport
 
             If progress_bar_container IsNot Nothing Then
                 progress_bar_container.ProgressBar.Value = progress_bar_container.ProgressBar.Maximum
-                progress_bar_container.lblMessage.Text = belmemex.util.MultiLang.Translate("Complete!")
+                progress_bar_container.lblMessage.Text = Global.belmemex.util.MultiLang.Translate("Complete!")
                 Application.DoEvents()
                 pause(1000)
                 progress_bar_container.Hide()
@@ -78,7 +78,7 @@ Partial Public Class clsImportExport
 
             ' This object exists only to carry the destination asset and segment into the asset
             ' manager calls below.
-            Dim dummySegmentAssetInfo = New belmemex.util.methodInterfaceObjects.SegmentAndAssetInfo()
+            Dim dummySegmentAssetInfo = New Global.belmemex.util.methodInterfaceObjects.SegmentAndAssetInfo()
             dummySegmentAssetInfo.AssetOrgSite = to_asset_org_site
             dummySegmentAssetInfo.AssetUUID = to_asset_uuid
             dummySegmentAssetInfo.SegmentSite = to_segment_site
@@ -93,13 +93,13 @@ Partial Public Class clsImportExport
                 assetMgrComp.methodInterface("updateAssetActiveSelections", dummySegmentAssetInfo)
                 assetMgrComp.methodInterface("AssetChange", dummySegmentAssetInfo)
 
-                MessageBox.Show(belmemex.util.MultiLang.Translate("Complete."), belmemex.util.MultiLang.Translate("Single Asset Merge"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Complete."), Global.belmemex.util.MultiLang.Translate("Single Asset Merge"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
             Return True
 
         Catch ex As Exception
-            MessageBox.Show(belmemex.util.MultiLang.Translate("Unexpected problems, Please try again."), belmemex.util.MultiLang.Translate("Single Asset Merge"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Unexpected problems, Please try again."), Global.belmemex.util.MultiLang.Translate("Single Asset Merge"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
             progress_bar_container.Hide()
             Return False
@@ -205,8 +205,8 @@ Partial Public Class clsImportExport
         End With
 
         progress_bar_container.ProgressBar.Maximum = 100
-        progress_bar_container.Text = belmemex.util.MultiLang.Translate("MIT1020 PI Data Import Progress")
-        progress_bar_container.lblMessage.Text = belmemex.util.MultiLang.Translate("Importing MIT1020 PI Data.....")
+        progress_bar_container.Text = Global.belmemex.util.MultiLang.Translate("MIT1020 PI Data Import Progress")
+        progress_bar_container.lblMessage.Text = Global.belmemex.util.MultiLang.Translate("Importing MIT1020 PI Data.....")
         Application.DoEvents()
 
         ' Declared as Object, so its members are resolved at run time.
@@ -224,7 +224,7 @@ Partial Public Class clsImportExport
             Application.DoEvents()
         Catch ex As Exception
             '- Can't load the PI data 
-            MessageBox.Show(belmemex.util.MultiLang.Translate("Invalid import file."), belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Invalid import file."), Global.belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End Try
 
@@ -356,7 +356,7 @@ Partial Public Class clsImportExport
         Dim dateGMTImport As String = ""
         ' A failed save only warns, and the file is still stamped below.
         If Not clsSaveData.SavePIDATest(testResult, asset_ds, dateGMTImport) Then
-            MessageBox.Show(belmemex.util.MultiLang.Translate("Cannot save PI data"), belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Cannot save PI data"), Global.belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
 
         progress_bar_container.ProgressBar.Value = 70
@@ -392,11 +392,11 @@ Partial Public Class clsImportExport
         Catch ex As Exception
         Finally
             ' Runs in Finally, so the completion message shows even when stamping the file fails.
-            MessageBox.Show(belmemex.util.MultiLang.Translate("PI data import completed"), belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("PI data import completed"), Global.belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         progress_bar_container.ProgressBar.Value = 100
-        progress_bar_container.lblMessage.Text = belmemex.util.MultiLang.Translate("Completed.")
+        progress_bar_container.lblMessage.Text = Global.belmemex.util.MultiLang.Translate("Completed.")
         Application.DoEvents()
         pause(500)
 
@@ -479,7 +479,7 @@ Partial Public Class clsImportExport
             Return True
 
         Catch ex As Exception
-            MessageBox.Show(belmemex.util.MultiLang.Translate("Invalid import file."), belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Invalid import file."), Global.belmemex.util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
         End Try
     End Function

@@ -122,7 +122,7 @@ Partial Public Class clsImportExport
 
 
             If password_protected_agent_dataset.Tables("belmemex_agent").Rows.Count > 0 Then
-                insert_agent_dataset = belmemex.util.General.copyTableToNewDataset(password_protected_agent_dataset.Tables("belmemex_agent"), "insert_import_belmemex_agent")
+                insert_agent_dataset = Global.belmemex.util.General.copyTableToNewDataset(password_protected_agent_dataset.Tables("belmemex_agent"), "insert_import_belmemex_agent")
                 If insert_agent_dataset.Tables("belmemex_agent").Columns.Contains("data_value") Then
                     insert_agent_dataset.Tables("belmemex_agent").Columns.Remove("data_value")
                 End If
@@ -139,7 +139,7 @@ Partial Public Class clsImportExport
                             Else
                                 Try
                                     Dim password_encoded_byte_array() As Byte = System.Convert.FromBase64String(password)
-                                    Dim is_valid As Boolean = belmemex.util.General.getEncodedXMLFile(password_encoded_byte_array, password_work)
+                                    Dim is_valid As Boolean = Global.belmemex.util.General.getEncodedXMLFile(password_encoded_byte_array, password_work)
                                     If is_valid Then
                                         agent_row("password") = password_work
                                     End If
@@ -205,7 +205,7 @@ Partial Public Class clsImportExport
 
             If agent_dataset.Tables("agent").Rows.Count > 0 Then
                 insert_agent_dataset = New DataSet
-                insert_agent_dataset = belmemex.util.General.copyTableToNewDataset(agent_dataset.Tables("agent"), "insert_agent")
+                insert_agent_dataset = Global.belmemex.util.General.copyTableToNewDataset(agent_dataset.Tables("agent"), "insert_agent")
                 insert_agent_dataset.Tables(0).TableName = "q_belmemex_agent_list"
                 insert_agent_dataset = _pdo.createAgent(insert_agent_dataset, , , _ui.activeSelection.site.site_code, 2)
             End If

@@ -158,6 +158,14 @@ Namespace belmemex.util
         KIMSS = 105
         Bypassed_Dev_Mode = 106
         External_Dev_Mode = 107
+        ' DataSync's (023) data modes: working without the network database, rows written by an import or a duplicated
+        ' asset, pending edits, results keyed by GUID, the standard mode. No licence gives them.
+        Disconnected = 108
+        Import = 109
+        Duplicate = 110
+        pendingEdit = 111
+        GUIDResults = 112
+        Standard = 113
     End Enum
 
 End Namespace

@@ -43,6 +43,8 @@ Namespace belmemex.util
         testSetup = 62
         testSetupEdit = 63
         writeasset = 64
+        EditInvestigation = 65
+        AgentComponent = 66
     End Enum
 
 End Namespace

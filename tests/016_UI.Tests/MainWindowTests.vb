@@ -27,7 +27,7 @@ Public Class MainWindowTests
         form.ConstructUIMenus()
 
         Dim captions = form.Menu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
-        Assert.Equal({"File", "Options", "Reports", "Messages", "Tools", "Diagnostics", "Assets", "Accounts", "Windows", "Help"}, captions)
+        Assert.Equal({"File", "Options", "Reports", "Messages", "Tools", "Diagnostics", "Assets", "Accounts", "DataSync", "Windows", "Help"}, captions)
         Dim exit_item = CType(form.Menu.MenuItems(0).MenuItems(0), BelmemexMenuItem)
         Assert.Equal("uiclose", exit_item.method)
         Assert.Equal("ui", exit_item.componentName)

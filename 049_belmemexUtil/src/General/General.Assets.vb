@@ -167,6 +167,30 @@ Namespace belmemex.util
             Return False
         End Function
 
+        ''' <summary>
+        ''' Whether an asset (of asset type belmemex_as_type_id) may be placed in a folder: the folder must exist, and the
+        ''' deleted-assets (segment type 3) and new-assets (type 4) folders take no asset placed by the user. why receives
+        ''' the reason when it may not. segment_dataset: the folder as already read, or Nothing to read it here.
+        ''' </summary>
+        Public Shared Function canAssetBeTransferredToSegment(ByVal pdo As Object, ByVal segment_uuid As String, ByVal belmemex_as_type_id As String,
+                                                              ByVal segment_dataset As DataSet, ByVal show_reason As Boolean, ByRef why As String) As Boolean
+            If segment_dataset Is Nothing Then segment_dataset = pdo.getSegment(segment_uuid)
+            If Not isValidDataset(segment_dataset) OrElse Not segment_dataset.Tables.Contains("segment") Then
+                why = MultiLang.Translate("The destination folder does not exist.")
+                Return False
+            End If
+            Dim segment_row As DataRow = segment_dataset.Tables("segment").Rows(0)
+            If segment_row.Table.Columns.Contains("sg_type_code") AndAlso Not segment_row.IsNull("sg_type_code") Then
+                Select Case segment_row("sg_type_code").ToString
+                    Case "3", "4"
+                        why = MultiLang.TranslateFormat("Assets cannot be placed in the folder '{0}'.", segment_row("name"))
+                        Return False
+                End Select
+            End If
+            why = ""
+            Return True
+        End Function
+
     End Class
 
 End Namespace

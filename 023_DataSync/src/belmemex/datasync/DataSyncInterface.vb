@@ -66,7 +66,7 @@ Namespace belmemex.datasync
         End Property
 
 
-        Friend Sub SynchMceCalFileWithDatabase(ByVal local_mce_calibration_file As CalFileIO)
+        Friend Sub SynchMceCalFileWithDatabase(ByVal local_mce_calibration_file As LocalCalibrationFile)
 
 
             ' Any failure while building or syncing the files is shown to the user and swallowed.
@@ -102,7 +102,7 @@ Namespace belmemex.datasync
                 _frmDataSyncNew.setLocation = assemblyLocation
                 _frmDataSyncNew.setOpenFormData(openFormData)
                 _frmDataSyncNew.FormInitialize()
-                openFormData.addForm(_frmDataSyncNew.GetHashCode, name, _frmDataSyncNew)
+                openFormData.addForm(_frmDataSyncNew.GetHashCode, DataSync.name, _frmDataSyncNew)
                 _UI.addform(_frmDataSyncNew)
             End If
             _frmDataSyncNew.show()

@@ -15,8 +15,8 @@ Public Class frmdatasyncnewoptions
         End Set
     End Property
 
-    Public WriteOnly Property setDataSync As DataSync.belmemex.datasync.FrmDataSyncNew
-        Set(value As DataSync.belmemex.datasync.FrmDataSyncNew)
+    Public WriteOnly Property setDataSync As Global.DataSync.belmemex.datasync.FrmDataSyncNew
+        Set(value As Global.DataSync.belmemex.datasync.FrmDataSyncNew)
             _datasyncRef = value
         End Set
     End Property

@@ -1,0 +1,47 @@
+''' <summary>
+''' Component DataSync as the main program loads it from its registry file, behind the licence check, logged in as a
+''' field tester on the network (network and local database on the SQL Server stand-in).
+''' </summary>
+Public Class DataSyncTests
+
+    <Fact>
+    Public Sub TheDataSyncMenuOpensTheDataSyncWindowOverTheLocalDatabase()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            program.Form.ConstructUIMenus()
+            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
+
+            program.Form.Show()
+            item.PerformClick()
+            Application.DoEvents()
+
+            ' The window opens, its local database of the network's version and enterprise: down-sync is offered.
+            Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().FullName = "DataSync.belmemex.datasync.FrmDataSyncNew")
+            Assert.True(window.Visible)
+            Assert.True(window.Controls.Find("BtnDownSync", True).Single().Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveSiteMarksTheSiteDeletedAndTakesItsAccountsOff()
+        Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+            program.Form.ConstructUIMenus()
+            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Remove Site...")
+            ' The site selected in the site navigator.
+            program.Form.activeSelection.NodeType = "site"
+            program.Form.activeSelection.site.site_code = ProgramBehindTheCheck.SiteCode
+            program.Form.activeSelection.site.site_name = "Plant"
+
+            Dim boxes = Dialogs.Run(Sub() item.PerformClick(),
+                                    Sub(window)
+                                    End Sub)
+
+            Assert.Contains(boxes, Function(b) b.StartsWith("Delete Site|You are about to delete Site Plant."))
+            Assert.Equal(3L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select rstat_type_code from site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
+            Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from agent_on_site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
+        End Using
+    End Sub
+
+End Class
