@@ -174,4 +174,41 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnAccountPutOnAnotherSiteInItsSitesWindowIsSavedOnThatSite()
+        Using program As New ProgramBehindTheCheck()
+            ' A second site of the enterprise, with its virtual segment.
+            Dim depot = "000003F000000002"
+            Dim depot_segment = Guid.NewGuid
+            program.Exec("insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Depot', 'Depot', @site, 1, 2, 1, 1008, @sg);" &
+                         "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Depot', 1, 1);" &
+                         "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg)", "@site", depot, "@sg", depot_segment)
+            Navigator(program)
+            Dim account As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
+            Dim boxes = Dialogs.Run(
+                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_sites", account),
+                Sub(window)
+                    Dim sites = AllControls(window).OfType(Of CheckBox)().Where(Function(c) c.Tag IsNot Nothing).ToList()
+                    ' The account's own site is ticked, the other one not.
+                    Assert.True(sites.Single(Function(c) c.Text = "Plant").Checked)
+                    Dim depot_box = sites.Single(Function(c) c.Text = "Depot")
+                    Assert.False(depot_box.Checked)
+                    depot_box.Checked = True
+                    Click(window, "ButtonOK")
+                End Sub)
+            Assert.Empty(boxes)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from agent_on_site where agent_uuid = @u and site_code = @site", "@u", program.AgentUuid, "@site", depot)))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from agent_on_site where agent_uuid = @u and site_code = @site", "@u", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)))
+        End Using
+    End Sub
+
+    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In AllControls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
 End Class
