@@ -44,4 +44,29 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnAssetMergedIntoAnotherIsRemovedAndTheOtherKept()
+        Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+            Dim source = program.NewAsset("Pump A")
+            Dim target = program.NewAsset("Pump B")
+            ' The merge as the asset manager's merge window sends it.
+            Dim merge As New DataSet
+            Dim table = merge.Tables.Add("Merge")
+            For Each column In {"to_asset_org_site", "to_asset_UUID", "to_as_db_id", "to_as_db_site", "to_as_type_code", "to_segment_site", "to_segment_uuid",
+                                "from_asset_org_site", "from_asset_UUID", "from_as_db_id", "from_as_db_site", "from_as_type_code"}
+                table.Columns.Add(column)
+            Next
+            table.Rows.Add(ProgramBehindTheCheck.SiteCode, target, 1, "BELMEMEX", 1, ProgramBehindTheCheck.SiteCode, program.VirtualSegment.ToString,
+                           ProgramBehindTheCheck.SiteCode, source, 1, "BELMEMEX", 1)
+
+            Dim boxes = Dialogs.Run(Sub() program.Form.getComponentRef("DataSync").methodInterface("pdmasingleassetmerge", merge),
+                                    Sub(window)
+                                    End Sub)
+
+            Assert.Equal({"Single Asset Merge|Complete."}, boxes)
+            Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where UUID = @a", "@a", source)))
+            Assert.Equal("Pump B", program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select user_tag_ident from asset where UUID = @a", "@a", target))
+        End Using
+    End Sub
+
 End Class

@@ -21,6 +21,8 @@ Public NotInheritable Class ProgramBehindTheCheck
     Public Const SiteCode As String = "000003F000000001"
     Public Const RoleSite As String = "000003F0066FD34F"
     Public ReadOnly AgentUuid As Guid = Guid.NewGuid
+    ''' <summary>The site's folder (its virtual segment).</summary>
+    Public ReadOnly VirtualSegment As Guid = Guid.NewGuid
     Public ReadOnly Form As MainForm
     Private ReadOnly _server As New StandInFixture
 
@@ -29,7 +31,7 @@ Public NotInheritable Class ProgramBehindTheCheck
         _server.CreateDatabaseWithSchema(NetworkDatabase)
         _server.CreateDatabaseWithSchema(LocalDatabase)
         ' The network database: its version, the site and the logged-in administrator.
-        Dim virtual_segment = Guid.NewGuid
+        Dim virtual_segment = VirtualSegment
         Exec(NetworkDatabase, "insert into db_info (version_id, db_version, data_value) values (1040, '1040.0.0', @info);" &
              "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
              "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
@@ -118,6 +120,31 @@ Public NotInheritable Class ProgramBehindTheCheck
     Private Function Token(database As String) As Global.belmemex.util.ConnectionToken
         Return New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", database,
                                                         False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15)
+    End Function
+
+    ''' <summary>A new asset on the site's folder, made through the data layer as the add-asset window makes it (asset template, asset and its place on the folder).</summary>
+    Public Function NewAsset(name As String) As String
+        Dim template As DataSet = Pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
+        Dim asset_row As DataRow = template.Tables("asset").NewRow
+        asset_row("as_type_code") = 1
+        asset_row("as_db_site") = "BELMEMEX"
+        asset_row("as_db_id") = 1
+        asset_row("user_tag_ident") = name
+        asset_row("lc_health_level_id") = 5
+        asset_row("asset_org_site") = SiteCode
+        template.Tables("asset").Rows.Add(asset_row)
+        Dim place As DataRow = template.Tables("asset_on_segment").NewRow
+        place("asset_org_site") = SiteCode
+        place("segment_site") = SiteCode
+        place("segment_uuid") = VirtualSegment.ToString
+        place("gmt_installed") = "2024-01-01T00:00:00"
+        place("lc_ordering_seq") = 1
+        place("lc_status") = 1
+        place("rstat_type_code") = 1
+        template.Tables("asset_on_segment").Rows.Add(place)
+        Dim keys As New DataSet
+        Pdl.createAsset(template, "", SiteCode, keys)
+        Return keys.Tables("keys").Rows(0)("value").ToString
     End Function
 
     Public ReadOnly Property Pdl As Object
