@@ -233,7 +233,7 @@ Public Class AppStart
         Dim matchCount As Integer = 0
         Dim isRunning As Boolean = False
         For Each runningProcess As Process In Process.GetProcesses
-            If LCase(runningProcess.ProcessName.ToString) = processName.ToLower Then
+            If LCase(belmemex.util.General.GetProgramName(runningProcess)) = processName.ToLower Then
                 matchCount += 1
                 ' Comparison ignores case on both sides, so "ObroTo" and
                 ' "obroto" count as the same process.

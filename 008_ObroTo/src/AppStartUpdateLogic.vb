@@ -51,10 +51,10 @@ Public Class AppStartUpdateLogic
         Dim installLocalIsn As String = app_info.appPath
         Dim appInstallationUtilityPath As String = MainForm.getIntendedInstallationUtilityPath
         ' The installed Setup.isn, read from the installation utility folder.
-        Dim setupIsnPath As String = IO.Path.Combine(appInstallationUtilityPath, "Setup.isn")
+        Dim setupIsnPath As String = IO.Path.Combine(appInstallationUtilityPath, "setup.isn")
         ' The media's Setup.isn, found next to this executable, which carries the minimum
         ' supported version.
-        Dim ourWorkingIsnPath As String = IO.Path.Combine(Application.StartupPath, "Setup.isn")
+        Dim ourWorkingIsnPath As String = IO.Path.Combine(Application.StartupPath, "setup.isn")
         Dim currentSetupIsn As New DataSet
         Dim updatedSetupIsn As New DataSet
 

@@ -118,17 +118,17 @@ Public Class ClassEvents
             ' both.
             Select Case mode
                 Case 1
-                    installationRow("alias") = "SOLREZOGold_Local"
-                    installationRow("database") = "SOLREZOGold_Local"
+                    installationRow("alias") = "MCEGold_Local"
+                    installationRow("database") = "MCEGold_Local"
                 Case 2, 3
-                    installationRow("alias") = "SOLREZOGold_FT"
-                    installationRow("database") = "SOLREZOGold_FT"
+                    installationRow("alias") = "MCEGold_FT"
+                    installationRow("database") = "MCEGold_FT"
                 Case 4
                     installationRow("alias") = ""
                     installationRow("database") = ""
                 Case 8
-                    installationRow("alias") = "SOLREZOGold_EAC"
-                    installationRow("database") = "SOLREZOGold_EAC"
+                    installationRow("alias") = "MCEGold_EAC"
+                    installationRow("database") = "MCEGold_EAC"
             End Select
 
             installationRow("databasetype") = "SQL"

@@ -34,6 +34,7 @@ Public Class FinalizeInstallation
     Public Sub finishInstallationProcess(ByVal isUpdate As Boolean, ByVal isCompInstall As Boolean)
         If isCompInstall And Not isUpdate Then
             Dim finalizeComponent As New FinalizeComponentInstallation(MainForm, FormComplete)
+            finalizeComponent.finalizeInstallation()
         ElseIf isUpdate Then
             Dim finalizeUpdate As New FinalizeUpdateInstallation
 

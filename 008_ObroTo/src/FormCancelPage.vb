@@ -49,7 +49,7 @@ Public Class FormCancelPage
                     Dim setupFile As String = IO.Path.Combine(Application.StartupPath, "setup.isn")
                     Dim currentFolderXml As New DataSet
                     Dim currentFolder As String = ""
-                    currentFolderXml = encoder.getEncodedXMLFile(setupFile, currentFolderXml)
+                    encoder.getEncodedXMLFile(setupFile, currentFolderXml)
 
                     If MainForm._pageName = "File Transfer" Or MainForm._pageName = "Component Installation" Then
                         For Each row As DataRow In currentFolderXml.Tables("folders").Rows

@@ -37,7 +37,7 @@ Public Class FormSelectInstallationPath
         Else
             Dim strBelmeMex As String = "BelmeMex Corporation"
             ' Takes the drive root of the system folder, for example "C:\".
-            Dim startpath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.System).Substring(0, 3)
+            Dim startpath As String = System.IO.Path.GetPathRoot(System.Environment.GetFolderPath(Environment.SpecialFolder.System) & System.IO.Path.DirectorySeparatorChar)
             MainForm._appInfo.appPath = System.IO.Path.Combine(startpath, strBelmeMex)
             installationPathTB.Text = System.IO.Path.Combine(startpath, strBelmeMex)
         End If

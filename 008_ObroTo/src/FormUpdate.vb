@@ -414,7 +414,7 @@ Public Class FormUpdate
         Dim environmentPath As String
         Dim version(0) As String
         Dim query As String
-        Dim sqlTasks As updater.SQLSMO_Interface
+        Dim sqlTasks As belmemex.util.SQLSMO_Interface
         Dim sourceVersion(0) As String
         Dim versionComparison As Boolean
         Dim filters As DataSet
@@ -424,7 +424,7 @@ Public Class FormUpdate
         filters = New DataSet()
         environmentPath = ""
         query = "SELECT * FROM db_info where version_id<>'-1' and version_id<>'0'"
-        sqlTasks = New updater.SQLSMO_Interface()
+        sqlTasks = New belmemex.util.SQLSMO_Interface()
         Try
             If File.Exists(dbFile) Then
                 ds = updater.encoder.getEncodedXMLFileWithUnknownEncoding(dbFile)
@@ -490,7 +490,7 @@ Public Class FormUpdate
         Dim isMCEGoldRunning As Boolean = False
         Dim processes() As Process = Process.GetProcesses()
         For Each p As Process In processes
-            If LCase(p.ProcessName.ToString) = processName.ToLower Then
+            If LCase(belmemex.util.General.GetProgramName(p)) = processName.ToLower Then
                 isMCEGoldRunning = True
                 Exit For
 

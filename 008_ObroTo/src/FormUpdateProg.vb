@@ -282,7 +282,7 @@ Public Class FormUpdateProg
         If MainForm._appInfo.appmode <> 4 Then
             modelToFlavorName = objInstall.getModelNameFromModelRefID(Path.Combine(Application.StartupPath, "model.def"), MainForm._licenseKeyInfo.ModelId)
         End If
-        UpdateClass.custEditAndUpdateSOLREZOReg(local_isn_path, LocalInstalledMode, MainForm._appInfoFromReg.modelName, localRegPaths)
+        UpdateClass.custEditAndUpdateMCEReg(local_isn_path, LocalInstalledMode, MainForm._appInfoFromReg.modelName, localRegPaths)
         Call editSPAndSRVersionInDSS()
 
     End Sub
@@ -688,7 +688,7 @@ Public Class FormUpdateProg
                     Try
                         ' Assembly registration for this file stops at the first False; a row that
                         ' throws is skipped.
-                        If insData.addToSOLREZOReg(mcegoldRegPath, serviceRow("ServiceLocation"), serviceRow("className"), serviceRow("interfaceLocation"), serviceRow("componentName")) = False Then
+                        If insData.addToMCEReg(mcegoldRegPath, serviceRow("ServiceLocation"), serviceRow("className"), serviceRow("interfaceLocation"), serviceRow("componentName")) = False Then
                             Exit For
                         End If
                     Catch ex As Exception

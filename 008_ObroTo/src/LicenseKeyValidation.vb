@@ -67,8 +67,8 @@ Public Class LicenseKeyValidation
 
         ' Reads the installed copy of Setup.isn from the intended installation path, not the
         ' installer's own copy.
-        setupISNPath = Path.Combine(MainForm.getIntendedInstallationUtilityPath, "Setup.isn")
-        If encoder.getEncodedXMLFile(setupISNPath, setupInfo) Then
+        setupISNPath = Path.Combine(MainForm.getIntendedInstallationUtilityPath, "setup.isn")
+        If updater.encoder.getEncodedXMLFile(setupISNPath, setupInfo) Then
 
             Dim current_version As String = setupInfo.Tables("AppInfo").Rows(0).Item("version")
             ' The version needs at least two dot-separated parts or str(1) throws. For example,
@@ -95,8 +95,8 @@ Public Class LicenseKeyValidation
         Dim setupISNPath As String
         Dim isValid As Boolean = False
 
-        setupISNPath = Path.Combine(MainForm.getIntendedInstallationUtilityPath, "Setup.isn")
-        If encoder.getEncodedXMLFile(setupISNPath, setupInfo) Then
+        setupISNPath = Path.Combine(MainForm.getIntendedInstallationUtilityPath, "setup.isn")
+        If updater.encoder.getEncodedXMLFile(setupISNPath, setupInfo) Then
 
             Dim current_version As String = setupInfo.Tables("AppInfo").Rows(0).Item("version")
             Dim str() As String = current_version.Split(".")
@@ -123,8 +123,8 @@ Public Class LicenseKeyValidation
         Dim isValid As Boolean = False
 
         ' Uses the installer's own Setup.isn, next to the running executable.
-        setupISNPath = Path.Combine(Application.StartupPath, "Setup.isn")
-        If encoder.getEncodedXMLFile(setupISNPath, setupInfo) Then
+        setupISNPath = Path.Combine(Application.StartupPath, "setup.isn")
+        If updater.encoder.getEncodedXMLFile(setupISNPath, setupInfo) Then
             ' For example, a 5.2 key gives "5.2". Version compares part by part, so 5.10 is above
             ' 5.9, which a text comparison would not give.
             Dim string_cdkey_version = String.Concat(Convert.ToString(CDKEYInfo.MajorVersion), ".", Convert.ToString(CDKEYInfo.MinorVersion))

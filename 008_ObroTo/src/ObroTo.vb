@@ -172,7 +172,7 @@ Public Class ObroTo
 
         Dim myUpdates As New updater.installations
         Dim infoLoader As New AppInfoLoader
-        Dim isnPath As String = Path.Combine(Application.StartupPath, "Setup.isn")
+        Dim isnPath As String = Path.Combine(Application.StartupPath, "setup.isn")
 
 
         'load information about the application to be installed.
@@ -218,9 +218,9 @@ Public Class ObroTo
         'set _isWebServiceInstall to the proper value
         _isWebServiceInstall = isWebServiceInstall(Me._appInfo)
 
-        ' A mode other than these four leaves the window as it is.
+        ' A clean or component installation runs the installation pages; an update of an installed copy or component the update page.
         Select Case _appinstallationMode
-            Case InstallationModeDecider.installationMode.standardCleanInstall, InstallationModeDecider.installationMode.belmemexEyeInstall
+            Case InstallationModeDecider.installationMode.cleanInstall, InstallationModeDecider.installationMode.compInstallation, InstallationModeDecider.installationMode.belmemexEyeInstall
 
                 ' A clean install has no Close button; the title shows the current page, "License
                 ' Agreement" at first.
@@ -231,7 +231,7 @@ Public Class ObroTo
                 cleanInstaller.appInfo = Me._appInfo
                 cleanInstaller.runCleanInstallLogic()
 
-            Case InstallationModeDecider.installationMode.upgrade, InstallationModeDecider.installationMode.normalUpdate
+            Case InstallationModeDecider.installationMode.installationUpdate, InstallationModeDecider.installationMode.compUpdate
                 Dim myUpdate As New UpdateInstallationExecutor
                 myUpdate.MainForm = Me
                 myUpdate.runInstallationUpdateLogic(Me._appInfo, Me._appInfoFromReg)

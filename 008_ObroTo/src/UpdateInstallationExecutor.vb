@@ -138,8 +138,8 @@ Partial Public Class UpdateInstallationExecutor
         Dim userCanUpdate As Boolean = False
 
         ''get the local version
-        localIsnPath = Path.Combine(appInfo.getIntendedInstallationUtilityPath(), "Setup.isn")
-        repairIsnPath = Path.Combine(Application.StartupPath, "Setup.isn")
+        localIsnPath = Path.Combine(appInfo.getIntendedInstallationUtilityPath(), "setup.isn")
+        repairIsnPath = Path.Combine(Application.StartupPath, "setup.isn")
 
         updater.encoder.getEncodedXMLFile(localIsnPath, repairVersionDataSet)
         localVersion = repairVersionDataSet.Tables("AppInfo").Rows(0).Item("version")
@@ -171,8 +171,8 @@ Partial Public Class UpdateInstallationExecutor
         Try
 
             'get the local version
-            Dim intendedIsnPath = IO.Path.Combine(appInfo.getIntendedInstallationUtilityPath(), "Setup.isn")
-            Dim repairIsnPath = IO.Path.Combine(Application.StartupPath, "Setup.isn")
+            Dim intendedIsnPath = IO.Path.Combine(appInfo.getIntendedInstallationUtilityPath(), "setup.isn")
+            Dim repairIsnPath = IO.Path.Combine(Application.StartupPath, "setup.isn")
 
             '' if this is the first time installing the application there is no local isn file to indicate the version
             If String.IsNullOrEmpty(intendedIsnPath) OrElse Not File.Exists(intendedIsnPath) Then

@@ -204,9 +204,9 @@ Public Class AppInfoLoader
                 End If
             Else
 
-                ' The first three characters of the system folder give the drive root, for example
+                ' The root of the system folder's drive, for example
                 ' "C:\Windows\System32" becomes "C:\".
-                installationDir = System.Environment.GetFolderPath(System.Environment.SpecialFolder.System).Substring(0, 3)
+                installationDir = Path.GetPathRoot(System.Environment.GetFolderPath(System.Environment.SpecialFolder.System) & Path.DirectorySeparatorChar)
 
             End If
 

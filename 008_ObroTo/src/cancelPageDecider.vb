@@ -70,15 +70,15 @@ Public Class CancelPageDecider
 
         ' The pause flag is raised before the question so it is already set while the dialog is
         ' open. Answering No clears both pause and cancel.
-        UpdateExecutor._currentForm._pause = True
+        UpdateExecutor._currentForm.pause = True
 
         result = (MessageBox.Show("Do you want to cancel Update?", "Cancel update?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes)
 
         If result Then
-            UpdateExecutor._currentForm._cancel = True
+            UpdateExecutor._currentForm.cancel = True
         Else
-            UpdateExecutor._currentForm._pause = False
-            UpdateExecutor._currentForm._cancel = False
+            UpdateExecutor._currentForm.pause = False
+            UpdateExecutor._currentForm.cancel = False
             UpdateExecutor._currentForm.statusLabel.Text = "Canceling update. This may take a few minutes ..."
         End If
 

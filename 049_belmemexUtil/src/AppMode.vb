@@ -158,6 +158,15 @@ Namespace belmemex.util
         KIMSS = 105
         Bypassed_Dev_Mode = 106
         External_Dev_Mode = 107
+        ' The installer's (008) key modes: the EAC controller's, the profilers' (an evaluation key gives kProfiler),
+        ' the evaluation and trial licences; and the hand-held field testers, whose components have no model.
+        leadOffGauge = 108
+        iProfiler = 109
+        kProfiler = 110
+        EvaluationMode = 111
+        TrialMode = 112
+        HD = HandHeldNetwork
+        SHD = HandHeldLocal
     End Enum
 
 End Namespace

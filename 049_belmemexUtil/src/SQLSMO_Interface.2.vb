@@ -152,6 +152,23 @@ Namespace belmemex.util
             parts = If(text, "").Split(New String() {separator}, StringSplitOptions.None)
         End Sub
 
+        ''' <summary>
+        ''' Runs the select on the server and database of environment ("login:password:server:database", as the installer
+        ''' builds it from mcegold.dbc) with an SQL log-in, and fills result. A failure is thrown to the caller.
+        ''' </summary>
+        Public Sub query(ByRef result As DataSet, ByVal sql As String, ByVal environment As String)
+            Dim parts = environment.Split(":"c)
+            Dim builder As New SqlConnectionStringBuilder()
+            builder.UserID = parts(0)
+            builder.Password = String.Join(":", parts, 1, parts.Length - 3)
+            builder.DataSource = parts(parts.Length - 2)
+            builder.InitialCatalog = parts(parts.Length - 1)
+            If result Is Nothing Then result = New DataSet
+            Using adapter As New SqlDataAdapter(sql, builder.ConnectionString)
+                adapter.Fill(result)
+            End Using
+        End Sub
+
     End Class
 
     ''' <summary>isDBFValidForSQLAttachment's answers: the file cannot be read, no server, older, same, newer; Unknown is never answered.</summary>

@@ -36,6 +36,12 @@ namespace KeyCommon
         MCEGoldKeyType = 2
     }
 
+    /// <summary>The application modes the installer names for a key's AppMode: eac, the EAC controller's.</summary>
+    public enum MCEGoldAppMode
+    {
+        eac = belmemex.util.AppMode.leadOffGauge
+    }
+
     /// <summary>How a section's bits are read: a number, a flag, a number given as text, or a day count from 1 January 2000.</summary>
     public enum KeySectionType
     {
