@@ -31,6 +31,9 @@ Namespace belmemex.util
             Catch ex As Exception
                 error_text = ex.Message
                 _connection = Nothing
+                ' The server object this stands for connects to the server alone: where the token's database is not
+                ' there (not attached yet), the connection is made on master, and the calls name their database.
+                If Not use_master Then Return initialize(token, True, error_text)
                 Return False
             End Try
         End Function

@@ -1,0 +1,137 @@
+Imports System.Data.SqlClient
+Imports SqlServerStandIn
+
+''' <summary>
+''' The configuration tool's field tester database page (FormFTDatabase, for a field tester licence, mode 2) on the SQL
+''' Server stand-in: its attach button attaches the local database MCEGold_FT from DataSync\db\MCEGold_FT, made from the
+''' default database when its files are missing; its clear button puts a fresh copy of the default database in place of the
+''' attached one, without sites. The page finds DataSync's folder through the registry file beside the connection file
+''' (the DataSync.dll row), under the parent of the folder the program starts from (here the test host's).
+''' </summary>
+Public MustInherit Class FieldTesterDatabasePage
+    Implements IClassFixture(Of StandInFixture)
+
+    Protected Shared ReadOnly ProgramFolder As String =
+        Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(FieldTesterDatabasePage).Assembly.CodeBase).LocalPath), "..", "..", "..", "install"))
+
+    Protected Shared ReadOnly DataSyncFolder As String = Path.Combine(Path.GetDirectoryName(Application.StartupPath), "DataSync")
+
+    Protected ReadOnly Server As StandInFixture
+
+    Protected Sub New(ByVal server As StandInFixture)
+        Me.Server = server
+    End Sub
+
+    Protected Shared ReadOnly Property FieldTesterFile As String
+        Get
+            Return Path.Combine(DataSyncFolder, "db", "MCEGold_FT", "belmemex_db_ft.mdf")
+        End Get
+    End Property
+
+    ''' <summary>The installation's default database under DataSync\db\default, and a connection file with its registry file in a folder the test made.</summary>
+    Protected Shared Function Installation() As String
+        If Directory.Exists(DataSyncFolder) Then Directory.Delete(DataSyncFolder, True)
+        Directory.CreateDirectory(Path.Combine(DataSyncFolder, "db", "default"))
+        For Each name In {"default.mdf", "default.ldf"}
+            File.Copy(Path.Combine(ProgramFolder, "DataSync", "db", "default", name), Path.Combine(DataSyncFolder, "db", "default", name))
+        Next
+        Dim folder = Path.Combine(Path.GetTempPath(), "utility-ft-" & Guid.NewGuid.ToString("N"), "ui", "req")
+        Directory.CreateDirectory(folder)
+        Dim separator = Path.DirectorySeparatorChar
+        belmemex.util.General.WriteEncodedXMLFile("<registry><assembly><ComponentName>DataSync</ComponentName><ServiceLocation>" & separator & "DataSync" & separator & "DataSync.dll</ServiceLocation>" &
+                                                  "<className>DataSync</className><InterfaceLocation>" & separator & "UI" & separator & "Req" & separator & "DataSync.xml</InterfaceLocation></assembly></registry>",
+                                                  Path.Combine(folder, "mcegold.reg"))
+        Dim dbc = Path.Combine(folder, "mcegold.dbc")
+        belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
+        Return dbc
+    End Function
+
+    Protected Shared Sub CleanUp(ByVal dbc As String)
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(Path.GetDirectoryName(dbc))), True)
+        If Directory.Exists(DataSyncFolder) Then Directory.Delete(DataSyncFolder, True)
+    End Sub
+
+    ''' <summary>Opens the page as the tool's start page opens it for a field tester licence and clicks the button; returns the message boxes, answered Yes.</summary>
+    Protected Function ClickOnPage(ByVal dbc As String, ByVal handler As String) As List(Of String)
+        Return MessageBoxAnswerer.Run(
+            Sub()
+                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility", "Utility.exe"))
+                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
+                    CObj(main).dbcFullPath = dbc
+                    page.GetType.GetField("MainForm").SetValue(page, main)
+                    page.GetType.GetField("MyParent").SetValue(page, main)
+                    Dim token As New belmemex.util.ConnectionToken(belmemex.util.ConnectionToken.connectionType.sql, "sa", StandInFixture.Password,
+                                                                   "127.0.0.1," & Server.Port, "MCEGold_FT", True, "1433", "",
+                                                                   belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15)
+                    CObj(page).formInitialize(token, Nothing, dbc, "", belmemex.util.AppMode.Standard_Database_Mode)
+                    page.Show()
+                    page.GetType.GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                End Using
+            End Sub,
+            Function(caption, text) DialogResult.Yes)
+    End Function
+
+    Protected Function Scalar(ByVal sql As String) As Object
+        Using c As New SqlConnection(Server.ConnectionString("MCEGold_FT")), command As New SqlCommand(sql, c)
+            c.Open()
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
+End Class
+
+Public Class FieldTesterAttachTests
+    Inherits FieldTesterDatabasePage
+
+    Public Sub New(ByVal server As StandInFixture)
+        MyBase.New(server)
+    End Sub
+
+    <Fact>
+    Public Sub AttachMakesTheFieldTesterDatabaseFromTheDefaultOneAndAttachesIt()
+        Dim dbc = Installation()
+        Try
+            Dim shown = ClickOnPage(dbc, "attachDB_Click")
+            ' The files are missing: the user agrees to take the default ones; the database is attached.
+            Assert.Contains(shown, Function(box) box.StartsWith("Files not found|The database files are missing."))
+            Assert.Contains("MCEGold|Database has been attached successfully", shown)
+            Assert.True(File.Exists(FieldTesterFile))
+            Assert.Equal(0, CInt(Scalar("select count(*) from site")))
+        Finally
+            CleanUp(dbc)
+        End Try
+    End Sub
+
+End Class
+
+Public Class FieldTesterClearTests
+    Inherits FieldTesterDatabasePage
+
+    Public Sub New(ByVal server As StandInFixture)
+        MyBase.New(server)
+    End Sub
+
+    <Fact>
+    Public Sub ClearPutsAFreshDefaultDatabaseInPlaceOfTheAttachedOne()
+        Dim dbc = Installation()
+        Try
+            ' The attached field tester database holds a site.
+            Server.CreateDatabaseWithSchema("MCEGold_FT")
+            Using c As New SqlConnection(Server.ConnectionString("MCEGold_FT")), insert As New SqlCommand("insert into site (site_code, user_tag_ident) values (@code, @name)", c)
+                c.Open()
+                insert.Parameters.AddWithValue("@code", "0000004D000004D2")
+                insert.Parameters.AddWithValue("@name", "North Plant")
+                insert.ExecuteNonQuery()
+            End Using
+            Dim shown = ClickOnPage(dbc, "clearDB_Click")
+            Assert.Contains(shown, Function(box) box.StartsWith("Clear local database?|Clearing the database will remove all data on the local database."))
+            Assert.Contains("MCEGold|Local database cleared", shown)
+            Assert.True(File.Exists(FieldTesterFile))
+            Assert.Equal(0, CInt(Scalar("select count(*) from site")))
+        Finally
+            CleanUp(dbc)
+        End Try
+    End Sub
+
+End Class
