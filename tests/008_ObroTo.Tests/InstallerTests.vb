@@ -5,7 +5,7 @@ Imports Microsoft.Win32
 ''' The installer (setup/Installations/ObroTo.exe, which 041's InstallerStartUp.exe starts) run from a copy of its media in
 ''' a folder the test made (ObroToRun): a clean installation stops at its licence key page, which refuses the key (no key
 ''' decodes here) and installs nothing; behind it, the update of an installed copy in a folder the test made brings the
-''' media's newer file and version into it.
+''' media's newer file and version into it, and one older than the media's minimum is left as it is.
 ''' </summary>
 Public Class InstallerTests
 
@@ -77,56 +77,87 @@ Public Class InstallerTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' An installed copy of the given version in a folder the test made (with its file and folder lists, registered for
+    ''' uninstalling in Mono's registry, no licence file) and the media of version 1.0.1 (its file and folder lists, the
+    ''' component package that holds the newer file, the registry files to merge: none for these modes). Runs the update
+    ''' page's steps and gives what was printed.
+    ''' </summary>
+    Private Shared Function RunUpdate(ByVal root As String, ByVal name As String, ByVal installed_version As String) As String
+        Dim installation = Path.Combine(root, "BelmeMex Corporation", name)
+        Dim media = Path.Combine(root, "media", "Installations")
+        Directory.CreateDirectory(Path.Combine(installation, "UI"))
+        File.WriteAllText(Path.Combine(installation, "UI", "readme.txt"), installed_version)
+        WriteEncoded("<setup><AppInfo><name>" & name & "</name><version>" & installed_version & "</version><db_version>1040.0.0</db_version></AppInfo>" &
+                     "<files><component>UI</component><path>UI</path><name>readme.txt</name><type>file</type><overwrite>1</overwrite><encoded>false</encoded>" &
+                     "<file_version>" & installed_version & "</file_version><assembly_version>" & installed_version & "</assembly_version><modified_date>2026-01-01T00:00:00</modified_date></files>" &
+                     "<folders><folderPath>UI</folderPath></folders><folders><folderPath>Utility</folderPath></folders></setup>",
+                     Path.Combine(installation, "Utility", "setup.isn"))
+        Using key = Registry.LocalMachine.CreateSubKey(UninstallKey & name)
+            key.SetValue("DisplayName", name & " Version " & installed_version)
+            key.SetValue("DisplayVersion", installed_version)
+            key.SetValue("InstallLocation", installation)
+            key.SetValue("Uninstallstring", Path.Combine(installation, "Utility", "uninstaller.exe"))
+        End Using
+
+        CopyMedia(media)
+        WriteEncoded("<setup><AppInfo><name>" & name & "</name><version>1.0.1</version><db_version>1040.0.0</db_version><component_install>false</component_install>" &
+                     "<minimum_supported_db_version>1040.0.0</minimum_supported_db_version><minimum_supported_mcegold_version>1.0.0</minimum_supported_mcegold_version></AppInfo>" &
+                     "<files><component>UI</component><path>UI</path><name>readme.txt</name><type>file</type><overwrite>1</overwrite><encoded>false</encoded>" &
+                     "<file_version>1.0.1</file_version><assembly_version>1.0.1</assembly_version><modified_date>2026-06-01T00:00:00</modified_date></files>" &
+                     "<folders><folderPath>UI</folderPath></folders><non_reg_comps><component_name>UI</component_name></non_reg_comps></setup>",
+                     Path.Combine(media, "setup.isn"))
+        WriteEncoded("<index><component><name>UI</name><reference>UI.zip</reference></component></index>", Path.Combine(media, name, "index.isn"))
+        Using package = ZipFile.Open(Path.Combine(media, name, "UI.zip"), ZipArchiveMode.Create)
+            Using writer As New StreamWriter(package.CreateEntry("UI/readme.txt").Open())
+                writer.Write("1.0.1")
+            End Using
+        End Using
+        WriteEncoded("<dep><reg_file_selection><install_mode>99</install_mode><file>none.reg</file></reg_file_selection></dep>", Path.Combine(media, "dep.rif"))
+        Return Run(media, "update")
+    End Function
+
+    Private Shared Function InstalledVersion(ByVal installation As String) As String
+        Dim installed_isn As New DataSet
+        Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(installation, "Utility", "setup.isn"), installed_isn))
+        Return installed_isn.Tables("AppInfo").Rows(0)("version").ToString
+    End Function
+
     <Fact>
     Public Sub AnUpdateBringsTheMediasNewerFileAndVersionIntoTheInstalledCopy()
         Dim name = "MCEGoldUpdate" & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim root = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"))
         Dim installation = Path.Combine(root, "BelmeMex Corporation", name)
-        Dim media = Path.Combine(root, "media", "Installations")
         Try
-            ' The installed copy: version 1.0.0 with its file and folder lists, registered for uninstalling (Mono's registry). No licence file.
-            Directory.CreateDirectory(Path.Combine(installation, "UI"))
-            File.WriteAllText(Path.Combine(installation, "UI", "readme.txt"), "1.0.0")
-            WriteEncoded("<setup><AppInfo><name>" & name & "</name><version>1.0.0</version><db_version>1040.0.0</db_version></AppInfo>" &
-                         "<files><component>UI</component><path>UI</path><name>readme.txt</name><type>file</type><overwrite>1</overwrite><encoded>false</encoded>" &
-                         "<file_version>1.0.0</file_version><assembly_version>1.0.0</assembly_version><modified_date>2026-01-01T00:00:00</modified_date></files>" &
-                         "<folders><folderPath>UI</folderPath></folders><folders><folderPath>Utility</folderPath></folders></setup>",
-                         Path.Combine(installation, "Utility", "setup.isn"))
-            Using key = Registry.LocalMachine.CreateSubKey(UninstallKey & name)
-                key.SetValue("DisplayName", name & " Version 1.0.0")
-                key.SetValue("DisplayVersion", "1.0.0")
-                key.SetValue("InstallLocation", installation)
-                key.SetValue("Uninstallstring", Path.Combine(installation, "Utility", "uninstaller.exe"))
-            End Using
-
-            ' The media of version 1.0.1: its file and folder lists, the component package that holds the newer file, the registry files to merge (none for these modes).
-            CopyMedia(media)
-            WriteEncoded("<setup><AppInfo><name>" & name & "</name><version>1.0.1</version><db_version>1040.0.0</db_version><component_install>false</component_install>" &
-                         "<minimum_supported_db_version>1040.0.0</minimum_supported_db_version><minimum_supported_mcegold_version>1.0.0</minimum_supported_mcegold_version></AppInfo>" &
-                         "<files><component>UI</component><path>UI</path><name>readme.txt</name><type>file</type><overwrite>1</overwrite><encoded>false</encoded>" &
-                         "<file_version>1.0.1</file_version><assembly_version>1.0.1</assembly_version><modified_date>2026-06-01T00:00:00</modified_date></files>" &
-                         "<folders><folderPath>UI</folderPath></folders><non_reg_comps><component_name>UI</component_name></non_reg_comps></setup>",
-                         Path.Combine(media, "setup.isn"))
-            WriteEncoded("<index><component><name>UI</name><reference>UI.zip</reference></component></index>", Path.Combine(media, name, "index.isn"))
-            Using package = ZipFile.Open(Path.Combine(media, name, "UI.zip"), ZipArchiveMode.Create)
-                Using writer As New StreamWriter(package.CreateEntry("UI/readme.txt").Open())
-                    writer.Write("1.0.1")
-                End Using
-            End Using
-            WriteEncoded("<dep><reg_file_selection><install_mode>99</install_mode><file>none.reg</file></reg_file_selection></dep>", Path.Combine(media, "dep.rif"))
-
-            Dim output = Run(media, "update")
+            Dim output = RunUpdate(root, name, "1.0.0")
 
             Assert.Contains("page: FormUpdate", output)
             Assert.Contains("progress says: File update complete.", output)
             Assert.Contains("installer closed: True", output)
             Assert.True("1.0.1" = File.ReadAllText(Path.Combine(installation, "UI", "readme.txt")), output)
-            Dim installed_isn As New DataSet
-            Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(installation, "Utility", "setup.isn"), installed_isn))
-            Assert.Equal("1.0.1", installed_isn.Tables("AppInfo").Rows(0)("version").ToString)
+            Assert.Equal("1.0.1", InstalledVersion(installation))
             Using key = Registry.LocalMachine.OpenSubKey(UninstallKey & name)
                 Assert.Equal("1.0.1", key.GetValue("DisplayVersion").ToString)
             End Using
+        Finally
+            If IsRegistered(name) Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & name)
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnInstalledCopyOlderThanTheMediasMinimumIsNotUpdated()
+        Dim name = "MCEGoldUpdate" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim root = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"))
+        Dim installation = Path.Combine(root, "BelmeMex Corporation", name)
+        Try
+            ' The media updates 1.0.0 and later: the installer says so and ends before any page.
+            Dim output = RunUpdate(root, name, "0.9.0")
+
+            Assert.Contains("box: |The version of MCEGold you are attempting to update is too old for this installation.", output)
+            Assert.DoesNotContain("page:", output)
+            Assert.Equal("0.9.0", File.ReadAllText(Path.Combine(installation, "UI", "readme.txt")))
+            Assert.Equal("0.9.0", InstalledVersion(installation))
         Finally
             If IsRegistered(name) Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & name)
             If Directory.Exists(root) Then Directory.Delete(root, True)
