@@ -166,6 +166,15 @@ Namespace belmemex.util
         pendingEdit = 111
         GUIDResults = 112
         Standard = 113
+        ' The installer's (008) key modes: the EAC controller's, the profilers' (an evaluation key gives kProfiler),
+        ' the evaluation and trial licences; and the hand-held field testers, whose components have no model.
+        leadOffGauge = 114
+        iProfiler = 115
+        kProfiler = 116
+        EvaluationMode = 117
+        TrialMode = 118
+        HD = HandHeldNetwork
+        SHD = HandHeldLocal
     End Enum
 
 End Namespace
