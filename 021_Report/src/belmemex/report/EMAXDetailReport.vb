@@ -231,6 +231,112 @@ Namespace belmemex.report
             End Set
         End Property
 
+        ''' <summary>
+        ''' True until a test of a selected asset is drawn; the caller shows no report while it is.
+        ''' </summary>
+        Public is_empty As Boolean = True
+
+        ''' <summary>
+        ''' Gathers the last power and rotor tests of the selected assets with their scalar and numeric
+        ''' values and the baseline tests, has the Alert Alarm component rate them, and draws one block
+        ''' per asset, each block the height of the designed Detail below the one before.
+        ''' </summary>
+        Public Sub forminitialize(ByVal username As String, ByVal desc As String, ByVal thisrptdate As String)
+            Dim yearBegin As DataSet = Nothing
+            Dim yearEnd As New DataSet
+            Dim timestamp As String = ""
+            Dim event_strDT As DateTime
+            Dim mloclist As New ArrayList(New Integer() {VoltLtLFundRMSavg_12_MLOC, VoltLtLFundRMSImbal_13_MLOC, VoltLtNCrest1_19_MLOC, VoltLtNCrest2_23_MLOC, VoltLtNCrest3_27_MLOC,
+                                           VoltLtNTHD1_20_MLOC, VoltLtNTHD2_24_MLOC, VoltLtNTHD3_28_MLOC, AvgCurrent_MLOC, PercentFullLoadAmp_MLOC, CurrentFundRMSImbal_47_MLOC,
+                                           PF_PhaseAverage_72_MLOC, ApproxEfficiency_77_MLOC, ImpSelMag_Pos_93_MLOC, Current_Phase_1_MLOC, Current_Phase_2_MLOC, Current_Phase_3_MLOC})
+
+            ReportSelection.ShowStatus = True
+            Try
+                ReportSelection.SetStatusText = MultiLang.Translate("Gathering Report Data...")
+                If General.isValidDatatable(selection, "item") Then
+                    defaultdetailheight = Detail.Height
+                    submitter.Text = username
+                    Me.desc.Text = desc
+                    rptdate.Text = thisrptdate
+
+                    Dim belmemex_exceptionDS As DataSet = pdo.getMlocExceptionList
+                    Dim belmemex_overrangeDS As DataSet = pdo.getMlocOverRangeList
+                    Dim belmemex_textDS As DataSet = pdo.getMlocTextList
+                    Dim belmemex_lookupDS As DataSet = pdo.getAAMlocsByBelmemexList(, Power_ID)
+                    belmemex_lookupDS.Merge(pdo.getAAMlocsByBelmemexList(, Rotor_ID))
+                    ds = pdo.getlasttestevent(selection, Power_ID)
+                    ds.Merge(pdo.getlasttestevent(selection, Rotor_ID))
+
+                    ' Selected dates: tests outside from..to (to's whole day) are left out.
+                    If seldatesRB Then
+                        For Each row As DataRow In ds.Tables("q_belmemex_last_test_event").Select()
+                            timestamp = row("gmt_event")
+                            If System.Text.RegularExpressions.Regex.IsMatch(timestamp, "-[0-9]{7}") Then
+                                timestamp = timestamp.Substring(0, 19)
+                            End If
+                            event_strDT = CDate(timestamp)
+                            If Not (event_strDT > fromDTP And event_strDT < toDTP.AddDays(1)) Then row.Delete()
+                        Next
+                    End If
+                    ds.AcceptChanges()
+                    yearBegin = General.GetAASettingsDataSet(pdo, selection, "item")
+
+                    Dim events As DataSet = ds.Copy
+                    ds.Merge(pdo.getReportTestEventNumData(events.Copy, Power_ID, mloclist))
+                    ds.Merge(pdo.getReportTestEventNumData(events.Copy, Rotor_ID, mloclist))
+                    ds.Merge(pdo.getreporttestscalardata(events.Copy, Power_ID, mloclist))
+                    ds.Merge(pdo.getreporttestscalardata(events.Copy, Rotor_ID, mloclist))
+                    yearEnd.Merge(pdo.getlasttestevent(events.Copy, Power_ID, True))
+                    yearEnd.Merge(pdo.getlasttestevent(events.Copy, Rotor_ID, True))
+                    yearEnd.Merge(pdo.getreporttestscalardata(yearEnd.Copy, Power_ID, mloclist))
+                    yearEnd.Merge(pdo.getreporttestscalardata(yearEnd.Copy, Rotor_ID, mloclist))
+
+                    ReportSelection.SetStatusText = MultiLang.Translate("Creating report...")
+                    ReportSelection.SetProgressbarMaxValue = selection.Tables("item").Rows.Count
+
+                    If General.isValidDatatable(ds, "q_belmemex_last_test_event") Then
+                        selectionDScount = selection.Tables("item").Rows.Count
+                        For Each row As DataRow In selection.Tables("item").Select("", "name ASC")
+                            Dim assets As DataSet = General.GetAAFromDataSet(yearBegin, row("asset_org_site"), row("asset_UUID").ToString, row("lc_aa_local_as"), row("lc_aa_tmp_id"))
+                            Dim testevents As DataSet = General.copySelectionToNewDataset(belmemex_lookupDS.Tables(0), "belmemex_g_aa_id = '" & row("belmemex_as_type_id") & "'", "NewDataSet")
+                            Dim aa As Object = ui.getComponentRef("Alert Alarm")
+                            aa.setOverRangeDataSet = belmemex_overrangeDS.Copy
+                            aa.setExceptionDataSet = belmemex_exceptionDS.Copy
+                            aa.setTextDataSet = belmemex_textDS.Copy
+                            Dim aads As DataSet = BuildAADataset(ds, yearEnd, row("asset_org_site"), row("asset_UUID").ToString)
+                            aa.calcAABatch(aads, assets, testevents)
+
+                            Dim AssetDS As DataSet = General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_event"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet")
+                            AssetDS.Merge(General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_scalar_data"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+                            AssetDS.Merge(General.copySelectionToNewDataset(aads.Tables("AABatchData"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+                            AssetDS.Merge(General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_event_num_data"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+
+                            assetcount += 1
+                            printtest = False
+                            If General.isValidDatatable(AssetDS, "AABatchData") Then addAsset(AssetDS)
+                            If printtest Then
+                                is_empty = False
+                                ' The next asset's block starts one designed Detail lower.
+                                lastrowpos += defaultdetailheight
+                            Else
+                                row.Delete()
+                            End If
+                            count += 1
+                            ReportSelection.SetProgressbarValue = count
+                        Next
+                    Else
+                        selection.Tables("item").Rows.Clear()
+                    End If
+                    selection.AcceptChanges()
+                End If
+                If Detail.Height < lastrowpos Then Detail.Height = lastrowpos
+            Catch ex As Exception
+                ReportSelection.ShowStatus = False
+                MsgBox(MultiLang.Translate("No results to display for the EMAX Detail Report!"))
+            End Try
+            ReportSelection.ShowStatus = False
+        End Sub
+
 #Region "Public Method"
         ''' <summary>
         ''' add asset has to create the first asset line when the 

@@ -637,6 +637,98 @@ Public Class PIDASummaryReport
         End Set
     End Property
 
+    ''' <summary>
+    ''' Gathers the last PI tests of the selected assets (with their scalar and numeric values and the
+    ''' baseline tests), has the Alert Alarm component rate them, and draws each asset with its sections.
+    ''' Assets with nothing to report are dropped from the selection.
+    ''' </summary>
+    Public Sub forminitialize(ByVal username As String, ByVal desc As String, ByVal thisrptdate As String)
+        Dim yearBegin As DataSet = Nothing
+        Dim yearEnd As DataSet = Nothing
+        Dim timestamp As String = ""
+        Dim event_strDT As DateTime
+        Dim mloclist As New ArrayList({PI_MLOC, DA_MLOC, TEST_VOLT_MLOC, TEST_DURATION_MLOC})
+
+        ReportSelection.ShowStatus = True
+        Try
+            ReportSelection.SetStatusText = MultiLang.Translate("Gathering Report Data...")
+            If General.isValidDatatable(selection, "item") Then
+                defaultdetailheight = Detail.Height
+                submitter.Text = username
+                Me.desc.Text = desc
+                rptdate.Text = thisrptdate
+
+                Dim belmemex_exceptionDS As DataSet = pdo.getMlocExceptionList
+                Dim belmemex_overrangeDS As DataSet = pdo.getMlocOverRangeList
+                Dim belmemex_textDS As DataSet = pdo.getMlocTextList
+                Dim belmemex_lookupDS As DataSet = pdo.getAAMlocsByBelmemexList(, PI_ID)
+                ds = pdo.getlasttestevent(selection, PI_ID)
+
+                ' Selected dates: tests outside from..to (to's whole day) are left out.
+                If seldatesRB Then
+                    For Each row As DataRow In ds.Tables("q_belmemex_last_test_event").Select()
+                        timestamp = row("gmt_event")
+                        If System.Text.RegularExpressions.Regex.IsMatch(timestamp, "-[0-9]{7}") Then
+                            timestamp = timestamp.Substring(0, 19)
+                        End If
+                        event_strDT = CDate(timestamp)
+                        If Not (event_strDT > fromDTP And event_strDT < toDTP.AddDays(1)) Then row.Delete()
+                    Next
+                End If
+                ds.AcceptChanges()
+                yearBegin = General.GetAASettingsDataSet(pdo, selection, "item")
+
+                pdoSplitSize = ui.activeselection.pdoDSCallSize
+                splitSelection = splitDS(ds)
+                If splitSelection Is Nothing Then splitSelection = New DataSet() {ds.Copy}
+                yearEnd = New DataSet
+                For idx As Integer = 0 To splitSelection.GetUpperBound(0)
+                    If splitSelection(idx) Is Nothing Then Continue For
+                    ds.Merge(pdo.getReportTestEventNumData(splitSelection(idx), PI_ID, mloclist))
+                    ds.Merge(pdo.getreporttestscalardata(splitSelection(idx), PI_ID, mloclist))
+                    yearEnd.Merge(pdo.getlasttestevent(splitSelection(idx), PI_ID, True))
+                Next
+                yearEnd.Merge(pdo.getreporttestscalardata(yearEnd, PI_ID, mloclist))
+
+                ReportSelection.SetStatusText = MultiLang.Translate("Creating report...")
+                ReportSelection.SetProgressbarMaxValue = selection.Tables("item").Rows.Count
+
+                If General.isValidDatatable(ds, "q_belmemex_last_test_event") Then
+                    selectionDScount = selection.Tables("item").Rows.Count
+                    For Each row As DataRow In selection.Tables("item").Select("", "name ASC")
+                        Dim assets As DataSet = General.GetAAFromDataSet(yearBegin, row("asset_org_site"), row("asset_UUID").ToString, row("lc_aa_local_as"), row("lc_aa_tmp_id"))
+                        Dim testevents As DataSet = General.copySelectionToNewDataset(belmemex_lookupDS.Tables(0), "belmemex_g_aa_id = '" & row("belmemex_as_type_id") & "'", "NewDataSet")
+                        Dim aa As Object = ui.getComponentRef("Alert Alarm")
+                        aa.setOverRangeDataSet = belmemex_overrangeDS.Copy
+                        aa.setExceptionDataSet = belmemex_exceptionDS.Copy
+                        aa.setTextDataSet = belmemex_textDS.Copy
+                        Dim testds As DataSet = BuildAADataset(ds, yearEnd, row("asset_org_site"), row("asset_UUID").ToString)
+                        aa.calcAABatch(testds, assets, testevents)
+
+                        Dim AssetDS As DataSet = General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_event"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet")
+                        AssetDS.Merge(General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_scalar_data"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+                        AssetDS.Merge(General.copySelectionToNewDataset(testds.Tables("AABatchData"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+                        AssetDS.Merge(General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_event_num_data"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+
+                        assetcount += 1
+                        ' An asset without last-test rows draws nothing and leaves the selection.
+                        If addAsset(AssetDS) = False Then row.Delete()
+                        count += 1
+                        ReportSelection.SetProgressbarValue = count
+                    Next
+                Else
+                    selection.Tables("item").Rows.Clear()
+                End If
+                selection.AcceptChanges()
+            End If
+            If Detail.Height < lastrowpos + 0.25 Then Detail.Height = lastrowpos + 0.25
+        Catch ex As Exception
+            ReportSelection.ShowStatus = False
+            MsgBox(MultiLang.Translate("No results to display for the PI DA Summary Report!"))
+        End Try
+        ReportSelection.ShowStatus = False
+    End Sub
+
     Private Function splitDS(ByRef preSplitDS As DataSet) As DataSet()
         Dim returnds(), nextds() As DataSet
         ' Chunk count for rows split into groups of pdoSplitSize, which must be positive. For

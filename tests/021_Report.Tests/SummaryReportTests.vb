@@ -1,0 +1,148 @@
+''' <summary>
+''' The summary reports of the Report Selection window over the motor of the database: each is picked in the list, previewed
+''' with the Preview button, and the preview's document written as HTML and read.
+''' </summary>
+Public Class SummaryReportTests
+    Implements IClassFixture(Of ReportDatabase)
+
+    Private Shared ReadOnly Prepared As New HashSet(Of ReportDatabase)
+    Private ReadOnly _db As ReportDatabase
+
+    Public Sub New(db As ReportDatabase)
+        _db = db
+        SyncLock Prepared
+            If Prepared.Add(db) Then PutInNameplate()
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' The motor's line and its place on the site, and its nameplate as the add-asset window keeps it: voltage (98), HP (96),
+    ''' FLA (115) and speed (123), with their nameplate types.
+    ''' </summary>
+    Private Sub PutInNameplate()
+        _db.Exec("insert into segment (segment_UUID, user_tag_ident, name, rstat_type_code) select segment_uuid, 'Line 1', 'Line 1', 1 from asset_on_segment where asset_UUID = @a", "@a", _db.AssetUuid)
+        _db.Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) select @site, segment_uuid, 1 from asset_on_segment where asset_UUID = @a", "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+        For Each np In {({98, 9, 460.0}), ({96, 34, 50.0}), ({115, 10, 62.5}), ({123, 7, 1780.0})}
+            _db.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @code, 'BELMEMEX', 1, 'N')", "@id", CInt(np(1)), "@code", CInt(np(0)))
+            _db.Exec("insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, 1)", "@id", CInt(np(1)))
+            _db.Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (@uuid, @a, @code, 'BELMEMEX', 1, @site, @value, 1)",
+                     "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@code", CInt(np(0)), "@site", ReportDatabase.SiteCode, "@value", np(2))
+        Next
+        ' An EMAX power test of the motor's stator: its event and two of its results (line-to-line voltage 9, its imbalance 82)
+        ' at their measurement locations, as the EMAX test screen saves them.
+        _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 13, 1, @site, 2, 0, 1)",
+                 "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", PowerTestTime, "@site", ReportDatabase.SiteCode)
+        For Each result In {({9, 461.3}), ({82, 1.25})}
+            Dim location As Guid = Guid.NewGuid
+            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
+                     "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 2)",
+                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", PowerTestTime, "@value", result(1))
+        Next
+    End Sub
+
+    Private Shared ReadOnly PowerTestTime As New DateTime(2024, 3, 1, 10, 0, 0)
+
+    ''' <summary>EMAX Summary: the motor's row with its power test's voltage results.</summary>
+    <Fact>
+    Public Sub EmaxSummaryShowsTheLastPowerTest()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("EMAX Summary", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("461.30", html)
+        Assert.Contains("1.25", html)
+    End Sub
+
+    ''' <summary>EMAX Detail: the motor's block with its stator section and the power test's voltage results.</summary>
+    <Fact>
+    Public Sub EmaxDetailShowsTheMotorsSectionAndPowerTest()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("EMAX Detail", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("Stator", html)
+        Assert.Contains("461.30", html)
+    End Sub
+
+    ''' <summary>Motor Inventory: the motor under its site with its condition and nameplate values.</summary>
+    <Fact>
+    Public Sub MotorInventoryListsTheMotorsNameplate()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("Motor Inventory", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("Plant", html)
+        Assert.Contains("Good", html)
+        For Each value In {"460", "50.0", "62.5", "1,780"}
+            Assert.Contains(value, html)
+        Next
+    End Sub
+
+    ''' <summary>Motor Condition Code: the motor under its health level's heading, with its nameplate values.</summary>
+    <Fact>
+    Public Sub MotorConditionCodeGroupsTheMotorUnderItsHealthLevel()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("Motor Condition Code", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("Good", html)
+        Assert.Contains("62.5", html)
+    End Sub
+
+    ''' <summary>
+    ''' Reports > Report Selection... with the motor selected (and the signed-in agent's sites, as the login leaves them): picks
+    ''' the report, presses Preview and writes the preview's document as HTML. Returns the HTML ("" when no preview opened) and
+    ''' the message boxes shown (answered OK).
+    ''' </summary>
+    Private Function RunReport(name As String, ByRef shown As List(Of String)) As String
+        Dim html As String = Path.Combine(Path.GetTempPath(), "021_" & String.Concat(name.Where(AddressOf Char.IsLetterOrDigit)) & ".html")
+        If File.Exists(html) Then File.Delete(html)
+        shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim report As ReportComponent = _db.Component()
+                Dim sites As New DataSet
+                With sites.Tables.Add("q_belmemex_agent_on_site_list")
+                    .Columns.Add("site_code")
+                    .Columns.Add("user_tag_ident")
+                    .Rows.Add(ReportDatabase.SiteCode, "Plant")
+                End With
+                report.MainWindow.activeSelection.belmemexLogonSiteList = sites
+                ' The login's time zone for the data layer's display times, and the Alert Alarm component the summaries rate
+                ' their results with, loaded from its registry row as the main program loads it.
+                report.MainWindow.Components("PDL").TimeZone = TimeZoneInfo.Utc
+                report.MainWindow.Components("Alert Alarm") = Component("Alert Alarm", report.MainWindow)
+                report.Ref.methodInterface("showreportselection", Nothing)
+                Dim window As Form = report.MainWindow.Children.Single()
+                Try
+                    Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                    list.SelectedIndex = list.Items.IndexOf(name)
+                    CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                    Dim preview As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType().Name = "FormMultiPageReportPreview")
+                    If preview IsNot Nothing Then
+                        Try
+                            CallByName(preview, "Report", CallType.Get).exportHTML(html)
+                        Finally
+                            preview.Close()
+                        End Try
+                    End If
+                Finally
+                    window.Close()
+                End Try
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        Return If(File.Exists(html), File.ReadAllText(html), "")
+    End Function
+
+    ''' <summary>A component of the registry's plain source, from the program folder, given the main window and the data layer.</summary>
+    Private Shared Function Component(name As String, main_window As MainWindow) As Object
+        Dim registry As New Xml.XmlDocument()
+        registry.Load(Path.Combine(ReportComponent.RepoRoot, "016_UI", "Req", "mcegold.xml"))
+        Dim row As Xml.XmlNode = registry.SelectSingleNode("/registry/assembly[ComponentName='" & name & "']")
+        Dim loaded As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, row("ServiceLocation").InnerText)).GetType(row("ClassName").InnerText, True))
+        loaded.setUiRef(main_window)
+        loaded.setpdoRef(main_window.Components("PDL"))
+        loaded.setLocation = ReportComponent.ProgramBin
+        Return loaded
+    End Function
+End Class
