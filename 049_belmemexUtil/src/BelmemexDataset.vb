@@ -90,7 +90,7 @@ Namespace belmemex.util
                               "belmemex_as_sect_id", "data_value", "data_status", "display_label", "display_color", "severity_rank",
                               "baseline_value", "baseline_status", "baseline_display_label", "baseline_display_color", "baseline_severity_rank",
                               "belmemex_eu_name", "belmemex_ml_name", "test_type_id", "meas_loc_UUID", "eu_db_site", "eu_db_id", "eu_type_code",
-                              "tech_class_name", "belmemex_tech_type_id"}
+                              "tech_class_name", "belmemex_tech_type_id", "Precision", "gmt_event", "display_gmt_event"}
                 table.Columns.Add(name)
             Next
             ' White until rated, as in DatasetAlertAlarm: the exception lookup hands these on as Strings.

@@ -632,6 +632,12 @@ namespace SqlServerStandIn
                 case "NEWID": shape.Hints[k] = "uniqueidentifier"; break;
                 case "COUNT": case "LEN": case "CHARINDEX": case "DATEDIFF": case "DATEPART": case "DB_ID": case "OBJECT_ID": case "YEAR": case "MONTH": case "DAY": shape.Hints[k] = "int"; break;
                 case "COUNT_BIG": shape.Hints[k] = "bigint"; break;
+                case "MAX": case "MIN":
+                    // The latest/earliest of a datetime column (table.column) stays a datetime, also when no row answers.
+                    if (close == 5 && expr[2].Kind == Tk.Ident && expr[3].Kind == Tk.Dot && expr[4].Kind == Tk.Ident &&
+                        ColumnsOfType("datetime").TryGetValue(expr[2].Text, out var dates) && dates.Contains(expr[4].Text))
+                        shape.Hints[k] = "datetime";
+                    break;
                 case "SCOPE_IDENTITY": case "IDENT_CURRENT": shape.Hints[k] = "numeric(38,0)"; break;
             }
         }

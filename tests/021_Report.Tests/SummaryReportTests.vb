@@ -11,7 +11,10 @@ Public Class SummaryReportTests
     Public Sub New(db As ReportDatabase)
         _db = db
         SyncLock Prepared
-            If Prepared.Add(db) Then PutInNameplate()
+            If Prepared.Add(db) Then
+                PutInNameplate()
+                PutInPiTest()
+            End If
         End SyncLock
     End Sub
 
@@ -28,11 +31,12 @@ Public Class SummaryReportTests
             _db.Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (@uuid, @a, @code, 'BELMEMEX', 1, @site, @value, 1)",
                      "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@code", CInt(np(0)), "@site", ReportDatabase.SiteCode, "@value", np(2))
         Next
-        ' An EMAX power test of the motor's stator: its event and two of its results (line-to-line voltage 9, its imbalance 82)
-        ' at their measurement locations, as the EMAX test screen saves them.
+        ' An EMAX power test of the motor's stator: its event and its voltage results (line-to-line voltage 9, its imbalance 82,
+        ' the phases' crest factors 78/147/148 and harmonic distortions 80/151/152) at their measurement locations, as the EMAX
+        ' test screen saves them.
         _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 13, 1, @site, 2, 0, 1)",
                  "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", PowerTestTime, "@site", ReportDatabase.SiteCode)
-        For Each result In {({9, 461.3}), ({82, 1.25})}
+        For Each result In {({9, 461.3}), ({82, 1.25}), ({78, 1.4}), ({147, 1.42}), ({148, 1.44}), ({80, 2.1}), ({151, 2.4}), ({152, 2.7})}
             Dim location As Guid = Guid.NewGuid
             _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
                      "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
@@ -43,6 +47,35 @@ Public Class SummaryReportTests
 
     Private Shared ReadOnly PowerTestTime As New DateTime(2024, 3, 1, 10, 0, 0)
 
+    ''' <summary>A PI test of the motor's stator with its PI (56) and DA (24) results, and those results' measurement locations.</summary>
+    Private Sub PutInPiTest()
+        Dim tested As New DateTime(2024, 2, 1, 9, 0, 0)
+        _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 2, 1, @site, 1, 0, 1)",
+                 "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", tested, "@site", ReportDatabase.SiteCode)
+        For Each result In {({56, 4.8}), ({24, 1.6})}
+            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
+                     "@mloc", CInt(result(0)), "@name", If(CInt(result(0)) = 56, "PI", "DA"))
+            _db.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@mloc, 1, 2, 1, 8)", "@mloc", CInt(result(0)))
+            Dim location As Guid = Guid.NewGuid
+            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
+                     "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
+                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", tested, "@value", result(1))
+        Next
+    End Sub
+
+    ''' <summary>PI/DA Summary: the motor with its stator section and the PI test's PI and DA.</summary>
+    <Fact>
+    Public Sub PiDaSummaryShowsTheLastPiTest()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("PI/DA Summary", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("Stator", html)
+        Assert.Contains("4.80", html)
+        Assert.Contains("1.60", html)
+    End Sub
+
     ''' <summary>EMAX Summary: the motor's row with its power test's voltage results.</summary>
     <Fact>
     Public Sub EmaxSummaryShowsTheLastPowerTest()
@@ -52,6 +85,8 @@ Public Class SummaryReportTests
         Assert.Contains("Motor 1", html)
         Assert.Contains("461.30", html)
         Assert.Contains("1.25", html)
+        ' The crest factor is the three phases' mean.
+        Assert.Contains("1.42", html)
     End Sub
 
     ''' <summary>EMAX Detail: the motor's block with its stator section and the power test's voltage results.</summary>
@@ -63,6 +98,7 @@ Public Class SummaryReportTests
         Assert.Contains("Motor 1", html)
         Assert.Contains("Stator", html)
         Assert.Contains("461.30", html)
+        Assert.Contains("1.42", html)
     End Sub
 
     ''' <summary>Motor Inventory: the motor under its site with its condition and nameplate values.</summary>

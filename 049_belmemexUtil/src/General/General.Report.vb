@@ -22,7 +22,19 @@ Namespace belmemex.util
 
         ''' <summary>One row for each distinct combination of the given columns (the first row met of each).</summary>
         Public Shared Function getSampleRowset(ByVal table As DataTable, ByVal columns() As String) As DataRowCollection
-            Return SelectDistinct_fromDatatable(table, columns).Rows
+            If table Is Nothing Then Return New DataTable().Rows
+            ' Whole rows: the callers read other columns of the sample (its asset, its section) too.
+            Dim samples As DataTable = table.Clone
+            Dim seen As New HashSet(Of String)
+            For Each row As DataRow In table.Rows
+                If row.RowState = DataRowState.Deleted Then Continue For
+                Dim key As New System.Text.StringBuilder
+                For Each column In columns
+                    key.Append(row(column).ToString).Append(ChrW(1))
+                Next
+                If seen.Add(key.ToString) Then samples.ImportRow(row)
+            Next
+            Return samples.Rows
         End Function
 
         ''' <summary>A table of the distinct values of the given columns, in the order first met.</summary>

@@ -972,7 +972,8 @@ Public Class ACEmaxSummaryReport
                 ' Without colours the readings carry "*" and "**": the note explains them.
                 If Not ShowColor And Not is_empty Then AddNote()
             End If
-            If Detail.Height < lastrowpos + 0.25 Then Detail.Height = lastrowpos + 0.25
+            ' Trims Detail down to the last drawn row, so the rows do not run onto an empty page.
+            If Detail.Height > lastrowpos Then Detail.Height = lastrowpos
         Catch ex As Exception
             ReportSelection.ShowStatus = False
             MsgBox(MultiLang.Translate("No results to display for the EMAX Summary Report!"))

@@ -721,7 +721,8 @@ Public Class PIDASummaryReport
                 End If
                 selection.AcceptChanges()
             End If
-            If Detail.Height < lastrowpos + 0.25 Then Detail.Height = lastrowpos + 0.25
+            ' Trims Detail down to the last drawn row, so the rows do not run onto an empty page.
+            If Detail.Height > lastrowpos Then Detail.Height = lastrowpos
         Catch ex As Exception
             ReportSelection.ShowStatus = False
             MsgBox(MultiLang.Translate("No results to display for the PI DA Summary Report!"))
