@@ -1,0 +1,118 @@
+Imports FarPoint.Win.Spread
+
+Public Class TemplateDesignerTests
+    Implements IClassFixture(Of ReportDatabase)
+
+    Private ReadOnly _db As ReportDatabase
+
+    Public Sub New(db As ReportDatabase)
+        _db = db
+    End Sub
+
+    ''' <summary>
+    ''' Report Selection, "Detailed": Create New and Design open the designer on a blank template; File > Save Layout As,
+    ''' answered with a name, saves it. The saved reports' list then shows it for the motor's type, and Edit on it opens
+    ''' the designer on the saved template.
+    ''' </summary>
+    <Fact>
+    Public Sub TemplateSavedInTheDesignerIsListedAndOpensAgain()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        ' The templates' list as it was (made from its seed when Report Selection first opens), put back afterwards.
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim name As String = "Layout " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim captions As New List(Of String)
+        Dim listed As New List(Of String)
+        Dim pages As Integer = -1
+        Try
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = _db.Component()
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                        list.SelectedIndex = list.Items.IndexOf("Detailed")
+                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                        Dim designer As Form = Design(window, "ButtonDesign")
+                        captions.Add(designer.Text)
+                        SaveDialogAnswer(name)
+                        MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                        captions.Add(designer.Text)
+                        designer.Close()
+
+                        CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
+                        Dim saved As SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+                        For row = 0 To saved.RowCount - 1
+                            listed.Add(saved.Cells(row, 1).Text & "|" & saved.Cells(row, 3).Text)
+                            If saved.Cells(row, 1).Text = name Then saved.ActiveRowIndex = row
+                        Next
+                        Dim reopened As Form = Design(window, "ButtonEdit")
+                        captions.Add(reopened.Text)
+                        pages = DesignPages(reopened)
+                    Finally
+                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
+                            f.Close()
+                        Next
+                        window.Close()
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+            Assert.Empty(shown)
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+        End Try
+        Assert.Equal({"Report Template(Report Not Saved)", "Report Template(" & name & ")", "Report Template(" & name & ")"}, captions)
+        Assert.Contains(name & "|Induction Motor", listed)
+        ' The saved template's page, read from its file.
+        Assert.Equal(1, pages)
+    End Sub
+
+    ''' <summary>The design pages (tabs) of a designer window.</summary>
+    Private Shared Function DesignPages(designer As Form) As Integer
+        Dim tabs As Object = designer.GetType().GetProperty("TabControlDesignerPages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+        Return CInt(tabs.TabPages.Count)
+    End Function
+
+    ''' <summary>Presses Design (a new template) or Edit (a saved one) in Report Selection and returns the designer window it opens.</summary>
+    Private Shared Function Design(window As Form, button As String) As Form
+        Dim before = Application.OpenForms.Cast(Of Form).ToList()
+        CType(window.Controls.Find(button, True).Single(), Button).PerformClick()
+        Return Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "DesignerForm" AndAlso Not before.Contains(f))
+    End Function
+
+    ''' <summary>Answers the save dialog that shows next on this thread: types the name and presses OK.</summary>
+    Private Shared Sub SaveDialogAnswer(name As String)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "FormSaveTemplate" AndAlso f.Visible)
+                If dialog Is Nothing Then Exit Sub
+                timer.Stop()
+                CType(dialog.Controls.Find("nameBox", True).Single(), TextBox).Text = name
+                CType(dialog.Controls.Find("okB", True).Single(), Button).PerformClick()
+            End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>The menu items of a window's menu bars and tool strips, with their drop-down items.</summary>
+    Private Shared Function MenuItems(window As Form) As List(Of ToolStripItem)
+        Dim found As New List(Of ToolStripItem)
+        Dim addItems As Action(Of ToolStripItemCollection) = Nothing
+        addItems = Sub(items)
+                       For Each item As ToolStripItem In items
+                           found.Add(item)
+                           If TypeOf item Is ToolStripDropDownItem Then addItems(CType(item, ToolStripDropDownItem).DropDownItems)
+                       Next
+                   End Sub
+        Dim controls As New Stack(Of Control)({window})
+        While controls.Count > 0
+            Dim c As Control = controls.Pop()
+            If TypeOf c Is ToolStrip Then addItems(CType(c, ToolStrip).Items)
+            For Each child As Control In c.Controls
+                controls.Push(child)
+            Next
+        End While
+        Return found
+    End Function
+End Class
