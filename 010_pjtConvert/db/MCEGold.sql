@@ -313,6 +313,9 @@ CREATE TABLE [dbo].[asset] (
     [serial_number] nvarchar(255) NULL,
     [lc_gmt_receiving] datetime NULL,
     [lc_IsPending] bit NULL,
+    [lc_ts_tmp_id] int NULL,
+    [lc_ts_local_as] nvarchar(255) NULL,
+    [lc_test_loc_id] int NULL,
     CONSTRAINT [PK_asset] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -914,7 +917,7 @@ GO
 
 CREATE TABLE [dbo].[health_level_type] (
     [health_lev_type_code] int NOT NULL,
-    [lc_color_code] int NULL,
+    [lc_color_code] nvarchar(255) NULL,
     [belmemex_health_name] nvarchar(255) NULL,
     [name] nvarchar(255) NULL,
     [UUID] uniqueidentifier NULL,
@@ -1892,7 +1895,8 @@ CREATE TABLE [dbo].[segment_type] (
     [sg_db_site] varchar(32) NULL,
     [sg_type_code] int NULL,
     [name] nvarchar(255) NULL,
-    [display] nvarchar(255) NULL
+    [display] nvarchar(255) NULL,
+    [UUID] uniqueidentifier NULL
 ) ON [PRIMARY]
 GO
 
@@ -2299,7 +2303,14 @@ INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_a
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
 INSERT INTO [dbo].[asset_type] ([as_db_site], [as_db_id], [as_type_code]) VALUES ('BELMEMEX', 1, 1)
 INSERT INTO [dbo].[ref_belmemex_asset_class] ([belmemex_as_class_id], [belmemex_as_class_name]) VALUES (1, 'Motor')
-INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], [belmemex_health_name], [name]) VALUES (0, 16777215, 'Not Assigned', 'Not Assigned'), (2, 255, 'Severe', 'Severe'), (3, 33023, 'Caution', 'Caution'), (4, 65535, 'Observe', 'Observe'), (5, 32768, 'Good', 'Good')
+-- The segment types the add-folder and add-segment windows offer (005 getSegmentTypesList by type site): the folder type of
+-- the reference site 000003F0066FD34F, db id 0 (what the site navigator takes for a folder), and the default segment type.
+-- The induction motor's type options (getAssetTemplate's ref_asset_type_options: it is not an asset with a drive).
+INSERT INTO [dbo].[ref_asset_type_options] ([belmemex_as_type_id], [drive]) VALUES (1, 0)
+-- The manufacturer list the add-asset window offers (getAssetTemplate's manufacturer table; it selects the first).
+INSERT INTO [dbo].[manufacturer] ([lc_manu_id], [rstat_type_code], [manuid], [manuf_trade_name], [company_name]) VALUES (0, 1, '0', 'Unknown', 'Unknown')
+INSERT INTO [dbo].[segment_type] ([sg_db_site], [sg_db_id], [sg_type_code], [name]) VALUES ('000003F0066FD34F', 0, 1, 'Folder'), ('0000000000000000', 0, 0, 'Undetermined')
+INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], [belmemex_health_name], [name]) VALUES (0, '255,255,255', 'Not Assigned', 'Not Assigned'), (2, '255,0,0', 'Severe', 'Severe'), (3, '255,128,0', 'Caution', 'Caution'), (4, '255,255,0', 'Observe', 'Observe'), (5, '0,128,0', 'Good', 'Good')
 INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name]) VALUES (1, 1, 1, 'Stator')
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto')

@@ -2,8 +2,8 @@
 ''' The verbs the main program and the other components call on component "2" through
 ''' methodInterface (its registry name): "testpower" (a power test's Retest), "setassetaa" /
 ''' "setmodelaa" (an asset's or model's alert/alarm template, handed as an object with
-''' asset_dataset and global_aa_dataSet) and "setassetts" / "setmodelts" (their test set-up).
-''' Any other verb does nothing and gives Nothing.
+''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
+''' "setmodelts" (their test set-up). Any other verb does nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
 
@@ -13,8 +13,10 @@ Partial Public Class EmaxInterface
                 Return RunPowerRetest()
             Case "setassetaa"
                 setAssetAA(interface_object.asset_dataset, interface_object.global_aa_dataSet)
+                Return interface_object
             Case "setmodelaa"
                 setModelAA(interface_object.asset_dataset, interface_object.global_aa_dataSet)
+                Return interface_object
             Case "setassetts"
                 setAssetTS(interface_object)
             Case "setmodelts"

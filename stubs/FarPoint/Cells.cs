@@ -139,6 +139,7 @@ namespace FarPoint.Win.Spread
         private void Each(Action<RowInfo> set)
         {
             if (fixedInfo != null) set(fixedInfo);
+            else if (i1 < 0) foreach (var r in area.Rows) set(r); // index -1: every row
             else for (int i = i1; i <= i2; i++) set(area.Row(i, true));
             area.Sheet.Invalidate();
         }
@@ -219,6 +220,7 @@ namespace FarPoint.Win.Spread
         private void Each(Action<ColumnInfo> set)
         {
             if (fixedInfo != null) set(fixedInfo);
+            else if (i1 < 0) foreach (var c in area.Columns) set(c); // index -1: every column
             else for (int i = i1; i <= i2; i++) set(area.Column(i, true));
             area.Sheet.Invalidate();
         }

@@ -75,6 +75,8 @@ Public NotInheritable Class ProgramBehindTheCheck
         Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
         Form.activeSelection.agent.agent_org_site = SiteCode
         Form.activeSelection.site.site_code = SiteCode
+        ' The database version the login reads from the version file (setup.isn) of the installation.
+        Form.activeSelection.DBVersion = Global.UI.LocalDB.GetDBVersionFromISNFile("", Path.Combine(ProgramFolder, "..", "utility", "setup.isn"), False)
         Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
                             New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
                                                                      False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
@@ -157,20 +159,64 @@ Public NotInheritable Class ProgramBehindTheCheck
         Application.DoEvents()
     End Sub
 
-    ''' <summary>
-    ''' Chooses a folder as a click in the navigator's folder tree does (the component's own selection
-    ''' update); the tree itself is filled by component "ProcessLayer", which the registry does not list yet.
-    ''' </summary>
+    ''' <summary>Chooses a folder as the component's own selection update does, without the navigator open.</summary>
     Public Sub SelectFolder(segment_uuid As String)
         Form.Show()
         Dim asset_interface = GetField(AssetManager, "_assetInterface")
         asset_interface.GetType.GetMethod("updateSegmentActiveSelections", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(asset_interface, {SiteCode, segment_uuid})
     End Sub
 
-    ''' <summary>A folder under the site's root, with the rows the add-folder window saves (segment, its place under the root, its site).</summary>
+    ''' <summary>Clicks a folder in the navigator's folder tree (filled by component "ProcessLayer"): it becomes the selection and the list shows its assets.</summary>
+    Public Shared Sub ClickFolder(navigator As Form, name As String)
+        Dim tree = CType(Member(navigator, "TreeViewSegment"), TreeView)
+        tree.SelectedNode = FindNode(tree.Nodes, name)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Right-clicks a folder in the navigator's folder tree (it becomes the selection) and clicks an item of the menu that opens.</summary>
+    Public Shared Sub FolderMenu(navigator As Form, name As String, item_text As String)
+        Dim tree = CType(Member(navigator, "TreeViewSegment"), TreeView)
+        Dim node = FindNode(tree.Nodes, name)
+        RaiseOn(tree, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0))
+        Application.DoEvents()
+        ClickContextItem(navigator, item_text)
+    End Sub
+
+    Private Shared Sub ClickContextItem(navigator As Form, item_text As String)
+        Dim menu = CType(Member(navigator, "ContextMenu1"), ContextMenu)
+        menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = item_text).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function FindNode(nodes As TreeNodeCollection, name As String) As TreeNode
+        For Each node As TreeNode In nodes
+            If node.Text = name Then Return node
+            Dim found = FindNode(node.Nodes, name)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Right-clicks an asset's row in the navigator's list (it becomes the selection) and clicks an item of the menu that opens.</summary>
+    Public Shared Sub AssetMenu(navigator As Form, asset_name As String, item_text As String)
+        Dim spread As Control = CType(Member(navigator, "fpsSegmentsAndAssets"), Control)
+        Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+        For row = 0 To sheet.RowCount - 1
+            For column = 0 To sheet.ColumnCount - 1
+                If sheet.Cells(row, column).Text <> asset_name Then Continue For
+                Dim cell = CType(Invoke(spread, "CellRect", row, column), Drawing.Rectangle)
+                RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0))
+                ClickContextItem(navigator, item_text)
+                Return
+            Next
+        Next
+        Throw New InvalidOperationException("No row of the list shows " & asset_name)
+    End Sub
+
+    ''' <summary>A folder under the site's root, with the rows the add-folder window saves (segment of the folder type, its place under the root, its site).</summary>
     Public Function NewFolder(name As String) As String
         Dim uuid = Guid.NewGuid.ToString.ToUpper
-        Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, 'BELMEMEX', 1, 2, @name, @name, 1, 0)", "@uuid", uuid, "@name", name)
+        Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, '000003F0066FD34F', 0, 1, @name, @name, 1, 0)", "@uuid", uuid, "@name", name)
         Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @uuid, 1)", "@site", SiteCode, "@uuid", uuid)
         Exec("insert into segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) values (@root, @uuid, 1, 1)", "@root", SiteRoot, "@uuid", uuid)
         Return uuid

@@ -340,8 +340,23 @@ Public Class clsDBGlobals
         DeleteMatchingRows(sql_connection, data_dataset)
     End Sub
 
+    ''' <summary>
+    ''' Deletes the attachments (msg_blob_data) of the messages of each asset given: removeMsgBlobByAsset
+    ''' sends one blob_data row per asset (asset_UUID), the messages are the asset's asset_msgs rows.
+    ''' </summary>
     Public Sub DeleteBlobData(ByVal sql_connection As SqlConnection, ByVal data_dataset As DataSet)
-        DeleteMatchingRows(sql_connection, data_dataset)
+        RunInTransaction(sql_connection, True,
+            Sub(sql_transaction As SqlTransaction)
+                For Each data_table As DataTable In data_dataset.Tables
+                    If Not data_table.Columns.Contains("asset_UUID") Then Continue For
+                    For Each data_row As DataRow In data_table.Rows
+                        Using sql_command As New SqlCommand("DELETE FROM msg_blob_data WHERE msg_UUID IN (SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @asset_uuid)", sql_connection, sql_transaction)
+                            sql_command.Parameters.AddWithValue("@asset_uuid", data_row("asset_UUID"))
+                            sql_command.ExecuteNonQuery()
+                        End Using
+                    Next
+                Next
+            End Sub)
     End Sub
 
     Public Sub ClearTable(ByVal sql_connection As SqlConnection, ByVal table_name As String)

@@ -40,8 +40,8 @@ Partial Public Class FormAddAsset
 
     ''' <summary>
     ''' Saves the new asset: the checks first (required fields, the folder still there, the PdMAEYE and
-    ''' drive rules of the folder), then its place on the folder, its test setup (probes, test locations,
-    ''' numeric setup), its drive and its warning limits go with the asset to the data layer's
+    ''' drive rules of the folder), then its warning limits, its place on the folder, its test setup
+    ''' (probes, test locations, numeric setup) and its drive go with the asset to the data layer's
     ''' createAsset. The asset's history and, on a PdMAEYE folder, the controller's install task follow,
     ''' and the site navigator shows the new asset. False when a check refuses or the save fails.
     ''' </summary>
@@ -60,24 +60,20 @@ Partial Public Class FormAddAsset
             Dim asset_row As DataRow = _dsAssetTemplate.Tables("asset").Rows(0)
             asset_row("asset_org_site") = _segmentSite
 
+            ' The warning limits go with the asset (createAsset saves the template's aa row under the new asset).
+            SetDefaultAAFromGlobal(_dsAssetTemplate)
+            _dsAssetTemplate.Tables("q_belmemex_aa_asset_tmp").Rows.Clear()
+            _dsAssetTemplate.Tables("q_belmemex_aa_asset_tmp").Rows.Add(_assetAARow)
             FillOutAssetOnSegment()
             Dim tech_summary As DataSet = PdO.getBelmeMexTechSummaryByAssetTypeList(_asDBSite, _asDBID, _asTypeCode)
             FillOutTSProbes(tech_summary)
             FillOutTestLocations(tech_summary)
             FillOutTSNumData()
             setDriveOnAssetFields()
-            SetDefaultAAFromGlobal(_dsAssetTemplate)
 
             Dim keys As New DataSet
             PdO.createAsset(_dsAssetTemplate, "", _segmentSite, keys)
             Dim new_asset_uuid As String = keys.Tables("keys").Rows(0)("value").ToString
-
-            If _assetAARow IsNot Nothing Then
-                _assetAARow("asset_UUID") = new_asset_uuid
-                Dim aa_dataset As DataSet = _dsAssetTemplate.Clone()
-                aa_dataset.Tables("q_belmemex_aa_asset_tmp").ImportRow(_assetAARow)
-                PdO.createAssetAA(aa_dataset, _segmentSite)
-            End If
 
             addToAssetSegmentHistory(new_asset_uuid)
             If UI.activeSelection.segment.hasEAMAttached Then addToEACTaskQueue(_segmentSite, new_asset_uuid)
