@@ -114,6 +114,32 @@ Friend NotInheritable Class MceProgram
         Return uuid
     End Function
 
+    ''' <summary>
+    ''' The reference rows of a test type on a section, as the test's save fills them (ClsSaveMCEData): its set-up
+    ''' values (belmemex_test_event_num_data), its scalar results (mevent_num_data, mim_tech_id 8) and its readings
+    ''' (belmemex_sp_raw_data, mim_tech_id 1), each its own measurement type; and the asset's measurement location
+    ''' of each result and reading.
+    ''' </summary>
+    Public Sub AddTestLocations(asset_uuid As String, section_id As Integer, test_type_id As Integer, setup As Integer(), results As Integer(), Optional readings As Integer() = Nothing)
+        readings = If(readings, New Integer() {})
+        For Each mloc In setup.Concat(results).Concat(readings)
+            Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
+                 "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
+                 "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, @section, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
+                 "@id", mloc, "@section", section_id, "@name", "MCE " & mloc)
+        Next
+        For i As Integer = 0 To setup.Length - 1
+            Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, @section, @type)",
+                 "@id", setup(i), "@seq", i + 1, "@section", section_id, "@type", test_type_id)
+        Next
+        Dim located = results.Select(Function(m) New Integer() {m, 8}).Concat(readings.Select(Function(m) New Integer() {m, 1})).ToArray
+        For i As Integer = 0 To located.Length - 1
+            Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, @section, @type, @seq, @tech);" &
+                 "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, @section, 'BELMEMEX', 1, @id, @site, 1)",
+                 "@id", located(i)(0), "@tech", located(i)(1), "@seq", i + 1, "@section", section_id, "@type", test_type_id, "@site", SiteCode, "@asset", New Guid(asset_uuid))
+        Next
+    End Sub
+
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Using c As New SqlClient.SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlClient.SqlCommand(sql, c)
             For i = 0 To name_values.Length - 1 Step 2

@@ -68,22 +68,7 @@ Public Class StandardTestRunTests
     ''' location of each result.
     ''' </summary>
     Private Shared Sub AddStandardTestLocations(program As MceProgram, asset_uuid As String)
-        Dim setup = {13, 71, 39, 32}
-        Dim results = {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46}
-        For Each mloc In setup.Concat(results)
-            program.Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
-                         "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                         "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 1, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                         "@id", mloc, "@name", "MCE " & mloc)
-        Next
-        For i As Integer = 0 To setup.Length - 1
-            program.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, 1, 5)", "@id", setup(i), "@seq", i + 1)
-        Next
-        For i As Integer = 0 To results.Length - 1
-            program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 1, 5, @seq, 8);" &
-                         "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 1, 'BELMEMEX', 1, @id, @site, 1)",
-                         "@id", results(i), "@seq", i + 1, "@site", MceProgram.SiteCode, "@asset", New Guid(asset_uuid))
-        Next
+        program.AddTestLocations(asset_uuid, 1, 5, {13, 71, 39, 32}, {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46})
     End Sub
 
     <Fact>
@@ -115,6 +100,53 @@ Public Class StandardTestRunTests
             Assert.Equal(1.31, result(117), 3)
             Assert.Equal(1.36, result(118), 3)
             Assert.Equal(2.642, result(4), 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ACStandardTest_Saved_ReopensFromTheTestHistory_WithItsValues()
+        Using program As New MceProgram
+            Dim uuid = program.SelectNewAsset("Motor 4", 1, 5)
+            AddStandardTestLocations(program, uuid)
+            MainWindow.GrantRights(program.Part.Form, Global.belmemex.util.agentRightsEnum.CreateStandardData)
+            Dim temperature As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showacstandardtest", Nothing)
+                    Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
+                    CType(Control(test, "ButtonTest"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 50), "the test did not end")
+                    CType(Control(test, "btnSave"), Button).PerformClick()
+                    WaitFor(Function() False, 1)
+                    test.Close()
+                    ' The saved test picked in the asset's test history (its column's tag: the test time).
+                    Dim history = program.Part.Form.activeSelection.testhistory
+                    history.asset_org_site = MceProgram.SiteCode
+                    history.asset_UUID = uuid
+                    history.belmemex_as_sect_id = "1"
+                    history.test_type_id = 5
+                    history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 5)
+                    ' Its standard data window, read and closed.
+                    Dim timer As New Timer With {.Interval = 200}
+                    AddHandler timer.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                If f.GetType.Name <> "StandardTestData" Then Continue For
+                                temperature = CType(f.GetType.GetField("_textTemp", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), TextBox).Text
+                                f.Close()
+                            Next
+                        End Sub
+                    timer.Start()
+                    ' As the test history window asks for it (its own hash code with the command).
+                    program.Part.Component.methodInterface("showacstandarddata", program.Part.Form.GetHashCode)
+                    timer.Dispose()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+
+            Assert.DoesNotContain(shown, Function(box) box.StartsWith("Error!"))
+            ' The motor temperature the test was saved with (set-up value 39).
+            Assert.Equal(CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 39")).ToString, temperature)
         End Using
     End Sub
 

@@ -123,6 +123,11 @@ Public NotInheritable Class MainWindow
     ''' list yet, so the rows are built here.
     ''' </summary>
     Public Sub GrantRights(ParamArray rights() As Global.belmemex.util.agentRightsEnum)
+        GrantRights(Form, rights)
+    End Sub
+
+    ''' <summary>As GrantRights, for the signed-in agent of any main window behind the check.</summary>
+    Public Shared Sub GrantRights(ByVal form As MainForm, ParamArray rights() As Global.belmemex.util.agentRightsEnum)
         Dim groups As New DataTable("q_belmemex_agent_on_group")
         groups.Columns.Add("rights")
         Dim xml As New Text.StringBuilder("<rights>")
@@ -130,7 +135,7 @@ Public NotInheritable Class MainWindow
             xml.Append("<user_right_def><right_id>" & CInt(granted) & "</right_id><isAllowed>1</isAllowed></user_right_def>")
         Next
         groups.Rows.Add(xml.Append("</rights>").ToString)
-        SetField(Form.activeSelection.agentrights, "_groups", groups)
+        SetField(form.activeSelection.agentrights, "_groups", groups)
     End Sub
 
     ''' <summary>Runs SQL with its values as parameters @p0, @p1, ...</summary>

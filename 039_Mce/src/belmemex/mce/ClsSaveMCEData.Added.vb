@@ -45,6 +45,9 @@ Partial Public Class ClsSaveMCEData
     End Function
 
     Private Function WriteTest(ByVal template As DataSet) As Boolean
+        ' The signed-in agent who took the test, on its test event.
+        template.Tables("belmemex_test_event").Rows(0)("agent_uuid") = UI.activeSelection.agent.agent_uuid
+        template.Tables("belmemex_test_event").Rows(0)("org_agent_site") = UI.activeSelection.agent.agent_org_site
         PdO.createTest(template, Nothing, False, False, 1, True, UI.activeSelection.agent.agent_org_site)
         RefreshTestHistory(_AssetUUID)
         Return True
