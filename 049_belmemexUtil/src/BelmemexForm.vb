@@ -19,11 +19,24 @@ Namespace belmemex.util
             AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
         End Sub
 
-        ''' <summary>Keeps the references; as_mdi_child makes the form a child of the main window (UI.AddForm).</summary>
+        Private _asMdiChild As Boolean
+
+        ''' <summary>
+        ''' Keeps the references; as_mdi_child makes the form a child of the main window (UI.AddForm) when it is
+        ''' shown as a window (Show), not when it is shown as a dialog (ShowDialog takes a top-level form).
+        ''' </summary>
         Public Sub New(ByRef refs As ReferenceObjects, Optional ByVal as_mdi_child As Boolean = False)
             References = refs
             AssemblyLocation = IO.Path.GetDirectoryName(Me.GetType.Assembly.Location)
-            If as_mdi_child AndAlso refs IsNot Nothing AndAlso refs.UI IsNot Nothing Then refs.UI.AddForm(Me)
+            _asMdiChild = as_mdi_child
+        End Sub
+
+        Protected Overrides Sub SetVisibleCore(ByVal value As Boolean)
+            If value AndAlso _asMdiChild AndAlso Not Modal AndAlso MdiParent Is Nothing AndAlso References IsNot Nothing AndAlso References.UI IsNot Nothing Then
+                _asMdiChild = False
+                References.UI.AddForm(Me)
+            End If
+            MyBase.SetVisibleCore(value)
         End Sub
 
         ''' <summary>The main window; from the references when not set directly.</summary>

@@ -103,6 +103,9 @@ Friend NotInheritable Class MceProgram
         selection.asset.asset_UUID = uuid
         selection.asset.asset_org_site = SiteCode
         selection.asset.name = name
+        selection.asset.as_db_site = "BELMEMEX"
+        selection.asset.as_db_id = "1"
+        selection.asset.as_type_code = "1"
         selection.asset.belmemex_as_type_id = 1
         selection.asset.lc_health_level_id = "5"
         selection.asset.belmemex_health_name = "Good"
