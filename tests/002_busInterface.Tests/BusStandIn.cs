@@ -36,10 +36,24 @@ namespace busInterface.Tests
                 }
                 catch (SocketException) when (i < 150) { Thread.Sleep(200); }
             }
-            using (var sync = Process.Start(new ProcessStartInfo("cert-sync", "--user \"" + Path.Combine(folder, "ServiceBus.pem") + "\"") { UseShellExecute = false, RedirectStandardOutput = true }))
+            Trust(Path.Combine(folder, "ServiceBus.pem"));
+        }
+
+        /// <summary>
+        /// Mono trusts the stand-in's certificate (cert-sync --user). Its BTLS store keeps a certificate under a file named
+        /// by its subject: where another certificate for 127.0.0.1 was trusted before (an earlier clone's stand-in),
+        /// cert-sync writes the new one under that name and then removes "the old one", the same file, which leaves the
+        /// certificate untrusted; a second run finds none and adds it (and changes nothing where the first one held).
+        /// </summary>
+        public static void Trust(string pem)
+        {
+            for (int run = 0; run < 2; run++)
             {
-                sync.StandardOutput.ReadToEnd();
-                sync.WaitForExit();
+                using (var sync = Process.Start(new ProcessStartInfo("cert-sync", "--user \"" + pem + "\"") { UseShellExecute = false, RedirectStandardOutput = true }))
+                {
+                    sync.StandardOutput.ReadToEnd();
+                    sync.WaitForExit();
+                }
             }
         }
 
