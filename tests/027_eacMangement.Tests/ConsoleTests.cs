@@ -22,14 +22,20 @@ namespace eacMangement.Tests
         public void TaskQueueListsTheTasksNewestFirst()
         {
             string connection = new eacDefinitions.dbcClass(System.IO.Path.Combine(_eac.Folder, "config.dbc")).LocalConnection.GetSqlAuthenticationConnectionString();
-            using (var viewer = new dataSetViewerForm(connection, 0))
+            System.Data.DataTable table = null;
+            // A failed query shows its error in a message box: answered, so that the test fails instead of waiting.
+            var shown = FormsTestSupport.MessageBoxAnswerer.Run(() =>
             {
-                var table = (System.Data.DataTable)Field<DataGridView>(viewer, "mainDGV").DataSource;
-                Assert.Equal(2, table.Rows.Count);
-                Assert.Equal("EAM Fan", table.Rows[0]["eam_name"]);
-                Assert.Equal("EAM Pump", table.Rows[1]["eam_name"]);
-                Assert.NotEqual("", table.Rows[1]["task_type"].ToString());
-            }
+                using (var viewer = new dataSetViewerForm(connection, 0))
+                {
+                    table = (System.Data.DataTable)Field<DataGridView>(viewer, "mainDGV").DataSource;
+                }
+            }, (caption, text) => DialogResult.OK);
+            Assert.True(shown.Count == 0, string.Join(" / ", shown));
+            Assert.Equal(2, table.Rows.Count);
+            Assert.Equal("EAM Fan", table.Rows[0]["eam_name"]);
+            Assert.Equal("EAM Pump", table.Rows[1]["eam_name"]);
+            Assert.NotEqual("", table.Rows[1]["task_type"].ToString());
         }
 
         /// <summary>

@@ -50,7 +50,9 @@ namespace eacMangement.Tests
             Directory.CreateDirectory(Folder);
             string dbc_path = Path.Combine(Folder, "config.dbc");
             var dbc = new eacDefinitions.dbcClass(dbc_path);
-            dbc.LocalConnection = new ConnectionToken("1", "sa", StandInFixture.Password, "127.0.0.1", Database, "0", Sql.Port.ToString(), Database);
+            // The local connection is saved with usePort "1" (the server's own port, no port of its own): the stand-in's
+            // port goes in the server name, as SQL Server takes it ("server,port").
+            dbc.LocalConnection = new ConnectionToken("1", "sa", StandInFixture.Password, "127.0.0.1," + Sql.Port, Database, "1", "", Database);
             dbc.NetWorkConnection = new ConnectionToken("1", "sa", StandInFixture.Password, "127.0.0.1", "mcegold_ft", "0", Sql.Port.ToString(), "Main");
             dbc.signalR = new eacDefinitions.signalR("hub", HubUrl);
             dbc.Bus = new eacDefinitions.eacBus("mcegold-to-eac", "eac-to-mcegold", "Endpoint=sb://127.0.0.1/");
