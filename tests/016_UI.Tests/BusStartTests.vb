@@ -37,6 +37,11 @@ Public Class BusStartTests
             CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
             Assert.False(bus.CheckIfTopicSubscriptionExists(login.getAzureBusAddress(), login.AzureBusReceiverTopic(), agent))
         End Using
+        ' The bus start's log folder (the program's folder & "Logs": here beside the test's out folder).
+        Try
+            Directory.Delete(AppDomain.CurrentDomain.BaseDirectory & "Logs", True)
+        Catch ex As IOException
+        End Try
     End Sub
 
 End Class
