@@ -106,6 +106,8 @@ Public NotInheritable Class ProgramBehindTheCheck
         asset_row("user_tag_ident") = name
         asset_row("lc_health_level_id") = 5
         asset_row("asset_org_site") = SiteCode
+        ' The manufacturer the window's list selects (its first, "Unknown").
+        asset_row("lc_manu_id") = 0
         template.Tables("asset").Rows.Add(asset_row)
         Dim place As DataRow = template.Tables("asset_on_segment").NewRow
         place("asset_org_site") = SiteCode

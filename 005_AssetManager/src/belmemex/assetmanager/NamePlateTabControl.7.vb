@@ -86,7 +86,7 @@ Partial Public Class NamePlateTabControl
         ' DataSet.Tables.Add throws for a table that already belongs to another DataSet, so the
         ' drive-on-asset table is copied into its own set before the edit call.
         asset_dict.Tables.Add(_assetDS.Tables("drive_on_asset").Copy)
-        _pdo.editAsset(_assetUUIDVal, _assetDS, _ui.activeSelection.site.site_code)
+        _pdo.editAsset(_assetDS, _ui.activeSelection.site.site_code)
         _pdo.editDriveOnAsset(_assetUUIDVal, asset_dict)
         If update_test_locations Then _pdo.updateAssetTestLocations(_assetOrgSiteVal, _assetUUIDVal)
 

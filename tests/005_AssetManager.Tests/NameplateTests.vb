@@ -1,0 +1,32 @@
+Imports belmemex.util
+
+''' <summary>An asset's nameplate opened from the site navigator's asset list, edited and saved through the data layer.</summary>
+Public Class NameplateTests
+
+    <Fact>
+    Public Sub EditAsset_FromTheAssetListsMenu_ChangedSerialNumber_IsSavedToTheAsset()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CanSave)
+            Dim folder = program.NewFolder("Line 2")
+            Dim asset_uuid = program.NewAsset("Fan 4", folder)
+            program.Exec("update asset set serial_number = 'SN-100' where UUID = @uuid", "@uuid", asset_uuid)
+            Dim shown_value As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 2")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Fan 4", "Edit Asset")
+                    Dim nameplate = ProgramBehindTheCheck.OpenForm("FormNamePlateChild")
+                    Dim box = ProgramBehindTheCheck.FieldBox(nameplate, "serial_number")
+                    shown_value = box.Text
+                    ProgramBehindTheCheck.TypeInto(box, "SN-200")
+                    ProgramBehindTheCheck.Click(nameplate, "buttonOk")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal("SN-100", shown_value)
+            Assert.Equal("SN-200", program.Scalar("select serial_number from asset where UUID = @uuid", "@uuid", asset_uuid))
+        End Using
+    End Sub
+
+End Class
