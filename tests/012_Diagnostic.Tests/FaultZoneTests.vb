@@ -14,6 +14,16 @@ Public Class FaultZoneTests
         Public Property FaultZone As Object
         Public Property Test As New TestData
         Public Property LastTestClassEvent As Object
+        Public Property FaultZoneMessage As New FaultZoneMessageData
+    End Class
+
+    Public Class FaultZoneMessageData
+        Public Result As New ProcessLayerDef.Diagnostic.FaultZoneMessage
+        Public Sub setRefObjects(ByVal refs As Object)
+        End Sub
+        Public Function getFaultZoneMessage(ByVal asset_org_site As String, ByVal asset_UUID As String, ByVal asset_type_id As String) As Object
+            Return Result
+        End Function
     End Class
 
     Public Class DiagnosticData
@@ -49,26 +59,38 @@ Public Class FaultZoneTests
                                   .BackColor = win32_color.ToString, .ForeColor = "0", .Bold = False}
     End Function
 
+    Private Shared Function Reading(zone As String, id As String, label As String, value As String, color As Drawing.Color) As Details
+        Return New Details With {.FaultZone = zone, .FaultZoneId = id, .TestTypeName = label, .TestTypeLabel = label, .Value = value,
+                                 .BackColor = Drawing.ColorTranslator.ToWin32(color).ToString, .ForeColor = "0", .Bold = "false", .SubZone = "",
+                                 .TestDate = "2024-03-01T10:00:00", .TestTypeID = "13", .belmemex_mloc_base_type_id = "40", .tech_class_name = "EMAX"}
+    End Function
+
+    ''' <summary>Three zones of the motor, a reading each (Stator: Severe, red, insulation resistance), handed to the main window as its ProcessLayer.</summary>
+    Private Shared Sub GiveFaultZones(w As MainWindow, motor As String)
+        Dim process_layer As New ProcessLayerOfTheTest
+        process_layer.Diagnostic.Result = New FaultZone With {
+            .Abstract = New List(Of Abstract) From {
+                Zone("Power Quality", "1", "0", "Normal", Drawing.ColorTranslator.ToWin32(Drawing.Color.Lime)),
+                Zone("Stator", "3", "10", "Severe", Drawing.ColorTranslator.ToWin32(Drawing.Color.Red)),
+                Zone("Rotor", "4", "5", "Caution", Drawing.ColorTranslator.ToWin32(Drawing.Color.Yellow))},
+            .Details = New List(Of Details) From {
+                New Details With {.FaultZone = "Stator", .FaultZoneId = "3", .TestTypeName = "Insulation", .TestTypeLabel = "IR", .Value = "0.8",
+                                  .BackColor = Drawing.ColorTranslator.ToWin32(Drawing.Color.Red).ToString, .ForeColor = "0", .Bold = "false", .SubZone = "",
+                                  .TestDate = "2024-03-01T10:00:00", .TestTypeID = "1", .belmemex_mloc_base_type_id = "12", .tech_class_name = "MCE"},
+                Reading("Power Quality", "1", "VU", "0.4", Drawing.Color.Lime), Reading("Rotor", "4", "RB", "52", Drawing.Color.Yellow)},
+            .AssetInfo = New AssetInfo With {.AssetName = "Fan motor 3", .AssetLocation = "Plant 4", .AssetOrgSite = MainWindow.Site, .AssetUUID = motor,
+                                             .AssetTypeId = "1", .AsDbId = "0", .AsDbSite = "R", .AsTypeCode = "901", .UserAssetId = ""}}
+        process_layer.FaultZoneMessage.Result.MlocBaseType.Add(New MlocBaseType With {.belmemexMlocBaseTypeId = "12", .belmemexMlocTypeName = "Insulation resistance", .Description = "Resistance to ground of the windings."})
+        AddProcessLayer(w, process_layer)
+    End Sub
+
     <Fact>
     Public Sub FaultZonesOfTheSelectedAsset_AreGivenByZone_WithTheirCaptionsConditionsAndColours()
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Fan motor 3")
-            Dim process_layer As New ProcessLayerOfTheTest
-            process_layer.Diagnostic.Result = New FaultZone With {
-                .Abstract = New List(Of Abstract) From {
-                    Zone("Power Quality", "1", "0", "Normal", Drawing.ColorTranslator.ToWin32(Drawing.Color.Lime)),
-                    Zone("Stator", "3", "10", "Severe", Drawing.ColorTranslator.ToWin32(Drawing.Color.Red)),
-                    Zone("Rotor", "4", "5", "Caution", Drawing.ColorTranslator.ToWin32(Drawing.Color.Yellow))},
-                .Details = New List(Of Details) From {
-                    New Details With {.FaultZone = "Stator", .FaultZoneId = "3", .TestTypeName = "Insulation", .TestTypeLabel = "IR", .Value = "0.8",
-                                      .BackColor = Drawing.ColorTranslator.ToWin32(Drawing.Color.Red).ToString, .ForeColor = "0", .Bold = "false", .SubZone = "",
-                                      .TestDate = "2024-03-01T10:00:00", .TestTypeID = "1", .belmemex_mloc_base_type_id = "12", .tech_class_name = "MCE"}},
-                .AssetInfo = New AssetInfo With {.AssetName = "Fan motor 3", .AssetLocation = "Plant 4", .AssetOrgSite = MainWindow.Site, .AssetUUID = motor,
-                                                 .AssetTypeId = "1", .AsDbId = "0", .AsDbSite = "R", .AsTypeCode = "901", .UserAssetId = ""}}
-            AddProcessLayer(w, process_layer)
+            GiveFaultZones(w, motor)
 
-            ' The fault zones of the asset as a dataset (the list screen and other components read it); the doughnut
-            ' window (showreport) needs System.Windows.Forms.DataVisualization, whose Chart Mono does not implement.
+            ' The fault zones of the asset as a dataset (the list screen and other components read it).
             Dim request As New Global.belmemex.util.methodInterfaceObjects.FaultZonesByAsset With {.AssetUUID = motor, .AssetOrgSite = MainWindow.Site, .showreport = False}
             Dim result As DataSet = Nothing
             Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("FaultZonesByAsset", request), Function(c, t) DialogResult.OK)
@@ -82,6 +104,45 @@ Public Class FaultZoneTests
             Dim reading = result.Tables("Details").Rows(0)
             Assert.Equal({"Stator", "3", "IR", "0.8"}, {reading("FaultZone"), reading("FaultZone_ID"), reading("TestTypeLabel"), reading("Value")}.Select(Function(v) v.ToString))
             Assert.Equal("Fan motor 3", result.Tables("AssetInfo").Rows(0)("AssetName"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FaultZoneWindow_ShowsAZoneASlice_AndAClickOnAZoneShowsItsReadings()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Fan motor 3")
+            GiveFaultZones(w, motor)
+            ' As the asset health and site condition windows and the simplified menu ask for it, over the main window.
+            w.Form.Show()
+            Dim result As Object = Nothing
+            Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("ShowFaultZonesByActiveSelection", Nothing), Function(c, t) DialogResult.OK)
+            Assert.Empty(shown)
+            Assert.NotNull(result)
+            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
+            Try
+                Dim chart = CType(MainWindow.Member(window, "Chart1"), System.Windows.Forms.DataVisualization.Charting.Chart)
+                Dim zones = chart.Series("INNER_SERIES").Points.Where(Function(p) p.YValues(0) > 0).ToList
+                Assert.Equal({"Power Quality", "Stator", "Rotor"}, zones.Select(Function(p) p.AxisLabel))
+                Assert.Equal({Drawing.Color.Lime.ToArgb, Drawing.Color.Red.ToArgb, Drawing.Color.Yellow.ToArgb}, zones.Select(Function(p) p.Color.ToArgb))
+
+                ' A left click on the Stator slice of the inner ring loads its reading into the outer ring.
+                Dim stator As Drawing.Point = Nothing
+                For x = 0 To chart.Width - 1 Step 2
+                    For y = 0 To chart.Height - 1 Step 2
+                        Dim hit = chart.HitTest(x, y)
+                        If hit.ChartElementType = System.Windows.Forms.DataVisualization.Charting.ChartElementType.DataPoint AndAlso hit.Series.Name = "INNER_SERIES" AndAlso hit.PointIndex = 1 Then stator = New Drawing.Point(x, y)
+                    Next
+                Next
+                Assert.False(stator.IsEmpty)
+                MainWindow.Invoke(chart, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, stator.X, stator.Y, 0))
+                Dim readings = chart.Series("OUTER_SERIES").Points.Where(Function(p) p.YValues(0) > 0).ToList
+                Assert.Equal({"IR" & Environment.NewLine & "0.80"}, readings.Select(Function(p) p.AxisLabel))
+                Assert.Equal(Drawing.Color.Red.ToArgb, readings(0).Color.ToArgb)
+                ' The description of the reading shown first.
+                Assert.Equal({"Insulation resistance", "Resistance to ground of the windings."}, {MainWindow.Member(window, "faultzoneLB").Text, MainWindow.Member(window, "infoLabel").Text})
+            Finally
+                window.Close()
+            End Try
         End Using
     End Sub
 
