@@ -813,7 +813,12 @@ GO
 
 CREATE TABLE [dbo].[eam_on_eac] (
     [eam_UUID] uniqueidentifier NULL,
-    [eac_uuid] uniqueidentifier NULL
+    [eac_uuid] uniqueidentifier NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] bit NULL
 ) ON [PRIMARY]
 GO
 
@@ -2003,6 +2008,16 @@ CREATE TABLE [dbo].[site_database] (
     [name] nvarchar(255) NULL,
     [rstat_type_code] int NULL,
     CONSTRAINT [PK_site_database] PRIMARY KEY CLUSTERED ([db_site], [db_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[site_schedule] (
+    [site_code] varchar(32) NOT NULL,
+    [data_value] image NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    CONSTRAINT [PK_site_schedule] PRIMARY KEY CLUSTERED ([site_code])
 ) ON [PRIMARY]
 GO
 
