@@ -108,16 +108,20 @@ Public Class FaultZoneTests
     End Sub
 
     <Fact>
-    Public Sub FaultZoneWindow_ShowsAZoneASlice_AndAClickOnAZoneShowsItsReadings()
+    Public Sub FaultZoneWindow_OpensFromTheMainMenu_WithASlicePerZone_AndAClickOnAZoneShowsItsReadings()
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Fan motor 3")
             GiveFaultZones(w, motor)
-            ' As the asset health and site condition windows and the simplified menu ask for it, over the main window.
-            w.Form.Show()
-            Dim result As Object = Nothing
-            Dim shown = MessageBoxAnswerer.Run(Sub() result = w.Component("Diagnostic").methodInterface("ShowFaultZonesByActiveSelection", Nothing), Function(c, t) DialogResult.OK)
+            ' From the main program's menu: Diagnostics > Fault Zones.
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.ConstructUIMenus()
+                    w.Form.Show()
+                    Dim diagnostics = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Diagnostics")
+                    diagnostics.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Fault Zones").PerformClick()
+                    Application.DoEvents()
+                End Sub, Function(c, t) DialogResult.OK)
             Assert.Empty(shown)
-            Assert.NotNull(result)
             Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
             Try
                 Dim chart = CType(MainWindow.Member(window, "Chart1"), System.Windows.Forms.DataVisualization.Charting.Chart)
