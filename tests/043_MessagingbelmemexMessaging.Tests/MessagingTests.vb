@@ -346,4 +346,37 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TrashedMessage_IsRestoredToItsFolder_FromTheEditMenu()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Spare motor")
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
+            Dim made As Object = Nothing
+            Assert.Empty(MakePretestNotes(w, asset_uuid, made))
+            Dim msg_uuid As String = w.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid).ToString
+            Dim messaging As Object = w.Component("Messaging")
+            Dim in_folder As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.Show()
+                    messaging.methodInterface("showinterfaceselection", Nothing)
+                    Dim notes = MessageCenter(messaging)
+                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
+                    ClickFolder(notes, "Pretest Notes")
+                    list.Items(0).Selected = True
+                    MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
+                    ClickFolder(notes, "Trash")
+                    list.Items(0).Selected = True
+                    ClickMenu(notes, "Edit", "Restore Message")
+                    ClickFolder(notes, "Pretest Notes")
+                    in_folder.AddRange(list.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+                    notes.Close()
+                End Sub, AddressOf Answer)
+            Assert.Equal({"Delete Message|Are you sure you want to send this message to the trash can.", "Restore Message|Are you sure you want to restore this message?"}, shown)
+            Assert.Equal(1, CInt(w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", msg_uuid)))
+            Assert.Contains("Pretest Note", in_folder)
+        End Using
+    End Sub
+
 End Class
