@@ -84,6 +84,9 @@ namespace SqlServerStandIn
             }
         }
 
+        /// <summary>The text of a database's log file (.ldf) written beside it: the stand-in keeps its data in the .mdf alone.</summary>
+        const string LogFileText = "Log file of a database of the SQL Server stand-in, which keeps no transaction log.\n";
+
         // Runs a T-SQL script (GO separated) into a fresh database file; used to make the shipped default.mdf.
         static int BuildDatabase(Settings settings, string script, string outFile)
         {
@@ -113,7 +116,8 @@ namespace SqlServerStandIn
                 session.ExecuteBatch($"EXEC sp_detach_db '{name}'", null, null);
                 session.Dispose();
                 string ldf = Path.ChangeExtension(outFile, ".ldf");
-                if (!File.Exists(ldf)) File.WriteAllBytes(ldf, new byte[0]);
+                // Its log file beside it: the stand-in keeps no log, but a server's log file is never empty (the tools copy it).
+                File.WriteAllText(ldf, LogFileText);
                 return 0;
             }
             finally

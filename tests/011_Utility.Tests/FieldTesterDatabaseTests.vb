@@ -51,10 +51,17 @@ Public MustInherit Class FieldTesterDatabasePage
         If Directory.Exists(DataSyncFolder) Then Directory.Delete(DataSyncFolder, True)
     End Sub
 
-    ''' <summary>Opens the page as the tool's start page opens it for a field tester licence and clicks the button; returns the message boxes, answered Yes.</summary>
-    Protected Function ClickOnPage(ByVal dbc As String, ByVal handler As String) As List(Of String)
+    ''' <summary>Opens the page as the tool's start page opens it for a field tester licence and clicks the buttons in turn; returns the message boxes, answered Yes.</summary>
+    Protected Function ClickOnPage(ByVal dbc As String, ByVal ParamArray handlers() As String) As List(Of String)
+        Return ClickOnPage(dbc, Sub()
+                                End Sub, handlers)
+    End Function
+
+    ''' <summary>As above; first runs the given start on the page's thread (to set up what answers the page's dialogs).</summary>
+    Protected Function ClickOnPage(ByVal dbc As String, ByVal start As Action, ByVal ParamArray handlers() As String) As List(Of String)
         Return MessageBoxAnswerer.Run(
             Sub()
+                start()
                 Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility", "Utility.exe"))
                 Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
                       page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
@@ -66,7 +73,9 @@ Public MustInherit Class FieldTesterDatabasePage
                                                                    belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15)
                     CObj(page).formInitialize(token, Nothing, dbc, "", belmemex.util.AppMode.Standard_Database_Mode)
                     page.Show()
-                    page.GetType.GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                    For Each handler In handlers
+                        page.GetType.GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                    Next
                 End Using
             End Sub,
             Function(caption, text) DialogResult.Yes)
@@ -128,6 +137,48 @@ Public Class FieldTesterClearTests
             Assert.Contains(shown, Function(box) box.StartsWith("Clear local database?|Clearing the database will remove all data on the local database."))
             Assert.Contains("MCEGold|Local database cleared", shown)
             Assert.True(File.Exists(FieldTesterFile))
+            Assert.Equal(0, CInt(Scalar("select count(*) from site")))
+        Finally
+            CleanUp(dbc)
+        End Try
+    End Sub
+
+End Class
+
+Public Class FieldTesterBackupTests
+    Inherits FieldTesterDatabasePage
+
+    Public Sub New(ByVal server As StandInFixture)
+        MyBase.New(server)
+    End Sub
+
+    <Fact>
+    Public Sub BackupCopiesTheDatabaseFilesIntoABackupFolderAndAttachesTheDatabaseAgain()
+        Dim dbc = Installation()
+        Try
+            ' The backup window the page opens as a dialog: its Backup button is clicked, its message read, and it is closed.
+            Dim message As String = Nothing
+            Dim clickBackup = Sub()
+                                  Dim clicker As New Timer With {.Interval = 200}
+                                  AddHandler clicker.Tick,
+                                      Sub()
+                                          Dim window = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType.Name = "FormCreateBackup")
+                                          If window Is Nothing Then Return
+                                          clicker.Stop()
+                                          CType(window.Controls.Find("backupBtn", True)(0), Button).PerformClick()
+                                          message = window.Controls.Find("infoLabel", True)(0).Text
+                                          window.Close()
+                                      End Sub
+                                  clicker.Start()
+                              End Sub
+            Dim shown = ClickOnPage(dbc, clickBackup, "attachDB_Click", "backupDBBtn_Click")
+            Assert.Contains("MCEGold|Database has been attached successfully", shown)
+            Assert.StartsWith("Database backup successfuly created in folder", message)
+            Dim backups = Directory.GetDirectories(Path.GetDirectoryName(FieldTesterFile), "Backup_*")
+            Assert.Single(backups)
+            For Each file In {FieldTesterFile, Path.ChangeExtension(FieldTesterFile, ".ldf")}
+                Assert.Equal(IO.File.ReadAllBytes(file), IO.File.ReadAllBytes(Path.Combine(backups(0), Path.GetFileName(file))))
+            Next
             Assert.Equal(0, CInt(Scalar("select count(*) from site")))
         Finally
             CleanUp(dbc)
