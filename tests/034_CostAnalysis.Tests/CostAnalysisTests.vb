@@ -62,7 +62,7 @@ Public Class CostAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub CostAnalysisOfAMotor_TakesItsNameplate_AndGivesItsInputPowerAndYearlyEnergyCost()
+    Public Sub CostAnalysisOfAMotor_OpensFromTheToolsMenu_TakesItsNameplate_AndGivesItsInputPowerAndYearlyEnergyCost()
         Using w As New MainWindow
             ReferenceRows(w)
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
@@ -72,8 +72,11 @@ Public Class CostAnalysisTests
             Dim voltage, efficiency, input_kw As Double
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
+                    ' From the main program's menu: Tools > Energy Cost Analysis...
+                    w.Form.ConstructUIMenus()
                     w.Form.Show()
-                    w.Component("CostAnalysis").methodInterface("showcostanalysis", Nothing)
+                    Dim tools = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Tools")
+                    tools.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Energy Cost Analysis...").PerformClick()
                     Dim form = w.Form.MdiChildren.First(Function(f) f.GetType.Name = "FormCostAnalysis")
                     existing = MainWindow.GetField(form, "CAO").ExistingAsset
                     voltage = existing.Asset.NameplateValues.Voltage
