@@ -1962,7 +1962,17 @@ CREATE TABLE [dbo].[sg_num_dat_type] (
 GO
 
 CREATE TABLE [dbo].[sg_schedule] (
-    [msg_UUID] uniqueidentifier NULL
+    [sg_schedule_id] int IDENTITY(1,1) NOT NULL,
+    [segment_UUID] uniqueidentifier NULL,
+    [gmt_created] datetime NULL,
+    [gmt_scheduled] datetime NULL,
+    [gmt_next_scheduled] datetime NULL,
+    [user_tag_ident] nvarchar(255) NULL,
+    [by_agent_uuid] uniqueidentifier NULL,
+    [assigned_agent_uuid] uniqueidentifier NULL,
+    [msg_UUID] uniqueidentifier NULL,
+    [schedule_detail] image NULL,
+    CONSTRAINT [PK_sg_schedule] PRIMARY KEY CLUSTERED ([sg_schedule_id])
 ) ON [PRIMARY]
 GO
 

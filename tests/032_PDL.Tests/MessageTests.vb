@@ -66,4 +66,17 @@ Public Class MessageTests
         Assert.Equal(0, CInt(_f.Scalar("SELECT COUNT(*) FROM messages WHERE UUID = '" & msg_uuid & "'")))
         Assert.Equal(0, CInt(_f.Scalar("SELECT COUNT(*) FROM asset_msgs WHERE asset_UUID = '" & asset_uuid & "'")))
     End Sub
+    <Fact>
+    Public Sub SegmentScheduleOfAScheduleMessage_IsReadWithItsDetailDecoded()
+        ' The Message Center reads a segment schedule message's actions from schedule_detail (FormNotes.FillNotesContent).
+        Dim segment_uuid As String = Guid.NewGuid().ToString()
+        Dim detail As String = "<NewDataSet><actions><belmemex_tech_class_id>2</belmemex_tech_class_id><test_type_id>13</test_type_id></actions></NewDataSet>"
+        _f.Exec("INSERT INTO sg_schedule (segment_UUID, user_tag_ident, gmt_scheduled, schedule_detail) VALUES ('" & segment_uuid & "', 'Line 2 quarterly', '2026-12-20', 0x" & BitConverter.ToString(Text.Encoding.ASCII.GetBytes(detail)).Replace("-", "") & ")")
+        Dim schedule_id As String = _f.Scalar("SELECT sg_schedule_id FROM sg_schedule WHERE segment_UUID = '" & segment_uuid & "'").ToString
+        Dim ds As DataSet = _f.Pdl.getSegmentScheduleList(schedule_id)
+        Dim row As DataRow = ds.Tables("q_belmemex_as_schedule").Rows.Cast(Of DataRow).Single
+        Assert.Equal(detail, row("schedule_detail"))
+        Assert.Equal("Line 2 quarterly", row("user_tag_ident"))
+    End Sub
+
 End Class

@@ -1658,5 +1658,54 @@ Public Class clsDBScheduleQrys
     End Function
 
 
+    ''' <summary>
+    ''' One segment's schedules (getSegmentScheduleList). Its rows fill the table
+    ''' "q_belmemex_as_schedule", the table the Message Center reads a schedule message's detail from
+    ''' for asset and segment schedules alike. COUNT_ONLY and STRUCTURE_ONLY as in the other queries;
+    ''' every other name filters an sg_schedule column.
+    ''' </summary>
+    Public Function q_belmemex_sg_schedule(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim sWhere As String = ""
+        Dim cmd As New SqlCommand
+        Dim sqlDataAdapter As New SqlDataAdapter
+        Dim count_only_request As Boolean = False
+        Dim structure_only_request As Boolean = False
+
+        For lIndex As Integer = 0 To UBound(sql_parameters)
+            If sql_parameters(lIndex, 1) <> "" Then
+                Select Case UCase(RTrim(sql_parameters(lIndex, 0)))
+                    Case "COUNT_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then count_only_request = True
+                    Case "STRUCTURE_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then structure_only_request = True
+                    Case Else
+                        sWhere &= "sg_schedule." & SqlName(sql_parameters(lIndex, 0)) & " = @p" & lIndex & " and "
+                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
+                End Select
+            End If
+        Next lIndex
+
+        Dim sSelect As String
+        If count_only_request Then
+            sSelect = "Select count(*) FROM sg_schedule"
+        Else
+            sSelect = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM sg_schedule"
+        End If
+        If structure_only_request Then
+            sSelect &= " where 1 = 2"
+        ElseIf sWhere <> "" Then
+            sSelect &= " where " & ClsUtil.removeLastAndORInString(sWhere)
+        End If
+
+        cmd.CommandText = sSelect
+        cmd.Connection = sql_connection
+        If count_only_request Then
+            Return CInt(cmd.ExecuteScalar())
+        End If
+        sqlDataAdapter.SelectCommand = cmd
+        sqlDataAdapter.Fill(return_dataset, "q_belmemex_as_schedule")
+        Return return_dataset.Tables("q_belmemex_as_schedule").Rows.Count
+    End Function
+
 End Class
 End Namespace
