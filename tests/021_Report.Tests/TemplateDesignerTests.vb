@@ -68,6 +68,57 @@ Public Class TemplateDesignerTests
         Assert.Equal(1, pages)
     End Sub
 
+    ''' <summary>
+    ''' The templates' list the designer writes (each time it opens) keeps its tables: opened from a new installation's list
+    ''' and closed unsaved, then in a later start File > Save Layout As saves the template and lists it.
+    ''' </summary>
+    <Fact>
+    Public Sub SaveAsInALaterStartAfterTheDesignerWroteTheList()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim name As String = "Later " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim captions As New List(Of String)
+        Dim listed As New List(Of String)
+        Try
+            ' A new installation: Report Selection makes the list from its seed.
+            File.Delete(Path.Combine(templates, "TemplateDef.xml"))
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    For Each start As Integer In {1, 2}
+                        Dim report As ReportComponent = _db.Component()
+                        report.Ref.methodInterface("showreportselection", Nothing)
+                        Dim window As Form = report.MainWindow.Children.Single()
+                        Try
+                            Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                            list.SelectedIndex = list.Items.IndexOf("Detailed")
+                            CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                            Dim designer As Form = Design(window, "ButtonDesign")
+                            If start = 2 Then
+                                SaveDialogAnswer(name)
+                                MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                                captions.Add(designer.Text)
+                                CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
+                                Dim saved As SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+                                For row = 0 To saved.RowCount - 1
+                                    listed.Add(saved.Cells(row, 1).Text)
+                                Next
+                            End If
+                            designer.Close()
+                        Finally
+                            window.Close()
+                        End Try
+                    Next
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+            Assert.Empty(shown)
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+        End Try
+        Assert.Equal({"Report Template(" & name & ")"}, captions)
+        Assert.Contains(name, listed)
+    End Sub
+
     ''' <summary>The design pages (tabs) of a designer window.</summary>
     Private Shared Function DesignPages(designer As Form) As Integer
         Dim tabs As Object = designer.GetType().GetProperty("TabControlDesignerPages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)

@@ -391,7 +391,7 @@ Partial Public Class DesignerForm
 		Try
 
 			'========================================================================================08/19/2013 A. overwrites existing xml file 
-			_templateDefDS.WriteXml(_templateDefPath & "TemplateDef.xml")
+			_templateDefDS.WriteXml(_templateDefPath & "TemplateDef.xml", XmlWriteMode.WriteSchema)
 
 			Return True
 

@@ -232,7 +232,7 @@ Partial Public Class ReportSelection
             ' This writes to the same file dsTemplateDef_ReadFrom reads only when assemblyLoc ends
             ' with a directory separator, because plain concatenation is used here instead of
             ' Path.Combine.
-            _dsTemplateDefSelect.WriteXml(assemblyLoc & "Templates" & Path.DirectorySeparatorChar & "TemplateDef.xml")
+            _dsTemplateDefSelect.WriteXml(assemblyLoc & "Templates" & Path.DirectorySeparatorChar & "TemplateDef.xml", XmlWriteMode.WriteSchema)
             Return True
         Catch ex As Exception
             Return False
@@ -493,7 +493,7 @@ Partial Public Class ReportSelection
                         selectedReportDataRowToDelete(0).Delete() 'delete entry from definition list
 
                         _dsTemplateDef.AcceptChanges()
-                        _dsTemplateDef.WriteXml(Path.Combine(Path.Combine(assemblyLocation, "Templates"), "TemplateDef.xml")) 'write back updated dataset
+                        _dsTemplateDef.WriteXml(Path.Combine(Path.Combine(assemblyLocation, "Templates"), "TemplateDef.xml"), XmlWriteMode.WriteSchema) 'write back updated dataset
 
                         ' Set before reloading so the row selected during the reload is not
                         ' treated as a user check.
