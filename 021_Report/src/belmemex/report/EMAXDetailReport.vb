@@ -242,10 +242,7 @@ Namespace belmemex.report
         ''' per asset, each block the height of the designed Detail below the one before.
         ''' </summary>
         Public Sub forminitialize(ByVal username As String, ByVal desc As String, ByVal thisrptdate As String)
-            Dim yearBegin As DataSet = Nothing
             Dim yearEnd As New DataSet
-            Dim timestamp As String = ""
-            Dim event_strDT As DateTime
             Dim mloclist As New ArrayList(New Integer() {VoltLtLFundRMSavg_12_MLOC, VoltLtLFundRMSImbal_13_MLOC, VoltLtNCrest1_19_MLOC, VoltLtNCrest2_23_MLOC, VoltLtNCrest3_27_MLOC,
                                            VoltLtNTHD1_20_MLOC, VoltLtNTHD2_24_MLOC, VoltLtNTHD3_28_MLOC, AvgCurrent_MLOC, PercentFullLoadAmp_MLOC, CurrentFundRMSImbal_47_MLOC,
                                            PF_PhaseAverage_72_MLOC, ApproxEfficiency_77_MLOC, ImpSelMag_Pos_93_MLOC, Current_Phase_1_MLOC, Current_Phase_2_MLOC, Current_Phase_3_MLOC})
@@ -259,27 +256,8 @@ Namespace belmemex.report
                     Me.desc.Text = desc
                     rptdate.Text = thisrptdate
 
-                    Dim belmemex_exceptionDS As DataSet = pdo.getMlocExceptionList
-                    Dim belmemex_overrangeDS As DataSet = pdo.getMlocOverRangeList
-                    Dim belmemex_textDS As DataSet = pdo.getMlocTextList
-                    Dim belmemex_lookupDS As DataSet = pdo.getAAMlocsByBelmemexList(, Power_ID)
-                    belmemex_lookupDS.Merge(pdo.getAAMlocsByBelmemexList(, Rotor_ID))
-                    ds = pdo.getlasttestevent(selection, Power_ID)
-                    ds.Merge(pdo.getlasttestevent(selection, Rotor_ID))
-
-                    ' Selected dates: tests outside from..to (to's whole day) are left out.
-                    If seldatesRB Then
-                        For Each row As DataRow In ds.Tables("q_belmemex_last_test_event").Select()
-                            timestamp = row("gmt_event")
-                            If System.Text.RegularExpressions.Regex.IsMatch(timestamp, "-[0-9]{7}") Then
-                                timestamp = timestamp.Substring(0, 19)
-                            End If
-                            event_strDT = CDate(timestamp)
-                            If Not (event_strDT > fromDTP And event_strDT < toDTP.AddDays(1)) Then row.Delete()
-                        Next
-                    End If
-                    ds.AcceptChanges()
-                    yearBegin = General.GetAASettingsDataSet(pdo, selection, "item")
+                    Dim data As New LastTestReportData(pdo, ui, selection, {Power_ID, Rotor_ID}, seldatesRB, fromDTP, toDTP)
+                    ds = data.Events
 
                     Dim events As DataSet = ds.Copy
                     ds.Merge(pdo.getReportTestEventNumData(events.Copy, Power_ID, mloclist))
@@ -297,19 +275,8 @@ Namespace belmemex.report
                     If General.isValidDatatable(ds, "q_belmemex_last_test_event") Then
                         selectionDScount = selection.Tables("item").Rows.Count
                         For Each row As DataRow In selection.Tables("item").Select("", "name ASC")
-                            Dim assets As DataSet = General.GetAAFromDataSet(yearBegin, row("asset_org_site"), row("asset_UUID").ToString, row("lc_aa_local_as"), row("lc_aa_tmp_id"))
-                            Dim testevents As DataSet = General.copySelectionToNewDataset(belmemex_lookupDS.Tables(0), "belmemex_g_aa_id = '" & row("belmemex_as_type_id") & "'", "NewDataSet")
-                            Dim aa As Object = ui.getComponentRef("Alert Alarm")
-                            aa.setOverRangeDataSet = belmemex_overrangeDS.Copy
-                            aa.setExceptionDataSet = belmemex_exceptionDS.Copy
-                            aa.setTextDataSet = belmemex_textDS.Copy
                             Dim aads As DataSet = BuildAADataset(ds, yearEnd, row("asset_org_site"), row("asset_UUID").ToString)
-                            aa.calcAABatch(aads, assets, testevents)
-
-                            Dim AssetDS As DataSet = General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_event"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet")
-                            AssetDS.Merge(General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_scalar_data"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
-                            AssetDS.Merge(General.copySelectionToNewDataset(aads.Tables("AABatchData"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
-                            AssetDS.Merge(General.copySelectionToNewDataset(ds.Tables("q_belmemex_last_test_event_num_data"), "asset_org_site = '" & row("asset_org_site") & "' AND asset_UUID = '" & row("asset_UUID").ToString & "'", "NewDataSet"))
+                            Dim AssetDS As DataSet = data.AssetData(row, ds, aads)
 
                             assetcount += 1
                             printtest = False
