@@ -14,6 +14,7 @@ Public Class SummaryReportTests
             If Prepared.Add(db) Then
                 PutInNameplate()
                 PutInPiTest()
+                PutInMceTest()
             End If
         End SyncLock
     End Sub
@@ -63,6 +64,28 @@ Public Class SummaryReportTests
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", tested, "@value", result(1))
         Next
     End Sub
+
+    ''' <summary>
+    ''' An MCE AC standard test of the motor's stator as the MCE test screen saves it: its resistance (29) and inductance (38)
+    ''' and their imbalances (4, 3), resistance (15) and capacitance (88) to ground at their measurement locations.
+    ''' </summary>
+    Private Sub PutInMceTest()
+        _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 5, 1, @site, 1, 0, 1)",
+                 "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", MceTestTime, "@site", ReportDatabase.SiteCode)
+        For Each result In {({29, "Resistance", 1.234}), ({38, "Inductance", 12.3}), ({4, "ResistanceImbalance", 0.85}), ({3, "InductanceImbalance", 2.4}), ({15, "RTG", 550.0}), ({88, "CTG", 1200.0})}
+            Dim mloc As Integer = CInt(result(0))
+            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
+                     "@mloc", mloc, "@name", result(1))
+            _db.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@mloc, 1, 5, 1, 8)", "@mloc", mloc)
+            Dim location As Guid = Guid.NewGuid
+            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
+                     "@uuid", location, "@mloc", mloc, "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
+                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", MceTestTime, "@value", result(2))
+        Next
+    End Sub
+
+    Private Shared ReadOnly MceTestTime As New DateTime(2024, 1, 15, 8, 0, 0)
 
     ''' <summary>PI/DA Summary: the motor with its stator section and the PI test's PI and DA.</summary>
     <Fact>
@@ -124,6 +147,19 @@ Public Class SummaryReportTests
         Assert.Contains("Motor 1", html)
         Assert.Contains("Good", html)
         Assert.Contains("62.5", html)
+    End Sub
+
+    ''' <summary>MCE + PI/DA Summary: the motor's stator with its MCE test's values to ground and imbalances.</summary>
+    <Fact>
+    Public Sub MceSummaryShowsTheLastMceTest()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("MCE + PI/DA Summary", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("Stator", html)
+        For Each value In {"550.00", "1,200.00", "0.85", "2.4"}
+            Assert.Contains(value, html)
+        Next
     End Sub
 
     ''' <summary>
