@@ -15,6 +15,7 @@ Public Class SummaryReportTests
                 PutInNameplate()
                 PutInPiTest()
                 PutInMceTest()
+                PutInNote()
             End If
         End SyncLock
     End Sub
@@ -160,6 +161,28 @@ Public Class SummaryReportTests
         For Each value In {"550.00", "1,200.00", "0.85", "2.4"}
             Assert.Contains(value, html)
         Next
+    End Sub
+
+    ''' <summary>A note on the motor as the notes window saves it: its title, and its text in the message's data (ASCII).</summary>
+    Private Sub PutInNote()
+        Dim note As Guid = Guid.NewGuid
+        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Note')")
+        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (1, 'User')")
+        _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, 'Bearing inspection', 1, @a)",
+                 "@uuid", note, "@when", New DateTime(2024, 2, 10, 14, 30, 0), "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes("Bearing noise checked"), "@a", _db.AssetUuid)
+        _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)
+    End Sub
+
+    ''' <summary>Notes History on its own: the selected motor's note with its author, title and text.</summary>
+    <Fact>
+    Public Sub NotesHistoryShowsTheSelectedMotorsNote()
+        Dim shown As List(Of String) = Nothing
+        Dim html As String = RunReport("Notes History", shown)
+        Assert.Empty(shown)
+        Assert.Contains("Motor 1", html)
+        Assert.Contains("Jane Doe", html)
+        Assert.Contains("Bearing inspection", html)
+        Assert.Contains("Bearing noise checked", html)
     End Sub
 
     ''' <summary>
