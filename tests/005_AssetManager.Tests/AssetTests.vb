@@ -21,6 +21,7 @@ Public Class AssetTests
             Assert.Equal({"Delete Asset|Do you want to delete this asset?", "Delete Completed|Delete has been completed."}, shown)
             Assert.Equal(0, CInt(program.Scalar("select count(*) from asset where UUID = @uuid", "@uuid", asset_uuid)))
             Assert.Equal(0, CInt(program.Scalar("select count(*) from as_schedule where asset_UUID = @uuid", "@uuid", asset_uuid)))
+            Assert.Equal(0, CInt(program.Scalar("select count(*) from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid)))
         End Using
     End Sub
 

@@ -25,7 +25,7 @@ Public Class PDS
 
         Dim sql_select_check_file As String = Path.Combine(_pdsLocation, "Req", "level2_qrys.xml")
 
-        Dim _transform_doc As String = Path.Combine(_pdsLocation, "Req", "transformdef.xml")
+        Dim _transform_doc As String = Path.Combine(_pdsLocation, "Req", "TransformDef.xml")
 
         If File.Exists(sql_select_check_file) Then _qryDoc.Load(sql_select_check_file)
         If (File.Exists(_transform_doc)) Then _transformDefLocation = _transform_doc
