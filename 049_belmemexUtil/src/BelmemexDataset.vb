@@ -76,7 +76,7 @@ Namespace belmemex.util
         Private Shared Function NewAAMlocsDataset(ByVal table_name As String) As DataSet
             Dim ds As New DataSet("NewDataSet")
             Dim table = ds.Tables.Add(table_name)
-            For Each name In {"belmemex_mloc_id", "severity_rank_id", "calc_type_id", "belmemex_as_sect_id", "value", "lc_color_code", "additional_belmemex_mloc_id"}
+            For Each name In {"belmemex_mloc_id", "severity_rank_id", "calc_type_id", "belmemex_as_sect_id", "value", "lc_color_code", "additional_belmemex_mloc_id", "rstat_type_code"}
                 table.Columns.Add(name)
             Next
             Return ds

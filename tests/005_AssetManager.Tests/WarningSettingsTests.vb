@@ -1,0 +1,56 @@
+Imports belmemex.util
+
+''' <summary>An asset's own warning settings opened from the site navigator's asset list, over its type's global template, changed and saved.</summary>
+Public Class WarningSettingsTests
+
+    <Fact>
+    Public Sub ShowWarningSettings_ChangedAlarmLimit_IsSavedToTheAsset()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.cLO)
+            Dim folder = program.NewFolder("Line 5")
+            Dim asset_uuid = program.NewAsset("Motor 9", folder)
+            ' The asset's own limits, as the add-asset window gives them from the type's global template (voltage imbalance: alert above 2, alarm above 3).
+            program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)
+            Dim limits = BelmemexDataset.GetAssetInnerAADataset()
+            limits.Tables(0).Rows.Add(82, 5, 1, 1, "2", Nothing, Nothing, 1)
+            limits.Tables(0).Rows.Add(82, 10, 5, 1, "3", Nothing, Nothing, 1)
+            program.Exec("insert into aa_asset (asset_UUID, asset_org_site, data_value, rstat_type_code, lc_IsPending) values (@uuid, @site, @data, 1, 0)",
+                         "@uuid", Guid.Parse(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            Dim points As String() = Nothing
+            Dim shown_alarm As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Motor 9", "Show Warning Settings")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAssetAA")
+                    points = ListedItems(window).ToArray()
+                    Dim alarm = CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox)
+                    shown_alarm = alarm.Text
+                    ProgramBehindTheCheck.TypeInto(alarm, "4")
+                    ProgramBehindTheCheck.Click(window, "ButtonOK")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Alert Alarm|Alert Alarm Settings have been Updated"}, shown)
+            Assert.Equal({"VoltLtLFundRMSImbal_13", "CurrentFundRMSImbal_47"}, points)
+            Assert.Equal("3", shown_alarm)
+            Dim saved As New DataSet
+            saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", Guid.Parse(asset_uuid)), Byte())))
+            Assert.Equal("4", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
+        End Using
+    End Sub
+
+    Private Shared Iterator Function ListedItems(parent As Control) As IEnumerable(Of String)
+        For Each child As Control In parent.Controls
+            If TypeOf child Is ListView Then
+                For Each item As ListViewItem In CType(child, ListView).Items
+                    Yield item.Text
+                Next
+            End If
+            For Each listed In ListedItems(child)
+                Yield listed
+            Next
+        Next
+    End Function
+
+End Class
