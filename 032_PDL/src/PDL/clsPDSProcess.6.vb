@@ -464,7 +464,7 @@ Partial Public Class clsPDSProcess
             ds_model_summary.DataSetName = "Model Summary"
             ds_model_summary.Merge(ds_chr_sum)
             ds_model_summary.Merge(ds_num_sum)
-            Dim ds_def As DataSet = General.getTransformDefinitionDataset("getBelmeMexModelSummaryList", Path.Combine(assemblyLocation, "Req", "transformdef.xml"))
+            Dim ds_def As DataSet = General.getTransformDefinitionDataset("getBelmeMexModelSummaryList", Path.Combine(assemblyLocation, "Req", "TransformDef.xml"))
             'Transform
             ds_model_summary = General.transformUsingDataDefinition(ds_model_summary, ds_def)
 
