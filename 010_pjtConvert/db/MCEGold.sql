@@ -132,7 +132,7 @@ GO
 
 CREATE TABLE [dbo].[agent_role] (
     [ag_role_type_code] int NULL,
-    [agent_uuid] uniqueidentifier NULL,
+    [agent_uuid] uniqueidentifier NOT NULL,
     [ag_role_db_site] varchar(32) NULL,
     [ag_role_db_id] int NULL,
     [org_agent_site] varchar(32) NULL,
@@ -140,7 +140,8 @@ CREATE TABLE [dbo].[agent_role] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [rstat_type_code] int NULL
+    [rstat_type_code] int NULL,
+    CONSTRAINT [PK_agent_role] PRIMARY KEY CLUSTERED ([agent_uuid])
 ) ON [PRIMARY]
 GO
 

@@ -69,4 +69,52 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DownSyncOfAPastedAssetCopiesItToTheLocalDatabase()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            Dim asset = program.NewAsset("Fan 7")
+            ' The asset selected in the site navigator.
+            program.Form.activeSelection.NodeType = "asset"
+            program.Form.activeSelection.setSingleSelectMode()
+            With program.Form.activeSelection.asset
+                .asset_UUID = asset
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .name = "Fan 7"
+                .as_db_site = "BELMEMEX"
+                .as_db_id = "1"
+                .as_type_code = "1"
+                .asset_segmentsite = ProgramBehindTheCheck.SiteCode
+                .asset_segment_uuid = program.VirtualSegment.ToString
+                .lc_health_level_id = "5"
+            End With
+            program.Form.ConstructUIMenus()
+            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
+
+            Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "sync_record.xml")
+            Dim shipped_record = File.ReadAllText(sync_record)
+            ' The DataSync window: Paste takes the selected asset into the sync list, Down Sync copies it.
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    item.PerformClick()
+                    Application.DoEvents()
+                    Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FrmDataSyncNew")
+                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                    Try
+                        CType(window.Controls.Find("BtnDownSync", True).Single(), Button).PerformClick()
+                    Finally
+                        window.Close()
+                        ' The sync's record of the last down-sync, as shipped (no sync yet).
+                        File.WriteAllText(sync_record, shipped_record)
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Sync Complete|DataSync complete."}, boxes)
+            Assert.Equal("Fan 7", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
+        End Using
+    End Sub
+
 End Class

@@ -76,6 +76,10 @@ Public NotInheritable Class ProgramBehindTheCheck
         Dim dss As New DataSet
         dss.Tables.Add("appmode").Columns.Add("mode")
         dss.Tables("appmode").Rows.Add(CInt(mode))
+        dss.Tables.Add("serial").Columns.Add("number")
+        dss.Tables("serial").Rows.Add("1001")
+        dss.Tables.Add("enterprise_info").Columns.Add("id")
+        dss.Tables("enterprise_info").Rows.Add("1008")
         SetField(Form, "_licensing", New Global.belmemex.util.Licensing(dss))
         Dim modules = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.UI.MakComponent)), Global.UI.MakComponent)
         Dim access As New DataSet
@@ -93,7 +97,7 @@ Public NotInheritable Class ProgramBehindTheCheck
         Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
         Form.activeSelection.agent.agent_org_site = SiteCode
         Form.activeSelection.site.site_code = SiteCode
-        Pdl.inititializePDO(mode, Nothing, Nothing, ProgramFolder, Token(NetworkDatabase))
+        Pdl.inititializePDO(mode, Form.Licensing, Nothing, ProgramFolder, Token(NetworkDatabase))
         If mode = Global.belmemex.util.AppMode.FieldTesterNetwork Then
             Dim local = Pdl.Clone()
             local.inititializePDO(Global.belmemex.util.AppMode.Tester, Nothing, Nothing, ProgramFolder, Token(LocalDatabase))

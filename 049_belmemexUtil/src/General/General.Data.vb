@@ -108,7 +108,8 @@ Namespace belmemex.util
 
         ''' <summary>
         ''' Adds the rows of incoming to target, adding the columns target lacks; unlike
-        ''' DataSet.Merge it never matches rows on keys.
+        ''' DataSet.Merge it never matches rows on keys. As with Merge, each row keeps its state
+        ''' (a new row stays Added, so an adapter's Update writes it).
         ''' </summary>
         Public Shared Sub myMerge(ByRef target As DataTable, ByVal incoming As DataTable, Optional ByVal preserve_changes As Boolean = False)
             If incoming Is Nothing Then Exit Sub
@@ -121,8 +122,8 @@ Namespace belmemex.util
                 Dim new_row = target.NewRow
                 CopyMatchingColumns(row, new_row)
                 target.Rows.Add(new_row)
+                If row.RowState = DataRowState.Unchanged Then new_row.AcceptChanges()
             Next
-            If Not preserve_changes Then target.AcceptChanges()
         End Sub
 
         ''' <summary>Table by table (by name) the same as the DataTable form.</summary>
@@ -135,7 +136,6 @@ Namespace belmemex.util
                 Else
                     Dim copy = table.Copy
                     target.Tables.Add(copy)
-                    If Not preserve_changes Then copy.AcceptChanges()
                 End If
             Next
         End Sub
