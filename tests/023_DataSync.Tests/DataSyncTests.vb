@@ -34,9 +34,7 @@ Public Class DataSyncTests
             program.Form.activeSelection.site.site_code = ProgramBehindTheCheck.SiteCode
             program.Form.activeSelection.site.site_name = "Plant"
 
-            Dim boxes = Dialogs.Run(Sub() item.PerformClick(),
-                                    Sub(window)
-                                    End Sub)
+            Dim boxes = MessageBoxAnswerer.Run(Sub() item.PerformClick(), Function(caption, text) DialogResult.Yes)
 
             Assert.Contains(boxes, Function(b) b.StartsWith("Delete Site|You are about to delete Site Plant."))
             Assert.Equal(3L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select rstat_type_code from site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
@@ -59,9 +57,8 @@ Public Class DataSyncTests
             table.Rows.Add(ProgramBehindTheCheck.SiteCode, target, 1, "BELMEMEX", 1, ProgramBehindTheCheck.SiteCode, program.VirtualSegment.ToString,
                            ProgramBehindTheCheck.SiteCode, source, 1, "BELMEMEX", 1)
 
-            Dim boxes = Dialogs.Run(Sub() program.Form.getComponentRef("DataSync").methodInterface("pdmasingleassetmerge", merge),
-                                    Sub(window)
-                                    End Sub)
+            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Form.getComponentRef("DataSync").methodInterface("pdmasingleassetmerge", merge),
+                                               Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"Single Asset Merge|Complete."}, boxes)
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where UUID = @a", "@a", source)))

@@ -25,8 +25,8 @@ Public Class AccountJobTests
     Public Sub TheCreateAccountWizardRefusesALogonInUse()
         Using program As New ProgramBehindTheCheck()
             SelectNode(Navigator(program), "Sites", "Plant")
-            Dim boxes = Dialogs.Run(
-                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing), Function(caption, text) DialogResult.OK,
                 Sub(wizard)
                     FillAccount(wizard, "Administrator", "Secret123")
                     ' Still on the first page: no account type to choose, no Create.
@@ -43,8 +43,8 @@ Public Class AccountJobTests
     Public Sub AnAccountCreatedThroughTheWizardIsSavedWithItsSite()
         Using program As New ProgramBehindTheCheck()
             SelectNode(Navigator(program), "Sites", "Plant")
-            Dim boxes = Dialogs.Run(
-                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing), Function(caption, text) DialogResult.OK,
                 Sub(wizard)
                     FillAccount(wizard, "newbie", "Secret123")
                     Find(Of Control)(wizard, "PanelAccountTypes").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "User").Checked = True
@@ -75,11 +75,11 @@ Public Class AccountJobTests
             Dim edit As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
             program.AccountManager.internalMethodInterface("editpdmaagent", edit)
             Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "formEditBelmeMexAgent")
-            Dim boxes = Dialogs.Run(
+            Dim boxes = MessageBoxAnswerer.Run(
                 Sub()
                     Find(Of TextBox)(window, "txtBoxFirstName").Text = "Adele"
                     Click(window, "btnOK")
-                End Sub,
+                End Sub, Function(caption, text) DialogResult.OK,
                 Sub(f) f.Close())
             Assert.Empty(boxes)
             Assert.Equal("Adele", program.Scalar("select first_name from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
@@ -92,8 +92,8 @@ Public Class AccountJobTests
         Using program As New ProgramBehindTheCheck()
             Navigator(program)
             Dim account As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
-            Dim boxes = Dialogs.Run(
-                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_status", account),
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_status", account), Function(caption, text) DialogResult.OK,
                 Sub(prompt)
                     Dim active = Find(Of CheckBox)(prompt, "CheckBoxActive")
                     Assert.True(active.Checked)
@@ -110,7 +110,7 @@ Public Class AccountJobTests
     ''' <summary>Opens the server settings from the component's command, as its menu does.</summary>
     Private Shared Function ServerSettings(program As ProgramBehindTheCheck, handler As Action(Of Form)) As List(Of String)
         Navigator(program)
-        Return Dialogs.Run(Sub() program.AccountManager.methodInterface("pdmaserversettingsmanager", Nothing), handler)
+        Return MessageBoxAnswerer.Run(Sub() program.AccountManager.methodInterface("pdmaserversettingsmanager", Nothing), Function(caption, text) DialogResult.OK, handler)
     End Function
 
     <Fact>
@@ -145,8 +145,8 @@ Public Class AccountJobTests
 
             ' The create-account wizard reads the policy back from db_info and refuses a password outside it.
             SelectNode(Navigator(program), "Sites", "Plant")
-            boxes = Dialogs.Run(
-                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing),
+            boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing), Function(caption, text) DialogResult.OK,
                 Sub(wizard)
                     FillAccount(wizard, "newbie", "secret1")
                     Assert.True(Find(Of Control)(wizard, "PanelAgentInformation").Visible)
@@ -162,8 +162,8 @@ Public Class AccountJobTests
             SelectNode(Navigator(program), "Sites", "Plant")
             ' As the navigator's "import Windows accounts" link sends it, for user accounts.
             Dim import As New Global.belmemex.util.accountInterfaceObject With {.formManagerAccountType = "2"}
-            Dim boxes = Dialogs.Run(
-                Sub() program.AccountManager.internalMethodInterface("formwindowsaccountmanager", import),
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.internalMethodInterface("formwindowsaccountmanager", import), Function(caption, text) DialogResult.OK,
                 Sub(window)
                     Click(window, "searchDomainBtn")
                     Assert.Equal(0, Find(Of CheckedListBox)(window, "accountsCLB").Items.Count)
@@ -185,8 +185,8 @@ Public Class AccountJobTests
                          "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg)", "@site", depot, "@sg", depot_segment)
             Navigator(program)
             Dim account As New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)}
-            Dim boxes = Dialogs.Run(
-                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_sites", account),
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_sites", account), Function(caption, text) DialogResult.OK,
                 Sub(window)
                     Dim sites = AllControls(window).OfType(Of CheckBox)().Where(Function(c) c.Tag IsNot Nothing).ToList()
                     ' The account's own site is ticked, the other one not.

@@ -153,3 +153,37 @@ Public NotInheritable Class ProgramBehindTheCheck
         _server.Dispose()
     End Sub
 End Class
+
+''' <summary>The account manager's windows driven as their user drives them.</summary>
+Friend Module WindowControls
+
+    ''' <summary>The control of that name on the form.</summary>
+    Friend Function Find(Of T As Control)(f As Control, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>Clicks a button as its user does (its Click handlers), on its tab page brought forward first.</summary>
+    Friend Sub Click(f As Control, name As String)
+        Dim button = Find(Of Button)(f, name)
+        Dim parent = button.Parent
+        While parent IsNot Nothing
+            If TypeOf parent Is TabPage Then CType(parent.Parent, TabControl).SelectedTab = CType(parent, TabPage)
+            parent = parent.Parent
+        End While
+        button.PerformClick()
+    End Sub
+
+    ''' <summary>Selects the node of that path in the account navigator's tree (AfterSelect follows).</summary>
+    Friend Sub SelectNode(navigator As Form, ParamArray path() As String)
+        Dim tree = Find(Of TreeView)(navigator, "TreeViewManager")
+        Dim nodes = tree.Nodes(0).Nodes
+        Dim node As TreeNode = Nothing
+        For Each name In path
+            node = nodes.Cast(Of TreeNode)().SingleOrDefault(Function(n) n.Text = name)
+            Assert.True(node IsNot Nothing, name & " not among: " & String.Join(", ", nodes.Cast(Of TreeNode)().Select(Function(n) n.Text)))
+            nodes = node.Nodes
+        Next
+        tree.SelectedNode = node
+    End Sub
+
+End Module

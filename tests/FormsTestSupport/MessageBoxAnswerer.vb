@@ -6,27 +6,49 @@
 Public Class MessageBoxAnswerer
 
     Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult)) As List(Of String)
+        Return Run(action, answer, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' The same, and each other window that opens meanwhile (a dialog the code waits on) is handed to windows, run from
+    ''' that window's message loop so that the boxes and windows its clicks open are answered in turn.
+    ''' </summary>
+    Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult), windows As Action(Of Form)) As List(Of String)
         Dim shown As New List(Of String)
         Dim failure As Exception = Nothing
         Dim ui As New Threading.Thread(
             Sub()
-                Dim handled As New List(Of Form)
+                Dim handled As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
                 Dim timer As New Timer With {.Interval = 100}
                 AddHandler timer.Tick,
                     Sub()
                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                            If handled.Contains(f) OrElse f.GetType().Name <> "MessageBoxForm" Then Continue For
-                            handled.Add(f)
-                            Dim text As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
-                            shown.Add(f.Text & "|" & text)
-                            f.DialogResult = answer(f.Text, text)
+                            If handled.Contains(f) Then Continue For
+                            If f.GetType().Name = "MessageBoxForm" Then
+                                handled.Add(f)
+                                Dim text As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                                shown.Add(f.Text & "|" & text)
+                                f.DialogResult = answer(f.Text, text)
+                            ElseIf windows IsNot Nothing AndAlso f.Visible Then
+                                handled.Add(f)
+                                Dim window = f
+                                f.BeginInvoke(New MethodInvoker(
+                                    Sub()
+                                        Try
+                                            windows(window)
+                                        Catch ex As Exception
+                                            If failure Is Nothing Then failure = ex
+                                            window.Close()
+                                        End Try
+                                    End Sub))
+                            End If
                         Next
                     End Sub
                 timer.Start()
                 Try
                     action()
                 Catch ex As Exception
-                    failure = ex
+                    If failure Is Nothing Then failure = ex
                 Finally
                     timer.Dispose()
                 End Try
@@ -35,7 +57,7 @@ Public Class MessageBoxAnswerer
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.Start()
         Assert.True(ui.Join(60000), "the code under test still waits; boxes so far: " & String.Join(" / ", shown))
-        If failure IsNot Nothing Then Throw New Exception("the code under test failed", failure)
+        If failure IsNot Nothing Then Throw New Exception("the code under test failed; boxes: " & String.Join(" / ", shown), failure)
         Return shown
     End Function
 
