@@ -2101,7 +2101,13 @@ GO
 
 CREATE TABLE [dbo].[time_series_data] (
     [gmt_event] datetime NULL,
-    [asset_UUID] uniqueidentifier NULL
+    [asset_UUID] uniqueidentifier NULL,
+    [segment_uuid] uniqueidentifier NULL,
+    [asset_meas_loc_uuid] uniqueidentifier NULL,
+    [belmemex_mloc_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [test_type_id] int NULL,
+    [data_value] float NULL
 ) ON [PRIMARY]
 GO
 

@@ -92,6 +92,41 @@ namespace ProcessLayer.Tests
     
 
         [Fact]
+        public void AssetsOnSegment_GivesTheSegmentsAssetWithItsSummary()
+        {
+            var s = NewSite("S100");
+            var onSegment = _p.ProcessLayer.AssetSeg.getAssetsOnSegment(s.site, s.line.ToString());
+            Assert.Equal(1, (int)onSegment.oMessage.Success);
+            var asset = ((System.Collections.IEnumerable)onSegment.oAssetList).Cast<dynamic>().Single();
+            Assert.Equal(s.motor, (Guid)asset.asset_UUID);
+            Assert.Equal("Fan motor", (string)asset.Tag);
+            Assert.Equal(s.site, (string)asset.AssetOrgSite);
+            Assert.Equal("2", (string)asset.oHealthAssessment.oHealthLevelType.HealthScale);
+            Assert.Equal("1", (string)asset.oAssetType.AssetTypeCode);
+        }
+
+        [Fact]
+        public void RecentSeriesByDays_GivesTheDailyValuesOfTheAsset_AndMarksTheDaysWithoutReadings()
+        {
+            var s = NewSite("D100");
+            foreach (var (at, value) in new[] { ("2024-06-01 08:00:00", 10.0), ("2024-06-02 08:00:00", 11.0), ("2024-06-02 16:00:00", 13.0), ("2024-06-03 09:00:00", 14.5) })
+                _p.Exec("INSERT INTO time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) VALUES (@p0, @p1, 5, 1, 13, @p2)", at, s.motor, value);
+            // The historian's start (FormHistorian.setTSDConnection): the series database from mcegold.dbc's tsd_connect_string.
+            dynamic tsd = _p.Pdl._TSDconnectToken;
+            tsd.connectMode = belmemex.util.ConnectionToken.connectionType.SQL_Authentication;
+            tsd.Server = "127.0.0.1," + _p.Port;
+            tsd.Database = ProgramComponents.Database;
+            tsd.Login = "sa";
+            tsd.Password = SqlServerStandIn.StandInFixture.Password;
+            tsd.useDynamicPort = false;
+            var series = _p.ProcessLayer.TimeSeries_interface.getRecentSeriesByDays(s.motor.ToString(), 5, 1, 13, 5, 0, 0);
+            var xml = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String((string)series.data));
+            var rows = System.Xml.Linq.XDocument.Parse(xml).Root.Elements().Select(e => (DateTime.Parse((string)e.Element("og_interval")), (string)e.Element("Value"))).ToList();
+            // The series starts at its first day and runs on for the days asked (one row a day after the first).
+            Assert.Equal(new[] { (new DateTime(2024, 6, 2), "12"), (new DateTime(2024, 6, 3), "14.5"), (new DateTime(2024, 6, 4), "-99999"), (new DateTime(2024, 6, 5), "-99999") }, rows);
+        }
+
+        [Fact]
         public void WatchlistFill_GivesTheListAndItsAssetsInOrder()
         {
             var s = NewSite("L200");

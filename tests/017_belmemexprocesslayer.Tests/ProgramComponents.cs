@@ -71,6 +71,7 @@ namespace ProcessLayer.Tests
         public string getComponentAssemblyLocation(string name) => ProgramFolder;
 
         public dynamic Pdl => _components["PDL"];
+        public int Port => _server.Port;
         public dynamic ProcessLayer => _components["ProcessLayer"];
 
         public void Exec(string sql, params object[] values)
