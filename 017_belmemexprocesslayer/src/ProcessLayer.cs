@@ -162,6 +162,20 @@ namespace belmemex.processlayer
             }
         }
 
+        /// <summary>The log-in token (route api/Security/TokenRequest).</summary>
+        public belmemex.processlayer.site.Login_interface Security
+        {
+            get
+            {
+                belmemex.processlayer.site.Login_interface login = new belmemex.processlayer.site.Login_interface();
+                login.setLocation = assemblyLocation;
+                login.setReportRef = report;
+                login.setPDoRef(ref pdl);
+                login.setUIRef(ref ui);
+                return login;
+            }
+        }
+
         public TestSetup TestSetup
         {
             get

@@ -59,5 +59,15 @@ namespace ProcessLayerAPI.Tests
             Assert.Equal("Line 1", (string)segment["Tag"]);
             Assert.Equal(line.ToString(), (string)segment["oChildLink"]["SegmentUUID"], StringComparer.OrdinalIgnoreCase);
         }
+
+        [Fact]
+        public void TokenRequest_GivesTheTokenOfTheCredentials()
+        {
+            JObject login = Get("api/Security/TokenRequest/wl;secret");
+            string expected;
+            using (var sha = System.Security.Cryptography.SHA256.Create())
+                expected = Convert.ToBase64String(sha.ComputeHash(System.Text.Encoding.ASCII.GetBytes("wl;secret")));
+            Assert.Equal(expected, (string)login["Token"]);
+        }
 }
 }

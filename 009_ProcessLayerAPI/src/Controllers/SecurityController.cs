@@ -23,9 +23,9 @@ namespace ProcessLayerAPI.Controllers
             string jsonString = string.Empty;
             try
             {
-                dynamic webUI = Pdl.getComponentRef("processlayer");
+                dynamic webUI = global::webUI.getComponentRef("processlayer");
                 dynamic obj = webUI.Security.Login(credentials);
-                jsonString = JsonConvert.SerializeObject(obj.Login_interface);
+                jsonString = JsonConvert.SerializeObject(obj);
 
             }
             catch (Exception)

@@ -83,6 +83,7 @@ namespace belmemex.processlayer.site
                 {
                     //   Have this so we can just return it to XLinkPDLibrary.   Call direct through as no need to go through web
                     //      services.    If this is models it will never be used.
+                    returnVal = getTokenLocal(incoming_creds);
                 }
 
 
@@ -91,7 +92,6 @@ namespace belmemex.processlayer.site
             {   // Just bubble up.   Let Library handle it
                 throw;
             }
-            // When not on web services, this returns the empty LoginInfo made at the start.
             return returnVal;
         }
 
