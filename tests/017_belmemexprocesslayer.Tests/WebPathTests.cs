@@ -1,0 +1,108 @@
+using System;
+using System.Data;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Threading;
+using Xunit;
+using belmemex.util;
+
+namespace ProcessLayer.Tests
+{
+    /// <summary>
+    /// The process layer's calls in web-services mode: the data layer's connection token holds the web-services address
+    /// (http://localhost:port/), from which webAPIInterfaces builds the ProcessLayer Web API's address
+    /// http://processlayer.localhost:port/. The Web API (009) is the built site (install/ProcessLayerAPI) served by the XSP
+    /// stand-in on this machine, its settings (bin/files/mcegold.dbc) pointed at the test's database. The name
+    /// processlayer.localhost reaches this machine through the HTTP proxy setting (http_proxy, or system.net's defaultProxy
+    /// in the program's .config), which the test sets in the process: Mono's WebRequest.DefaultWebProxy.
+    /// </summary>
+    [Collection("program")]
+    public sealed class WebPathTests : IDisposable
+    {
+        static readonly string SiteFolder = Path.GetFullPath(Path.Combine(ProgramComponents.ProgramFolder, "..", "ProcessLayerAPI"));
+        readonly ProgramComponents _p;
+        readonly string _root = Path.Combine(Path.GetTempPath(), "processlayer-web-" + Guid.NewGuid().ToString("N"));
+        readonly Process _host;
+        readonly int _port;
+        readonly IWebProxy _proxyBefore = WebRequest.DefaultWebProxy;
+
+        public WebPathTests(ProgramComponents p)
+        {
+            _p = p;
+            string bin = Path.Combine(_root, "bin"), files = Path.Combine(bin, "files");
+            Directory.CreateDirectory(files);
+            foreach (string file in Directory.GetFiles(Path.Combine(SiteFolder, "bin")))
+                File.Copy(file, Path.Combine(bin, Path.GetFileName(file)));
+            Directory.CreateDirectory(Path.Combine(bin, "Req"));
+            foreach (string file in Directory.GetFiles(Path.Combine(SiteFolder, "bin", "Req")))
+                File.Copy(file, Path.Combine(bin, "Req", Path.GetFileName(file)));
+            foreach (string name in new[] { "regFile.xml", "comp_List.xml" })
+                File.Copy(Path.Combine(SiteFolder, "bin", "files", name), Path.Combine(files, name));
+            foreach (string name in new[] { "Global.asax", "Web.config" })
+                File.Copy(Path.Combine(SiteFolder, name), Path.Combine(_root, name));
+            var settings = new DataSet();
+            Assert.True(General.GetUnicodeEncodedXMLFile(Path.Combine(SiteFolder, "bin", "files", "mcegold.dbc"), ref settings));
+            foreach (string table in new[] { "connectString", "tsd_connect_string" })
+            {
+                settings.Tables[table].Rows[0]["port"] = _p.Port.ToString();
+                settings.Tables[table].Rows[0]["database"] = ProgramComponents.Database;
+            }
+            string xml = settings.GetXml();
+            Assert.True(General.WriteUnicodeEncodedXmlFile(ref xml, Path.Combine(files, "mcegold.dbc")));
+
+            var probe = new System.Net.Sockets.TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            _port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            // "+": the site answers whatever host name the request names, as XSP does.
+            _host = Process.Start(new ProcessStartInfo("mono", "\"" + Path.Combine(bin, "AspNetHost.exe") + "\" --root \"" + _root + "\" --port " + _port + " --address +") { UseShellExecute = false });
+            for (int i = 0; i < 150 && !Listening(_port); i++) Thread.Sleep(200);
+            WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + _port + "/", true);
+        }
+
+        static bool Listening(int port)
+        {
+            try { using (var c = new System.Net.Sockets.TcpClient()) { c.Connect(IPAddress.Loopback, port); return true; } }
+            catch (System.Net.Sockets.SocketException) { return false; }
+        }
+
+        /// <summary>Component "ProcessLayer" over a data layer that the log-in put in web-services mode.</summary>
+        dynamic WebServicesProcessLayer()
+        {
+            dynamic pdl = _p.Pdl.Clone();
+            var token = new ConnectionToken { connectMode = ConnectionToken.connectionType.WebService, URL = "http://localhost:" + _port + "/" };
+            pdl.inititializePDO(conn_token: token);
+            object processLayer = Activator.CreateInstance(((object)_p.ProcessLayer).GetType());
+            object pdo = pdl, ui = _p;
+            ((dynamic)processLayer).setPDoRef(ref pdo);
+            ((dynamic)processLayer).setUIRef(ref ui);
+            ((dynamic)processLayer).setLocation = ProgramComponents.ProgramFolder;
+            return processLayer;
+        }
+
+        [Fact]
+        public void AssetsOnSegment_ComeFromTheWebApi()
+        {
+            Guid line = Guid.NewGuid(), motor = Guid.NewGuid();
+            _p.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('WEB1', @p0, 1)", line);
+            _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, 'WEB1', 'Web motor', 3, 1)", motor);
+            _p.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, 'WEB1')", motor, line);
+
+            var onSegment = WebServicesProcessLayer().AssetSeg.getAssetsOnSegment("WEB1", line.ToString());
+            Assert.Equal(1, (int)onSegment.oMessage.Success);
+            var asset = ((System.Collections.IEnumerable)onSegment.oAssetList).Cast<dynamic>().Single();
+            Assert.Equal(motor, (Guid)asset.asset_UUID);
+            Assert.Equal("Web motor", (string)asset.Tag);
+            Assert.Equal("3", (string)asset.oHealthAssessment.oHealthLevelType.HealthScale);
+        }
+
+        public void Dispose()
+        {
+            WebRequest.DefaultWebProxy = _proxyBefore;
+            try { if (!_host.HasExited) _host.Kill(); _host.WaitForExit(5000); } catch (InvalidOperationException) { }
+            try { Directory.Delete(_root, true); } catch (IOException) { }
+        }
+    }
+}
