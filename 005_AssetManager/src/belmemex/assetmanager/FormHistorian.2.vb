@@ -163,6 +163,7 @@ Namespace belmemex.assetmanager
 
             ' Add any initialization after the InitializeComponent() call.
             _pl = _ref.UI.getComponentRef("ProcessLayer") ' this needs to come first so the TSTD links for Runninghour and othersdata on segment and asset level can be established
+            setTSDConnection()
             ' The form is still built after this message, so callers get a window even with
             ' nothing selected.
             If _ref.UI.activeSelection.historian.AssetSelected = False AndAlso _ref.UI.activeSelection.historian.SegmentSelected = False Then
@@ -243,8 +244,8 @@ Namespace belmemex.assetmanager
         End Sub
 
         ''' <summary>
-        ''' Reads the first row of table tsd_connect_string from the credentials file next to the UI
-        ''' assembly. A missing file, table or row throws here uncaught, and in that case the
+        ''' Reads the first row of table tsd_connect_string from the credentials file of the UI
+        ''' folder. A missing file, table or row throws here uncaught, and in that case the
         ''' connection token is left untouched.
         ''' </summary>
         Public Sub setTSDConnection()
@@ -255,6 +256,8 @@ Namespace belmemex.assetmanager
             Dim strDBpassword As String = ""
             Dim strAssemblyLocation As String = _ref.UI.getUIAssemblyLocation
             Dim strDBcredentials As String = System.IO.Path.Combine(strAssemblyLocation, "mcegold.dbc")
+            ' As the program finds it (OpenLoginScreen): beside a build output folder ending in "bin", else in Req.
+            If Not Application.StartupPath.ToLower().EndsWith("bin") Then strDBcredentials = System.IO.Path.Combine(strAssemblyLocation, "Req", "mcegold.dbc")
 
             ds_dbCredenials = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(strDBcredentials)
 
@@ -267,12 +270,12 @@ Namespace belmemex.assetmanager
 
             ' All token fields are written together after every value has been read, so a failed
             ' read never leaves the token half-updated.
-            _ref.Pdo._TSDconnectToken._connectMode = 1 ' note that for pmd connection connect mode is not enumeratable dbconstr_special; the mode must be set in the compoents
-            _ref.Pdo._TSDconnectToken._server = strDBconnString
-            _ref.Pdo._TSDconnectToken._database = strDBinstanceName
-            _ref.Pdo._TSDconnectToken._login = strDBloginName
-            _ref.Pdo._TSDconnectToken._password = strDBpassword
-            _ref.Pdo._TSDconnectToken._useDynamicPort = False
+            _ref.Pdo._TSDconnectToken.connectMode = 1 ' note that for pmd connection connect mode is not enumeratable dbconstr_special; the mode must be set in the compoents
+            _ref.Pdo._TSDconnectToken.Server = strDBconnString
+            _ref.Pdo._TSDconnectToken.Database = strDBinstanceName
+            _ref.Pdo._TSDconnectToken.Login = strDBloginName
+            _ref.Pdo._TSDconnectToken.Password = strDBpassword
+            _ref.Pdo._TSDconnectToken.useDynamicPort = False
         End Sub
 
 

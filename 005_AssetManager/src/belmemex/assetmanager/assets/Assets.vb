@@ -349,6 +349,10 @@ Public Class Assets
         ActiveSelection.testHistory.lc_color_code = ActiveSelection.asset.lc_color_code
         ActiveSelection.testHistory.lc_health_level_id = ActiveSelection.asset.lc_health_level_id
         ActiveSelection.NodeType = "asset"
+        ' The asset the Historian chart opens on (FormHistorian reads the historian selection).
+        ActiveSelection.historian.AssetSelected = True
+        ActiveSelection.historian.AssetUUID = asset_uuid
+        ActiveSelection.historian.AssetName = ActiveSelection.asset.user_tag_ident
 
         If issue_selection_notification Then
             _refs.UI.AssetSelectionNotification(True, update_from_form)
