@@ -6,13 +6,14 @@ Partial Public Class FormHistorian
     ''' <summary>
     ''' Fetches and plots the latest window of the chosen KPI (_hoursToFetch hours up to now) for the asset
     ''' or segment: from the CSV source in diagnostic mode, otherwise from the process layer's time series
-    ''' (getRecentSeriesByHours / ...OnSegment, whose data is the series as dataset XML).
+    ''' (getRecentSeriesByHours / ...OnSegment, whose data is the series as dataset XML in base64).
     ''' </summary>
     Private Sub FetchTicksRecent()
         Try
             If TryServeCsvRecent(INTERVALTYPE.Hour, _hoursToFetch) Then Exit Sub
-            Dim days As Integer = _hoursToFetch \ 24
-            Dim hours As Integer = _hoursToFetch Mod 24
+            ' The process layer's hours call takes the window in days and the tick in hours (one-hour ticks here).
+            Dim days As Integer = CInt(Math.Ceiling(_hoursToFetch / 24.0))
+            Dim hours As Integer = 1
             Dim time_series As Object = _pl.TimeSeries_interface()
             Dim series As ProcessLayerDef.TimeSeries.TimeSeries
             If isSegment Then
@@ -21,7 +22,7 @@ Partial Public Class FormHistorian
                 series = time_series.getRecentSeriesByHours(historianUUID, selectedKPI, selectedSectionID, CInt(historianTestTypeID), days, hours, tzOffset, aggregateFunction)
             End If
             Dim ds As New DataSet
-            If series IsNot Nothing AndAlso Not String.IsNullOrEmpty(series.data) Then ds.ReadXml(New IO.StringReader(series.data))
+            If series IsNot Nothing AndAlso Not String.IsNullOrEmpty(series.data) Then ds.ReadXml(New IO.StringReader(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(series.data))))
             ParseAndPlotData(ds, DataMergeMode.Replace, True)
         Catch ex As Exception
             Debug.DisplayError(ex, "FetchTicksRecent")

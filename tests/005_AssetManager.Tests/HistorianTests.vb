@@ -1,0 +1,50 @@
+''' <summary>The Historian chart of an asset: the asset's readings in the time-series table, read through component ProcessLayer from the series database the settings file names.</summary>
+Public Class HistorianTests
+
+    <Fact>
+    Public Sub Historian_OfTheSelectedAsset_ChartsItsReadingsOfTheLastMonth_FromTheSettingsFilesSeriesDatabase()
+        Using program As New ProgramBehindTheCheck()
+            Dim folder = program.NewFolder("Line 1")
+            Dim motor = program.NewAsset("Fan motor", folder)
+            ' Three power-test readings of the motor's total power (KPI "Total power" of the program's settings), one a day.
+            Dim now = DateTime.UtcNow
+            For Each reading In {(now.AddDays(-3), 10.0), (now.AddDays(-2), 12.5), (now.AddDays(-1), 14.0)}
+                program.Exec("insert into time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) values (@at, @asset, 69, 1, 13, @value)",
+                             "@at", reading.Item1.ToString("yyyy-MM-dd HH:00:00"), "@asset", motor, "@value", reading.Item2)
+            Next
+            ' The installed settings file (Req\mcegold.dbc) with its series database (tsd_connect_string) at this test's database.
+            Dim settings = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "mcegold.dbc"))
+            Dim series_db = settings.Tables("tsd_connect_string").Rows(0)
+            series_db("server") = "127.0.0.1," & CType(ProgramBehindTheCheck.GetField(program, "_server"), SqlServerStandIn.StandInFixture).Port
+            series_db("database") = ProgramBehindTheCheck.DatabaseName
+            Dim ui_folder = Path.Combine(Path.GetTempPath, "historian-" & Guid.NewGuid.ToString("N"))
+            Directory.CreateDirectory(Path.Combine(ui_folder, "Req"))
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(settings.GetXml, Path.Combine(ui_folder, "Req", "mcegold.dbc"))
+            Try
+                ' The data layer's time zone, as the program sets it after the login (ReloadPreferences).
+                program.Form.SetPdoTimeInfo()
+                program.SelectFolder(folder)
+                Dim asset_interface = ProgramBehindTheCheck.GetField(program.AssetManager, "_assetInterface")
+                asset_interface.GetType.GetMethod("updateAssetActiveSelections").Invoke(asset_interface, {ProgramBehindTheCheck.SiteCode, motor, True, Type.Missing, Type.Missing, Type.Missing})
+                ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ui_folder)
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        program.AssetManager.methodInterface("showHistorian", Nothing)
+                        Application.DoEvents()
+                    End Sub, Function(caption, text) DialogResult.OK)
+
+                Assert.Empty(shown)
+                Dim historian = ProgramBehindTheCheck.OpenForm("FormHistorian")
+                Assert.Equal("Fan motor", CType(ProgramBehindTheCheck.Member(historian, "lblAssetSegmentInfo"), Label).Text)
+                Dim values = CType(ProgramBehindTheCheck.Member(historian, "_yData"), Double()).Where(Function(v) Not Double.IsNaN(v))
+                ' One-hour ticks of the last month, the hours without a reading empty; the process layer's series starts one tick
+                ' after its first reading (its gap filler, shared with the calls that fetch what is newer than a reading).
+                Assert.Equal({12.5, 14.0}, values)
+            Finally
+                ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ProgramBehindTheCheck.ProgramFolder)
+                Directory.Delete(ui_folder, True)
+            End Try
+        End Using
+    End Sub
+
+End Class
