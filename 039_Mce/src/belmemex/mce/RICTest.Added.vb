@@ -42,7 +42,7 @@ Partial Class RICTest
     End Sub
 
     ''' <summary>
-    ''' Reads the rotor position of the selected row: the inductances 1-2, 1-3 and 2-3
+    ''' Powers the tester on at the first reading, then reads the rotor position of the selected row: the inductances 1-2, 1-3 and 2-3
     ''' (CaptureIndPhToPh at the test frequency) and their imbalance, into the row and the charts,
     ''' then moves to the next position; at the last one EndTest asks whether to go on to 360°.
     ''' </summary>
@@ -50,7 +50,19 @@ Partial Class RICTest
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         _inTest = True
         Try
+            If Not _mceOn Then
+                Dim unitId As Short = 0
+                If _mceRunObj.MCEPowerOn(1, unitId, AssemblyLocation, isPractice) <> 1 Then
+                    TestStartError(MultiLang.Translate("Could not communicate with tester"))
+                    Exit Sub
+                End If
+                _unitID = unitId
+                _mceOn = True
+                _firstTest = False
+            End If
             Dim phases() As Short = {12, 13, 23}
+            ' The grid's columns: Ind. 1-2, Ind. 2-3, Ind. 3-1.
+            Dim columns() As Integer = {1, 3, 2}
             For p As Integer = 0 To 2
                 Dim value As Single = 0
                 Dim quality As Short = 0
@@ -61,10 +73,10 @@ Partial Class RICTest
                     Exit Sub
                 End If
                 _phaseTestValues(p, _testRow) = value
-                DataGrid.ActiveSheet.Cells(_testRow + 1, p + 1).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
+                DataGrid.ActiveSheet.Cells(_testRow, columns(p)).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
             Next
             _phaseTestValues(3, _testRow) = ClsCalc.calc_imbalance(_phaseTestValues(0, _testRow), _phaseTestValues(1, _testRow), _phaseTestValues(2, _testRow))
-            DataGrid.ActiveSheet.Cells(_testRow + 1, 4).Text = _phaseTestValues(3, _testRow).ToString("F2")
+            DataGrid.ActiveSheet.Cells(_testRow, 4).Text = _phaseTestValues(3, _testRow).ToString("F2")
             _anglesTested(_testRow) = True
             _testsCompleted += 1
             For p As Integer = 0 To 2
