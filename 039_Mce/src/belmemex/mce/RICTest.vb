@@ -1235,7 +1235,7 @@ Partial Public Class RICTest
                 End If
             End If
 
-            If _inTest Then
+            If _inTest OrElse _mceOn Then
                 ClsUtil.DisableX(Me)
                 SetTestButtonEnabledState(False)
                 DissableMenuBar()
