@@ -7,8 +7,8 @@ Friend Class RICChartLines
 
     ''' <summary>
     ''' Draws the three inductances (rows 0-2 of raw, one column per rotor position increment
-    ''' degrees apart) as the first three series of the chart's first group, and two horizontal
-    ''' lines at mean + 3σ and mean - 3σ across the positions; returns those two lines.
+    ''' degrees apart) as the first three series of the chart's first group, and its series 3 and 4 as
+    ''' horizontal lines at mean + 3σ and mean - 3σ across the positions; returns those two lines.
     ''' </summary>
     Public Shared Function Draw(ByVal chart As C1.Win.C1Chart.C1Chart, ByVal raw(,) As Single, ByVal increment As Single, ByVal mean As Double, ByVal std As Double) As C1.Win.C1Chart.ChartDataSeries()
         If chart Is Nothing OrElse chart.ChartGroups.Count = 0 Then Return New C1.Win.C1Chart.ChartDataSeries() {Nothing, Nothing}
@@ -32,7 +32,11 @@ Friend Class RICChartLines
         Dim lines(1) As C1.Win.C1Chart.ChartDataSeries
         Dim limits() As Double = {mean + 3 * std, mean - 3 * std}
         For k As Integer = 0 To 1
-            lines(k) = list.AddNewSeries()
+            ' Series 3 and 4 of the chart's layout (its PropBag) are the two limit lines.
+            While list.Count <= 3 + k
+                list.AddNewSeries()
+            End While
+            lines(k) = list(3 + k)
             lines(k).X.CopyDataIn(New Double() {0, xs(xs.Length - 1)})
             lines(k).Y.CopyDataIn(New Double() {limits(k), limits(k)})
         Next
