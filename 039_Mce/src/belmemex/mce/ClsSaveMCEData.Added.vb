@@ -48,7 +48,8 @@ Partial Public Class ClsSaveMCEData
         ' The signed-in agent who took the test, on its test event.
         template.Tables("belmemex_test_event").Rows(0)("agent_uuid") = UI.activeSelection.agent.agent_uuid
         template.Tables("belmemex_test_event").Rows(0)("org_agent_site") = UI.activeSelection.agent.agent_org_site
-        PdO.createTest(template, Nothing, False, False, 1, True, UI.activeSelection.agent.agent_org_site)
+        ' The readings (belmemex_sp_raw_data.raw_data, Single()) are written by the data layer in their stored form.
+        PdO.createTest(template, Nothing, False, True, 1, True, UI.activeSelection.agent.agent_org_site)
         RefreshTestHistory(_AssetUUID)
         Return True
     End Function
