@@ -1,4 +1,5 @@
 Partial Class DemodWaterfall
+    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  

@@ -6,6 +6,18 @@ Imports ZenroLin.belmemex.emax
 
 Partial Public Class DemodWaterfall : Inherits BelmemexForm
 
+    ''' <summary>
+    ''' The scalar columns of the list. The code gives no measurement ids for them and the demodulation
+    ''' save writes none of them as scalars, so each keeps an id no row has and its column stays blank.
+    ''' </summary>
+    Private Enum ScalarMeasurements
+        ipk = -1
+        thd = -2
+        rs1x = -3
+        rs2x = -4
+        rs1xp = -5
+    End Enum
+
     Private Property ActiveTestDataList As List(Of ActiveTestData)
 
     Private listViewSelectionList As List(Of WaterFallTag)

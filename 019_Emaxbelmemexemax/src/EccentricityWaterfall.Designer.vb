@@ -1,5 +1,6 @@
 Partial Class EccentricityWaterfall
     Inherits Global.belmemex.util.BelmemexForm
+    Private components As System.ComponentModel.IContainer
 
     Friend WithEvents WaterfallChart As WaterfallChart
     <System.Diagnostics.DebuggerStepThrough()> _

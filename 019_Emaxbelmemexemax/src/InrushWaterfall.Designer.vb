@@ -1,11 +1,12 @@
 Partial Class InrushWaterfall
     Inherits Global.belmemex.util.BelmemexForm
+    Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents WaterfallChart As BelmemexControls.WaterfallChart
+    Friend WithEvents WaterfallChart As Global.Emax.belmemex.emax.WaterfallChart
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(InrushWaterfall))
-        Me.WaterfallChart = New BelmemexControls.WaterfallChart()
+        Me.WaterfallChart = New Global.Emax.belmemex.emax.WaterfallChart()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.btnNext = New System.Windows.Forms.Button()
         Me.IconImages = New System.Windows.Forms.ImageList(Me.components)

@@ -1,6 +1,17 @@
 Imports belmemex.util
 Imports System.IO
 Public Class InrushWaterfallSixChannel : Inherits BelmemexForm
+
+    ''' <summary>The channel whose captures are on view.</summary>
+    Private Enum SeriesName
+        CurrentOne
+        CurrentTwo
+        CurrentThree
+        VoltageOne
+        VoltageTwo
+        VoltageThree
+    End Enum
+
 #Region "Properties"
 
     Private _AtdList As List(Of ZenroLin.belmemex.emax.ActiveTestData)
@@ -46,7 +57,7 @@ Public Class InrushWaterfallSixChannel : Inherits BelmemexForm
             dataPointList = New List(Of DataPointItem)
 
             For Each atd In Me.AtdList
-                Dim SampFreqFactor = EmaxCalculations.HACK_GetSampFreqFactor(atd)
+                EmaxCalculations.HACK_GetSampFreqFactor(atd)
                 dataPointList.Add(New DataPointItem(atd))
             Next
 

@@ -296,9 +296,9 @@ Public Class PowerFFTWaterfall
           ' The buffer holds nine values per bin; offsets 1, 3 and 5 are the three phases, and the
           ' first block of nine is skipped. The highest index read, for SampNum 1024, is 256 * 9 +
           ' 5 = 2309.
-          Me.PhaseOne.Points.AddXY(freq, Util.VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 1), 20))
-          Me.PhaseTwo.Points.AddXY(freq, Util.VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 3), 20))
-          Me.PhaseThree.Points.AddXY(freq, Util.VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 5), 20))
+          Me.PhaseOne.Points.AddXY(freq, VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 1), 20))
+          Me.PhaseTwo.Points.AddXY(freq, VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 3), 20))
+          Me.PhaseThree.Points.AddXY(freq, VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 5), 20))
         Next
         SetSeriesProperties(Me.PhaseOne, testData)
         SetSeriesProperties(Me.PhaseTwo, testData)

@@ -6,6 +6,14 @@ Imports System.Drawing.Imaging
 
 Partial Public Class VCFFTWaterfall
     Inherits BelmemexForm
+
+    ''' <summary>The phase whose spectra are on view.</summary>
+    Private Enum PhaseNumber
+        PhaseOne
+        PhaseTwo
+        PhaseThree
+    End Enum
+
     ''' <summary>
     ''' Holds one test and its three phase spectra, one series per phase, all built once when
     ''' the form opens.

@@ -25,7 +25,7 @@ Public Class WaterfallFormHelper
         ' empty one, falls through to "Unknown".
         Select Case row.Item("lc_status").ToString()
             Case "0"
-                Return ResolutionFormatter.FormatValueForResolutionWithRefLookup(row.Item("data_value"), row.Item("belmemex_mloc_type_id"), row.Item("decimal_point"), DataDS.Tables("q_belmemex_test_event_num_data"))
+                Return Global.belmemex.common.ResolutionFormatter.FormatValueForResolutionWithRefLookup(row.Item("data_value"), row.Item("belmemex_mloc_type_id"), row.Item("decimal_point"), DataDS.Tables("q_belmemex_test_event_num_data"))
             Case "1"
                 Return AlertAlarmRef.lookupException(row.Item("data_value"), "")
             Case "2"

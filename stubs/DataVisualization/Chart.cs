@@ -70,6 +70,19 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public ChartImageWrapMode BackImageWrapMode { get; set; }
         public Color BackColor { get; set; }
         public bool Visible { get; set; }
+        public Axis AxisX { get; } = new Axis();
+        public Axis AxisY { get; } = new Axis();
+    }
+
+    public class LabelStyle { public string Format { get; set; } = ""; }
+
+    /// <summary>An axis of a chart area: its title, label format and range (NaN: from the data).</summary>
+    public class Axis
+    {
+        public string Title { get; set; } = "";
+        public LabelStyle LabelStyle { get; } = new LabelStyle();
+        public double Minimum { get; set; } = double.NaN;
+        public double Maximum { get; set; } = double.NaN;
     }
 
     public class Legend : ChartNamedElement
@@ -140,6 +153,10 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public int BorderWidth { get; set; }
         public DataPointCollection Points { get; private set; }
         public SmartLabelStyle SmartLabelStyle { get; } = new SmartLabelStyle();
+        public string LegendText { get; set; } = "";
+        private bool _enabled = true;
+        /// <summary>A disabled series stays in the chart but is not drawn.</summary>
+        public bool Enabled { get { return _enabled; } set { _enabled = value; Changed(); } }
 
         /// <summary>A custom property of the series, such as "DoughnutRadius".</summary>
         public string this[string name]
@@ -261,7 +278,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
             {
                 if (!area.BackColor.IsEmpty && area.BackColor != Color.Transparent)
                     using (var back = new SolidBrush(area.BackColor)) g.FillRectangle(back, AreaRect(area));
-                foreach (var s in SeriesOf(area))
+                foreach (var s in SeriesOf(area).Where(x => x.Enabled))
                 {
                     if (IsRing(s)) PaintRing(g, area, s); else PaintLine(g, area, s);
                 }
@@ -305,8 +322,10 @@ namespace System.Windows.Forms.DataVisualization.Charting
         {
             if (s.Points.Count < 2) return;
             var plot = PlotRect(area);
-            double minX = s.Points.Min(p => p.XValue), maxX = s.Points.Max(p => p.XValue);
-            double minY = s.Points.Min(p => p.YValues[0]), maxY = s.Points.Max(p => p.YValues[0]);
+            double minX = double.IsNaN(area.AxisX.Minimum) ? s.Points.Min(p => p.XValue) : area.AxisX.Minimum;
+            double maxX = double.IsNaN(area.AxisX.Maximum) ? s.Points.Max(p => p.XValue) : area.AxisX.Maximum;
+            double minY = double.IsNaN(area.AxisY.Minimum) ? s.Points.Min(p => p.YValues[0]) : area.AxisY.Minimum;
+            double maxY = double.IsNaN(area.AxisY.Maximum) ? s.Points.Max(p => p.YValues[0]) : area.AxisY.Maximum;
             if (maxX == minX) maxX = minX + 1;
             if (maxY == minY) maxY = minY + 1;
             var line = s.Points.Select(p => new PointF(plot.X + (float)((p.XValue - minX) / (maxX - minX) * plot.Width),
