@@ -557,6 +557,7 @@ CREATE TABLE [dbo].[belmemex_test_event] (
     [measurement_source_condition] nvarchar(255) NULL,
     [UUID] uniqueidentifier NULL,
     [org_agent_site] varchar(32) NULL,
+    [eam_config_uuid] uniqueidentifier NULL,
     CONSTRAINT [PK_belmemex_test_event] PRIMARY KEY CLUSTERED ([asset_UUID], [gmt_event], [test_type_id], [belmemex_as_sect_id])
 ) ON [PRIMARY]
 GO

@@ -119,7 +119,7 @@ Public Enum BelmemexTestTypes
     comp_start = 55
     motor_rms_current = 56
     motor_power_compare = 57
-    load_tie = 58
+    load_tie = POWER_ACTIVE ' A saved power test is set up from the history under this name (ATDRetriever).
     motor_noload = 59
     spec_dist = 60
     motor_bearing_eval = 61
@@ -133,9 +133,10 @@ Public Enum BelmemexTestTypes
     DirectCurrent = 97
     Electrical = 98
     Mechanical_Vibration = 100
-    Rotor_Evaluation = 101
-    InRush_Current = 102
-    SweptSignalForFilterATD = 103
+    ' The history's waterfall picks its window by these three from the test type id the history hands it.
+    Rotor_Evaluation = FAST_ROTOR_TSA
+    InRush_Current = INRUSH_INV
+    SweptSignalForFilterATD = POWER_ACTIVE
     FieldOverallTest = 104
     eInrush = 105
     ePumpProblem = 106
