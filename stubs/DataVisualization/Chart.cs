@@ -1,8 +1,8 @@
 // Stand-in for System.Windows.Forms.DataVisualization.Charting (the MS Chart control), written from the parts' calls.
 // A plain chart: it holds chart areas, series of data points, legends and titles, draws pie and doughnut series as rings
-// of slices (from the top, clockwise, each point's Y its share) and other series as lines, and its HitTest finds the
-// slice under a pixel with the same geometry it draws. Areas and inner plots are placed by their ElementPosition
-// percentages, as the real control places them.
+// of slices (from the top, clockwise, each point's Y its share) and other (enabled) series as lines on their area's axis
+// range where it is set, and its HitTest finds the slice under a pixel with the same geometry it draws. Areas and inner
+// plots are placed by their ElementPosition percentages, as the real control places them.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
