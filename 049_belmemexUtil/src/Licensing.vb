@@ -102,6 +102,13 @@ Namespace belmemex.util
             Return _lockoutAssetTypes.Contains(belmemex_as_type_id.Trim)
         End Function
 
+        ''' <summary>True when the licence's EMAX row (emax table of its tech_component) names a modular tester (Modular 1).</summary>
+        Public ReadOnly Property isModular As Boolean
+            Get
+                Return LicenseDataset IsNot Nothing AndAlso IsSet(FirstValue(LicenseDataset, "emax", "Modular"))
+            End Get
+        End Property
+
     End Class
 
 End Namespace

@@ -32,7 +32,10 @@ Public Class PowerTestTests
             .CurrentTransformer = 1
             .PotentialTransformer = 1
             .BelmemexTechTypeId = 2
+            ' Taken with probe 1 of the shipped probe list (emaxprb.xml).
+            .ProbeSetting = 1
         End With
+        atd.com.defProbeSetting = 1
         ' The asset: an AC drive (type 3) with an empty nameplate summary.
         Dim summary As New DataSet
         Dim t_sum = summary.Tables.Add("q_belmemex_as_sum")

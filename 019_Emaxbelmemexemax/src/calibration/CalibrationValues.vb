@@ -185,14 +185,16 @@ Namespace calibration
             Return False
         End Function
         ''' <summary>
-        ''' probe_changed is not consulted, so values are reloaded on every call. Only cable mode
-        ''' uses the pre-modular power calibration; P-series units take the modular path here,
-        ''' unlike the other loaders.
+        ''' probe_changed is not consulted, so values are reloaded on every call. P-series units
+        ''' (from EmaxCal.xml) and cable mode (from the tester) load the pre-modular power
+        ''' calibration, as the other loaders do.
         ''' </summary>
         Public Function LoadPowerCalValuesIntoATD(ByVal probe_changed As Boolean, ByRef power_atd As ZenroLin.belmemex.emax.ActiveTestData.clsPower, _
                                                   ByRef common_atd As ZenroLin.belmemex.emax.ActiveTestData.clsCommon) As Boolean
-            If common_atd.m_Mode = ZenroLin.belmemex.emax.Mode.Cable Then
-                Dim included_in_cal As Boolean = False
+            Dim is_pseries As Boolean = DataTechType.IsPSeries(common_atd, _refs.UI)
+            If is_pseries Or common_atd.m_Mode = ZenroLin.belmemex.emax.Mode.Cable Then
+                ' getPowerCalValue's last argument tells it a P-series unit.
+                Dim included_in_cal As Boolean = is_pseries
                 ' Loads voltage and current scale factors for all three channels plus both
                 ' offsets.
                 If Not PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, power_atd.ProbeSetting, power_atd.VoltageScaleFactorA, power_atd.VoltageScaleFactorB, power_atd.VoltageScaleFactorC, power_atd.CurrentScaleFactorA, power_atd.CurrentScaleFactorB, power_atd.CurrentScaleFactorC, power_atd.Current_OffSet, power_atd.Voltage_OffSet, included_in_cal) Then Return False

@@ -60,7 +60,8 @@ Public Enum Mode
     debug = 54
     ' A test taken on demand is of the asset the main window has selected: one mode under two names.
     demand = ActiveSelection
-    eLive = 56
+    ' A live test (DataTechType.IsPSeries judges it by the licence) is the one taken on demand.
+    eLive = ActiveSelection
     eOffline = 57
     eReview = 58
     eTest = 59
