@@ -3,7 +3,8 @@
 ''' methodInterface (its registry name): "testpower" (a power test's Retest), "setassetaa" /
 ''' "setmodelaa" (an asset's or model's alert/alarm template, handed as an object with
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
-''' "setmodelts" (their test set-up). Any other verb does nothing and gives Nothing.
+''' "setmodelts" (their test set-up) and "displaywaterfallgraph" (the history (waterfall) window of the
+''' test history's selected dates, handed as its DataGraphArgs). Any other verb does nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
 
@@ -21,6 +22,8 @@ Partial Public Class EmaxInterface
                 setAssetTS(interface_object)
             Case "setmodelts"
                 setModelTS(interface_object)
+            Case "displaywaterfallgraph"
+                Call New WaterfallFormInitializer(_refs).DisplayWaterfallGraph(interface_object)
         End Select
         Return Nothing
     End Function

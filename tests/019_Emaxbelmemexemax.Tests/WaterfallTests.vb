@@ -1,12 +1,11 @@
 ''' <summary>
 ''' The history (waterfall) view of component "2", behind the licence check: two power tests of an asset saved through
-''' the data layer (as SavedPowerTestTests saves one), then the dates the test history hands on for "displaywaterfallgraph"
-''' given to the component's WaterfallFormInitializer, which loads each saved test and opens the power FFT waterfall.
+''' the data layer (as SavedPowerTestTests saves one), then the dates the test history hands on with "displaywaterfallgraph"
+''' to the component, which loads each saved test and opens the power FFT waterfall.
 ''' </summary>
 Public Class WaterfallTests
     Private Shared ReadOnly PowerCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power")
     Private Shared ReadOnly SavePower As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData")
-    Private Shared ReadOnly Initializer As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.WaterfallFormInitializer")
 
     ''' <summary>What the test history window hands on (its DataGraphArgs), read late-bound by the component.</summary>
     Public Class GraphArguments
@@ -66,7 +65,7 @@ Public Class WaterfallTests
             End With
             Dim args As New GraphArguments With {.SelectedDates = New List(Of String) From {"2026-12-14 20:00:00", "2026-12-14 21:00:00"},
                 .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid, .AssetSectionId = 1, .TestTypeId = 13}
-            Dim boxes = MessageBoxAnswerer.Run(Sub() Activator.CreateInstance(Initializer, refs).DisplayWaterfallGraph(args), Function(caption, text) DialogResult.OK)
+            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface("displaywaterfallgraph", args), Function(caption, text) DialogResult.OK)
             Assert.Empty(boxes)
 
             ' The window opens in the main window (BelmemexForm.Show(False) with the form made as its child).
