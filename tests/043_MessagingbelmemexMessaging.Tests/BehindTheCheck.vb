@@ -188,6 +188,13 @@ Public NotInheritable Class MainWindow
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
             f.Dispose()
         Next
+        ' The program's process would end here, and with it the Message Center's one-window flag and slot (shared
+        ' fields), which a disposed window leaves set.
+        Dim messaging = AppDomain.CurrentDomain.GetAssemblies.FirstOrDefault(Function(a) a.GetName.Name = "Messaging")
+        If messaging IsNot Nothing Then
+            messaging.GetType("Messaging.belmemex.Messaging.FormNotes").GetField("FormOpen").SetValue(Nothing, False)
+            messaging.GetType("Messaging.belmemex.Messaging.clsFormRef").GetField("MessageForm").SetValue(Nothing, Nothing)
+        End If
         _server.Dispose()
     End Sub
 
