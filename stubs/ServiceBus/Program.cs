@@ -54,7 +54,7 @@ namespace ServiceBusStandIn
             var host = new ContainerHost(new List<Address> { new Address("amqps://127.0.0.1:" + amqp_port) }, certificate);
             host.Listeners[0].SASL.EnableMechanism(new Symbol("MSSBCBS"), new CbsSaslProfile());
             host.Listeners[0].SASL.EnableAnonymousMechanism = true;
-            host.Listeners[0].HandlerFactory = listener => new LockTokenTags();
+            host.Listeners[0].HandlerFactory = listener => new ListenerEvents();
             host.RegisterRequestProcessor("$cbs", new CbsProcessor(ns));
             host.RegisterLinkProcessor(new EntityLinkProcessor(ns));
             host.Open();
@@ -134,7 +134,9 @@ namespace ServiceBusStandIn
         /// <summary>Each subscription of the topic gets its own copy of the message.</summary>
         public void Publish(Message message)
         {
-            byte[] encoded = message.Encode().Buffer;
+            ByteBuffer buffer = message.Encode();
+            byte[] encoded = new byte[buffer.Length]; // the buffer's array is larger than the message it holds
+            Array.Copy(buffer.Buffer, buffer.Offset, encoded, 0, buffer.Length);
             foreach (var s in Subscriptions.Values)
             {
                 s.Enqueue(encoded, Interlocked.Increment(ref SequenceNumber));
@@ -207,15 +209,27 @@ namespace ServiceBusStandIn
         }
     }
 
-    /// <summary>A message sent from a subscription goes out with its lock token as delivery tag (the client settles
-    /// by that tag).</summary>
-    public class LockTokenTags : Amqp.Handler.IHandler
+    /// <summary>
+    /// The listener's connection events. A message sent from a subscription goes out with its lock token as delivery tag
+    /// (the client settles by that tag). And each connection sends an empty frame after HeartbeatMs without a frame:
+    /// Mono 6.8's SslStream leaves BeginRead/BeginWrite to Stream's defaults, which let one run at a time (mono/mono
+    /// issue 18865, mended in Mono 6.10), and the client's TLS transport calls both; so its next frame waits until its
+    /// pending read has got something. The empty frames (AMQP 1.0 2.4.5: one may be sent at any time) give it that.
+    /// The client's open names no idle time-out; the listener sends empty frames at half the one it finds there.
+    /// </summary>
+    public class ListenerEvents : Amqp.Handler.IHandler
     {
-        public bool CanHandle(Amqp.Handler.EventId id) => id == Amqp.Handler.EventId.SendDelivery;
+        public const uint HeartbeatMs = 20;
+
+        public bool CanHandle(Amqp.Handler.EventId id) => id == Amqp.Handler.EventId.SendDelivery || id == Amqp.Handler.EventId.ConnectionRemoteOpen;
 
         public void Handle(Amqp.Handler.Event protocol_event)
         {
-            if (protocol_event.Context is Amqp.Handler.IDelivery delivery && delivery.Message?.MessageAnnotations?[new Symbol("x-opt-lock-token")] is Guid token)
+            if (protocol_event.Id == Amqp.Handler.EventId.ConnectionRemoteOpen && protocol_event.Context is Open open)
+            {
+                open.IdleTimeOut = 2 * HeartbeatMs;
+            }
+            else if (protocol_event.Context is Amqp.Handler.IDelivery delivery && delivery.Message?.MessageAnnotations?[new Symbol("x-opt-lock-token")] is Guid token)
             {
                 delivery.Tag = token.ToByteArray();
             }
@@ -329,7 +343,7 @@ namespace ServiceBusStandIn
 
         public void Send(Message message, Guid lock_token)
         {
-            _link.SendMessage(message); // LockTokenTags gives the delivery its tag: the lock token
+            _link.SendMessage(message); // ListenerEvents gives the delivery its tag: the lock token
         }
 
         public override void OnMessage(MessageContext message_context) => message_context.Complete(new Error(new Symbol("amqp:not-allowed")));

@@ -1,4 +1,10 @@
 using System;
+using System.Text;
+using System.Threading;
+using System.Threading.Tasks;
+using Microsoft.Azure.ServiceBus;
+using Microsoft.Azure.ServiceBus.Core;
+using Microsoft.Azure.ServiceBus.Management;
 using Xunit;
 
 namespace busInterface.Tests
@@ -20,13 +26,20 @@ namespace busInterface.Tests
         /// <summary>
         /// The main program's bus start after log-in (MainForm.initializeMCEGoldBus): InitializeBus with the address,
         /// both topics and the agent, the listener (which creates the agent's subscription on the receiver topic) and the
-        /// sender; the subscription check it then makes finds it. Closing the component removes it.
+        /// sender; the subscription check it then makes finds it. A form registered with the bus gets what the EAC side
+        /// sends on the receiver topic, and SendMessage reaches the EAC side's subscription on the sender topic. Closing
+        /// the component removes the agent's subscription. (One test: the component's clients are static, its listener
+        /// is made once a process, as in the program.)
         /// </summary>
         [Fact]
-        public void BusStartCreatesTheAgentsSubscriptionAndClosingRemovesIt()
+        public void BusStartSubscribesTheAgentCarriesMessagesBothWaysAndClosingRemovesIt()
         {
             string agent = Guid.NewGuid().ToString();
+            var eac = new ManagementClient(BusStandIn.Address);
+            if (!eac.SubscriptionExistsAsync(BusStandIn.SenderTopic, "eac").Result) eac.CreateSubscriptionAsync(BusStandIn.SenderTopic, "eac").Wait();
             dynamic bus = BusStandIn.NewBus();
+            object form = new BusForm();
+            bus.AddObjectToParentList(ref form);
             bus.InitializeBus(BusStandIn.Address, BusStandIn.ReceiverTopic, BusStandIn.SenderTopic, agent, true);
             bus.InitializeBusListener(120);
             bus.InitializeBusSender();
@@ -36,7 +49,23 @@ namespace busInterface.Tests
             Assert.True(bus.CheckIfSenderTopicExists(ref error));
             Assert.True(bus.CheckIfReceiverTopicExists(ref error));
 
-            ((System.Threading.Tasks.Task)bus.CloseComponent()).Wait();
+            string command = "{\"command\":\"getEACStatus\",\"BUS_GUID_UUID\":\"" + ((BusForm)form).BUS_GUID_UUID + "\"}";
+            bus.SendMessage(command);
+            var eac_receiver = new MessageReceiver(BusStandIn.Address, EntityNameHelper.FormatSubscriptionPath(BusStandIn.SenderTopic, "eac"));
+            Message sent = eac_receiver.ReceiveAsync(TimeSpan.FromSeconds(30)).Result;
+            Assert.NotNull(sent);
+            Assert.Equal(command, Encoding.UTF8.GetString(sent.Body));
+            eac_receiver.CompleteAsync(sent.SystemProperties.LockToken).Wait();
+
+            string reply = "{\"command\":\"getEACStatus\",\"status\":\"OK\",\"BUS_GUID_UUID\":\"" + ((BusForm)form).BUS_GUID_UUID + "\"}";
+            var eac_sender = new TopicClient(BusStandIn.Address, BusStandIn.ReceiverTopic);
+            eac_sender.SendAsync(new Message(Encoding.UTF8.GetBytes(reply))).Wait();
+            for (int i = 0; i < 300 && ((BusForm)form).Received == ""; i++) Thread.Sleep(100);
+            Assert.Equal(reply, ((BusForm)form).Received);
+            bus.RemoveObjectFromParentList(((BusForm)form).BUS_GUID_UUID);
+            Task.WaitAll(eac_receiver.CloseAsync(), eac_sender.CloseAsync(), eac.DeleteSubscriptionAsync(BusStandIn.SenderTopic, "eac"));
+
+            ((Task)bus.CloseComponent()).Wait();
             Assert.False(bus.CheckIfTopicSubscriptionExists(BusStandIn.Address, BusStandIn.ReceiverTopic, agent));
         }
 
@@ -48,7 +77,7 @@ namespace busInterface.Tests
             dynamic bus = BusStandIn.NewBus();
             bus.InitializeBus(BusStandIn.Address, BusStandIn.ReceiverTopic, BusStandIn.SenderTopic, agent, true);
             Assert.False(bus.CheckIfTopicSubscriptionExists());
-            ((System.Threading.Tasks.Task)bus.InitializeBusSender(true)).Wait();
+            ((Task)bus.InitializeBusSender(true)).Wait();
             Assert.True(bus.CheckIfTopicSubscriptionExists());
             Assert.False(bus.CheckIfTopicSubscriptionExists(BusStandIn.Address, BusStandIn.ReceiverTopic, agent));
             bus.DeleteTopicSubscriptions();
