@@ -9,7 +9,8 @@
 // TLS are fixed in it, and it checks the server certificate against the machine's trust store. The stand-in writes its
 // self-signed certificate for 127.0.0.1 as ServiceBus.pem beside it; the machine must trust it (under Mono:
 // `cert-sync --user out/ServiceBus/ServiceBus.pem`).
-// Settings: appsettings.json "Topics" (the topics that exist from the start) and "SharedAccessKeyName".
+// Settings: appsettings.json "Topics" (the topics that exist from the start) and "SharedAccessKeyName"; "Eac" (Eac.cs):
+// an EAC controller that answers the program's commands on the bus.
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -46,6 +47,9 @@ namespace ServiceBusStandIn
             {
                 ns.CreateTopic(topic.Value);
             }
+
+            // An EAC controller answering on the bus (Eac.cs), when the settings name one.
+            if (!string.IsNullOrEmpty(builder.Configuration["Eac:Uuid"])) new EacStandIn(ns, builder.Configuration.GetSection("Eac")).Start();
 
             X509Certificate2 certificate = LoadOrCreateCertificate(folder);
             // SB_TRACE set: every AMQP frame is written to the console.
@@ -161,8 +165,22 @@ namespace ServiceBusStandIn
 
         public void Enqueue(byte[] body, long seq)
         {
-            lock (_lock) _waiting.AddLast((body, seq));
+            lock (_lock) { _waiting.AddLast((body, seq)); Monitor.PulseAll(_lock); }
             Pump();
+        }
+
+        /// <summary>The first waiting message, taken off the subscription (receive and delete), for a receiver in this
+        /// process (the EAC stand-in); null when none comes within the wait.</summary>
+        public byte[] Take(TimeSpan wait)
+        {
+            lock (_lock)
+            {
+                if (_waiting.Count == 0) Monitor.Wait(_lock, wait);
+                if (_waiting.Count == 0) return null;
+                var item = _waiting.First.Value;
+                _waiting.RemoveFirst();
+                return item.body;
+            }
         }
 
         public void Attach(SubscriptionLinkEndpoint endpoint) { lock (_lock) _receivers.Add(endpoint); }
