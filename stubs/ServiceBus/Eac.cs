@@ -3,10 +3,9 @@
 // addressed to it (receiver logicalID its UUID, or none), and publishes its replies on the reply topic
 // (eac-to-mcegold) in the BOD form the program's readers parse (eacDefinitions.bodInterface): the reply's sender is
 // the EAC, its receiver the request's sender, its task and BOD ids the request's.
-//  - pingStatus          -> showStatus: the message block (success, message_code 0001, the request's message text);
 //  - getAllLiveEAMStatus -> showAllLiveEamStatus: the message block and EAMs, the live state of the EAC's EAMs
 //                           (FormEAC_EAMTestSchedulesStatus reads message_code, and allLiveEamStatus.EAMs under dataArea).
-// Other commands get no reply (as from an EAC that does not know them).
+// Other commands get no reply (pingStatus is sent without waiting for one; no screen reads it).
 // Settings (appsettings.json or command line, e.g. --Eac:Uuid=...): "Eac:Uuid" (no EAC runs without one),
 // "Eac:RequestTopic", "Eac:ReplyTopic", "Eac:Eams" (the EAMs on the EAC: Name, Serial, Online).
 using System;
@@ -102,8 +101,6 @@ namespace ServiceBusStandIn
 
             switch (command)
             {
-                case "pingStatus":
-                    return Reply("showStatus", sender, task, bod_id, new JsonObject { ["message"] = MessageBlock(text) });
                 case "getAllLiveEAMStatus":
                     var eams = new JsonArray();
                     foreach (var eam in _eams)
