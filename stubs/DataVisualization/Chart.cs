@@ -1,5 +1,5 @@
 // Stand-in for System.Windows.Forms.DataVisualization.Charting (the MS Chart control), written from the parts' calls.
-// A plain chart: it holds chart areas, series of data points, legends and titles, draws pie and doughnut series as rings
+// A plain chart: it holds chart areas, series of data points, and legends, draws pie and doughnut series as rings
 // of slices (from the top, clockwise, each point's Y its share) and other (enabled) series as lines on their area's axis
 // range where it is set, and its HitTest finds the slice under a pixel with the same geometry it draws. Areas and inner
 // plots are placed by their ElementPosition percentages, as the real control places them.
@@ -52,8 +52,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
                 return found;
             }
         }
-        public int IndexOf(string name) { return this.ToList().FindIndex(e => e.Name == name); }
-        public T Add(string name) { var e = (T)Activator.CreateInstance(typeof(T), name); Add(e); return e; }
         internal Chart Owner { get; set; }
         protected override void InsertItem(int index, T item) { base.InsertItem(index, item); Owner?.Invalidate(); }
         protected override void ClearItems() { base.ClearItems(); Owner?.Invalidate(); }
@@ -89,13 +87,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     {
         public Legend() : this("") { }
         public Legend(string name) { Name = name; }
-    }
-
-    public class Title : ChartNamedElement
-    {
-        public Title() : this("") { }
-        public Title(string text) { Text = text; }
-        public string Text { get; set; }
     }
 
     public class SmartLabelStyle { public bool Enabled { get; set; } = true; }
@@ -175,7 +166,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     }
     public class ChartAreaCollection : ChartNamedElementCollection<ChartArea> { }
     public class LegendCollection : ChartNamedElementCollection<Legend> { }
-    public class TitleCollection : ChartNamedElementCollection<Title> { }
 
     public class HitTestResult
     {
@@ -183,7 +173,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
         public ChartArea ChartArea { get; internal set; }
         public Series Series { get; internal set; }
         public int PointIndex { get; internal set; } = -1;
-        public object Object { get; internal set; }
     }
 
     [DesignerCategory("code")]
@@ -195,14 +184,12 @@ namespace System.Windows.Forms.DataVisualization.Charting
             Series = new SeriesCollection { Owner = this };
             ChartAreas = new ChartAreaCollection { Owner = this };
             Legends = new LegendCollection { Owner = this };
-            Titles = new TitleCollection { Owner = this };
             BorderlineColor = Color.Empty;
         }
 
         public SeriesCollection Series { get; }
         public ChartAreaCollection ChartAreas { get; }
         public LegendCollection Legends { get; }
-        public TitleCollection Titles { get; }
         public Color BorderlineColor { get; set; }
 
         public void BeginInit() { }
@@ -261,7 +248,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
                     for (int i = 0; i < slices.Count; i++)
                     {
                         if (slices[i].Item2 > 0 && angle >= slices[i].Item1 && angle < slices[i].Item1 + slices[i].Item2)
-                            return new HitTestResult { ChartElementType = ChartElementType.DataPoint, ChartArea = area, Series = s, PointIndex = i, Object = s.Points[i] };
+                            return new HitTestResult { ChartElementType = ChartElementType.DataPoint, ChartArea = area, Series = s, PointIndex = i };
                     }
                 }
                 if (AreaRect(area).Contains(x, y)) return new HitTestResult { ChartElementType = ChartElementType.PlottingArea, ChartArea = area };
