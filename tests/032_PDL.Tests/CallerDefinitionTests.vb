@@ -119,4 +119,21 @@ Public Class CallerDefinitionTests
 
         Assert.Equal(eam_uuid, _f.Scalar("SELECT eam_uuid FROM eam_on_segment WHERE segment_UUID = '" & segment_uuid & "' AND segment_site = 'S300' AND rstat_type_code = 1").ToString().ToUpper())
     End Sub
+
+    <Fact>
+    Public Sub TestOfAnAsset_IsFoundByItsEntryAndRemoved()
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim first_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim second_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, UUID) VALUES ('" & asset_uuid & "', '2024-03-01 10:00:00', 1, 1, 2, '" & first_uuid & "')")
+        _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, UUID) VALUES ('" & asset_uuid & "', '2024-03-02 10:00:00', 1, 1, 2, '" & second_uuid & "')")
+
+        ' As 005's test history deletes the chosen test: the asset's test events, then the one removed by its UUID.
+        Dim events As DataSet = _f.Pdl.getTestEventEntry(asset_uuid)
+        Assert.Equal({second_uuid, first_uuid}, events.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) r("UUID").ToString().ToUpper()))
+        Assert.True(_f.Pdl.removeTest(first_uuid))
+
+        Assert.Equal(1, CInt(_f.Scalar("SELECT count(*) FROM belmemex_test_event WHERE asset_UUID = '" & asset_uuid & "'")))
+        Assert.Equal(second_uuid, _f.Scalar("SELECT UUID FROM belmemex_test_event WHERE asset_UUID = '" & asset_uuid & "'").ToString().ToUpper())
+    End Sub
 End Class
