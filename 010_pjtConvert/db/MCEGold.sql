@@ -471,6 +471,14 @@ CREATE TABLE [dbo].[belmemex_agent] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[belmemex_calibration_values] (
+    [tester_id] varchar(32) NOT NULL,
+    [date_calibrated] datetime NOT NULL,
+    [data_value] image NULL,
+    CONSTRAINT [PK_belmemex_calibration_values] PRIMARY KEY CLUSTERED ([tester_id], [date_calibrated])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[belmemex_logon_agent] (
     [agent_uuid] uniqueidentifier NULL
 ) ON [PRIMARY]
