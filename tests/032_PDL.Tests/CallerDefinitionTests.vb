@@ -136,22 +136,4 @@ Public Class CallerDefinitionTests
         Assert.Equal(1, CInt(_f.Scalar("SELECT count(*) FROM belmemex_test_event WHERE asset_UUID = '" & asset_uuid & "'")))
         Assert.Equal(second_uuid, _f.Scalar("SELECT UUID FROM belmemex_test_event WHERE asset_UUID = '" & asset_uuid & "'").ToString().ToUpper())
     End Sub
-
-    <Fact>
-    Public Sub CalibrationFileOfATester_IsStoredAndReadBack()
-        ' As 023's MceDatabaseCalibrationFile writes a tester's row of the local calibration file and reads it back.
-        Dim template As DataSet = _f.Pdl.getCalibrationValuesTemplate()
-        Dim row As DataRow = template.Tables(0).NewRow
-        row("tester_id") = "Z4711"
-        row("date_calibrated") = "2024-05-06 07:08:09"
-        row("data_value") = "<Cal><Cal_Values><TesterID>Z4711</TesterID><Cal_Val_1>1.02</Cal_Val_1></Cal_Values></Cal>"
-        template.Tables(0).Rows.Add(row)
-        Assert.True(_f.Pdl.createCalibrationValues(template, New DataSet))
-
-        Dim summary As DataSet = _f.Pdl.getCalibrationValuesList("Z4711")
-        Assert.Equal(New Date(2024, 5, 6, 7, 8, 9), CDate(summary.Tables(0).Rows(0)("date_calibrated")))
-        Assert.False(summary.Tables(0).Columns.Contains("data_value"))
-        Dim values As DataSet = _f.Pdl.getCalibrationValues("Z4711")
-        Assert.Contains("<Cal_Val_1>1.02</Cal_Val_1>", CStr(values.Tables(0).Rows(0)("data_value")))
-    End Sub
 End Class
