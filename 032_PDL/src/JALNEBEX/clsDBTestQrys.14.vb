@@ -577,5 +577,41 @@ Partial Public Class clsDBTestQrys
 
 #End Region
 
+    ''' <summary>
+    ''' The tests of a site's assets in a given test status (getAssetWithUnsavedNetworkTests: lc_test_status 0, the
+    ''' network tests not saved yet), newest first, with the asset and the test's name. SEGMENT_SITE filters on the
+    ''' site of the asset's segment, every other name on a test event column.
+    ''' </summary>
+    Public Function q_belmemex_asset_unsaved_network_tests(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim sql_where As String = ""
+        Dim sql_command As New SqlCommand
+        Dim sql_data_adapter As New SqlDataAdapter
+
+        For i As Integer = 0 To UBound(sql_parameters)
+            If sql_parameters(i, 1) <> "" Then
+                Select Case UCase(RTrim(sql_parameters(i, 0)))
+                    Case "SEGMENT_SITE"
+                        sql_where &= "asset_on_segment.segment_site = @p" & i & " and "
+                    Case Else
+                        sql_where &= "belmemex_test_event.[" & Replace(Trim(sql_parameters(i, 0)), "]", "]]") & "] = @p" & i & " and "
+                End Select
+                sql_command.Parameters.AddWithValue("@p" & i, CStr(sql_parameters(i, 1)))
+            End If
+        Next
+
+        Dim sql_string As String = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
+            " FROM belmemex_test_event INNER JOIN asset ON asset.UUID = belmemex_test_event.asset_UUID" &
+            " INNER JOIN asset_on_segment ON asset_on_segment.asset_UUID = asset.UUID" &
+            " LEFT JOIN ref_belmemex_test_type ON ref_belmemex_test_type.test_type_id = belmemex_test_event.test_type_id"
+        If sql_where <> "" Then sql_string &= " WHERE " & ClsUtil.removeLastAndORInString(sql_where)
+        sql_string &= " ORDER BY belmemex_test_event.gmt_event DESC"
+
+        sql_command.CommandText = sql_string
+        sql_command.Connection = sql_connection
+        sql_data_adapter.SelectCommand = sql_command
+        sql_data_adapter.Fill(return_dataset, "q_belmemex_asset_unsaved_network_tests")
+        Return return_dataset.Tables("q_belmemex_asset_unsaved_network_tests").Rows.Count
+    End Function
+
 End Class
 End Namespace
