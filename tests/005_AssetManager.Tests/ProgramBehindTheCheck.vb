@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports SqlServerStandIn
 Imports UI.belmemex.ui
 
@@ -11,65 +10,26 @@ Imports UI.belmemex.ui
 ''' token the login would hand it.
 ''' </summary>
 Public NotInheritable Class ProgramBehindTheCheck
-    Implements IDisposable
-
-    ''' <summary>The program folder (the build output at the root).</summary>
-    Public Shared ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "install", "UI"))
+    Inherits ProgramFixture
 
     Public Const DatabaseName As String = "assetmanager_tests"
     Public Const SiteCode As String = "000003F000000001"
     ''' <summary>The site's virtual segment, the root its folders hang from.</summary>
     Public ReadOnly SiteRoot As String = Guid.NewGuid.ToString.ToUpper
     Public ReadOnly AgentUuid As Guid = Guid.NewGuid
-    Public ReadOnly Form As MainForm
-    Private ReadOnly _server As New StandInFixture
 
     Public Sub New()
+        MyBase.New()
         _server.CreateDatabaseWithSchema(DatabaseName)
         Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
         Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, 'BELMEMEX', 1, 1, 'Plant', 'Plant', 1, 1)", "@uuid", SiteRoot)
         Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @uuid, 1)", "@site", SiteCode, "@uuid", SiteRoot)
 
-        Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
-        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
-        Form.activeSelection = New Global.belmemex.util.selection.ActiveSelection
-        Invoke(Form, "InitializeComponent")
-        SetField(Form, "_uiAssemblyLocation", ProgramFolder)
-        SetField(Form, "_timeZone", New Global.belmemex.util.selection.TimeZone)
-        SetField(Form, "_dateTimeFormat", New Global.belmemex.util.selection.DateTimeFormat)
-        SetField(Form, "_menuItemRefArrayList", New ArrayList)
-        SetField(Form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
-        SetField(Form, "_toolBar1", New ToolBar)
-        SetField(Form, "_startMode", UIMode.MCEGold)
-
-        ' The registry file and the component loading, as the constructor does them before the check.
-        Invoke(Form, "LoadRegistryFile", UIMode.MCEGold)
-        Dim registry_stream = CType(Invoke(Form, "getRegistryToMemoryStream", ProgramFolder, GetField(Form, "_regFileName")), MemoryStream)
-        Dim components = Invoke(Form, "LoadComponentList", registry_stream)
-        SetField(Form, "_componentArrayList", components)
-        registry_stream.Position = 0
-        Dim registry As New DataSet
-        registry.ReadXml(registry_stream)
-        SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
-        Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
-        SetField(Form, "_pdo", Form.getComponentRef("PDL"))
+        ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests).
+        LoadComponents(Form, verify_paths:=False)
         SetField(Form, "_openformdata", New OpenFormData(Form))
-
         ' What the licence check gives: network desktop allowed and every module activated.
-        Dim dss As New DataSet
-        dss.Tables.Add("appmode").Columns.Add("mode")
-        dss.Tables("appmode").Rows.Add(CInt(Global.belmemex.util.AppMode.NetworkDesktop))
-        SetField(Form, "_licensing", New Global.belmemex.util.Licensing(dss))
-        Dim modules = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.UI.MakComponent)), Global.UI.MakComponent)
-        Dim access As New DataSet
-        Dim table = access.Tables.Add("component")
-        table.Columns.Add("id")
-        table.Columns.Add("name")
-        table.Columns.Add("enable", GetType(Integer))
-        SetField(modules, "_componentAccessDS", access)
-        SetField(Form, "_makComponent", modules)
-        Form.activeSelection.appMode = Global.belmemex.util.AppMode.NetworkDesktop
-        SetField(Form, "_appmode", Global.belmemex.util.AppMode.NetworkDesktop)
+        PassCheck(Form, Global.belmemex.util.AppMode.NetworkDesktop)
 
         ' What the login gives: the agent and the data layer's connection to the database.
         Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
@@ -77,18 +37,10 @@ Public NotInheritable Class ProgramBehindTheCheck
         Form.activeSelection.site.site_code = SiteCode
         ' The database version the login reads from the version file (setup.isn) of the installation.
         Form.activeSelection.DBVersion = Global.UI.LocalDB.GetDBVersionFromISNFile("", Path.Combine(ProgramFolder, "..", "utility", "setup.isn"), False)
-        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
-                            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
-                                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
         ' The sites the agent logged in to (the login's logon site list).
         Form.activeSelection.belmemexLogonSiteList = Pdl.getSitesList()
     End Sub
-
-    Public ReadOnly Property Pdl As Object
-        Get
-            Return Form.getComponentRef("PDL")
-        End Get
-    End Property
 
     Public ReadOnly Property AssetManager As Object
         Get
@@ -98,29 +50,8 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     ''' <summary>A new asset on a folder of the site, made through the data layer as the add-asset window makes it (asset template, asset and its place on the folder).</summary>
     Public Function NewAsset(name As String, segment_uuid As String) As String
-        Dim template As DataSet = Pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
-        Dim asset_row As DataRow = template.Tables("asset").NewRow
-        asset_row("as_type_code") = 1
-        asset_row("as_db_site") = "BELMEMEX"
-        asset_row("as_db_id") = 1
-        asset_row("user_tag_ident") = name
-        asset_row("lc_health_level_id") = 5
-        asset_row("asset_org_site") = SiteCode
         ' The manufacturer the window's list selects (its first, "Unknown").
-        asset_row("lc_manu_id") = 0
-        template.Tables("asset").Rows.Add(asset_row)
-        Dim place As DataRow = template.Tables("asset_on_segment").NewRow
-        place("asset_org_site") = SiteCode
-        place("segment_site") = SiteCode
-        place("segment_uuid") = segment_uuid
-        place("gmt_installed") = "2024-01-01T00:00:00"
-        place("lc_ordering_seq") = 1
-        place("lc_status") = 1
-        place("rstat_type_code") = 1
-        template.Tables("asset_on_segment").Rows.Add(place)
-        Dim keys As New DataSet
-        Pdl.createAsset(template, "", SiteCode, keys)
-        Return keys.Tables("keys").Rows(0)("value").ToString
+        Return NewAssetThroughPdl(Pdl, name, SiteCode, segment_uuid, 0)
     End Function
 
     ''' <summary>The site navigator as the Assets menu opens it, the user right-clicking the site in its site tree (the site becomes the selection).</summary>
@@ -136,21 +67,6 @@ Public NotInheritable Class ProgramBehindTheCheck
         Application.DoEvents()
         Return navigator
     End Function
-
-    ''' <summary>
-    ''' The rights the signed-in agent's groups give, as AgentRights holds them after the login
-    ''' (getAgentOnGroupList rows with the rights XML); the schema keeps no rights column, so the rows are built here.
-    ''' </summary>
-    Public Sub GrantRights(ParamArray rights() As Global.belmemex.util.agentRightsEnum)
-        Dim groups As New DataTable("q_belmemex_agent_on_group")
-        groups.Columns.Add("rights")
-        Dim xml As New Text.StringBuilder("<rights>")
-        For Each granted In rights
-            xml.Append("<user_right_def><right_id>" & CInt(granted) & "</right_id><isAllowed>1</isAllowed></user_right_def>")
-        Next
-        groups.Rows.Add(xml.Append("</rights>").ToString)
-        SetField(Form.activeSelection.agentrights, "_groups", groups)
-    End Sub
 
     Public Shared Sub RaiseOn(target As Control, on_method As String, args As EventArgs)
         target.GetType.GetMethod(on_method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, {args})
@@ -228,13 +144,6 @@ Public NotInheritable Class ProgramBehindTheCheck
         Return Application.OpenForms.Cast(Of Form)().SingleOrDefault(Function(f) f.GetType.Name = type_name)
     End Function
 
-    Public Shared Function Member(target As Object, name As String) As Object
-        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-        Dim p = target.GetType.GetProperty(name, flags)
-        If p IsNot Nothing Then Return p.GetValue(target)
-        Return target.GetType.GetField(name, flags).GetValue(target)
-    End Function
-
     ''' <summary>The nameplate box of a window bound to a field (the boxes carry the field in their tag).</summary>
     Public Shared Function FieldBox(window As Control, field As String) As TextBox
         For Each c As Control In window.Controls
@@ -264,32 +173,14 @@ Public NotInheritable Class ProgramBehindTheCheck
     End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
-        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand(sql, c)
-            For i = 0 To name_values.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function
 
     Public Sub Exec(sql As String, ParamArray name_values() As Object)
         Scalar(sql, name_values)
     End Sub
 
-    Friend Shared Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
-        Return target.GetType.GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
-    End Function
-
-    Friend Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
-    End Function
-
-    Friend Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         ' The windows this test opened close, as the user closes them (the component's form slots clear on closing).
         For Each window In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             window.Close()
@@ -303,6 +194,6 @@ Public NotInheritable Class ProgramBehindTheCheck
         For Each slot In AssetManager.GetType.Assembly.GetType("AssetManager.belmemex.assetmanager.clsFormRef").GetFields(BindingFlags.Static Or BindingFlags.Public)
             slot.SetValue(Nothing, Nothing)
         Next
-        _server.Dispose()
+        MyBase.Dispose()
     End Sub
 End Class
