@@ -12,60 +12,23 @@ Imports UI.belmemex.ui
 ''' gets the connection token the login would hand it.
 ''' </summary>
 Public NotInheritable Class ProgramBehindTheCheck
-    Implements IDisposable
-
-    Public Shared ReadOnly ProgramFolder As String = ProgramComponents.ProgramBin
+    Inherits ProgramFixture
 
     Public Const DatabaseName As String = "emax_tests"
     Public Const SiteCode As String = "000003F000000001"
-    Public ReadOnly Form As MainForm
-    Private ReadOnly _server As New StandInFixture
 
     Public Sub New()
+        MyBase.New()
         _server.CreateDatabaseWithSchema(DatabaseName)
         Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
 
-        Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
-        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
-        Form.activeSelection = New Global.belmemex.util.selection.ActiveSelection
-        Invoke(Form, "InitializeComponent")
-        SetField(Form, "_uiAssemblyLocation", ProgramFolder)
-        SetField(Form, "_timeZone", New Global.belmemex.util.selection.TimeZone)
-        SetField(Form, "_dateTimeFormat", New Global.belmemex.util.selection.DateTimeFormat)
-        SetField(Form, "_menuItemRefArrayList", New ArrayList)
-        SetField(Form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
-        SetField(Form, "_toolBar1", New ToolBar)
-        SetField(Form, "_startMode", UIMode.MCEGold)
-
-        ' The registry file and the component loading, as the constructor does them before the check.
-        Invoke(Form, "LoadRegistryFile", UIMode.MCEGold)
-        Dim registry_stream = CType(Invoke(Form, "getRegistryToMemoryStream", ProgramFolder, GetField(Form, "_regFileName")), MemoryStream)
-        Dim components = Invoke(Form, "LoadComponentList", registry_stream)
-        SetField(Form, "_componentArrayList", components)
-        registry_stream.Position = 0
-        Dim registry As New DataSet
-        registry.ReadXml(registry_stream)
-        SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
-        Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
-        SetField(Form, "_pdo", Form.getComponentRef("PDL"))
+        ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests).
+        LoadComponents(Form, verify_paths:=False)
         SetField(Form, "_openformdata", New OpenFormData(Form))
 
         ' What the licence check gives: network desktop allowed, every module activated, and the EMAX
         ' licence rows (a P-series EMAX, emax.Modular 0, of board type 214).
-        Dim dss As New DataSet
-        dss.Tables.Add("appmode").Columns.Add("mode")
-        dss.Tables("appmode").Rows.Add(CInt(Global.belmemex.util.AppMode.NetworkDesktop))
-        SetField(Form, "_licensing", New Global.belmemex.util.Licensing(dss))
-        Dim modules = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.UI.MakComponent)), Global.UI.MakComponent)
-        Dim access As New DataSet
-        Dim table = access.Tables.Add("component")
-        table.Columns.Add("id")
-        table.Columns.Add("name")
-        table.Columns.Add("enable", GetType(Integer))
-        SetField(modules, "_componentAccessDS", access)
-        SetField(Form, "_makComponent", modules)
-        Form.activeSelection.appMode = Global.belmemex.util.AppMode.NetworkDesktop
-        SetField(Form, "_appmode", Global.belmemex.util.AppMode.NetworkDesktop)
+        PassCheck(Form, Global.belmemex.util.AppMode.NetworkDesktop)
         Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 0)
         Form.activeSelection.AppSecurity = ProgramComponents.OneRow("emax", "BoardType", 214)
         Form.activeSelection.isPractice = CByte(0)
@@ -76,16 +39,8 @@ Public NotInheritable Class ProgramBehindTheCheck
         Form.activeSelection.site.site_code = SiteCode
         ' The program's step after the login that hands its data layer the signed-in agent (this mode has no local one).
         Invoke(Form, "InitializeLocalPdo", Global.belmemex.util.AppMode.NetworkDesktop, Nothing)
-        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
-                            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
-                                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
     End Sub
-
-    Public ReadOnly Property Pdl As Object
-        Get
-            Return Form.getComponentRef("PDL")
-        End Get
-    End Property
 
     Public ReadOnly Property Emax As Object
         Get
@@ -95,18 +50,7 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     ''' <summary>A new asset on the site, made through the data layer as the add-asset window makes it; its UUID.</summary>
     Public Function NewAsset(name As String) As String
-        Dim template As DataSet = Pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
-        Dim asset_row As DataRow = template.Tables("asset").NewRow
-        asset_row("as_type_code") = 1
-        asset_row("as_db_site") = "BELMEMEX"
-        asset_row("as_db_id") = 1
-        asset_row("user_tag_ident") = name
-        asset_row("lc_health_level_id") = 5
-        asset_row("asset_org_site") = SiteCode
-        template.Tables("asset").Rows.Add(asset_row)
-        Dim keys As New DataSet
-        Pdl.createAsset(template, "", SiteCode, keys)
-        Return keys.Tables("keys").Rows(0)("value").ToString
+        Return NewAssetThroughPdl(Pdl, name, SiteCode)
     End Function
 
     ''' <summary>The asset's measurement locations, one for each location the reference tables give a test of its motor section.</summary>
@@ -122,32 +66,10 @@ Public NotInheritable Class ProgramBehindTheCheck
     End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
-        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand(sql, c)
-            For i = 0 To name_values.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function
 
     Public Sub Exec(sql As String, ParamArray name_values() As Object)
         Scalar(sql, name_values)
-    End Sub
-
-    Friend Shared Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
-        Return target.GetType.GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
-    End Function
-
-    Friend Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
-    End Function
-
-    Friend Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _server.Dispose()
     End Sub
 End Class
