@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports SqlServerStandIn
 Imports UI.belmemex.ui
 
@@ -11,21 +10,17 @@ Imports UI.belmemex.ui
 ''' connection token the login would hand it.
 ''' </summary>
 Public NotInheritable Class ProgramBehindTheCheck
-    Implements IDisposable
-
-    ''' <summary>The program folder (the installed layout at the root).</summary>
-    Public Shared ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "install", "UI"))
+    Inherits ProgramFixture
 
     Public Const DatabaseName As String = "accountmanager_tests"
     Public Const SiteCode As String = "000003F000000001"
     Public Const RoleSite As String = "000003F0066FD34F"
     Public ReadOnly AgentUuid As Guid = Guid.NewGuid
-    Public ReadOnly Form As MainForm
-    Private ReadOnly _server As New StandInFixture
     Private ReadOnly _registryStream As MemoryStream
 
     ''' <summary>password_policy: the server's password requirements (db_info.acm_data_value), "" for none.</summary>
     Public Sub New(Optional password_policy As String = "")
+        MyBase.New(UIMode.AccountManager)
         _server.CreateDatabaseWithSchema(DatabaseName)
         ' The logged-in administrator, the site, the account roles and the server's settings.
         Dim virtual_segment = Guid.NewGuid
@@ -42,32 +37,11 @@ Public NotInheritable Class ProgramBehindTheCheck
              "@info", "<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise><seats><licensed>5</licensed></seats><sites><licensed>5</licensed></sites></db_info>",
              "@acm", password_policy, "@site", SiteCode, "@sg", virtual_segment, "@uuid", AgentUuid, "@role_site", RoleSite)
 
-        Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
-        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
-        Form.activeSelection = New Global.belmemex.util.selection.ActiveSelection
-        Invoke(Form, "InitializeComponent")
+        ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests), from the
+        ' command line -am (ParseCommandLineArgs).
         SetField(Form, "_frmSplash", New Global.UI.SplashScreen)
-        SetField(Form, "_uiAssemblyLocation", ProgramFolder)
-        SetField(Form, "_timeZone", New Global.belmemex.util.selection.TimeZone)
-        SetField(Form, "_dateTimeFormat", New Global.belmemex.util.selection.DateTimeFormat)
-        SetField(Form, "_menuItemRefArrayList", New ArrayList)
-        SetField(Form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
-        SetField(Form, "_toolBar1", New ToolBar)
-        ' The command line -am (ParseCommandLineArgs).
-        SetField(Form, "_startMode", UIMode.AccountManager)
-
-        ' The registry file and the component loading, as the constructor does them before the check.
-        Invoke(Form, "LoadRegistryFile", UIMode.AccountManager)
-        Assert.True(Form.VerifyPathsExistenceInRegFile())
-        _registryStream = CType(Invoke(Form, "getRegistryToMemoryStream", ProgramFolder, GetField(Form, "_regFileName")), MemoryStream)
-        Dim components = Invoke(Form, "LoadComponentList", _registryStream)
-        SetField(Form, "_componentArrayList", components)
-        _registryStream.Position = 0
-        Dim registry As New DataSet
-        registry.ReadXml(_registryStream)
-        SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
-        Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
-        SetField(Form, "_pdo", Form.getComponentRef("PDL"))
+        LoadComponents(Form, UIMode.AccountManager)
+        _registryStream = RegistryStream(Form)
         ' The component keeps its open windows and its selection in shared fields, one account manager a process: a
         ' further main window in this test process starts them afresh, as a new process would.
         Dim component = Form.getComponentRef("AccountManager").GetType().Assembly
@@ -77,40 +51,19 @@ Public NotInheritable Class ProgramBehindTheCheck
         component.GetType("AccountManager.belmemex.accountmanager.clsAccountManagerUtil").GetField("ASI").SetValue(Nothing, Activator.CreateInstance(component.GetType("AccountManager.belmemex.accountmanager.ActiveSelection")))
 
         ' What the licence check gives: the account-manager mode allowed and every module activated.
-        Dim dss As New DataSet
-        dss.Tables.Add("appmode").Columns.Add("mode")
-        dss.Tables("appmode").Rows.Add(CInt(Global.belmemex.util.AppMode.AccountManager))
-        SetField(Form, "_licensing", New Global.belmemex.util.Licensing(dss))
-        Dim modules = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.UI.MakComponent)), Global.UI.MakComponent)
-        Dim access As New DataSet
-        Dim table = access.Tables.Add("component")
-        table.Columns.Add("id")
-        table.Columns.Add("name")
-        table.Columns.Add("enable", GetType(Integer))
-        SetField(modules, "_componentAccessDS", access)
-        SetField(Form, "_makComponent", modules)
-        Form.activeSelection.appMode = Global.belmemex.util.AppMode.AccountManager
-        SetField(Form, "_appmode", Global.belmemex.util.AppMode.AccountManager)
+        PassCheck(Form, Global.belmemex.util.AppMode.AccountManager)
 
         ' What the login gives: the agent and the data layer's connection to the database.
         Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
         Form.activeSelection.agent.agent_org_site = SiteCode
         Form.activeSelection.site.site_code = SiteCode
-        Pdl.inititializePDO(Global.belmemex.util.AppMode.AccountManager, Nothing, Nothing, ProgramFolder,
-                            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
-                                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        Pdl.inititializePDO(Global.belmemex.util.AppMode.AccountManager, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
     End Sub
 
     ''' <summary>The start-up components of the registry file, as the constructor starts them after the log-in.</summary>
     Public Sub StartUpComponents()
         Invoke(Form, "InitializeStartUpComponent", _registryStream)
     End Sub
-
-    Public ReadOnly Property Pdl As Object
-        Get
-            Return Form.getComponentRef("PDL")
-        End Get
-    End Property
 
     Public ReadOnly Property AccountManager As Object
         Get
@@ -119,38 +72,17 @@ Public NotInheritable Class ProgramBehindTheCheck
     End Property
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
-        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand(sql, c)
-            For i = 0 To name_values.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function
 
     Public Sub Exec(sql As String, ParamArray name_values() As Object)
         Scalar(sql, name_values)
     End Sub
 
-    Friend Shared Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
-        Return target.GetType.GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
-    End Function
-
-    Friend Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
-    End Function
-
-    Friend Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         ' Closed, not only disposed: the component forgets its navigator when the navigator closes.
-        For Each f As Form In Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)()).Distinct().ToArray()
-            If f IsNot Form Then f.Close()
-        Next
-        Form.Dispose()
-        _server.Dispose()
+        CloseProgram(Form)
+        MyBase.Dispose()
     End Sub
 End Class
 
