@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports SqlServerStandIn
 Imports UI.belmemex.ui
 
@@ -10,62 +9,23 @@ Imports UI.belmemex.ui
 ''' signed-in agent, site and selected asset in the active selection.
 ''' </summary>
 Public NotInheritable Class MainWindow
-    Implements IDisposable
+    Inherits ProgramFixture
 
-    Public Shared ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "install", "UI"))
     Public Const Database As String = "messaging_tests"
     Public Const Site As String = "S400"
 
-    Public ReadOnly Form As MainForm
     Public ReadOnly AgentUuid As String = Guid.NewGuid.ToString.ToUpper
-    Private ReadOnly _server As New StandInFixture
 
     Public Sub New(Optional ByVal app_mode As Global.belmemex.util.AppMode = Global.belmemex.util.AppMode.NetworkDesktop)
+        MyBase.New()
         _server.CreateDatabaseWithSchema(Database)
-        Form = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm)), MainForm)
-        GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(Form, Nothing)
-        Form.activeSelection = New Global.belmemex.util.selection.ActiveSelection
-        Invoke(Form, "InitializeComponent")
-        SetField(Form, "_uiAssemblyLocation", ProgramFolder)
-        SetField(Form, "_timeZone", New Global.belmemex.util.selection.TimeZone)
-        SetField(Form, "_dateTimeFormat", New Global.belmemex.util.selection.DateTimeFormat)
-        SetField(Form, "_menuItemRefArrayList", New ArrayList)
-        SetField(Form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
-        SetField(Form, "_toolBar1", New ToolBar)
-        SetField(Form, "_startMode", UIMode.MCEGold)
-
-        ' The registry file and the components, as the constructor loads them before the licence check.
-        Invoke(Form, "LoadRegistryFile", UIMode.MCEGold)
-        Dim registry_stream = CType(Invoke(Form, "getRegistryToMemoryStream", ProgramFolder, GetField(Form, "_regFileName")), MemoryStream)
-        Dim components = Invoke(Form, "LoadComponentList", registry_stream)
-        SetField(Form, "_componentArrayList", components)
-        registry_stream.Position = 0
-        Dim registry As New DataSet
-        registry.ReadXml(registry_stream)
-        SetField(Form, "_suiteName", New RegFile(registry).SuiteName)
-        Call New ComponentInitialization(Form).Initialize(CType(components, List(Of ComponentAttributes)), CType(GetField(Form, "_componentRefArrayList"), List(Of ComponentRefAttributes)), New Label)
-        SetField(Form, "_pdo", Form.getComponentRef("PDL"))
-
-        ' What the licence check gives: the licence for the mode, every module activated.
-        Dim dss As New DataSet
-        dss.Tables.Add("appmode").Columns.Add("mode")
-        dss.Tables("appmode").Rows.Add(CInt(app_mode))
-        SetField(Form, "_licensing", New Global.belmemex.util.Licensing(dss))
-        Dim modules = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.UI.MakComponent)), Global.UI.MakComponent)
-        Dim access As New DataSet
-        Dim table = access.Tables.Add("component")
-        table.Columns.Add("id")
-        table.Columns.Add("name")
-        table.Columns.Add("enable", GetType(Integer))
-        SetField(modules, "_componentAccessDS", access)
-        SetField(Form, "_makComponent", modules)
-        Form.activeSelection.appMode = app_mode
-        SetField(Form, "_appmode", app_mode)
+        ' The program's steps before and after the check (the registry file and the components, the licence for the mode
+        ' with every module activated: tests/016_UI.Tests/BehindTheCheck.vb, linked here).
+        LoadComponents(Form, verify_paths:=False)
+        PassCheck(Form, app_mode)
 
         ' What the login hands the data layer: the mode and the SQL connection.
-        Pdl.inititializePDO(app_mode, Nothing, Nothing, ProgramFolder,
-            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", Database,
-                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        Pdl.inititializePDO(app_mode, Nothing, Nothing, ProgramFolder, StandInToken(_server, Database))
 
         ' The signed-in agent and the site, as rows of the database and in the active selection.
         Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, 400, 'Plant 4', 'Plant 4', 1)", Site)
@@ -83,12 +43,6 @@ Public NotInheritable Class MainWindow
             .site.site_code = Site
         End With
     End Sub
-
-    Public ReadOnly Property Pdl As Object
-        Get
-            Return Form.getComponentRef("PDL")
-        End Get
-    End Property
 
     Public Function Component(ByVal name As String) As Object
         Return Form.getComponentRef(name)
@@ -117,74 +71,21 @@ Public NotInheritable Class MainWindow
         Return uuid
     End Function
 
-    ''' <summary>
-    ''' The rights the signed-in agent's groups give, as AgentRights holds them after the login
-    ''' (getAgentOnGroupList rows with the rights XML); the data layer has no definition of that
-    ''' list yet, so the rows are built here.
-    ''' </summary>
-    Public Sub GrantRights(ParamArray rights() As Global.belmemex.util.agentRightsEnum)
-        GrantRights(Form, rights)
-    End Sub
-
     ''' <summary>As GrantRights, for the signed-in agent of any main window behind the check.</summary>
-    Public Shared Sub GrantRights(ByVal form As MainForm, ParamArray rights() As Global.belmemex.util.agentRightsEnum)
-        Dim groups As New DataTable("q_belmemex_agent_on_group")
-        groups.Columns.Add("rights")
-        Dim xml As New Text.StringBuilder("<rights>")
-        For Each granted In rights
-            xml.Append("<user_right_def><right_id>" & CInt(granted) & "</right_id><isAllowed>1</isAllowed></user_right_def>")
-        Next
-        groups.Rows.Add(xml.Append("</rights>").ToString)
-        SetField(form.activeSelection.agentrights, "_groups", groups)
+    Public Overloads Shared Sub GrantRights(ByVal form As MainForm, ParamArray rights() As Global.belmemex.util.agentRightsEnum)
+        GrantAgentRights(form, rights)
     End Sub
 
     ''' <summary>Runs SQL with its values as parameters @p0, @p1, ...</summary>
     Public Sub Exec(ByVal sql As String, ParamArray values() As Object)
-        Using c As New SqlConnection(_server.ConnectionString(Database)), cmd As New SqlCommand(sql, c)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            c.Open()
-            cmd.ExecuteNonQuery()
-        End Using
+        Scalar(sql, values)
     End Sub
 
     Public Function Scalar(ByVal sql As String, ParamArray values() As Object) As Object
-        Using c As New SqlConnection(_server.ConnectionString(Database)), cmd As New SqlCommand(sql, c)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return StandInScalar(_server, Database, sql, values.SelectMany(Function(v, i) {"@p" & i, v}).ToArray)
     End Function
 
-    Public Shared Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
-        Return target.GetType.GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
-    End Function
-
-    Public Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
-    End Function
-
-    Public Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(target, value)
-    End Sub
-
-    ''' <summary>A control or other member of a form the component made (its designer fields are not public).</summary>
-    Public Shared Function Member(target As Object, name As String) As Object
-        Dim t As Type = target.GetType
-        While t IsNot Nothing
-            Dim p = t.GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
-            If p IsNot Nothing Then Return p.GetValue(target)
-            Dim f = t.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly)
-            If f IsNot Nothing Then Return f.GetValue(target)
-            t = t.BaseType
-        End While
-        Throw New MissingMemberException(target.GetType.Name, name)
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
             f.Dispose()
         Next
@@ -195,7 +96,6 @@ Public NotInheritable Class MainWindow
             messaging.GetType("Messaging.belmemex.Messaging.FormNotes").GetField("FormOpen").SetValue(Nothing, False)
             messaging.GetType("Messaging.belmemex.Messaging.clsFormRef").GetField("MessageForm").SetValue(Nothing, Nothing)
         End If
-        _server.Dispose()
+        MyBase.Dispose()
     End Sub
-
 End Class
