@@ -310,34 +310,47 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A pretest note made for a new asset and sent to the trash from the Message Center (opened from the main program's
+    ''' menu command); then, on the same thread, and_then with the Message Center, its list and the note's UUID. The boxes shown.
+    ''' </summary>
+    Private Shared Function TrashPretestNote(w As MainWindow, asset_name As String, ByRef msg_uuid As String, and_then As Action(Of Form, ListView, String)) As List(Of String)
+        ReferenceRows(w)
+        Dim asset_uuid = w.SelectNewAsset(asset_name)
+        w.GrantRights(Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
+        Dim made As Object = Nothing
+        Assert.Empty(MakePretestNotes(w, asset_uuid, made))
+        Dim uuid As String = w.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid).ToString
+        msg_uuid = uuid
+        Dim messaging As Object = w.Component("Messaging")
+        Return MessageBoxAnswerer.Run(
+            Sub()
+                w.Form.Show()
+                messaging.methodInterface("showinterfaceselection", Nothing)
+                Dim notes = MessageCenter(messaging)
+                Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
+                ClickFolder(notes, "Pretest Notes")
+                list.Items(0).Selected = True
+                MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
+                and_then(notes, list, uuid)
+                notes.Close()
+            End Sub, AddressOf Answer)
+    End Function
+
     <Fact>
     Public Sub DeletedMessage_GoesToTheTrash_AndIsRemovedForGoodFromThere()
         Using w As New MainWindow
-            ReferenceRows(w)
-            Dim asset_uuid = w.SelectNewAsset("Old motor")
-            w.GrantRights(Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
-            Dim made As Object = Nothing
-            Assert.Empty(MakePretestNotes(w, asset_uuid, made))
-            Dim msg_uuid As String = w.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid).ToString
-            Dim messaging As Object = w.Component("Messaging")
+            Dim msg_uuid As String = Nothing
             Dim in_trash As Object = Nothing
             Dim trash_listed As New List(Of String)
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    w.Form.Show()
-                    messaging.methodInterface("showinterfaceselection", Nothing)
-                    Dim notes = MessageCenter(messaging)
-                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
-                    ClickFolder(notes, "Pretest Notes")
-                    list.Items(0).Selected = True
-                    MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
-                    in_trash = w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", msg_uuid)
+            Dim shown = TrashPretestNote(w, "Old motor", msg_uuid,
+                Sub(notes, list, uuid)
+                    in_trash = w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", uuid)
                     ClickFolder(notes, "Trash")
                     trash_listed.AddRange(list.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
                     list.Items(0).Selected = True
                     MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
-                    notes.Close()
-                End Sub, AddressOf Answer)
+                End Sub)
             Assert.Equal({"Delete Message|Are you sure you want to send this message to the trash can.",
                           "Delete Message|This will permanently delete this message." & Environment.NewLine & "Are you sure you want to continue?"}, shown)
             Assert.Equal(3, CInt(in_trash))
@@ -349,30 +362,16 @@ Public Class MessagingTests
     <Fact>
     Public Sub TrashedMessage_IsRestoredToItsFolder_FromTheEditMenu()
         Using w As New MainWindow
-            ReferenceRows(w)
-            Dim asset_uuid = w.SelectNewAsset("Spare motor")
-            w.GrantRights(Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
-            Dim made As Object = Nothing
-            Assert.Empty(MakePretestNotes(w, asset_uuid, made))
-            Dim msg_uuid As String = w.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid).ToString
-            Dim messaging As Object = w.Component("Messaging")
+            Dim msg_uuid As String = Nothing
             Dim in_folder As New List(Of String)
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    w.Form.Show()
-                    messaging.methodInterface("showinterfaceselection", Nothing)
-                    Dim notes = MessageCenter(messaging)
-                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
-                    ClickFolder(notes, "Pretest Notes")
-                    list.Items(0).Selected = True
-                    MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
+            Dim shown = TrashPretestNote(w, "Spare motor", msg_uuid,
+                Sub(notes, list, uuid)
                     ClickFolder(notes, "Trash")
                     list.Items(0).Selected = True
                     ClickMenu(notes, "Edit", "Restore Message")
                     ClickFolder(notes, "Pretest Notes")
                     in_folder.AddRange(list.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
-                    notes.Close()
-                End Sub, AddressOf Answer)
+                End Sub)
             Assert.Equal({"Delete Message|Are you sure you want to send this message to the trash can.", "Restore Message|Are you sure you want to restore this message?"}, shown)
             Assert.Equal(1, CInt(w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", msg_uuid)))
             Assert.Contains("Pretest Note", in_folder)
