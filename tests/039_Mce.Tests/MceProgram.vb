@@ -29,9 +29,7 @@ Friend NotInheritable Class MceProgram
         form.activeSelection.agent.agent_org_site = SiteCode
         form.activeSelection.agent.agent_name = "Tester"
         form.activeSelection.site.site_code = SiteCode
-        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder,
-                            New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
-                                                                     False, CStr(_server.Port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15))
+        Pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
         form.activeSelection.belmemexLogonSiteList = Pdl.getSitesList()
         ' The agent's and the program's preferences, as the program loads them after the login.
         form.ReloadPreferences()
@@ -66,27 +64,7 @@ Friend NotInheritable Class MceProgram
 
     ''' <summary>A new motor on a folder of the site, made through the data layer as the add-asset window makes it, and selected with its section and test type.</summary>
     Public Function SelectNewAsset(name As String, section_id As Integer, test_type_id As Integer) As String
-        Dim template As DataSet = Pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
-        Dim asset_row As DataRow = template.Tables("asset").NewRow
-        asset_row("as_type_code") = 1
-        asset_row("as_db_site") = "BELMEMEX"
-        asset_row("as_db_id") = 1
-        asset_row("user_tag_ident") = name
-        asset_row("lc_health_level_id") = 5
-        asset_row("asset_org_site") = SiteCode
-        template.Tables("asset").Rows.Add(asset_row)
-        Dim place As DataRow = template.Tables("asset_on_segment").NewRow
-        place("asset_org_site") = SiteCode
-        place("segment_site") = SiteCode
-        place("segment_uuid") = Guid.NewGuid.ToString.ToUpper
-        place("gmt_installed") = "2024-01-01T00:00:00"
-        place("lc_ordering_seq") = 1
-        place("lc_status") = 1
-        place("rstat_type_code") = 1
-        template.Tables("asset_on_segment").Rows.Add(place)
-        Dim keys As New DataSet
-        Pdl.createAsset(template, "", SiteCode, keys)
-        Dim uuid As String = keys.Tables("keys").Rows(0)("value").ToString
+        Dim uuid As String = NewAssetThroughPdl(Pdl, name, SiteCode, Guid.NewGuid.ToString.ToUpper)
         ' Its nameplate (rated volts 9, amps 8, frequency 10, as the asset window keeps them) and the test
         ' location of the test type on the section (its test setup).
         For Each plate In {New Object() {9, 460.0}, New Object() {8, 50.0}, New Object() {10, 60.0}}
@@ -144,13 +122,7 @@ Friend NotInheritable Class MceProgram
     End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
-        Using c As New SqlClient.SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlClient.SqlCommand(sql, c)
-            For i = 0 To name_values.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function
 
     Public Sub Exec(sql As String, ParamArray name_values() As Object)
