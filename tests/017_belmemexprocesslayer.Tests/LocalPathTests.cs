@@ -122,8 +122,8 @@ namespace ProcessLayer.Tests
             var series = _p.ProcessLayer.TimeSeries_interface.getRecentSeriesByDays(s.motor.ToString(), 5, 1, 13, 5, 0, 0);
             var xml = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String((string)series.data));
             var rows = System.Xml.Linq.XDocument.Parse(xml).Root.Elements().Select(e => (DateTime.Parse((string)e.Element("og_interval")), (string)e.Element("Value"))).ToList();
-            // The series starts at its first day and runs on for the days asked (one row a day after the first).
-            Assert.Equal(new[] { (new DateTime(2024, 6, 2), "12"), (new DateTime(2024, 6, 3), "14.5"), (new DateTime(2024, 6, 4), "-99999"), (new DateTime(2024, 6, 5), "-99999") }, rows);
+            // The series starts at its first reading's day and runs on for the days asked, one row a day.
+            Assert.Equal(new[] { (new DateTime(2024, 6, 1), "10"), (new DateTime(2024, 6, 2), "12"), (new DateTime(2024, 6, 3), "14.5"), (new DateTime(2024, 6, 4), "-99999"), (new DateTime(2024, 6, 5), "-99999") }, rows);
         }
 
         [Fact]

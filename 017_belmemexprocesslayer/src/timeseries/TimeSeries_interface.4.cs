@@ -144,7 +144,7 @@ namespace belmemex.processlayer.timeseries
         }
 
         /// <summary>
-        /// Builds a regular minute grid that starts one step after the first row's interval. Slots
+        /// Builds a regular minute grid that starts at the first row's interval. Slots
         /// with no matching row get -99999.
         /// </summary>
         public DataSet setGapsInDataSetMinutes(DataSet dsDataSeries, int hours, int minutes)
@@ -169,15 +169,12 @@ namespace belmemex.processlayer.timeseries
             // minutes gives 2. A minutes value of 0 throws DivideByZeroException.
             int numberIntervals = (((hours * 60) / (minutes)));
 
-            int x = 1;
+            int x = 0;
             DataRow[] drs;
             DateTime addDate = new DateTime();
             addDate = currentDate;
-            // Because x starts at 1, numberIntervals - 1 rows are produced (95 for the 96 above),
-            // and the first row's own slot is not emitted.
             while (x < numberIntervals)
             {
-                addDate = addDate.AddMinutes(minutes);
                 // The match compares text made by DateTime.ToString() under the current culture,
                 // so it hits only when the stored interval strings use that same format.
                 drs = dsDataSeries.Tables[0].Select("interval = '" + addDate.ToString() + "'");
@@ -197,6 +194,7 @@ namespace belmemex.processlayer.timeseries
                                 new object[] { addDate.ToString(), -99999 }
                             );
                 }
+                addDate = addDate.AddMinutes(minutes);
                 x++;
             }
 
@@ -205,7 +203,7 @@ namespace belmemex.processlayer.timeseries
         }
         /// <summary>
         /// This is the same grid as the minute version, but it steps by whole hours. For example, 7
-        /// days at 6 hours gives 28 intervals and 27 rows. An hours value of 0 throws
+        /// days at 6 hours gives 28 intervals and 28 rows. An hours value of 0 throws
         /// DivideByZeroException.
         /// </summary>
         public DataSet setGapsInDataSetHours(DataSet dsDataSeries, int days, int hours)
@@ -225,13 +223,12 @@ namespace belmemex.processlayer.timeseries
 
             int numberIntervals = (((days * (24)) / (1 * hours)));
 
-            int x = 1;
+            int x = 0;
             DataRow[] drs;
             DateTime addDate = new DateTime();
             addDate = currentDate;
             while (x < numberIntervals)
             {
-                addDate = addDate.AddHours(1 * hours);
                 // The match depends on culture-formatted text, as in the minute version.
                 drs = dsDataSeries.Tables[0].Select("interval = '" + addDate.ToString() + "'");
                 if (drs.Length > 0)
@@ -248,6 +245,7 @@ namespace belmemex.processlayer.timeseries
                                 new object[] { addDate.ToString(), -99999 }
                             );
                 }
+                addDate = addDate.AddHours(1 * hours);
                 x++;
             }
 
@@ -255,8 +253,8 @@ namespace belmemex.processlayer.timeseries
 
         }
         /// <summary>
-        /// This version steps one day at a time and returns days - 1 rows after the first row's
-        /// date. A days value of 1 or less returns an empty table.
+        /// This version steps one day at a time and returns days rows from the first row's
+        /// date. A days value of 0 or less returns an empty table.
         /// </summary>
         public DataSet setGapsInDataSetDays(DataSet dsDataSeries, int days)
         {
@@ -275,13 +273,12 @@ namespace belmemex.processlayer.timeseries
 
             int numberIntervals = (days);
 
-            int x = 1;
+            int x = 0;
             DataRow[] drs;
             DateTime addDate = new DateTime();
             addDate = currentDate;
             while (x < numberIntervals)
             {
-                addDate = addDate.AddDays(1 * 1);
                 drs = dsDataSeries.Tables[0].Select("interval = '" + addDate.ToString() + "'");
                 if (drs.Length > 0)
                 {
@@ -297,6 +294,7 @@ namespace belmemex.processlayer.timeseries
                                 new object[] { addDate.ToString(), -99999 }
                             );
                 }
+                addDate = addDate.AddDays(1 * 1);
                 x++;
             }
 
@@ -305,7 +303,7 @@ namespace belmemex.processlayer.timeseries
         }
 
         /// <summary>
-        /// This version steps seven days at a time and returns weeks - 1 rows. A weeks value of 1
+        /// This version steps seven days at a time and returns weeks rows. A weeks value of 0
         /// or less returns an empty table.
         /// </summary>
         public DataSet setGapsInDataSetWeeks(DataSet dsDataSeries, int weeks)
@@ -325,13 +323,12 @@ namespace belmemex.processlayer.timeseries
 
             int numberIntervals = (weeks);
 
-            int x = 1;
+            int x = 0;
             DataRow[] drs;
             DateTime addDate = new DateTime();
             addDate = currentDate;
             while (x < numberIntervals)
             {
-                addDate = addDate.AddDays(1 * 7);
                 drs = dsDataSeries.Tables[0].Select("interval = '" + addDate.ToString() + "'");
                 if (drs.Length > 0)
                 {
@@ -347,6 +344,7 @@ namespace belmemex.processlayer.timeseries
                                 new object[] { addDate.ToString(), -99999 }
                             );
                 }
+                addDate = addDate.AddDays(1 * 7);
                 x++;
             }
 
