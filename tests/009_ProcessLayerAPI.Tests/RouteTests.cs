@@ -69,5 +69,61 @@ namespace ProcessLayerAPI.Tests
                 expected = Convert.ToBase64String(sha.ComputeHash(System.Text.Encoding.ASCII.GetBytes("wl;secret")));
             Assert.Equal(expected, (string)login["Token"]);
         }
+
+        [Fact]
+        public void RecentSeriesByDays_GivesTheAssetsDailyValues_FromItsFirstReadingsDay()
+        {
+            Guid motor = Guid.NewGuid();
+            foreach (var (at, value) in new[] { ("2024-06-01 08:00:00", 10.0), ("2024-06-02 08:00:00", 11.0), ("2024-06-02 16:00:00", 13.0) })
+                _site.Exec("INSERT INTO time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) VALUES (@p0, @p1, 5, 1, 13, @p2)", at, motor, value);
+
+            JObject series = Get("api/timeseries/recentseriesbydays/asset/" + motor + "/5/1/13/3/1/NA/0/0");
+            var rows = System.Xml.Linq.XDocument.Parse(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String((string)series["data"]))).Root.Elements()
+                .Select(e => (DateTime.Parse((string)e.Element("og_interval")), (string)e.Element("Value"))).ToList();
+            Assert.Equal(new[] { (new DateTime(2024, 6, 1), "10"), (new DateTime(2024, 6, 2), "12"), (new DateTime(2024, 6, 3), "-99999") }, rows);
+        }
+
+        /// <summary>A motor on a line of a site, with one MCE test, rows as the program writes them.</summary>
+        Guid NewMotor(string site, int site_id)
+        {
+            Guid line = Guid.NewGuid(), motor = Guid.NewGuid();
+            _site.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, @p1, @p0, @p0, 1)", site, site_id);
+            _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, 'Line 1', 'Line 1', 1, 0)", line);
+            _site.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", site, line);
+            _site.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Fan motor', 2, 1)", motor, site);
+            _site.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status) VALUES (@p0, '2024-05-02 08:30:00', 13, 1, @p1, 1, 1, 1)", motor, site);
+            _site.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, @p2)", motor, line, site);
+            return motor;
+        }
+
+        [Fact]
+        public void NameplateSummary_GivesTheAssetsTagAndType()
+        {
+            Guid motor = NewMotor("W300", 403);
+            JObject summary = Get("api/Asset/NPSummary/W300/" + motor);
+            Assert.Equal(1, (int)summary["oMessage"]["Success"]);
+            Assert.Equal("Fan motor", (string)summary["oAsset"]["Tag"]);
+            Assert.Equal("1", (string)summary["oAsset"]["oAssetType"]["AssetTypeCode"]);
+        }
+
+        [Fact]
+        public void LastTestEvents_GiveTheLastMceTest()
+        {
+            Guid motor = NewMotor("W400", 404);
+            JObject last = Get("api/Test/TestEvents/W400/" + motor);
+            Assert.Equal(1, (int)last["oAPIMessage"]["Success"]);
+            JToken mce = last["oMeasurement"].Single(m => (string)m["oTechClassType"]["Tag"] == "MCE");
+            Assert.Equal(new DateTime(2024, 5, 2, 8, 30, 0), DateTime.Parse((string)mce["Recorded"]));
+        }
+
+        [Fact]
+        public void FaultZones_OfAMotorWithoutResults_AreNotAvailable_WithTheAssetsInfo()
+        {
+            Guid motor = NewMotor("W500", 405);
+            JObject zones = Get("api/Diagnostic/Asset/W500/" + motor + "/FaultZone");
+            Assert.Equal(1, (int)zones["Success"]);
+            Assert.Equal("Not Available", (string)zones["Abstract"][0]["FaultZone"]);
+            Assert.Equal("Fan motor", (string)zones["AssetInfo"]["AssetName"]);
+        }
 }
 }
