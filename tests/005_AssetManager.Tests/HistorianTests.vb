@@ -23,13 +23,17 @@ Public Class HistorianTests
             Try
                 ' The data layer's time zone, as the program sets it after the login (ReloadPreferences).
                 program.Form.SetPdoTimeInfo()
-                program.SelectFolder(folder)
-                Dim asset_interface = ProgramBehindTheCheck.GetField(program.AssetManager, "_assetInterface")
-                asset_interface.GetType.GetMethod("updateAssetActiveSelections").Invoke(asset_interface, {ProgramBehindTheCheck.SiteCode, motor, True, Type.Missing, Type.Missing, Type.Missing})
-                ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ui_folder)
                 Dim shown = MessageBoxAnswerer.Run(
                     Sub()
-                        program.AssetManager.methodInterface("showHistorian", Nothing)
+                        ' The user clicks the motor in the site navigator's list (it becomes the historian's selection),
+                        ' then Historian in the main window's Assets menu.
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Line 1")
+                        ClickListRow(navigator, "Fan motor")
+                        program.Form.ConstructUIMenus()
+                        Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                        ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ui_folder)
+                        assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Historian").PerformClick()
                         Application.DoEvents()
                     End Sub, Function(caption, text) DialogResult.OK)
 
@@ -37,14 +41,30 @@ Public Class HistorianTests
                 Dim historian = ProgramBehindTheCheck.OpenForm("FormHistorian")
                 Assert.Equal("Fan motor", CType(ProgramBehindTheCheck.Member(historian, "lblAssetSegmentInfo"), Label).Text)
                 Dim values = CType(ProgramBehindTheCheck.Member(historian, "_yData"), Double()).Where(Function(v) Not Double.IsNaN(v))
-                ' One-hour ticks of the last month, the hours without a reading empty; the process layer's series starts one tick
-                ' after its first reading (its gap filler, shared with the calls that fetch what is newer than a reading).
-                Assert.Equal({12.5, 14.0}, values)
+                ' One-hour ticks of the last month from the first reading on, the hours without a reading empty.
+                Assert.Equal({10.0, 12.5, 14.0}, values)
             Finally
                 ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ProgramBehindTheCheck.ProgramFolder)
                 Directory.Delete(ui_folder, True)
             End Try
         End Using
+    End Sub
+
+    ''' <summary>Left-clicks an asset's row in the site navigator's list (the row becomes the list's selection).</summary>
+    Private Shared Sub ClickListRow(navigator As Form, asset_name As String)
+        Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)
+        Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+        For row = 0 To sheet.RowCount - 1
+            For column = 0 To sheet.ColumnCount - 1
+                If sheet.Cells(row, column).Text <> asset_name Then Continue For
+                Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", row, column), Drawing.Rectangle)
+                ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0))
+                ProgramBehindTheCheck.RaiseOn(spread, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0))
+                Application.DoEvents()
+                Return
+            Next
+        Next
+        Throw New InvalidOperationException("No row of the list shows " & asset_name)
     End Sub
 
 End Class
