@@ -125,5 +125,26 @@ namespace ProcessLayerAPI.Tests
             Assert.Equal("Not Available", (string)zones["Abstract"][0]["FaultZone"]);
             Assert.Equal("Fan motor", (string)zones["AssetInfo"]["AssetName"]);
         }
+
+        [Fact]
+        public void WatchlistFill_GivesTheListAndItsAssetsInOrder()
+        {
+            Guid motor = NewMotor("W600", 406), pump = Guid.NewGuid(), agent = Guid.NewGuid();
+            // The database's version row, which the agent list reads (as in every database the program makes).
+            _site.Exec("INSERT INTO db_info (version_id, db_version) SELECT 1, '1040.0.0' WHERE NOT EXISTS (SELECT 1 FROM db_info WHERE version_id = 1)");
+            _site.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, 'W600', 'Feed pump', 3, 1)", pump);
+            _site.Exec("INSERT INTO agent_type (agent_db_site, agent_db_id, agent_type_code) SELECT 'R', 0, 1 WHERE NOT EXISTS (SELECT 1 FROM agent_type WHERE agent_type_code = 1)");
+            _site.Exec("INSERT INTO agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, rstat_type_code) VALUES (@p0, 'Wendy Lister', 'R', 0, 1, 1)", agent);
+            _site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code) VALUES (@p0, 'wl', 1)", agent);
+            string items = "<NewDataSet>" +
+                "<item><asset_org_site>W600</asset_org_site><asset_UUID>" + motor + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>2</ordering_seq></item>" +
+                "<item><asset_org_site>W600</asset_org_site><asset_UUID>" + pump + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>1</ordering_seq></item></NewDataSet>";
+            _site.Exec("INSERT INTO belmemex_watch_list (watch_list_id, belmemex_agent_uuid, name, is_shared, site_code, data_value, gmt_created, gmt_last_updated, rstat_type_code) VALUES (91, @p0, 'Line 1 motors', 1, 'W600', @p1, '2024-04-01', '2024-04-02', 1)",
+                agent, System.Text.Encoding.ASCII.GetBytes(items));
+
+            JObject fill = Get("api/Watchlist/Fill/91");
+            Assert.Equal("Line 1 motors", (string)fill["oWatchlistBase"]["Name"]);
+            Assert.Equal(new[] { pump, motor }, fill["oAssets"].Select(a => (Guid)a["asset_UUID"]).ToArray());
+        }
 }
 }
