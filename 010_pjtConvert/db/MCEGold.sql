@@ -885,7 +885,8 @@ CREATE TABLE [dbo].[eng_unit_type] (
     [eu_type_code] int NULL,
     [eu_db_id] int NULL,
     [ru_type_code] int NULL,
-    [name] nvarchar(255) NULL
+    [name] nvarchar(255) NULL,
+    [belmemex_eu_name_abbr] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1260,7 +1261,11 @@ CREATE TABLE [dbo].[ref_belmemex_as_nc_type] (
     [eu_db_site] varchar(32) NULL,
     [eu_db_id] int NULL,
     [eu_type_code] int NULL,
-    [Is_np_search] bit NULL
+    [Is_np_search] bit NULL,
+    [belmemex_point_name] nvarchar(255) NULL,
+    [min_value] float NULL,
+    [max_value] float NULL,
+    [decimal_point] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1449,7 +1454,10 @@ CREATE TABLE [dbo].[ref_belmemex_grp_as_nc_type] (
     [np_sum_ordering_seq] int NULL,
     [belmemex_as_type_id] int NULL,
     [belmemex_np_ref_id] int NULL,
-    [asset_UUID] uniqueidentifier NULL
+    [asset_UUID] uniqueidentifier NULL,
+    [required] int NULL,
+    [is_drive_enabled] int NULL,
+    [enabled_state] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2472,4 +2480,14 @@ INSERT INTO [dbo].[severity_type] ([severity_rank]) VALUES ('5'), ('10')
 INSERT INTO [dbo].[ref_belmemex_aa_meas_loc] ([belmemex_as_sect_id], [belmemex_mloc_id], [belmemex_mloc_type_id], [min_value], [max_value], [decimal_point]) VALUES (1, 82, 82, 0, 100, 2), (1, 19, 19, 0, 100, 2)
 INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_mloc_type_id], [ordering_seq]) VALUES (1, 82, 1), (1, 19, 2)
 INSERT INTO [dbo].[aa_belmemex_global_mloc] ([belmemex_mloc_id], [severity_rank_id], [calc_type_id], [belmemex_as_sect_id], [belmemex_g_aa_id], [value], [lc_color_code], [rstat_type_code]) VALUES (82, 5, 1, 1, 1, '2', '255,255,0', 1), (82, 10, 5, 1, 1, '3', '255,0,0', 1), (19, 5, 1, 1, 1, '10', '255,255,0', 1), (19, 10, 5, 1, 1, '15', '255,0,0', 1)
+-- The induction motor's nameplate (032 getAssetTemplate's asset_num_tmp, the add-asset window's Nameplate tab): its
+-- horsepower, which component 2 sets the new asset's warning limits from (eu type 243 of site 0000000000000000).
+INSERT INTO [dbo].[ref_belmemex_as_classifs_subtypes] ([belmemex_as_type_id], [as_db_site], [as_db_id], [as_type_code]) VALUES (1, 'BELMEMEX', 1, 1)
+INSERT INTO [dbo].[ref_belmemex_groups] ([group_id], [np_ordering_seq], [group_name]) VALUES (3, 1, 'Nameplate')
+INSERT INTO [dbo].[ref_belmemex_asset_group] ([group_id], [belmemex_as_type_id]) VALUES (3, 1)
+INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code], [name], [belmemex_eu_name_abbr]) VALUES ('0000000000000000', 243, 0, 1, 'Horsepower', 'HP')
+INSERT INTO [dbo].[as_num_dat_type] ([an_db_site], [an_db_id], [an_type_code]) VALUES ('0000000000000000', 1, 1)
+INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point]) VALUES (1, 1, '0000000000000000', 1, 'num', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0)
+INSERT INTO [dbo].[ref_belmemex_asset_np_num_props] ([an_db_site], [an_db_id], [an_type_code], [belmemex_as_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [group_id]) VALUES ('0000000000000000', 1, 1, 1, '0000000000000000', 0, 243, 3)
+INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [group_id], [as_db_site], [as_db_id], [as_type_code], [ordering_seq], [belmemex_as_type_id], [required], [is_drive_enabled], [enabled_state]) VALUES (1, 3, 'BELMEMEX', 1, 1, 1, 1, 1, 0, 1)
 GO

@@ -12,8 +12,92 @@ Partial Public Class FormAddAsset
         _dataDef = New DataSet
         _dsAssetTemplate = PdO.getAssetTemplate(_asDBSite, _asDBID, _asTypeCode, "", , , , _dataDef)
         initializeStaticTabs()
+        initializeDynamicTabs()
         GetGlobalAATemp()
         _tabsInitialized = True
+    End Sub
+
+    ''' <summary>
+    ''' The nameplate tabs of the asset type, one a group of the template (q_belmemex_groups) in its order,
+    ''' each with the group's numeric and character fields (asset_num_tmp / asset_chr_tmp) in their order: a
+    ''' box, an editable list (list style 0) or a fixed list (2), bound to the field's template row.
+    ''' </summary>
+    Private Sub initializeDynamicTabs()
+        For Each group_row As DataRow In _dsAssetTemplate.Tables("q_belmemex_groups").Select("", "np_ordering_seq asc")
+            Dim new_tab_page As New TabPage(group_row("group_name"))
+            Dim y_location As Integer = 0
+            For Each field_struct In setTabFieldDataOrder(CInt(group_row("group_id")), _dsAssetTemplate)
+                y_location = y_location + 30
+                AddNamePlateField(field_struct, new_tab_page, y_location)
+            Next
+            moveFieldDriveInputControls(group_row("group_id"), new_tab_page)
+            TabControl1.Controls.Add(new_tab_page)
+        Next
+    End Sub
+
+    Private Sub AddNamePlateField(field_struct As FieldsStructure, tab_page As TabPage, y_location As Integer)
+        Dim new_label As New Label
+        new_label.Location = New Point(10, y_location)
+        new_label.Text = field_struct.name
+        new_label.AutoSize = True
+        new_label.Name = field_struct.ancTypeCode & "_label"
+        tab_page.Controls.Add(new_label)
+
+        Dim is_num As Boolean = (field_struct.dataBaseDataType = "num")
+        Dim input As Control
+        If field_struct.list_style = "0" Or field_struct.list_style = "2" Then
+            Dim new_combobox As New ComboBox
+            If field_struct.list_style = "2" Then new_combobox.DropDownStyle = ComboBoxStyle.DropDownList
+            new_combobox = setupComboBox(CInt(field_struct.belmemex_np_ref_id), new_combobox, If(field_struct.list_style = "0", "combo", "dropdown"), field_struct.isRequired <> 0, field_struct.display_value, field_struct.dataBaseDataType)
+            If field_struct.list_style = "2" Then
+                If is_num Then AddHandler new_combobox.SelectedIndexChanged, AddressOf ComboBoxNum2_SelectedIndexChanged
+                If Not is_num Then AddHandler new_combobox.SelectedIndexChanged, AddressOf ComboBoxChr2_SelectedIndexChanged
+            ElseIf is_num Then
+                AddHandler new_combobox.SelectedIndexChanged, AddressOf ComboBoxNum0_SelectedIndexChanged
+                AddHandler new_combobox.KeyUp, AddressOf ComboBoxNum0_KeyUp
+                AddHandler new_combobox.KeyPress, AddressOf ComboBoxNum0_KeyPress
+                AddHandler new_combobox.LostFocus, AddressOf ComboBoxNum0_LostFocus
+            Else
+                AddHandler new_combobox.SelectedIndexChanged, AddressOf ComboBoxChr0_SelectedIndexChanged
+                AddHandler new_combobox.KeyUp, AddressOf ComboBoxChr0_KeyUp
+                AddHandler new_combobox.KeyPress, AddressOf ComboBoxChr0_KeyPress
+                AddHandler new_combobox.LostFocus, AddressOf ComboBoxChr0_LostFocus
+            End If
+            input = new_combobox
+        Else
+            Dim new_textbox As New TextBox
+            new_textbox.Text = field_struct.data_value
+            If is_num Then
+                AddHandler new_textbox.KeyPress, AddressOf TextBoxNumData_KeyPress
+                AddHandler new_textbox.LostFocus, AddressOf TextBoxNumData_LostFocus
+                AddHandler new_textbox.KeyUp, AddressOf TextBoxNumData_KeyUp
+            Else
+                AddHandler new_textbox.KeyPress, AddressOf TextBoxChrData_KeyPress
+                AddHandler new_textbox.LostFocus, AddressOf TextBoxChrData_LostFocus
+                AddHandler new_textbox.KeyUp, AddressOf TextBoxChrData_KeyUp
+            End If
+            input = new_textbox
+        End If
+        input.Location = New Point(200, y_location)
+        input.Size = New Size(165, 16)
+        input.Name = field_struct.ancTypeCode
+        Dim tag As New NamePlateTag
+        tag.row = field_struct.row
+        tag.field = "data_value"
+        tag.required = (field_struct.isRequired = 1)
+        tag.upDateAble = field_struct.upDateAble
+        input.Tag = tag
+        If field_struct.isRequired = 1 Then input.BackColor = Color.Salmon
+        If field_struct.isRequired = 2 Then input.BackColor = Color.LightCyan
+        addControlsToDriveDependentComboBox(field_struct.isDriveDependent, field_struct.driveEnabledState, input, _belmemexAssetTypeHasDriveOption)
+        tab_page.Controls.Add(input)
+
+        Dim eu_label As New Label
+        eu_label.Location = New Point(input.Right + 5, y_location)
+        eu_label.AutoSize = True
+        eu_label.Text = field_struct.euType
+        eu_label.Name = field_struct.ancTypeCode & "_eu_label"
+        tab_page.Controls.Add(eu_label)
     End Sub
 
     ''' <summary>

@@ -1,0 +1,39 @@
+Imports belmemex.util
+
+''' <summary>Assets added through the site navigator's add-asset window, with their nameplate, saved through the data layer.</summary>
+Public Class AddAssetTests
+
+    ''' <summary>The add window's box of a nameplate field of the asset type (its boxes are named by the field's type code).</summary>
+    Private Shared Function NameplateBox(window As Form, type_code As String) As TextBox
+        Return window.Controls.Find(type_code, True).OfType(Of TextBox)().Single()
+    End Function
+
+    <Fact>
+    Public Sub AddAsset_FromTheFoldersMenu_WithItsHorsepower_IsSavedOnThatFolder()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
+            Dim folder = program.NewFolder("Line 9")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 9")
+                    ProgramBehindTheCheck.FolderMenu(navigator, "Line 9", "Add Asset")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
+                    CType(ProgramBehindTheCheck.Member(window, "cboAssetClass"), ComboBox).SelectedIndex = 0
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(window, "cboAssetType"), ComboBox).SelectedIndex = 0
+                    Application.DoEvents()
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 7")
+                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, "1"), "250")
+                    ProgramBehindTheCheck.Click(window, "btnOk")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Dim asset_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Motor 7'")
+            Assert.NotNull(asset_uuid)
+            Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
+            Assert.Equal(250.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 1", "@uuid", asset_uuid)))
+        End Using
+    End Sub
+
+End Class
