@@ -2487,7 +2487,7 @@ INSERT INTO [dbo].[ref_belmemex_groups] ([group_id], [np_ordering_seq], [group_n
 INSERT INTO [dbo].[ref_belmemex_asset_group] ([group_id], [belmemex_as_type_id]) VALUES (3, 1)
 INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code], [name], [belmemex_eu_name_abbr]) VALUES ('0000000000000000', 243, 0, 1, 'Horsepower', 'HP')
 INSERT INTO [dbo].[as_num_dat_type] ([an_db_site], [an_db_id], [an_type_code]) VALUES ('0000000000000000', 1, 1)
-INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point]) VALUES (1, 1, '0000000000000000', 1, 'num', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0)
+INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point]) VALUES (1, 1, '0000000000000000', 1, 'N', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0)
 INSERT INTO [dbo].[ref_belmemex_asset_np_num_props] ([an_db_site], [an_db_id], [an_type_code], [belmemex_as_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [group_id]) VALUES ('0000000000000000', 1, 1, 1, '0000000000000000', 0, 243, 3)
 INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [group_id], [as_db_site], [as_db_id], [as_type_code], [ordering_seq], [belmemex_as_type_id], [required], [is_drive_enabled], [enabled_state]) VALUES (1, 3, 'BELMEMEX', 1, 1, 1, 1, 1, 0, 1)
 GO

@@ -36,4 +36,31 @@ Public Class AddAssetTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CopyAsset_FromTheAssetListsMenu_IsSavedOnTheSameFolderWithTheCopiedHorsepower()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
+            Dim folder = program.NewFolder("Line 10")
+            Dim source_uuid = program.NewAsset("Pump 8", folder)
+            program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = 1", "@uuid", source_uuid)
+            Dim shown_value As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 10")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Pump 8", "Copy Asset")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
+                    shown_value = NameplateBox(window, "1").Text
+                    ProgramBehindTheCheck.Click(window, "btnOk")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal("75", shown_value)
+            Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
+            Assert.NotNull(copy_uuid)
+            Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)
+            Assert.Equal(75.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 1", "@uuid", copy_uuid)))
+        End Using
+    End Sub
+
 End Class

@@ -10,6 +10,8 @@ Public Class NameplateTests
             Dim folder = program.NewFolder("Line 2")
             Dim asset_uuid = program.NewAsset("Fan 4", folder)
             program.Exec("update asset set serial_number = 'SN-100' where UUID = @uuid", "@uuid", asset_uuid)
+            ' The induction motor's required horsepower, as the add window saves it.
+            program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid", "@uuid", asset_uuid)
             Dim shown_value As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()

@@ -354,7 +354,7 @@ Partial Public Class clsDBAssetQrys
                         Case "COUNT_ONLY"
                             If sql_parameters(l_cntr, 1) = 1 Then l_count_only = True
                         Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
-                            l_where_or_extension = l_where_or_extension & "ref_belmemex_asset_type." & sql_parameters(l_cntr, 0) & " = '" & EscapeSqlValue(sql_parameters(l_cntr, 1)) & "' and "
+                            l_where_or_extension = l_where_or_extension & "asset." & sql_parameters(l_cntr, 0) & " = '" & EscapeSqlValue(sql_parameters(l_cntr, 1)) & "' and "
                         Case "UUID"
                             l_where_or_extension = l_where_or_extension & "asset_num_data.asset_UUID = '" & EscapeSqlValue(sql_parameters(l_cntr, 1)) & "' and "
                         Case "EAM_UUID"

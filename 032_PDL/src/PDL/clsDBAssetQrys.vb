@@ -30,7 +30,7 @@ Partial Public Class clsDBAssetQrys
                                 count_only = True
                             End If
                         Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
-                            where_condition = where_condition & "ref_belmemex_asset_type." & sql_parameters(ctf, 0) & " ='" & Replace(sql_parameters(ctf, 1) & "", "'", "''") & "' and "
+                            where_condition = where_condition & "asset." & sql_parameters(ctf, 0) & " ='" & Replace(sql_parameters(ctf, 1) & "", "'", "''") & "' and "
                         Case "UUID"
                             where_condition = where_condition & "asset_chr_data.asset_UUID = '" & Replace(sql_parameters(ctf, 1) & "", "'", "''") & "' and "
                         Case Else
