@@ -1766,7 +1766,8 @@ CREATE TABLE [dbo].[ref_belmemex_ts_setup] (
     [belmemex_as_type_id] int NULL,
     [decimal_point] int NULL,
     [min_value] float NULL,
-    [max_value] float NULL
+    [max_value] float NULL,
+    [list_style] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 

@@ -89,6 +89,20 @@ Partial Public Class EmaxInterface
         End Set
     End Property
 
+    ''' <summary>
+    ''' The EMAX set-up panel of the main program's test selection (which takes its PanelMain, fills it with
+    ''' forminitialize(UI, test set-up) and saves the set-up it edits): a new one each call, on the simplified
+    ''' or the classic view as the main window runs. The panel reads the tester's capabilities, set here from the
+    ''' signed-in main window (P-series or M-series).
+    ''' </summary>
+    Public Function testSelection() As FormTestSelectController
+        SetHardwareCapabilities()
+        If _refs.UI.RunningInSimplified() Then
+            Return New FormTestSelectController(New FormTestSelectSimple)
+        End If
+        Return New FormTestSelectController(New FormTestSelectOriginal)
+    End Function
+
     Public Function GetTestSelectionRef() As FormTestSelectController
         Debug.DisplayError(New Exception("Attempting to get the test selection in EmaxInterface which no longer exists"), "")
     End Function
