@@ -16,7 +16,7 @@ Public Class WaterfallTests
         Public TestTypeId As Integer
     End Class
 
-    Private Shared Sub SavePowerTest(program As ProgramBehindTheCheck, refs As Object, uuid As String, gmt As String)
+    Friend Shared Sub SavePowerTest(program As ProgramBehindTheCheck, refs As Object, uuid As String, gmt As String)
         Dim template As DataSet = refs.Pdo.getBelmeMexTestTemplate("13", "1", uuid, ProgramBehindTheCheck.SiteCode)
         Dim atd As Object = PowerTestTests.CapturedPowerTest()
         atd.setUiRef(program.Form)

@@ -44,9 +44,11 @@ Namespace calculations
                     ATD.power.GetEventNumData(ATD)
                     ATD.power.GetScalarData(ATD)
                     RawDataFormatter.FomatPowerRawData(ATD.com.m_TestDataDataSet, ATD.power.RawData, ATD.com.m_TestTypeId)
-                    ' defRawData is filled only once, so it keeps the first formatted raw data and
-                    ' later calls leave it as it is.
+                    ' The defaults are filled only once, so they keep the loaded test's own values (its probe,
+                    ' transformers, phase set-up and first formatted raw data), which a correction is compared
+                    ' with and a reset returns to; later calls leave them as they are.
                     If ATD.com.defRawData Is Nothing Then
+                        EmaxCalculations.SetDefaultValues(ATD)
                         ATD.com.defRawData = CType(ATD.power.RawData.Clone(), Array)
                     End If
 

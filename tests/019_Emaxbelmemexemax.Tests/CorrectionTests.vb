@@ -1,0 +1,87 @@
+Imports System.Reflection
+
+''' <summary>
+''' A saved power test corrected in its result window, with the main program behind the licence check on the SQL Server
+''' stand-in: opened from the history (waterfall) view's "Open Test Data", corrected through Options, Correct Displayed
+''' Data (FormCorrectionsDialog) and recalculated. (Its File, Save Changed Data, postTestChanges, does not save yet: the data
+''' layer's update definitions for the reloaded test's tables are missing.)
+''' </summary>
+Public Class CorrectionTests
+
+    <Fact>
+    Public Sub SavedPowerTest_WithACorrectedPTRatio_IsRecalculated()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = program.NewAsset("Motor 3")
+            program.AddMeasurementLocations(uuid)
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.name = "Motor 3"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+            End With
+            ' The asset's power-test set-up (test type 13, items 9 to 15: 60 Hz, CT and PT of 1, phase to ground,
+            ' clockwise, the first angle, no missing current), which the corrections dialog offers.
+            For Each item In {({9, 60}), ({10, 1}), ({11, 1}), ({12, 0}), ({13, 0}), ({14, 0}), ({15, 0})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            ' The signed-in agent's group allows starting tests (the right the dialog's OK asks for), as the login loads it.
+            Dim groups As New DataTable
+            groups.Columns.Add("rights")
+            groups.Rows.Add("<NewDataSet><user_right_def><right_id>" & CInt(Global.belmemex.util.agentRightsEnum.rightsteststarting) & "</right_id><isAllowed>1</isAllowed></user_right_def></NewDataSet>")
+            ProgramBehindTheCheck.SetField(program.Form.activeSelection.agentrights, "_groups", groups)
+            Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
+            ' 120 V and 10 A a phase, saved.
+            WaterfallTests.SavePowerTest(program, refs, uuid, "2026-12-14 20:00:00")
+            Assert.Equal(120.0, LineToNeutralVolts(program), 1)
+
+            ' The history of the asset's power tests, and its "Open Test Data" on the test.
+            With program.Form.activeSelection.testHistory
+                .asset_UUID = uuid
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset_name = "Motor 3"
+                .asset_location = "Plant"
+                .belmemex_as_sect_id = "1"
+                .test_type_id = 13
+            End With
+            Dim args As New WaterfallTests.GraphArguments With {.SelectedDates = New List(Of String) From {"2026-12-14 20:00:00"},
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid, .AssetSectionId = 1, .TestTypeId = 13}
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface("displaywaterfallgraph", args), Function(caption, text) DialogResult.OK))
+            Dim waterfall As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "PowerFFTWaterfall")
+            Dim list = CType(waterfall.Controls.Find("listChartData", True).Single, ListView)
+            ' The row right-clicked (the list's window made, as on the screen).
+            Dim handle = list.Handle
+            list.Items(0).Selected = True
+            Dim atd As Object = list.Items(0).Tag.ATD
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() ProgramBehindTheCheck.Invoke(waterfall, "OpenTestDataToolStripMenuItem_Click", Nothing, EventArgs.Empty), Function(caption, text) DialogResult.OK))
+            Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormPowerFFT")
+
+            ' Options, Correct Displayed Data: the PT ratio made 2, OK (and not saved yet when the dialog asks on closing).
+            Dim boxes = MessageBoxAnswerer.Run(Sub() MenuItem(window, "Options", "Correct Displayed Data").PerformClick(), Function(caption, text) DialogResult.No,
+                Sub(dialog)
+                    If dialog.GetType.Name <> "FormCorrectionsDialog" Then Return
+                    dialog.Controls.Find("txtPotentialTransformerScale", True).Single.Text = "2"
+                    CType(dialog.Controls.Find("cmdOK", True).Single, Button).PerformClick()
+                End Sub)
+            ' Asked on the dialog's closing whether to save the changes (answered No), and nothing else.
+            Assert.Equal({"Data Changed|Do you want to save the changes?"}, boxes)
+            ' The corrected PT ratio, and the results recalculated with it: 240 V line to neutral.
+            Assert.Equal(2.0F, CSng(atd.power.PotentialTransformer))
+            Assert.Equal(240.0, CDbl(atd.com.vType.VoltLtLFundRMS1_0) / Math.Sqrt(3), 1)
+            Assert.False(CBool(atd.com.m_IsChangeSaved))
+            window.Close()
+            waterfall.Close()
+        End Using
+    End Sub
+
+    Private Shared Function LineToNeutralVolts(program As ProgramBehindTheCheck) As Double
+        Return CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 79"))
+    End Function
+
+    Private Shared Function MenuItem(window As Form, menu As String, item As String) As ToolStripItem
+        Dim bar = window.Controls.OfType(Of MenuStrip).First(Function(m) m.Items.Cast(Of ToolStripItem).Any(Function(i) i.Text.Replace("&", "") = menu))
+        Dim top = CType(bar.Items.Cast(Of ToolStripItem).First(Function(i) i.Text.Replace("&", "") = menu), ToolStripMenuItem)
+        Return top.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = item)
+    End Function
+End Class
