@@ -685,6 +685,14 @@ namespace busInterface
             // Throws NullReferenceException when no listener was ever initialized, because
             // _subscriptionClient is then still null.
             await _subscriptionClient.CloseAsync();
+            _subscriptionClient = null;
+            // The sending process is shut down too (the program's close calls this for both), and a later
+            // InitializeBusListener/InitializeBusSender makes new clients.
+            if (_topicClient != null)
+            {
+                await _topicClient.CloseAsync();
+                _topicClient = null;
+            }
         }//end function
 
         public void DeleteTopicSubscriptions()

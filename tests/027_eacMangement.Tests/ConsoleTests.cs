@@ -71,6 +71,22 @@ namespace eacMangement.Tests
             }
         }
 
+        /// <summary>The console's tree, read from the EAC's local database at its start: the EAC (its alias and site) over the
+        /// EAMs linked to it.</summary>
+        [Fact]
+        public void TreeShowsTheEacWithItsEams()
+        {
+            using (var form = _eac.NewConsole())
+            {
+                var tree = Field<TreeView>(form, "mainTV");
+                Assert.Equal(1, tree.Nodes.Count);
+                Assert.Equal("Plant EAC - [North Plant]", tree.Nodes[0].Text);
+                Assert.Equal(EacConsoleFixture.EacUuid, tree.Nodes[0].Tag);
+                Assert.Equal(new[] { "EAM Pump|" + EacConsoleFixture.Eam1, "EAM Fan|" + EacConsoleFixture.Eam2 },
+                             tree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text + "|" + n.Tag).ToArray());
+            }
+        }
+
         /// <summary>With no hub at the SignalR address the console opens unconnected and says so.</summary>
         [Fact]
         public void NoHubRunningLeavesTheConsoleUnconnected()

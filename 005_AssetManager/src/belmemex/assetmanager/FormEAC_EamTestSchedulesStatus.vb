@@ -25,6 +25,8 @@ Public Class FormEAC_EAMTestSchedulesStatus
 
     Public _finishedTask As Boolean = False
     Public _eacUUID As String
+    ' The window's key in the bus list (set by AddObjectToParentList, read by RemoveObjectFromParentList).
+    Public BUS_GUID_UUID As String = ""
 
     ' delegates
     Delegate Sub receiveBusMessageDelegate(ByVal bus_message As String, ByRef response_message As String)
@@ -480,6 +482,8 @@ Public Class FormEAC_EAMTestSchedulesStatus
     ''' </summary>
     Private Sub FormEAC_EAMTestSchedulesStatus_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         _timer.Stop()
+        ' The window leaves the bus list it joined in init, as the site navigator does on closing.
+        AzureBus.RemoveObjectFromParentList(BUS_GUID_UUID)
         _lstEams = Nothing
         _eacUUID = Nothing
         _firstPublish = False

@@ -1,0 +1,138 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports SqlServerStandIn
+
+''' <summary>
+''' The EAC screens over the message bus: the bus component ("AzureBus", from the registry) started as the main program
+''' starts it after the log-in, against the Service Bus stand-in with an EAC controller on it (stubs/ServiceBus, Eac.cs).
+''' </summary>
+Public Class EacBusTests
+
+    Private Const ReceiverTopic As String = "eac-to-mcegold"
+    Private Const SenderTopic As String = "mcegold-to-eac"
+    Private Const BusAddress As String = "Endpoint=sb://127.0.0.1/;SharedAccessKeyName=RootManageSharedAccessKey;SharedAccessKey=c3RhbmQtaW4ta2V5"
+
+    ''' <summary>
+    ''' A folder with an EAM of an EAC: the navigator's "PdMAEYE System Status" (live mode) opens the status window and
+    ''' asks the folder's EAC for the live state of its EAMs; the window lists the EAMs the EAC answers with.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemStatus_FromTheFoldersMenu_ListsTheEamsTheEacAnswersWith()
+        Dim eac_uuid = Guid.NewGuid.ToString
+        Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007", "Fan 2 EAM|EM-2002"})
+            Dim folder = program.NewFolder("Compressor house")
+            Dim eam_uuid = Guid.NewGuid.ToString
+            program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@eam, @eac)", "@eam", eam_uuid, "@eac", eac_uuid)
+            program.Form.activeSelection.appMode = Global.belmemex.util.AppMode.Live
+            Dim bus = StartBus(program)
+            Try
+                Dim rows As List(Of String) = Nothing
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.FolderMenu(navigator, "Compressor house", "PdMAEYE System Status")
+                        Dim status = ProgramBehindTheCheck.OpenForm("FormEAC_EAMTestSchedulesStatus")
+                        Assert.NotNull(status)
+                        Dim grid = CType(ProgramBehindTheCheck.Member(status, "DataGridView1"), DataGridView)
+                        Dim until = DateTime.Now.AddSeconds(30)
+                        While grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow) < 2 AndAlso DateTime.Now < until
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(50)
+                        End While
+                        rows = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToList()
+                        ' The bus hands each message to every registered window in turn, on the window's thread (Invoke):
+                        ' the reply reaches the navigator too before the user closes the windows (on their own thread,
+                        ' which ends with Run); closing, they leave the bus list.
+                        Dim handed = DateTime.Now.AddSeconds(3)
+                        While DateTime.Now < handed
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(20)
+                        End While
+                        status.Close()
+                        navigator.Close()
+                        Application.DoEvents()
+                    End Sub, Function(caption, text) DialogResult.OK)
+
+                Assert.Empty(shown)
+                Assert.Equal({"Motor 7 EAM|EM-1007|Idle|Idle", "Fan 2 EAM|EM-2002|Idle|Idle"}, rows)
+            Finally
+                CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The bus start of the main program after the log-in (MainForm.initializeMCEGoldBus): the address, both
+    ''' topics and the agent, then the listener and the sender.</summary>
+    Private Shared Function StartBus(program As ProgramBehindTheCheck) As Object
+        Dim bus = program.Form.getComponentRef("AzureBus")
+        LeaveClosedWindows(bus)
+        program.Form.BUS_OBJECT = bus
+        bus.InitializeBus(BusAddress, ReceiverTopic, SenderTopic, program.AgentUuid.ToString, True)
+        bus.InitializeBusListener(120)
+        bus.InitializeBusSender()
+        Return bus
+    End Function
+
+    ''' <summary>
+    ''' The bus list is shared by the process (static). A window an earlier test's fixture closed and disposed from the
+    ''' test's thread, after the window's own thread had ended, never ran its closing (which takes it off the list, as
+    ''' FormSiteNavigator's form_Closing does): it is taken off as its closing would have, else the bus would hand it the
+    ''' EAC's reply through Invoke on a thread that has ended and wait for good (the test host then never unloads).
+    ''' </summary>
+    Private Shared Sub LeaveClosedWindows(bus As Object)
+        Dim list = CType(bus.GetType.GetField("_parentObjectList", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Collections.IList)
+        For Each window In list.OfType(Of Form)().Where(Function(f) f.IsDisposed).ToList()
+            bus.RemoveObjectFromParentList(CStr(CObj(window).BUS_GUID_UUID))
+        Next
+    End Sub
+
+End Class
+
+''' <summary>
+''' The Service Bus stand-in (out/ServiceBus) on 127.0.0.1 with one EAC controller on it (its UUID and its EAMs, given
+''' as "name|serial"), its certificate trusted by Mono (cert-sync --user).
+''' </summary>
+Public NotInheritable Class EacOnTheBus
+    Implements IDisposable
+
+    Private ReadOnly _process As Diagnostics.Process
+
+    Public Sub New(eac_uuid As String, eams As String())
+        Dim folder = Path.Combine(StandInProcess.FindRoot(), "out", "ServiceBus")
+        Dim args As New Text.StringBuilder("""" & Path.Combine(folder, "ServiceBus.dll") & """ --Eac:Uuid=" & eac_uuid)
+        For i = 0 To eams.Length - 1
+            Dim parts = eams(i).Split("|"c)
+            args.Append(" ""--Eac:Eams:" & i & ":Name=" & parts(0) & """ --Eac:Eams:" & i & ":Serial=" & parts(1))
+        Next
+        _process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("dotnet", args.ToString) With {.UseShellExecute = False})
+        For i = 0 To 150
+            Try
+                Using c As New TcpClient()
+                    c.Connect(IPAddress.Loopback, 443)
+                    Exit For
+                End Using
+            Catch ex As SocketException When i < 150
+                Threading.Thread.Sleep(200)
+            End Try
+        Next
+        ' Mono's BTLS store keeps a certificate under a file named by its subject: where another certificate for
+        ' 127.0.0.1 was trusted before, cert-sync writes the new one under that name and then removes "the old one", the
+        ' same file; a second run finds none and adds it.
+        For run = 1 To 2
+            Using sync = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("cert-sync", "--user """ & Path.Combine(folder, "ServiceBus.pem") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                sync.StandardOutput.ReadToEnd()
+                sync.WaitForExit()
+            End Using
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            If Not _process.HasExited Then _process.Kill()
+            _process.WaitForExit(5000)
+        Catch ex As InvalidOperationException
+        End Try
+    End Sub
+
+End Class
