@@ -343,6 +343,15 @@ CREATE TABLE [dbo].[asset_chr_data] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[asset_event] (
+    [uuid] uniqueidentifier NOT NULL,
+    [asset_uuid] uniqueidentifier NULL,
+    [event_type_uuid] uniqueidentifier NULL,
+    [gmt_created] datetime NULL,
+    CONSTRAINT [PK_asset_event] PRIMARY KEY CLUSTERED ([uuid])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[asset_health] (
     [asset_UUID] uniqueidentifier NULL,
     [health_level_UUID] uniqueidentifier NULL
@@ -2035,6 +2044,15 @@ CREATE TABLE [dbo].[site_database] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[site_event] (
+    [uuid] uniqueidentifier NOT NULL,
+    [site_uuid] uniqueidentifier NULL,
+    [event_type_uuid] uniqueidentifier NULL,
+    [gmt_created] datetime NULL,
+    CONSTRAINT [PK_site_event] PRIMARY KEY CLUSTERED ([uuid])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[site_schedule] (
     [site_code] varchar(32) NOT NULL,
     [data_value] image NULL,
@@ -2152,6 +2170,21 @@ GO
 
 CREATE TABLE [dbo].[time_series_faultzone_alerts_upload_queue] (
     [gmt_event] datetime NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[time_series_prior_severity_rank] (
+    [asset_uuid] uniqueidentifier NOT NULL,
+    [severity_rank] int NULL,
+    CONSTRAINT [PK_time_series_prior_severity_rank] PRIMARY KEY CLUSTERED ([asset_uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[time_series_upload_queue] (
+    [asset_UUID] uniqueidentifier NOT NULL,
+    [gmt_event] datetime NOT NULL,
+    [test_type_id] int NOT NULL,
+    CONSTRAINT [PK_time_series_upload_queue] PRIMARY KEY CLUSTERED ([asset_UUID], [gmt_event], [test_type_id])
 ) ON [PRIMARY]
 GO
 

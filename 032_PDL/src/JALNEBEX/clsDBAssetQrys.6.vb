@@ -256,10 +256,12 @@ Partial Public Class clsDBAssetQrys
                         If sql_parameters(i, 1) = 1 Then count_only = True
 
                     Case "GET_LAST_EVENT"
-                        ' The parameter value only has to be non-empty. Together with the
-                        ' descending order, this returns the single newest event by gmt_created.
-                        sql_query &= " top 1 "
-                        where_order = " order by gmt_created desc"
+                        ' Together with the descending order, this returns the single newest
+                        ' event by gmt_created.
+                        If sql_parameters(i, 1) = 1 Then
+                            sql_query &= " top 1 "
+                            where_order = " order by gmt_created desc"
+                        End If
 
                     Case "STRUCTURE_ONLY"
                         If sql_parameters(i, 1) = 1 Then only_structure = True

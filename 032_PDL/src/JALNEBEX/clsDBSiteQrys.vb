@@ -568,10 +568,12 @@ Public Class clsDBSiteQrys
                     If sql_parameters(i, 1) = 1 Then bCountOnly = True
                 ElseIf this_criteria = "GET_LAST_EVENT" Then
                     ' Adds TOP 1 right after "SELECT " and before the columns, which are appended
-                    ' after the loop. Any non-empty value turns this on, 0 included. The
-                    ' descending gmt_created sort makes that single row the newest event.
-                    sql_string = sql_string & " top 1 "
-                    sort = " order by gmt_created desc"
+                    ' after the loop. The descending gmt_created sort makes that single row the
+                    ' newest event.
+                    If sql_parameters(i, 1) = 1 Then
+                        sql_string = sql_string & " top 1 "
+                        sort = " order by gmt_created desc"
+                    End If
                 ElseIf this_criteria = "STRUCTURE_ONLY" Then
                     If sql_parameters(i, 1) = 1 Then bStructureOnly = True
                 Else

@@ -1,0 +1,90 @@
+''' <summary>
+''' The event and time-series queue tables the data layer writes and reads back through its own
+''' methods: an asset's events (createAssetEvent, getAssetEventList, removeAssetEvent), a site's
+''' events (createSiteEvent, getSiteEventList, removeSiteEvent), an asset's prior severity rank
+''' (createTimeSeriesPriorSeverityRank, getTimeSeriesPriorSeverityRank, removeTimeSeriesPriorSeverityRank)
+''' and the time-series upload queue (getTimeSeriesUploadQueue, getNextTimeSeriesUploadQueue,
+''' removeTimeSeriesUploadQueue).
+''' </summary>
+<Collection("pdl")>
+Public Class EventAndQueueTests
+    Private ReadOnly _f As PdlFixture
+
+    Public Sub New(ByVal f As PdlFixture)
+        _f = f
+    End Sub
+
+    <Fact>
+    Public Sub AssetEvents_AreStoredTheLastOneReadAndRemoved()
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim event_type As String = Guid.NewGuid().ToString().ToUpper()
+        For Each created As String In {"2024-03-01 10:00:00", "2024-03-02 10:00:00"}
+            Dim template As DataSet = _f.Pdl.getAssetEventTemplate()
+            Dim row As DataRow = template.Tables(0).NewRow
+            row("asset_uuid") = asset_uuid
+            row("event_type_uuid") = event_type
+            row("gmt_created") = created
+            template.Tables(0).Rows.Add(row)
+            Assert.True(_f.Pdl.createAssetEvent(template, New DataSet))
+        Next
+
+        Dim events As DataSet = _f.Pdl.getAssetEventList("", asset_uuid)
+        Assert.Equal(2, events.Tables("q_belmemex_asset_event_list").Rows.Count)
+        Dim last As DataSet = _f.Pdl.getAssetEventList("", asset_uuid, event_type, True)
+        Assert.Equal(New Date(2024, 3, 2, 10, 0, 0), CDate(last.Tables(0).Rows(0)("gmt_created")))
+
+        Assert.True(_f.Pdl.removeAssetEvent(last))
+        Assert.Equal(1, CInt(_f.Scalar("SELECT count(*) FROM asset_event WHERE asset_uuid = '" & asset_uuid & "'")))
+    End Sub
+
+    <Fact>
+    Public Sub SiteEvents_AreStoredTheLastOneReadAndRemoved()
+        Dim site_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        For Each created As String In {"2024-04-01 08:00:00", "2024-04-05 08:00:00"}
+            Dim template As DataSet = _f.Pdl.getSiteEventTemplate()
+            Dim row As DataRow = template.Tables(0).NewRow
+            row("site_uuid") = site_uuid
+            row("event_type_uuid") = Guid.NewGuid().ToString()
+            row("gmt_created") = created
+            template.Tables(0).Rows.Add(row)
+            Assert.True(_f.Pdl.createSiteEvent(template, New DataSet))
+        Next
+
+        Dim last As DataSet = _f.Pdl.getSiteEventList("", site_uuid, "", True)
+        Assert.Equal(New Date(2024, 4, 5, 8, 0, 0), CDate(last.Tables("q_belmemex_site_event_list").Rows(0)("gmt_created")))
+
+        Assert.True(_f.Pdl.removeSiteEvent(last))
+        Dim left As DataSet = _f.Pdl.getSiteEventList("", site_uuid)
+        Assert.Equal(New Date(2024, 4, 1, 8, 0, 0), CDate(left.Tables(0).Rows.Cast(Of DataRow).Single()("gmt_created")))
+    End Sub
+
+    <Fact>
+    Public Sub PriorSeverityRankOfAnAsset_IsStoredReadAndRemoved()
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim ds As New DataSet
+        Dim table As DataTable = ds.Tables.Add("rank")
+        table.Columns.Add("asset_uuid")
+        table.Columns.Add("severity_rank", GetType(Integer))
+        table.Rows.Add(asset_uuid, 3)
+        Assert.True(_f.Pdl.createTimeSeriesPriorSeverityRank(ds))
+
+        Dim read As DataSet = _f.Pdl.getTimeSeriesPriorSeverityRank(asset_uuid)
+        Assert.Equal(3, CInt(read.Tables("q_belmemex_time_series_prior_severity_rank").Rows(0)("severity_rank")))
+
+        Assert.True(_f.Pdl.removeTimeSeriesPriorSeverityRank(asset_uuid))
+        Assert.Equal(0, CInt(_f.Scalar("SELECT count(*) FROM time_series_prior_severity_rank WHERE asset_uuid = '" & asset_uuid & "'")))
+    End Sub
+
+    <Fact>
+    Public Sub UploadQueueEntry_IsFoundAndRemoved()
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO time_series_upload_queue (asset_UUID, gmt_event, test_type_id) VALUES ('" & asset_uuid & "', '2024-06-07 01:02:03', 14)")
+        _f.Exec("INSERT INTO time_series_upload_queue (asset_UUID, gmt_event, test_type_id) VALUES ('" & asset_uuid & "', '2024-06-07 01:02:03', 15)")
+
+        Dim entry As DataSet = _f.Pdl.getTimeSeriesUploadQueue(asset_uuid, "2024-06-07 01:02:03", "14")
+        Assert.Equal(1, entry.Tables("q_belmemex_time_series_upload_queue").Rows.Count)
+
+        Assert.True(_f.Pdl.removeTimeSeriesUploadQueue(entry))
+        Assert.Equal(15, CInt(_f.Scalar("SELECT test_type_id FROM time_series_upload_queue WHERE asset_UUID = '" & asset_uuid & "'")))
+    End Sub
+End Class
