@@ -209,7 +209,8 @@ GO
 
 CREATE TABLE [dbo].[as_sched_config_items_on_as_sched_config] (
     [gmt_next_scheduled] datetime NULL,
-    [as_sched_config_id] int NULL
+    [as_sched_config_id] int NULL,
+    [as_sched_config_item_id] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -261,6 +262,8 @@ CREATE TABLE [dbo].[as_schedule_config] (
 GO
 
 CREATE TABLE [dbo].[as_schedule_config_items] (
+    [as_sched_config_item_id] int NULL,
+    [schedule_detail] image NULL,
     [gmt_created] datetime NULL,
     [by_agent_uuid] uniqueidentifier NULL,
     [first_eu_db_site] varchar(32) NULL,
@@ -1984,6 +1987,13 @@ CREATE TABLE [dbo].[sg_num_dat_type] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[sg_sched_config_items_on_sg_sched_config] (
+    [gmt_next_scheduled] datetime NULL,
+    [sg_sched_config_id] int NULL,
+    [as_sched_config_item_id] int NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[sg_schedule] (
     [sg_schedule_id] int IDENTITY(1,1) NOT NULL,
     [segment_UUID] uniqueidentifier NULL,
@@ -2304,6 +2314,13 @@ GO
 
 CREATE TABLE [dbo].[ts_user_test_location] (
     [user_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[tz_info] (
+    [agent_uuid] uniqueidentifier NOT NULL,
+    [data_value] image NULL,
+    CONSTRAINT [PK_tz_info] PRIMARY KEY CLUSTERED ([agent_uuid])
 ) ON [PRIMARY]
 GO
 

@@ -4,7 +4,9 @@
 ''' events (createSiteEvent, getSiteEventList, removeSiteEvent), an asset's prior severity rank
 ''' (createTimeSeriesPriorSeverityRank, getTimeSeriesPriorSeverityRank, removeTimeSeriesPriorSeverityRank)
 ''' and the time-series upload queue (getTimeSeriesUploadQueue, getNextTimeSeriesUploadQueue,
-''' removeTimeSeriesUploadQueue).
+''' removeTimeSeriesUploadQueue), and an agent's time-zone setting (getTZInfo, editTZInfo: stored
+''' encrypted, read back plain), and a schedule configuration item put on a segment schedule
+''' configuration (createSchedConfigItemsOnSgSchedConfig).
 ''' </summary>
 <Collection("pdl")>
 Public Class EventAndQueueTests
@@ -86,5 +88,32 @@ Public Class EventAndQueueTests
 
         Assert.True(_f.Pdl.removeTimeSeriesUploadQueue(entry))
         Assert.Equal(15, CInt(_f.Scalar("SELECT test_type_id FROM time_series_upload_queue WHERE asset_UUID = '" & asset_uuid & "'")))
+    End Sub
+    <Fact>
+    Public Sub TimeZoneOfAnAgent_IsStoredEncryptedAndReadBackPlain()
+        Dim agent_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO tz_info (agent_uuid) VALUES ('" & agent_uuid & "')")
+
+        Dim tz As DataSet = _f.Pdl.getTZInfo(agent_uuid)
+        Dim row As DataRow = tz.Tables(0).Select("agent_uuid='" & agent_uuid & "'")(0)
+        row("data_value") = "<TimeZone><tzName>W. Europe Standard Time</tzName></TimeZone>"
+        Assert.True(_f.Pdl.editTZInfo(agent_uuid, tz))
+        Assert.False(_f.Scalar("SELECT data_value FROM tz_info WHERE agent_uuid = '" & agent_uuid & "'") Is DBNull.Value)
+
+        Dim read As DataSet = _f.Pdl.getTZInfo(agent_uuid)
+        Assert.Equal("<TimeZone><tzName>W. Europe Standard Time</tzName></TimeZone>", CStr(read.Tables("tz_info").Select("agent_uuid='" & agent_uuid & "'")(0)("data_value")))
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleConfigItemOnASegmentScheduleConfig_IsStored()
+        Dim ds As New DataSet
+        Dim table As DataTable = ds.Tables.Add("sg_sched_config_items_on_sg_sched_config")
+        table.Columns.Add("sg_sched_config_id", GetType(Integer))
+        table.Columns.Add("as_sched_config_item_id", GetType(Integer))
+        table.Columns.Add("gmt_next_scheduled", GetType(Date))
+        table.Rows.Add(8101, 44, New Date(2025, 1, 2, 3, 0, 0))
+        Assert.True(_f.Pdl.createSchedConfigItemsOnSgSchedConfig(ds, New DataSet, "S300"))
+
+        Assert.Equal(New Date(2025, 1, 2, 3, 0, 0), CDate(_f.Scalar("SELECT gmt_next_scheduled FROM sg_sched_config_items_on_sg_sched_config WHERE sg_sched_config_id = 8101 AND as_sched_config_item_id = 44")))
     End Sub
 End Class

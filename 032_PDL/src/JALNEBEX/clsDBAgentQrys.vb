@@ -1696,5 +1696,26 @@ Public Class clsDBAgentQrys
         End If
     End Function
 
+    ''' <summary>
+    ''' The agents' time-zone settings (getTZInfo): every tz_info row, filled as "tz_info", the table
+    ''' editTZInfo writes back (update_tz_info). COUNT_ONLY as in the other queries.
+    ''' </summary>
+    Public Function q_belmemex_tz_info(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim l_count_only As Boolean = False
+        For l_counter As Integer = 0 To UBound(sql_parameters, 1)
+            If UCase(RTrim(sql_parameters(l_counter, 0))) = "COUNT_ONLY" AndAlso sql_parameters(l_counter, 1) = "1" Then l_count_only = True
+        Next
+        Dim l_sqlCommand As New SqlCommand
+        l_sqlCommand.Connection = sql_connection
+        If l_count_only Then
+            l_sqlCommand.CommandText = "Select count(*) from tz_info"
+            Return CInt(l_sqlCommand.ExecuteScalar())
+        End If
+        l_sqlCommand.CommandText = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " from tz_info"
+        Dim l_sql_data_adaptor As New SqlDataAdapter(l_sqlCommand)
+        l_sql_data_adaptor.Fill(return_dataset, "tz_info")
+        Return return_dataset.Tables("tz_info").Rows.Count
+    End Function
+
 End Class
 End Namespace

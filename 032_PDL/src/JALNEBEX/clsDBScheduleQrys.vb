@@ -1707,5 +1707,143 @@ Public Class clsDBScheduleQrys
         Return return_dataset.Tables("q_belmemex_as_schedule").Rows.Count
     End Function
 
+    ''' <summary>
+    ''' The engineering unit types (getEUTypeList), of one reference unit type when RU_TYPE_CODE is
+    ''' given. COUNT_ONLY as in the other queries.
+    ''' </summary>
+    Public Function q_belmemex_eu_type_list(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim cmd As New SqlCommand
+        Dim count_only_request As Boolean = False
+        Dim sWhere As String = ""
+
+        For lIndex As Integer = 0 To UBound(sql_parameters)
+            If sql_parameters(lIndex, 1) <> "" Then
+                Select Case UCase(RTrim(sql_parameters(lIndex, 0)))
+                    Case "COUNT_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then count_only_request = True
+                    Case "RU_TYPE_CODE"
+                        sWhere = " where eng_unit_type.ru_type_code = @ru_type_code"
+                        cmd.Parameters.AddWithValue("@ru_type_code", CInt(sql_parameters(lIndex, 1)))
+                End Select
+            End If
+        Next lIndex
+
+        cmd.Connection = sql_connection
+        If count_only_request Then
+            cmd.CommandText = "Select count(*) FROM eng_unit_type" & sWhere
+            Return CInt(cmd.ExecuteScalar())
+        End If
+        cmd.CommandText = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM eng_unit_type" & sWhere
+        Dim sqlDataAdapter As New SqlDataAdapter(cmd)
+        sqlDataAdapter.Fill(return_dataset, "q_belmemex_eu_type_list")
+        Return return_dataset.Tables("q_belmemex_eu_type_list").Rows.Count
+    End Function
+
+    ''' <summary>
+    ''' The audit rows of segment schedules (getSegmentScheduleAuditList), filled as
+    ''' "q_belmemex_sg_sched_audit". COUNT_ONLY and STRUCTURE_ONLY as in the other queries; every
+    ''' other name filters an sg_schedule_audit column.
+    ''' </summary>
+    Public Function q_belmemex_sg_sched_audit(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim sWhere As String = ""
+        Dim cmd As New SqlCommand
+        Dim count_only_request As Boolean = False
+        Dim structure_only_request As Boolean = False
+
+        For lIndex As Integer = 0 To UBound(sql_parameters)
+            If sql_parameters(lIndex, 1) <> "" Then
+                Select Case UCase(RTrim(sql_parameters(lIndex, 0)))
+                    Case "COUNT_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then count_only_request = True
+                    Case "STRUCTURE_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then structure_only_request = True
+                    Case Else
+                        sWhere &= "sg_schedule_audit." & SqlName(sql_parameters(lIndex, 0)) & " = @p" & lIndex & " and "
+                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
+                End Select
+            End If
+        Next lIndex
+
+        Dim sSelect As String
+        If count_only_request Then
+            sSelect = "Select count(*) FROM sg_schedule_audit"
+        Else
+            sSelect = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM sg_schedule_audit"
+        End If
+        If structure_only_request Then
+            sSelect &= " where 1 = 2"
+        ElseIf sWhere <> "" Then
+            sSelect &= " where " & ClsUtil.removeLastAndORInString(sWhere)
+        End If
+
+        cmd.CommandText = sSelect
+        cmd.Connection = sql_connection
+        If count_only_request Then
+            Return CInt(cmd.ExecuteScalar())
+        End If
+        Dim sqlDataAdapter As New SqlDataAdapter(cmd)
+        sqlDataAdapter.Fill(return_dataset, "q_belmemex_sg_sched_audit")
+        Return return_dataset.Tables("q_belmemex_sg_sched_audit").Rows.Count
+    End Function
+
+    ''' <summary>
+    ''' The segment schedules of a site (getSgNextSchedBySiteList): sg_schedule rows of the segments
+    ''' on the site (segment_on_site), next scheduled between GMT_NEXT_SCHEDULED_MIN and
+    ''' GMT_NEXT_SCHEDULED_MAX when given. COUNT_ONLY and STRUCTURE_ONLY as in the other queries.
+    ''' </summary>
+    Public Function q_belmemex_sg_next_sched_by_site(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim sWhere As String = ""
+        Dim cmd As New SqlCommand
+        Dim count_only_request As Boolean = False
+        Dim structure_only_request As Boolean = False
+
+        For lIndex As Integer = 0 To UBound(sql_parameters)
+            If sql_parameters(lIndex, 1) <> "" Then
+                Select Case UCase(RTrim(sql_parameters(lIndex, 0)))
+                    Case "COUNT_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then count_only_request = True
+                    Case "STRUCTURE_ONLY"
+                        If sql_parameters(lIndex, 1) = 1 Then structure_only_request = True
+                    Case "GMT_NEXT_SCHEDULED_MIN"
+                        sWhere &= "sg_schedule.gmt_next_scheduled >= @p" & lIndex & " and "
+                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
+                    Case "GMT_NEXT_SCHEDULED_MAX"
+                        sWhere &= "sg_schedule.gmt_next_scheduled <= @p" & lIndex & " and "
+                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
+                    Case "SITE_CODE"
+                        sWhere &= "segment_on_site.site_code = @p" & lIndex & " and "
+                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
+                    Case Else
+                        sWhere &= "sg_schedule." & SqlName(sql_parameters(lIndex, 0)) & " = @p" & lIndex & " and "
+                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
+                End Select
+            End If
+        Next lIndex
+
+        Dim sSelect As String
+        If structure_only_request Then
+            sSelect = "Select * FROM sg_schedule where 1 = 2"
+        Else
+            If count_only_request Then
+                sSelect = "Select count(*)"
+            Else
+                sSelect = "Select distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
+            End If
+            sSelect &= " FROM sg_schedule INNER JOIN segment_on_site ON sg_schedule.segment_UUID = segment_on_site.segment_UUID"
+            If sWhere <> "" Then
+                sSelect &= " where " & ClsUtil.removeLastAndORInString(sWhere)
+            End If
+        End If
+
+        cmd.CommandText = sSelect
+        cmd.Connection = sql_connection
+        If count_only_request AndAlso Not structure_only_request Then
+            Return CInt(cmd.ExecuteScalar())
+        End If
+        Dim sqlDataAdapter As New SqlDataAdapter(cmd)
+        sqlDataAdapter.Fill(return_dataset, "q_belmemex_sg_next_sched_by_site")
+        Return return_dataset.Tables("q_belmemex_sg_next_sched_by_site").Rows.Count
+    End Function
+
 End Class
 End Namespace
