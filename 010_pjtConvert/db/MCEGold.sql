@@ -585,11 +585,12 @@ CREATE TABLE [dbo].[belmemex_test_event] (
 GO
 
 CREATE TABLE [dbo].[belmemex_test_event_channel_test_setup] (
+    [test_event_UUID] uniqueidentifier NULL,
     [gmt_event] datetime NULL,
     [asset_uuid] uniqueidentifier NULL,
     [belmemex_as_sect_id] int NULL,
     [test_type_id] int NULL,
-    [data_value] nvarchar(max) NULL,
+    [data_value] image NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
@@ -2235,6 +2236,7 @@ GO
 
 CREATE TABLE [dbo].[ts_belmemex_global] (
     [belmemex_g_ts_id] int NULL,
+    [belmemex_as_type_id] int NULL,
     [by_agent_uuid] uniqueidentifier NULL
 ) ON [PRIMARY]
 GO

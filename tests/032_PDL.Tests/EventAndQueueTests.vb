@@ -6,7 +6,9 @@
 ''' and the time-series upload queue (getTimeSeriesUploadQueue, getNextTimeSeriesUploadQueue,
 ''' removeTimeSeriesUploadQueue), and an agent's time-zone setting (getTZInfo, editTZInfo: stored
 ''' encrypted, read back plain), and a schedule configuration item put on a segment schedule
-''' configuration (createSchedConfigItemsOnSgSchedConfig).
+''' configuration (createSchedConfigItemsOnSgSchedConfig), and the channel test setup of a test
+''' event (createTestEventChannelTestSetup, getBelmeMexTestEventChannelTestSetup,
+''' editBelmeMexTestEventChannelTestSetup).
 ''' </summary>
 <Collection("pdl")>
 Public Class EventAndQueueTests
@@ -115,5 +117,35 @@ Public Class EventAndQueueTests
         Assert.True(_f.Pdl.createSchedConfigItemsOnSgSchedConfig(ds, New DataSet, "S300"))
 
         Assert.Equal(New Date(2025, 1, 2, 3, 0, 0), CDate(_f.Scalar("SELECT gmt_next_scheduled FROM sg_sched_config_items_on_sg_sched_config WHERE sg_sched_config_id = 8101 AND as_sched_config_item_id = 44")))
+    End Sub
+
+    <Fact>
+    Public Sub ChannelTestSetupOfATestEvent_IsStoredReadAndEdited()
+        _f.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, rstat_type_code) VALUES ('S725', 7, 725, 'Plant 725', 1)")
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim test_event_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        ' As 019 fills its test's channel setup row (EmaxCalculations: the setup's XML in data_value).
+        Dim template As New DataSet
+        Dim table As DataTable = template.Tables.Add("belmemex_test_event_channel_test_setup")
+        For Each column As String In {"test_event_UUID", "asset_uuid", "gmt_event", "belmemex_as_sect_id", "test_type_id", "data_value"}
+            table.Columns.Add(column)
+        Next
+        Dim row As DataRow = template.Tables(0).NewRow
+        row("test_event_UUID") = test_event_uuid
+        row("asset_uuid") = asset_uuid
+        row("gmt_event") = "2024-07-08 09:10:11"
+        row("belmemex_as_sect_id") = 1
+        row("test_type_id") = 14
+        row("data_value") = "<SCM><Voltage>480</Voltage></SCM>"
+        template.Tables(0).Rows.Add(row)
+        Assert.True(_f.Pdl.createTestEventChannelTestSetup(template, New DataSet, "S725"))
+
+        Dim setup As DataSet = _f.Pdl.getBelmeMexTestEventChannelTestSetup("", test_event_uuid)
+        Assert.Equal("<SCM><Voltage>480</Voltage></SCM>", CStr(setup.Tables(0).Rows(0)("data_value")))
+
+        setup.Tables(0).Rows(0)("data_value") = "<SCM><Voltage>460</Voltage></SCM>"
+        Assert.True(_f.Pdl.editBelmeMexTestEventChannelTestSetup(setup))
+        Dim edited As DataSet = _f.Pdl.getBelmeMexTestEventChannelTestSetup(asset_uuid)
+        Assert.Equal("<SCM><Voltage>460</Voltage></SCM>", CStr(edited.Tables(0).Rows.Cast(Of DataRow).Single()("data_value")))
     End Sub
 End Class
