@@ -947,7 +947,9 @@ CREATE TABLE [dbo].[event_message] (
 GO
 
 CREATE TABLE [dbo].[faultzone_alerts] (
-    [gmt_event] datetime NULL
+    [gmt_event] datetime NULL,
+    [asset_uuid] uniqueidentifier NULL,
+    [segment_uuid] uniqueidentifier NULL
 ) ON [PRIMARY]
 GO
 

@@ -466,5 +466,62 @@ Partial Public Class clsDBTestQrys
 	End Function
 
 
+	''' <summary>
+	''' The measurement-location groups of one asset's type (getAAGrpByAssetList, also merged into
+	''' getModel): the joins of q_belmemex_aa_mlocs_grp_by_asset_type, reached from the asset's type.
+	''' ASSET_UUID filters the asset, TEST_TYPE_ID and BELMEMEX_AS_SECT_ID the test locations; other
+	''' names are ignored, as there.
+	''' </summary>
+	Public Function q_belmemex_aa_mlocs_grp_by_asset(ByVal sql_connection As SqlClient.SqlConnection,
+								   ByVal sql_parameters(,) As Object,
+								   ByVal return_columns(,) As Object,
+								   Optional ByVal return_dataset As DataSet = Nothing) As Integer
+
+		Dim sql_filter As String = ""
+		Dim count_only As Boolean
+		Dim sql_command As New SqlClient.SqlCommand
+
+		For ctr As Integer = 0 To UBound(sql_parameters)
+			If sql_parameters(ctr, 1) <> "" Then
+				Select Case UCase(RTrim(sql_parameters(ctr, 0)))
+					Case "COUNT_ONLY"
+						If sql_parameters(ctr, 1) = 1 Then count_only = True
+					Case "ASSET_UUID"
+						sql_filter = sql_filter & "asset.UUID = @p" & ctr & " and "
+						sql_command.Parameters.AddWithValue("@p" & ctr, CStr(sql_parameters(ctr, 1)))
+					Case "TEST_TYPE_ID"
+						sql_filter = sql_filter & "ref_belmemex_test_mloc.test_type_id = @p" & ctr & " and "
+						sql_command.Parameters.AddWithValue("@p" & ctr, CStr(sql_parameters(ctr, 1)))
+					Case "BELMEMEX_AS_SECT_ID"
+						sql_filter = sql_filter & "ref_belmemex_test_mloc.belmemex_as_sect_id = @p" & ctr & " and "
+						sql_command.Parameters.AddWithValue("@p" & ctr, CStr(sql_parameters(ctr, 1)))
+				End Select
+			End If
+		Next
+
+		Dim sql_from As String = " from asset " &
+			"INNER JOIN ref_BelmeMex_asset_type ON asset.as_db_site = ref_BelmeMex_asset_type.as_db_site AND asset.as_db_id = ref_BelmeMex_asset_type.as_db_id AND asset.as_type_code = ref_BelmeMex_asset_type.as_type_code " &
+			"INNER JOIN ref_BelmeMex_as_sect_type ON ref_BelmeMex_asset_type.belmemex_as_type_id= ref_BelmeMex_as_sect_type.belmemex_as_type_id  " &
+			"INNER JOIN ref_BelmeMex_aa_meas_loc  " &
+			"    INNER JOIN ref_BelmeMex_aa_mloc_grp ON ref_BelmeMex_aa_meas_loc.belmemex_mloc_type_id =ref_BelmeMex_aa_mloc_grp.belmemex_mloc_type_id AND ref_BelmeMex_aa_meas_loc.belmemex_as_sect_id =ref_BelmeMex_aa_mloc_grp.belmemex_as_sect_id  " &
+			"ON ref_BelmeMex_as_sect_type.belmemex_as_sect_id =ref_BelmeMex_aa_mloc_grp.belmemex_as_sect_id  " &
+			"INNER JOIN ref_BelmeMex_meas_loc ON ref_BelmeMex_aa_meas_loc.belmemex_as_sect_id = ref_BelmeMex_meas_loc.belmemex_as_sect_id AND ref_BelmeMex_aa_meas_loc.belmemex_mloc_id = ref_BelmeMex_meas_loc.belmemex_mloc_id " &
+			"INNER JOIN ref_BelmeMex_test_mloc ON ref_BelmeMex_meas_loc.belmemex_mloc_id = ref_BelmeMex_test_mloc.belmemex_mloc_id AND ref_BelmeMex_meas_loc.belmemex_as_sect_id = ref_BelmeMex_test_mloc.belmemex_as_sect_id " &
+			"INNER JOIN ref_BelmeMex_meas_loc_type ON ref_BelmeMex_aa_meas_loc.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id "
+		Dim sql_where As String = ""
+		If sql_filter <> "" Then sql_where = " where " & ClsUtil.removeLastAndORInString(sql_filter)
+
+		sql_command.Connection = sql_connection
+		If count_only Then
+			sql_command.CommandText = "SELECT count(*) from (SELECT DISTINCT ref_BelmeMex_aa_mloc_grp.belmemex_as_sect_id, ref_BelmeMex_aa_mloc_grp.ordering_seq, ref_BelmeMex_meas_loc.belmemex_mloc_id" & sql_from & sql_where & ") grp"
+			Return CInt(sql_command.ExecuteScalar())
+		End If
+		sql_command.CommandText = "SELECT DISTINCT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & sql_from & sql_where &
+			" order by ref_belmemex_aa_mloc_grp.belmemex_as_sect_id, ref_belmemex_aa_mloc_grp.ordering_seq"
+		Dim SQLDataAdapter As New SqlClient.SqlDataAdapter(sql_command)
+		SQLDataAdapter.Fill(return_dataset, "q_belmemex_aa_mlocs_grp_by_asset")
+		Return return_dataset.Tables("q_belmemex_aa_mlocs_grp_by_asset").Rows.Count
+	End Function
+
 End Class
 End Namespace
