@@ -209,7 +209,8 @@ GO
 
 CREATE TABLE [dbo].[as_sched_config_items_on_as_sched_config] (
     [gmt_next_scheduled] datetime NULL,
-    [as_sched_config_id] int NULL
+    [as_sched_config_id] int NULL,
+    [as_sched_config_item_id] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -261,6 +262,8 @@ CREATE TABLE [dbo].[as_schedule_config] (
 GO
 
 CREATE TABLE [dbo].[as_schedule_config_items] (
+    [as_sched_config_item_id] int NULL,
+    [schedule_detail] image NULL,
     [gmt_created] datetime NULL,
     [by_agent_uuid] uniqueidentifier NULL,
     [first_eu_db_site] varchar(32) NULL,
@@ -340,6 +343,15 @@ CREATE TABLE [dbo].[asset_chr_data] (
     [last_upd_db_id] int NULL,
     [lc_IsPending] bit NULL,
     CONSTRAINT [PK_asset_chr_data] PRIMARY KEY CLUSTERED ([UUID])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[asset_event] (
+    [uuid] uniqueidentifier NOT NULL,
+    [asset_uuid] uniqueidentifier NULL,
+    [event_type_uuid] uniqueidentifier NULL,
+    [gmt_created] datetime NULL,
+    CONSTRAINT [PK_asset_event] PRIMARY KEY CLUSTERED ([uuid])
 ) ON [PRIMARY]
 GO
 
@@ -573,11 +585,12 @@ CREATE TABLE [dbo].[belmemex_test_event] (
 GO
 
 CREATE TABLE [dbo].[belmemex_test_event_channel_test_setup] (
+    [test_event_UUID] uniqueidentifier NULL,
     [gmt_event] datetime NULL,
     [asset_uuid] uniqueidentifier NULL,
     [belmemex_as_sect_id] int NULL,
     [test_type_id] int NULL,
-    [data_value] nvarchar(max) NULL,
+    [data_value] image NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
@@ -935,7 +948,9 @@ CREATE TABLE [dbo].[event_message] (
 GO
 
 CREATE TABLE [dbo].[faultzone_alerts] (
-    [gmt_event] datetime NULL
+    [gmt_event] datetime NULL,
+    [asset_uuid] uniqueidentifier NULL,
+    [segment_uuid] uniqueidentifier NULL
 ) ON [PRIMARY]
 GO
 
@@ -1984,6 +1999,13 @@ CREATE TABLE [dbo].[sg_num_dat_type] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[sg_sched_config_items_on_sg_sched_config] (
+    [gmt_next_scheduled] datetime NULL,
+    [sg_sched_config_id] int NULL,
+    [as_sched_config_item_id] int NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[sg_schedule] (
     [sg_schedule_id] int IDENTITY(1,1) NOT NULL,
     [segment_UUID] uniqueidentifier NULL,
@@ -2041,6 +2063,15 @@ CREATE TABLE [dbo].[site_database] (
     [name] nvarchar(255) NULL,
     [rstat_type_code] int NULL,
     CONSTRAINT [PK_site_database] PRIMARY KEY CLUSTERED ([db_site], [db_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[site_event] (
+    [uuid] uniqueidentifier NOT NULL,
+    [site_uuid] uniqueidentifier NULL,
+    [event_type_uuid] uniqueidentifier NULL,
+    [gmt_created] datetime NULL,
+    CONSTRAINT [PK_site_event] PRIMARY KEY CLUSTERED ([uuid])
 ) ON [PRIMARY]
 GO
 
@@ -2164,6 +2195,21 @@ CREATE TABLE [dbo].[time_series_faultzone_alerts_upload_queue] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[time_series_prior_severity_rank] (
+    [asset_uuid] uniqueidentifier NOT NULL,
+    [severity_rank] int NULL,
+    CONSTRAINT [PK_time_series_prior_severity_rank] PRIMARY KEY CLUSTERED ([asset_uuid])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[time_series_upload_queue] (
+    [asset_UUID] uniqueidentifier NOT NULL,
+    [gmt_event] datetime NOT NULL,
+    [test_type_id] int NOT NULL,
+    CONSTRAINT [PK_time_series_upload_queue] PRIMARY KEY CLUSTERED ([asset_UUID], [gmt_event], [test_type_id])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[tr_axis_dir_type] (
     [ta_db_id] int NULL,
     [ta_db_site] varchar(32) NULL,
@@ -2201,6 +2247,7 @@ GO
 
 CREATE TABLE [dbo].[ts_belmemex_global] (
     [belmemex_g_ts_id] int NULL,
+    [belmemex_as_type_id] int NULL,
     [by_agent_uuid] uniqueidentifier NULL
 ) ON [PRIMARY]
 GO
@@ -2280,6 +2327,13 @@ GO
 
 CREATE TABLE [dbo].[ts_user_test_location] (
     [user_g_ts_id] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[tz_info] (
+    [agent_uuid] uniqueidentifier NOT NULL,
+    [data_value] image NULL,
+    CONSTRAINT [PK_tz_info] PRIMARY KEY CLUSTERED ([agent_uuid])
 ) ON [PRIMARY]
 GO
 
