@@ -3,8 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' A saved power test corrected in its result window, with the main program behind the licence check on the SQL Server
 ''' stand-in: opened from the history (waterfall) view's "Open Test Data", corrected through Options, Correct Displayed
-''' Data (FormCorrectionsDialog) and recalculated. (Its File, Save Changed Data, postTestChanges, does not save yet: the data
-''' layer's update definitions for the reloaded test's tables are missing.)
+''' Data (FormCorrectionsDialog), recalculated, and stored through File, Save Changed Data (the data layer's postTestChanges).
 ''' </summary>
 Public Class CorrectionTests
 
@@ -44,6 +43,7 @@ Public Class CorrectionTests
                 .asset_location = "Plant"
                 .belmemex_as_sect_id = "1"
                 .test_type_id = 13
+                .belmemex_as_type_id = "1" ' a motor (the power results of an asset of no type stop before they are stored)
             End With
             Dim args As New WaterfallTests.GraphArguments With {.SelectedDates = New List(Of String) From {"2026-12-14 20:00:00"},
                 .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid, .AssetSectionId = 1, .TestTypeId = 13}
@@ -70,6 +70,11 @@ Public Class CorrectionTests
             Assert.Equal(2.0F, CSng(atd.power.PotentialTransformer))
             Assert.Equal(240.0, CDbl(atd.com.vType.VoltLtLFundRMS1_0) / Math.Sqrt(3), 1)
             Assert.False(CBool(atd.com.m_IsChangeSaved))
+
+            ' File, Save Changed Data: the corrected results stored, 240 V line to neutral in the database.
+            boxes = MessageBoxAnswerer.Run(Sub() MenuItem(window, "File", "Save Changed Data").PerformClick(), Function(caption, text) DialogResult.OK)
+            Assert.Equal({"Data Saved|Save Complete!"}, boxes)
+            Assert.Equal(240.0, LineToNeutralVolts(program), 1)
             window.Close()
             waterfall.Close()
         End Using
