@@ -84,6 +84,14 @@ Public Class SummaryReportTests
             _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", MceTestTime, "@value", result(2))
         Next
+        ' The test's set-up value Test Voltage (71), in volts, at its measurement location and in the test's event values.
+        _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 2, 1, 1, 'Volts')")
+        _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (71, 1, 71, 71, 'BELMEMEX', 1, 'BELMEMEX', 1, 2, 'TestVoltage')")
+        _db.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (71, 1, 1, 5)")
+        _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 71, @site, @a, 1, 'BELMEMEX', 1, 71, @site, 1)",
+                 "@uuid", Guid.NewGuid, "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, 71, 5, @a, 'BELMEMEX', 1, 2, 500)",
+                 "@when", MceTestTime, "@a", _db.AssetUuid)
     End Sub
 
     Private Shared ReadOnly MceTestTime As New DateTime(2024, 1, 15, 8, 0, 0)
@@ -161,6 +169,8 @@ Public Class SummaryReportTests
         For Each value In {"550.00", "1,200.00", "0.85", "2.4"}
             Assert.Contains(value, html)
         Next
+        ' Test Voltage, the test's event value with its unit.
+        Assert.Contains("500 Volts", html)
     End Sub
 
     ''' <summary>A note on the motor as the notes window saves it: its title, and its text in the message's data (ASCII).</summary>

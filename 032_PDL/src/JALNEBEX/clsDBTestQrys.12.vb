@@ -197,7 +197,7 @@ Partial Public Class clsDBTestQrys
                 mloc_mtype_list = mloc_mtype_list & "@m" & parameter_counter & ", "
                 sql_command.Parameters.AddWithValue("@m" & parameter_counter, mloc_type_dataset.Tables(0).Rows(parameter_counter)("belmemex_mloc_type_id"))
             Next
-            mloc_mtype_list = ClsUtil.removeLastAndORInString(mloc_mtype_list) & ")"
+            mloc_mtype_list = ClsUtil.removeLastComma(mloc_mtype_list) & ")"
         End If
         asset_uuid_list = "("
 
