@@ -158,11 +158,14 @@ Public Class SummaryReportTests
         Assert.Contains("62.5", html)
     End Sub
 
-    ''' <summary>MCE + PI/DA Summary: the motor's stator with its MCE test's values to ground and imbalances.</summary>
+    ''' <summary>
+    ''' MCE + PI/DA Summary with Notes ticked: the motor's stator with its MCE test's values to ground and imbalances and its
+    ''' test voltage, then the motor's last note.
+    ''' </summary>
     <Fact>
     Public Sub MceSummaryShowsTheLastMceTest()
         Dim shown As List(Of String) = Nothing
-        Dim html As String = RunReport("MCE + PI/DA Summary", shown)
+        Dim html As String = RunReport("MCE + PI/DA Summary", shown, True)
         Assert.Empty(shown)
         Assert.Contains("Motor 1", html)
         Assert.Contains("Stator", html)
@@ -171,6 +174,8 @@ Public Class SummaryReportTests
         Next
         ' Test Voltage, the test's event value with its unit.
         Assert.Contains("500 Volts", html)
+        ' The notes' report after it: the motor's last note (sp_as_last_msgs).
+        Assert.Contains("Bearing noise checked", html)
     End Sub
 
     ''' <summary>A note on the motor as the notes window saves it: its title, and its text in the message's data (ASCII).</summary>
@@ -200,9 +205,12 @@ Public Class SummaryReportTests
     ''' the report, presses Preview and writes the preview's document as HTML. Returns the HTML ("" when no preview opened) and
     ''' the message boxes shown (answered OK).
     ''' </summary>
-    Private Function RunReport(name As String, ByRef shown As List(Of String)) As String
+    Private Function RunReport(name As String, ByRef shown As List(Of String), Optional with_notes As Boolean = False) As String
         Dim html As String = Path.Combine(Path.GetTempPath(), "021_" & String.Concat(name.Where(AddressOf Char.IsLetterOrDigit)) & ".html")
-        If File.Exists(html) Then File.Delete(html)
+        Dim notes_html As String = Path.ChangeExtension(html, ".notes.html")
+        For Each written In {html, notes_html}
+            If File.Exists(written) Then File.Delete(written)
+        Next
         shown = MessageBoxAnswerer.Run(
             Sub()
                 Dim report As ReportComponent = _db.Component()
@@ -222,21 +230,23 @@ Public Class SummaryReportTests
                 Try
                     Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
                     list.SelectedIndex = list.Items.IndexOf(name)
+                    CType(window.Controls.Find("_noteCB", True).Single(), CheckBox).Checked = with_notes
                     CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
-                    Dim preview As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType().Name = "FormMultiPageReportPreview")
-                    If preview IsNot Nothing Then
+                    ' The report's preview, and with the notes box ticked the last notes' preview opened after it.
+                    Dim previews As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "FormMultiPageReportPreview").ToArray()
+                    For i = 0 To previews.Length - 1
                         Try
-                            CallByName(preview, "Report", CallType.Get).exportHTML(html)
+                            If i < 2 Then CallByName(previews(i), "Report", CallType.Get).exportHTML(If(i = 0, html, notes_html))
                         Finally
-                            preview.Close()
+                            previews(i).Close()
                         End Try
-                    End If
+                    Next
                 Finally
                     window.Close()
                 End Try
             End Sub,
             Function(caption, text) DialogResult.OK)
-        Return If(File.Exists(html), File.ReadAllText(html), "")
+        Return If(File.Exists(html), File.ReadAllText(html), "") & If(File.Exists(notes_html), File.ReadAllText(notes_html), "")
     End Function
 
     ''' <summary>A component of the registry's plain source, from the program folder, given the main window and the data layer.</summary>
