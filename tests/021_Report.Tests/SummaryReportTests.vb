@@ -13,6 +13,7 @@ Public Class SummaryReportTests
         SyncLock Prepared
             If Prepared.Add(db) Then
                 PutInNameplate()
+                PutInSetUpLocations()
                 PutInPiTest()
                 PutInMceTest()
                 PutInNote()
@@ -64,6 +65,8 @@ Public Class SummaryReportTests
             _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", tested, "@value", result(1))
         Next
+        PutInSetUpValue(2, tested, 71, 2, 1000)
+        PutInSetUpValue(2, tested, 89, 3, 600)
     End Sub
 
     ''' <summary>
@@ -84,14 +87,29 @@ Public Class SummaryReportTests
             _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", MceTestTime, "@value", result(2))
         Next
-        ' The test's set-up value Test Voltage (71), in volts, at its measurement location and in the test's event values.
+        PutInSetUpValue(5, MceTestTime, 71, 2, 500)
+    End Sub
+
+    ''' <summary>
+    ''' The set-up values' measurement locations on the motor's stator, Test Voltage (71, in volts) and Test Duration (89, in
+    ''' seconds), with their units.
+    ''' </summary>
+    Private Sub PutInSetUpLocations()
         _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 2, 1, 1, 'Volts')")
-        _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (71, 1, 71, 71, 'BELMEMEX', 1, 'BELMEMEX', 1, 2, 'TestVoltage')")
-        _db.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (71, 1, 1, 5)")
-        _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 71, @site, @a, 1, 'BELMEMEX', 1, 71, @site, 1)",
-                 "@uuid", Guid.NewGuid, "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
-        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, 71, 5, @a, 'BELMEMEX', 1, 2, 500)",
-                 "@when", MceTestTime, "@a", _db.AssetUuid)
+        _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 3, 1, 1, 'Seconds')")
+        For Each location In {({71, 2, "TestVoltage"}), ({89, 3, "TestDuration"})}
+            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, @eu, @name)",
+                     "@mloc", location(0), "@eu", location(1), "@name", location(2))
+            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
+                     "@uuid", Guid.NewGuid, "@mloc", location(0), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+        Next
+    End Sub
+
+    ''' <summary>A test's set-up value (the test's event values, as the test screens save them) and its property row for the test type.</summary>
+    Private Sub PutInSetUpValue(test_type As Integer, tested As DateTime, mloc As Integer, eu As Integer, value As Double)
+        _db.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@mloc, 1, 1, @type)", "@mloc", mloc, "@type", test_type)
+        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, @mloc, @type, @a, 'BELMEMEX', 1, @eu, @value)",
+                 "@when", tested, "@mloc", mloc, "@type", test_type, "@a", _db.AssetUuid, "@eu", eu, "@value", value)
     End Sub
 
     Private Shared ReadOnly MceTestTime As New DateTime(2024, 1, 15, 8, 0, 0)
@@ -106,6 +124,9 @@ Public Class SummaryReportTests
         Assert.Contains("Stator", html)
         Assert.Contains("4.80", html)
         Assert.Contains("1.60", html)
+        ' The test's Test Voltage and Duration, its event values with their units.
+        Assert.Contains("1000 Volts", html)
+        Assert.Contains("600 Seconds", html)
     End Sub
 
     ''' <summary>EMAX Summary: the motor's row with its power test's voltage results.</summary>
