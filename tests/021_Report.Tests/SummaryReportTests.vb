@@ -64,10 +64,19 @@ Public Class SummaryReportTests
                      "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
             _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", tested, "@value", result(1))
+            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
+                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", PiBaselineTime, "@value", CDbl(result(1)) + 1)
         Next
         PutInSetUpValue(2, tested, 71, 2, 1000)
         PutInSetUpValue(2, tested, 89, 3, 600)
+        ' The stator's baseline PI test (its PI and DA put in above), an earlier one marked baseline, with its Test Voltage.
+        _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 2, 1, @site, 1, 1, 1)",
+                 "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", PiBaselineTime, "@site", ReportDatabase.SiteCode)
+        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, 71, 2, @a, 'BELMEMEX', 1, 2, 950)",
+                 "@when", PiBaselineTime, "@a", _db.AssetUuid)
     End Sub
+
+    Private Shared ReadOnly PiBaselineTime As New DateTime(2023, 6, 5, 9, 0, 0)
 
     ''' <summary>
     ''' An MCE AC standard test of the motor's stator as the MCE test screen saves it: its resistance (29) and inductance (38)
@@ -100,6 +109,7 @@ Public Class SummaryReportTests
         For Each location In {({71, 2, "TestVoltage"}), ({89, 3, "TestDuration"})}
             _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, @eu, @name)",
                      "@mloc", location(0), "@eu", location(1), "@name", location(2))
+            _db.Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@mloc, @mloc)", "@mloc", location(0))
             _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
                      "@uuid", Guid.NewGuid, "@mloc", location(0), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
         Next
@@ -127,6 +137,9 @@ Public Class SummaryReportTests
         ' The test's Test Voltage and Duration, its event values with their units.
         Assert.Contains("1000 Volts", html)
         Assert.Contains("600 Seconds", html)
+        ' Its baseline PI test's date and Test Voltage.
+        Assert.Contains("06/05/2023 09:00:00", html)
+        Assert.Contains("950 Volts", html)
     End Sub
 
     ''' <summary>EMAX Summary: the motor's row with its power test's voltage results.</summary>
