@@ -12,11 +12,14 @@ Public Class WordTemplateTests
     ''' <summary>
     ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote is listed for
     ''' the motor's type; Create Report asks where to save and fills it for the motor: the picture with the untested-asset
-    ''' image, the test date with N/A, the nameplate and user fields replaced.
+    ''' image, the test date with N/A, the nameplate and user fields replaced, and a message field (tag type 4) with the
+    ''' motor's last note.
     ''' </summary>
     <Fact>
     Public Sub WordTemplateWrittenByTheAddInIsFilledForTheSelectedAsset()
         Dim template As String = TemplateWrittenByTheAddIn()
+        AddMessageField(template)
+        PutInNote()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report.docx")
         If File.Exists(saved) Then File.Delete(saved)
         Try
@@ -43,7 +46,35 @@ Public Class WordTemplateTests
             Assert.Contains("&lt;Polarization Index ; PI&gt;", body)
             Assert.DoesNotContain("&lt;First Name&gt;", body)
             Assert.DoesNotContain("&lt;Motor ; Rated Voltage&gt;", body)
+            Assert.Contains("Bearing noise checked", body)
         End Using
+    End Sub
+
+    ''' <summary>A message content control (tag type 4, as 021's parser reads it) put into the template's body.</summary>
+    Private Shared Sub AddMessageField(template As String)
+        Using package As ZipArchive = ZipFile.Open(template, ZipArchiveMode.Update)
+            Dim entry As ZipArchiveEntry = package.GetEntry("word/document.xml")
+            Dim xml As String
+            Using reader As New StreamReader(entry.Open())
+                xml = reader.ReadToEnd()
+            End Using
+            Dim start As Integer = xml.IndexOf(">", xml.IndexOf("<w:body")) + 1
+            xml = xml.Insert(start, "<w:sdt><w:sdtPr><w:alias w:val=""MCEGold""/><w:id w:val=""424242""/><w:tag w:val=""4|note""/></w:sdtPr><w:sdtContent><w:p><w:r><w:t>&lt;Last Note&gt;</w:t></w:r></w:p></w:sdtContent></w:sdt>")
+            entry.Delete()
+            Using writer As New StreamWriter(package.CreateEntry("word/document.xml").Open())
+                writer.Write(xml)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A note on the motor, as the Notes window keeps it.</summary>
+    Private Sub PutInNote()
+        Dim note As Guid = Guid.NewGuid
+        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Note')")
+        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (1, 'User')")
+        _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, 'Bearing inspection', 1, @a)",
+                 "@uuid", note, "@when", New DateTime(2024, 2, 10, 14, 30, 0), "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes("Bearing noise checked"), "@a", _db.AssetUuid)
+        _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)
     End Sub
 
     ''' <summary>A template gone from its folder after it was listed: the report ends with its error message and writes nothing.</summary>

@@ -25,7 +25,7 @@ Namespace belmemex.report
         End Sub
 
         ''' <summary>Puts the asset's last message into the selected text box of the template.</summary>
-        Private Sub LinkLabelInsertLastMessage_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs)
+        Private Sub LinkLabelInsertLastMessage_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles LinkLabelInsertLastMessage.LinkClicked
             Dim assetUUID As String = ""
             Dim siteID As String = ""
             If ValidateAndGetSingleAssetSelection(True, siteID, assetUUID) Then

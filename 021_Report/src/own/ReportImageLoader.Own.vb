@@ -78,9 +78,12 @@ Partial Public Class ReportImageLoader
     ''' <summary>The asset's last message (its subject and text).</summary>
     Private Sub getMessageFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
         Try
-            Dim messages As DataSet = _refObjects.Pdo.getAssetLastMsgListByAsList(False, word_text_object.asset_org_site, word_text_object.asset_UUID, Nothing, "", "", "", True)
+            ' The single-asset form fills the asset into the dataset it is handed (asset_org_site, asset_UUID).
+            Dim one_asset As New DataSet
+            one_asset.Tables.Add().Columns.AddRange({New DataColumn("asset_org_site"), New DataColumn("asset_UUID")})
+            Dim messages As DataSet = _refObjects.Pdo.getAssetLastMsgListByAsList(False, word_text_object.asset_org_site, word_text_object.asset_UUID, Nothing, "", "", "", True, one_asset)
             Dim text As String = firstValue(messages, word_text_object.tag, Nothing)
-            If text Is Nothing Then text = firstValue(messages, "msg_body", firstValue(messages, "msg_subject", word_text))
+            If text Is Nothing Then text = firstValue(messages, "data_value", firstValue(messages, "title", word_text))
             word_text = text
         Catch ex As Exception
             Debug.DisplayError(ex, "getMessageFieldValue in Report Image Loader Failed")

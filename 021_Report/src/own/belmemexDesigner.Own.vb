@@ -44,11 +44,14 @@ Namespace belmemex.report
             Dim site As String = If(String.IsNullOrEmpty(asset_org_site), If(String.IsNullOrEmpty(key_obj.SiteID), _assetOrgSite, key_obj.SiteID), asset_org_site)
             Dim uuid As String = If(String.IsNullOrEmpty(asset_uuid), If(String.IsNullOrEmpty(key_obj.AssetUUID), _assetUUID, key_obj.AssetUUID), asset_uuid)
             If arc_rich_textbox Is Nothing OrElse String.IsNullOrEmpty(uuid) Then Return False
-            Dim messages As DataSet = _pdo.getAssetLastMsgListByAsList(False, site, uuid, Nothing, "", "", "", True)
+            ' The single-asset form fills the asset into the dataset it is handed (asset_org_site, asset_UUID).
+            Dim one_asset As New DataSet
+            one_asset.Tables.Add().Columns.AddRange({New DataColumn("asset_org_site"), New DataColumn("asset_UUID")})
+            Dim messages As DataSet = _pdo.getAssetLastMsgListByAsList(False, site, uuid, Nothing, "", "", "", True, one_asset)
             Dim text As New System.Text.StringBuilder
             If General.isValidDataset(messages) AndAlso messages.Tables(0).Rows.Count > 0 Then
                 Dim row As DataRow = messages.Tables(0).Rows(0)
-                For Each column As String In New String() {"gmt_created", "msg_subject", "msg_body"}
+                For Each column As String In New String() {"gmt_created", "title", "data_value"}
                     If row.Table.Columns.Contains(column) AndAlso Not IsDBNull(row(column)) Then text.AppendLine(row(column).ToString)
                 Next
             End If
