@@ -13,6 +13,7 @@ Public Class SummaryReportTests
         SyncLock Prepared
             If Prepared.Add(db) Then
                 PutInNameplate()
+                PutInSetUpLocations()
                 PutInPiTest()
                 PutInMceTest()
                 PutInNote()
@@ -63,8 +64,19 @@ Public Class SummaryReportTests
                      "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
             _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", tested, "@value", result(1))
+            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
+                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", PiBaselineTime, "@value", CDbl(result(1)) + 1)
         Next
+        PutInSetUpValue(2, tested, 71, 2, 1000)
+        PutInSetUpValue(2, tested, 89, 3, 600)
+        ' The stator's baseline PI test (its PI and DA put in above), an earlier one marked baseline, with its Test Voltage.
+        _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 2, 1, @site, 1, 1, 1)",
+                 "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", PiBaselineTime, "@site", ReportDatabase.SiteCode)
+        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, 71, 2, @a, 'BELMEMEX', 1, 2, 950)",
+                 "@when", PiBaselineTime, "@a", _db.AssetUuid)
     End Sub
+
+    Private Shared ReadOnly PiBaselineTime As New DateTime(2023, 6, 5, 9, 0, 0)
 
     ''' <summary>
     ''' An MCE AC standard test of the motor's stator as the MCE test screen saves it: its resistance (29) and inductance (38)
@@ -84,6 +96,30 @@ Public Class SummaryReportTests
             _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
                      "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", MceTestTime, "@value", result(2))
         Next
+        PutInSetUpValue(5, MceTestTime, 71, 2, 500)
+    End Sub
+
+    ''' <summary>
+    ''' The set-up values' measurement locations on the motor's stator, Test Voltage (71, in volts) and Test Duration (89, in
+    ''' seconds), with their units.
+    ''' </summary>
+    Private Sub PutInSetUpLocations()
+        _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 2, 1, 1, 'Volts')")
+        _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 3, 1, 1, 'Seconds')")
+        For Each location In {({71, 2, "TestVoltage"}), ({89, 3, "TestDuration"})}
+            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, @eu, @name)",
+                     "@mloc", location(0), "@eu", location(1), "@name", location(2))
+            _db.Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@mloc, @mloc)", "@mloc", location(0))
+            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
+                     "@uuid", Guid.NewGuid, "@mloc", location(0), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
+        Next
+    End Sub
+
+    ''' <summary>A test's set-up value (the test's event values, as the test screens save them) and its property row for the test type.</summary>
+    Private Sub PutInSetUpValue(test_type As Integer, tested As DateTime, mloc As Integer, eu As Integer, value As Double)
+        _db.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@mloc, 1, 1, @type)", "@mloc", mloc, "@type", test_type)
+        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, @mloc, @type, @a, 'BELMEMEX', 1, @eu, @value)",
+                 "@when", tested, "@mloc", mloc, "@type", test_type, "@a", _db.AssetUuid, "@eu", eu, "@value", value)
     End Sub
 
     Private Shared ReadOnly MceTestTime As New DateTime(2024, 1, 15, 8, 0, 0)
@@ -98,6 +134,12 @@ Public Class SummaryReportTests
         Assert.Contains("Stator", html)
         Assert.Contains("4.80", html)
         Assert.Contains("1.60", html)
+        ' The test's Test Voltage and Duration, its event values with their units.
+        Assert.Contains("1000 Volts", html)
+        Assert.Contains("600 Seconds", html)
+        ' Its baseline PI test's date and Test Voltage.
+        Assert.Contains("06/05/2023 09:00:00", html)
+        Assert.Contains("950 Volts", html)
     End Sub
 
     ''' <summary>EMAX Summary: the motor's row with its power test's voltage results.</summary>
@@ -150,17 +192,24 @@ Public Class SummaryReportTests
         Assert.Contains("62.5", html)
     End Sub
 
-    ''' <summary>MCE + PI/DA Summary: the motor's stator with its MCE test's values to ground and imbalances.</summary>
+    ''' <summary>
+    ''' MCE + PI/DA Summary with Notes ticked: the motor's stator with its MCE test's values to ground and imbalances and its
+    ''' test voltage, then the motor's last note.
+    ''' </summary>
     <Fact>
     Public Sub MceSummaryShowsTheLastMceTest()
         Dim shown As List(Of String) = Nothing
-        Dim html As String = RunReport("MCE + PI/DA Summary", shown)
+        Dim html As String = RunReport("MCE + PI/DA Summary", shown, True)
         Assert.Empty(shown)
         Assert.Contains("Motor 1", html)
         Assert.Contains("Stator", html)
         For Each value In {"550.00", "1,200.00", "0.85", "2.4"}
             Assert.Contains(value, html)
         Next
+        ' Test Voltage, the test's event value with its unit.
+        Assert.Contains("500 Volts", html)
+        ' The notes' report after it: the motor's last note (sp_as_last_msgs).
+        Assert.Contains("Bearing noise checked", html)
     End Sub
 
     ''' <summary>A note on the motor as the notes window saves it: its title, and its text in the message's data (ASCII).</summary>
@@ -190,9 +239,12 @@ Public Class SummaryReportTests
     ''' the report, presses Preview and writes the preview's document as HTML. Returns the HTML ("" when no preview opened) and
     ''' the message boxes shown (answered OK).
     ''' </summary>
-    Private Function RunReport(name As String, ByRef shown As List(Of String)) As String
+    Private Function RunReport(name As String, ByRef shown As List(Of String), Optional with_notes As Boolean = False) As String
         Dim html As String = Path.Combine(Path.GetTempPath(), "021_" & String.Concat(name.Where(AddressOf Char.IsLetterOrDigit)) & ".html")
-        If File.Exists(html) Then File.Delete(html)
+        Dim notes_html As String = Path.ChangeExtension(html, ".notes.html")
+        For Each written In {html, notes_html}
+            If File.Exists(written) Then File.Delete(written)
+        Next
         shown = MessageBoxAnswerer.Run(
             Sub()
                 Dim report As ReportComponent = _db.Component()
@@ -212,21 +264,23 @@ Public Class SummaryReportTests
                 Try
                     Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
                     list.SelectedIndex = list.Items.IndexOf(name)
+                    CType(window.Controls.Find("_noteCB", True).Single(), CheckBox).Checked = with_notes
                     CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
-                    Dim preview As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.GetType().Name = "FormMultiPageReportPreview")
-                    If preview IsNot Nothing Then
+                    ' The report's preview, and with the notes box ticked the last notes' preview opened after it.
+                    Dim previews As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "FormMultiPageReportPreview").ToArray()
+                    For i = 0 To previews.Length - 1
                         Try
-                            CallByName(preview, "Report", CallType.Get).exportHTML(html)
+                            If i < 2 Then CallByName(previews(i), "Report", CallType.Get).exportHTML(If(i = 0, html, notes_html))
                         Finally
-                            preview.Close()
+                            previews(i).Close()
                         End Try
-                    End If
+                    Next
                 Finally
                     window.Close()
                 End Try
             End Sub,
             Function(caption, text) DialogResult.OK)
-        Return If(File.Exists(html), File.ReadAllText(html), "")
+        Return If(File.Exists(html), File.ReadAllText(html), "") & If(File.Exists(notes_html), File.ReadAllText(notes_html), "")
     End Function
 
     ''' <summary>A component of the registry's plain source, from the program folder, given the main window and the data layer.</summary>
