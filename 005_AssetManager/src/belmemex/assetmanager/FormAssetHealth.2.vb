@@ -23,13 +23,25 @@ Partial Public Class FormAssetHealth
 
         Dim data As DataTable = _dsAssetList.Tables("data")
         Dim item_id As Short = 0
+        ' The last-test query answers a row per asset and technology class (1 MCE, 2 EMAX), newest first: one list row per asset.
+        Dim asset_rows As New Dictionary(Of String, DataRow)
         For Each row As DataRow In source.Tables(0).Rows
             Dim unsaved As Boolean = _currentDisplayMode = enumDisplayMode.Unsaved
-            Dim tag As TagDataTreeList = LoadTagDataFromRow(row, unsaved)
             Dim value = Function(column As String) As String
                             If row.Table.Columns.Contains(column) AndAlso Not row.IsNull(column) Then Return row(column).ToString
                             Return ""
                         End Function
+            Dim test_date = Function(tech_class As String) As String
+                                If value("belmemex_tech_class_id") = tech_class Then Return value("Latest_Test_Date")
+                                Return ""
+                            End Function
+            Dim listed_row As DataRow = Nothing
+            If Not unsaved AndAlso asset_rows.TryGetValue(value("asset_UUID"), listed_row) Then
+                If listed_row("LastMCETestDateGMT").ToString = "" AndAlso test_date("1") <> "" Then listed_row("LastMCETestDateGMT") = test_date("1") : listed_row("LastMCETestDate") = General.getDisplayTimeViaTZ(test_date("1"), PdO.TimeZone)
+                If listed_row("LastEmaxTestDateGMT").ToString = "" AndAlso test_date("2") <> "" Then listed_row("LastEmaxTestDateGMT") = test_date("2") : listed_row("LastEmaxTestDate") = General.getDisplayTimeViaTZ(test_date("2"), PdO.TimeZone)
+                Continue For
+            End If
+            Dim tag As TagDataTreeList = LoadTagDataFromRow(row, unsaved)
             Dim new_row As DataRow = data.NewRow
             item_id += 1S
             new_row("ItemID") = item_id
@@ -41,11 +53,11 @@ Partial Public Class FormAssetHealth
             Dim level_id As Short
             If Short.TryParse(tag.lc_health_level_id, level_id) Then new_row("ImageIndex") = level_id
             new_row("Tag") = tag
-            new_row("LastEmaxTestDateGMT") = value("last_emax_test_date")
-            new_row("LastMCETestDateGMT") = value("last_mce_test_date")
+            new_row("LastEmaxTestDateGMT") = test_date("2")
+            new_row("LastMCETestDateGMT") = test_date("1")
             new_row("LastHealthLevelChangeGMT") = value("lc_gmt_last_health_level_chg")
-            new_row("LastEmaxTestDate") = General.getDisplayTimeViaTZ(value("last_emax_test_date"), PdO.TimeZone)
-            new_row("LastMCETestDate") = General.getDisplayTimeViaTZ(value("last_mce_test_date"), PdO.TimeZone)
+            new_row("LastEmaxTestDate") = General.getDisplayTimeViaTZ(test_date("2"), PdO.TimeZone)
+            new_row("LastMCETestDate") = General.getDisplayTimeViaTZ(test_date("1"), PdO.TimeZone)
             new_row("LastHealthLevelChange") = General.getDisplayTimeViaTZ(value("lc_gmt_last_health_level_chg"), PdO.TimeZone)
             If Not unsaved Then new_row("AssetLocation") = General.GetPathForDisplay(PdO, tag.asset_segmentsite, tag.asset_segment_uuid)
             If unsaved Then
@@ -57,6 +69,7 @@ Partial Public Class FormAssetHealth
                 new_row("TestTypeID") = value("test_type_id")
             End If
             data.Rows.Add(new_row)
+            If Not unsaved Then asset_rows(value("asset_UUID")) = new_row
         Next
         Return True
     End Function
