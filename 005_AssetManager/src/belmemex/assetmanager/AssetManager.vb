@@ -577,7 +577,7 @@ Namespace belmemex.assetmanager
                 Case "showConsolidatedView"
                     ' Expects a two-element array holding the DataSet and a second value.
                     ' Otherwise the view opens with Nothing and -1.
-                    If argument_object IsNot Nothing And argument_object.length = 2 Then
+                    If argument_object IsNot Nothing AndAlso argument_object.length = 2 Then
                         Dim ds As DataSet = argument_object(0)
                         _assetInterface.ShowConsolidatedView(ds, argument_object(1))
                     Else
