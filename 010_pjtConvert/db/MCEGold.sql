@@ -1265,7 +1265,8 @@ CREATE TABLE [dbo].[ref_belmemex_as_nc_type] (
     [belmemex_point_name] nvarchar(255) NULL,
     [min_value] float NULL,
     [max_value] float NULL,
-    [decimal_point] int NULL
+    [decimal_point] int NULL,
+    [belmemex_eu_name_abbr] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -2482,12 +2483,14 @@ INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_m
 INSERT INTO [dbo].[aa_belmemex_global_mloc] ([belmemex_mloc_id], [severity_rank_id], [calc_type_id], [belmemex_as_sect_id], [belmemex_g_aa_id], [value], [lc_color_code], [rstat_type_code]) VALUES (82, 5, 1, 1, 1, '2', '255,255,0', 1), (82, 10, 5, 1, 1, '3', '255,0,0', 1), (19, 5, 1, 1, 1, '10', '255,255,0', 1), (19, 10, 5, 1, 1, '15', '255,0,0', 1)
 -- The induction motor's nameplate (032 getAssetTemplate's asset_num_tmp, the add-asset window's Nameplate tab): its
 -- horsepower, which component 2 sets the new asset's warning limits from (eu type 243 of site 0000000000000000).
+-- Its field id 34 and type code 16 are the horsepower of the advanced search (032 q_belmemex_motor_search: field 34,
+-- 'HP', as type 16); the search window shows its unit abbreviation.
 INSERT INTO [dbo].[ref_belmemex_as_classifs_subtypes] ([belmemex_as_type_id], [as_db_site], [as_db_id], [as_type_code]) VALUES (1, 'BELMEMEX', 1, 1)
 INSERT INTO [dbo].[ref_belmemex_groups] ([group_id], [np_ordering_seq], [group_name]) VALUES (3, 1, 'Nameplate')
 INSERT INTO [dbo].[ref_belmemex_asset_group] ([group_id], [belmemex_as_type_id]) VALUES (3, 1)
 INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code], [name], [belmemex_eu_name_abbr]) VALUES ('0000000000000000', 243, 0, 1, 'Horsepower', 'HP')
-INSERT INTO [dbo].[as_num_dat_type] ([an_db_site], [an_db_id], [an_type_code]) VALUES ('0000000000000000', 1, 1)
-INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point]) VALUES (1, 1, '0000000000000000', 1, 'N', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0)
-INSERT INTO [dbo].[ref_belmemex_asset_np_num_props] ([an_db_site], [an_db_id], [an_type_code], [belmemex_as_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [group_id]) VALUES ('0000000000000000', 1, 1, 1, '0000000000000000', 0, 243, 3)
-INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [group_id], [as_db_site], [as_db_id], [as_type_code], [ordering_seq], [belmemex_as_type_id], [required], [is_drive_enabled], [enabled_state]) VALUES (1, 3, 'BELMEMEX', 1, 1, 1, 1, 1, 0, 1)
+INSERT INTO [dbo].[as_num_dat_type] ([an_db_site], [an_db_id], [an_type_code]) VALUES ('0000000000000000', 1, 16)
+INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point], [belmemex_eu_name_abbr]) VALUES (34, 16, '0000000000000000', 1, 'N', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0, 'HP')
+INSERT INTO [dbo].[ref_belmemex_asset_np_num_props] ([an_db_site], [an_db_id], [an_type_code], [belmemex_as_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [group_id]) VALUES ('0000000000000000', 1, 16, 1, '0000000000000000', 0, 243, 3)
+INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [group_id], [as_db_site], [as_db_id], [as_type_code], [ordering_seq], [belmemex_as_type_id], [required], [is_drive_enabled], [enabled_state]) VALUES (34, 3, 'BELMEMEX', 1, 1, 1, 1, 1, 0, 1)
 GO

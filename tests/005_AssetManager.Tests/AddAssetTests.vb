@@ -24,7 +24,7 @@ Public Class AddAssetTests
                     CType(ProgramBehindTheCheck.Member(window, "cboAssetType"), ComboBox).SelectedIndex = 0
                     Application.DoEvents()
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 7")
-                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, "1"), "250")
+                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, "16"), "250")
                     ProgramBehindTheCheck.Click(window, "btnOk")
                 End Sub, Function(caption, text) DialogResult.OK)
 
@@ -32,7 +32,7 @@ Public Class AddAssetTests
             Dim asset_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Motor 7'")
             Assert.NotNull(asset_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
-            Assert.Equal(250.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 1", "@uuid", asset_uuid)))
+            Assert.Equal(250.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 16", "@uuid", asset_uuid)))
         End Using
     End Sub
 
@@ -42,7 +42,7 @@ Public Class AddAssetTests
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
             Dim folder = program.NewFolder("Line 10")
             Dim source_uuid = program.NewAsset("Pump 8", folder)
-            program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = 1", "@uuid", source_uuid)
+            program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = 16", "@uuid", source_uuid)
             Dim shown_value As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -50,7 +50,7 @@ Public Class AddAssetTests
                     ProgramBehindTheCheck.ClickFolder(navigator, "Line 10")
                     ProgramBehindTheCheck.AssetMenu(navigator, "Pump 8", "Copy Asset")
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
-                    shown_value = NameplateBox(window, "1").Text
+                    shown_value = NameplateBox(window, "16").Text
                     ProgramBehindTheCheck.Click(window, "btnOk")
                 End Sub, Function(caption, text) DialogResult.OK)
 
@@ -59,7 +59,7 @@ Public Class AddAssetTests
             Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
             Assert.NotNull(copy_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)
-            Assert.Equal(75.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 1", "@uuid", copy_uuid)))
+            Assert.Equal(75.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 16", "@uuid", copy_uuid)))
         End Using
     End Sub
 

@@ -666,9 +666,9 @@ Partial Public Class FormAdvancedSearch
 
     Protected Overrides Sub OnClosing(e As System.ComponentModel.CancelEventArgs)
 
-        ' When the user closes this form, the parent is told through CloseFromChild.
-        ' CloseFromParent sets the flag before Close so the parent is not called back.
-        If Not _closeFromParent_val Then
+        ' When the user closes this form, the parent (the search window, none when the menu opened it) is told
+        ' through CloseFromChild. CloseFromParent sets the flag before Close so the parent is not called back.
+        If Not _closeFromParent_val AndAlso FormSearchRef IsNot Nothing Then
             FormSearchRef.CloseFromChild()
         End If
 

@@ -64,6 +64,9 @@ Public Class Search
 
         Dim advancedSearchForm As New FormAdvancedSearch(_refs)
         _refs.UI.addform(advancedSearchForm)
+        advancedSearchForm.setSiteCode = ActiveSelection.site.site_code
+        advancedSearchForm.setSiteName = ActiveSelection.site.site_name
+        advancedSearchForm.setlocation = _refs.Location
 
 
         advancedSearchForm.forminitialize()

@@ -1,0 +1,56 @@
+Imports belmemex.util
+
+''' <summary>The advanced search, opened from the Assets menu's command, searching the site's assets by a nameplate value.</summary>
+Public Class AdvancedSearchTests
+
+    ''' <summary>Clicks an asset's row in the navigator's list: it becomes the selection (its menu that opens is left unused).</summary>
+    Private Shared Sub SelectAsset(navigator As Form, asset_name As String)
+        Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)
+        Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+        For row = 0 To sheet.RowCount - 1
+            For column = 0 To sheet.ColumnCount - 1
+                If sheet.Cells(row, column).Text <> asset_name Then Continue For
+                Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", row, column), Drawing.Rectangle)
+                ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0))
+                Application.DoEvents()
+                Return
+            Next
+        Next
+        Throw New InvalidOperationException("No row of the list shows " & asset_name)
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedSearch_ByHorsepower_ListsTheMatchingMotorOnly()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            Dim folder = program.NewFolder("Line 11")
+            Dim big = program.NewAsset("Motor 250", folder)
+            Dim small = program.NewAsset("Motor 100", folder)
+            program.Exec("update asset_num_data set data_value = 250 where asset_UUID = @uuid", "@uuid", big)
+            program.Exec("update asset_num_data set data_value = 100 where asset_UUID = @uuid", "@uuid", small)
+            Dim found As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 11")
+                    SelectAsset(navigator, "Motor 100")
+                    program.AssetManager.methodInterface("showAdvancedSearch")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+                    ' The nameplate row of the horsepower: "=" checked, the value typed.
+                    Dim nameplate = CType(ProgramBehindTheCheck.Member(window, "pnl_NP_NC"), Panel)
+                    Dim row = nameplate.Controls.Cast(Of Panel)().Single(Function(p) p.Controls.OfType(Of Label)().Any(Function(l) l.Text = "Horsepower"))
+                    CType(row.Controls("cbEqual"), CheckBox).Checked = True
+                    row.Controls("txtValue").Text = "250"
+                    ProgramBehindTheCheck.Click(window, "btnSearch")
+                    Dim results = ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults")
+                    Dim result_set = CType(ProgramBehindTheCheck.Member(results, "dsSearchResult"), DataSet)
+                    found.AddRange(result_set.Tables("q_belmemex_motor_search").Rows.Cast(Of DataRow)().Select(Function(r) r("user_tag_ident").ToString))
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal({"Motor 250"}, found)
+        End Using
+    End Sub
+
+End Class
