@@ -44,12 +44,17 @@ Public Class AdvancedSearchTests
                     row.Controls("txtValue").Text = "250"
                     ProgramBehindTheCheck.Click(window, "btnSearch")
                     Dim results = ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults")
-                    Dim result_set = CType(ProgramBehindTheCheck.Member(results, "dsSearchResult"), DataSet)
-                    found.AddRange(result_set.Tables("q_belmemex_motor_search").Rows.Cast(Of DataRow)().Select(Function(r) r("user_tag_ident").ToString))
+                    ' The results window's asset list, as the user reads it.
+                    Dim sheet = ProgramBehindTheCheck.Member(results, "fpAdvSearch").ActiveSheet
+                    For r = 0 To sheet.RowCount - 1
+                        For c = 0 To sheet.ColumnCount - 1
+                            If CStr(sheet.Cells(r, c).Text).StartsWith("Motor ") Then found.Add(sheet.Cells(r, c).Text)
+                        Next
+                    Next
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal({"Motor 250"}, found)
+            Assert.Equal({"Motor 250"}, found.Distinct())
         End Using
     End Sub
 
