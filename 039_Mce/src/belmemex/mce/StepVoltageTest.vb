@@ -47,5 +47,17 @@ Public Class StepVoltageTest
         _testForm.Show()
     End Sub
 
+    ''' <summary>
+    ''' Closing the window closes its test screen first, which offers to save the test (its OnClosing); the window
+    ''' stays open while the screen does (a failed save).
+    ''' </summary>
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        If _testForm IsNot Nothing AndAlso Not _testForm.IsDisposed Then
+            _testForm.Close()
+            e.Cancel = Not _testForm.IsDisposed
+        End If
+        MyBase.OnFormClosing(e)
+    End Sub
+
 End Class
 End Namespace
