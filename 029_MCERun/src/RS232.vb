@@ -9,6 +9,7 @@ Imports System.IO.Ports
 Public Class RS232
     Private _port As SerialPort
     Private _device As IO.FileStream
+    Private _reader As Threading.Thread
     Private ReadOnly _received As New Text.StringBuilder
     Private _commPort As Short = 1
     Private _settings As String = "9600, N, 8, 1"
@@ -84,6 +85,8 @@ Public Class RS232
             ElseIf _device IsNot Nothing Then
                 Dim device = _device
                 _device = Nothing
+                ' Closed once its reader has left its last read.
+                _reader.Join()
                 device.Dispose()
             End If
         End Set
@@ -172,11 +175,15 @@ Public Class RS232
     Private Sub OpenDevice()
         Dim device As New IO.FileStream(PortName, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite, 1)
         _device = device
+        ' The reader reads only what has arrived (poll) and ends when the port is closed: a device closed while its
+        ' read waits would free its number for the next file or socket opened, whose first bytes that read would take.
+        Dim waiting As New PollFd With {.Fd = CInt(device.SafeFileHandle.DangerousGetHandle()), .Events = 1}
         Dim reader As New Threading.Thread(
             Sub()
                 Dim buffer(255) As Byte
                 Try
-                    Do
+                    Do While _device Is device
+                        If poll(waiting, 1, 100) <= 0 Then Continue Do
                         Dim count As Integer = device.Read(buffer, 0, buffer.Length)
                         If count <= 0 Then Exit Do
                         SyncLock _received
@@ -184,12 +191,23 @@ Public Class RS232
                         End SyncLock
                     Loop
                 Catch ex As Exception
-                    ' The port was closed.
+                    ' The device is gone.
                 End Try
             End Sub)
         reader.IsBackground = True
+        _reader = reader
         reader.Start()
     End Sub
+
+    Private Structure PollFd
+        Public Fd As Integer
+        Public Events As Short
+        Public Revents As Short
+    End Structure
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Shared Function poll(ByRef fds As PollFd, count As UInteger, timeout As Integer) As Integer
+    End Function
 
     Private Sub ApplySettings(port As SerialPort)
         Dim parts() As String = _settings.Split(","c)

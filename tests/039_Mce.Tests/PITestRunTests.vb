@@ -1,0 +1,83 @@
+''' <summary>
+''' The polarization index test as a user runs it: the command of component "1" opens the PI test window as a dialog
+''' on its own thread, with the voltage the test selection hands it; Test raises the supply over MCERunNet and the
+''' P-series tester stand-in and reads the insulation every 5 s into the grid; Test again stops the run; closing the
+''' window saves the test through the data layer over the SQL stand-in.
+''' </summary>
+Public Class PITestRunTests
+
+    Private Shared Function Control(form As Form, name As String) As Object
+        Return form.GetType.GetField("_" & name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form)
+    End Function
+
+    ''' <summary>Pumps this thread's messages (the message-box answerer's timer) until done() or the time is up.</summary>
+    Private Shared Function WaitFor(done As Func(Of Boolean), seconds As Integer) As Boolean
+        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do Until done() OrElse DateTime.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Return done()
+    End Function
+
+    ''' <summary>What the test selection window hands the PI test: the voltages offered (list 15) and the asset's PI voltage.</summary>
+    Private Shared Function TestSetup(voltage As Integer) As DataSet
+        Dim setup As New DataSet
+        With setup.Tables.Add("q_belmemex_ts_list_values").Columns
+            .Add("ts_list_id") : .Add("ts_list_value")
+        End With
+        setup.Tables(0).Rows.Add("15", "500")
+        setup.Tables(0).Rows.Add("15", "1000")
+        With setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
+            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
+        End With
+        setup.Tables(1).Rows.Add("1", "2", "15", CStr(voltage))
+        Return setup
+    End Function
+
+    <Fact>
+    Public Sub PITest_FromComponent1_ReadsTheInsulationEvery5s_StoppedAndSaved()
+        Using program As New MceProgram
+            ' A motor's stator (section 1), the PI test (type 2): set-up voltage 71 and length 13, results DA 24 and
+            ' PI 56, the readings 50.
+            Dim uuid = program.SelectNewAsset("Motor 7", 1, 2)
+            program.AddTestLocations(uuid, 1, 2, {71, 13}, {24, 56}, {50})
+            program.Part.Component.testSelection.test_setup = TestSetup(500)
+            Dim readings As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showpolarizationindextest", Nothing)
+                    Dim test As Form = Nothing
+                    Assert.True(WaitFor(Function()
+                                            test = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "PITest")
+                                            Return test IsNot Nothing AndAlso test.Visible
+                                        End Function, 20), "the PI test window did not open")
+                    Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    Dim button = CType(Control(test, "ButtonTest"), Button)
+                    ' The window runs on its own thread: its buttons are pressed there.
+                    test.BeginInvoke(Sub()
+                                         CType(Control(test, "cboTestLength"), ComboBox).SelectedIndex = 0
+                                         button.PerformClick()
+                                     End Sub)
+                    Assert.True(WaitFor(Function() sheet.Cells(2, 1).Text <> "", 30), "no second reading")
+                    test.BeginInvoke(Sub() button.PerformClick())
+                    Assert.True(WaitFor(Function() CBool(Control(test, "testEnded")), 20), "the test did not end")
+                    For r As Integer = 1 To 2
+                        readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
+                    Next
+                    test.BeginInvoke(Sub() test.Close())
+                    Assert.True(WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Contains(test), 15), "the window did not close")
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
+            ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s; stopped at 10 s.
+            Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
+            Assert.Equal({"User Stopped|User stopped test at 10 seconds", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
+            ' The test event, its voltage and its readings.
+            Assert.Equal(2, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+            Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
+        End Using
+    End Sub
+
+End Class
