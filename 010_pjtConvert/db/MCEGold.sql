@@ -12,7 +12,7 @@ CREATE TABLE [dbo].[aa_asset] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -315,7 +315,7 @@ CREATE TABLE [dbo].[asset] (
     [revision_number] nvarchar(255) NULL,
     [serial_number] nvarchar(255) NULL,
     [lc_gmt_receiving] datetime NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [lc_ts_tmp_id] int NULL,
     [lc_ts_local_as] nvarchar(255) NULL,
     [lc_test_loc_id] int NULL,
@@ -338,7 +338,7 @@ CREATE TABLE [dbo].[asset_chr_data] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_asset_chr_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -366,7 +366,7 @@ CREATE TABLE [dbo].[asset_msgs] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_asset_msgs] PRIMARY KEY CLUSTERED ([asset_UUID], [msg_UUID])
 ) ON [PRIMARY]
@@ -387,7 +387,7 @@ CREATE TABLE [dbo].[asset_num_data] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_asset_num_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -411,7 +411,7 @@ CREATE TABLE [dbo].[asset_on_segment] (
     [installed_by_agent_site] varchar(32) NULL,
     [installed_by_agent_uuid] uniqueidentifier NULL,
     [uuid] uniqueidentifier NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [asset_id] int NULL,
     CONSTRAINT [PK_asset_on_segment] PRIMARY KEY CLUSTERED ([asset_UUID], [segment_uuid], [gmt_installed])
 ) ON [PRIMARY]
@@ -462,7 +462,7 @@ CREATE TABLE [dbo].[belmemex_agent] (
     [default_ag_role_db_site] varchar(32) NULL,
     [default_ag_role_db_id] int NULL,
     [default_ag_role_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [email] nvarchar(255) NULL,
     [title] nvarchar(255) NULL,
     [description] nvarchar(255) NULL,
@@ -552,7 +552,7 @@ CREATE TABLE [dbo].[belmemex_test_event] (
     [agent_uuid] uniqueidentifier NULL,
     [eam_test_queue_type] nvarchar(255) NULL,
     [eac_agent_uuid] uniqueidentifier NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [raw_data_file_location] nvarchar(1024) NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
@@ -574,7 +574,7 @@ CREATE TABLE [dbo].[belmemex_test_event_channel_test_setup] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -631,7 +631,7 @@ CREATE TABLE [dbo].[belmemex_watch_list] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_belmemex_watch_list] PRIMARY KEY CLUSTERED ([watch_list_id])
 ) ON [PRIMARY]
 GO
@@ -740,7 +740,7 @@ CREATE TABLE [dbo].[drive_on_segment] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_isPending] bit NULL
+    [lc_isPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -777,7 +777,7 @@ CREATE TABLE [dbo].[eac_task_queue] (
     [priority] nvarchar(255) NULL,
     [completed] nvarchar(255) NULL,
     [eam_uuid] uniqueidentifier NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [eam_action_type] nvarchar(255) NULL,
     [test_type_id] int NULL,
     [eac_UUID] uniqueidentifier NULL,
@@ -821,7 +821,7 @@ CREATE TABLE [dbo].[eam_on_eac] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -834,7 +834,7 @@ CREATE TABLE [dbo].[eam_on_segment] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -991,7 +991,7 @@ CREATE TABLE [dbo].[meas_location] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [meas_loc_id] int NULL,
     [ds_db_id] int NULL,
     [ds_db_site] varchar(32) NULL,
@@ -1024,7 +1024,7 @@ CREATE TABLE [dbo].[messages] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [asset_UUID] uniqueidentifier NULL,
     [msg_chr_data] nvarchar(255) NULL,
     [org_agent_site] varchar(32) NULL,
@@ -1140,7 +1140,7 @@ CREATE TABLE [dbo].[msg_blob_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_msg_blob_data] PRIMARY KEY CLUSTERED ([msg_UUID])
 ) ON [PRIMARY]
 GO
@@ -1156,7 +1156,7 @@ CREATE TABLE [dbo].[msg_chr_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [msg_UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_msg_chr_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
@@ -1173,7 +1173,7 @@ CREATE TABLE [dbo].[msg_num_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [msg_UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_msg_num_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
@@ -1857,7 +1857,7 @@ CREATE TABLE [dbo].[segment] (
     [Segment_id] int NULL,
     [has_drive] int NULL,
     [severity_rank] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_segment] PRIMARY KEY CLUSTERED ([segment_UUID])
 ) ON [PRIMARY]
 GO
@@ -1875,7 +1875,7 @@ CREATE TABLE [dbo].[segment_child] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [lc_top_sg] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     CONSTRAINT [PK_segment_child] PRIMARY KEY CLUSTERED ([segment_uuid], [child_segment_uuid])
 ) ON [PRIMARY]
 GO
@@ -1927,7 +1927,7 @@ CREATE TABLE [dbo].[segment_on_site] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     CONSTRAINT [PK_segment_on_site] PRIMARY KEY CLUSTERED ([site_code], [segment_UUID])
 ) ON [PRIMARY]
 GO
@@ -2171,7 +2171,7 @@ CREATE TABLE [dbo].[ts_asset_num_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_ts_asset_num_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -2219,7 +2219,7 @@ CREATE TABLE [dbo].[ts_probe] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [asset_UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_ts_probe] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
@@ -2237,7 +2237,7 @@ CREATE TABLE [dbo].[ts_test_location] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_ts_test_location] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -2273,7 +2273,7 @@ CREATE TABLE [dbo].[user_faultzone_desc] (
     [faultzone_id] int NULL,
     [description] nvarchar(max) NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL
@@ -2288,7 +2288,7 @@ CREATE TABLE [dbo].[user_faultzone_rec] (
     [severity_rank] nvarchar(255) NULL,
     [recommendation] nvarchar(max) NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL
@@ -2302,7 +2302,7 @@ CREATE TABLE [dbo].[user_mloc_base_type_desc] (
     [belmemex_mloc_base_type_id] int NULL,
     [description] nvarchar(max) NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL

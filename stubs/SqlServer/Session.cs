@@ -1320,7 +1320,8 @@ namespace SqlServerStandIn
                 switch (c.Type)
                 {
                     case SqlType.Int: case SqlType.BigInt: case SqlType.SmallInt: case SqlType.TinyInt:
-                        if (v is string s0) return long.Parse(s0.Trim(), CultureInfo.InvariantCulture);
+                        // As SQL Server converts text to int: a blank string is 0 (e.g. '' in one arm of a UNION whose column is int).
+                        if (v is string s0) return s0.Trim() == "" ? 0L : long.Parse(s0.Trim(), CultureInfo.InvariantCulture);
                         if (v is double d0) return (long)d0;
                         return Convert.ToInt64(v);
                     case SqlType.Bit:

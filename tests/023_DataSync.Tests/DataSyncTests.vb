@@ -114,4 +114,103 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UpSyncOfAnAssetAddedOnTheTesterCopiesItToTheNetwork()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            ' The tester's local database holds the site and its folder from an earlier down-sync.
+            program.Exec(ProgramBehindTheCheck.LocalDatabase,
+                         "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
+                         "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
+                         "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg)",
+                         "@site", ProgramBehindTheCheck.SiteCode, "@sg", program.VirtualSegment)
+
+            ' Off the network (the field tester's local mode) the tester adds an asset to the local database: the data
+            ' layer marks it pending (lc_IsPending 1).
+            Dim local_pdo = ProgramBehindTheCheck.GetField(program.Form, "_localPDO")
+            Dim offline = program.Pdl.Clone()
+            offline.inititializePDO(Global.belmemex.util.AppMode.FieldTesterLocal, program.Form.Licensing, Nothing, ProgramBehindTheCheck.ProgramFolder, ProgramBehindTheCheck.GetField(local_pdo, "_connectToken"))
+            Dim pump = NewAsset(program, offline, "Pump 9")
+            Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select lc_IsPending from asset where UUID = @a", "@a", pump)))
+
+            ' Back on the network, the DataSync window lists the local assets; Up Sync copies the new one up.
+            Dim boxes = SyncThroughTheWindow(program, "BtnUpLoad", False)
+
+            Assert.Equal({"Sync Complete|DataSync complete."}, boxes)
+            Assert.Equal("Pump 9", program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select user_tag_ident from asset where UUID = @a", "@a", pump))
+            Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select lc_IsPending from asset where UUID = @a", "@a", pump)))
+            ' No longer pending on the tester.
+            Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select lc_IsPending from asset where UUID = @a", "@a", pump)))
+        End Using
+    End Sub
+
+    ''' <summary>The asset selected in the site navigator.</summary>
+    Private Shared Sub SelectAsset(program As ProgramBehindTheCheck, asset As String, name As String)
+        program.Form.activeSelection.NodeType = "asset"
+        program.Form.activeSelection.setSingleSelectMode()
+        With program.Form.activeSelection.asset
+            .asset_UUID = asset
+            .asset_org_site = ProgramBehindTheCheck.SiteCode
+            .name = name
+            .as_db_site = "BELMEMEX"
+            .as_db_id = "1"
+            .as_type_code = "1"
+            .asset_segmentsite = ProgramBehindTheCheck.SiteCode
+            .asset_segment_uuid = program.VirtualSegment.ToString
+            .lc_health_level_id = "5"
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Opens the DataSync window from the main program's menu, pastes the selected asset where asked, clicks the sync
+    ''' button and closes the window, keeping the shipped sync record; returns the message boxes shown.
+    ''' </summary>
+    Private Shared Function SyncThroughTheWindow(program As ProgramBehindTheCheck, button As String, paste As Boolean) As List(Of String)
+        If program.Form.Menu Is Nothing OrElse Not program.Form.Menu.MenuItems.Cast(Of MenuItem)().Any(Function(m) m.Text = "DataSync") Then program.Form.ConstructUIMenus()
+        Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+        Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
+        Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "sync_record.xml")
+        Dim shipped_record = File.ReadAllText(sync_record)
+        Return MessageBoxAnswerer.Run(
+            Sub()
+                program.Form.Show()
+                item.PerformClick()
+                Application.DoEvents()
+                Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FrmDataSyncNew")
+                If paste Then CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                Try
+                    CType(window.Controls.Find(button, True).Single(), Button).PerformClick()
+                Finally
+                    window.Close()
+                    File.WriteAllText(sync_record, shipped_record)
+                End Try
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+    End Function
+
+    ''' <summary>A new asset on the site's folder, made through the given data layer as the add-asset window makes it.</summary>
+    Private Shared Function NewAsset(program As ProgramBehindTheCheck, pdl As Object, name As String) As String
+        Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
+        Dim asset_row As DataRow = template.Tables("asset").NewRow
+        asset_row("as_type_code") = 1
+        asset_row("as_db_site") = "BELMEMEX"
+        asset_row("as_db_id") = 1
+        asset_row("user_tag_ident") = name
+        asset_row("lc_health_level_id") = 5
+        asset_row("asset_org_site") = ProgramBehindTheCheck.SiteCode
+        template.Tables("asset").Rows.Add(asset_row)
+        Dim place As DataRow = template.Tables("asset_on_segment").NewRow
+        place("asset_org_site") = ProgramBehindTheCheck.SiteCode
+        place("segment_site") = ProgramBehindTheCheck.SiteCode
+        place("segment_uuid") = program.VirtualSegment.ToString
+        place("gmt_installed") = "2024-01-01T00:00:00"
+        place("lc_ordering_seq") = 1
+        place("lc_status") = 1
+        place("rstat_type_code") = 1
+        template.Tables("asset_on_segment").Rows.Add(place)
+        Dim keys As New DataSet
+        pdl.createAsset(template, "", ProgramBehindTheCheck.SiteCode, keys)
+        Return keys.Tables("keys").Rows(0)("value").ToString
+    End Function
+
 End Class
