@@ -68,15 +68,21 @@ CREATE TABLE [dbo].[agent] (
 GO
 
 CREATE TABLE [dbo].[agent_group] (
-    [agent_group_id] int NULL,
+    [agent_group_id] int NOT NULL,
     [belmemex_agent_group_type_id] int NULL,
-    [site_code] varchar(32) NULL
+    [site_code] varchar(32) NULL,
+    [name] nvarchar(100) NULL,
+    [group_description] nvarchar(255) NULL,
+    [rights] nvarchar(max) NULL,
+    CONSTRAINT [PK_agent_group] PRIMARY KEY CLUSTERED ([agent_group_id])
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[agent_group_on_site] (
     [agent_group_id] int NULL,
-    [site_code] varchar(32) NULL
+    [site_code] varchar(32) NULL,
+    [agent_group_name] nvarchar(100) NULL,
+    [group_description] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -102,7 +108,8 @@ GO
 
 CREATE TABLE [dbo].[agent_on_group] (
     [agent_group_id] int NULL,
-    [agent_uuid] uniqueidentifier NULL
+    [agent_uuid] uniqueidentifier NULL,
+    [org_agent_site] varchar(32) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1221,7 +1228,8 @@ CREATE TABLE [dbo].[ref_belmemex_agent_creation_type] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_agent_group_type] (
-    [belmemex_agent_group_type_id] int NULL
+    [belmemex_agent_group_type_id] int NULL,
+    [agent_group_type_name] nvarchar(50) NULL
 ) ON [PRIMARY]
 GO
 
@@ -2472,4 +2480,7 @@ INSERT INTO [dbo].[severity_type] ([severity_rank]) VALUES ('5'), ('10')
 INSERT INTO [dbo].[ref_belmemex_aa_meas_loc] ([belmemex_as_sect_id], [belmemex_mloc_id], [belmemex_mloc_type_id], [min_value], [max_value], [decimal_point]) VALUES (1, 82, 82, 0, 100, 2), (1, 19, 19, 0, 100, 2)
 INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_mloc_type_id], [ordering_seq]) VALUES (1, 82, 1), (1, 19, 2)
 INSERT INTO [dbo].[aa_belmemex_global_mloc] ([belmemex_mloc_id], [severity_rank_id], [calc_type_id], [belmemex_as_sect_id], [belmemex_g_aa_id], [value], [lc_color_code], [rstat_type_code]) VALUES (82, 5, 1, 1, 1, '2', '255,255,0', 1), (82, 10, 5, 1, 1, '3', '255,0,0', 1), (19, 5, 1, 1, 1, '10', '255,255,0', 1), (19, 10, 5, 1, 1, '15', '255,0,0', 1)
+GO
+-- The agent group types (048 create-group wizard, fillAgentGroupTemplate): 1 enterprise, 0 local.
+INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id], [agent_group_type_name]) VALUES (1, 'Enterprise'), (0, 'Local')
 GO

@@ -611,7 +611,7 @@ Public Class frmCreateGroupWizard
                 MessageBox.Show(MultiLang.Translate("The group could not be created."), MultiLang.Translate("Group Status"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
-            _agentGroupID = keys_dataset.Tables(0).Rows(0).Item(0).ToString
+            _agentGroupID = keys_dataset.Tables("keys").Rows(0).Item("value").ToString
             _dsAgentGroupTemplate.Tables("q_belmemex_agent_group_list").Rows(0)("agent_group_id") = _agentGroupID
             createAgentGroupOnSite()
             If Me.IsDisposed Then Exit Sub

@@ -1,0 +1,55 @@
+''' <summary>
+''' The account manager's group jobs through its component as the main program loads it (account-manager mode, behind
+''' the licence check), its windows driven as their user drives them, over the data layer and the SQL Server stand-in.
+''' </summary>
+Public Class GroupJobTests
+
+    <Fact>
+    Public Sub AGroupCreatedInTheWizardIsSavedOnItsSiteWithTheAccountPutIntoIt()
+        Using program As New ProgramBehindTheCheck()
+            ' The site's administrators' group, the signed-in administrator in it.
+            program.Exec("insert into agent_group (agent_group_id, belmemex_agent_group_type_id, name, group_description) values (1, 0, 'Administrators', '');" &
+                         "insert into agent_group_on_site (agent_group_id, site_code, agent_group_name, group_description) values (1, @site, 'Administrators', '');" &
+                         "insert into agent_on_group (agent_group_id, agent_uuid, org_agent_site) values (1, @uuid, @site)",
+                         "@site", ProgramBehindTheCheck.SiteCode, "@uuid", program.AgentUuid)
+            ' The signed-in administrator's role, as the login gives it (global administrator).
+            program.Form.activeSelection.agent.agent_role_type_code = "0"
+            program.StartUpComponents()
+            SelectNode(program.Form.MdiChildren.Single(Function(f) f.GetType().Name = "frmListManager"), "Sites", "Plant")
+            Dim windows As New List(Of String)
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("creategroupwizard", Nothing), Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    windows.Add(window.GetType().Name)
+                    Select Case window.GetType().Name
+                        Case "frmCreateGroupWizard"
+                            Find(Of TextBox)(window, "txtBoxDisplayName").Text = "Testers"
+                            Find(Of TextBox)(window, "txtBoxDescription").Text = "Plant testers"
+                            Click(window, "btnNext")
+                            Find(Of Control)(window, "PanelGroupTypes").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "Local Group").Checked = True
+                            Click(window, "btnCreate")
+                            ' The last page (accounts and rights of the new group) follows the creation.
+                            Assert.True(Find(Of Control)(window, "PanelAssignSites").Visible, "last page not shown")
+                            Click(window, "btnAddAccounts")
+                            Click(window, "btnCancel")
+                        Case "FormAgentOnGroupfromgroup"
+                            ' The accounts the administrator may put in the group, each a check box.
+                            Find(Of Control)(window, "PanelGroupsList").Controls.OfType(Of CheckBox)().Single(Function(c) c.Text = "Administrator").Checked = True
+                            Click(window, "ButtonOK")
+                    End Select
+                End Sub)
+
+            Assert.Empty(boxes)
+            Assert.Equal({"frmCreateGroupWizard", "FormAgentOnGroupfromgroup"}, windows)
+            Dim group_id = program.Scalar("select agent_group_id from agent_group where name = 'Testers' and group_description = 'Plant testers' and belmemex_agent_group_type_id = 0")
+            Assert.Equal(2, CInt(group_id))
+            Assert.NotNull(group_id)
+            Assert.Equal(ProgramBehindTheCheck.SiteCode, program.Scalar("select site_code from agent_group_on_site where agent_group_id = @g", "@g", group_id))
+            Assert.Equal(program.AgentUuid.ToString, program.Scalar("select agent_uuid from agent_on_group where agent_group_id = @g", "@g", group_id).ToString, ignoreCase:=True)
+            ' The main program's look-up of the signed-in agent's groups finds the group on its site.
+            Dim groups As DataSet = program.Pdl.getAgentOnGroupList(ProgramBehindTheCheck.SiteCode, "", program.AgentUuid.ToString)
+            Assert.Equal({"Administrators", "Testers"}, groups.Tables("q_belmemex_agent_on_group").Rows.Cast(Of DataRow)().Select(Function(r) r("agent_group_name").ToString).OrderBy(Function(n) n).ToArray())
+        End Using
+    End Sub
+
+End Class
