@@ -171,7 +171,7 @@ Public Class DataSyncTests
         Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
         Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "sync_record.xml")
         Dim shipped_record = File.ReadAllText(sync_record)
-        Return MessageBoxAnswerer.Run(
+        Dim boxes = MessageBoxAnswerer.Run(
             Sub()
                 program.Form.Show()
                 item.PerformClick()
@@ -186,6 +186,14 @@ Public Class DataSyncTests
                 End Try
             End Sub,
             Function(caption, text) DialogResult.OK)
+        ' After an upload the main program shows the DataSync window again (disabled under Mono, where Close leaves it
+        ' open); its "window open" flag is Shared, so it would outlive this test's copy of the component and keep the next
+        ' test's menu from opening a window: the window is disposed and the flag cleared, as closing it does.
+        For Each open_window In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "FrmDataSyncNew").ToArray()
+            open_window.GetType().GetField("formopen").SetValue(Nothing, False)
+            open_window.Dispose()
+        Next
+        Return boxes
     End Function
 
     ''' <summary>A new asset on the site's folder, made through the given data layer as the add-asset window makes it.</summary>
