@@ -12,7 +12,7 @@ CREATE TABLE [dbo].[aa_asset] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -68,15 +68,21 @@ CREATE TABLE [dbo].[agent] (
 GO
 
 CREATE TABLE [dbo].[agent_group] (
-    [agent_group_id] int NULL,
+    [agent_group_id] int NOT NULL,
     [belmemex_agent_group_type_id] int NULL,
-    [site_code] varchar(32) NULL
+    [site_code] varchar(32) NULL,
+    [name] nvarchar(100) NULL,
+    [group_description] nvarchar(255) NULL,
+    [rights] nvarchar(max) NULL,
+    CONSTRAINT [PK_agent_group] PRIMARY KEY CLUSTERED ([agent_group_id])
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[agent_group_on_site] (
     [agent_group_id] int NULL,
-    [site_code] varchar(32) NULL
+    [site_code] varchar(32) NULL,
+    [agent_group_name] nvarchar(100) NULL,
+    [group_description] nvarchar(255) NULL
 ) ON [PRIMARY]
 GO
 
@@ -102,7 +108,8 @@ GO
 
 CREATE TABLE [dbo].[agent_on_group] (
     [agent_group_id] int NULL,
-    [agent_uuid] uniqueidentifier NULL
+    [agent_uuid] uniqueidentifier NULL,
+    [org_agent_site] varchar(32) NULL
 ) ON [PRIMARY]
 GO
 
@@ -318,7 +325,7 @@ CREATE TABLE [dbo].[asset] (
     [revision_number] nvarchar(255) NULL,
     [serial_number] nvarchar(255) NULL,
     [lc_gmt_receiving] datetime NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [lc_ts_tmp_id] int NULL,
     [lc_ts_local_as] nvarchar(255) NULL,
     [lc_test_loc_id] int NULL,
@@ -341,7 +348,7 @@ CREATE TABLE [dbo].[asset_chr_data] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_asset_chr_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -378,7 +385,7 @@ CREATE TABLE [dbo].[asset_msgs] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_asset_msgs] PRIMARY KEY CLUSTERED ([asset_UUID], [msg_UUID])
 ) ON [PRIMARY]
@@ -399,7 +406,7 @@ CREATE TABLE [dbo].[asset_num_data] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_asset_num_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -423,7 +430,7 @@ CREATE TABLE [dbo].[asset_on_segment] (
     [installed_by_agent_site] varchar(32) NULL,
     [installed_by_agent_uuid] uniqueidentifier NULL,
     [uuid] uniqueidentifier NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [asset_id] int NULL,
     CONSTRAINT [PK_asset_on_segment] PRIMARY KEY CLUSTERED ([asset_UUID], [segment_uuid], [gmt_installed])
 ) ON [PRIMARY]
@@ -474,7 +481,7 @@ CREATE TABLE [dbo].[belmemex_agent] (
     [default_ag_role_db_site] varchar(32) NULL,
     [default_ag_role_db_id] int NULL,
     [default_ag_role_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [email] nvarchar(255) NULL,
     [title] nvarchar(255) NULL,
     [description] nvarchar(255) NULL,
@@ -572,7 +579,7 @@ CREATE TABLE [dbo].[belmemex_test_event] (
     [agent_uuid] uniqueidentifier NULL,
     [eam_test_queue_type] nvarchar(255) NULL,
     [eac_agent_uuid] uniqueidentifier NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [raw_data_file_location] nvarchar(1024) NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
@@ -595,7 +602,7 @@ CREATE TABLE [dbo].[belmemex_test_event_channel_test_setup] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -652,7 +659,7 @@ CREATE TABLE [dbo].[belmemex_watch_list] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_belmemex_watch_list] PRIMARY KEY CLUSTERED ([watch_list_id])
 ) ON [PRIMARY]
 GO
@@ -761,7 +768,7 @@ CREATE TABLE [dbo].[drive_on_segment] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_isPending] bit NULL
+    [lc_isPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -798,7 +805,7 @@ CREATE TABLE [dbo].[eac_task_queue] (
     [priority] nvarchar(255) NULL,
     [completed] nvarchar(255) NULL,
     [eam_uuid] uniqueidentifier NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [eam_action_type] nvarchar(255) NULL,
     [test_type_id] int NULL,
     [eac_UUID] uniqueidentifier NULL,
@@ -842,7 +849,7 @@ CREATE TABLE [dbo].[eam_on_eac] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -855,7 +862,7 @@ CREATE TABLE [dbo].[eam_on_segment] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1015,7 +1022,7 @@ CREATE TABLE [dbo].[meas_location] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [meas_loc_id] int NULL,
     [ds_db_id] int NULL,
     [ds_db_site] varchar(32) NULL,
@@ -1048,7 +1055,7 @@ CREATE TABLE [dbo].[messages] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [asset_UUID] uniqueidentifier NULL,
     [msg_chr_data] nvarchar(255) NULL,
     [org_agent_site] varchar(32) NULL,
@@ -1164,7 +1171,7 @@ CREATE TABLE [dbo].[msg_blob_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_msg_blob_data] PRIMARY KEY CLUSTERED ([msg_UUID])
 ) ON [PRIMARY]
 GO
@@ -1180,7 +1187,7 @@ CREATE TABLE [dbo].[msg_chr_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [msg_UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_msg_chr_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
@@ -1197,7 +1204,7 @@ CREATE TABLE [dbo].[msg_num_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [msg_UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_msg_num_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
@@ -1245,7 +1252,8 @@ CREATE TABLE [dbo].[ref_belmemex_agent_creation_type] (
 GO
 
 CREATE TABLE [dbo].[ref_belmemex_agent_group_type] (
-    [belmemex_agent_group_type_id] int NULL
+    [belmemex_agent_group_type_id] int NULL,
+    [agent_group_type_name] nvarchar(50) NULL
 ) ON [PRIMARY]
 GO
 
@@ -1890,7 +1898,7 @@ CREATE TABLE [dbo].[segment] (
     [Segment_id] int NULL,
     [has_drive] int NULL,
     [severity_rank] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_segment] PRIMARY KEY CLUSTERED ([segment_UUID])
 ) ON [PRIMARY]
 GO
@@ -1908,7 +1916,7 @@ CREATE TABLE [dbo].[segment_child] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [lc_top_sg] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     CONSTRAINT [PK_segment_child] PRIMARY KEY CLUSTERED ([segment_uuid], [child_segment_uuid])
 ) ON [PRIMARY]
 GO
@@ -1960,7 +1968,7 @@ CREATE TABLE [dbo].[segment_on_site] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     CONSTRAINT [PK_segment_on_site] PRIMARY KEY CLUSTERED ([site_code], [segment_UUID])
 ) ON [PRIMARY]
 GO
@@ -2235,7 +2243,7 @@ CREATE TABLE [dbo].[ts_asset_num_data] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_ts_asset_num_data] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -2284,7 +2292,7 @@ CREATE TABLE [dbo].[ts_probe] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     [asset_UUID] uniqueidentifier NULL,
     CONSTRAINT [PK_ts_probe] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
@@ -2302,7 +2310,7 @@ CREATE TABLE [dbo].[ts_test_location] (
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
-    [lc_IsPending] bit NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_ts_test_location] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -2345,7 +2353,7 @@ CREATE TABLE [dbo].[user_faultzone_desc] (
     [faultzone_id] int NULL,
     [description] nvarchar(max) NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL
@@ -2360,7 +2368,7 @@ CREATE TABLE [dbo].[user_faultzone_rec] (
     [severity_rank] nvarchar(255) NULL,
     [recommendation] nvarchar(max) NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL
@@ -2374,7 +2382,7 @@ CREATE TABLE [dbo].[user_mloc_base_type_desc] (
     [belmemex_mloc_base_type_id] int NULL,
     [description] nvarchar(max) NULL,
     [rstat_type_code] int NULL,
-    [lc_ispending] bit NULL,
+    [lc_ispending] int NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL
@@ -2556,4 +2564,7 @@ INSERT INTO [dbo].[as_num_dat_type] ([an_db_site], [an_db_id], [an_type_code]) V
 INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point], [belmemex_eu_name_abbr]) VALUES (34, 16, '0000000000000000', 1, 'N', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0, 'HP')
 INSERT INTO [dbo].[ref_belmemex_asset_np_num_props] ([an_db_site], [an_db_id], [an_type_code], [belmemex_as_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [group_id]) VALUES ('0000000000000000', 1, 16, 1, '0000000000000000', 0, 243, 3)
 INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [group_id], [as_db_site], [as_db_id], [as_type_code], [ordering_seq], [belmemex_as_type_id], [required], [is_drive_enabled], [enabled_state]) VALUES (34, 3, 'BELMEMEX', 1, 1, 1, 1, 1, 0, 1)
+GO
+-- The agent group types (048 create-group wizard, fillAgentGroupTemplate): 1 enterprise, 0 local.
+INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id], [agent_group_type_name]) VALUES (1, 'Enterprise'), (0, 'Local')
 GO
