@@ -22,7 +22,10 @@ Partial Public Class FormTestSelection
 
     ''' <summary>The asset's messages with their bodies (the pre-test notes among them, by test type in their data).</summary>
     Private Function getPreTestMsgList() As DataSet
-        Return PdO.getAssetMsgListByAsList(False, _assetOrgSite, _assetUUID, , , , , True)
+        ' The single-asset form fills the asset into the dataset it is handed (asset_org_site, asset_UUID).
+        Dim one_asset As New DataSet
+        one_asset.Tables.Add().Columns.AddRange({New DataColumn("asset_org_site"), New DataColumn("asset_UUID")})
+        Return PdO.getAssetMsgListByAsList(False, _assetOrgSite, _assetUUID, , , , , True, one_asset)
     End Function
 
     ''' <summary>
