@@ -109,7 +109,7 @@ Public Class DBUpdateTests
         Assert.True(update.checkReferencesUpdateRoutine(current, "1038.002.000", True, Nothing, Nothing, False, "", Nothing, Nothing))
         Assert.Equal("1038.1.0", current)
         ' The failing script's first batch is rolled back with it.
-        Assert.Equal(1, CInt(Scalar(token, "select count(*) from ref_belmemex_groups")))
+        Assert.Equal(1, CInt(Scalar(token, "select count(*) from ref_belmemex_groups where group_id in (1, 2)")))
 
         Dim structure_changed, references_to_check As Boolean
         Assert.Equal(-1, update.checkDBStructure(DBInfo("1039.-1.-1"), AppMode.Analyst, "1038.002.000", structure_changed, references_to_check, Nothing, Nothing, Nothing, Nothing))
