@@ -13,7 +13,8 @@ Partial Class BarToBarTest
     End Sub
 
     ''' <summary>
-    ''' Reads the resistance of the selected bar (CaptureBarToBarResPhToPh, leads 1-2), shows it in
+    ''' Reads the resistance of the selected bar (CaptureResPhToPh, leads 1-2, the P-series tester's
+    ''' reading; its driver has no CaptureBarToBarResPhToPh, which the M-series form uses), shows it in
     ''' its row and on the chart and moves to the next bar; the end of the bars asks whether to go
     ''' on (EndTest). With "test and continue" the bars are read one after another until the user
     ''' pauses.
@@ -38,7 +39,7 @@ Partial Class BarToBarTest
                 Dim message As String = ""
                 Dim mode As Short = If(_testsCompleted = 0, 1S, 2S)
                 lblTestProgress.Text = MultiLang.TranslateFormat("Reading bar {0}", _testRow + 1)
-                If _mceRunRef.CaptureBarToBarResPhToPh(mode, 12S, _scaleFactor, _initialScale, _actualScale, value, quality, AssemblyLocation, message, isPractice) <> 1 Then
+                If _mceRunRef.CaptureResPhToPh(_calValue, mode, 12S, _scaleFactor, _initialScale, _actualScale, value, quality, AssemblyLocation, message, isPractice) <> 1 Then
                     TestStartError(If(message <> "", message, MultiLang.Translate("Could not communicate with tester")))
                     Exit Sub
                 End If
@@ -68,10 +69,9 @@ Partial Class BarToBarTest
         End Try
     End Sub
 
-    ''' <summary>Sets the chart's X axis to the bars of the test (1 to the bar count).</summary>
+    ''' <summary>Starts the chart's bar series (one point a bar, the selected bar at 0) and its X axis.</summary>
     Private Sub StartUpCharts()
-        Chart.ChartArea.AxisX.Min = 0
-        Chart.ChartArea.AxisX.Max = _barCount
+        _charting.GraphBarToBar_BeginTest(Chart, _chGroup_Prm, _barCount, _testRow)
     End Sub
 
     ''' <summary>Puts the chart's cursor line on the selected bar.</summary>

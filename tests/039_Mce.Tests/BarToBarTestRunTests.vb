@@ -1,0 +1,86 @@
+''' <summary>
+''' The bar-to-bar test as a user runs it on a P-series tester: the command of component "1" opens the classic
+''' bar-to-bar test in the main window; with "test and continue" Test reads one bar after another (the resistance
+''' between the leads over MCERunNet and the P-series tester stand-in) until Pause; Test again reads the next bar;
+''' closing the window saves the test through the data layer over the SQL stand-in.
+''' </summary>
+Public Class BarToBarTestRunTests
+
+    Private Shared Function Control(form As Form, name As String) As Object
+        Return form.GetType.GetField("_" & name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form)
+    End Function
+
+    ''' <summary>What the test selection window hands the bar-to-bar test: the span (set-up 20) and the test location.</summary>
+    Private Shared Function TestSetup(span As Integer) As DataSet
+        Dim setup As New DataSet
+        With setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
+            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
+        End With
+        setup.Tables(0).Rows.Add("1", "1", "20", CStr(span))
+        With setup.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
+            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
+        End With
+        setup.Tables(1).Rows.Add("1", "1", "1")
+        Return setup
+    End Function
+
+    <Fact>
+    Public Sub BarToBarTest_FromComponent1_ReadsBarsUntilPaused_ContinuesAndSaves()
+        Using program As New MceProgram
+            ' A motor's stator (section 1), the bar-to-bar test (type 1): set-up span 63, the readings' bars 106 and
+            ' resistances 107.
+            Dim uuid = program.SelectNewAsset("Motor 9", 1, 1)
+            program.AddTestLocations(uuid, 1, 1, {63}, {}, {106, 107})
+            program.Part.Component.testSelection.test_setup = TestSetup(12)
+            Dim paused As Integer = 0
+            Dim readings As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showbartobartest", Nothing)
+                    Dim window As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "BarToBarTest")
+                    Assert.True(window.Visible)
+                    Dim sheet = CType(Control(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    Dim test = CType(Control(window, "ButtonTest"), Button)
+                    Dim pause = CType(Control(window, "ButtonPause"), Button)
+                    Dim continued = CType(Control(window, "chkTestAndContinue"), CheckBox)
+                    ' Pause pressed once the third bar shows (the run reads on, pumping messages, until then).
+                    Using timer As New Timer With {.Interval = 20}
+                        AddHandler timer.Tick, Sub()
+                                                   If sheet.Cells(3, 1).Text <> "" AndAlso pause.Enabled Then
+                                                       timer.Stop()
+                                                       pause.PerformClick()
+                                                   End If
+                                               End Sub
+                        continued.Checked = True
+                        timer.Start()
+                        test.PerformClick()
+                    End Using
+                    Assert.False(pause.Enabled, "the run did not end on Pause")
+                    Do While sheet.Cells(paused + 1, 1).Text <> ""
+                        paused += 1
+                    Loop
+                    ' Test again, one bar at a time: the next bar.
+                    continued.Checked = False
+                    test.PerformClick()
+                    For r As Integer = 1 To paused + 2
+                        readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
+                    Next
+                    window.Close()
+                    Assert.True(window.IsDisposed, "the window did not close")
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
+            ' The stand-in's winding (1.25 Ω, leads 1-2: 1.305 Ω) on each bar read; span 12; the bar after the last
+            ' read stays empty.
+            Assert.InRange(paused, 3, 20)
+            Dim expected = Enumerable.Range(1, paused + 1).Select(Function(b) b & " - " & (b + 12) & "|1.305").Concat({(paused + 2) & " - " & (paused + 14) & "|"})
+            Assert.Equal(expected.ToArray, readings.ToArray)
+            Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
+            ' The test event, its span and its readings (bars and resistances).
+            Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+            Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 63")))
+            Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
+        End Using
+    End Sub
+
+End Class
