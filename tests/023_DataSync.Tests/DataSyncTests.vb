@@ -118,12 +118,10 @@ Public Class DataSyncTests
     Public Sub UpSyncOfAnAssetAddedOnTheTesterCopiesItToTheNetwork()
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
-            ' The tester's local database holds the site and its folder from an earlier down-sync.
-            program.Exec(ProgramBehindTheCheck.LocalDatabase,
-                         "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
-                         "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
-                         "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg)",
-                         "@site", ProgramBehindTheCheck.SiteCode, "@sg", program.VirtualSegment)
+            ' A down-sync through the DataSync window brings the site, its folder and an asset to the tester.
+            Dim fan = program.NewAsset("Fan 7")
+            SelectAsset(program, fan, "Fan 7")
+            Assert.Equal({"Sync Complete|DataSync complete."}, SyncThroughTheWindow(program, "BtnDownSync", True))
 
             ' Off the network (the field tester's local mode) the tester adds an asset to the local database: the data
             ' layer marks it pending (lc_IsPending 1).

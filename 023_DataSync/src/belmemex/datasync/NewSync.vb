@@ -433,6 +433,7 @@ Namespace belmemex.datasync
 
 
                     transferTableDataWithFilter(_networkPDO, _localPDO, "segment", "where segment_uuid in (" & site_segment_list & ")")
+                    transferTableDataWithFilter(_networkPDO, _localPDO, "segment_on_site", "where segment_uuid in (" & site_segment_list & ")")
                 End If
                 If _formSyncprogress.isCancelled Then
                     Exit Try
