@@ -370,8 +370,9 @@ Public Class FormDataSyncProgress
         MessageBox.Show(MultiLang.Translate("DataSync complete."), MultiLang.Translate("Sync Complete"), MessageBoxButtons.OK, MessageBoxIcon.Information)
 
 
-        ' Hide leaves the form undisposed, so the caller can still read isCancelled and the other
-        ' properties.
-        Me.Hide()
+        ' Ending the dialog (rather than hiding it, which under Mono left the windows it had disabled
+        ' disabled) leaves the form undisposed, so the caller can still read isCancelled and the
+        ' other properties.
+        Me.DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -184,13 +184,9 @@ Public Class DataSyncTests
                 End Try
             End Sub,
             Function(caption, text) DialogResult.OK)
-        ' After an upload the main program shows the DataSync window again (disabled under Mono, where Close leaves it
-        ' open); its "window open" flag is Shared, so it would outlive this test's copy of the component and keep the next
-        ' test's menu from opening a window: the window is disposed and the flag cleared, as closing it does.
-        For Each open_window In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "FrmDataSyncNew").ToArray()
-            open_window.GetType().GetField("formopen").SetValue(Nothing, False)
-            open_window.Dispose()
-        Next
+        ' The window is closed and the main window usable again.
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.GetType().Name = "FrmDataSyncNew")
+        Assert.True(program.Form.Enabled)
         Return boxes
     End Function
 
