@@ -66,26 +66,12 @@ Public Class EacBusTests
     ''' topics and the agent, then the listener and the sender.</summary>
     Private Shared Function StartBus(program As ProgramBehindTheCheck) As Object
         Dim bus = program.Form.getComponentRef("AzureBus")
-        LeaveClosedWindows(bus)
         program.Form.BUS_OBJECT = bus
         bus.InitializeBus(BusAddress, ReceiverTopic, SenderTopic, program.AgentUuid.ToString, True)
         bus.InitializeBusListener(120)
         bus.InitializeBusSender()
         Return bus
     End Function
-
-    ''' <summary>
-    ''' The bus list is shared by the process (static). A window an earlier test's fixture closed and disposed from the
-    ''' test's thread, after the window's own thread had ended, never ran its closing (which takes it off the list, as
-    ''' FormSiteNavigator's form_Closing does): it is taken off as its closing would have, else the bus would hand it the
-    ''' EAC's reply through Invoke on a thread that has ended and wait for good (the test host then never unloads).
-    ''' </summary>
-    Private Shared Sub LeaveClosedWindows(bus As Object)
-        Dim list = CType(bus.GetType.GetField("_parentObjectList", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Collections.IList)
-        For Each window In list.OfType(Of Form)().Where(Function(f) f.IsDisposed).ToList()
-            bus.RemoveObjectFromParentList(CStr(CObj(window).BUS_GUID_UUID))
-        Next
-    End Sub
 
 End Class
 

@@ -182,6 +182,7 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     Public Overrides Sub Dispose()
         ' The windows this test opened close, as the user closes them (the component's form slots clear on closing).
+        CloseLeftWindows()
         For Each window In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             window.Close()
             window.Dispose()

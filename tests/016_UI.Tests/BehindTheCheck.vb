@@ -143,6 +143,7 @@ Friend Module BehindTheCheck
 
     ''' <summary>The program's windows closed as the user closes them (a component forgets a window when it closes), then the main window.</summary>
     Friend Sub CloseProgram(form As MainForm)
+        MessageBoxAnswerer.CloseLeftWindows()
         For Each f As Form In form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)()).Distinct().ToArray()
             If f IsNot form Then f.Close()
         Next
@@ -179,6 +180,7 @@ Public MustInherit Class ProgramFixture
     ''' <summary>start_mode: the mode the command line gives (-am: UIMode.AccountManager).</summary>
     Protected Sub New(Optional start_mode As UIMode = UIMode.MCEGold)
         Form = NewMainForm(start_mode)
+        MessageBoxAnswerer.KeepLeftWindows = True
     End Sub
 
     Public ReadOnly Property Pdl As Object
@@ -220,7 +222,13 @@ Public MustInherit Class ProgramFixture
         Throw New MissingMemberException(target.GetType.Name, name)
     End Function
 
+    ''' <summary>The windows the test's runs left open closed on their own threads, as the program's exit closes them (their closing handlers run).</summary>
+    Protected Sub CloseLeftWindows()
+        MessageBoxAnswerer.CloseLeftWindows()
+    End Sub
+
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        CloseLeftWindows()
         _server.Dispose()
     End Sub
 

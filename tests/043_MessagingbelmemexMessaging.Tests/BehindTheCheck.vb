@@ -86,6 +86,7 @@ Public NotInheritable Class MainWindow
     End Function
 
     Public Overrides Sub Dispose()
+        CloseLeftWindows()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
             f.Dispose()
         Next

@@ -16,6 +16,7 @@ Public Class MessageBoxAnswerer
     Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult), windows As Action(Of Form)) As List(Of String)
         Dim shown As New List(Of String)
         Dim failure As Exception = Nothing
+        Dim finished As New Threading.ManualResetEvent(False)
         Dim ui As New Threading.Thread(
             Sub()
                 Dim handled As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
@@ -50,15 +51,64 @@ Public Class MessageBoxAnswerer
                 Catch ex As Exception
                     If failure Is Nothing Then failure = ex
                 Finally
+                    finished.Set()
+                    If KeepLeftWindows AndAlso OwnWindows().Any() Then StayUntilClosed()
                     timer.Dispose()
                 End Try
             End Sub)
         ui.IsBackground = True
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.Start()
-        Assert.True(ui.Join(60000), "the code under test still waits; boxes so far: " & String.Join(" / ", shown))
+        Assert.True(finished.WaitOne(60000), "the code under test still waits; boxes so far: " & String.Join(" / ", shown))
         If failure IsNot Nothing Then Throw New Exception("the code under test failed; boxes: " & String.Join(" / ", shown), failure)
         Return shown
     End Function
+
+    ''' <summary>
+    ''' Set by the fixtures that start the main program: a run whose code leaves windows open keeps its thread (pumping
+    ''' nothing meanwhile, as an ended thread would not) until CloseLeftWindows, so that the windows close on their own
+    ''' thread with their closing handlers, as the program's exit closes them.
+    ''' </summary>
+    Public Shared KeepLeftWindows As Boolean
+    Private Shared ReadOnly _waiting As New List(Of Tuple(Of Threading.ManualResetEvent, Threading.ManualResetEvent))
+
+    ''' <summary>The open windows made on this thread.</summary>
+    Private Shared Function OwnWindows() As List(Of Form)
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.IsHandleCreated AndAlso Not f.IsDisposed AndAlso Not f.InvokeRequired).ToList()
+    End Function
+
+    Private Shared Sub StayUntilClosed()
+        Dim request As New Threading.ManualResetEvent(False), closed As New Threading.ManualResetEvent(False)
+        SyncLock _waiting
+            _waiting.Add(Tuple.Create(request, closed))
+        End SyncLock
+        request.WaitOne()
+        Try
+            ' What other threads sent these windows meanwhile (a Close) first, then the windows, the last opened first.
+            Application.DoEvents()
+            Dim windows = OwnWindows()
+            windows.Reverse()
+            For Each window In windows
+                If Not window.IsDisposed Then window.Close()
+            Next
+            Application.DoEvents()
+        Catch ex As Exception
+        Finally
+            closed.Set()
+        End Try
+    End Sub
+
+    ''' <summary>Closes the windows the runs left open, each on its own thread, which then ends.</summary>
+    Public Shared Sub CloseLeftWindows()
+        Dim waiting As List(Of Tuple(Of Threading.ManualResetEvent, Threading.ManualResetEvent))
+        SyncLock _waiting
+            waiting = _waiting.ToList()
+            _waiting.Clear()
+        End SyncLock
+        For Each w In waiting
+            w.Item1.Set()
+            w.Item2.WaitOne(15000)
+        Next
+    End Sub
 
 End Class
