@@ -1665,6 +1665,14 @@ Public Class clsDBScheduleQrys
     ''' every other name filters an sg_schedule column.
     ''' </summary>
     Public Function q_belmemex_sg_schedule(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Return FillTableQuery(sql_connection, sql_parameters, return_columns, return_dataset, "sg_schedule", "q_belmemex_as_schedule")
+    End Function
+
+    ''' <summary>
+    ''' The rows of one table filtered on its columns, filled as fill_name: COUNT_ONLY answers the
+    ''' count, STRUCTURE_ONLY the empty table, every other name filters a column of the table.
+    ''' </summary>
+    Private Function FillTableQuery(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, ByVal return_dataset As DataSet, ByVal table As String, ByVal fill_name As String) As Integer
         Dim sWhere As String = ""
         Dim cmd As New SqlCommand
         Dim sqlDataAdapter As New SqlDataAdapter
@@ -1679,7 +1687,7 @@ Public Class clsDBScheduleQrys
                     Case "STRUCTURE_ONLY"
                         If sql_parameters(lIndex, 1) = 1 Then structure_only_request = True
                     Case Else
-                        sWhere &= "sg_schedule." & SqlName(sql_parameters(lIndex, 0)) & " = @p" & lIndex & " and "
+                        sWhere &= table & "." & SqlName(sql_parameters(lIndex, 0)) & " = @p" & lIndex & " and "
                         cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
                 End Select
             End If
@@ -1687,9 +1695,9 @@ Public Class clsDBScheduleQrys
 
         Dim sSelect As String
         If count_only_request Then
-            sSelect = "Select count(*) FROM sg_schedule"
+            sSelect = "Select count(*) FROM " & table
         Else
-            sSelect = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM sg_schedule"
+            sSelect = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM " & table
         End If
         If structure_only_request Then
             sSelect &= " where 1 = 2"
@@ -1703,8 +1711,8 @@ Public Class clsDBScheduleQrys
             Return CInt(cmd.ExecuteScalar())
         End If
         sqlDataAdapter.SelectCommand = cmd
-        sqlDataAdapter.Fill(return_dataset, "q_belmemex_as_schedule")
-        Return return_dataset.Tables("q_belmemex_as_schedule").Rows.Count
+        sqlDataAdapter.Fill(return_dataset, fill_name)
+        Return return_dataset.Tables(fill_name).Rows.Count
     End Function
 
     ''' <summary>
@@ -1745,45 +1753,7 @@ Public Class clsDBScheduleQrys
     ''' other name filters an sg_schedule_audit column.
     ''' </summary>
     Public Function q_belmemex_sg_sched_audit(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
-        Dim sWhere As String = ""
-        Dim cmd As New SqlCommand
-        Dim count_only_request As Boolean = False
-        Dim structure_only_request As Boolean = False
-
-        For lIndex As Integer = 0 To UBound(sql_parameters)
-            If sql_parameters(lIndex, 1) <> "" Then
-                Select Case UCase(RTrim(sql_parameters(lIndex, 0)))
-                    Case "COUNT_ONLY"
-                        If sql_parameters(lIndex, 1) = 1 Then count_only_request = True
-                    Case "STRUCTURE_ONLY"
-                        If sql_parameters(lIndex, 1) = 1 Then structure_only_request = True
-                    Case Else
-                        sWhere &= "sg_schedule_audit." & SqlName(sql_parameters(lIndex, 0)) & " = @p" & lIndex & " and "
-                        cmd.Parameters.AddWithValue("@p" & lIndex, CStr(sql_parameters(lIndex, 1)))
-                End Select
-            End If
-        Next lIndex
-
-        Dim sSelect As String
-        If count_only_request Then
-            sSelect = "Select count(*) FROM sg_schedule_audit"
-        Else
-            sSelect = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM sg_schedule_audit"
-        End If
-        If structure_only_request Then
-            sSelect &= " where 1 = 2"
-        ElseIf sWhere <> "" Then
-            sSelect &= " where " & ClsUtil.removeLastAndORInString(sWhere)
-        End If
-
-        cmd.CommandText = sSelect
-        cmd.Connection = sql_connection
-        If count_only_request Then
-            Return CInt(cmd.ExecuteScalar())
-        End If
-        Dim sqlDataAdapter As New SqlDataAdapter(cmd)
-        sqlDataAdapter.Fill(return_dataset, "q_belmemex_sg_sched_audit")
-        Return return_dataset.Tables("q_belmemex_sg_sched_audit").Rows.Count
+        Return FillTableQuery(sql_connection, sql_parameters, return_columns, return_dataset, "sg_schedule_audit", "q_belmemex_sg_sched_audit")
     End Function
 
     ''' <summary>
