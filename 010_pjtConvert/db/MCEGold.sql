@@ -1613,6 +1613,24 @@ CREATE TABLE [dbo].[ref_belmemex_probes] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[ref_belmemex_rights_group] (
+    [right_group_id] int NOT NULL,
+    [name] nvarchar(100) NULL,
+    CONSTRAINT [PK_ref_belmemex_rights_group] PRIMARY KEY CLUSTERED ([right_group_id])
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_rights_id] (
+    [right_id] int NOT NULL,
+    [right_group_id] int NULL,
+    [name] nvarchar(100) NULL,
+    [description] nvarchar(255) NULL,
+    [ordering_seq] int NULL,
+    [isAllowed] int NULL,
+    CONSTRAINT [PK_ref_belmemex_rights_id] PRIMARY KEY CLUSTERED ([right_id])
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[ref_belmemex_schedule_audit_type] (
     [sched_audit_db_site] varchar(32) NULL,
     [sched_audit_db_id] int NULL,
@@ -2567,4 +2585,24 @@ INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [grou
 GO
 -- The agent group types (048 create-group wizard, fillAgentGroupTemplate): 1 enterprise, 0 local.
 INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id], [agent_group_type_name]) VALUES (1, 'Enterprise'), (0, 'Local')
+GO
+-- The group rights set-up lists (032 getGroupRightsSetUp, 048 FormGroupRights): the rights categories, numbered 1 on
+-- in list order (the window takes a category's place in its list as its right_group_id; 7 holds the user interfaces),
+-- and the rights by the numbers the program checks them by (belmemex.util.agentRightsEnum; 22 the window's default).
+INSERT INTO [dbo].[ref_belmemex_rights_group] ([right_group_id], [name]) VALUES (1, 'Assets'), (2, 'Tests'), (3, 'Messages'), (4, 'Schedules'), (5, 'Models and Warnings'), (6, 'Administration'), (7, 'User Interface')
+INSERT INTO [dbo].[ref_belmemex_rights_id] ([right_id], [right_group_id], [name], [description], [ordering_seq], [isAllowed]) VALUES
+    (1, 6, 'User_write', 'Write user data', 1, 0), (2, 1, 'EditAsset', 'Edit assets', 2, 0), (3, 2, 'rightsteststarting', 'Start tests', 3, 0),
+    (4, 3, 'UserCanComposeAssetMsg', 'Compose asset messages', 4, 0), (5, 3, 'composeMsgs', 'Compose messages', 5, 0), (6, 3, 'MessageCreate', 'Create messages', 6, 0),
+    (7, 3, 'MessageDelete', 'Delete messages', 7, 0), (8, 4, 'AssetScheduleManage', 'Manage asset schedules', 8, 0), (9, 4, 'AssetScheduleUpdate', 'Update asset schedules', 9, 0),
+    (10, 1, 'agentAssetUpdate', 'Add Asset', 10, 0), (20, 2, 'CreateStandardData', 'Create standard data', 20, 0), (21, 2, 'PerformTests', 'Perform tests', 21, 0),
+    (22, 7, 'MCEGold', 'MCEGold desktop', 22, 0), (40, 1, 'CreateAsset', 'Create assets', 40, 0), (41, 2, 'performTest', 'Perform a test', 41, 0),
+    (42, 5, 'AA_WARNING_SETTINGS', 'Warning settings', 42, 0), (43, 6, 'CanSave', 'Save', 43, 0), (44, 2, 'EAC_TS_CHANNEL', 'EAC test channels', 44, 0),
+    (45, 2, 'EAC_TS_CHANNEL_RUN_TESTS', 'Run EAC channel tests', 45, 0), (46, 6, 'LimitedAdmin', 'Limited administration', 46, 0), (47, 5, 'MODEL_ASSIGN', 'Assign models', 47, 0),
+    (48, 5, 'MODEL_DIRECT_ASSIGN', 'Assign models directly', 48, 0), (49, 5, 'MotorESI', 'Motor ESI', 49, 0), (50, 1, 'acnode_group_insert', 'Add folders', 50, 0),
+    (51, 1, 'asset_duplicate', 'Duplicate assets', 51, 0), (52, 1, 'asset_maint', 'Asset maintenance', 52, 0), (53, 2, 'baseline', 'Baselines', 53, 0),
+    (54, 5, 'cLO', 'cLO', 54, 0), (55, 6, 'changeOptions', 'Change options', 55, 0), (56, 6, 'createWatchlist', 'Create watch lists', 56, 0),
+    (57, 6, 'delete', 'Delete', 57, 0), (58, 1, 'manageAsset', 'Manage assets', 58, 0), (59, 1, 'newAsset', 'New asset', 59, 0),
+    (60, 1, 'procstruct_layout', 'Plant layout', 60, 0), (61, 5, 'setcc', 'Set cc', 61, 0), (62, 2, 'testSetup', 'Test setup', 62, 0),
+    (63, 2, 'testSetupEdit', 'Edit test setup', 63, 0), (64, 1, 'writeasset', 'Write assets', 64, 0), (65, 5, 'EditInvestigation', 'Edit investigations', 65, 0),
+    (66, 6, 'AgentComponent', 'Account component', 66, 0)
 GO

@@ -75,6 +75,18 @@ Namespace belmemex.util.selection
             Return False
         End Function
 
+        ''' <summary>
+        ''' An empty rights set in the form a group's rights are kept in (the XML checkRights reads): table user_right_def
+        ''' with right_id and isAllowed. The group rights window fills it and stores its XML as the group's rights.
+        ''' </summary>
+        Public Function GetGroupRightsDataset() As DataSet
+            Dim rights As New DataSet("rights")
+            Dim table = rights.Tables.Add("user_right_def")
+            table.Columns.Add("right_id")
+            table.Columns.Add("isAllowed")
+            Return rights
+        End Function
+
     End Class
 
 End Namespace
