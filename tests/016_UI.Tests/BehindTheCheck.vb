@@ -97,7 +97,7 @@ Friend Module BehindTheCheck
 
     ''' <summary>
     ''' The rights the signed-in agent's groups give, as AgentRights holds them after the login (getAgentOnGroupList rows
-    ''' with the rights XML); the schema keeps no rights column, so the rows are built here.
+    ''' with the rights XML), built here for the test instead of stored through the group rights window.
     ''' </summary>
     Friend Sub GrantAgentRights(form As MainForm, ParamArray rights() As Global.belmemex.util.agentRightsEnum)
         Dim groups As New DataTable("q_belmemex_agent_on_group")
@@ -191,7 +191,7 @@ Public MustInherit Class ProgramFixture
 
     ''' <summary>
     ''' The rights the signed-in agent's groups give, as AgentRights holds them after the login (getAgentOnGroupList rows
-    ''' with the rights XML); the schema keeps no rights column, so the rows are built here.
+    ''' with the rights XML), built here for the test instead of stored through the group rights window.
     ''' </summary>
     Public Sub GrantRights(ParamArray rights() As Global.belmemex.util.agentRightsEnum)
         GrantAgentRights(Form, rights)
