@@ -119,6 +119,56 @@ Public Class TemplateDesignerTests
         Assert.Contains(name, listed)
     End Sub
 
+    ''' <summary>
+    ''' Report Selection, "Detailed", Create New: each of the five layout buttons, then Design, opens the designer on that
+    ''' button's system template (from a new installation's list): its page's data areas, counted by row.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateNewOpensEachLayout()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim layouts As New Dictionary(Of String, String)
+        Try
+            File.Delete(Path.Combine(templates, "TemplateDef.xml"))
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = _db.Component()
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                        list.SelectedIndex = list.Items.IndexOf("Detailed")
+                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                        For Each layout As String In {"10", "11", "12", "21", "22"}
+                            CType(window.Controls.Find("ButtonTemplate" & layout, True).Single(), Button).PerformClick()
+                            Dim designer As Form = Design(window, "ButtonDesign")
+                            layouts(layout) = AreasByRow(designer)
+                            designer.Close()
+                        Next
+                    Finally
+                        window.Close()
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+            Assert.Empty(shown)
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+        End Try
+        Assert.Equal({"10:1", "11:1+1", "12:1+2", "21:2+1", "22:2+2"}, layouts.Select(Function(l) l.Key & ":" & l.Value).ToArray())
+    End Sub
+
+    ''' <summary>The data areas (ShapeBorder_ shapes) of the designer's page, counted by row, top to bottom ("1+2").</summary>
+    Private Shared Function AreasByRow(designer As Form) As String
+        Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+        Dim areas As New List(Of Single)
+        For Each section As Object In page.Report.Sections
+            For Each control As Object In section.Controls
+                If CStr(control.Name).StartsWith("ShapeBorder_") Then areas.Add(CSng(control.Top))
+            Next
+        Next
+        Return String.Join("+", areas.GroupBy(Function(top) top).OrderBy(Function(row) row.Key).Select(Function(row) row.Count()))
+    End Function
+
     ''' <summary>The design pages (tabs) of a designer window.</summary>
     Private Shared Function DesignPages(designer As Form) As Integer
         Dim tabs As Object = designer.GetType().GetProperty("TabControlDesignerPages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
