@@ -169,6 +169,74 @@ Public Class TemplateDesignerTests
         Return String.Join("+", areas.GroupBy(Function(top) top).OrderBy(Function(row) row.Key).Select(Function(row) row.Count()))
     End Function
 
+    ''' <summary>
+    ''' The designer's Insert Last Message: on a new template (Create New), the user clicks a data area, picks "Last
+    ''' Diagnostic Message" as its type and clicks Insert Last Message; the area's text is the motor's last note.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertLastMessagePutsTheMotorsLastNoteInTheArea()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim note As Guid = Guid.NewGuid
+        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Note')")
+        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (1, 'User')")
+        _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, 'Bearing inspection', 1, @a)",
+                 "@uuid", note, "@when", New DateTime(2024, 2, 10, 14, 30, 0), "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes("Bearing noise checked"), "@a", _db.AssetUuid)
+        _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)
+        Dim before As String = Nothing
+        Dim inserted As String = Nothing
+        Try
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = _db.Component()
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                        list.SelectedIndex = list.Items.IndexOf("Detailed")
+                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                        CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
+                        Dim designer As Form = Design(window, "ButtonDesign")
+                        Try
+                            Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+                            Dim area As Object = page.Report.Sections("Detail").Controls("RichTextBox_Slot1")
+                            before = CStr(area.Text)
+                            ClickArea(page, "ShapeBorder_Slot1")
+                            CType(designer.Controls.Find("RadioButtonType5", True).Single(), RadioButton).Checked = True
+                            Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertLastMessage", True).Single(), LinkLabel)
+                            GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+                            inserted = CStr(area.Text)
+                        Finally
+                            designer.Close()
+                        End Try
+                    Finally
+                        window.Close()
+                    End Try
+                End Sub,
+                Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
+            ' Closed with the inserted message, the designer asks to save the layout (answered No).
+            Assert.Equal({"Save Report"}, shown.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+        End Try
+        Assert.Equal("", before)
+        Assert.Contains("Bearing inspection", inserted)
+        Assert.Contains("Bearing noise checked", inserted)
+    End Sub
+
+    ''' <summary>A click of the mouse in the middle of a data area of the designer's page (pointer moved there, then clicked).</summary>
+    Private Shared Sub ClickArea(page As Object, shape_name As String)
+        Dim detail As Object = page.Report.Sections("Detail")
+        Dim shape As Object = detail.Controls(shape_name)
+        Dim origin As Drawing.Point = page.PointToSection(detail, New Drawing.Point(0, 0))
+        Dim dpi As Single
+        Using g As Drawing.Graphics = page.CreateGraphics()
+            dpi = g.DpiX
+        End Using
+        Cursor.Position = New Drawing.Point(CInt((shape.Left + shape.Width / 2) * dpi) - origin.X, CInt((shape.Top + shape.Height / 2) * dpi) - origin.Y)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(page, {EventArgs.Empty})
+    End Sub
+
     ''' <summary>The design pages (tabs) of a designer window.</summary>
     Private Shared Function DesignPages(designer As Form) As Integer
         Dim tabs As Object = designer.GetType().GetProperty("TabControlDesignerPages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)

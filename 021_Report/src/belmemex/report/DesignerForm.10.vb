@@ -299,8 +299,8 @@ Partial Public Class DesignerForm
 
                 Select Case selected_section
 
-                    Case GrapeCity.ActiveReports.Document.Section.SectionType.ReportHeader
-                        ' In the report header, shapes whose name contains "remarks" are text-only
+                    Case GrapeCity.ActiveReports.Document.Section.SectionType.Detail
+                        ' In the detail section, shapes whose name contains "remarks" are text-only
                         ' areas. All others are image and text areas.
                         If InStr(_selectedARCShape.Name.ToLower, "remarks") = 0 Then
 
