@@ -109,7 +109,6 @@ Public Class SummaryReportTests
         For Each location In {({71, 2, "TestVoltage"}), ({89, 3, "TestDuration"})}
             _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, @eu, @name)",
                      "@mloc", location(0), "@eu", location(1), "@name", location(2))
-            _db.Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@mloc, @mloc)", "@mloc", location(0))
             _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
                      "@uuid", Guid.NewGuid, "@mloc", location(0), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
         Next
