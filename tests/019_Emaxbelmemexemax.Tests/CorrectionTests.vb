@@ -71,10 +71,15 @@ Public Class CorrectionTests
             Assert.Equal(240.0, CDbl(atd.com.vType.VoltLtLFundRMS1_0) / Math.Sqrt(3), 1)
             Assert.False(CBool(atd.com.m_IsChangeSaved))
 
-            ' File, Save Changed Data: the corrected results stored, 240 V line to neutral in the database.
+            ' File, Save Changed Data: the corrected results stored (240 V line to neutral), the corrected PT ratio with the
+            ' test's own values (location 97), and the test's header (belmemex_test_event) stamped with the time of the change.
+            Dim started = DateTime.UtcNow.AddSeconds(-1)
             boxes = MessageBoxAnswerer.Run(Sub() MenuItem(window, "File", "Save Changed Data").PerformClick(), Function(caption, text) DialogResult.OK)
             Assert.Equal({"Data Saved|Save Complete!"}, boxes)
             Assert.Equal(240.0, LineToNeutralVolts(program), 1)
+            Assert.Equal(2.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 97")))
+            Dim headerUpdated = program.Scalar("select gmt_last_updated from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))
+            Assert.InRange(CDate(headerUpdated), started, DateTime.UtcNow.AddSeconds(1))
             window.Close()
             waterfall.Close()
         End Using
