@@ -200,6 +200,19 @@ public static class c_MciCmd_EMax
     public const float CountsPerVolt = 20f;
     public const float CountsPerAmp = 400f;
 
+    /// <summary>The EMax module's calibration: volts a count of each voltage channel and amperes a count of each current
+    /// channel (with a probe of output 1), as Capture fills its samples.</summary>
+    public static bool ReadCalibration(uint handle, float[] voltsPerCount, float[] ampsPerCount)
+    {
+        if (!SimulatedTester.Ready(handle)) return false;
+        for (int c = 0; c < 3; c++)
+        {
+            voltsPerCount[c] = 10f / CountsPerVolt;
+            ampsPerCount[c] = 10f / CountsPerAmp;
+        }
+        return true;
+    }
+
     /// <summary>Serial number of the MTAP (voltage tap) on the EMax module, 0 when none is fitted.</summary>
     public static bool MTapSerialNumber(uint handle, ref long serial)
     {

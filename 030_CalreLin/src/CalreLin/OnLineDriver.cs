@@ -108,6 +108,41 @@ namespace CalreLin
             return true;
         }
 
+        /// <summary>
+        /// The voltage channels' calibration read from the tester: volts a count of V1, V2, V3 and the DC offset;
+        /// returns eCaptureStatus Complete (1) when the tester answered, else NoResponse (0).
+        /// </summary>
+        public short GetVoltageValues([MarshalAs(UnmanagedType.U1)] bool IsPractice, ref float CalValV1, ref float CalValV2, ref float CalValV3, ref float Voltage_Offset)
+        {
+            float[] volts = new float[3], amps = new float[3];
+            string message = "";
+            if (!ConnectTester(ref message) || !c_MciCmd_EMax.ReadCalibration(g_UsbHandle, volts, amps))
+                return (short)eCaptureStatus.NoResponse;
+            CalValV1 = volts[0];
+            CalValV2 = volts[1];
+            CalValV3 = volts[2];
+            Voltage_Offset = 0f;
+            return (short)eCaptureStatus.Complete;
+        }
+
+        /// <summary>
+        /// The current channels' calibration read from the tester for a probe of output ProbeOutput (the probe list's
+        /// SGL_OUTPUT, which the amperes a count scale by): C1, C2, C3 and the DC offset; Complete (1) when the tester answered.
+        /// </summary>
+        public short GetCurrentValues([MarshalAs(UnmanagedType.U1)] bool IsPractice, float ProbeOutput, ref float CalValC1, ref float CalValC2, ref float CalValC3,
+                    ref float Current_Offset, float MaximumProbeInput, [MarshalAs(UnmanagedType.U1)] bool IsInRushTest)
+        {
+            float[] volts = new float[3], amps = new float[3];
+            string message = "";
+            if (!ConnectTester(ref message) || !c_MciCmd_EMax.ReadCalibration(g_UsbHandle, volts, amps))
+                return (short)eCaptureStatus.NoResponse;
+            CalValC1 = amps[0] * ProbeOutput;
+            CalValC2 = amps[1] * ProbeOutput;
+            CalValC3 = amps[2] * ProbeOutput;
+            Current_Offset = 0f;
+            return (short)eCaptureStatus.Complete;
+        }
+
         /// <summary>Three current channels (C1, C2, C3 per sample).</summary>
         public short CaptureCurrent(int NumSamples, int LineFreq, float SampFreqFactor,
                     ref short[] RawData, ref ValueType ActualSampFreq, ref ValueType DataQuality, ref string MessageText,

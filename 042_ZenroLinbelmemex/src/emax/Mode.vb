@@ -13,7 +13,8 @@ Public Enum Mode
     OnLine = 7
     [Single] = 8
     DEM = 9
-    Cable = 10
+    ' A test taken from the tester on its cable (the calibration is read from the tester): the live test taken on demand.
+    Cable = ActiveSelection
     ActiveSelection = 11
     EVALUATION = 12
     Group = 13

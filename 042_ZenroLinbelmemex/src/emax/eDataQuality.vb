@@ -7,8 +7,8 @@ Public Enum eDataQuality As Short
     Good = 2
     UnderReview = 3
     Bad = 4
-    ' Good read as high quality by the capture code.
-    HIGH = Good
+    ' The quality the captures warn about (they show the tester's message as an error): not a good capture.
+    HIGH = Bad
     eGood = Good
     LOW = 5
     NoCaptureData = 6
