@@ -56,11 +56,11 @@ Namespace belmemex.util
             End Try
         End Function
 
-        ''' <summary>The first public method of obj whose name is in names (case-insensitive when ignore_case).</summary>
+        ''' <summary>The first method of obj (its own Friend ones too) whose name is in names (case-insensitive when ignore_case).</summary>
         Public Shared Function getMember(ByVal obj As Object, ByVal names() As String, ByVal ignore_case As Boolean) As Reflection.MethodInfo
             If obj Is Nothing Then Return Nothing
             Dim type As Type = If(TypeOf obj Is Type, CType(obj, Type), obj.GetType())
-            Dim flags = Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
+            Dim flags = Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
             If ignore_case Then flags = flags Or Reflection.BindingFlags.IgnoreCase
             For Each name In names
                 Dim method = type.GetMethod(name, flags)
