@@ -17,9 +17,9 @@ Partial Public Class FormTestHistory
         TestHistoryActions.SetBaseline(_ui, _pdo, 0)
     End Sub
 
-    ''' <summary>True when the delete failed (its message already shown).</summary>
+    ''' <summary>True when the chosen test was deleted (deleteSelectedTest reads it so; DeleteChosenTest answers True on a failure).</summary>
     Private Function deleteTest() As Boolean
-        Return TestHistoryActions.DeleteChosenTest(_ui, _pdo)
+        Return Not TestHistoryActions.DeleteChosenTest(_ui, _pdo)
     End Function
 
     ''' <summary>Graphs the selected measurements across the selected tests.</summary>

@@ -92,6 +92,8 @@ Friend Module TestHistoryActions
     Friend Function LoadHistoryPackage(ByVal refs As ReferenceObjects, ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal right_tab_attribs As belmemexTechSummaryAttribs) As Object
         Dim process_layer As Object = refs.GetComponentRef("ProcessLayer")
         Dim history As Object = process_layer.TestHistory
+        ' The alarm levels of the values come from component "Alert Alarm", set on the history as the other callers set it.
+        history.setAARef(refs.GetComponentRef("Alert Alarm"))
         Dim package As Object = history.getTestHistoryTestEvents_local(asset_org_site, asset_uuid, CStr(right_tab_attribs.belmemex_as_sect_id), CStr(right_tab_attribs.test_type_id), "1", "", "", "")
         right_tab_attribs.numberOfTests = package.testEventEntries.Count
         Return package

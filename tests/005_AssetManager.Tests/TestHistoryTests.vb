@@ -1,0 +1,73 @@
+Imports belmemex.util
+
+''' <summary>The test history of a motor, opened from the site navigator's asset menu, over the power tests saved in the database.</summary>
+Public Class TestHistoryTests
+
+    <Fact>
+    Public Sub TestHistory_FromTheAssetMenu_ListsTheSavedTestsWithTheirDatesAndValues()
+        Using program As New ProgramBehindTheCheck()
+            ' The window's rights by their numbers (2 baseline, 6 delete test) and by name (its menu items enabled).
+            program.GrantRights(agentRightsEnum.procstruct_layout, CType(2, agentRightsEnum), CType(6, agentRightsEnum), agentRightsEnum.delete, agentRightsEnum.baseline)
+            Dim folder = program.NewFolder("Line 2")
+            Dim asset_uuid = program.NewAsset("Motor 7", folder)
+            ' The asset's measurement location of the power test's first result (line-to-line voltage, mloc 87).
+            Dim location = Guid.NewGuid
+            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 87, @site, @asset, 1, 'BELMEMEX', 1, 87, @site, 1)",
+                         "@uuid", location, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+            ' Two power tests (type 13, section 1, EMAX, at the motor control center) with their voltage, as a saved test leaves them.
+            For Each test In {({"2026-12-01 10:00:00", "41.5"}), ({"2026-12-10 10:00:00", "43.25"})}
+                program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, @gmt, 13, 1, @site, 2, 1, 0, 1, @uuid, @agent, @site, 1, 1)",
+                             "@asset", asset_uuid, "@gmt", test(0), "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString, "@agent", program.AgentUuid.ToString)
+                program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, @gmt, 0, @value, 'BELMEMEX', 1, 1)",
+                             "@site", ProgramBehindTheCheck.SiteCode, "@location", location, "@gmt", test(0), "@value", CDbl(test(1)))
+            Next
+            Dim listed As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 2")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Motor 7", "Show Test History")
+                    Dim history = ProgramBehindTheCheck.OpenForm("FormTestHistory")
+                    ' The Power tab of the motor's section, clicked: its sheet lists a column a test (date, time, location, values).
+                    ClickTab(history, "Power")
+                    listed = Columns(PowerSheet(history))
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
+            Assert.Empty(shown)
+        End Using
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(child) {child}.Concat(AllControls(child)))
+    End Function
+
+    Private Shared Function PowerTabs(history As Form) As TabControl
+        Return AllControls(history).OfType(Of TabControl)().Single(Function(t) t.TabPages.Cast(Of TabPage)().Any(Function(p) p.Text = "Power"))
+    End Function
+
+    Private Shared Sub ClickTab(history As Form, name As String)
+        Dim tabs = PowerTabs(history)
+        tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage)().Single(Function(p) p.Text = name)
+        ProgramBehindTheCheck.RaiseOn(tabs, "OnClick", EventArgs.Empty)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function PowerSheet(history As Form) As Object
+        Return AllControls(PowerTabs(history).SelectedTab).Single(Function(c) c.GetType.Name = "FpSpread")
+    End Function
+
+    ''' <summary>Each test's column: its date, time and the values shown (blank rows left out).</summary>
+    Private Shared Function Columns(spread As Object) As String()
+        Dim sheet = spread.ActiveSheet
+        Dim tests As New List(Of String)
+        For column = 0 To sheet.ColumnCount - 1
+            Dim values As New List(Of String) From {sheet.Cells(0, column).Text, sheet.Cells(1, column).Text}
+            For row = 3 To sheet.RowCount - 1
+                If CStr(sheet.Cells(row, column).Text).Trim <> "" Then values.Add(sheet.Cells(row, column).Text)
+            Next
+            tests.Add(String.Join(" ", values))
+        Next
+        Return tests.ToArray
+    End Function
+End Class
