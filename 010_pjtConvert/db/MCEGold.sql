@@ -2514,7 +2514,7 @@ GO
 -- the induction motor (belmemex_as_type_id 1) with its stator, the MCE and EMax tests offered on it, the
 -- test voltage of the polarization index test and the test location of each tech class; the asset lists
 -- (032 query_as) also join its asset type and class and the health levels (005 site condition colours).
-INSERT INTO [dbo].[ref_belmemex_tech_class] ([belmemex_tech_class_id], [name]) VALUES (1, 'MCE'), (2, 'EMAX'), (6, 'History')
+INSERT INTO [dbo].[ref_belmemex_tech_class] ([belmemex_tech_class_id], [name]) VALUES (1, 'MCE'), (2, 'EMAX')
 INSERT INTO [dbo].[ref_belmemex_tech_type] ([belmemex_tech_class_id], [belmemex_tech_type_id]) VALUES (1, 1), (2, 2)
 INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_as_sect_name]) VALUES (1, 'Stator')
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
@@ -2531,7 +2531,7 @@ INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], 
 INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name], [drive_enabled]) VALUES (1, 1, 1, 'Stator', 0)
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto')
-INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 5, 1, 1, 1, 1), (1, 2, 1, 2, 1, 1), (1, 4, 1, 3, 1, 1), (1, 9, 1, 4, 1, 1), (2, 15, 1, 1, 1, 1), (2, 13, 1, 2, 1, 1), (2, 16, 1, 3, 1, 1), (6, 5, 1, 1, 1, 1), (6, 2, 1, 2, 1, 1), (6, 4, 1, 3, 1, 1), (6, 9, 1, 4, 1, 1), (6, 15, 1, 5, 1, 1), (6, 13, 1, 6, 1, 1), (6, 16, 1, 7, 1, 1)
+INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 5, 1, 1, 1, 1), (1, 2, 1, 2, 1, 1), (1, 4, 1, 3, 1, 1), (1, 9, 1, 4, 1, 1), (2, 15, 1, 1, 1, 1), (2, 13, 1, 2, 1, 1), (2, 16, 1, 3, 1, 1)
 INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code]) VALUES ('BELMEMEX', 1, 1, 1)
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (15, 'Voltage', 'Voltage', 'V', 1)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 2, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)

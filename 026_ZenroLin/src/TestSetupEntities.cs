@@ -105,7 +105,8 @@ namespace ZenroLin
         AXIAL = 3,
         Vibration = 4,
         PdM = 5,
-        TECH_HISTORY = 6,
+        // The class the test history opens on: MCE, as its start() with no class ("1") and the MCE button it highlights.
+        TECH_HISTORY = MCE,
         IsMceTest = MCE,
         IsEmaxTest = EMax,
     }

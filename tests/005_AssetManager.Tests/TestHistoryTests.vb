@@ -28,7 +28,8 @@ Public Class TestHistoryTests
                     ProgramBehindTheCheck.ClickFolder(navigator, "Line 2")
                     ProgramBehindTheCheck.AssetMenu(navigator, "Motor 7", "Show Test History")
                     Dim history = ProgramBehindTheCheck.OpenForm("FormTestHistory")
-                    ' The Power tab of the motor's section, clicked: its sheet lists a column a test (date, time, location, values).
+                    ' It opens on the MCE tests; the EMAX button, then the Power tab of the motor's section: its sheet lists a column a test (date, time, location, values).
+                    ProgramBehindTheCheck.Click(history, "btnEMAX")
                     ClickTab(history, "Power")
                     listed = Columns(PowerSheet(history))
                 End Sub, Function(caption, text) DialogResult.Yes)
