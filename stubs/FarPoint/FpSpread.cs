@@ -401,7 +401,7 @@ namespace FarPoint.Win.Spread
         private void DrawCell(Graphics g, SheetView s, Area area, int r, int c, Rectangle rect, Font controlFont, bool isData)
         {
             var back = area.BackColorAt(r, c);
-            bool selected = isData && s.OperationMode != OperationMode.ReadOnly && s.IsSelected(r, c) && !(r == s.ActiveRowIndex && c == s.ActiveColumnIndex && s.SelectionCount <= 1 && s.OperationMode == OperationMode.Normal);
+            bool selected = isData && s.IsSelected(r, c) && !(r == s.ActiveRowIndex && c == s.ActiveColumnIndex && s.SelectionCount <= 1 && s.OperationMode == OperationMode.Normal);
             if (isData && s.OperationMode == OperationMode.ReadOnly && r == s.ActiveRowIndex && s.SelectionUnit == SelectionUnit.Row) selected = true;
             using (var br = new SolidBrush(back)) g.FillRectangle(br, rect);
             if (selected && s.SelectionStyle != SelectionStyles.None)
@@ -620,6 +620,12 @@ namespace FarPoint.Win.Spread
                             return;
                         }
                         EndEdit(true);
+                        // A header click selects its column where the sheet allows column blocks (read-only or not) and does not sort on it.
+                        if (e.Button == MouseButtons.Left && !s.columns[c].AllowAutoSort && (SelectionBlockOptions & SelectionBlockOptions.Columns) != 0)
+                        {
+                            MoveActive(s, Math.Max(0, s.ActiveRowIndex), c);
+                            ChangeSelection(s, new CellRange(-1, c, -1, 1), ModifierKeys);
+                        }
                         var args = new CellClickEventArgs(View, r, c, e.X, e.Y, e.Button, true, false);
                         CellClick?.Invoke(this, args);
                         if (!args.Cancel && e.Button == MouseButtons.Left && s.columns[c].AllowAutoSort) DoAutoSort(s, c);
@@ -630,7 +636,7 @@ namespace FarPoint.Win.Spread
                         EndEdit(true);
                         var args = new CellClickEventArgs(View, r, c, e.X, e.Y, e.Button, false, true);
                         CellClick?.Invoke(this, args);
-                        if (!args.Cancel && e.Button == MouseButtons.Left && s.OperationMode != OperationMode.ReadOnly)
+                        if (!args.Cancel && e.Button == MouseButtons.Left)
                         {
                             MoveActive(s, r, Math.Max(0, s.ActiveColumnIndex));
                             ChangeSelection(s, new CellRange(r, -1, 1, -1), ModifierKeys);
@@ -683,7 +689,6 @@ namespace FarPoint.Win.Spread
 
         private void ChangeSelection(SheetView s, CellRange range, Keys modifiers)
         {
-            if (s.OperationMode == OperationMode.ReadOnly) { s.SelectOnly(null); return; }
             bool shift = (modifiers & Keys.Shift) != 0 && s.SelectionPolicy != SelectionPolicy.Single && s.OperationMode != OperationMode.SingleSelect && anchorRow >= 0;
             bool ctrl = (modifiers & Keys.Control) != 0 && s.SelectionPolicy == SelectionPolicy.MultiRange && s.OperationMode != OperationMode.SingleSelect;
             if (shift)

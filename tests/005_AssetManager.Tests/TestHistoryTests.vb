@@ -6,38 +6,75 @@ Public Class TestHistoryTests
     <Fact>
     Public Sub TestHistory_FromTheAssetMenu_ListsTheSavedTestsWithTheirDatesAndValues()
         Using program As New ProgramBehindTheCheck()
-            ' The window's rights by their numbers (2 baseline, 6 delete test) and by name (its menu items enabled).
-            program.GrantRights(agentRightsEnum.procstruct_layout, CType(2, agentRightsEnum), CType(6, agentRightsEnum), agentRightsEnum.delete, agentRightsEnum.baseline)
-            Dim folder = program.NewFolder("Line 2")
-            Dim asset_uuid = program.NewAsset("Motor 7", folder)
-            ' The asset's measurement location of the power test's first result (line-to-line voltage, mloc 87).
-            Dim location = Guid.NewGuid
-            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 87, @site, @asset, 1, 'BELMEMEX', 1, 87, @site, 1)",
-                         "@uuid", location, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
-            ' Two power tests (type 13, section 1, EMAX, at the motor control center) with their voltage, as a saved test leaves them.
-            For Each test In {({"2026-12-01 10:00:00", "41.5"}), ({"2026-12-10 10:00:00", "43.25"})}
-                program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, @gmt, 13, 1, @site, 2, 1, 0, 1, @uuid, @agent, @site, 1, 1)",
-                             "@asset", asset_uuid, "@gmt", test(0), "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString, "@agent", program.AgentUuid.ToString)
-                program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, @gmt, 0, @value, 'BELMEMEX', 1, 1)",
-                             "@site", ProgramBehindTheCheck.SiteCode, "@location", location, "@gmt", test(0), "@value", CDbl(test(1)))
-            Next
+            NewMotorWithTwoPowerTests(program)
             Dim listed As String() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim navigator = program.OpenNavigatorAtSite()
-                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 2")
-                    ProgramBehindTheCheck.AssetMenu(navigator, "Motor 7", "Show Test History")
-                    Dim history = ProgramBehindTheCheck.OpenForm("FormTestHistory")
-                    ' It opens on the MCE tests; the EMAX button, then the Power tab of the motor's section: its sheet lists a column a test (date, time, location, values).
-                    ProgramBehindTheCheck.Click(history, "btnEMAX")
-                    ClickTab(history, "Power")
-                    listed = Columns(PowerSheet(history))
+                    listed = Columns(PowerSheet(OpenPowerHistory(program)))
                 End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
             Assert.Empty(shown)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DeleteTest_TheChosenTestsColumn_IsRemovedFromTheDatabase()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim history = OpenPowerHistory(program)
+                    ' The first test's column chosen by a click on its header, then Test > Delete, answered Yes.
+                    Dim spread As Control = PowerSheet(history)
+                    Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+                    TestMenu(history, "Delete")
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Equal({"Delete Test?|Are you sure you want to delete this test?", "Delete|The Selected Test has been Deleted"}, shown)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset", "@asset", asset_uuid)))
+            Assert.Equal(0, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and gmt_event = '2026-12-01 10:00:00'", "@asset", asset_uuid)))
+        End Using
+    End Sub
+
+    Private Shared Sub TestMenu(history As Form, item As String)
+        Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
+        Dim test_menu = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Test")
+        test_menu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = item).PerformClick()
+    End Sub
+
+    ''' <summary>Motor 7 in folder Line 2 with two saved power tests (12/01 41.5 V, 12/10 43.25 V); its asset UUID.</summary>
+    Private Shared Function NewMotorWithTwoPowerTests(program As ProgramBehindTheCheck) As String
+        ' The window's rights by their numbers (2 baseline, 6 delete test) and by name (its menu items enabled).
+        program.GrantRights(agentRightsEnum.procstruct_layout, CType(2, agentRightsEnum), CType(6, agentRightsEnum), agentRightsEnum.delete, agentRightsEnum.baseline)
+        Dim folder = program.NewFolder("Line 2")
+        Dim asset_uuid = program.NewAsset("Motor 7", folder)
+        ' The asset's measurement location of the power test's first result (line-to-line voltage, mloc 87).
+        Dim location = Guid.NewGuid
+        program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 87, @site, @asset, 1, 'BELMEMEX', 1, 87, @site, 1)",
+                     "@uuid", location, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+        ' Two power tests (type 13, section 1, EMAX, at the motor control center) with their voltage, as a saved test leaves them.
+        For Each test In {({"2026-12-01 10:00:00", "41.5"}), ({"2026-12-10 10:00:00", "43.25"})}
+            program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, @gmt, 13, 1, @site, 2, 1, 0, 1, @uuid, @agent, @site, 1, 1)",
+                         "@asset", asset_uuid, "@gmt", test(0), "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString, "@agent", program.AgentUuid.ToString)
+            program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, @gmt, 0, @value, 'BELMEMEX', 1, 1)",
+                         "@site", ProgramBehindTheCheck.SiteCode, "@location", location, "@gmt", test(0), "@value", CDbl(test(1)))
+        Next
+        Return asset_uuid
+    End Function
+
+    ''' <summary>The motor's test history from the site navigator's asset menu, on its Power tab.</summary>
+    Private Shared Function OpenPowerHistory(program As ProgramBehindTheCheck) As Form
+        Dim navigator = program.OpenNavigatorAtSite()
+        ProgramBehindTheCheck.ClickFolder(navigator, "Line 2")
+        ProgramBehindTheCheck.AssetMenu(navigator, "Motor 7", "Show Test History")
+        Dim history = ProgramBehindTheCheck.OpenForm("FormTestHistory")
+        ' It opens on the MCE tests; the EMAX button, then the Power tab of the motor's section: its sheet lists a column a test (date, time, location, values).
+        ProgramBehindTheCheck.Click(history, "btnEMAX")
+        ClickTab(history, "Power")
+        Return history
+    End Function
 
     Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(child) {child}.Concat(AllControls(child)))
