@@ -38,6 +38,28 @@ Public Class TestHistoryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SetAsBaseline_TheChosenTest_IsMarkedBaselineInTheDatabase()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim history = OpenPowerHistory(program)
+                    ' The first test's column chosen by a click on its header, then Test > Set as Baseline.
+                    Dim spread As Control = PowerSheet(history)
+                    Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+                    TestMenu(history, "Set as Baseline")
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Empty(shown)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and baseline = 1", "@asset", asset_uuid)))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and baseline = 1 and gmt_event = '2026-12-01 10:00:00'", "@asset", asset_uuid)))
+            ' The request leaves the asset's site empty: the row keeps its own.
+            Assert.Equal(ProgramBehindTheCheck.SiteCode, CStr(program.Scalar("select asset_org_site from belmemex_test_event where asset_UUID = @asset and baseline = 1", "@asset", asset_uuid)))
+        End Using
+    End Sub
+
     Private Shared Sub TestMenu(history As Form, item As String)
         Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
         Dim test_menu = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Test")
