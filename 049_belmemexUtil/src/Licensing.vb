@@ -109,6 +109,18 @@ Namespace belmemex.util
             End Get
         End Property
 
+        ''' <summary>
+        ''' True for an M-series tester, as the communication check decides it from the licence: the mce row's Modular
+        ''' where the licence has one, else a modular EMAX that is not a hybrid (emax Modular 1, Hybrid 0).
+        ''' </summary>
+        Public ReadOnly Property isMSeries As Boolean
+            Get
+                If LicenseDataset Is Nothing Then Return False
+                If LicenseDataset.Tables.Contains("mce") AndAlso LicenseDataset.Tables("mce").Columns.Contains("Modular") Then Return IsSet(FirstValue(LicenseDataset, "mce", "Modular"))
+                Return isModular AndAlso Not IsSet(FirstValue(LicenseDataset, "emax", "Hybrid"))
+            End Get
+        End Property
+
     End Class
 
 End Namespace

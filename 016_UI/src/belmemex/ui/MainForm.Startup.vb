@@ -53,6 +53,7 @@ Partial Public Class MainForm
         ' Licence: MCEGold.dss (the program ends when it is missing or invalid), module activation from Req\MCEGold.cdf.
         Dim dss_memory_stream As New IO.MemoryStream
         _licensing = New Licensing(DSSFile.LoadDSSFile(dss_memory_stream, _uiAssemblyLocation))
+        _isMSeries = _licensing.isMSeries
         SetSPVersion()
         SetSRVersion()
         _frmSplash.Version.Text = FormatVersionForSplash(_UIVersion, GetSpVersionFromActiveSelection(activeSelection), GetSrVersionFromActiveSelection(activeSelection))
