@@ -224,6 +224,88 @@ Public Class TemplateDesignerTests
         Assert.Contains("Bearing noise checked", inserted)
     End Sub
 
+    ''' <summary>
+    ''' A data area's link is saved with the template: on a new template (Create New) the user clicks an area, picks "Last
+    ''' Diagnostic Message", clicks Insert Last Message and saves with File > Save Layout As. After a newer note on the
+    ''' motor, Edit on the template from the saved reports' list fills the area from the saved link with the newest note.
+    ''' </summary>
+    <Fact>
+    Public Sub AreaLinkSavedInTheDesignerFillsTheAreaWhenReopened()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim name As String = "Linked " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim saved_file As String = Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml")
+        Dim notes As New List(Of Guid)
+        Dim saved_content As String = Nothing
+        Dim reopened_text As String = Nothing
+        notes.Add(AddNote(New DateTime(2030, 3, 1, 9, 0, 0), "Alignment", "Shaft aligned"))
+        Try
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = _db.Component()
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                        list.SelectedIndex = list.Items.IndexOf("Detailed")
+                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                        CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
+                        Dim designer As Form = Design(window, "ButtonDesign")
+                        Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+                        ClickArea(page, "ShapeBorder_Slot1")
+                        CType(designer.Controls.Find("RadioButtonType5", True).Single(), RadioButton).Checked = True
+                        Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertLastMessage", True).Single(), LinkLabel)
+                        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+                        SaveDialogAnswer(name)
+                        MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                        designer.Close()
+                        Dim layout As New Xml.XmlDocument
+                        layout.Load(saved_file)
+                        saved_content = layout.GetElementsByTagName("content").Item(0).InnerXml
+
+                        notes.Add(AddNote(New DateTime(2030, 4, 5, 11, 0, 0), "Vibration check", "Vibration within limits"))
+                        CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
+                        Dim listed As SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+                        For row = 0 To listed.RowCount - 1
+                            If listed.Cells(row, 1).Text = name Then listed.ActiveRowIndex = row
+                        Next
+                        Dim reopened As Form = Design(window, "ButtonEdit")
+                        Dim reopened_page As Object = reopened.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(reopened)
+                        reopened_text = CStr(reopened_page.Report.Sections("Detail").Controls("RichTextBox_Slot1").Text)
+                    Finally
+                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
+                            f.Close()
+                        Next
+                        window.Close()
+                    End Try
+                End Sub,
+                Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
+            Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            File.Delete(saved_file)
+            For Each note As Guid In notes
+                _db.Exec("delete from asset_msgs where msg_UUID = @uuid", "@uuid", note)
+                _db.Exec("delete from messages where UUID = @uuid", "@uuid", note)
+            Next
+        End Try
+        ' The area's link in the saved template, and the area filled from it with the newest note.
+        Assert.Contains("<ShapeBorder_Slot1>", saved_content)
+        Assert.Contains("<Type>Message</Type>", saved_content)
+        Assert.Contains("Vibration within limits", reopened_text)
+    End Sub
+
+    ''' <summary>Writes a note (message of class Note) on the test motor at the given time; returns its id.</summary>
+    Private Function AddNote(written As DateTime, title As String, body As String) As Guid
+        Dim note As Guid = Guid.NewGuid
+        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) select 1, 'Note' where not exists (select 1 from ref_belmemex_msg_class where msg_class_id = 1)")
+        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) select 1, 'User' where not exists (select 1 from ref_belmemex_msg_type where msg_type_id = 1)")
+        _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, @title, 1, @a)",
+                 "@uuid", note, "@when", written, "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes(body), "@title", title, "@a", _db.AssetUuid)
+        _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)
+        Return note
+    End Function
+
     ''' <summary>A click of the mouse in the middle of a data area of the designer's page (pointer moved there, then clicked).</summary>
     Private Shared Sub ClickArea(page As Object, shape_name As String)
         Dim detail As Object = page.Report.Sections("Detail")

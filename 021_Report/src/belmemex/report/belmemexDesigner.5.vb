@@ -447,7 +447,7 @@ Partial Public Class belmemexDesigner
                                         End If
 
                                     End If
-                                Case GrapeCity.ActiveReports.Document.Section.SectionType.PageFooter
+                                Case GrapeCity.ActiveReports.Document.Section.SectionType.Detail
                                     'need to read the area caption and turn around and control the management of the section based on the 
                                     '[Text]
                                     '[ImageWithNote]
@@ -498,8 +498,6 @@ Partial Public Class belmemexDesigner
                                         End Select
                                     End If
 
-
-                                Case GrapeCity.ActiveReports.Document.Section.SectionType.Detail
                             End Select
                     End Select
                 Next
