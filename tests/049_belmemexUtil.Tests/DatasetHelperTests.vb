@@ -4,9 +4,9 @@ Public Class DatasetHelperTests
         Dim table As New DataTable("asset")
         table.Columns.Add("asset_UUID")
         table.Columns.Add("rstat_type_code")
-        table.Rows.Add("a", "0")
-        table.Rows.Add("b", "1")
-        table.Rows.Add("c", "0")
+        table.Rows.Add("a", "1")
+        table.Rows.Add("b", "0")
+        table.Rows.Add("c", "1")
         table.AcceptChanges()
         Return table
     End Function
@@ -14,7 +14,7 @@ Public Class DatasetHelperTests
     <Fact>
     Public Sub CopiesSelectionsAndChanges()
         Dim table = Rows()
-        Dim selected = General.copySelectionToNewDataset(table, "rstat_type_code = '0'", "kept")
+        Dim selected = General.copySelectionToNewDataset(table, "rstat_type_code = '1'", "kept")
         Assert.Equal("kept", selected.DataSetName)
         Assert.Equal(2, selected.Tables("asset").Rows.Count)
 

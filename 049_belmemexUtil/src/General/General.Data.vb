@@ -185,13 +185,13 @@ Namespace belmemex.util
             Next
         End Sub
 
-        ''' <summary>The rows marked as deleted (rstat_type_code = 1), in a new dataset; Nothing when there are none.</summary>
+        ''' <summary>The rows marked as deleted (rstat_type_code = 0; live rows hold 1), in a new dataset; Nothing when there are none.</summary>
         Public Shared Function getSoftDeletedRows(ByVal ds As DataSet) As DataSet
             If ds Is Nothing Then Return Nothing
             Dim result As New DataSet(ds.DataSetName)
             For Each table As DataTable In ds.Tables
                 If Not table.Columns.Contains("rstat_type_code") Then Continue For
-                Dim rows = table.Select("rstat_type_code = '1'")
+                Dim rows = table.Select("rstat_type_code = '0'")
                 If rows.Length = 0 Then Continue For
                 Dim copy = table.Clone
                 For Each row In rows
@@ -203,12 +203,12 @@ Namespace belmemex.util
             Return result
         End Function
 
-        ''' <summary>Takes the rows marked as deleted (rstat_type_code = 1) out of ds.</summary>
+        ''' <summary>Takes the rows marked as deleted (rstat_type_code = 0) out of ds.</summary>
         Public Shared Sub removeSoftDeletedRows(ByRef ds As DataSet)
             If ds Is Nothing Then Exit Sub
             For Each table As DataTable In ds.Tables
                 If Not table.Columns.Contains("rstat_type_code") Then Continue For
-                For Each row In table.Select("rstat_type_code = '1'")
+                For Each row In table.Select("rstat_type_code = '0'")
                     table.Rows.Remove(row)
                 Next
             Next

@@ -82,6 +82,7 @@ Friend Class FormDisplayer
         Try
             Dim frm As New FormWatchList(_refs)
             clsFormRef.FormWatchList = frm
+            frm.setLocation = _refs.Location
             frm.formInitialize(False, is_initial_start)
             frm.Show()
             Register(frm, "Watch List")
@@ -99,6 +100,7 @@ Friend Class FormDisplayer
         Try
             Dim frm As New FormWatchListLocal(_refs)
             clsFormRef.FormWatchList = frm
+            frm.setLocation = _refs.Location
             frm.formInitialize(is_initial_start)
             frm.Show()
             Register(frm, "Watch List")

@@ -627,7 +627,8 @@ Partial Public Class PDL
 
 
         Try
-            If General.isValidDataset(dataset_to_encode) Then
+            ' An empty result (a template) gets its text column too, as the rows it will take are text.
+            If dataset_to_encode IsNot Nothing AndAlso dataset_to_encode.Tables.Count > 0 Then
 
                 If table_name = "" Then
                     dt = dataset_to_encode.Tables(0)

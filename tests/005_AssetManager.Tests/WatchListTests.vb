@@ -1,0 +1,90 @@
+Imports belmemex.util
+
+''' <summary>The watch lists, opened from the main program's Assets menu: a list made in the window, an asset put on it and taken off.</summary>
+Public Class WatchListTests
+
+    ''' <summary>The rows the window's list shows, their cells joined.</summary>
+    Private Shared Function ListedRows(window As Form) As String()
+        Dim sheet = ProgramBehindTheCheck.Member(window, "fpList").ActiveSheet
+        Dim rows As New List(Of String)
+        For row = 0 To sheet.RowCount - 1
+            Dim cells As New List(Of String)
+            For column = 0 To sheet.ColumnCount - 1
+                cells.Add(CStr(sheet.Cells(row, column).Text))
+            Next
+            rows.Add(String.Join("|", cells))
+        Next
+        Return rows.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The user selects an asset in the navigator, opens Assets > Watch Lists, creates a list (its dialog), adds the
+    ''' asset and saves: the list shows the asset and the database keeps it; then selects its row, removes and saves.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAssetPutOnANewWatchList_IsShownAndSaved_AndRemovedFromIt()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.createWatchlist)
+            Dim folder = program.NewFolder("Line 5")
+            Dim asset_uuid = program.NewAsset("Motor 3", folder)
+            ' The database's version row and the signed-in agent as the database holds it: its account, its logon and the site it may use.
+            program.Exec("insert into db_info (version_id, db_version) values (1040, '1040.0.0')")
+            program.Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into belmemex_agent (agent_uuid, logon, rstat_type_code) values (@agent, 'jdoe', 1)", "@agent", program.AgentUuid)
+            program.Exec("insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@agent, @site, @site, 1, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim after_add As String() = Nothing, after_remove As String() = Nothing, saved_items As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                    SelectAssetRow(navigator, "Motor 3")
+                    program.Form.ConstructUIMenus()
+                    Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Watch Lists").PerformClick()
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormWatchList")
+                    ProgramBehindTheCheck.Click(window, "btnAddList")
+                    ProgramBehindTheCheck.Click(window, "btnAddItem")
+                    ProgramBehindTheCheck.Click(window, "btnUpdateList")
+                    after_add = ListedRows(window)
+                    saved_items = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'"))
+                    ' The user selects the asset's row, Remove, then Save.
+                    ProgramBehindTheCheck.Member(window, "fpList").ActiveSheet.AddSelection(0, 0, 1, 1)
+                    ProgramBehindTheCheck.Click(window, "btnRemoveItem")
+                    ProgramBehindTheCheck.Click(window, "btnUpdateList")
+                    after_remove = ListedRows(window)
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name = "FormWatchListTemplate" Then
+                        CType(ProgramBehindTheCheck.Member(dialog, "textName"), TextBox).Text = "Line 5 motors"
+                        CType(ProgramBehindTheCheck.Member(dialog, "ButtonApply"), Button).PerformClick()
+                    End If
+                End Sub)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Single(after_add)
+            Assert.Contains("|Motor 3|", after_add(0))
+            Assert.Contains(asset_uuid, saved_items, StringComparison.OrdinalIgnoreCase)
+            Assert.Empty(after_remove)
+            Assert.DoesNotContain(asset_uuid, CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'")), StringComparison.OrdinalIgnoreCase)
+        End Using
+    End Sub
+
+    ''' <summary>The user right-clicks an asset's row in the navigator's list: it becomes the selection (the menu that opens is left).</summary>
+    Private Shared Sub SelectAssetRow(navigator As Form, asset_name As String)
+        Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)
+        Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+        For row = 0 To sheet.RowCount - 1
+            For column = 0 To sheet.ColumnCount - 1
+                If sheet.Cells(row, column).Text <> asset_name Then Continue For
+                Dim cell = CType(ProgramFixture.Invoke(spread, "CellRect", row, column), Drawing.Rectangle)
+                ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0))
+                Application.DoEvents()
+                Return
+            Next
+        Next
+        Throw New InvalidOperationException("No row of the list shows " & asset_name)
+    End Sub
+
+End Class
