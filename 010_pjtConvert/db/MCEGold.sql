@@ -63,6 +63,7 @@ CREATE TABLE [dbo].[agent] (
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
     [agent_id] int NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_agent] PRIMARY KEY CLUSTERED ([agent_uuid])
 ) ON [PRIMARY]
 GO

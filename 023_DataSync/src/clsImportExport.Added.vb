@@ -2,10 +2,136 @@ Imports System.IO
 Imports belmemex.util
 
 ''' <summary>
-''' The steps of the asset package import that write the package's tables to the database: the enterprise, site and
+''' The asset package export, and the steps of the asset package import that write the package's tables to the database: the enterprise, site and
 ''' controller rows the database lacks, the asset's messages and tests, and the catch-up run on the imported asset.
 ''' </summary>
 Partial Public Class clsImportExport
+
+    ''' <summary>
+    ''' Writes the asset package (.pdp) that the import reads: the asset's tables, its alarm register, its messages, the
+    ''' agents, sites and enterprise they name, the probes of its tests and each test the PDP export settings let
+    ''' through, each as its schema (.pdd) and data (.pdx) in the temp folder with the version header, zipped into
+    ''' file_path. show_messages: a single export (the user is told at the end); the multi-asset export runs on without.
+    ''' </summary>
+    Public Function belmemexSingleAssetExport(ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal file_path As String, ByRef progress_bar_container As FormImportExportProgress, ByVal show_messages As Boolean) As Boolean
+        Dim display As New DisplayHandler(progress_bar_container)
+        progress_bar_container.Text = MultiLang.Translate("Single Asset Export - In Progress")
+        FilesControl.ClearFolder(TempDir, False)
+        _currentExportSize = 0
+        Try
+            Dim test_list As DataSet = _pdo.getTestEventsByAssetListForPDPExport(asset_uuid, _testFilterTechClass, _testFilterBaseLineOptions, _testFilterTestIDs, _testFilterGetTopTests, _testFilterTestOrigin)
+            progress_bar_container.ProgressBar.Minimum = 0
+            progress_bar_container.ProgressBar.Maximum = test_list.Tables(0).Rows.Count + 8
+
+            display.IncrementProgressBarAndDisplayMessage(1, MultiLang.Translate("Exporting Asset Data..."))
+            Dim asset_ds As DataSet = Nothing
+            getExportAsset(asset_ds, asset_org_site, asset_uuid)
+            AddEmptyTables(asset_ds, "asset_chr_data", "asset_num_data", "meas_location")
+            ' The package's asset row is keyed by UUID alone: the import takes an asset_UUID column there for the key.
+            If asset_ds.Tables("asset").Columns.Contains("UUID") AndAlso asset_ds.Tables("asset").Columns.Contains("asset_uuid") Then asset_ds.Tables("asset").Columns.Remove("asset_uuid")
+            WritePackageTable(asset_ds, "Export_Asset")
+            Dim alarm_ds As DataSet = Nothing
+            getExportAlarmReg(alarm_ds, asset_org_site, asset_uuid)
+            WritePackageTable(alarm_ds, "Export_Alarm_Reg")
+
+            display.IncrementProgressBarAndDisplayMessage(1, MultiLang.Translate("Exporting Message Data..."))
+            Dim message_ds As DataSet = Nothing
+            getAssetExportMessages(message_ds, asset_org_site, asset_uuid)
+            If message_ds Is Nothing Then message_ds = New DataSet
+            AddEmptyTables(message_ds, "messages")
+            WritePackageTable(message_ds, "Export_Message")
+
+            display.IncrementProgressBarAndDisplayMessage(1, MultiLang.Translate("Exporting Probe Data..."))
+            Dim probe_ds As DataSet = Nothing
+            getExportTestProbe(probe_ds, asset_org_site, asset_uuid)
+            WritePackageTable(probe_ds, "Export_Probe")
+
+            ' The exporting agent, the messages' and the tests' agents.
+            Dim agent_ds As New DataSet
+            getExportAgent(agent_ds, Nothing, "")
+            If message_ds IsNot Nothing AndAlso message_ds.Tables.Contains("messages") AndAlso message_ds.Tables("messages").Columns.Contains("agent_uuid") Then
+                getExportAgent(agent_ds, message_ds, "messages")
+            End If
+            Dim test_number As Integer = 0
+            For Each test_row As DataRow In test_list.Tables(0).Rows
+                If display.isProgressCancelled OrElse display.skipTheRestOfTheTests Then Exit For
+                If _testFilterMaxPDPExportSizeInKiloBytes > 0 AndAlso _currentExportSize > _testFilterMaxPDPExportSizeInKiloBytes * 1000 Then Exit For
+                test_number += 1
+                display.IncrementProgressBarAndDisplayMessage(1, MultiLang.TranslateFormat("Exporting Test [{0}/{1}] : {2} ...", test_number, test_list.Tables(0).Rows.Count, test_row("gmt_event")))
+                Dim test_ds As DataSet = Nothing
+                getExportTest(test_ds, test_row)
+                WritePackageTable(test_ds, "Export_Test_" & test_number)
+                If test_ds.Tables.Contains("belmemex_test_event") Then getExportAgent(agent_ds, test_ds, "belmemex_test_event")
+            Next
+            If display.isProgressCancelled Then
+                FilesControl.ClearFolder(TempDir, False)
+                progress_bar_container.Hide()
+                Return False
+            End If
+
+            display.IncrementProgressBarAndDisplayMessage(1, MultiLang.Translate("Exporting Agent Data..."))
+            getExportBelmeMexAgent(agent_ds)
+            ' The package holds each agent's password as base64 text, as the import decodes it.
+            Dim agents As DataTable = agent_ds.Tables("belmemex_agent")
+            If agents IsNot Nothing AndAlso agents.Columns.Contains("password") AndAlso agents.Columns("password").DataType Is GetType(Byte()) Then
+                Dim passwords = agents.Rows.Cast(Of DataRow)().Select(Function(r) If(TypeOf r("password") Is Byte(), Convert.ToBase64String(CType(r("password"), Byte())), "")).ToList()
+                agents.Columns.Remove("password")
+                agents.Columns.Add("password", GetType(String))
+                For i As Integer = 0 To agents.Rows.Count - 1
+                    agents.Rows(i)("password") = passwords(i)
+                Next
+            End If
+            WritePackageTable(agent_ds, "Export_Agent")
+
+            display.IncrementProgressBarAndDisplayMessage(1, MultiLang.Translate("Exporting Site Data..."))
+            Dim site_ds As DataSet = Nothing
+            getExportAssetSite(site_ds, asset_org_site)
+            getExportAgentSite(agent_ds, "agent", site_ds)
+            Dim enterprise_ds As DataSet = Nothing
+            getExportDBEnterprise(enterprise_ds, site_ds.Tables("site").Rows(0)("enterprise_id"))
+            getExportSiteEnterprise(site_ds, enterprise_ds)
+            WritePackageTable(site_ds, "Export_site")
+            WritePackageTable(enterprise_ds, "Export_Enterprise")
+
+            Call New Global.DataSync.belmemex.datasync.ExportVersion().CreateVersionDataset(CStr(_ui.activeSelection.CurrentDBVersion)).WriteXml(BuildTempPath("version_header.pdx"), XmlWriteMode.WriteSchema)
+
+            display.IncrementProgressBarAndDisplayMessage(1, MultiLang.Translate("Packing Data..."))
+            If File.Exists(file_path) Then File.Delete(file_path)
+            Compression.ZipFile.CreateFromDirectory(TempDir, file_path)
+            FilesControl.ClearFolder(TempDir, False)
+            display.ProgressCompleted(MultiLang.Translate("Complete!"), show_messages)
+            If show_messages Then
+                MessageBox.Show(MultiLang.Translate("Single Asset Export has completed successfully!"), MultiLang.Translate("Single Asset Export"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+            Return True
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
+            FilesControl.ClearFolder(TempDir, False)
+            If show_messages Then
+                MessageBox.Show(MultiLang.Translate("Unexpected problems while exporting. Please try again."), MultiLang.Translate("Single Asset Export"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                progress_bar_container.Hide()
+            End If
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The tables the import reads that the data set leaves out where the asset has no rows: empty, as the database holds them.</summary>
+    Private Sub AddEmptyTables(ByVal data As DataSet, ByVal ParamArray table_names() As String)
+        For Each table_name In table_names
+            If data.Tables.Contains(table_name) Then Continue For
+            Dim empty As DataTable = _pdo.getTableDataList(table_name, False, "where 1 = 0").Tables(0).Copy()
+            empty.TableName = table_name
+            data.Tables.Add(empty)
+        Next
+    End Sub
+
+    ''' <summary>One package table: the data set's schema as name.pdd and its data as name.pdx in the temp folder.</summary>
+    Private Sub WritePackageTable(ByVal data As DataSet, ByVal name As String)
+        If data Is Nothing Then data = New DataSet
+        data.WriteXmlSchema(BuildTempPath(name & ".pdd"))
+        data.WriteXml(BuildTempPath(name & ".pdx"))
+        _currentExportSize += New FileInfo(BuildTempPath(name & ".pdx")).Length
+    End Sub
 
     ''' <summary>The database's stored catch-up on the imported asset, from the package's database version to this one.</summary>
     Private Function runAssetByAssetCatchUp(ByVal asset_org_site As String, ByVal asset_uuid As String) As Boolean
@@ -26,7 +152,13 @@ Partial Public Class clsImportExport
         package_ds.ReadXmlSchema(pdd_file_path)
         package_ds.ReadXml(pdd_file_path.Replace(".pdd", ".pdx"))
         If Not package_ds.Tables.Contains(table_name) Then Return Nothing
-        SetUpdateAuditInfo(_ui.activeselection.site.site_code, gmt_event, package_ds)
+        ' The reference tables keep the audit columns but no lc_IsPending: each row gets those it has.
+        Dim audit As New Dictionary(Of String, Object) From {{"gmt_last_updated", gmt_event}, {"last_upd_db_site", _ui.activeselection.site.site_code}, {"last_upd_db_id", 1}, {"rstat_type_code", 1}, {"lc_IsPending", 0}}
+        For Each row As DataRow In package_ds.Tables(table_name).Rows
+            For Each column In audit.Keys.Where(Function(c) row.Table.Columns.Contains(c))
+                row(column) = audit(column)
+            Next
+        Next
         Dim current_ds As DataSet = _pdo.getTableDataList(table_name, False, "")
         Dim table As DataTable = package_ds.Tables(table_name)
         For i As Integer = table.Rows.Count - 1 To 0 Step -1
