@@ -5,6 +5,8 @@
 // the EAC, its receiver the request's sender, its task and BOD ids the request's.
 //  - getAllLiveEAMStatus -> showAllLiveEamStatus: the message block and EAMs, the live state of the EAC's EAMs
 //                           (FormEAC_EAMTestSchedulesStatus reads message_code, and allLiveEamStatus.EAMs under dataArea).
+//  - publishLiveEAMStatus -> one syncLiveEAMStatus per EAM: its live state, the one EAM as an object at
+//                           dataArea.liveEAMStatus.EAMs (the status window updates that EAM's row).
 // Other commands get no reply (pingStatus is sent without waiting for one; no screen reads it).
 // Settings (appsettings.json or command line, e.g. --Eac:Uuid=...): "Eac:Uuid" (no EAC runs without one),
 // "Eac:RequestTopic", "Eac:ReplyTopic", "Eac:Eams" (the EAMs on the EAC: Name, Serial, Online).
@@ -63,8 +65,7 @@ namespace ServiceBusStandIn
                     try
                     {
                         var request = Message.Decode(new ByteBuffer(encoded, 0, encoded.Length, encoded.Length));
-                        string reply = Answer(BodyText(request));
-                        if (reply != null)
+                        foreach (string reply in Answer(BodyText(request)))
                         {
                             _replies.Publish(new Message { BodySection = new Data { Binary = Encoding.UTF8.GetBytes(reply) }, Properties = new Properties { MessageId = Guid.NewGuid().ToString() } });
                         }
@@ -85,40 +86,43 @@ namespace ServiceBusStandIn
             return message.Body as string;
         }
 
-        /// <summary>The reply to one BOD command, or null when it is not for this EAC or not one it answers.</summary>
-        public string Answer(string bod)
+        /// <summary>The replies to one BOD command: none when it is not for this EAC or not one it answers.</summary>
+        public IEnumerable<string> Answer(string bod)
         {
             var root = JsonNode.Parse(bod) as JsonObject;
-            if (root == null || root.Count != 1) return null;
+            if (root == null || root.Count != 1) yield break;
             var (command, body) = root.First();
             var area = body?["applicationArea"];
             string sender = (string)area?["sender"]?["logicalID"] ?? "";
             string task = (string)area?["sender"]?["taskID"] ?? "";
             string receiver = (string)area?["receiver"]?["logicalID"] ?? "";
             string bod_id = (string)area?["bODID"] ?? "";
-            if (receiver != "" && !receiver.Equals(_uuid, StringComparison.OrdinalIgnoreCase)) return null;
+            if (receiver != "" && !receiver.Equals(_uuid, StringComparison.OrdinalIgnoreCase)) yield break;
             string text = (string)body?["dataArea"]?.AsObject().Skip(1).FirstOrDefault().Value?["message"] ?? "";
 
             switch (command)
             {
                 case "getAllLiveEAMStatus":
                     var eams = new JsonArray();
+                    foreach (var eam in _eams) eams.Add(LiveStatus(eam));
+                    yield return Reply("showAllLiveEamStatus", sender, task, bod_id, new JsonObject { ["message"] = MessageBlock(text), ["EAMs"] = eams });
+                    break;
+                case "publishLiveEAMStatus":
                     foreach (var eam in _eams)
-                    {
-                        eams.Add(new JsonObject
-                        {
-                            ["eam_name"] = eam.Name,
-                            ["eam_serial_number"] = eam.Serial,
-                            ["online"] = eam.Online ? "1" : "0",
-                            ["test_status_code"] = eam.TestStatusCode.ToString(),
-                            ["test_mode_id"] = eam.TestModeId
-                        });
-                    }
-                    return Reply("showAllLiveEamStatus", sender, task, bod_id, new JsonObject { ["message"] = MessageBlock(text), ["EAMs"] = eams });
-                default:
-                    return null;
+                        yield return Reply("syncLiveEAMStatus", sender, task, bod_id, new JsonObject { ["message"] = MessageBlock(text), ["EAMs"] = LiveStatus(eam) });
+                    break;
             }
         }
+
+        /// <summary>An EAM's live state as the status window reads it.</summary>
+        static JsonObject LiveStatus(Eam eam) => new JsonObject
+        {
+            ["eam_name"] = eam.Name,
+            ["eam_serial_number"] = eam.Serial,
+            ["online"] = eam.Online ? "1" : "0",
+            ["test_status_code"] = eam.TestStatusCode.ToString(),
+            ["test_mode_id"] = eam.TestModeId
+        };
 
         /// <summary>The "message" block of a reply (bodInterface.getJSonMessageStringFormat's fields).</summary>
         static JsonObject MessageBlock(string text) => new JsonObject { ["success"] = 1, ["message_code"] = "0001", ["message_text"] = text, ["message_details"] = "" };

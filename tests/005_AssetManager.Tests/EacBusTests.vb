@@ -18,8 +18,29 @@ Public Class EacBusTests
     ''' </summary>
     <Fact>
     Public Sub SystemStatus_FromTheFoldersMenu_ListsTheEamsTheEacAnswersWith()
+        Dim rows = ShowSystemStatus({"Motor 7 EAM|EM-1007", "Fan 2 EAM|EM-2002"}, Function(r) r.Count >= 2)
+        Assert.Equal({"Motor 7 EAM|EM-1007|Idle|Idle", "Fan 2 EAM|EM-2002|Idle|Idle"}, rows)
+    End Sub
+
+    ''' <summary>
+    ''' After the first list the status window asks the EAC to publish its EAMs' live state (publishLiveEAMStatus); the
+    ''' EAC syncs each EAM (syncLiveEAMStatus) and the window updates its row: an idle EAM is shown "Not Scheduled", one
+    ''' in a test its state and mode.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemStatus_AfterTheFirstList_ShowsEachEamAsTheEacSyncsIt()
+        Dim rows = ShowSystemStatus({"Motor 7 EAM|EM-1007|0|0", "Fan 2 EAM|EM-2002|3|2"}, Function(r) r.Count >= 2 AndAlso r(0).EndsWith("Not Scheduled"))
+        Assert.Equal({"Motor 7 EAM|EM-1007|Idle|Not Scheduled", "Fan 2 EAM|EM-2002|Test In Progress|Surveillance"}, rows)
+    End Sub
+
+    ''' <summary>
+    ''' The navigator's "PdMAEYE System Status" on a folder with an EAM of an EAC (given its EAMs as "name|serial" or
+    ''' "name|serial|test state|test mode"), in live mode with the bus started: the status window's rows ("name|serial|
+    ''' state|mode") once <paramref name="shown"/> holds for them (or after 30 s).
+    ''' </summary>
+    Private Shared Function ShowSystemStatus(eams As String(), shown As Func(Of List(Of String), Boolean)) As List(Of String)
         Dim eac_uuid = Guid.NewGuid.ToString
-        Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007", "Fan 2 EAM|EM-2002"})
+        Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, eams)
             Dim folder = program.NewFolder("Compressor house")
             Dim eam_uuid = Guid.NewGuid.ToString
             program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
@@ -28,7 +49,7 @@ Public Class EacBusTests
             Dim bus = StartBus(program)
             Try
                 Dim rows As List(Of String) = Nothing
-                Dim shown = MessageBoxAnswerer.Run(
+                Dim boxes = MessageBoxAnswerer.Run(
                     Sub()
                         Dim navigator = program.OpenNavigatorAtSite()
                         ProgramBehindTheCheck.FolderMenu(navigator, "Compressor house", "PdMAEYE System Status")
@@ -36,13 +57,14 @@ Public Class EacBusTests
                         Assert.NotNull(status)
                         Dim grid = CType(ProgramBehindTheCheck.Member(status, "DataGridView1"), DataGridView)
                         Dim until = DateTime.Now.AddSeconds(30)
-                        While grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow) < 2 AndAlso DateTime.Now < until
+                        Do
+                            rows = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToList()
+                            If shown(rows) OrElse DateTime.Now > until Then Exit Do
                             Application.DoEvents()
                             Threading.Thread.Sleep(50)
-                        End While
-                        rows = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToList()
+                        Loop
                         ' The bus hands each message to every registered window in turn, on the window's thread (Invoke):
-                        ' the reply reaches the navigator too before the user closes the windows (on their own thread,
+                        ' the replies reach the navigator too before the user closes the windows (on their own thread,
                         ' which ends with Run); closing, they leave the bus list.
                         Dim handed = DateTime.Now.AddSeconds(3)
                         While DateTime.Now < handed
@@ -54,13 +76,13 @@ Public Class EacBusTests
                         Application.DoEvents()
                     End Sub, Function(caption, text) DialogResult.OK)
 
-                Assert.Empty(shown)
-                Assert.Equal({"Motor 7 EAM|EM-1007|Idle|Idle", "Fan 2 EAM|EM-2002|Idle|Idle"}, rows)
+                Assert.Empty(boxes)
+                Return rows
             Finally
                 CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
             End Try
         End Using
-    End Sub
+    End Function
 
     ''' <summary>The bus start of the main program after the log-in (MainForm.initializeMCEGoldBus): the address, both
     ''' topics and the agent, then the listener and the sender.</summary>
@@ -77,7 +99,7 @@ End Class
 
 ''' <summary>
 ''' The Service Bus stand-in (out/ServiceBus) on 127.0.0.1 with one EAC controller on it (its UUID and its EAMs, given
-''' as "name|serial"), its certificate trusted by Mono (cert-sync --user).
+''' as "name|serial" or "name|serial|test state|test mode"), its certificate trusted by Mono (cert-sync --user).
 ''' </summary>
 Public NotInheritable Class EacOnTheBus
     Implements IDisposable
@@ -90,6 +112,7 @@ Public NotInheritable Class EacOnTheBus
         For i = 0 To eams.Length - 1
             Dim parts = eams(i).Split("|"c)
             args.Append(" ""--Eac:Eams:" & i & ":Name=" & parts(0) & """ --Eac:Eams:" & i & ":Serial=" & parts(1))
+            If parts.Length > 3 Then args.Append(" --Eac:Eams:" & i & ":TestStatusCode=" & parts(2) & " --Eac:Eams:" & i & ":TestModeId=" & parts(3))
         Next
         _process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("dotnet", args.ToString) With {.UseShellExecute = False})
         For i = 0 To 150
