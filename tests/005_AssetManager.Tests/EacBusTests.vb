@@ -14,21 +14,13 @@ Public Class EacBusTests
 
     ''' <summary>
     ''' A folder with an EAM of an EAC: the navigator's "PdMAEYE System Status" (live mode) opens the status window and
-    ''' asks the folder's EAC for the live state of its EAMs; the window lists the EAMs the EAC answers with.
+    ''' asks the folder's EAC for the live state of its EAMs; the window lists the EAMs the EAC answers with. After the
+    ''' first list it asks the EAC to publish their live state (publishLiveEAMStatus); the EAC syncs each EAM
+    ''' (syncLiveEAMStatus) and the window updates its row: an idle EAM is shown "Not Scheduled", one in a test its state
+    ''' and mode.
     ''' </summary>
     <Fact>
-    Public Sub SystemStatus_FromTheFoldersMenu_ListsTheEamsTheEacAnswersWith()
-        Dim rows = ShowSystemStatus({"Motor 7 EAM|EM-1007", "Fan 2 EAM|EM-2002"}, Function(r) r.Count >= 2)
-        Assert.Equal({"Motor 7 EAM|EM-1007|Idle|Idle", "Fan 2 EAM|EM-2002|Idle|Idle"}, rows)
-    End Sub
-
-    ''' <summary>
-    ''' After the first list the status window asks the EAC to publish its EAMs' live state (publishLiveEAMStatus); the
-    ''' EAC syncs each EAM (syncLiveEAMStatus) and the window updates its row: an idle EAM is shown "Not Scheduled", one
-    ''' in a test its state and mode.
-    ''' </summary>
-    <Fact>
-    Public Sub SystemStatus_AfterTheFirstList_ShowsEachEamAsTheEacSyncsIt()
+    Public Sub SystemStatus_FromTheFoldersMenu_ListsTheEamsAsTheEacSyncsThem()
         Dim rows = ShowSystemStatus({"Motor 7 EAM|EM-1007|0|0", "Fan 2 EAM|EM-2002|3|2"}, Function(r) r.Count >= 2 AndAlso r(0).EndsWith("Not Scheduled"))
         Assert.Equal({"Motor 7 EAM|EM-1007|Idle|Not Scheduled", "Fan 2 EAM|EM-2002|Test In Progress|Surveillance"}, rows)
     End Sub
