@@ -1673,7 +1673,8 @@ GO
 
 CREATE TABLE [dbo].[ref_belmemex_section] (
     [ref_belmemex_as_sect_id] int NULL,
-    [belmemex_as_sect_name] nvarchar(255) NULL
+    [belmemex_as_sect_name] nvarchar(255) NULL,
+    [drive_enabled] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2509,7 +2510,7 @@ GO
 -- (032 query_as) also join its asset type and class and the health levels (005 site condition colours).
 INSERT INTO [dbo].[ref_belmemex_tech_class] ([belmemex_tech_class_id], [name]) VALUES (1, 'MCE'), (2, 'EMAX')
 INSERT INTO [dbo].[ref_belmemex_tech_type] ([belmemex_tech_class_id], [belmemex_tech_type_id]) VALUES (1, 1), (2, 2)
-INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_as_sect_name]) VALUES (1, 'Stator')
+INSERT INTO [dbo].[ref_belmemex_section] ([ref_belmemex_as_sect_id], [belmemex_as_sect_name], [drive_enabled]) VALUES (1, 'Stator', 0)
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (1, 'BELMEMEX', 1, 1, 1, 'Induction Motor')
 INSERT INTO [dbo].[asset_type] ([as_db_site], [as_db_id], [as_type_code]) VALUES ('BELMEMEX', 1, 1)
 INSERT INTO [dbo].[ref_belmemex_asset_class] ([belmemex_as_class_id], [belmemex_as_class_name]) VALUES (1, 'Motor')

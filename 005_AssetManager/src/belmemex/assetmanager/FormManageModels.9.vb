@@ -6,8 +6,9 @@ Partial Public Class FormManageModels
 
     ''' <summary>
     ''' A node chosen in the model tree: the boxes of the previous selection are checked and cleared, the
-    ''' chosen asset class and type are kept, and for a model its nameplate, warning-setting tabs, test
-    ''' setup tabs and the assets made from it are loaded. An asset type folder shows nothing more.
+    ''' chosen asset class and type are kept, and for a model its nameplate, warning-setting tabs (the type's global
+    ''' levels and the model's own limits), test setup tabs and the assets made from it are loaded. An asset type
+    ''' folder shows nothing more.
     ''' </summary>
     Private Sub TreeViewLeft_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeViewLeft.AfterSelect
         If TreeViewLeft.SelectedNode Is Nothing OrElse TreeViewLeft.SelectedNode.Tag Is Nothing Then Exit Sub
@@ -22,6 +23,10 @@ Partial Public Class FormManageModels
         Cursor = Cursors.WaitCursor
         Try
             loadNamePlateInfo(row("model_db_site").ToString, row("model_db_id").ToString, row("model_id").ToString)
+            ' The warning limits the tabs show: the type's global levels and the model's own (its stored record and the limits it holds).
+            _globalAADataSet = PdO.getGlobalAATemplate(CType(TreeViewLeft.SelectedNode.Parent.Tag, TreeViewTag).row("belmemex_as_type_id").ToString)
+            _UserAADataSet = PdO.getUserAAByModel(row("model_db_site").ToString, row("model_db_id").ToString, row("model_id").ToString)
+            _tabsDataSet = If(General.isValidDataset(_UserAADataSet), General.GetInnerDataSet(_UserAADataSet, "data_value"), BelmemexDataset.GetAssetInnerAADataset())
             loadMotorSelectionTabs(row)
             loadTestSetupTabs()
             setAssetList()
