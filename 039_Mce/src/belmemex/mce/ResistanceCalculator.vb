@@ -81,7 +81,6 @@ Partial Public Class ResistanceCalculator
                 ' reported result.
                 GetUntestedResCorrected(_data.ResCorrLoc)
             End If
-            Return True
 
         Catch ex As Exception
             Debug.DisplayError(ex, "")
