@@ -12,23 +12,7 @@ Public Class ModularPowerTests
             ' What the licence check gives for a modular EMAX (not a hybrid): its licence's and its selection's EMAX row.
             BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, ProgramComponents.OneRow("emax", "Modular", 1))
             program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
-            Dim uuid = program.NewAsset("Motor 6")
-            ' The asset's EMAX auto-test set-up: probe 1, a 60 Hz line, no transformers (1), phase to ground, clockwise,
-            ' 120 degrees, no missing current (set-up items 2 to 8).
-            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-                         "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 16, 1, 5, 1, @asset)",
-                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-            For Each item In {({2, 60}), ({3, 1}), ({4, 1}), ({5, 0}), ({6, 0}), ({7, 0}), ({8, 0})}
-                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
-                             "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
-            Next
-            With program.Form.activeSelection
-                .asset.asset_UUID = uuid
-                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
-                .asset.belmemex_as_type_id = "1"
-                .test.belmemex_as_sect_id = "1"
-                .test.test_name = "Power"
-            End With
+            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 6", 5)
 
             ' The test selection's set-up panel of component "2" (which takes the tester's capabilities), then the test.
             program.Emax.testSelection()

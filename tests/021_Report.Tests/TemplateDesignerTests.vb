@@ -170,61 +170,6 @@ Public Class TemplateDesignerTests
     End Function
 
     ''' <summary>
-    ''' The designer's Insert Last Message: on a new template (Create New), the user clicks a data area, picks "Last
-    ''' Diagnostic Message" as its type and clicks Insert Last Message; the area's text is the motor's last note.
-    ''' </summary>
-    <Fact>
-    Public Sub InsertLastMessagePutsTheMotorsLastNoteInTheArea()
-        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
-        Dim note As Guid = Guid.NewGuid
-        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Note')")
-        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (1, 'User')")
-        _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, 'Bearing inspection', 1, @a)",
-                 "@uuid", note, "@when", New DateTime(2024, 2, 10, 14, 30, 0), "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes("Bearing noise checked"), "@a", _db.AssetUuid)
-        _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)
-        Dim before As String = Nothing
-        Dim inserted As String = Nothing
-        Try
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim report As ReportComponent = _db.Component()
-                    report.Ref.methodInterface("showreportselection", Nothing)
-                    Dim window As Form = report.MainWindow.Children.Single()
-                    Try
-                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                        list.SelectedIndex = list.Items.IndexOf("Detailed")
-                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-                        CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
-                        Dim designer As Form = Design(window, "ButtonDesign")
-                        Try
-                            Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
-                            Dim area As Object = page.Report.Sections("Detail").Controls("RichTextBox_Slot1")
-                            before = CStr(area.Text)
-                            ClickArea(page, "ShapeBorder_Slot1")
-                            CType(designer.Controls.Find("RadioButtonType5", True).Single(), RadioButton).Checked = True
-                            Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertLastMessage", True).Single(), LinkLabel)
-                            GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
-                            inserted = CStr(area.Text)
-                        Finally
-                            designer.Close()
-                        End Try
-                    Finally
-                        window.Close()
-                    End Try
-                End Sub,
-                Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
-            ' Closed with the inserted message, the designer asks to save the layout (answered No).
-            Assert.Equal({"Save Report"}, shown.Select(Function(m) m.Split("|"c)(0)).ToArray())
-        Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
-        End Try
-        Assert.Equal("", before)
-        Assert.Contains("Bearing inspection", inserted)
-        Assert.Contains("Bearing noise checked", inserted)
-    End Sub
-
-    ''' <summary>
     ''' A data area's link is saved with the template: on a new template (Create New) the user clicks an area, picks "Last
     ''' Diagnostic Message", clicks Insert Last Message and saves with File > Save Layout As. After a newer note on the
     ''' motor, Edit on the template from the saved reports' list fills the area from the saved link with the newest note.
@@ -238,6 +183,8 @@ Public Class TemplateDesignerTests
         Dim notes As New List(Of Guid)
         Dim saved_content As String = Nothing
         Dim reopened_text As String = Nothing
+        Dim before As String = Nothing
+        Dim inserted As String = Nothing
         notes.Add(AddNote(New DateTime(2030, 3, 1, 9, 0, 0), "Alignment", "Shaft aligned"))
         Try
             Dim shown = MessageBoxAnswerer.Run(
@@ -252,10 +199,13 @@ Public Class TemplateDesignerTests
                         CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
                         Dim designer As Form = Design(window, "ButtonDesign")
                         Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+                        Dim area As Object = page.Report.Sections("Detail").Controls("RichTextBox_Slot1")
+                        before = CStr(area.Text)
                         ClickArea(page, "ShapeBorder_Slot1")
                         CType(designer.Controls.Find("RadioButtonType5", True).Single(), RadioButton).Checked = True
                         Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertLastMessage", True).Single(), LinkLabel)
                         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+                        inserted = CStr(area.Text)
                         SaveDialogAnswer(name)
                         MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
                         designer.Close()
@@ -289,7 +239,11 @@ Public Class TemplateDesignerTests
                 _db.Exec("delete from messages where UUID = @uuid", "@uuid", note)
             Next
         End Try
-        ' The area's link in the saved template, and the area filled from it with the newest note.
+        ' Insert Last Message puts the motor's last note in the area; the area's link is in the saved template, and the
+        ' area is filled from it with the newest note.
+        Assert.Equal("", before)
+        Assert.Contains("Alignment", inserted)
+        Assert.Contains("Shaft aligned", inserted)
         Assert.Contains("<ShapeBorder_Slot1>", saved_content)
         Assert.Contains("<Type>Message</Type>", saved_content)
         Assert.Contains("Vibration within limits", reopened_text)
