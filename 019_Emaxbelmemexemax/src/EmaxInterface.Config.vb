@@ -19,11 +19,16 @@ Partial Public Class EmaxInterface
     End Sub
 
     Public Function isTestEnabled(ByVal test_id As String) As Boolean
-        Return ConfigRow("Test", test_id) IsNot Nothing AndAlso CStr(ConfigRow("Test", test_id)("enabled")).ToLower = "true"
+        Return IsEnabled("Test", test_id)
     End Function
 
     Public Function isDataEnabled(ByVal test_id As String) As Boolean
-        Return ConfigRow("Data", test_id) IsNot Nothing AndAlso CStr(ConfigRow("Data", test_id)("enabled")).ToLower = "true"
+        Return IsEnabled("Data", test_id)
+    End Function
+
+    Private Function IsEnabled(ByVal table_name As String, ByVal test_id As String) As Boolean
+        Dim row As DataRow = ConfigRow(table_name, test_id)
+        Return row IsNot Nothing AndAlso CStr(row("enabled")).ToLower = "true"
     End Function
 
     ''' <summary>The command of the test type in the table (Test or Data), lower-cased; Nothing where none is listed.</summary>

@@ -115,8 +115,7 @@ namespace CalreLin
         public short GetVoltageValues([MarshalAs(UnmanagedType.U1)] bool IsPractice, ref float CalValV1, ref float CalValV2, ref float CalValV3, ref float Voltage_Offset)
         {
             float[] volts = new float[3], amps = new float[3];
-            string message = "";
-            if (!ConnectTester(ref message) || !c_MciCmd_EMax.ReadCalibration(g_UsbHandle, volts, amps))
+            if (!ReadCalibration(volts, amps))
                 return (short)eCaptureStatus.NoResponse;
             CalValV1 = volts[0];
             CalValV2 = volts[1];
@@ -133,14 +132,20 @@ namespace CalreLin
                     ref float Current_Offset, float MaximumProbeInput, [MarshalAs(UnmanagedType.U1)] bool IsInRushTest)
         {
             float[] volts = new float[3], amps = new float[3];
-            string message = "";
-            if (!ConnectTester(ref message) || !c_MciCmd_EMax.ReadCalibration(g_UsbHandle, volts, amps))
+            if (!ReadCalibration(volts, amps))
                 return (short)eCaptureStatus.NoResponse;
             CalValC1 = amps[0] * ProbeOutput;
             CalValC2 = amps[1] * ProbeOutput;
             CalValC3 = amps[2] * ProbeOutput;
             Current_Offset = 0f;
             return (short)eCaptureStatus.Complete;
+        }
+
+        /// <summary>The tester's calibration (volts and amperes a count of each channel); false when it did not answer.</summary>
+        private bool ReadCalibration(float[] volts, float[] amps)
+        {
+            string message = "";
+            return ConnectTester(ref message) && c_MciCmd_EMax.ReadCalibration(g_UsbHandle, volts, amps);
         }
 
         /// <summary>Three current channels (C1, C2, C3 per sample).</summary>
