@@ -301,7 +301,7 @@ Partial Public Class FormSecurity
                 ' private key, as testServerCertValidation requires.
                 IO.File.WriteAllBytes(fileLocation, _serverCert.Export(X509ContentType.Cert))
                 If (File.Exists(fileLocation)) Then
-                    cert.Import(fileLocation)
+                    cert = New X509Certificate2(fileLocation)
                 End If
 
                 ' display label

@@ -4,7 +4,11 @@
 // <method>Response holds <method>Result, whose text is an XML document, and the out parameter <Message>.
 // Methods:
 //   testConnection                  <response> results (1 = connected), db_version, message, security (the connection
-//                                   file's security number), payload_size (AES key size), authentication_mode
+//                                   file's security number), payload_size (AES key size), authentication_mode;
+//                                   with security 1 (X509) the document is signed (enveloped XML signature) with the
+//                                   server's certificate, which goes with it, as the page reads the server's
+//                                   certificate from it. The certificate is made on the first start (server.pfx in the
+//                                   data folder, a self-signed RSA key).
 //   getWebServicesMCEGoldVersion    <response> results, mcegold_version, message
 // Any other method is answered with a SOAP fault (HTTP 500, faultstring).
 // The answers come from its settings file WebServices.xml in the data folder, read on every call (written with the
@@ -13,6 +17,9 @@
 using System;
 using System.IO;
 using System.Net;
+using System.Security.Cryptography;
+using System.Security.Cryptography.X509Certificates;
+using System.Security.Cryptography.Xml;
 using System.Text;
 using System.Xml;
 using System.Xml.Linq;
@@ -24,6 +31,7 @@ namespace WebServicesStandIn
         const string Soap = "http://schemas.xmlsoap.org/soap/envelope/";
         const string Tempuri = "http://tempuri.org/";
         static string _settings;
+        static X509Certificate2 _certificate;
 
         public static int Main(string[] args)
         {
@@ -45,6 +53,15 @@ namespace WebServicesStandIn
                     new XElement("security", "0"),
                     new XElement("payload_size", "256"),
                     new XElement("authentication_mode", "0")).Save(_settings);
+            string pfx = Path.Combine(data, "server.pfx");
+            if (!File.Exists(pfx))
+                using (RSA key = RSA.Create(2048))
+                {
+                    var request = new CertificateRequest("CN=MCEGold web services stand-in", key, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1);
+                    using (X509Certificate2 made = request.CreateSelfSigned(DateTimeOffset.UtcNow.AddDays(-1), DateTimeOffset.UtcNow.AddYears(5)))
+                        File.WriteAllBytes(pfx, made.Export(X509ContentType.Pfx));
+                }
+            _certificate = X509CertificateLoader.LoadPkcs12FromFile(pfx, null);
             var listener = new HttpListener();
             listener.Prefixes.Add("http://" + address + ":" + port + "/");
             listener.Start();
@@ -84,9 +101,12 @@ namespace WebServicesStandIn
                         new XElement("message", ""));
                 else
                     throw new InvalidOperationException("Unknown web method " + method + ".");
+                string answer = result.ToString(SaveOptions.DisableFormatting);
+                if (method == "testConnection" && (string)settings.Element("security") == "1")
+                    answer = Signed(answer);
                 XNamespace t = Tempuri;
                 text = Envelope(new XElement(t + method + "Response",
-                    new XElement(t + method + "Result", result.ToString(SaveOptions.DisableFormatting)),
+                    new XElement(t + method + "Result", answer),
                     new XElement(t + "Message", "")));
                 context.Response.StatusCode = 200;
             }
@@ -102,6 +122,23 @@ namespace WebServicesStandIn
             context.Response.ContentType = "text/xml; charset=utf-8";
             context.Response.OutputStream.Write(body, 0, body.Length);
             context.Response.Close();
+        }
+
+        // The document with its enveloped signature appended to the root, the certificate in KeyInfo.
+        static string Signed(string xml)
+        {
+            var document = new XmlDocument();
+            document.LoadXml(xml);
+            var signed = new SignedXml(document) { SigningKey = _certificate.GetRSAPrivateKey() };
+            var reference = new Reference("");
+            reference.AddTransform(new XmlDsigEnvelopedSignatureTransform());
+            signed.AddReference(reference);
+            var info = new KeyInfo();
+            info.AddClause(new KeyInfoX509Data(_certificate));
+            signed.KeyInfo = info;
+            signed.ComputeSignature();
+            document.DocumentElement.AppendChild(document.ImportNode(signed.GetXml(), true));
+            return document.OuterXml;
         }
 
         static string Envelope(XElement content) =>

@@ -4,7 +4,7 @@ Imports SqlServerStandIn
 ''' Starts the web services stand-in (out/WebServices/WebServices.dll, stubs/WebServices) on a free port of 127.0.0.1,
 ''' with its settings file giving the server's MCEGold version 5.3.1.7 and no security.
 ''' </summary>
-Public NotInheritable Class WebServicesFixture
+Public Class WebServicesFixture
     Implements IDisposable
 
     Public ReadOnly Url As String
@@ -12,11 +12,16 @@ Public NotInheritable Class WebServicesFixture
     Private ReadOnly _process As System.Diagnostics.Process
 
     Public Sub New()
+        Me.New("0")
+    End Sub
+
+    ''' <summary>The stand-in with the given security number (1: X509).</summary>
+    Protected Sub New(ByVal security As String)
         Dim dll = Path.Combine(StandInProcess.FindRoot(), "out", "WebServices", "WebServices.dll")
         _data = Path.Combine(Path.GetTempPath(), "webservices-tests-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(_data)
         File.WriteAllText(Path.Combine(_data, "WebServices.xml"),
-            "<settings><mcegold_version>5.3.1.7</mcegold_version><db_version>1040.0.0</db_version><security>0</security><payload_size>256</payload_size><authentication_mode>0</authentication_mode></settings>")
+            "<settings><mcegold_version>5.3.1.7</mcegold_version><db_version>1040.0.0</db_version><security>" & security & "</security><payload_size>256</payload_size><authentication_mode>0</authentication_mode></settings>")
         Dim port As Integer
         _process = StandInProcess.Start("web services", dll, "--data """ & _data & """", port)
         Url = "http://127.0.0.1:" & port & "/"
