@@ -272,6 +272,7 @@ EndRoutine:
                 Dim eam_dr As DataRow = eam_ds.Tables(0).NewRow
                 eam_dr.Item("user_tag_ident") = Me.eamNewNameTB.Text.Trim
                 eam_dr.Item("serial") = Me.eamNewSerialNumTB.Text.Trim
+                eam_dr.Item("user_serial") = Me.eamNewUserSerialNumTB.Text.Trim
                 eam_dr.Item("conn_info") = eamNewIPTB.Text.Trim
                 eam_dr.Item("multi_mode") = CType(eamNewMultiModeCB.SelectedItem, multiModeBItem).MULTI_MODE
                 eam_dr.Item("gmt_last_updated") = nowDate
@@ -281,14 +282,15 @@ EndRoutine:
                 eam_dr.Item("lc_IsPending") = 0
                 eam_ds.Tables(0).Rows.Add(eam_dr)
 
-                ' Must run before the link row is built, because createEAM fills eamOnEAC_ds and
-                ' its first cell is taken as the new unit's UUID.
+                ' Must run before the link row is built: createEAM fills eamOnEAC_ds with the new
+                ' unit's key (name and value).
                 _pdo.createEAM(eam_ds, eamOnEAC_ds)
+                Dim new_eam_uuid As String = eamOnEAC_ds.Tables(0).Rows(0).Item("value").ToString()
 
                 '    -----------------    add to eam_on_eac table
                 eam_ds = _pdo.getEAMOnEACTemplate()
                 eam_dr = eam_ds.Tables(0).NewRow
-                eam_dr.Item("eam_UUID") = eamOnEAC_ds.Tables(0).Rows(0).Item(0).ToString()
+                eam_dr.Item("eam_UUID") = new_eam_uuid
                 eam_dr.Item("eac_UUID") = _eacUUID
                 eam_dr.Item("gmt_last_updated") = nowDate
                 eam_dr.Item("last_upd_db_site") = _siteCode
@@ -299,9 +301,8 @@ EndRoutine:
 
                 _pdo.createEAMOnEAC(eam_ds, eamOnEAC_ds)
 
-                ' Reads eamOnEAC_ds after createEAMOnEAC has been given it. The history payload is
-                ' the link row's XML, not the unit row.
-                addToEAMHistory(eamOnEAC_ds.Tables(0).Rows(0).Item(0).ToString, eam_ds.GetXml(), 1)
+                ' The history payload is the link row's XML, not the unit row.
+                addToEAMHistory(new_eam_uuid, eam_ds.GetXml(), 1)
             End If
         Catch ex As Exception
 
@@ -342,8 +343,8 @@ EndRoutine:
         Public MULTI_MODE As String
 
         Public Sub New(mode_name As String, multi_mode As String)
-            MODE_NAME = mode_name
-            MULTI_MODE = multi_mode
+            Me.MODE_NAME = mode_name
+            Me.MULTI_MODE = multi_mode
         End Sub
 
         Public Overrides Function ToString() As String

@@ -828,6 +828,13 @@ CREATE TABLE [dbo].[eam] (
     [user_tag_ident] nvarchar(255) NULL,
     [serial] nvarchar(255) NULL,
     [multi_mode] nvarchar(255) NULL,
+    [user_serial] nvarchar(255) NULL,
+    [conn_info] nvarchar(255) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_eam] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -843,7 +850,17 @@ CREATE TABLE [dbo].[eam_configuration_history] (
 GO
 
 CREATE TABLE [dbo].[eam_history] (
-    [eam_UUID] uniqueidentifier NULL
+    [eam_UUID] uniqueidentifier NULL,
+    [event_date] datetime NULL,
+    [action_type] int NULL,
+    [data_value] image NULL,
+    [org_agent_site] varchar(32) NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 

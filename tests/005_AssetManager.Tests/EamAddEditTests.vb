@@ -1,0 +1,44 @@
+''' <summary>The PdMAEYE (EAM) window of the controller screens: an EAM added to an EAC and read back, saved through the data layer.</summary>
+Public Class EamAddEditTests
+
+    ''' <summary>
+    ''' The window's add tab (mode 3, on an EAC) saves the new EAM (name, serial, user serial, address, mode) and links it
+    ''' to the EAC; opened to edit that EAM (mode 1, as the controller dashboard's "Edit PdMAEYE" opens it) it reads it back.
+    ''' </summary>
+    <Fact>
+    Public Sub AddEam_OnAnEac_IsSavedLinkedAndReadBackForEditing()
+        Using program As New ProgramBehindTheCheck()
+            Dim eac_uuid = Guid.NewGuid.ToString
+            Dim window_type = CObj(program.AssetManager).GetType.Assembly.GetType("AssetManager.FormEAMAddEdit", True)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim add As Form = Activator.CreateInstance(window_type)
+                    add.Show()
+                    CObj(add).formInitialize(3, program.Pdl, ProgramBehindTheCheck.SiteCode, program.AgentUuid.ToString, "", eac_uuid, ProgramBehindTheCheck.SiteCode)
+                    CType(ProgramBehindTheCheck.Member(add, "eamNewNameTB"), TextBox).Text = "Boiler feed EAM"
+                    CType(ProgramBehindTheCheck.Member(add, "eamNewSerialNumTB"), TextBox).Text = "EM-3003"
+                    CType(ProgramBehindTheCheck.Member(add, "eamNewUserSerialNumTB"), TextBox).Text = "BF-01"
+                    CType(ProgramBehindTheCheck.Member(add, "eamNewIPTB"), TextBox).Text = "10.0.0.31"
+                    CType(ProgramBehindTheCheck.Member(add, "eamNewMultiModeCB"), ComboBox).SelectedIndex = 1
+                    ProgramBehindTheCheck.Click(add, "addEAMToEACBtn")
+                    add.Close()
+                End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(shown)
+
+            Dim eam_uuid = program.Scalar("select e.UUID from eam e join eam_on_eac o on o.eam_UUID = e.UUID where o.eac_uuid = @eac", "@eac", eac_uuid).ToString
+            Assert.False(String.IsNullOrEmpty(eam_uuid))
+
+            Dim edit As Form = Activator.CreateInstance(window_type)
+            Try
+                edit.Show()
+                CObj(edit).formInitialize(1, program.Pdl, ProgramBehindTheCheck.SiteCode, program.AgentUuid.ToString, eam_uuid, "", "")
+                Assert.Equal({"Boiler feed EAM", "EM-3003", "BF-01", "10.0.0.31"},
+                             {"eamNameTB", "eamSerialNumTB", "eamUserSerialNumTB", "eamIPTB"}.Select(Function(n) CType(ProgramBehindTheCheck.Member(edit, n), TextBox).Text))
+                Assert.Equal("Trio", CType(ProgramBehindTheCheck.Member(edit, "eamMultiModeCB"), ComboBox).SelectedItem.ToString)
+            Finally
+                edit.Dispose()
+            End Try
+        End Using
+    End Sub
+
+End Class
