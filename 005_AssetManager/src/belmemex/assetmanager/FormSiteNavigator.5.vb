@@ -373,10 +373,14 @@ Partial Public Class FormSiteNavigator
     End Sub
 
     Public Sub getTaskStateCreateBusMessage(ByVal task_UUID As String)
-        Dim eacUUID As String = getCurrentEACUUIDFromSelectedSegment()
-        Dim taskJson As String = ""
-        taskJson &= """task_uuid"" : """ & task_UUID & """, "
-        Dim bodMessage As New eacDefinitions.bodInterface("getTaskState", "9.0", "1.0", UI.activeSelection.Agent.agent_uuid, "", eacUUID, "", "", "", taskJson, False)
+        Try
+            Dim eacUUID As String = getCurrentEACUUIDFromSelectedSegment()
+            Dim taskJson As String = ""
+            taskJson &= """task_uuid"" : """ & task_UUID & """, "
+            Dim bodMessage As New eacDefinitions.bodInterface("getTaskState", "9.0", "1.0", UI.activeSelection.Agent.agent_uuid, "", eacUUID, "", "", "", taskJson, False)
+            AzureBus.SendMessage(bodMessage.getJsonString)
+        Catch ex As Exception
+        End Try
     End Sub
 
 #End Region
