@@ -3,12 +3,13 @@ Imports System.Reflection
 ''' <summary>
 ''' A saved power test corrected in its result window, with the main program behind the licence check on the SQL Server
 ''' stand-in: opened from the history (waterfall) view's "Open Test Data", corrected through Options, Correct Displayed
-''' Data (FormCorrectionsDialog), recalculated, and stored through File, Save Changed Data (the data layer's postTestChanges).
+''' Data (FormCorrectionsDialog), recalculated, and stored through File, Save Changed Data (the data layer's postTestChanges),
+''' its swapped channels with it (the test's raw data re-saved).
 ''' </summary>
 Public Class CorrectionTests
 
     <Fact>
-    Public Sub SavedPowerTest_WithACorrectedPTRatio_IsRecalculated()
+    Public Sub SavedPowerTest_WithACorrectedPTRatioAndSwappedCurrents_IsRecalculatedAndStored()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 3")
             program.AddMeasurementLocations(uuid)
@@ -34,6 +35,8 @@ Public Class CorrectionTests
             ' 120 V and 10 A a phase, saved.
             WaterfallTests.SavePowerTest(program, refs, uuid, "2026-12-14 20:00:00")
             Assert.Equal(120.0, LineToNeutralVolts(program), 1)
+            Dim savedI1 = RawChannel(program, 23), savedI2 = RawChannel(program, 127)
+            Assert.NotEqual(savedI1, savedI2)
 
             ' The history of the asset's power tests, and its "Open Test Data" on the test.
             With program.Form.activeSelection.testHistory
@@ -57,11 +60,13 @@ Public Class CorrectionTests
             Assert.Empty(MessageBoxAnswerer.Run(Sub() ProgramBehindTheCheck.Invoke(waterfall, "OpenTestDataToolStripMenuItem_Click", Nothing, EventArgs.Empty), Function(caption, text) DialogResult.OK))
             Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormPowerFFT")
 
-            ' Options, Correct Displayed Data: the PT ratio made 2, OK (and not saved yet when the dialog asks on closing).
+            ' Options, Correct Displayed Data: the PT ratio made 2, the currents I1 and I2 swapped, OK (and not saved yet when the dialog asks on closing).
             Dim boxes = MessageBoxAnswerer.Run(Sub() MenuItem(window, "Options", "Correct Displayed Data").PerformClick(), Function(caption, text) DialogResult.No,
                 Sub(dialog)
                     If dialog.GetType.Name <> "FormCorrectionsDialog" Then Return
                     dialog.Controls.Find("txtPotentialTransformerScale", True).Single.Text = "2"
+                    Dim swap = CType(dialog.Controls.Find("cboSwapSignal", True).Single, ComboBox)
+                    swap.SelectedIndex = swap.Items.IndexOf("I1 and I2")
                     CType(dialog.Controls.Find("cmdOK", True).Single, Button).PerformClick()
                 End Sub)
             ' Asked on the dialog's closing whether to save the changes (answered No), and nothing else.
@@ -72,7 +77,8 @@ Public Class CorrectionTests
             Assert.False(CBool(atd.com.m_IsChangeSaved))
 
             ' File, Save Changed Data: the corrected results stored (240 V line to neutral), the corrected PT ratio with the
-            ' test's own values (location 97), and the test's header (belmemex_test_event) stamped with the time of the change.
+            ' test's own values (location 97), the test's header (belmemex_test_event) stamped with the time of the change, and
+            ' its raw data with the two current channels swapped.
             Dim started = DateTime.UtcNow.AddSeconds(-1)
             boxes = MessageBoxAnswerer.Run(Sub() MenuItem(window, "File", "Save Changed Data").PerformClick(), Function(caption, text) DialogResult.OK)
             Assert.Equal({"Data Saved|Save Complete!"}, boxes)
@@ -80,6 +86,8 @@ Public Class CorrectionTests
             Assert.Equal(2.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 97")))
             Dim headerUpdated = program.Scalar("select gmt_last_updated from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))
             Assert.InRange(CDate(headerUpdated), started, DateTime.UtcNow.AddSeconds(1))
+            Assert.Equal(savedI2, RawChannel(program, 23))
+            Assert.Equal(savedI1, RawChannel(program, 127))
             window.Close()
             waterfall.Close()
         End Using
@@ -87,6 +95,14 @@ Public Class CorrectionTests
 
     Private Shared Function LineToNeutralVolts(program As ProgramBehindTheCheck) As Double
         Return CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 79"))
+    End Function
+
+    ''' <summary>The stored samples of the test's raw channel on the given measurement location (23 I1, 127 I2).</summary>
+    Private Shared Function RawChannel(program As ProgramBehindTheCheck, mloc_id As Integer) As Single()
+        Dim bytes = CType(program.Scalar("select r.raw_data from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = @mloc", "@mloc", mloc_id), Byte())
+        Dim samples(bytes.Length \ 4 - 1) As Single
+        Buffer.BlockCopy(bytes, 0, samples, 0, bytes.Length)
+        Return samples
     End Function
 
     Private Shared Function MenuItem(window As Form, menu As String, item As String) As ToolStripItem

@@ -10,11 +10,13 @@ Public Enum TestTypes
     INRUSH = -1
     ' emaxCalculations.6 passes these for its demodulation and rotor evaluation simulations and
     ' as its inrush and eccentricity ids, and formats the raw inrush capture as
-    ' eUnbalanceLineVoltage; EmaxCalculations.3 tests 13 as the active power test.
+    ' eUnbalanceLineVoltage; EmaxCalculations.3 tests 13 as the active power test. The power test's
+    ' six-value samples (V1, Ia, V2, Ib, V3, Ic) take SignalModification's six-value branch under
+    ' UnbalancedVoltage, as the corrections dialog's voltage swaps for test 13 need.
     DEMOD = BelmemexTestTypes.eDemodulation
     ROV = BelmemexTestTypes.eRotorEvaluation
     ACTIVETEST = BelmemexTestTypes.POWER_ACTIVE
-    UnbalancedVoltage = BelmemexTestTypes.eUnbalanceLineVoltage
+    UnbalancedVoltage = BelmemexTestTypes.POWER_ACTIVE
     Startup = BelmemexTestTypes.eInrush
     DynamicEccentricity = BelmemexTestTypes.eEccentricity
     ' Invented: the code gives no id for the names below; each keeps a number no test type uses.
