@@ -46,7 +46,12 @@ CREATE TABLE [dbo].[aa_user_global] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [rstat_type_code] int NULL
+    [rstat_type_code] int NULL,
+    [by_agent_site] varchar(32) NULL,
+    [tmp_id] int NULL,
+    [user_defined] bit NULL,
+    [date_created] datetime NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2577,7 +2582,10 @@ INSERT INTO [dbo].[ref_belmemex_meas_loc_type] ([belmemex_mloc_type_id], [belmem
 -- The induction motor's global warning limits (005 getGlobalAATemplate, keyed by the type's id; the add-asset window
 -- gives them to each new asset of the type): voltage and current imbalance of the EMAX power test, alert above (calc
 -- type 1, severity 5) and alarm above (calc type 5, severity 10), each settable from 0 to 100 % with two decimals.
-INSERT INTO [dbo].[aa_belmemex_global] ([belmemex_g_aa_id], [belmemex_as_type_id], [rstat_type_code]) VALUES (1, 1, 1)
+-- The global limits are the system's own: their author (by_agent_uuid, which the data layer's global list joins to
+-- agent: 032 q_belmemex_aa_by_belmemex_global, read when a warning template is made) is the system agent, on no site.
+INSERT INTO [dbo].[agent] ([agent_uuid], [name], [agent_db_site], [agent_db_id], [agent_type_code], [org_agent_site], [rstat_type_code]) VALUES ('00000000-0000-0000-0000-000000000001', 'BelmeMex', 'BELMEMEX', 1, 1, 'BELMEMEX', 1)
+INSERT INTO [dbo].[aa_belmemex_global] ([belmemex_g_aa_id], [belmemex_as_type_id], [by_agent_uuid], [rstat_type_code]) VALUES (1, 1, '00000000-0000-0000-0000-000000000001', 1)
 INSERT INTO [dbo].[severity_type] ([severity_rank]) VALUES ('5'), ('10')
 INSERT INTO [dbo].[ref_belmemex_aa_meas_loc] ([belmemex_as_sect_id], [belmemex_mloc_id], [belmemex_mloc_type_id], [min_value], [max_value], [decimal_point]) VALUES (1, 82, 82, 0, 100, 2), (1, 19, 19, 0, 100, 2)
 INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_mloc_type_id], [ordering_seq]) VALUES (1, 82, 1), (1, 19, 2)

@@ -259,6 +259,10 @@ Partial Public Class FormManageTemplates
         ' Requires at least one technology tab with test points, because only non-empty list views
         ' are stored in the list. With none, index 0 throws.
         listview = CType(_listViewPtrList(0), ListView)
+        ' Its tabs come to the front (the first technology may have no test points), so the list
+        ' shown is the one whose point the boxes below hold.
+        _tabControlBoxAA.SelectedTab = CType(listview.Parent.Parent.Parent, TabPage)
+        CType(listview.Parent.Parent, TabControl).SelectedTab = CType(listview.Parent, TabPage)
         listview.Select()
         ' Selecting the first item makes sure SelectedIndices(0) below has an entry.
         listview.Items(0).Selected = True

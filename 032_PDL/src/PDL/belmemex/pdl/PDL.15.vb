@@ -491,6 +491,7 @@ Namespace PDL.belmemex.pdl
                     End If
                 Next
                 updateDB(asset_edit_ds.DataSetName, asset_edit_ds, , , selected_site)
+                Return True
             Catch ex As Exception
                 Return False
             End Try

@@ -440,7 +440,7 @@ Partial Public Class PDL
 
         Try
             new_dataset.DataSetName = "insert_user_aa"
-            result = insertIntoDB("insert_user_aa", incoming_dataset, return_keys_dataset, "", "", True, 1, selected_site)
+            result = insertIntoDB("insert_user_aa", new_dataset, return_keys_dataset, "", "", True, 1, selected_site)
         Catch ex As Exception
             result = False
         End Try

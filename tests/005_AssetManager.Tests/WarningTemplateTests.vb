@@ -1,0 +1,91 @@
+Imports belmemex.util
+
+''' <summary>The warning templates, from the main program's Assets menu (Manage Warning Templates...): a template made, its levels changed and saved;
+''' and a template assigned to an asset (the command the test history's menu sends).</summary>
+Public Class WarningTemplateTests
+
+    <Fact>
+    Public Sub ManageTemplates_AddedTemplate_KeepsItsChangedAlarmLevel()
+        Using program As New ProgramBehindTheCheck()
+            ' The logged-in agent, the template's author.
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim tree_nodes As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageTemplates(program)
+                    ' Add: the add-template window names the template for the type and saves it; the tree shows it, chosen.
+                    ClickToolBar(manager, "Add")
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    For Each type_node As TreeNode In tree.Nodes
+                        tree_nodes.Add(type_node.Text)
+                        tree_nodes.AddRange(type_node.Nodes.Cast(Of TreeNode)().Select(Function(n) type_node.Text & "/" & n.Text))
+                    Next
+                    ' Its first warning point (voltage imbalance) is shown; its alarm level typed in and saved with OK.
+                    ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(manager, "TextBoxAlarmAbove5"), TextBox), "4")
+                    ProgramBehindTheCheck.Click(manager, "ButtonOk")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType.Name <> "FormAddTemplate" Then Return
+                    CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Pumps"
+                    ProgramBehindTheCheck.Click(window, "ButtonOk")
+                    If window.Visible Then window.Close()
+                End Sub)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Induction Motor", "Induction Motor/Pumps"}, tree_nodes)
+            Dim saved As New DataSet
+            saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_user_global where tmp_name = 'Pumps'"), Byte())))
+            Assert.Equal("4", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AssignTemplate_ChosenTemplate_IsTheAssetsWarningReference()
+        Using program As New ProgramBehindTheCheck()
+            ' The right to assign assets to templates.
+            program.GrantRights(CType(17, agentRightsEnum))
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            ' A template of the induction motor, as the add-template window stores it (alarm above 4 on voltage imbalance).
+            Dim limits = BelmemexDataset.GetUserInnerAADataset()
+            limits.Tables(0).Rows.Add(82, 10, 5, 1, "4", Nothing, Nothing, 1)
+            program.Exec("insert into aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, by_agent_site, tmp_name, tmp_id, user_defined, data_value, rstat_type_code) values (7, 1, @agent, @site, 'Pumps', 1, 1, @data, 1)",
+                         "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            Dim asset_uuid = program.NewAsset("Motor 9", program.NewFolder("Line 5"))
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            Dim offered As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("templateWarningSettingsAsset", "AssetManager")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormTempWarningSettings")
+                    offered = CType(ProgramBehindTheCheck.Member(window, "ComboBoxTemplate"), ComboBox).Items.Cast(Of Object)().Select(Function(i) CStr(i.Text)).ToArray()
+                    ProgramBehindTheCheck.Click(window, "ButtonOk")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Pumps"}, offered)
+            Assert.Equal("0", program.Scalar("select lc_aa_local_as from asset where UUID = @uuid", "@uuid", asset_uuid))
+            Assert.Equal(7, CInt(program.Scalar("select lc_aa_tmp_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+        End Using
+    End Sub
+
+    Private Shared Function OpenManageTemplates(program As ProgramBehindTheCheck) As Form
+        program.Form.ConstructUIMenus()
+        Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+        program.Form.Show()
+        assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Warning Templates...").PerformClick()
+        Application.DoEvents()
+        Return ProgramBehindTheCheck.OpenForm("FormManageTemplates")
+    End Function
+
+    ''' <summary>Clicks a button of a window's toolbar, as the user does.</summary>
+    Private Shared Sub ClickToolBar(window As Form, text As String)
+        Dim bar = CType(ProgramBehindTheCheck.Member(window, "ToolBar1"), ToolBar)
+        Dim button = bar.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.Text = text)
+        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(bar, {New ToolBarButtonClickEventArgs(button)})
+        Application.DoEvents()
+    End Sub
+
+End Class
