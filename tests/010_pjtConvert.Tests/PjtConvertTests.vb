@@ -106,7 +106,7 @@ Public Class PjtConvertTests
         Assert.Equal("North Plant", Scalar("select user_tag_ident from site where site_code = '" & site_code & "'"))
         Assert.Equal(2, CInt(Scalar("select count(*) from site_database where db_site = '" & site_code & "'")))
         Assert.Equal(1, CInt(Scalar("select count(*) from segment_on_site where site_code = '" & site_code & "'")))
-        Assert.Equal("ADMINISTRATOR", CStr(Scalar("select name from agent")).ToUpper())
+        Assert.Equal("ADMINISTRATOR", CStr(Scalar("select name from agent where agent_uuid in (select agent_uuid from agent_on_site where site_code = '" & site_code & "')")).ToUpper())
         Assert.Equal(1, CInt(Scalar("select count(*) from agent_on_site where site_code = '" & site_code & "'")))
         ' Its data file is the copy of the default database at the chosen location.
         Assert.True(File.Exists(Path.Combine(root, "Utility", "belmemex_db.mdf")))
