@@ -172,7 +172,7 @@ Partial Public Class clsImportExport
                     password_info_ds.Tables("password_info").Rows.Add(password_info_row)
                     agent_row("data_value") = password_info_ds.GetXml
                 Next
-                insert_agent_dataset = _pdo.createBelmeMexAgent(insert_agent_dataset, , , _ui.activeSelection.site.site_code, 2)
+                _pdo.createBelmeMexAgent(insert_agent_dataset, , , _ui.activeSelection.site.site_code, 2)
             End If
 
             current_agent_dataset = New DataSet
@@ -207,7 +207,7 @@ Partial Public Class clsImportExport
                 insert_agent_dataset = New DataSet
                 insert_agent_dataset = Global.belmemex.util.General.copyTableToNewDataset(agent_dataset.Tables("agent"), "insert_agent")
                 insert_agent_dataset.Tables(0).TableName = "q_belmemex_agent_list"
-                insert_agent_dataset = _pdo.createAgent(insert_agent_dataset, , , _ui.activeSelection.site.site_code, 2)
+                _pdo.createAgent(insert_agent_dataset, , , _ui.activeSelection.site.site_code, 2)
             End If
 
         Catch ex As Exception

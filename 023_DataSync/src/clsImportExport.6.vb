@@ -154,15 +154,13 @@ Partial Public Class clsImportExport
         Next
     End Sub
     Private Sub SetUpdateAuditInfo(site_code As String, gmt_Event As String, ByRef incoming_dataset As DataSet)
-        ' Every table must carry all five columns. A missing one throws and leaves the remaining
-        ' rows unstamped.
         For Each dt As DataTable In incoming_dataset.Tables
             For Each dr As DataRow In dt.Rows
                 dr("gmt_last_updated") = gmt_Event
                 dr("last_upd_db_site") = site_code
                 dr("last_upd_db_id") = 1
                 dr("rstat_type_code") = 1
-                dr("lc_IsPending") = 0
+                If dt.Columns.Contains("lc_IsPending") Then dr("lc_IsPending") = 0
             Next
         Next
     End Sub

@@ -152,13 +152,7 @@ Partial Public Class clsImportExport
         package_ds.ReadXmlSchema(pdd_file_path)
         package_ds.ReadXml(pdd_file_path.Replace(".pdd", ".pdx"))
         If Not package_ds.Tables.Contains(table_name) Then Return Nothing
-        ' The reference tables keep the audit columns but no lc_IsPending: each row gets those it has.
-        Dim audit As New Dictionary(Of String, Object) From {{"gmt_last_updated", gmt_event}, {"last_upd_db_site", _ui.activeselection.site.site_code}, {"last_upd_db_id", 1}, {"rstat_type_code", 1}, {"lc_IsPending", 0}}
-        For Each row As DataRow In package_ds.Tables(table_name).Rows
-            For Each column In audit.Keys.Where(Function(c) row.Table.Columns.Contains(c))
-                row(column) = audit(column)
-            Next
-        Next
+        SetUpdateAuditInfo(_ui.activeselection.site.site_code, gmt_event, package_ds)
         Dim current_ds As DataSet = _pdo.getTableDataList(table_name, False, "")
         Dim table As DataTable = package_ds.Tables(table_name)
         For i As Integer = table.Rows.Count - 1 To 0 Step -1

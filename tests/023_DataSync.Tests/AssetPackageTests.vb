@@ -55,6 +55,70 @@ Public Class AssetPackageTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnAssetExportedOnTheNetworkIsImportedIntoTheTestersLocalDatabase()
+        Dim package = Path.Combine(Path.GetTempPath(), "asset-" & Guid.NewGuid.ToString("N") & ".pdp")
+        Try
+            Using program As New ProgramBehindTheCheck()
+                program.Form.activeSelection.CurrentDBVersion = "1040.0.0"
+                program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+                program.Form.ConstructUIMenus()
+                Dim asset = program.NewAsset("Pump A")
+                ' Its nameplate horsepower (200), as saved on the network.
+                program.Exec(ProgramBehindTheCheck.NetworkDatabase,
+                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1)",
+                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode)
+                ' The asset selected in the site navigator, exported from the DataSync menu.
+                program.Form.activeSelection.NodeType = "asset"
+                program.Form.activeSelection.setSingleSelectMode()
+                With program.Form.activeSelection.asset
+                    .asset_UUID = asset
+                    .asset_org_site = ProgramBehindTheCheck.SiteCode
+                    .name = "Pump A"
+                    .as_db_site = "BELMEMEX"
+                    .as_db_id = "1"
+                    .as_type_code = "1"
+                    .asset_segmentsite = ProgramBehindTheCheck.SiteCode
+                    .asset_segment_uuid = program.VirtualSegment.ToString
+                    .belmemex_as_type_id = "1"
+                End With
+                Assert.Equal({"Single Asset Export|Single Asset Export has completed successfully!"}, WithFileDialog(package, Sub() DataSyncMenu(program, "Export Asset...").PerformClick()))
+
+                ' Off the network the tester works on its local database (its site's folder down-synced before).
+                Dim folder = Guid.NewGuid
+                program.Exec(ProgramBehindTheCheck.LocalDatabase,
+                             "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
+                             "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg)",
+                             "@sg", folder, "@site", ProgramBehindTheCheck.SiteCode)
+                Dim local_token = ProgramBehindTheCheck.GetField(ProgramBehindTheCheck.GetField(program.Form, "_localPDO"), "_connectToken")
+                PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterLocal)
+                program.Pdl.inititializePDO(Global.belmemex.util.AppMode.FieldTesterLocal, program.Form.Licensing, Nothing, ProgramBehindTheCheck.ProgramFolder, local_token)
+                ' The folder selected in the site navigator, the package imported into it from the DataSync menu.
+                program.Form.activeSelection.NodeType = "segment"
+                With program.Form.activeSelection.segment
+                    .segment_site = ProgramBehindTheCheck.SiteCode
+                    .segment_uuid = folder.ToString
+                    .name = "Plant"
+                End With
+                Dim boxes = WithFileDialog(package, Sub() DataSyncMenu(program, "Import Asset...").PerformClick())
+
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
+                Assert.Equal("Pump A", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
+                Assert.Equal(200.0, CDbl(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 8", "@a", asset)))
+                ' The exporting agent came with the package.
+                Assert.Equal("Administrator", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+                Assert.Equal(folder.ToString, program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select segment_uuid from asset_on_segment where asset_UUID = @a", "@a", asset).ToString)
+            End Using
+        Finally
+            File.Delete(package)
+        End Try
+    End Sub
+
+    Private Shared Function DataSyncMenu(program As ProgramBehindTheCheck, caption As String) As MenuItem
+        Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+        Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = caption)
+    End Function
+
     ''' <summary>
     ''' Runs the action on a UI thread that answers the file dialog with file_name and every message box with Yes/OK;
     ''' gives the message boxes shown. The dialog fills its file list from a worker thread: it is answered once it has
