@@ -64,10 +64,11 @@ Public Class AssetPackageTests
                 program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
                 program.Form.ConstructUIMenus()
                 Dim asset = program.NewAsset("Pump A")
-                ' Its nameplate horsepower (200), as saved on the network.
+                ' Its nameplate horsepower (200) and a power test, as saved on the network.
                 program.Exec(ProgramBehindTheCheck.NetworkDatabase,
-                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1)",
-                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode)
+                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1);" &
+                             "insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, '2026-12-01 10:00:00', 13, 1, @site, 2, 1, 0, 1, newid(), @agent, @site, 1, 1)",
+                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode, "@agent", program.AgentUuid)
                 ' The asset selected in the site navigator, exported from the DataSync menu.
                 program.Form.activeSelection.NodeType = "asset"
                 program.Form.activeSelection.setSingleSelectMode()
@@ -105,6 +106,7 @@ Public Class AssetPackageTests
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
                 Assert.Equal("Pump A", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
                 Assert.Equal(200.0, CDbl(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 8", "@a", asset)))
+                Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from belmemex_test_event where asset_UUID = @a and test_type_id = 13", "@a", asset)))
                 ' The exporting agent came with the package.
                 Assert.Equal("Administrator", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
                 Assert.Equal(folder.ToString, program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select segment_uuid from asset_on_segment where asset_UUID = @a", "@a", asset).ToString)
