@@ -142,6 +142,31 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TwoWaySyncBringsTheTestersNewAssetUpAndTheNetworksChangeDown()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            ' A down-sync through the DataSync window brings the site, its folder and an asset to the tester.
+            Dim fan = program.NewAsset("Fan 7")
+            SelectAsset(program, fan, "Fan 7")
+            Assert.Equal({"Sync Complete|DataSync complete."}, SyncThroughTheWindow(program, "BtnDownSync", True))
+
+            ' Off the network the tester adds an asset (pending); on the network the fan is renamed.
+            Dim local_pdo = ProgramBehindTheCheck.GetField(program.Form, "_localPDO")
+            Dim offline = program.Pdl.Clone()
+            offline.inititializePDO(Global.belmemex.util.AppMode.FieldTesterLocal, program.Form.Licensing, Nothing, ProgramBehindTheCheck.ProgramFolder, ProgramBehindTheCheck.GetField(local_pdo, "_connectToken"))
+            Dim pump = NewAsset(program, offline, "Pump 9")
+            program.Exec(ProgramBehindTheCheck.NetworkDatabase, "update asset set user_tag_ident = 'Fan 7 north', gmt_last_updated = @now where UUID = @a", "@now", DateTime.UtcNow, "@a", fan)
+
+            ' Back on the network, Two Way from the DataSync window with the fan in the sync list.
+            Dim boxes = SyncThroughTheWindow(program, "BtnTwoWay", True)
+
+            Assert.Equal({"Sync Complete|DataSync complete."}, boxes)
+            Assert.Equal("Pump 9", program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select user_tag_ident from asset where UUID = @a", "@a", pump))
+            Assert.Equal("Fan 7 north", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", fan))
+        End Using
+    End Sub
+
     ''' <summary>The asset selected in the site navigator.</summary>
     Private Shared Sub SelectAsset(program As ProgramBehindTheCheck, asset As String, name As String)
         program.Form.activeSelection.NodeType = "asset"
