@@ -64,11 +64,26 @@ Public Class AssetPackageTests
                 program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
                 program.Form.ConstructUIMenus()
                 Dim asset = program.NewAsset("Pump A")
+                ' The technician who made the asset's test: an account with a password, saved as the account wizard saves it.
+                Dim account As DataSet = program.Pdl.getBelmeMexAgentTemplate()
+                account.Tables("q_belmemex_belmemex_agent").Rows.Add(account.Tables("q_belmemex_belmemex_agent").NewRow())
+                With account.Tables("q_belmemex_belmemex_agent").Rows(0)
+                    .Item("logon") = "tech"
+                    .Item("first_name") = "Tom"
+                    .Item("last_name") = "Tech"
+                    .Item("password") = "Secret123"
+                    .Item("status") = 1
+                End With
+                Dim keys As New DataSet
+                Assert.True(program.Pdl.createBelmeMexAgent(account, keys, False, ProgramBehindTheCheck.SiteCode))
+                Dim tech = New Guid(keys.Tables("keys").Rows(0)("value").ToString)
+                program.Exec(ProgramBehindTheCheck.NetworkDatabase, "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'tech', @site, 0, 3, @site, 1, 1)",
+                             "@uuid", tech, "@site", ProgramBehindTheCheck.SiteCode)
                 ' Its nameplate horsepower (200) and a power test, as saved on the network.
                 program.Exec(ProgramBehindTheCheck.NetworkDatabase,
                              "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1);" &
                              "insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, '2026-12-01 10:00:00', 13, 1, @site, 2, 1, 0, 1, newid(), @agent, @site, 1, 1)",
-                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode, "@agent", program.AgentUuid)
+                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode, "@agent", tech)
                 ' The asset selected in the site navigator, exported from the DataSync menu.
                 program.Form.activeSelection.NodeType = "asset"
                 program.Form.activeSelection.setSingleSelectMode()
@@ -107,8 +122,10 @@ Public Class AssetPackageTests
                 Assert.Equal("Pump A", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
                 Assert.Equal(200.0, CDbl(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 8", "@a", asset)))
                 Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from belmemex_test_event where asset_UUID = @a and test_type_id = 13", "@a", asset)))
-                ' The exporting agent came with the package.
+                ' The exporting agent and the test's technician came with the package, the password as the network holds it.
                 Assert.Equal("Administrator", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+                Assert.Equal(CType(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select password from belmemex_agent where agent_uuid = @u", "@u", tech), Byte()),
+                             CType(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select password from belmemex_agent where agent_uuid = @u", "@u", tech), Byte()))
                 Assert.Equal(folder.ToString, program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select segment_uuid from asset_on_segment where asset_UUID = @a", "@a", asset).ToString)
             End Using
         Finally
