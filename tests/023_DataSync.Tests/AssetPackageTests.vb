@@ -55,6 +55,89 @@ Public Class AssetPackageTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnAssetExportedOnTheNetworkIsImportedIntoTheTestersLocalDatabase()
+        Dim package = Path.Combine(Path.GetTempPath(), "asset-" & Guid.NewGuid.ToString("N") & ".pdp")
+        Try
+            Using program As New ProgramBehindTheCheck()
+                program.Form.activeSelection.CurrentDBVersion = "1040.0.0"
+                program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+                program.Form.ConstructUIMenus()
+                Dim asset = program.NewAsset("Pump A")
+                ' The technician who made the asset's test: an account with a password, saved as the account wizard saves it.
+                Dim account As DataSet = program.Pdl.getBelmeMexAgentTemplate()
+                account.Tables("q_belmemex_belmemex_agent").Rows.Add(account.Tables("q_belmemex_belmemex_agent").NewRow())
+                With account.Tables("q_belmemex_belmemex_agent").Rows(0)
+                    .Item("logon") = "tech"
+                    .Item("first_name") = "Tom"
+                    .Item("last_name") = "Tech"
+                    .Item("password") = "Secret123"
+                    .Item("status") = 1
+                End With
+                Dim keys As New DataSet
+                Assert.True(program.Pdl.createBelmeMexAgent(account, keys, False, ProgramBehindTheCheck.SiteCode))
+                Dim tech = New Guid(keys.Tables("keys").Rows(0)("value").ToString)
+                program.Exec(ProgramBehindTheCheck.NetworkDatabase, "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'tech', @site, 0, 3, @site, 1, 1)",
+                             "@uuid", tech, "@site", ProgramBehindTheCheck.SiteCode)
+                ' Its nameplate horsepower (200) and a power test, as saved on the network.
+                program.Exec(ProgramBehindTheCheck.NetworkDatabase,
+                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1);" &
+                             "insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, '2026-12-01 10:00:00', 13, 1, @site, 2, 1, 0, 1, newid(), @agent, @site, 1, 1)",
+                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode, "@agent", tech)
+                ' The asset selected in the site navigator, exported from the DataSync menu.
+                program.Form.activeSelection.NodeType = "asset"
+                program.Form.activeSelection.setSingleSelectMode()
+                With program.Form.activeSelection.asset
+                    .asset_UUID = asset
+                    .asset_org_site = ProgramBehindTheCheck.SiteCode
+                    .name = "Pump A"
+                    .as_db_site = "BELMEMEX"
+                    .as_db_id = "1"
+                    .as_type_code = "1"
+                    .asset_segmentsite = ProgramBehindTheCheck.SiteCode
+                    .asset_segment_uuid = program.VirtualSegment.ToString
+                    .belmemex_as_type_id = "1"
+                End With
+                Assert.Equal({"Single Asset Export|Single Asset Export has completed successfully!"}, WithFileDialog(package, Sub() DataSyncMenu(program, "Export Asset...").PerformClick()))
+
+                ' Off the network the tester works on its local database (its site's folder down-synced before).
+                Dim folder = Guid.NewGuid
+                program.Exec(ProgramBehindTheCheck.LocalDatabase,
+                             "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
+                             "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg)",
+                             "@sg", folder, "@site", ProgramBehindTheCheck.SiteCode)
+                Dim local_token = ProgramBehindTheCheck.GetField(ProgramBehindTheCheck.GetField(program.Form, "_localPDO"), "_connectToken")
+                PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterLocal)
+                program.Pdl.inititializePDO(Global.belmemex.util.AppMode.FieldTesterLocal, program.Form.Licensing, Nothing, ProgramBehindTheCheck.ProgramFolder, local_token)
+                ' The folder selected in the site navigator, the package imported into it from the DataSync menu.
+                program.Form.activeSelection.NodeType = "segment"
+                With program.Form.activeSelection.segment
+                    .segment_site = ProgramBehindTheCheck.SiteCode
+                    .segment_uuid = folder.ToString
+                    .name = "Plant"
+                End With
+                Dim boxes = WithFileDialog(package, Sub() DataSyncMenu(program, "Import Asset...").PerformClick())
+
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
+                Assert.Equal("Pump A", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
+                Assert.Equal(200.0, CDbl(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 8", "@a", asset)))
+                Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from belmemex_test_event where asset_UUID = @a and test_type_id = 13", "@a", asset)))
+                ' The exporting agent and the test's technician came with the package, the password as the network holds it.
+                Assert.Equal("Administrator", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
+                Assert.Equal(CType(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select password from belmemex_agent where agent_uuid = @u", "@u", tech), Byte()),
+                             CType(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select password from belmemex_agent where agent_uuid = @u", "@u", tech), Byte()))
+                Assert.Equal(folder.ToString, program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select segment_uuid from asset_on_segment where asset_UUID = @a", "@a", asset).ToString)
+            End Using
+        Finally
+            File.Delete(package)
+        End Try
+    End Sub
+
+    Private Shared Function DataSyncMenu(program As ProgramBehindTheCheck, caption As String) As MenuItem
+        Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+        Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = caption)
+    End Function
+
     ''' <summary>
     ''' Runs the action on a UI thread that answers the file dialog with file_name and every message box with Yes/OK;
     ''' gives the message boxes shown. The dialog fills its file list from a worker thread: it is answered once it has
