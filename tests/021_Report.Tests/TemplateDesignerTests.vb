@@ -157,6 +157,45 @@ Public Class TemplateDesignerTests
         Assert.Equal({"10:1", "11:1+1", "12:1+2", "21:2+1", "22:2+2"}, layouts.Select(Function(l) l.Key & ":" & l.Value).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' An older installation's list (its system templates name Blank.xml, no longer shipped) with a saved template: Report
+    ''' Selection takes the shipped system templates, so Create New's "1 over 2" and Design open that layout; the saved
+    ''' template stays listed.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateNewFromAnOlderInstallationsList()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim layout As String = Nothing
+        Try
+            Dim older As String = Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(templates, "TemplateDef.def")), "<filename>T\d\d\.xml</filename>", "<filename>Blank.xml</filename>")
+            File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), older.Replace("</TemplateDef>", "<UserDefinedTemplates><asset_type>1</asset_type><name>Older layout</name><filename>Older layout.xml</filename></UserDefinedTemplates></TemplateDef>"))
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = _db.Component()
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                        list.SelectedIndex = list.Items.IndexOf("Detailed")
+                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                        CType(window.Controls.Find("ButtonTemplate12", True).Single(), Button).PerformClick()
+                        Dim designer As Form = Design(window, "ButtonDesign")
+                        layout = AreasByRow(designer)
+                        designer.Close()
+                    Finally
+                        window.Close()
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+            Assert.Empty(shown)
+            Assert.Contains("<name>Older layout</name>", File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")))
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+        End Try
+        Assert.Equal("1+2", layout)
+    End Sub
+
     ''' <summary>The data areas (ShapeBorder_ shapes) of the designer's page, counted by row, top to bottom ("1+2").</summary>
     Private Shared Function AreasByRow(designer As Form) As String
         Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)

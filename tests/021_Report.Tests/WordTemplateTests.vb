@@ -125,9 +125,11 @@ Public Class WordTemplateTests
 
     ''' <summary>
     ''' Answers the next file dialog on this thread (Mono draws it as a managed form): types the path into its file name box
-    ''' and presses its Save button.
+    ''' and presses its Save button. The dialog opens in the folder Mono remembers (~/.mono/mwf_config LastFolder, which other
+    ''' runs share and may have removed): it is set to the file's folder first.
     ''' </summary>
     Private Shared Sub SaveDialogAnswer(path As String)
+        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", IO.Path.GetDirectoryName(path)})
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick,
             Sub()

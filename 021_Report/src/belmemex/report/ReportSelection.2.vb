@@ -221,8 +221,20 @@ Partial Public Class ReportSelection
             templatesFolder = Path.Combine(assemblyLocation, "Templates")
             templateDefFile = Path.Combine(templatesFolder, "TemplateDef.xml")
             templateDefDefault = Path.Combine(templatesFolder, "TemplateDef.def")
-            ' TemplateDef.def is copied only when TemplateDef.xml is missing, so an existing
-            ' TemplateDef.xml is never overwritten. A failed copy is ignored.
+            ' TemplateDef.def is copied when TemplateDef.xml is missing. An existing TemplateDef.xml
+            ' keeps its saved templates and takes the system templates of TemplateDef.def (an older
+            ' installation's list names layouts no longer shipped). A failed copy is ignored.
+            If File.Exists(templateDefFile) AndAlso File.Exists(templateDefDefault) Then
+                Try
+                    Dim shipped As New DataSet, kept As New DataSet
+                    shipped.ReadXml(templateDefDefault)
+                    kept.ReadXml(templateDefFile)
+                    If kept.Tables.Contains("SystemTemplates") Then kept.Tables("SystemTemplates").Clear()
+                    kept.Merge(shipped.Tables("SystemTemplates"))
+                    kept.WriteXml(templateDefFile, XmlWriteMode.WriteSchema)
+                Catch ex As Exception
+                End Try
+            End If
             If Not File.Exists(templateDefFile) Then
                 If File.Exists(templateDefDefault) Then
                     Try

@@ -55,7 +55,8 @@ Partial Public Class belmemexDesigner
     End Sub
 
     Private Sub MyBase_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
-        ValidateClickedControl(e.X, e.Y)
+        Dim screen_pt As Point = Me.PointToScreen(e.Location)
+        ValidateClickedControl(screen_pt.X, screen_pt.Y)
     End Sub
 
     Private Sub ContextMenu1_Popup(sender As Object, e As EventArgs) Handles ContextMenu1.Popup
