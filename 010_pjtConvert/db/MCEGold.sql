@@ -1275,7 +1275,24 @@ GO
 CREATE TABLE [dbo].[ref_belmemex_as_chr] (
     [ac_db_site] varchar(32) NULL,
     [ac_db_id] int NULL,
-    [ac_type_code] int NULL
+    [ac_type_code] int NULL,
+    [belmemex_as_type_id] int NULL,
+    [wv_name] nvarchar(255) NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[ref_belmemex_as_num] (
+    [belmemex_as_type_id] int NULL,
+    [wv_name] nvarchar(255) NULL,
+    [an_db_site] varchar(32) NULL,
+    [an_db_id] int NULL,
+    [an_type_code] int NULL,
+    [eu_db_site] varchar(32) NULL,
+    [eu_db_id] int NULL,
+    [eu_type_code] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -246,6 +246,7 @@ Partial Public Class clsconvert
                     For I = 0 To CShort(TSSettings_DataSet.Tables(0).Rows.Count - 1)
                         drSettings = TSSettings_DataSet.Tables(0).Rows(I)
                         drTSValue = TSValue_DataSet.Tables(0).NewRow
+                        drTSValue("UUID") = Guid.NewGuid
                         drTSValue("asset_org_site") = mGlobal_iSiteCode
                         drTSValue("asset_uuid") = AssetUUId
                         drTSValue("ts_id") = drSettings.Item("ts_id")

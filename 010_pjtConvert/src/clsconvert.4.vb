@@ -51,6 +51,8 @@ Partial Public Class clsconvert
             rSpecAdapter.SelectCommand.Parameters.AddWithValue("@type", rMachineAsChr.Tables(0).Rows(0).Item("mtrtype"))
             rSpec = New DataSet
             rSpecAdapter.Fill(rSpec, "AsChr")
+            ' No characteristic mapped for this motor type: nothing to read (an empty column list is no query).
+            If rSpec.Tables(0).Rows.Count = 0 Then Return True
 
             sSelSql = "Select "
             For Each rWork In rSpec.Tables(0).Rows

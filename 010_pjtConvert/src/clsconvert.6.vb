@@ -369,7 +369,8 @@ Partial Public Class clsconvert
 
             dsTemp.Tables.Add("Temp")
             For Each oCol As DataColumn In dsChild.Tables(0).Columns
-                If oCol.DataType Is Type.GetTypeFromProgID(202) Then
+                ' A wide-text column (ADO type 202) is a String column here; Mono has no ProgID lookup (GetTypeFromProgID throws).
+                If oCol.DataType Is GetType(String) Then
 
                     dsTemp.Tables(0).Columns.Add(oCol.ColumnName, System.Type.GetType("System.String"))
                 Else

@@ -398,6 +398,7 @@ Public Class frmProgress
             oConvert.set_sqlConnection = _sqlConnection
             oConvert.set_progressFormInstance(Me)
             oConvert.CallingForm = Me
+            oConvert.initilizeGlobalSegmentDataTable()
 
             BeginConversion(dsAccess, AccessOleConnection, mGlobal.mGlobal_sOrigDB, mGlobal.mGlobal_sOrigDB, Me)
 

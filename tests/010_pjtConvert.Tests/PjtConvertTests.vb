@@ -113,4 +113,74 @@ Public Class PjtConvertTests
         Directory.Delete(Path.GetDirectoryName(root), True)
     End Sub
 
+    ''' <summary>A table of the WinVis database: columns "name" (text), "name:int" or "name:date", rows of values in order.</summary>
+    Private Shared Sub AddTable(ByVal source As DataSet, ByVal name As String, ByVal columns As String, ParamArray rows()() As Object)
+        Dim table = source.Tables.Add(name)
+        For Each column In columns.Split(","c)
+            Dim parts = column.Split(":"c)
+            table.Columns.Add(parts(0), If(parts.Length = 1, GetType(String), If(parts(1) = "int", GetType(Integer), GetType(DateTime))))
+        Next
+        For Each row In rows
+            table.Rows.Add(row)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' WinvisConvertdb behind the check: a WinVis database (the Access source, here the stand-in's file) with two motors is
+    ''' chosen, the site window started; the conversion makes the new database and converts each motor to an asset.
+    ''' </summary>
+    <Fact>
+    Public Sub WinvisConversionConvertsTheMotorsToAssets()
+        Dim root = Installation()
+        Dim here = Path.GetDirectoryName(New Uri(GetType(PjtConvertTests).Assembly.CodeBase).LocalPath)
+        For Each file_path In Directory.GetFiles(here).Where(Function(f) f.EndsWith(".dll") OrElse f.EndsWith(".exe"))
+            Dim target = Path.Combine(root, "Utility", Path.GetFileName(file_path))
+            If Not File.Exists(target) Then File.Copy(file_path, target)
+        Next
+        Dim winvis As New DataSet("WinVis")
+        AddTable(winvis, "machine", "KeyVal,mtrtype:int,vlt,Date:date,ManuID,DateMan:date,DateInst:date,manumodel,Tag,Desc,machserial,AssetID",
+                 New Object() {"M-100", 3, "480", New DateTime(2004, 3, 1), DBNull.Value, DBNull.Value, DBNull.Value, "", "Cooling Pump", "Pump house", "", ""},
+                 New Object() {"M-200", 3, "4160", New DateTime(2004, 5, 2), DBNull.Value, DBNull.Value, DBNull.Value, "", "Feed Fan", "", "", ""})
+        AddTable(winvis, "Test Setup", "KeyVal,MtrSection:int,DefProbeSetting:int,Def TestLoc",
+                 New Object() {"M-100", 51, 0, "1"}, New Object() {"M-200", 51, 0, "1"})
+        AddTable(winvis, "Treefolder", "FoldNum:int,FoldName,foldParent:int,FoldPrev:int,FoldNext:int", New Object() {2, "Pump House", 1, 0, 0})
+        AddTable(winvis, "TreeMotor", "KeyVal,MotParent:int,CondCode:int,MotPrev,MotNext", New Object() {"M-100", 2, 0, "0", "M-200"}, New Object() {"M-200", 2, 0, "M-100", "0"})
+        AddTable(winvis, "Test Info", "KeyVal,TestDateTime:date,MtrSection:int,Test Type:int")
+        ' The conversion's own tables beside them: test locations, section mapping (none here), measurement locations made.
+        AddTable(winvis, "BelmeMex_test_loc_items", "Test_Loc_Item_ID:int,name,ordering_seq:int,Test_Loc_ID:int,wv_point", New Object() {1, "Motor terminals", 1, 1, "1"})
+        AddTable(winvis, "conv_ref_Sections", "belmemex_as_type_id:int,belmemex_as_sect_id:int,wv_test_type:int,wv_section:int,test_type_id:int")
+        AddTable(winvis, "conv_ref_mlocs", "keyval,AssetUUId,belmemex_mloc_id:int,meas_loc_id:int,section_id:int,ml_db_site,ml_db_id:int,ml_type_code:int,meas_loc_site")
+        AddTable(winvis, "Notes", "KeyVal,Notes,Test Type")
+        AddTable(winvis, "TestNotes", "KeyVal,MtrSection:int,Date:date,Subject,User,Test Type,Notes")
+        Dim source = Path.Combine(root, "winvis.mdb")
+        winvis.WriteXml(source, XmlWriteMode.WriteSchema)
+        Dim arguments = """" & Path.Combine(root, "Utility", "010_pjtConvert.Tests.exe") & """ 127.0.0.1," & _server.Port & " " & StandInFixture.Password & " ""South Plant"" """ & source & """"
+        Using program = Process.Start(New ProcessStartInfo("mono", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output = program.StandardOutput.ReadToEndAsync()
+            Dim ended = program.WaitForExit(180000)
+            If Not ended Then program.Kill()
+            Assert.True(ended, "the run did not end: " & output.Result)
+            Dim log = String.Join(Environment.NewLine, Directory.GetFiles(Path.Combine(root, "Utility", "LOG")).Select(Function(f) File.ReadAllText(f)))
+            Assert.True(output.Result.StartsWith("Conversion Complete: 2 Asset"), output.Result & log)
+        End Using
+        Assert.Equal("Cooling Pump|Feed Fan", String.Join("|", From r In Rows("select user_tag_ident from asset order by user_tag_ident") Select r(0)))
+        ' Placed on the segment made from their WinVis folder.
+        Assert.Equal("Pump House", String.Join("|", From r In Rows("select name from segment where name <> 'Virtual Segment'") Select r(0)))
+        Directory.Delete(Path.GetDirectoryName(root), True)
+    End Sub
+
+    Private Function Rows(ByVal sql As String) As List(Of Object())
+        Dim found As New List(Of Object())
+        Using c As New SqlConnection(_server.ConnectionString("MCEGold_Local")), command As New SqlCommand(sql, c)
+            c.Open()
+            Using reader = command.ExecuteReader()
+                While reader.Read()
+                    Dim values(reader.FieldCount - 1) As Object
+                    reader.GetValues(values)
+                    found.Add(values)
+                End While
+            End Using
+        End Using
+        Return found
+    End Function
 End Class
