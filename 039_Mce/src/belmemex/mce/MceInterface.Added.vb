@@ -50,6 +50,9 @@ Partial Public Class MceInterface
         data.TestFreq = CInt(SetupValue(testSetup, data.BelmemexAssetSectionId, 18, 1200))
         data.AmbTemp = SetupValue(testSetup, data.BelmemexAssetSectionId, 16, 40)
         data.ChargeTime = StandardTest.ChargeTimeFromTestSetup(testSetup, data.BelmemexAssetSectionId, data.TestTypeId)
+        ' The readings' over-range values and the set-up, as the standard test takes them.
+        data.OverRangeDataSet = pdo.getMlocOverRangeList()
+        data.TestSetupDS = testSetup
         Return data
     End Function
 

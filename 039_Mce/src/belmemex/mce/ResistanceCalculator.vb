@@ -81,6 +81,7 @@ Partial Public Class ResistanceCalculator
                 ' reported result.
                 GetUntestedResCorrected(_data.ResCorrLoc)
             End If
+            Return True
 
         Catch ex As Exception
             Debug.DisplayError(ex, "")
