@@ -11,9 +11,10 @@ Public Class MessageBoxAnswerer
 
     ''' <summary>
     ''' The same, and each other window that opens meanwhile (a dialog the code waits on) is handed to windows, run from
-    ''' that window's message loop so that the boxes and windows its clicks open are answered in turn.
+    ''' that window's message loop so that the boxes and windows its clicks open are answered in turn; the code is given
+    ''' wait_ms (a minute unless told) to end.
     ''' </summary>
-    Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult), windows As Action(Of Form)) As List(Of String)
+    Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult), windows As Action(Of Form), Optional wait_ms As Integer = 60000) As List(Of String)
         Dim shown As New List(Of String)
         Dim failure As Exception = Nothing
         Dim finished As New Threading.ManualResetEvent(False)
@@ -59,7 +60,7 @@ Public Class MessageBoxAnswerer
         ui.IsBackground = True
         ui.SetApartmentState(Threading.ApartmentState.STA)
         ui.Start()
-        Assert.True(finished.WaitOne(60000), "the code under test still waits; boxes so far: " & String.Join(" / ", shown))
+        Assert.True(finished.WaitOne(wait_ms), "the code under test still waits; boxes so far: " & String.Join(" / ", shown))
         If failure IsNot Nothing Then Throw New Exception("the code under test failed; boxes: " & String.Join(" / ", shown), failure)
         Return shown
     End Function

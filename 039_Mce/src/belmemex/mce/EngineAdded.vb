@@ -19,21 +19,11 @@ Partial Public Class LeadChecker
         Dim location As String = _data.Location
         Dim isPractice As Boolean = _data.isPractice
         Dim tester As ZenroLin.IMCERun = TryCast(_mceRun, ZenroLin.IMCERun)
-        ' The tester's low voltage on first where it is off (LowVoltOn, cleared when the resistance to ground has closed the
-        ' port), as the standard test's lead test does: 1 on, 2 on already; anything else leaves the lead unchecked.
-        Dim status As Short = 1
-        If Not _data.LowVoltOn Then
-            Dim unit As Short = CShort(_data.UnitID)
-            status = _mceRun.MCEPowerOn(1, unit, location, isPractice)
-            _data.UnitID = unit
-            _data.LowVoltOn = (status = 1 OrElse status = 2)
-        End If
-        If _data.LowVoltOn Then
-            If tester IsNot Nothing Then
-                status = tester.LeadCheck(calibration, lead, value, quality, location, message, isPractice, ZenroLin.eLeadCheckMode.Normal)
-            Else
-                status = _mceRun.LeadCheck(calibration, lead, value, quality, location, message, isPractice, ZenroLin.eLeadCheckMode.Normal)
-            End If
+        Dim status As Short
+        If tester IsNot Nothing Then
+            status = tester.LeadCheck(calibration, lead, value, quality, location, message, isPractice, ZenroLin.eLeadCheckMode.Normal)
+        Else
+            status = _mceRun.LeadCheck(calibration, lead, value, quality, location, message, isPractice, ZenroLin.eLeadCheckMode.Normal)
         End If
         Dim passed As Boolean = (status = eCaptureStatus.Complete AndAlso quality = eDataQuality.Good)
         If passed Then
@@ -66,11 +56,15 @@ Partial Public Class MceTest
         _actualTestTypeId = data.TestTypeId
     End Sub
 
-    ''' <summary>The tester's own start of a test: its pre-test logic and its test log entry.</summary>
+    ''' <summary>The tester's own start of a test: its pre-test logic, its test log entry and its power-on.</summary>
     Protected Sub RunPreTestLogic()
         data.UserStopTest = False
         MCERun.RunPreTestLogic()
         MCERun.StartTest(data.Location, data.AssetUUID, data.TestName, data.AssetName, "", "", "")
+        ' The tester's low voltage on before the lead checks, as the standard test's run powers it on (1: on).
+        Dim unit As Short = CShort(data.UnitID)
+        data.LowVoltOn = (MCERun.MCEPowerOn(1, unit, data.Location, data.isPractice) = 1)
+        data.UnitID = unit
     End Sub
 
 End Class

@@ -154,6 +154,9 @@ Namespace belmemex.mce
                 Dim lCheck As New CheckValues(data, refs)
 
                 lCheck.CheckValue(data.ResDataStatus, data.belmemex_mloc_over_id_Res, data.belmemex_mloc_type_id_Res, measuredResistance, 0, False, data.DefVolt1, True, preReturnValue, 0, data.TechTypeId, Nothing)
+                ' A completed reading ends as the standard test's does: the supply off and the voltage's decay watched
+                ' (DeEnergizedCheck), which closes the port before the next section powers the tester on.
+                If Not data.UserStopTest Then internalDischarge(chargeTime)
 
                 lStatus = True
 
