@@ -107,10 +107,9 @@ End Class
 
 Partial Public Class BarToBarTestForm
 
-    ''' <summary>Sets the chart's X axis to the bars of the test.</summary>
+    ''' <summary>Starts the chart's bar series (one point a bar, the first at 0) and its X axis, as the classic test does.</summary>
     Private Sub StartUpCharts()
-        Chart.ChartArea.AxisX.Min = 0
-        Chart.ChartArea.AxisX.Max = _barCount
+        _charting.GraphBarToBar_BeginTest(Chart, _chGroup_Prm, _barCount, _testRow)
     End Sub
 
     ''' <summary>Puts the chart's cursor line on the bar just read (grid row _testRow is bar index _testRow - 1).</summary>

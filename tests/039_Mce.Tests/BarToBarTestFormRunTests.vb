@@ -1,0 +1,74 @@
+''' <summary>
+''' The simplified bar-to-bar test as the simplified program runs it on an M-series tester: component "1"'s data capture
+''' for a bar-to-bar set-up (ShowDataCapture) gives the stackable test form; Test checks leads 1 and 2 and reads one bar
+''' after another on its background worker (through MCERunNet, MCIRunM and the simulated M-series tester) until Pause;
+''' closing it saves the test through the data layer over the SQL stand-in. It runs on the thread that made the main
+''' window, where the worker's progress is posted (Mono's forms post to the first thread that made a window).
+''' </summary>
+Public Class BarToBarTestFormRunTests
+
+    <Fact>
+    Public Sub SimplifiedBarToBarTest_OnAnMSeriesTester_ReadsBarsUntilPaused_AndSaves()
+        Using program As New MceProgram
+            ' What the licence check gives an M-series tester (isMSeries); MCERunNet set up on it, as at the program's start.
+            ProgramFixture.SetField(program.Part.Form, "_isMSeries", True)
+            program.Part.Form.getComponentRef("MCERunNet").methodinterface("setup", Nothing)
+            ' A motor's stator (section 1), the bar-to-bar test (type 1): set-up span 63, the readings' bars 106 and
+            ' resistances 107; the set-up the test selection hands on: span 12 and the test location.
+            Dim uuid = program.SelectNewAsset("Motor 10", 1, 1)
+            program.AddTestLocations(uuid, 1, 1, {63}, {}, {106, 107})
+            Dim setupData As New DataSet
+            With setupData.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
+                .Add("asset_org_site") : .Add("asset_UUID") : .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
+            End With
+            setupData.Tables(0).Rows.Add(MceProgram.SiteCode, uuid, "1", "1", "20", "12")
+            With setupData.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
+                .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
+            End With
+            setupData.Tables(1).Rows.Add("1", "1", "1")
+            Dim setup As New ZenroLin.Mce.Test.BarToBarTestSetup(setupData, ZenroLin.BelmemexSectionType.Stator, 1, 1)
+
+            ' Message boxes answered on this thread: save, then OK.
+            Dim shown As New List(Of String)
+            Using answer As New Timer With {.Interval = 100}
+                AddHandler answer.Tick,
+                    Sub()
+                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
+                            Dim text = CStr(box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                            shown.Add(box.Text & "|" & text)
+                            box.DialogResult = If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK)
+                        Next
+                    End Sub
+                answer.Start()
+                program.Part.Form.Show()
+                Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
+                window.Show()
+                Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                ' Pause once the third bar shows.
+                Dim until As DateTime = DateTime.Now.AddSeconds(60)
+                Do While sheet.Cells(3, 1).Text = "" AndAlso DateTime.Now < until
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                CType(ProgramFixture.Member(window, "ButtonPause"), Button).PerformClick()
+                Dim readings As New List(Of String)
+                For r As Integer = 1 To 5
+                    readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
+                Next
+                CObj(window).CloseFormStackable()
+                Assert.True(window.IsDisposed, "the window did not close")
+                ' The simulated tester's bar-to-bar resistance (1.305 ohm) on each bar read, span 12; the bars after stay empty.
+                Dim bars As Integer = readings.TakeWhile(Function(r) Not r.EndsWith("|")).Count
+                Assert.InRange(bars, 3, 4)
+                Assert.Equal(Enumerable.Range(1, 5).Select(Function(b) b & " to " & (b + 12) & "|" & If(b <= bars, "1.305", "")).ToArray, readings.ToArray)
+            End Using
+            Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
+            ' The test event, its span and its readings (bars and resistances).
+            Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+            Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 63")))
+            Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
+        End Using
+    End Sub
+
+End Class
