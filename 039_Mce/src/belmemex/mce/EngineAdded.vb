@@ -56,11 +56,15 @@ Partial Public Class MceTest
         _actualTestTypeId = data.TestTypeId
     End Sub
 
-    ''' <summary>The tester's own start of a test: its pre-test logic and its test log entry.</summary>
+    ''' <summary>The tester's own start of a test: its pre-test logic, its test log entry and its power-on.</summary>
     Protected Sub RunPreTestLogic()
         data.UserStopTest = False
         MCERun.RunPreTestLogic()
         MCERun.StartTest(data.Location, data.AssetUUID, data.TestName, data.AssetName, "", "", "")
+        ' The tester's low voltage on before the lead checks, as the standard test's run powers it on (1: on).
+        Dim unit As Short = CShort(data.UnitID)
+        data.LowVoltOn = (MCERun.MCEPowerOn(1, unit, data.Location, data.isPractice) = 1)
+        data.UnitID = unit
     End Sub
 
 End Class
