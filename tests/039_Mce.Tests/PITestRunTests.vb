@@ -42,8 +42,12 @@ Public Class PITestRunTests
             ' PI 56, the readings 50.
             Dim uuid = program.SelectNewAsset("Motor 7", 1, 2)
             program.AddTestLocations(uuid, 1, 2, {71, 13}, {24, 56}, {50})
+            ' The base types of the results, which the saved test's scalar data joins, and the text of a cancelled test's status.
+            program.Exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (24, 'DARatio'), (56, 'PolarizationIndex')")
+            program.Exec("insert into ref_belmemex_exception (belmemex_exc_id, display) values (1, 'User Cancelled')")
             program.Part.Component.testSelection.test_setup = TestSetup(500)
             Dim readings As New List(Of String)
+            Dim ratios As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -68,6 +72,19 @@ Public Class PITestRunTests
                     Next
                     test.BeginInvoke(Sub() test.Close())
                     Assert.True(WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Contains(test), 15), "the window did not close")
+                    ' The saved test picked in the asset's test history, its PI data window opened.
+                    Dim history = program.Part.Form.activeSelection.testhistory
+                    history.asset_org_site = MceProgram.SiteCode
+                    history.asset_UUID = uuid
+                    history.belmemex_as_sect_id = "1"
+                    history.test_type_id = 2
+                    history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 2)
+                    program.Part.Component.methodInterface("showpolarizationindexdata", Nothing)
+                    Dim viewer As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "PIData")
+                    For Each name In {"lblRawDataDA", "lblAveragedDataDA", "lblRawDataPI", "lblAveragedDataPi"}
+                        ratios.Add(CType(Control(viewer, name), Label).Text)
+                    Next
+                    viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
             ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s; stopped at 10 s.
@@ -77,6 +94,10 @@ Public Class PITestRunTests
             Assert.Equal(2, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
+            ' Reopened from the test history: stopped before 30 s, the test has no DA ratio or PI, saved as cancelled (status 1)
+            ' and shown with that status's text, raw and averaged.
+            Assert.Equal({1.0, 1.0}, {CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 24)")), CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 56)"))})
+            Assert.Equal({"User Cancelled", "User Cancelled", "User Cancelled", "User Cancelled"}, ratios.ToArray)
         End Using
     End Sub
 

@@ -61,8 +61,11 @@ Partial Class PITest
         ReDim _testResults(1, 119)
         _avgCount = 0
         _avgStarted = False
-        PIDataStatus = DataStatus.CompletedTest
-        DADataStatus = DataStatus.CompletedTest
+        ' A run counts as cancelled and incomplete until its last reading (as after a loop's save).
+        PIDataStatus = DataStatus.UserCancelledTest
+        DADataStatus = DataStatus.UserCancelledTest
+        PILCStatus = DataLCStatus.Incomplete
+        DALCStatus = DataLCStatus.Incomplete
         _aalcAATemplateDS = _aaObject.getCalcAATemplate()
         _gmtDateTime = General.convertTestDateTime(Now.ToUniversalTime, _testTypeId)
         If Not isPractice Then
@@ -109,6 +112,10 @@ Partial Class PITest
         _testsCompleted += 1
         ProgressBar1.Value = Math.Min(_testsCompleted, ProgressBar1.Maximum)
         If _testsCompleted >= _maxTests Then
+            PIDataStatus = DataStatus.CompletedTest
+            DADataStatus = DataStatus.CompletedTest
+            PILCStatus = DataLCStatus.Complete
+            DALCStatus = DataLCStatus.Complete
             tmrTestTime.Stop()
             EndTest()
         End If
