@@ -34,6 +34,7 @@ Public Class BarToBarTestRunTests
             program.Part.Component.testSelection.test_setup = TestSetup(12)
             Dim paused As Integer = 0
             Dim readings As New List(Of String)
+            Dim viewed As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -68,6 +69,20 @@ Public Class BarToBarTestRunTests
                     Next
                     window.Close()
                     Assert.True(window.IsDisposed, "the window did not close")
+                    ' The saved test picked in the asset's test history, its bar-to-bar data window opened.
+                    Dim history = program.Part.Form.activeSelection.testhistory
+                    history.asset_org_site = MceProgram.SiteCode
+                    history.asset_UUID = uuid
+                    history.belmemex_as_sect_id = "1"
+                    history.test_type_id = 1
+                    history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 1)
+                    program.Part.Component.methodInterface("showbartobardata", Nothing)
+                    Dim viewer As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "BarToBarData")
+                    Dim bars = CType(Control(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    For r As Integer = 1 To bars.RowCount - 1
+                        viewed.Add(bars.Cells(r, 0).Text & "|" & bars.Cells(r, 1).Text)
+                    Next
+                    viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
             ' The stand-in's winding (1.25 Ω, leads 1-2: 1.305 Ω) on each bar read; span 12; the bar after the last
@@ -80,6 +95,8 @@ Public Class BarToBarTestRunTests
             Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 63")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
+            ' Reopened from the test history: the bars read, with their span and resistances.
+            Assert.Equal(readings.Take(paused + 1).ToArray, viewed.ToArray)
         End Using
     End Sub
 

@@ -43,6 +43,12 @@ Friend Class MceTestDataLoader
         Return New Single() {}
     End Function
 
+    ''' <summary>The bar span a bar-to-bar test was saved with (set-up value type 63); 1 without it.</summary>
+    Public Shared Function Span(ByVal test_data As DataSet) As Integer
+        Dim rows() As DataRow = test_data.Tables("q_belmemex_test_event_num_data").Select("belmemex_mloc_type_id = 63")
+        Return If(rows.Length = 0, 1, CInt(rows(0)("data_value")))
+    End Function
+
 End Class
 
 ''' <summary>The classic PI data viewer's set-up from the test selected in the test history.</summary>
@@ -188,9 +194,12 @@ Partial Class BarToBarData
             If _testData Is Nothing Then Return False
             Me.Text = Translate(If(mode = 1, "Data History | ", "Test Results | ")) & TestName & " (" & AssetName & " - " & FormatedDisDT & ")"
             initMenu()
-            Dim bars As Single() = MceTestDataLoader.RawValues(_testData, 63)
-            Dim resistances As Single() = MceTestDataLoader.RawValues(_testData, 106)
-            FillOutDataGrid(1, Math.Min(bars.Length, resistances.Length), bars, resistances)
+            Dim bars As Single() = MceTestDataLoader.RawValues(_testData, 106)
+            Dim resistances As Single() = MceTestDataLoader.RawValues(_testData, 107)
+            ' The chart laid out from the first to the last bar read, as the history graph does (MCEGraphing.GraphBarToBarHistory).
+            charting.GraphBarToBar_InitTest(Chart, ChGroup_Prm)
+            If bars.Length > 0 Then charting.GraphBarToBar_BeginTest(Chart, ChGroup_Prm, CInt(bars(bars.Length - 1)), bars(0))
+            FillOutDataGrid(MceTestDataLoader.Span(_testData), Math.Min(bars.Length, resistances.Length), bars, resistances)
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
             Return True
         Catch ex As Exception
@@ -212,9 +221,9 @@ Partial Public Class BarToBarDataForm
             AssetSiteId = selectedTest.Selection.AssetOrgSite
             AssetUUID = selectedTest.Selection.AssetUUID
             Dim testData As DataSet = MceTestDataLoader.Load(references.Pdo, selectedTest)
-            Dim bars As Single() = MceTestDataLoader.RawValues(testData, 63)
-            Dim resistances As Single() = MceTestDataLoader.RawValues(testData, 106)
-            FillOutDataGrid(1, Math.Min(bars.Length, resistances.Length), bars, resistances)
+            Dim bars As Single() = MceTestDataLoader.RawValues(testData, 106)
+            Dim resistances As Single() = MceTestDataLoader.RawValues(testData, 107)
+            FillOutDataGrid(MceTestDataLoader.Span(testData), Math.Min(bars.Length, resistances.Length), bars, resistances)
         Catch ex As Exception
             Debug.DisplayError(ex, "BarToBarDataForm.FormInitialize")
         End Try
