@@ -330,6 +330,7 @@ CREATE TABLE [dbo].[asset] (
     [lc_ts_tmp_id] int NULL,
     [lc_ts_local_as] nvarchar(255) NULL,
     [lc_test_loc_id] int NULL,
+    [lc_model_created] int NULL,
     CONSTRAINT [PK_asset] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO

@@ -229,4 +229,51 @@ Partial Public Class clsImportExport
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Imports one asset from an asset XML file into the folder the progress form holds: the file is a data set with tables
+    ''' asset (one row: its type as as_db_site, as_db_id, as_type_code, and the fields fillTemplatewithXMLData reads),
+    ''' asset_num_data (an_type_code, data_value) and asset_chr_data (ac_type_code, data_value). The values go into the
+    ''' type's asset template, which is checked against its limits and saved as a new asset on the folder.
+    ''' </summary>
+    Public Sub importAsssetFromXML(ByVal file_path As String, ByRef progress_bar_container As FormImportExportProgress)
+        Dim segment_site As String = progress_bar_container.SegmentSite
+        Dim asset_guid As String = ""
+        Try
+            Dim import_xml_dataset As New DataSet
+            import_xml_dataset.ReadXml(file_path)
+            progress_bar_container.ProgressBar.Maximum = 5
+            Dim as_db_site As String = import_xml_dataset.Tables("asset").Rows(0)("as_db_site").ToString
+            Dim as_db_id As String = import_xml_dataset.Tables("asset").Rows(0)("as_db_id").ToString
+            Dim as_type_code As String = import_xml_dataset.Tables("asset").Rows(0)("as_type_code").ToString
+            Dim asset_type As DataSet = _pdo.getBelmeMexAssetTypesInfo(as_db_site, as_db_id, as_type_code)
+            Dim asset_template As DataSet = _pdo.getAssetTemplateByAsType(as_type_code)
+            fillTemplatewithXMLData(progress_bar_container, asset_template, import_xml_dataset, segment_site, as_db_site, as_db_id, as_type_code,
+                                    asset_type.Tables(0).Rows(0)("belmemex_as_type_id").ToString)
+            If Not allXMLEntriesAreWithinMinMaxLimit(asset_template) Then
+                progress_bar_container.Hide()
+                Exit Sub
+            End If
+            Dim keys As New DataSet
+            _pdo.createAsset(asset_template, "", segment_site, keys)
+            asset_guid = keys.Tables("keys").Rows(0)("value").ToString
+            insertAssetOnSegment(segment_site, progress_bar_container.SegmentUUID, segment_site, asset_guid, 0, General.convertTestDateTime(Now.ToUniversalTime, 0))
+            progress_bar_container.ProgressBar.Value = progress_bar_container.ProgressBar.Maximum
+            progress_bar_container.Hide()
+            Dim folder As New methodInterfaceObjects.SegmentAndAssetInfo
+            folder.AssetOrgSite = segment_site
+            folder.AssetUUID = asset_guid
+            folder.SegmentSite = segment_site
+            folder.SegmentUUID = progress_bar_container.SegmentUUID
+            folder.updateSelections = True
+            Dim asset_manager As Object = _ui.getComponentRef("AssetManager")
+            asset_manager.methodInterface("ReloadFolderAndDisplayAsset", folder)
+            MessageBox.Show(MultiLang.Translate("Single Asset Import has completed successfully!"), MultiLang.Translate("Single Asset Import"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            If asset_guid <> "" Then cleanUpFailedImport(segment_site, asset_guid)
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("Unexpected problems while importing. Please try again."), MultiLang.Translate("Single Asset Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            progress_bar_container.Hide()
+        End Try
+    End Sub
+
 End Class

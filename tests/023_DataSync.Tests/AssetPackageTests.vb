@@ -133,6 +133,41 @@ Public Class AssetPackageTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnAssetXmlFileImportedFromTheMenuBecomesAnAssetOfTheFolderWithItsNameplate()
+        ' The asset XML file as the import reads it: the asset row (its type and fields) and its nameplate values.
+        Dim xml_file = Path.Combine(Path.GetTempPath(), "asset-" & Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(xml_file,
+            "<asset_import><asset><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><as_type_code>1</as_type_code>" &
+            "<user_tag_ident>Fan B</user_tag_ident><model_number>M-7</model_number><revision_number>2</revision_number>" &
+            "<serial_number>SN-42</serial_number><lc_manu_id>1</lc_manu_id><lc_criticality>2</lc_criticality>" &
+            "<lc_user_as_tag>FAN-B</lc_user_as_tag><lc_circuit>C-3</lc_circuit><lc_gmt_receiving>2026-11-02T00:00:00</lc_gmt_receiving></asset>" &
+            "<asset_num_data><an_type_code>16</an_type_code><data_value>250</data_value></asset_num_data>" &
+            "<asset_chr_data><ac_type_code>0</ac_type_code><data_value></data_value></asset_chr_data></asset_import>")
+        Try
+            Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+                program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+                program.Form.ConstructUIMenus()
+                ' The site's folder selected in the site navigator.
+                program.Form.activeSelection.NodeType = "segment"
+                With program.Form.activeSelection.segment
+                    .segment_site = ProgramBehindTheCheck.SiteCode
+                    .segment_uuid = program.VirtualSegment.ToString
+                    .name = "Plant"
+                End With
+
+                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
+                Dim asset = program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select a.UUID from asset a join asset_on_segment s on s.asset_UUID = a.UUID where a.user_tag_ident = 'Fan B' and s.segment_uuid = @sg", "@sg", program.VirtualSegment)
+                Assert.Equal("SN-42", program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select serial_number from asset where UUID = @a", "@a", asset))
+                Assert.Equal(250.0, CDbl(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 16", "@a", asset)))
+            End Using
+        Finally
+            File.Delete(xml_file)
+        End Try
+    End Sub
+
     Private Shared Function DataSyncMenu(program As ProgramBehindTheCheck, caption As String) As MenuItem
         Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
         Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = caption)
