@@ -127,11 +127,11 @@ Partial Public Class clsImportExport
                         ' Both limits are inclusive. The first value out of range or not numeric
                         ' stops the check with a message.
                         If Not (cell_data >= min_cell_data And cell_data <= max_cell_data) Then
-                            MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("The '{0}' field is not within the required boundaries. Please check your XML entries.", row.Item("name")), Global.belmemex.util.MultiLang.Translate("Missing XML Entry"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("The '{0}' field is not within the required boundaries. Please check your XML entries.", row.Item("belmemex_point_name")), Global.belmemex.util.MultiLang.Translate("Missing XML Entry"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             Return False
                         End If
                     Else
-                        MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("The '{0}' field is not a valid number. Please check your XML entries.", row.Item("name")), Global.belmemex.util.MultiLang.Translate("Type Mismatch"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("The '{0}' field is not a valid number. Please check your XML entries.", row.Item("belmemex_point_name")), Global.belmemex.util.MultiLang.Translate("Type Mismatch"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Return False
                     End If
 

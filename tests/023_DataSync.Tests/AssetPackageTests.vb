@@ -168,6 +168,37 @@ Public Class AssetPackageTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnAssetXmlFileWithANameplateValueOutsideItsLimitsIsRefusedWithTheFieldNamed()
+        ' Horsepower (0 to 100000 in the asset type's template) given as 200000.
+        Dim xml_file = Path.Combine(Path.GetTempPath(), "asset-" & Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(xml_file,
+            "<asset_import><asset><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><as_type_code>1</as_type_code>" &
+            "<user_tag_ident>Fan C</user_tag_ident><model_number /><revision_number /><serial_number /><lc_manu_id>1</lc_manu_id>" &
+            "<lc_criticality>2</lc_criticality><lc_user_as_tag /><lc_circuit /><lc_gmt_receiving>2026-11-02T00:00:00</lc_gmt_receiving></asset>" &
+            "<asset_num_data><an_type_code>16</an_type_code><data_value>200000</data_value></asset_num_data>" &
+            "<asset_chr_data><ac_type_code>0</ac_type_code><data_value></data_value></asset_chr_data></asset_import>")
+        Try
+            Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+                program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+                program.Form.ConstructUIMenus()
+                program.Form.activeSelection.NodeType = "segment"
+                With program.Form.activeSelection.segment
+                    .segment_site = ProgramBehindTheCheck.SiteCode
+                    .segment_uuid = program.VirtualSegment.ToString
+                    .name = "Plant"
+                End With
+
+                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|The 'Horsepower' field is not within the required boundaries. Please check your XML entries."}, boxes)
+                Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where user_tag_ident = 'Fan C'")))
+            End Using
+        Finally
+            File.Delete(xml_file)
+        End Try
+    End Sub
+
     Private Shared Function DataSyncMenu(program As ProgramBehindTheCheck, caption As String) As MenuItem
         Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
         Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = caption)
