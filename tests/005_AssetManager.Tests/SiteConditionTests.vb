@@ -69,4 +69,45 @@ Public Class SiteConditionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Not Tested lists the site's motors with no test (a new one is Good); No Condition the tested ones at Not Assigned (not the
+    ''' severe one), each with its folder.
+    ''' </summary>
+    <Fact>
+    Public Sub NotTestedAndNoConditionButtons_ListTheSitesUntestedAndUnratedMotors()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.procstruct_layout, Global.belmemex.util.agentRightsEnum.asset_maint)
+            Dim folder = program.NewFolder("Line 5")
+            program.NewAsset("Motor 1", folder)
+            Dim unrated = program.NewAsset("Motor 2", folder)
+            Dim severe = program.NewAsset("Motor 3", folder)
+            program.Exec("update asset set lc_health_level_id = 2 where UUID = @a", "@a", Guid.Parse(severe))
+            program.Exec("update asset set lc_health_level_id = 0 where UUID = @a", "@a", Guid.Parse(unrated))
+            For Each tested In {unrated, severe}
+                program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, lc_test_status, asset_org_site, UUID) values (@a, '2024-03-01 10:00:00', 13, 1, 2, 1, @site, @u)",
+                             "@a", Guid.Parse(tested), "@site", ProgramBehindTheCheck.SiteCode, "@u", Guid.NewGuid)
+            Next
+            Dim not_tested As String() = Nothing, no_condition As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.OpenNavigatorAtSite()
+                    program.AssetManager.methodInterface("siteCondition")
+                    Application.DoEvents()
+                    Dim condition = ProgramBehindTheCheck.OpenForm("FormSiteCondition")
+                    Dim listed = Function(button As String) As String()
+                                     ProgramBehindTheCheck.Click(condition, button)
+                                     Dim list = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.GetType.Name = "FormAssetHealth")
+                                     Dim data = CType(ProgramBehindTheCheck.Member(list, "_dsAssetList"), DataSet).Tables("data")
+                                     Return data.Rows.Cast(Of DataRow).Select(Function(r) r("AssetName").ToString & "|" & r("Health").ToString & "|" & r("AssetLocation").ToString & "|" & r("LastEmaxTestDateGMT").ToString).ToArray()
+                                 End Function
+                    not_tested = listed("btnNotTested")
+                    no_condition = listed("btnNoCondition")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Motor 1|Good|Line 5\Virtual Segment|"}, not_tested)
+            Assert.Equal({"Motor 2|Not Assigned|Line 5\Virtual Segment|03/01/2024 10:00:00"}, no_condition)
+        End Using
+    End Sub
+
 End Class

@@ -4,8 +4,8 @@ Namespace belmemex.assetmanager
 Partial Public Class FormAssetHealth
 
     ''' <summary>
-    ''' Fills the list's data: the site's assets at the chosen health level (tested with condition), the
-    ''' tested ones without a condition, or the untested ones (getAssetLastTestDateByHealthLevel), or the
+    ''' Fills the list's data: the site's tested assets at the chosen health level (with condition) or at
+    ''' level 0 (without) (getAssetLastTestDateByHealthLevel), the untested ones (getAssetNotTested), or the
     ''' assets with unsaved network tests (getAssetWithUnsavedNetworkTests), one row each with its tag.
     ''' </summary>
     Private Function AssetList_FillDataSet() As Boolean
@@ -13,11 +13,13 @@ Partial Public Class FormAssetHealth
         If _currentDisplayMode = enumDisplayMode.Unsaved Then
             AssetList_CreateDataSetUnsaved()
             source = PdO.getAssetWithUnsavedNetworkTests(_siteVal)
-        Else
+        ElseIf _currentDisplayMode = enumDisplayMode.NotTested Then
             AssetList_CreateDataSet()
-            Dim level As String = If(_currentDisplayMode = enumDisplayMode.TestedWithCondition, _health_levelVal.ToString, "")
-            Dim status As String = If(_currentDisplayMode = enumDisplayMode.NotTested, "0", "1")
-            source = PdO.getAssetLastTestDateByHealthLevel(False, _siteVal, Nothing, level, status, _eamLinkedAssetsOnly)
+            source = PdO.getAssetNotTested(_siteVal, _eamLinkedAssetsOnly)
+        Else
+            ' Tested without condition comes with level 0 (Not Assigned).
+            AssetList_CreateDataSet()
+            source = PdO.getAssetLastTestDateByHealthLevel(False, _siteVal, Nothing, _health_levelVal.ToString, "1", _eamLinkedAssetsOnly)
         End If
         If source Is Nothing OrElse source.Tables.Count = 0 Then Return False
 
