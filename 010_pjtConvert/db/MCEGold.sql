@@ -654,7 +654,7 @@ GO
 CREATE TABLE [dbo].[belmemex_watch_list] (
     [belmemex_agent_uuid] uniqueidentifier NULL,
     [name] nvarchar(255) NULL,
-    [watch_list_id] int NOT NULL,
+    [watch_list_id] int IDENTITY(1,1) NOT NULL,
     [site_code] varchar(32) NULL,
     [description] nvarchar(max) NULL,
     [is_shared] bit NULL,

@@ -27,12 +27,7 @@ Public Class WatchListTests
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.createWatchlist)
             Dim folder = program.NewFolder("Line 5")
             Dim asset_uuid = program.NewAsset("Motor 3", folder)
-            ' The database's version row and the signed-in agent as the database holds it: its account, its logon and the site it may use.
-            program.Exec("insert into db_info (version_id, db_version) values (1040, '1040.0.0')")
-            program.Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", ProgramBehindTheCheck.SiteCode)
-            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
-            program.Exec("insert into belmemex_agent (agent_uuid, logon, rstat_type_code) values (@agent, 'jdoe', 1)", "@agent", program.AgentUuid)
-            program.Exec("insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@agent, @site, @site, 1, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            SignInOnTheSite(program)
             Dim after_add As String() = Nothing, after_remove As String() = Nothing, saved_items As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -69,6 +64,90 @@ Public Class WatchListTests
             Assert.Empty(after_remove)
             Assert.DoesNotContain(asset_uuid, CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'")), StringComparison.OrdinalIgnoreCase)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' A second list made in the window after a first one: each list is saved under its own id with its own asset (the
+    ''' second starts empty, not with the first one's items) and shows that asset once saved.
+    ''' </summary>
+    <Fact>
+    Public Sub ASecondWatchList_MadeAfterTheFirst_IsSavedAndReadBackWithItsOwnAsset()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.createWatchlist)
+            Dim folder = program.NewFolder("Line 5")
+            Dim first_asset = program.NewAsset("Motor 3", folder)
+            Dim second_asset = program.NewAsset("Motor 4", folder)
+            SignInOnTheSite(program)
+            Dim names As New Queue(Of String)({"Line 5 motors", "Line 5 spares"})
+            Dim shown_rows As New List(Of String())
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                    SelectAssetRow(navigator, "Motor 3")
+                    program.Form.ConstructUIMenus()
+                    Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Watch Lists").PerformClick()
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormWatchList")
+                    ' Each time: a new list (its dialog), then the asset picked in the navigator's list, Add and Save.
+                    For Each asset_name In {"Motor 3", "Motor 4"}
+                        ProgramBehindTheCheck.Click(window, "btnAddList")
+                        PickAssetRow(navigator, asset_name)
+                        ProgramBehindTheCheck.Click(window, "btnAddItem")
+                        ProgramBehindTheCheck.Click(window, "btnUpdateList")
+                        shown_rows.Add(ListedRows(window))
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name = "FormWatchListTemplate" Then
+                        CType(ProgramBehindTheCheck.Member(dialog, "textName"), TextBox).Text = names.Dequeue()
+                        CType(ProgramBehindTheCheck.Member(dialog, "ButtonApply"), Button).PerformClick()
+                    End If
+                End Sub)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal(2L, CLng(program.Scalar("select count(distinct watch_list_id) from belmemex_watch_list where name in ('Line 5 motors', 'Line 5 spares')")))
+            Dim saved_first = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'"))
+            Dim saved_second = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 spares'"))
+            Assert.Contains(first_asset, saved_first, StringComparison.OrdinalIgnoreCase)
+            Assert.DoesNotContain(second_asset, saved_first, StringComparison.OrdinalIgnoreCase)
+            Assert.Contains(second_asset, saved_second, StringComparison.OrdinalIgnoreCase)
+            Assert.DoesNotContain(first_asset, saved_second, StringComparison.OrdinalIgnoreCase)
+            Assert.Single(shown_rows(0))
+            Assert.Contains("|Motor 3|", shown_rows(0)(0))
+            Assert.Single(shown_rows(1))
+            Assert.Contains("|Motor 4|", shown_rows(1)(0))
+        End Using
+    End Sub
+
+    ''' <summary>The database's version row and the signed-in agent as the database holds it: its account, its logon and the site it may use.</summary>
+    Private Shared Sub SignInOnTheSite(program As ProgramBehindTheCheck)
+        program.Exec("insert into db_info (version_id, db_version) values (1040, '1040.0.0')")
+        program.Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", ProgramBehindTheCheck.SiteCode)
+        program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+        program.Exec("insert into belmemex_agent (agent_uuid, logon, rstat_type_code) values (@agent, 'jdoe', 1)", "@agent", program.AgentUuid)
+        program.Exec("insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@agent, @site, @site, 1, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+    End Sub
+
+    ''' <summary>
+    ''' The user picks an asset's row in the navigator's list (the list is squeezed to no width beside the watch lists, so
+    ''' the row is selected as the navigator's own mouse handler does it: the row, then its selection handler).
+    ''' </summary>
+    Private Shared Sub PickAssetRow(navigator As Form, asset_name As String)
+        Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)
+        Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+        For row = 0 To sheet.RowCount - 1
+            For column = 0 To sheet.ColumnCount - 1
+                If sheet.Cells(row, column).Text <> asset_name Then Continue For
+                ProgramFixture.Invoke(navigator, "clearAssetListSelection")
+                ProgramFixture.Invoke(navigator, "selectAssetsInList", row, 1, -1, -1)
+                ProgramFixture.Invoke(navigator, "fpsSegmentsAndAssets_Event_SelectionChanged", Nothing, Nothing)
+                Application.DoEvents()
+                Return
+            Next
+        Next
+        Throw New InvalidOperationException("No row of the list shows " & asset_name)
     End Sub
 
     ''' <summary>The user right-clicks an asset's row in the navigator's list: it becomes the selection (the menu that opens is left).</summary>

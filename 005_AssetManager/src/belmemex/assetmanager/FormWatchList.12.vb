@@ -58,11 +58,10 @@ Partial Public Class FormWatchList
         Dim temp_ds As New DataSet
 
         Try
-            ' An empty template means nothing was fetched yet: the item dataset is then built
-            ' empty from WatchList.xsd beside the assembly; otherwise the current items are copied
-            ' into the new list.
-            If _watchListTemplateDS.Tables.Count <= 0 Then
-                _watchListTemplateDS = PdO.getWatchListTemplate
+            ' The template is fetched once. A new list's item dataset is built empty from
+            ' WatchList.xsd beside the assembly; a copied list takes the current items.
+            If _watchListTemplateDS.Tables.Count <= 0 Then _watchListTemplateDS = PdO.getWatchListTemplate
+            If Not is_copied Then
                 temp_ds.ReadXmlSchema(IO.Path.Combine(_assemblyLocation, "Req", "WatchList.xsd"))
             Else
                 temp_ds = _selectedWatchlistItemsDS.Copy
