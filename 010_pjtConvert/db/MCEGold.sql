@@ -2569,6 +2569,10 @@ INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_co
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name], [drive_enabled]) VALUES (1, 1, 1, 'Stator', 0)
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto')
 INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 5, 1, 1, 1, 1), (1, 2, 1, 2, 1, 1), (1, 4, 1, 3, 1, 1), (1, 9, 1, 4, 1, 1), (2, 15, 1, 1, 1, 1), (2, 13, 1, 2, 1, 1), (2, 16, 1, 3, 1, 1)
+-- The wound-rotor motor (type 3, as the WinVis conversion types its motor type 3): its stator section and MCE test, the
+-- test locations the conversion writes for it.
+INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name], [drive_enabled]) VALUES (6, 3, 1, 'Stator', 0)
+INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 5, 6, 1, 1, 3)
 INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code]) VALUES ('BELMEMEX', 1, 1, 1)
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (15, 'Voltage', 'Voltage', 'V', 1)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 2, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)

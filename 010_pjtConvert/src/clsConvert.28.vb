@@ -149,6 +149,7 @@ Partial Public Class clsconvert
                     ' Copies i so the stored tech class matches the filter that selected this
                     ' row.
                     tech_id = i
+                    TestLocations_DataRow.Item("UUID") = Guid.NewGuid
                     TestLocations_DataRow.Item("asset_org_site") = iAssetOrgSite
                     TestLocations_DataRow.Item("asset_uuid") = iAssetUUID
                     TestLocations_DataRow.Item("test_type_id") = test_type_id 'Test Type???

@@ -146,8 +146,9 @@ Public Class PjtConvertTests
         AddTable(winvis, "Treefolder", "FoldNum:int,FoldName,foldParent:int,FoldPrev:int,FoldNext:int", New Object() {2, "Pump House", 1, 0, 0})
         AddTable(winvis, "TreeMotor", "KeyVal,MotParent:int,CondCode:int,MotPrev,MotNext", New Object() {"M-100", 2, 0, "0", "M-200"}, New Object() {"M-200", 2, 0, "M-100", "0"})
         AddTable(winvis, "Test Info", "KeyVal,TestDateTime:date,MtrSection:int,Test Type:int")
-        ' The conversion's own tables beside them: test locations, section mapping (none here), measurement locations made.
-        AddTable(winvis, "BelmeMex_test_loc_items", "Test_Loc_Item_ID:int,name,ordering_seq:int,Test_Loc_ID:int,wv_point", New Object() {1, "Motor terminals", 1, 1, "1"})
+        ' The conversion's own tables beside them: test locations (of the motor type's location 3, WinVis point 1), section
+        ' mapping (none here), measurement locations made.
+        AddTable(winvis, "BelmeMex_test_loc_items", "Test_Loc_Item_ID:int,name,ordering_seq:int,Test_Loc_ID:int,wv_point", New Object() {7, "Motor terminals", 1, 3, "1"})
         AddTable(winvis, "conv_ref_Sections", "belmemex_as_type_id:int,belmemex_as_sect_id:int,wv_test_type:int,wv_section:int,test_type_id:int")
         AddTable(winvis, "conv_ref_mlocs", "keyval,AssetUUId,belmemex_mloc_id:int,meas_loc_id:int,section_id:int,ml_db_site,ml_db_id:int,ml_type_code:int,meas_loc_site")
         AddTable(winvis, "Notes", "KeyVal,Notes,Test Type")
@@ -166,6 +167,8 @@ Public Class PjtConvertTests
         Assert.Equal("Cooling Pump|Feed Fan", String.Join("|", From r In Rows("select user_tag_ident from asset order by user_tag_ident") Select r(0)))
         ' Placed on the segment made from their WinVis folder.
         Assert.Equal("Pump House", String.Join("|", From r In Rows("select name from segment where name <> 'Virtual Segment'") Select r(0)))
+        ' Each motor's test location from its test set-up's point: the stator's MCE test at the location item of point 1.
+        Assert.Equal("Cooling Pump 5 6 7|Feed Fan 5 6 7", String.Join("|", From r In Rows("select a.user_tag_ident, t.test_type_id, t.belmemex_as_sect_id, t.test_loc_item_id from ts_test_location t inner join asset a on a.UUID = t.asset_UUID order by a.user_tag_ident") Select String.Join(" ", r)))
         Directory.Delete(Path.GetDirectoryName(root), True)
     End Sub
 
