@@ -44,12 +44,7 @@ Public Class WarningTemplateTests
         Using program As New ProgramBehindTheCheck()
             ' The right to assign assets to templates.
             program.GrantRights(CType(17, agentRightsEnum))
-            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
-            ' A template of the induction motor, as the add-template window stores it (alarm above 4 on voltage imbalance).
-            Dim limits = BelmemexDataset.GetUserInnerAADataset()
-            limits.Tables(0).Rows.Add(82, 10, 5, 1, "4", Nothing, Nothing, 1)
-            program.Exec("insert into aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, by_agent_site, tmp_name, tmp_id, user_defined, data_value, rstat_type_code) values (7, 1, @agent, @site, 'Pumps', 1, 1, @data, 1)",
-                         "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            AddTemplate(program)
             Dim asset_uuid = program.NewAsset("Motor 9", program.NewFolder("Line 5"))
             ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
                 .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
@@ -68,6 +63,52 @@ Public Class WarningTemplateTests
             Assert.Equal({"Pumps"}, offered)
             Assert.Equal("0", program.Scalar("select lc_aa_local_as from asset where UUID = @uuid", "@uuid", asset_uuid))
             Assert.Equal(7, CInt(program.Scalar("select lc_aa_tmp_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+        End Using
+    End Sub
+
+    ''' <summary>The logged-in agent (the templates' author) and his template "Pumps" (id 7) of the induction motor, as the add-template
+    ''' window stores it (alarm above 4 on voltage imbalance).</summary>
+    Private Shared Sub AddTemplate(program As ProgramBehindTheCheck)
+        program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+        Dim limits = BelmemexDataset.GetUserInnerAADataset()
+        limits.Tables(0).Rows.Add(82, 10, 5, 1, "4", Nothing, Nothing, 1)
+        program.Exec("insert into aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, by_agent_site, tmp_name, tmp_id, user_defined, date_created, data_value, rstat_type_code) values (7, 1, @agent, @site, 'Pumps', 1, 1, '2026-12-01T08:00:00', @data, 1)",
+                     "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+    End Sub
+
+    <Fact>
+    Public Sub ManageTemplates_CopiedTemplateKeepsItsLevels_DeletedOneIsGone()
+        Using program As New ProgramBehindTheCheck()
+            AddTemplate(program)
+            Dim tree_nodes As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageTemplates(program)
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    ' Copy: the template chosen in the tree, copied under the name the copy window proposes.
+                    tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
+                    Application.DoEvents()
+                    ClickToolBar(manager, "Copy")
+                    ' Delete: the original chosen again and deleted (the question answered Yes).
+                    tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
+                    Application.DoEvents()
+                    ClickToolBar(manager, "Delete")
+                    For Each type_node As TreeNode In tree.Nodes
+                        tree_nodes.AddRange(type_node.Nodes.Cast(Of TreeNode)().Select(Function(n) type_node.Text & "/" & n.Text))
+                    Next
+                End Sub, Function(caption, text) If(caption = "Delete Template" AndAlso text.StartsWith("Do you want"), DialogResult.Yes, DialogResult.OK),
+                Sub(window)
+                    If window.GetType.Name <> "FormCopyTemplate" Then Return
+                    CType(window.AcceptButton, Button).PerformClick()
+                    If window.Visible Then window.Close()
+                End Sub)
+
+            Assert.Equal({"Delete Template|Do you want to delete ""Pumps"" ?", "Delete Template|Delete complete."}, shown)
+            Assert.Equal({"Induction Motor/Copy of Pumps"}, tree_nodes)
+            Assert.Equal(0, CInt(program.Scalar("select count(*) from aa_user_global where tmp_name = 'Pumps' and rstat_type_code = 1")))
+            Dim copied As New DataSet
+            copied.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_user_global where tmp_name = 'Copy of Pumps' and rstat_type_code = 1"), Byte())))
+            Assert.Equal("4", copied.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
         End Using
     End Sub
 
