@@ -1132,7 +1132,16 @@ CREATE TABLE [dbo].[model] (
     [lc_aa_tmp_id] int NULL,
     [ico] nvarchar(255) NULL,
     [lc_model_id] int NULL,
-    [user_tag_ident] nvarchar(255) NULL
+    [user_tag_ident] nvarchar(255) NULL,
+    [lc_manu_id] int NULL,
+    [lc_model_number] nvarchar(255) NULL,
+    [lc_revision_number] nvarchar(255) NULL,
+    [lc_by_agent_site] varchar(32) NULL,
+    [lc_by_agent_uuid] uniqueidentifier NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_ispending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -1160,7 +1169,9 @@ CREATE TABLE [dbo].[model_num_data] (
     [eu_type_code] int NULL,
     [rstat_type_code] int NULL,
     [model_db_site] varchar(32) NULL,
-    [model_id] int NULL
+    [model_id] int NULL,
+    [model_db_id] int NULL,
+    [data_value] float NULL
 ) ON [PRIMARY]
 GO
 
@@ -2350,19 +2361,32 @@ GO
 
 CREATE TABLE [dbo].[ts_user_global_num_data] (
     [ts_id] int NULL,
-    [user_g_ts_id] int NULL
+    [user_g_ts_id] int NULL,
+    [data_value] float NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[ts_user_probe] (
     [probe_id] int NULL,
     [user_g_ts_id] int NULL,
-    [test_type_id] int NULL
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
 CREATE TABLE [dbo].[ts_user_test_location] (
-    [user_g_ts_id] int NULL
+    [user_g_ts_id] int NULL,
+    [test_type_id] int NULL,
+    [belmemex_as_sect_id] int NULL,
+    [belmemex_tech_class_id] int NULL,
+    [test_loc_item_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 

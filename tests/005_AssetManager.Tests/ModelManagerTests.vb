@@ -17,12 +17,7 @@ Public Class ModelManagerTests
 
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    program.Form.ConstructUIMenus()
-                    Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
-                    program.Form.Show()
-                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Models...").PerformClick()
-                    Application.DoEvents()
-                    Dim manager = ProgramBehindTheCheck.OpenForm("FormManageModels")
+                    Dim manager = OpenManageModels(program)
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
                     For Each type_node As TreeNode In tree.Nodes
                         tree_nodes.Add(type_node.Text)
@@ -43,6 +38,55 @@ Public Class ModelManagerTests
             Assert.Equal({"VoltLtLFundRMSImbal_13", "CurrentFundRMSImbal_47"}, points)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AddModel_FromManageModels_IsStoredAndShownInTree()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
+            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
+            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
+            Dim tree_nodes As New List(Of String)
+
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageModels(program)
+                    ' The user clicks the window's Add Model button, picks the class and type, names the model and clicks OK.
+                    Dim toolbar = CType(ProgramBehindTheCheck.Member(manager, "ToolBar1"), ToolBar)
+                    ProgramBehindTheCheck.RaiseOn(toolbar, "OnButtonClick", New ToolBarButtonClickEventArgs(toolbar.Buttons("addModelTBB")))
+                    Application.DoEvents()
+                    Dim add_model = ProgramBehindTheCheck.OpenForm("FormAddModel")
+                    Dim classes = CType(ProgramBehindTheCheck.Member(add_model, "cboModelClass"), ComboBox)
+                    classes.SelectedIndex = classes.Items.Cast(Of ComboBox)().ToList().FindIndex(Function(c) c.Text = "Motor")
+                    Application.DoEvents()
+                    Dim types = CType(ProgramBehindTheCheck.Member(add_model, "cboModelType"), ComboBox)
+                    types.SelectedIndex = types.Items.Cast(Of ComboBox)().ToList().FindIndex(Function(c) c.Text = "Induction Motor")
+                    Application.DoEvents()
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "user_tag_ident"), "Fan 75 hp")
+                    ' The nameplate's horsepower (component 2 sets the model's warning limits from it).
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "data_value"), "75")
+                    ProgramBehindTheCheck.Click(add_model, "btnOk")
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    For Each type_node As TreeNode In tree.Nodes
+                        tree_nodes.AddRange(type_node.Nodes.Cast(Of TreeNode)().Select(Function(n) type_node.Text & "/" & n.Text))
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal(1L, CLng(program.Scalar("select count(*) from model where user_tag_ident = @name and model_db_site = @site and as_type_code = 1 and rstat_type_code = 1", "@name", "Fan 75 hp", "@site", ProgramBehindTheCheck.SiteCode)))
+            Assert.Equal(75.0, CDbl(program.Scalar("select d.data_value from model_num_data d join model m on m.model_id = d.model_id and m.model_db_site = d.model_db_site where m.user_tag_ident = @name and d.an_type_code = 16", "@name", "Fan 75 hp")))
+            Assert.Equal({"Induction Motor/Fan 75 hp"}, tree_nodes)
+        End Using
+    End Sub
+
+    ''' <summary>Manage Models as the Assets menu opens it.</summary>
+    Private Shared Function OpenManageModels(program As ProgramBehindTheCheck) As Form
+        program.Form.ConstructUIMenus()
+        Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+        program.Form.Show()
+        assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Models...").PerformClick()
+        Application.DoEvents()
+        Return ProgramBehindTheCheck.OpenForm("FormManageModels")
+    End Function
 
     Private Shared Iterator Function ListViews(parent As Control) As IEnumerable(Of ListView)
         For Each child As Control In parent.Controls
