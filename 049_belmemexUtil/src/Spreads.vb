@@ -105,10 +105,28 @@ Namespace belmemex.util
             Return panel
         End Function
 
+        ''' <summary>
+        ''' A panel with the model's nameplate grid: one line per item of the model summary (getBelmeMexModelSummaryList, one
+        ''' row an item in each of its tables), the item's name and its value with its unit.
+        ''' </summary>
         Public Shared Function CreateModelNamePlatePanel(ByRef ui As Object, ByVal ds As DataSet, ByVal show_header As Boolean, ByVal read_only As Boolean, ByVal auto_size As Boolean,
                                                          Optional ByVal font As Object = Nothing) As Panel
             Dim panel As New Panel With {.Dock = DockStyle.Fill}
-            Dim spread = CreateFieldSpread(ds, show_header, read_only)
+            Dim spread = CreateFieldSpread(Nothing, show_header, read_only)
+            Dim sheet = spread.Sheets(0)
+            sheet.RowCount = 0
+            If ds IsNot Nothing Then
+                For Each table As DataTable In ds.Tables
+                    If Not table.Columns.Contains("belmemex_point_name") OrElse Not table.Columns.Contains("data_value") Then Continue For
+                    For Each row As DataRow In table.Rows
+                        Dim line = sheet.RowCount
+                        sheet.RowCount = line + 1
+                        sheet.Cells(line, 0).Value = row("belmemex_point_name").ToString
+                        Dim unit = If(table.Columns.Contains("belmemex_eu_name_abbr"), row("belmemex_eu_name_abbr").ToString, "")
+                        sheet.Cells(line, 1).Value = (row("data_value").ToString & " " & unit).Trim
+                    Next
+                Next
+            End If
             If TypeOf font Is System.Drawing.Font Then spread.Font = CType(font, System.Drawing.Font)
             panel.Controls.Add(spread)
             If auto_size Then SetPreferredRowWidthAndColumnHeight(spread)

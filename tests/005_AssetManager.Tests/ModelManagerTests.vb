@@ -78,6 +78,37 @@ Public Class ModelManagerTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ManageModels_ChosenModel_ShowsItsNameplateSummary()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
+            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
+            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
+            ' The induction motor's horsepower on the nameplate summary, and a model of the type with its horsepower, as the add-model window stores them.
+            program.Exec("update ref_belmemex_grp_as_nc_type set np_sum_ordering_seq = 1 where belmemex_as_nc_type_id = 34")
+            program.Exec("insert into model (model_id, model_db_site, model_db_id, as_type_code, as_db_site, as_db_id, user_tag_ident, rstat_type_code) values (7, @site, 1, 1, 'BELMEMEX', 1, 'Pump 200 hp', 1)", "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into model_num_data (model_id, model_db_site, model_db_id, an_db_site, an_db_id, an_type_code, eu_db_site, eu_db_id, eu_type_code, data_value, rstat_type_code) values (7, @site, 1, '0000000000000000', 1, 16, '0000000000000000', 0, 243, 200, 1)", "@site", ProgramBehindTheCheck.SiteCode)
+            Dim lines As New List(Of String)
+
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageModels(program)
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    Application.DoEvents()
+                    ' The nameplate grid (a spread) of the window's nameplate panel.
+                    Dim nameplate As Object = CType(ProgramBehindTheCheck.Member(manager, "panelNP"), Panel).Controls(0).Controls(0)
+                    Dim sheet As Object = nameplate.Sheets(0)
+                    For line = 0 To sheet.RowCount - 1
+                        lines.Add(sheet.Cells(line, 0).Value & "=" & sheet.Cells(line, 1).Value)
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Horsepower=200 HP"}, lines)
+        End Using
+    End Sub
+
     ''' <summary>Manage Models as the Assets menu opens it.</summary>
     Private Shared Function OpenManageModels(program As ProgramBehindTheCheck) As Form
         program.Form.ConstructUIMenus()
