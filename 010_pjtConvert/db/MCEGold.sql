@@ -819,7 +819,19 @@ CREATE TABLE [dbo].[eac_task_queue] (
     [data_value] image NULL,
     [belmemex_as_sect_id] int NULL,
     [org_agent_site] varchar(32) NULL,
-    [agent_id] int NULL
+    [agent_id] int NULL,
+    [agent_uuid] uniqueidentifier NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL
+) ON [PRIMARY]
+GO
+
+CREATE TABLE [dbo].[eac_task_package] (
+    [task_UUID] uniqueidentifier NULL,
+    [test_event_uuid] uniqueidentifier NULL,
+    [data_value] image NULL
 ) ON [PRIMARY]
 GO
 

@@ -7,9 +7,17 @@
 //                           (FormEAC_EAMTestSchedulesStatus reads message_code, and allLiveEamStatus.EAMs under dataArea).
 //  - publishLiveEAMStatus -> one syncLiveEAMStatus per EAM: its live state, the one EAM as an object at
 //                           dataArea.liveEAMStatus.EAMs (the status window updates that EAM's row).
+//  - getTaskState -> the task's queue row in the program's database (Eac:Database, the connection string of the
+//                           database the program queues its tasks in: eac_task_queue, data_value as the data layer
+//                           stores it). A task not yet completed is carried out as the EAC does: its package row
+//                           (eac_task_package) is written and the row marked completed; the reply is showTaskState
+//                           (task_uuid, local_completed, network_completed) and, for a completed task,
+//                           syncRetrievedData to the task's agent under the task's id. getMeventNumData (the trend
+//                           plot's data) packs the measurements of the EAM: a stand-in EAM has taken none, so its
+//                           package is empty.
 // Other commands get no reply (pingStatus is sent without waiting for one; no screen reads it).
 // Settings (appsettings.json or command line, e.g. --Eac:Uuid=...): "Eac:Uuid" (no EAC runs without one),
-// "Eac:RequestTopic", "Eac:ReplyTopic", "Eac:Eams" (the EAMs on the EAC: Name, Serial, Online).
+// "Eac:RequestTopic", "Eac:ReplyTopic", "Eac:Eams" (the EAMs on the EAC: Name, Serial, Online), "Eac:Database".
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -19,6 +27,7 @@ using System.Text.Json.Nodes;
 using System.Threading;
 using Amqp;
 using Amqp.Framing;
+using Microsoft.Data.SqlClient;
 using Microsoft.Extensions.Configuration;
 
 namespace ServiceBusStandIn
@@ -41,6 +50,7 @@ namespace ServiceBusStandIn
         readonly Topic _requests, _replies;
         readonly List<Eam> _eams;
         readonly Subscription _subscription;
+        readonly string _database;
 
         public EacStandIn(BusNamespace ns, IConfiguration settings)
         {
@@ -49,6 +59,7 @@ namespace ServiceBusStandIn
             _requests = ns.CreateTopic(settings["RequestTopic"] ?? "mcegold-to-eac");
             _replies = ns.CreateTopic(settings["ReplyTopic"] ?? "eac-to-mcegold");
             _eams = settings.GetSection("Eams").Get<List<Eam>>() ?? new List<Eam>();
+            _database = settings["Database"];
             _subscription = new Subscription(_requests.Name, _uuid);
             _requests.Subscriptions[_uuid] = _subscription;
         }
@@ -89,7 +100,8 @@ namespace ServiceBusStandIn
         /// <summary>The replies to one BOD command: none when it is not for this EAC or not one it answers.</summary>
         public IEnumerable<string> Answer(string bod)
         {
-            var root = JsonNode.Parse(bod) as JsonObject;
+            // The program's getTaskState ends its data with a comma.
+            var root = JsonNode.Parse(bod, documentOptions: new JsonDocumentOptions { AllowTrailingCommas = true }) as JsonObject;
             if (root == null || root.Count != 1) yield break;
             var (command, body) = root.First();
             var area = body?["applicationArea"];
@@ -111,8 +123,61 @@ namespace ServiceBusStandIn
                     foreach (var eam in _eams)
                         yield return Reply("syncLiveEAMStatus", sender, task, bod_id, new JsonObject { ["message"] = MessageBlock(text), ["EAMs"] = LiveStatus(eam) });
                     break;
+                case "getTaskState":
+                    string task_uuid = (string)body?["dataArea"]?.AsObject().Skip(1).FirstOrDefault().Value?["task_uuid"] ?? "";
+                    if (_database == null || !Guid.TryParse(task_uuid, out Guid task_guid)) break;
+                    bool completed = CarryOut(task_guid, out string agent);
+                    if (agent == null) break;
+                    yield return Reply("showTaskState", sender, task_uuid, bod_id, new JsonObject { ["message"] = MessageBlock(text), ["task_uuid"] = task_uuid, ["local_completed"] = completed ? "1" : "0", ["network_completed"] = completed ? "1" : "0" });
+                    if (completed) yield return Reply("syncRetrievedData", agent, task_uuid, bod_id, new JsonObject { ["message"] = MessageBlock("retrieved data"), ["task_uuid"] = task_uuid });
+                    break;
             }
         }
+
+        /// <summary>The task's queue row (its agent, null where there is none): a task not completed yet is carried out,
+        /// its package written and the row marked completed. True when the task is completed.</summary>
+        bool CarryOut(Guid task_uuid, out string agent)
+        {
+            agent = null;
+            using var connection = new SqlConnection(_database);
+            connection.Open();
+            string request = null, completed = null;
+            using (var read = new SqlCommand("select agent_uuid, completed, data_value from eac_task_queue where task_uuid = @task", connection))
+            {
+                read.Parameters.AddWithValue("@task", task_uuid.ToString());
+                using var row = read.ExecuteReader();
+                if (!row.Read()) return false;
+                agent = row.IsDBNull(0) ? "" : row.GetValue(0).ToString();
+                completed = row.IsDBNull(1) ? "0" : row.GetValue(1).ToString();
+                request = row.IsDBNull(2) ? "" : Decode((byte[])row.GetValue(2));
+            }
+            if (completed == "1") return true;
+            var noun = JsonNode.Parse(request, documentOptions: new JsonDocumentOptions { AllowTrailingCommas = true })?.AsObject().First();
+            if (noun?.Key != "getMeventNumData") return false;
+            string package = Reply("showMeventNumData", agent, task_uuid.ToString(), "", new JsonObject { ["message"] = MessageBlock("getMeventNumData"), ["package"] = new JsonArray() });
+            using (var write = new SqlCommand("insert into eac_task_package (task_UUID, data_value) values (@task, @data)", connection))
+            {
+                write.Parameters.AddWithValue("@task", task_uuid.ToString());
+                write.Parameters.Add("@data", System.Data.SqlDbType.Image).Value = Encode(package);
+                write.ExecuteNonQuery();
+            }
+            using (var mark = new SqlCommand("update eac_task_queue set completed = '1', gmt_completed_time = @now where task_uuid = @task", connection))
+            {
+                mark.Parameters.AddWithValue("@now", DateTime.UtcNow);
+                mark.Parameters.AddWithValue("@task", task_uuid.ToString());
+                mark.ExecuteNonQuery();
+            }
+            return true;
+        }
+
+        /// <summary>data_value as the data layer stores it: UTF-16 text after its mark, or plain ASCII.</summary>
+        const string Mark = "@<('.'<)@";
+        static string Decode(byte[] data)
+        {
+            string text = Encoding.Unicode.GetString(data);
+            return text.StartsWith(Mark) ? text.Substring(Mark.Length) : Encoding.ASCII.GetString(data);
+        }
+        static byte[] Encode(string text) => Encoding.Unicode.GetBytes(Mark + text);
 
         /// <summary>An EAM's live state as the status window reads it.</summary>
         static JsonObject LiveStatus(Eam eam) => new JsonObject

@@ -26,6 +26,66 @@ Public Class EacBusTests
     End Sub
 
     ''' <summary>
+    ''' The trend plot of a folder with an EAM of an EAC (command showCase1TrendPlot, on the folder chosen in the
+    ''' navigator): the navigator queues the task in the database, tells the EAC and asks for the task's state while it
+    ''' shows its waiting notice; the EAC carries the task out (its package row, the queue row marked completed) and
+    ''' answers; the navigator reads the package and, the stand-in EAM having taken no measurements, tells the user there
+    ''' is no data for the plot yet. Then the user closes the notice (it stays until its time-out otherwise).
+    ''' </summary>
+    <Fact>
+    Public Sub TrendPlot_OfAFolder_IsCarriedOutByTheEacAndAnswered()
+        Dim eac_uuid = Guid.NewGuid.ToString
+        Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007"}, ProgramBehindTheCheck.GetField(program, "_server").ConnectionString(ProgramBehindTheCheck.DatabaseName) & ";Encrypt=False")
+            Dim folder = program.NewFolder("Compressor house")
+            program.NewAsset("Motor 7", folder)
+            Dim eam_uuid = Guid.NewGuid.ToString
+            program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@eam, @eac)", "@eam", eam_uuid, "@eac", eac_uuid)
+            program.Form.activeSelection.appMode = Global.belmemex.util.AppMode.Live
+            Dim bus = StartBus(program)
+            Try
+                Dim queue As DataTable = Nothing
+                Dim boxes = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Compressor house")
+                        ' The user's click in the navigator activates it (no window manager here to do it).
+                        ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
+                        program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
+                        navigator.Close()
+                        Application.DoEvents()
+                    End Sub, Function(caption, text) DialogResult.OK,
+                    Sub(window)
+                        If window.GetType.Name <> "formAwaitingTask" Then Return
+                        Dim until = DateTime.Now.AddSeconds(30)
+                        Do
+                            queue = program.Pdl.getEACTaskQueue().Tables(0)
+                            If (queue.Rows.Count = 1 AndAlso queue.Rows(0)("completed").ToString = "1") OrElse DateTime.Now > until Then Exit Do
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(100)
+                        Loop
+                        ' The EAC's answer reaches the navigator, which takes the task off its list as it shows the result.
+                        Do While program.Form.activeSelection.segment.taskList.Count > 0 AndAlso DateTime.Now < until
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(100)
+                        Loop
+                        window.Close()
+                    End Sub)
+
+                Assert.Equal(1, boxes.Count)
+                Assert.StartsWith("Trend Plot|No data was found for trend plot chart.", boxes(0))
+                Assert.Equal(1, queue.Rows.Count)
+                Assert.Contains("getMeventNumData", queue.Rows(0)("data_value").ToString)
+                Assert.Equal("1", queue.Rows(0)("completed").ToString)
+                Dim package = program.Pdl.getEACTaskPackageList(queue.Rows(0)("task_uuid").ToString).Tables(0)
+                Assert.Contains("showMeventNumData", package.Rows(0)("data_value").ToString)
+            Finally
+                CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The navigator's "PdMAEYE System Status" on a folder with an EAM of an EAC (given its EAMs as "name|serial" or
     ''' "name|serial|test state|test mode"), in live mode with the bus started: the status window's rows ("name|serial|
     ''' state|mode") once <paramref name="shown"/> holds for them (or after 30 s).
@@ -91,16 +151,18 @@ End Class
 
 ''' <summary>
 ''' The Service Bus stand-in (out/ServiceBus) on 127.0.0.1 with one EAC controller on it (its UUID and its EAMs, given
-''' as "name|serial" or "name|serial|test state|test mode"), its certificate trusted by Mono (cert-sync --user).
+''' as "name|serial" or "name|serial|test state|test mode"; where given, the connection string of the program's
+''' database, in which the EAC carries out the queued tasks), its certificate trusted by Mono (cert-sync --user).
 ''' </summary>
 Public NotInheritable Class EacOnTheBus
     Implements IDisposable
 
     Private ReadOnly _process As Diagnostics.Process
 
-    Public Sub New(eac_uuid As String, eams As String())
+    Public Sub New(eac_uuid As String, eams As String(), Optional database As String = Nothing)
         Dim folder = Path.Combine(StandInProcess.FindRoot(), "out", "ServiceBus")
         Dim args As New Text.StringBuilder("""" & Path.Combine(folder, "ServiceBus.dll") & """ --Eac:Uuid=" & eac_uuid)
+        If database IsNot Nothing Then args.Append(" ""--Eac:Database=" & database & """")
         For i = 0 To eams.Length - 1
             Dim parts = eams(i).Split("|"c)
             args.Append(" ""--Eac:Eams:" & i & ":Name=" & parts(0) & """ --Eac:Eams:" & i & ":Serial=" & parts(1))

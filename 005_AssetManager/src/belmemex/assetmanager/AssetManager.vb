@@ -475,7 +475,8 @@ Namespace belmemex.assetmanager
                         InformUser.Info(msg, msgBoxTitle)
                         Return False
                     End If
-                    Dim f = New FormSiteNavigator(_refs)
+                    ' The open navigator (registered with the bus) queues the task and takes the EAC's answer.
+                    Dim f = If(clsFormRef.FormSiteNavigator, New FormSiteNavigator(_refs))
                     Dim eamUUID As String = _refs.UI.activeSelection.Segment.eamUUID.ToString
                     Dim eamOnEac As DataSet = _refs.Pdo.getEAMOnEACList(eamUUID)
                     ' The first EAC row for the attached EAM is used. The lookup must return at

@@ -99,7 +99,8 @@ Namespace PDL.belmemex.pdl
             Dim temp_column_name As String = column_name & "_temp"
             Dim temp_table As New System.Data.DataTable
             Try
-                If General.isValidDataset(incoming_dataset) Then
+                ' A template (no rows) is decoded too: its data_value column becomes text, as the lists' do.
+                If incoming_dataset IsNot Nothing AndAlso incoming_dataset.Tables.Count > 0 Then
                     ' An unknown table_name falls back to the first table.
                     If table_name = "" Then
                         'use the first table
