@@ -463,5 +463,97 @@ Partial Public Class clsDBEACQrys
 
 		Return return_dataset.Tables("q_belmemex_channel").Rows.Count
 	End Function
+	''' <summary>
+	''' The segments an EAM is linked to, with the channel assignments on each (getEAMAssignments): one row
+	''' per channel placement on each of its segments, or one row with no segment when it has none. The EAM
+	''' window reads segment_uuid (a link stops a mode change), the segment window multi_mode and
+	''' channel_on_seg_asset_assignment. EAM_UUID and CHANNEL_UUID filter; COUNT_ONLY as in the other queries.
+	''' </summary>
+	Public Function q_belmemex_eam_assignments(ByVal sql_connection As System.Data.SqlClient.SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As System.Data.DataSet = Nothing) As Integer
+		Dim cmd As New SqlClient.SqlCommand
+		Dim dra As New SqlClient.SqlDataAdapter
+		Dim count_only As Boolean = False
+		Dim where_str As String = ""
+
+		For ind As Integer = 0 To UBound(sql_parameters, 1)
+			If sql_parameters(ind, 1) <> "" Then
+				Select Case UCase(RTrim(sql_parameters(ind, 0)))
+					Case "COUNT_ONLY"
+						If sql_parameters(ind, 1) = 1 Then count_only = True
+					Case "EAM_UUID"
+						where_str = where_str & "eam.UUID = @eam_uuid and "
+						cmd.Parameters.AddWithValue("@eam_uuid", CStr(sql_parameters(ind, 1)))
+					Case "CHANNEL_UUID"
+						where_str = where_str & "channel_on_segment.channel_UUID = @channel_uuid and "
+						cmd.Parameters.AddWithValue("@channel_uuid", CStr(sql_parameters(ind, 1)))
+				End Select
+			End If
+		Next ind
+
+		Dim sql_str As String = If(count_only, "Select count(*) ", "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, ""))
+		sql_str = sql_str & " from eam left join eam_on_segment on eam_on_segment.eam_uuid = eam.UUID left join channel_on_segment on channel_on_segment.segment_UUID = eam_on_segment.segment_UUID "
+		If where_str <> "" Then
+			sql_str = sql_str & " where " & ClsUtil.removeLastAndORInString(where_str)
+		End If
+
+		cmd.CommandText = sql_str
+		cmd.Connection = sql_connection
+		If count_only Then
+			Return CInt(cmd.ExecuteScalar())
+		End If
+		dra.SelectCommand = cmd
+		dra.Fill(return_dataset, "q_belmemex_eam_assignments")
+
+		Return return_dataset.Tables("q_belmemex_eam_assignments").Rows.Count
+	End Function
+	''' <summary>
+	''' The EAMs linked to assets through the segments the assets stand on (getEAMLinkedToAssets).
+	''' ASSET_UUID_LIST is a comma-separated list of asset keys (quoted or not); EXCLUDE_NULL 1 leaves out
+	''' the assets with no EAM. COUNT_ONLY answers the number of assets, as the warning settings window
+	''' counts the selected assets that have an EAM.
+	''' </summary>
+	Public Function q_belmemex_eam_linked_to_assets(ByVal sql_connection As System.Data.SqlClient.SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As System.Data.DataSet = Nothing) As Integer
+		Dim cmd As New SqlClient.SqlCommand
+		Dim dra As New SqlClient.SqlDataAdapter
+		Dim count_only As Boolean = False
+		Dim where_str As String = ""
+
+		For ind As Integer = 0 To UBound(sql_parameters, 1)
+			If sql_parameters(ind, 1) <> "" Then
+				Select Case UCase(RTrim(sql_parameters(ind, 0)))
+					Case "COUNT_ONLY"
+						If sql_parameters(ind, 1) = 1 Then count_only = True
+					Case "EXCLUDE_NULL"
+						If sql_parameters(ind, 1) = 1 Then where_str = where_str & "eam_on_segment.eam_uuid is not null and "
+					Case "ASSET_UUID_LIST"
+						Dim names As New System.Collections.Generic.List(Of String)
+						For Each item As String In Split(CStr(sql_parameters(ind, 1)), ",")
+							Dim value As String = Trim(item)
+							If Len(value) >= 2 AndAlso Left(value, 1) = "'" AndAlso Right(value, 1) = "'" Then value = Mid(value, 2, Len(value) - 2)
+							If value = "" Then Continue For
+							names.Add("@asset" & names.Count)
+							cmd.Parameters.AddWithValue(names(names.Count - 1), value)
+						Next
+						If names.Count > 0 Then where_str = where_str & "asset_on_segment.asset_UUID in (" & String.Join(",", names) & ") and "
+				End Select
+			End If
+		Next ind
+
+		Dim sql_str As String = If(count_only, "Select count(distinct asset_on_segment.asset_UUID) ", "Select distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, ""))
+		sql_str = sql_str & " from asset_on_segment left join eam_on_segment on eam_on_segment.segment_UUID = asset_on_segment.segment_UUID left join eam on eam.UUID = eam_on_segment.eam_uuid "
+		If where_str <> "" Then
+			sql_str = sql_str & " where " & ClsUtil.removeLastAndORInString(where_str)
+		End If
+
+		cmd.CommandText = sql_str
+		cmd.Connection = sql_connection
+		If count_only Then
+			Return CInt(cmd.ExecuteScalar())
+		End If
+		dra.SelectCommand = cmd
+		dra.Fill(return_dataset, "q_belmemex_eam_linked_to_assets")
+
+		Return return_dataset.Tables("q_belmemex_eam_linked_to_assets").Rows.Count
+	End Function
 End Class
 End Namespace
