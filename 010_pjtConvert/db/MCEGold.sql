@@ -908,6 +908,13 @@ CREATE TABLE [dbo].[eam_schedule_on_segment] (
 ) ON [PRIMARY]
 GO
 
+CREATE TABLE [dbo].[eam_schedule_template] (
+    [sched_config_template_UUID] uniqueidentifier NULL,
+    [data_value] image NULL,
+    [gmt_last_updated] datetime NULL
+) ON [PRIMARY]
+GO
+
 CREATE TABLE [dbo].[eam_surveillance_configuration] (
     [network_save_interval_in_hours] nvarchar(255) NULL,
     [gmt_start_date] datetime NULL,
