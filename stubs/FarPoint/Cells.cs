@@ -238,7 +238,7 @@ namespace FarPoint.Win.Spread
             get { return fixedInfo != null ? fixedInfo.Label : area.Sheet.ColumnLabel(i1); }
             set { Each(c => c.Label = value); }
         }
-        public string DataField { get { return Info.DataField; } set { Each(c => c.DataField = value); } }
+        public string DataField { get { return Info.DataField; } set { Each(c => c.DataField = value); area.Sheet.RefillBoundRows(); } }
         public object Tag { get { return Info.Tag; } set { Each(c => c.Tag = value); } }
         public Color BackColor { get { return Info.BackColor; } set { Each(c => c.BackColor = value); } }
         public Color ForeColor { get { return Info.ForeColor; } set { Each(c => c.ForeColor = value); } }

@@ -499,6 +499,13 @@ namespace FarPoint.Win.Spread
             return false;
         }
 
+        /// <summary>The bound rows' cells read again from their data rows (a column's data field was changed after binding).</summary>
+        internal void RefillBoundRows()
+        {
+            foreach (var ri in rows)
+                if (ri.DataRow != null && ri.DataRow.RowState != DataRowState.Deleted && ri.DataRow.RowState != DataRowState.Detached) FillRow(ri);
+        }
+
         private void AddBoundRow(DataRow dr)
         {
             var ri = new RowInfo { DataRow = dr };

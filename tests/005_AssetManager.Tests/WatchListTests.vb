@@ -19,7 +19,8 @@ Public Class WatchListTests
 
     ''' <summary>
     ''' The user selects an asset in the navigator, opens Assets > Watch Lists, creates a list (its dialog), adds the
-    ''' asset and saves: the list shows the asset and the database keeps it; then selects its row, removes and saves.
+    ''' asset and saves: the list shows the asset and the database keeps it; closes the window, opens it again and selects
+    ''' the list in its tree: the saved list shows its asset; then selects its row, removes and saves.
     ''' </summary>
     <Fact>
     Public Sub AnAssetPutOnANewWatchList_IsShownAndSaved_AndRemovedFromIt()
@@ -27,8 +28,9 @@ Public Class WatchListTests
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.createWatchlist)
             Dim folder = program.NewFolder("Line 5")
             Dim asset_uuid = program.NewAsset("Motor 3", folder)
+            GiveWarningReference(program)
             SignInOnTheSite(program)
-            Dim after_add As String() = Nothing, after_remove As String() = Nothing, saved_items As String = Nothing
+            Dim after_add As String() = Nothing, read_back As String() = Nothing, after_remove As String() = Nothing, saved_items As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim navigator = program.OpenNavigatorAtSite()
@@ -44,6 +46,16 @@ Public Class WatchListTests
                     ProgramBehindTheCheck.Click(window, "btnUpdateList")
                     after_add = ListedRows(window)
                     saved_items = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'"))
+                    ' The user closes the window, opens it again from the menu and selects the saved list in its tree.
+                    window.Close()
+                    Application.DoEvents()
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Watch Lists").PerformClick()
+                    Application.DoEvents()
+                    window = ProgramBehindTheCheck.OpenForm("FormWatchList")
+                    Dim tree = CType(ProgramBehindTheCheck.Member(window, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = FindNode(tree.Nodes, "Line 5 motors")
+                    Application.DoEvents()
+                    read_back = ListedRows(window)
                     ' The user selects the asset's row, Remove, then Save.
                     ProgramBehindTheCheck.Member(window, "fpList").ActiveSheet.AddSelection(0, 0, 1, 1)
                     ProgramBehindTheCheck.Click(window, "btnRemoveItem")
@@ -61,6 +73,8 @@ Public Class WatchListTests
             Assert.Single(after_add)
             Assert.Contains("|Motor 3|", after_add(0))
             Assert.Contains(asset_uuid, saved_items, StringComparison.OrdinalIgnoreCase)
+            Assert.Single(read_back)
+            Assert.Contains("|Motor 3|", read_back(0))
             Assert.Empty(after_remove)
             Assert.DoesNotContain(asset_uuid, CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'")), StringComparison.OrdinalIgnoreCase)
         End Using
@@ -77,6 +91,7 @@ Public Class WatchListTests
             Dim folder = program.NewFolder("Line 5")
             Dim first_asset = program.NewAsset("Motor 3", folder)
             Dim second_asset = program.NewAsset("Motor 4", folder)
+            GiveWarningReference(program)
             SignInOnTheSite(program)
             Dim names As New Queue(Of String)({"Line 5 motors", "Line 5 spares"})
             Dim shown_rows As New List(Of String())
@@ -120,6 +135,24 @@ Public Class WatchListTests
             Assert.Contains("|Motor 4|", shown_rows(1)(0))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The warning reference that the Add Asset window gives each asset it adds (its type's global limits: lc_aa_tmp_id the
+    ''' type's id, lc_aa_local_as 1), which the watch list reads with each asset's health.
+    ''' </summary>
+    Private Shared Sub GiveWarningReference(program As ProgramBehindTheCheck)
+        program.Exec("update asset set lc_aa_tmp_id = 1, lc_aa_local_as = 1")
+    End Sub
+
+    ''' <summary>The node of a tree that shows the text, at any depth.</summary>
+    Private Shared Function FindNode(nodes As TreeNodeCollection, text As String) As TreeNode
+        For Each node As TreeNode In nodes
+            If node.Text = text Then Return node
+            Dim found = FindNode(node.Nodes, text)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
 
     ''' <summary>The database's version row and the signed-in agent as the database holds it: its account, its logon and the site it may use.</summary>
     Private Shared Sub SignInOnTheSite(program As ProgramBehindTheCheck)
