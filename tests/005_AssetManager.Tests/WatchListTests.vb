@@ -20,7 +20,8 @@ Public Class WatchListTests
     ''' <summary>
     ''' The user selects an asset in the navigator, opens Assets > Watch Lists, creates a list (its dialog), adds the
     ''' asset and saves: the list shows the asset and the database keeps it; closes the window, opens it again and selects
-    ''' the list in its tree: the saved list shows its asset; then selects its row, removes and saves.
+    ''' the list in its tree: the saved list shows its asset, and File > Print Preview shows it in the report component's
+    ''' watch list report; then selects its row, removes and saves.
     ''' </summary>
     <Fact>
     Public Sub AnAssetPutOnANewWatchList_IsShownAndSaved_AndRemovedFromIt()
@@ -31,6 +32,7 @@ Public Class WatchListTests
             GiveWarningReference(program)
             SignInOnTheSite(program)
             Dim after_add As String() = Nothing, read_back As String() = Nothing, after_remove As String() = Nothing, saved_items As String = Nothing
+            Dim printed As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim navigator = program.OpenNavigatorAtSite()
@@ -56,6 +58,16 @@ Public Class WatchListTests
                     tree.SelectedNode = FindNode(tree.Nodes, "Line 5 motors")
                     Application.DoEvents()
                     read_back = ListedRows(window)
+                    ' File > Print Preview: the report's preview shows the list; the user exports it to HTML and closes it.
+                    Dim menu_bar = CType(ProgramBehindTheCheck.Member(window, "_menuBar"), MenuStrip)
+                    menu_bar.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)()).Single(Function(m) m.Text = "Print Preview").PerformClick()
+                    Application.DoEvents()
+                    Dim preview = ProgramBehindTheCheck.OpenForm("FormMultiPageReportPreview")
+                    Dim html = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".html")
+                    ProgramBehindTheCheck.Member(preview, "Viewer1").Report.exportHTML(html)
+                    preview.Close()
+                    printed = File.ReadAllText(html)
+                    File.Delete(html)
                     ' The user selects the asset's row, Remove, then Save.
                     ProgramBehindTheCheck.Member(window, "fpList").ActiveSheet.AddSelection(0, 0, 1, 1)
                     ProgramBehindTheCheck.Click(window, "btnRemoveItem")
@@ -75,6 +87,8 @@ Public Class WatchListTests
             Assert.Contains(asset_uuid, saved_items, StringComparison.OrdinalIgnoreCase)
             Assert.Single(read_back)
             Assert.Contains("|Motor 3|", read_back(0))
+            Assert.Contains("Motor 3", printed)
+            Assert.Contains("Line 5 motors", printed)
             Assert.Empty(after_remove)
             Assert.DoesNotContain(asset_uuid, CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'")), StringComparison.OrdinalIgnoreCase)
         End Using
