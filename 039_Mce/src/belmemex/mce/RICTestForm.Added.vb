@@ -28,13 +28,20 @@ Partial Class RICTestForm
         If UI.runningInSimplified Then AddInitialSimplifiedControls()
     End Sub
 
-    ''' <summary>Reads the phase-to-phase resistances at the first press, then the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance) and moves on.</summary>
+    ''' <summary>Powers the tester on and reads the phase-to-phase resistances at the first press, then the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance) and moves on.</summary>
     Private Sub RunTest()
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         InTest = True
         Try
             Dim phases() As Short = {12, 13, 23}
             If FirstTest Then
+                Dim unitId As Short = 0
+                If MCERun.MCEPowerOn(1, unitId, ASsemblyLocation, isPractice) <> 1 Then
+                    TestStartError(MultiLang.Translate("Could not communicate with tester"))
+                    Exit Sub
+                End If
+                UnitID = unitId
+                MCEOn = True
                 ' The phase-to-phase resistances 1-2, 1-3, 2-3, read once before the first position: each inductance reading takes its own.
                 Dim resistances(2) As Single
                 For p As Integer = 0 To 2
