@@ -39,7 +39,7 @@ namespace BelteDor.Tests
         public string AddAsset(string site, string name)
         {
             string asset = Guid.NewGuid().ToString().ToUpper(), segment = Guid.NewGuid().ToString().ToUpper();
-            Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 901, 'R', 0, @p1, @p2, 1, 1)", asset, site, name);
+            Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, gmt_last_updated) VALUES (@p0, 901, 'R', 0, @p1, @p2, 1, 1, '2024-02-01 09:10:11')", asset, site, name);
             Exec("INSERT INTO segment (segment_UUID, user_tag_ident, rstat_type_code) VALUES (@p0, 'Line 1', 1)", segment);
             Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", site, segment);
             Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, segment_id, rstat_type_code) VALUES (@p0, @p1, '2024-01-01', @p2, @p2, 5, 1)", asset, segment, site);

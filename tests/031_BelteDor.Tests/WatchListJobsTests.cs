@@ -60,6 +60,7 @@ namespace BelteDor.Tests
             Assert.Equal(new[] { 2, 1 }, list.Assets.Select(a => a.Order).ToArray());
             Assert.Equal("Building 3 / Line 1", list.Assets.Single(a => a.AssetUUID.ToUpper() == pump).Location);
             Assert.Equal("", list.Assets.Single(a => a.AssetUUID.ToUpper() == fan).Location);
+            Assert.Equal(new DateTime(2024, 2, 1, 9, 10, 11), list.Assets[0].LastConditionCodeChange);
         }
     }
 }
