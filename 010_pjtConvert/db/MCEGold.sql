@@ -552,7 +552,8 @@ CREATE TABLE [dbo].[belmemex_sp_raw_data] (
     [win_type_code] int NULL,
     [meas_loc_site] varchar(32) NULL,
     [meas_loc_UUID] uniqueidentifier NULL,
-    [raw_data] image NULL
+    [raw_data] image NULL,
+    [off_units] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -154,23 +154,27 @@ Partial Public Class ClsSaveMCEData
 
     ''' <summary>
     ''' Saves the step voltage test of PForm: test_results(0, i) the voltage and (1, i) the current of
-    ''' step reading i.
+    ''' step reading i. As the step voltage viewer reads it back (MCEGraphing.GraphStepVoltageHistory):
+    ''' the start, reached and increment voltages under types 71, 72 and 83, the current at each
+    ''' voltage step (its last reading) under type 14 and the current of every reading under type 12.
     ''' </summary>
     Public Function SaveStepVoltageTest(ByVal test_results(,) As Single, ByVal tests_completed As Integer) As Boolean
         Try
             LoadTestIdentity("Step")
             _TestTypeId = ZenroLin.BelmemexTestTypes.AC_SV
-            Dim volts(Math.Max(tests_completed, 1) - 1) As Single
+            Dim stepAmps As New List(Of Single)
             Dim amps(Math.Max(tests_completed, 1) - 1) As Single
-            For i As Integer = 0 To Math.Min(tests_completed, test_results.GetLength(1)) - 1
-                volts(i) = test_results(0, i)
+            Dim count As Integer = Math.Min(tests_completed, test_results.GetLength(1))
+            For i As Integer = 0 To count - 1
                 amps(i) = test_results(1, i)
+                If i = count - 1 OrElse test_results(0, i + 1) <> test_results(0, i) Then stepAmps.Add(test_results(1, i))
             Next
+            If stepAmps.Count = 0 Then stepAmps.Add(0)
             Dim template As DataSet = GetTemplate(_TestTypeId)
             FillTestEventData(template)
             FillGMTEvent(template)
-            FillStepCurrentTestEventNumData(template, 71, 72, 73)
-            FillStepCurrentDynamicData(template, volts, amps, tests_completed)
+            FillStepCurrentTestEventNumData(template, 71, 72, 83)
+            FillStepCurrentDynamicData(template, stepAmps.ToArray, amps, tests_completed)
             Return WriteTest(template)
         Catch ex As Exception
             Debug.DisplayError(ex, "SaveStepVoltageTest")

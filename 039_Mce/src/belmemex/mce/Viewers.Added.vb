@@ -31,16 +31,41 @@ Friend Class MceTestDataLoader
     Public Shared Function RawValues(ByVal test_data As DataSet, ByVal mloc_type_id As Integer) As Single()
         If test_data Is Nothing OrElse Not test_data.Tables.Contains("q_belmemex_test_raw_data") Then Return New Single() {}
         For Each row As DataRow In test_data.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = " & mloc_type_id)
-            Dim value As Object = row("raw_data")
-            If TypeOf value Is Single() Then Return DirectCast(value, Single())
-            If TypeOf value Is Byte() Then
-                Dim bytes = DirectCast(value, Byte())
-                Dim result(bytes.Length \ 4 - 1) As Single
-                Buffer.BlockCopy(bytes, 0, result, 0, result.Length * 4)
-                Return result
-            End If
+            Dim value As Single() = Singles(row("raw_data"))
+            If value IsNot Nothing Then Return value
         Next
         Return New Single() {}
+    End Function
+
+    ''' <summary>A reading's raw_data as the Single array it was saved from (the data layer gives the stored bytes); Nothing without it.</summary>
+    Private Shared Function Singles(ByVal value As Object) As Single()
+        If TypeOf value Is Single() Then Return DirectCast(value, Single())
+        If TypeOf value Is Byte() Then
+            Dim bytes = DirectCast(value, Byte())
+            Dim result(bytes.Length \ 4 - 1) As Single
+            Buffer.BlockCopy(bytes, 0, result, 0, result.Length * 4)
+            Return result
+        End If
+        Return Nothing
+    End Function
+
+    ''' <summary>The test data with each reading's raw_data as its Single array, as the history graphs (MCEGraphing) read it.</summary>
+    Public Shared Function WithSingleRawData(ByVal test_data As DataSet) As DataSet
+        Dim copy As DataSet = test_data.Copy
+        Dim table As DataTable = copy.Tables("q_belmemex_test_raw_data")
+        Dim values As Single()() = table.Rows.Cast(Of DataRow).Select(Function(r) Singles(r("raw_data"))).ToArray
+        table.Columns.Remove("raw_data")
+        table.Columns.Add("raw_data", GetType(Object))
+        For i As Integer = 0 To values.Length - 1
+            table.Rows(i)("raw_data") = values(i)
+        Next
+        Return copy
+    End Function
+
+    ''' <summary>The set-up value of measurement type mloc_type_id the test was saved with; "" without it.</summary>
+    Public Shared Function SetupValue(ByVal test_data As DataSet, ByVal mloc_type_id As Integer) As String
+        Dim rows() As DataRow = test_data.Tables("q_belmemex_test_event_num_data").Select("belmemex_mloc_type_id = " & mloc_type_id)
+        Return If(rows.Length = 0, "", CStr(rows(0)("data_value")))
     End Function
 
     ''' <summary>The bar span a bar-to-bar test was saved with (set-up value type 63); 1 without it.</summary>
@@ -134,6 +159,16 @@ Partial Class StepVoltageData
             If testData Is Nothing Then Return False
             Text = MultiLang.Translate(If(mode = 1, "Data History | ", "Test Results | ")) & TestName & " (" & AssetName & " - " & FormatedDisDT & ")"
             initMenu()
+            ' The saved steps: the current at each step voltage (ChartVoltage) and of each reading every 5 s (ChartTime),
+            ' with the start, final and increment voltages and the test's length.
+            Dim sectionName As String = CStr(UI.activeSelection.testhistory.belmemex_as_sect_name)
+            Dim graphing As New MCEGraphing With {.ui = UI, .pdo = PdO, .charting = charting}
+            graphing.GraphStepVoltageHistory(ChartVoltage, ChartTime, New C1.Win.C1Chart.C1Chart, MceTestDataLoader.WithSingleRawData(testData), TestTypeId, sectionName)
+            lblValMotSect.Text = sectionName
+            lblValStart.Text = MceTestDataLoader.SetupValue(testData, 71)
+            lblValFinal.Text = MceTestDataLoader.SetupValue(testData, 72)
+            lblValIncr.Text = MceTestDataLoader.SetupValue(testData, 83)
+            lblValTime.Text = CStr(MceTestDataLoader.RawValues(testData, 12).Length * 5)
             InitiateChartLegend()
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
             Return True
