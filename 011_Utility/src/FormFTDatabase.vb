@@ -260,7 +260,7 @@ Public Class FormFTDatabase
                         Dim path2 As String = path
 
                         For Each reg_row In ds_reg_return_value.Tables("assembly").Rows
-                            strServiceLocation = reg_row("ServiceLocation").ToString
+                            strServiceLocation = reg_row("ServiceLocation").ToString.Replace("\"c, IO.Path.DirectorySeparatorChar)
                             If InStr(strServiceLocation, IO.Path.DirectorySeparatorChar + "DataSync.dll") <> 0 Then
                                 Dim strSplitSet(1) As String
                                 belmemex.util.SQLSMO_Interface.tokenizer(strServiceLocation, IO.Path.DirectorySeparatorChar & "DataSync.dll", strSplitSet)

@@ -617,7 +617,7 @@ Public Class FormLicenseKey
             If Not regDS Is Nothing Then
 
                 For Each dr In regDS.Tables("assembly").Rows
-                    dataSync_service_location = dr.Item("ServiceLocation").ToString
+                    dataSync_service_location = dr.Item("ServiceLocation").ToString.Replace("\"c, IO.Path.DirectorySeparatorChar)
                     ' The part of ServiceLocation before "\DataSync.dll" is added to the root to
                     ' find the install folder.
                     If InStr(dataSync_service_location, Path.DirectorySeparatorChar & "DataSync.dll") Then

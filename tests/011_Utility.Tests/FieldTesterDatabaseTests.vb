@@ -6,7 +6,7 @@ Imports SqlServerStandIn
 ''' Server stand-in: its attach button attaches the local database MCEGold_FT from DataSync\db\MCEGold_FT, made from the
 ''' default database when its files are missing; its clear button puts a fresh copy of the default database in place of the
 ''' attached one, without sites. The page finds DataSync's folder through the registry file beside the connection file
-''' (the DataSync.dll row), under the parent of the folder the program starts from (here the test host's).
+''' (the shipped one: its DataSync row \DataSync\DataSync.dll), under the parent of the folder the program starts from (here the test host's).
 ''' </summary>
 Public MustInherit Class FieldTesterDatabasePage
     Implements IClassFixture(Of StandInFixture)
@@ -28,7 +28,7 @@ Public MustInherit Class FieldTesterDatabasePage
         End Get
     End Property
 
-    ''' <summary>The installation's default database under DataSync\db\default, and a connection file with its registry file in a folder the test made.</summary>
+    ''' <summary>The installation's default database under DataSync\db\default, and a connection file with the shipped registry file in a folder the test made.</summary>
     Protected Shared Function Installation() As String
         If Directory.Exists(DataSyncFolder) Then Directory.Delete(DataSyncFolder, True)
         Directory.CreateDirectory(Path.Combine(DataSyncFolder, "db", "default"))
@@ -37,10 +37,7 @@ Public MustInherit Class FieldTesterDatabasePage
         Next
         Dim folder = Path.Combine(Path.GetTempPath(), "utility-ft-" & Guid.NewGuid.ToString("N"), "ui", "req")
         Directory.CreateDirectory(folder)
-        Dim separator = Path.DirectorySeparatorChar
-        belmemex.util.General.WriteEncodedXMLFile("<registry><assembly><ComponentName>DataSync</ComponentName><ServiceLocation>" & separator & "DataSync" & separator & "DataSync.dll</ServiceLocation>" &
-                                                  "<className>DataSync</className><InterfaceLocation>" & separator & "UI" & separator & "Req" & separator & "DataSync.xml</InterfaceLocation></assembly></registry>",
-                                                  Path.Combine(folder, "mcegold.reg"))
+        File.Copy(Path.Combine(ProgramFolder, "UI", "Req", "mcegold.reg"), Path.Combine(folder, "mcegold.reg"))
         Dim dbc = Path.Combine(folder, "mcegold.dbc")
         belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
         Return dbc
@@ -102,6 +99,7 @@ Public Class FieldTesterAttachTests
         Dim dbc = Installation()
         Try
             Dim shown = ClickOnPage(dbc, "attachDB_Click")
+            Assert.DoesNotContain(shown, Function(box) box.StartsWith("Invalid database connection information."))
             ' The files are missing: the user agrees to take the default ones; the database is attached.
             Assert.Contains(shown, Function(box) box.StartsWith("Files not found|The database files are missing."))
             Assert.Contains("MCEGold|Database has been attached successfully", shown)

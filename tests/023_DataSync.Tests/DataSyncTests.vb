@@ -89,7 +89,7 @@ Public Class DataSyncTests
             Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
             Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
 
-            Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "sync_record.xml")
+            Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "Req", "sync_record.xml")
             Dim shipped_record = File.ReadAllText(sync_record)
             ' The DataSync window: Paste takes the selected asset into the sync list, Down Sync copies it.
             Dim boxes = MessageBoxAnswerer.Run(
@@ -192,7 +192,7 @@ Public Class DataSyncTests
         If program.Form.Menu Is Nothing OrElse Not program.Form.Menu.MenuItems.Cast(Of MenuItem)().Any(Function(m) m.Text = "DataSync") Then program.Form.ConstructUIMenus()
         Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
         Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
-        Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "sync_record.xml")
+        Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "Req", "sync_record.xml")
         Dim shipped_record = File.ReadAllText(sync_record)
         Dim boxes = MessageBoxAnswerer.Run(
             Sub()

@@ -5,7 +5,7 @@
 ''' the way the main program reads it (General.getEncodedXMLFile), with those locations made
 ''' "\folder\file" under the base directory the program computes at its start
 ''' (MainForm.VerifyPathsExistenceInRegFile): the program folder's parent, or the folder itself when
-''' it is named ...bin.
+''' it is named ...bin. A row whose locations start with "\" is under that base directory already.
 ''' A source without registry tables is written as it is: the connection-settings file mcegold.dbc in
 ''' the Unicode layout DBCFile.SaveFile writes, utility\setup.isn (table AppInfo) in the layout
 ''' LocalDB reads (General.getEncodedXMLFile).
@@ -28,6 +28,7 @@ Module RegFileWriter
         If Not registry.Tables.Contains("assembly") Then Return If(belmemex.util.General.WriteUnicodeEncodedXmlFile(registry.GetXml, args(1)), 0, 1)
         registry.Tables("globals").Rows(0)("basedir") = base_directory
         For Each row As DataRow In registry.Tables("assembly").Rows
+            If row("ServiceLocation").ToString.StartsWith("\") Then Continue For
             row("ServiceLocation") = folder_under_base & "\" & row("ServiceLocation").ToString
             row("InterfaceLocation") = folder_under_base & "\" & row("InterfaceLocation").ToString
         Next
