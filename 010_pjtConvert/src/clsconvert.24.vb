@@ -113,6 +113,8 @@ Partial Public Class clsconvert
                 Dim tableDOleDbAdapter As New SqlDataAdapter(SNLText, _sqlConnection)
                 Dim convertTSValuesDs As New DataSet
                 tableDOleDbAdapter.Fill(convertTSValuesDs, "TSValues")
+                ' Each new row gets its own UUID (the table's key), as the other inserts give theirs.
+                AddHandler convertTSValuesDs.Tables(0).TableNewRow, Sub(sender, e) e.Row("UUID") = Guid.NewGuid
 
                 ' For test type 15 on non-generator asset types, only the first point with no
                 ' legacy column name (wv_ts_name null) gets a row, with data_value 1.

@@ -137,18 +137,38 @@ Public Class PjtConvertTests
             Dim target = Path.Combine(root, "Utility", Path.GetFileName(file_path))
             If Not File.Exists(target) Then File.Copy(file_path, target)
         Next
+        ' The default database the conversion starts from gets the motors' type (WinVis type 3 is type 3, its stator section 6)
+        ' and the stator's set-up point carrier frequency for test type 13, as ts_id 31 (it ships set-up points of type 1 only).
+        Using c As New SqlConnection(_server.ConnectionString("master"))
+            c.Open()
+            Using attach As New SqlCommand("sp_attach_db", c) With {.CommandType = CommandType.StoredProcedure}
+                attach.Parameters.AddWithValue("@dbname", "winvis_default")
+                attach.Parameters.AddWithValue("@filename1", Path.Combine(root, "DataSync", "db", "default", "default.mdf"))
+                attach.ExecuteNonQuery()
+            End Using
+            Using d As New SqlConnection(_server.ConnectionString("winvis_default") & ";Pooling=false"), insert As New SqlCommand("insert into ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (3, 'BELMEMEX', 1, 3, 1, 'Induction Motor'); insert into ref_belmemex_ts_setup (ts_nc_id, test_type_id, ts_id, belmemex_as_sect_id, eu_db_site, eu_db_id, eu_type_code, ts_list_id, ordering_seq, belmemex_as_type_id, decimal_point, min_value, max_value) values (19, 13, 31, 6, 'BELMEMEX', 1, 1, 19, 1, 3, 0, 50, 60)", d)
+                d.Open()
+                insert.ExecuteNonQuery()
+            End Using
+            Using detach As New SqlCommand("sp_detach_db", c) With {.CommandType = CommandType.StoredProcedure}
+                detach.Parameters.AddWithValue("@dbname", "winvis_default")
+                detach.ExecuteNonQuery()
+            End Using
+        End Using
         Dim winvis As New DataSet("WinVis")
         AddTable(winvis, "machine", "KeyVal,mtrtype:int,vlt,Date:date,ManuID,DateMan:date,DateInst:date,manumodel,Tag,Desc,machserial,AssetID",
                  New Object() {"M-100", 3, "480", New DateTime(2004, 3, 1), DBNull.Value, DBNull.Value, DBNull.Value, "", "Cooling Pump", "Pump house", "", ""},
                  New Object() {"M-200", 3, "4160", New DateTime(2004, 5, 2), DBNull.Value, DBNull.Value, DBNull.Value, "", "Feed Fan", "", "", ""})
-        AddTable(winvis, "Test Setup", "KeyVal,MtrSection:int,DefProbeSetting:int,Def TestLoc",
-                 New Object() {"M-100", 51, 0, "1"}, New Object() {"M-200", 51, 0, "1"})
+        AddTable(winvis, "Test Setup", "KeyVal,MtrSection:int,DefProbeSetting:int,Def TestLoc,DefCarrierFreq:int",
+                 New Object() {"M-100", 51, 0, "1", 50}, New Object() {"M-200", 51, 0, "1", 60})
         AddTable(winvis, "Treefolder", "FoldNum:int,FoldName,foldParent:int,FoldPrev:int,FoldNext:int", New Object() {2, "Pump House", 1, 0, 0})
         AddTable(winvis, "TreeMotor", "KeyVal,MotParent:int,CondCode:int,MotPrev,MotNext", New Object() {"M-100", 2, 0, "0", "M-200"}, New Object() {"M-200", 2, 0, "M-100", "0"})
         AddTable(winvis, "Test Info", "KeyVal,TestDateTime:date,MtrSection:int,Test Type:int")
         ' The conversion's own tables beside them: test locations (of the motor type's location 3, WinVis point 1), section
-        ' mapping (none here), measurement locations made.
+        ' mapping (none here), measurement locations made, the set-up points' WinVis columns.
         AddTable(winvis, "BelmeMex_test_loc_items", "Test_Loc_Item_ID:int,name,ordering_seq:int,Test_Loc_ID:int,wv_point", New Object() {7, "Motor terminals", 1, 3, "1"})
+        AddTable(winvis, "ref_BelmeMex_ts_nc_type", "ts_nc_id:int,wv_ts_name,ts_point_name,ts_point_name_abbr,rstat_type_code:int", New Object() {19, "DefCarrierFreq", "Carrier Frequency", "CF", 1})
+        AddTable(winvis, "ref_BelmeMex_ts_setup", "belmemex_as_type_id:int,belmemex_as_sect_id:int,ts_nc_id:int,test_type_id:int,ts_list_id:int,ts_id:int", New Object() {3, 6, 19, 13, 19, 31})
         AddTable(winvis, "conv_ref_Sections", "belmemex_as_type_id:int,belmemex_as_sect_id:int,wv_test_type:int,wv_section:int,test_type_id:int")
         AddTable(winvis, "conv_ref_mlocs", "keyval,AssetUUId,belmemex_mloc_id:int,meas_loc_id:int,section_id:int,ml_db_site,ml_db_id:int,ml_type_code:int,meas_loc_site")
         AddTable(winvis, "Notes", "KeyVal,Notes,Test Type")
@@ -169,6 +189,8 @@ Public Class PjtConvertTests
         Assert.Equal("Pump House", String.Join("|", From r In Rows("select name from segment where name <> 'Virtual Segment'") Select r(0)))
         ' Each motor's test location from its test set-up's point: the stator's MCE test at the location item of point 1.
         Assert.Equal("Cooling Pump 5 6 7|Feed Fan 5 6 7", String.Join("|", From r In Rows("select a.user_tag_ident, t.test_type_id, t.belmemex_as_sect_id, t.test_loc_item_id from ts_test_location t inner join asset a on a.UUID = t.asset_UUID order by a.user_tag_ident") Select String.Join(" ", r)))
+        ' Each motor's set-up value from its WinVis test set-up, in a row of its own UUID.
+        Assert.Equal("Cooling Pump 50|Feed Fan 60", String.Join("|", From r In Rows("select a.user_tag_ident, n.data_value from ts_asset_num_data n inner join asset a on a.UUID = n.asset_UUID where n.ts_id = 31 and n.UUID is not null order by a.user_tag_ident") Select String.Join(" ", r)))
         Directory.Delete(Path.GetDirectoryName(root), True)
     End Sub
 
