@@ -199,6 +199,33 @@ Public Class AssetPackageTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AFileThatIsNotAnAssetXmlIsRefusedAndNoAssetIsSaved()
+        ' An XML file of another kind (a plant hierarchy list) chosen in the import's file dialog: it holds no asset table.
+        Dim xml_file = Path.Combine(Path.GetTempPath(), "hierarchy-" & Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(xml_file, "<plant_hierarchy><site><name>Plant</name><user_tag_ident>Fan D</user_tag_ident></site></plant_hierarchy>")
+        Try
+            Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+                program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+                program.Form.ConstructUIMenus()
+                program.Form.activeSelection.NodeType = "segment"
+                With program.Form.activeSelection.segment
+                    .segment_site = ProgramBehindTheCheck.SiteCode
+                    .segment_uuid = program.VirtualSegment.ToString
+                    .name = "Plant"
+                End With
+                Dim assets_before = CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset"))
+
+                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Unexpected problems while importing. Please try again."}, boxes)
+                Assert.Equal(assets_before, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset")))
+            End Using
+        Finally
+            File.Delete(xml_file)
+        End Try
+    End Sub
+
     Private Shared Function DataSyncMenu(program As ProgramBehindTheCheck, caption As String) As MenuItem
         Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
         Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = caption)
