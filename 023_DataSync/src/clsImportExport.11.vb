@@ -51,8 +51,8 @@ Partial Public Class clsImportExport
                         If Double.TryParse(.Item("data_value"), data_value) Then
                             ' If min or max fails to parse, TryParse sets it to 0. A value of 5
                             ' with an unparseable max then fails the range check.
-                            Double.TryParse(.Item("min_value"), data_min_value)
-                            Double.TryParse(.Item("max_value"), data_max_value)
+                            Double.TryParse(requiredNumAtts(ptr).Item("min_value"), data_min_value)
+                            Double.TryParse(requiredNumAtts(ptr).Item("max_value"), data_max_value)
                             ' Both limits are inclusive: with min 0 and max 10, the values 0 and
                             ' 10 pass.
                             If Not (data_value >= data_min_value And data_value <= data_max_value) Then

@@ -233,7 +233,8 @@ Partial Public Class clsImportExport
     ''' Imports one asset from an asset XML file into the folder the progress form holds: the file is a data set with tables
     ''' asset (one row: its type as as_db_site, as_db_id, as_type_code, and the fields fillTemplatewithXMLData reads),
     ''' asset_num_data (an_type_code, data_value) and asset_chr_data (ac_type_code, data_value). The values go into the
-    ''' type's asset template, which is checked against its limits and saved as a new asset on the folder.
+    ''' type's asset template (once the file's required entries are found in it, areRequiredFieldsFilled), which is checked
+    ''' against its limits and saved as a new asset on the folder.
     ''' </summary>
     Public Sub importAsssetFromXML(ByVal file_path As String, ByRef progress_bar_container As FormImportExportProgress)
         Dim segment_site As String = progress_bar_container.SegmentSite
@@ -241,12 +242,19 @@ Partial Public Class clsImportExport
         Try
             Dim import_xml_dataset As New DataSet
             import_xml_dataset.ReadXml(file_path)
+            ' The type's template, with the file's required nameplate entries checked against it (a file without them,
+            ' or that is no asset XML, stops here).
+            Dim asset_template As DataSet = Nothing
+            If Not areRequiredFieldsFilled(import_xml_dataset, asset_template) Then
+                progress_bar_container.Hide()
+                MessageBox.Show(MultiLang.Translate("Please check your XML entries."), MultiLang.Translate("Missing XML Entry"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Exit Sub
+            End If
             progress_bar_container.ProgressBar.Maximum = 5
             Dim as_db_site As String = import_xml_dataset.Tables("asset").Rows(0)("as_db_site").ToString
             Dim as_db_id As String = import_xml_dataset.Tables("asset").Rows(0)("as_db_id").ToString
             Dim as_type_code As String = import_xml_dataset.Tables("asset").Rows(0)("as_type_code").ToString
             Dim asset_type As DataSet = _pdo.getBelmeMexAssetTypesInfo(as_db_site, as_db_id, as_type_code)
-            Dim asset_template As DataSet = _pdo.getAssetTemplateByAsType(as_type_code)
             fillTemplatewithXMLData(progress_bar_container, asset_template, import_xml_dataset, segment_site, as_db_site, as_db_id, as_type_code,
                                     asset_type.Tables(0).Rows(0)("belmemex_as_type_id").ToString)
             If Not allXMLEntriesAreWithinMinMaxLimit(asset_template) Then

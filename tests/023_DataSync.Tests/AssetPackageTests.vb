@@ -169,8 +169,8 @@ Public Class AssetPackageTests
     End Sub
 
     <Fact>
-    Public Sub AnAssetXmlFileWithANameplateValueOutsideItsLimitsIsRefusedWithTheFieldNamed()
-        ' Horsepower (0 to 100000 in the asset type's template) given as 200000.
+    Public Sub AnAssetXmlFileWithARequiredNameplateValueOutsideItsLimitsIsRefused()
+        ' Horsepower (required, 0 to 100000 in the asset type's template) given as 200000.
         Dim xml_file = Path.Combine(Path.GetTempPath(), "asset-" & Guid.NewGuid.ToString("N") & ".xml")
         File.WriteAllText(xml_file,
             "<asset_import><asset><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><as_type_code>1</as_type_code>" &
@@ -191,7 +191,7 @@ Public Class AssetPackageTests
 
                 Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
 
-                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|The 'Horsepower' field is not within the required boundaries. Please check your XML entries."}, boxes)
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|Please check your XML entries."}, boxes)
                 Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where user_tag_ident = 'Fan C'")))
             End Using
         Finally
@@ -218,7 +218,7 @@ Public Class AssetPackageTests
 
                 Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
 
-                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Unexpected problems while importing. Please try again."}, boxes)
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|Please check your XML entries."}, boxes)
                 Assert.Equal(assets_before, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset")))
             End Using
         Finally
