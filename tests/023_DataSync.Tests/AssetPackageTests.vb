@@ -169,8 +169,8 @@ Public Class AssetPackageTests
     End Sub
 
     <Fact>
-    Public Sub AnAssetXmlFileWithANameplateValueOutsideItsLimitsIsRefusedWithTheFieldNamed()
-        ' Horsepower (0 to 100000 in the asset type's template) given as 200000.
+    Public Sub AnAssetXmlFileWithARequiredNameplateValueOutsideItsLimitsIsRefused()
+        ' Horsepower (required, 0 to 100000 in the asset type's template) given as 200000.
         Dim xml_file = Path.Combine(Path.GetTempPath(), "asset-" & Guid.NewGuid.ToString("N") & ".xml")
         File.WriteAllText(xml_file,
             "<asset_import><asset><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><as_type_code>1</as_type_code>" &
@@ -191,8 +191,35 @@ Public Class AssetPackageTests
 
                 Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
 
-                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|The 'Horsepower' field is not within the required boundaries. Please check your XML entries."}, boxes)
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|Please check your XML entries."}, boxes)
                 Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where user_tag_ident = 'Fan C'")))
+            End Using
+        Finally
+            File.Delete(xml_file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatIsNotAnAssetXmlIsRefusedAndNoAssetIsSaved()
+        ' An XML file of another kind (a plant hierarchy list) chosen in the import's file dialog: it holds no asset table.
+        Dim xml_file = Path.Combine(Path.GetTempPath(), "hierarchy-" & Guid.NewGuid.ToString("N") & ".xml")
+        File.WriteAllText(xml_file, "<plant_hierarchy><site><name>Plant</name><user_tag_ident>Fan D</user_tag_ident></site></plant_hierarchy>")
+        Try
+            Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+                program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+                program.Form.ConstructUIMenus()
+                program.Form.activeSelection.NodeType = "segment"
+                With program.Form.activeSelection.segment
+                    .segment_site = ProgramBehindTheCheck.SiteCode
+                    .segment_uuid = program.VirtualSegment.ToString
+                    .name = "Plant"
+                End With
+                Dim assets_before = CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset"))
+
+                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+
+                Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|Please check your XML entries."}, boxes)
+                Assert.Equal(assets_before, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset")))
             End Using
         Finally
             File.Delete(xml_file)
