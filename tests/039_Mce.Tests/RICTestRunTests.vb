@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The RIC (rotor influence check) test as a user runs it: the command of component "1" opens the RIC test in the
 ''' main window with its charts and their legend; each press of Test reads the three phase-to-phase inductances of the
-''' rotor position in the selected row over MCERunNet and the P-series tester stand-in, with their imbalance; closing
+''' rotor position in the selected row over MCERunNet and the P-series tester stand-in, with their imbalance (the first
+''' press reads the three phase-to-phase resistances before them); closing
 ''' saves the test through the data layer, and the RIC data window reopens it from the test history.
 ''' </summary>
 Public Class RICTestRunTests
@@ -18,7 +19,7 @@ Public Class RICTestRunTests
     Public Sub RICTest_FromComponent1_OpensWithItsLegend_ReadsEachRotorPosition_SavedAndReopened()
         Using program As New MceProgram
             ' A motor's rotor (section 2), the RIC test (type 4): set-up frequency 32, increment 91 and span 90; results
-            ' the phase averages 29/117/118, deviation factor 25, average 7, LIR 115 and eccentricity 114 flags; the
+            ' the phase-to-phase resistances 29/117/118, deviation factor 25, average 7, LIR 115 and eccentricity 114 flags; the
             ' readings 1-2, 1-3, 2-3, imbalance and angle (38/119/120/3/105).
             Dim uuid = program.SelectNewAsset("Motor 6", 2, 4)
             program.AddTestLocations(uuid, 2, 4, {32, 91, 90}, {29, 117, 118, 25, 7, 115, 114}, {38, 119, 120, 3, 105})
@@ -28,10 +29,11 @@ Public Class RICTestRunTests
                 program.Exec("update ref_belmemex_meas_loc set ml_type_code = @code where belmemex_mloc_id = @id and belmemex_as_sect_id = 2", "@code", code(1), "@id", code(0))
             Next
             ' The base types of the results, which the saved test's scalar data joins.
-            program.Exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (29, 'Ind12'), (117, 'Ind13'), (118, 'Ind23'), (25, 'DeviationFactor'), (7, 'AverageInductance'), (115, 'LIR'), (114, 'Eccentricity')")
+            program.Exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (29, 'Res12'), (117, 'Res13'), (118, 'Res23'), (25, 'DeviationFactor'), (7, 'AverageInductance'), (115, 'LIR'), (114, 'Eccentricity')")
             Dim legend As String = ""
             Dim rows As New List(Of String)
             Dim viewed As New List(Of String)
+            Dim resistances As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -47,6 +49,9 @@ Public Class RICTestRunTests
                     For r As Integer = 0 To 2
                         rows.Add(String.Join("|", Enumerable.Range(0, 5).Select(Function(c) sheet.Cells(r, c).Text)))
                     Next
+                    For Each name In {"lblValRes12", "lblValRes13", "lblValRes23"}
+                        resistances.Add(CType(Control(test, name), Label).Text)
+                    Next
                     test.Close()
                     ' The saved test picked in the asset's test history, its RIC data window opened.
                     Dim history = program.Part.Form.activeSelection.testhistory
@@ -57,7 +62,7 @@ Public Class RICTestRunTests
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 4)
                     program.Part.Component.methodInterface("showricdata", Nothing)
                     Dim viewer As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "RICData")
-                    For Each name In {"lblValIncr", "lblValFreq", "lblValStd"}
+                    For Each name In {"lblValIncr", "lblValFreq", "lblValStd", "lblValRes12", "lblValRes13", "lblValRes23"}
                         viewed.Add(CType(Control(viewer, name), Label).Text)
                     Next
                     Dim curves = CType(Control(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
@@ -73,9 +78,13 @@ Public Class RICTestRunTests
             ' 17.420); imbalance of the readings kept to two decimals (17.32, 18.40, 17.42; mean 17.7133):
             ' 0.6867 / 17.7133 = 3.88 %. The next position (10°) waits for its press.
             Assert.Equal({"0.0|17.323|18.395|17.420|3.88", "5.0|17.323|18.395|17.420|3.88", "10.0||||"}, rows.ToArray)
+            ' The phase-to-phase resistances read once at the first press (the stand-in's winding: 1.25 ohm x (1 + 0.004 x
+            ' (pair - 1)) for the pairs 12, 13, 23: 1.305, 1.310, 1.360 ohm).
+            Assert.Equal({"1.305", "1.310", "1.360"}, resistances.ToArray)
             ' Reopened from the test history: the increment and frequency saved, the deviation of the six readings saved
-            ' (mean 17.7127; population deviation 0.484) and the curves of the phases 1-2, 1-3, 2-3 at the two positions.
-            Assert.Equal({"5.00", "1200", "0.48", "17.323,17.323", "17.420,17.420", "18.395,18.395"}, viewed.ToArray)
+            ' (mean 17.7127; population deviation 0.484), the resistances 1-2, 1-3, 2-3 saved (two decimals) and the
+            ' curves of the phases 1-2, 1-3, 2-3 at the two positions.
+            Assert.Equal({"5.00", "1200", "0.48", "1.31", "1.31", "1.36", "17.323,17.323", "17.420,17.420", "18.395,18.395"}, viewed.ToArray)
         End Using
     End Sub
 

@@ -42,7 +42,7 @@ Partial Class RICTest
     End Sub
 
     ''' <summary>
-    ''' Powers the tester on at the first reading, then reads the rotor position of the selected row: the inductances 1-2, 1-3 and 2-3
+    ''' Powers the tester on and reads the phase-to-phase resistances at the first reading, then reads the rotor position of the selected row: the inductances 1-2, 1-3 and 2-3
     ''' (CaptureIndPhToPh at the test frequency) and their imbalance, into the row and the charts,
     ''' then moves to the next position; at the last one EndTest asks whether to go on to 360°.
     ''' </summary>
@@ -50,6 +50,7 @@ Partial Class RICTest
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         _inTest = True
         Try
+            Dim phases() As Short = {12, 13, 23}
             If Not _mceOn Then
                 Dim unitId As Short = 0
                 If _mceRunObj.MCEPowerOn(1, unitId, AssemblyLocation, isPractice) <> 1 Then
@@ -59,15 +60,25 @@ Partial Class RICTest
                 _unitID = unitId
                 _mceOn = True
                 _firstTest = False
+                ' The phase-to-phase resistances 1-2, 1-3, 2-3, read once before the first position: each inductance reading takes its own.
+                Dim resistances(2) As Single
+                For p As Integer = 0 To 2
+                    Dim scaleFactor As Single = 0, initialScale As String = "", actualScale As String = "", quality As Short = 0, message As String = ""
+                    If _mceRunObj.CaptureResPhToPh(_calValue, 0, phases(p), scaleFactor, initialScale, actualScale, resistances(p), quality, AssemblyLocation, message, isPractice) <> 1 Then
+                        TestStartError(message)
+                        Exit Sub
+                    End If
+                Next
+                _resisPH12 = resistances(0) : _resisPH13 = resistances(1) : _resisPH23 = resistances(2)
+                lblValRes12.Text = _resisPH12.ToString("F3") : lblValRes13.Text = _resisPH13.ToString("F3") : lblValRes23.Text = _resisPH23.ToString("F3")
             End If
-            Dim phases() As Short = {12, 13, 23}
             ' The grid's columns: Ind. 1-2, Ind. 2-3, Ind. 3-1.
             Dim columns() As Integer = {1, 3, 2}
             For p As Integer = 0 To 2
                 Dim value As Single = 0
                 Dim quality As Short = 0
                 Dim message As String = ""
-                Dim resistance As Single = 0
+                Dim resistance As Single = {_resisPH12, _resisPH13, _resisPH23}(p)
                 If _mceRunObj.CaptureIndPhToPh(_calValue, resistance, phases(p), CShort(_testFreq), value, quality, AssemblyLocation, message, isPractice) <> 1 Then
                     TestStartError()
                     Exit Sub

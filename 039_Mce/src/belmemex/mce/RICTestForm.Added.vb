@@ -28,17 +28,38 @@ Partial Class RICTestForm
         If UI.runningInSimplified Then AddInitialSimplifiedControls()
     End Sub
 
-    ''' <summary>Reads the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance) and moves on.</summary>
+    ''' <summary>Powers the tester on and reads the phase-to-phase resistances at the first press, then the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance) and moves on.</summary>
     Private Sub RunTest()
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         InTest = True
         Try
             Dim phases() As Short = {12, 13, 23}
+            If FirstTest Then
+                Dim unitId As Short = 0
+                If MCERun.MCEPowerOn(1, unitId, ASsemblyLocation, isPractice) <> 1 Then
+                    TestStartError(MultiLang.Translate("Could not communicate with tester"))
+                    Exit Sub
+                End If
+                UnitID = unitId
+                MCEOn = True
+                ' The phase-to-phase resistances 1-2, 1-3, 2-3, read once before the first position: each inductance reading takes its own.
+                Dim resistances(2) As Single
+                For p As Integer = 0 To 2
+                    Dim quality As Short = 0, message As String = ""
+                    If MCERun.CaptureResPhToPh(CalValue, 0, phases(p), ScaleFactor, InitialScale, ActualScale, resistances(p), quality, ASsemblyLocation, message, isPractice) <> 1 Then
+                        TestStartError(message)
+                        Exit Sub
+                    End If
+                Next
+                ResisPH12 = resistances(0) : ResisPH13 = resistances(1) : ResisPH23 = resistances(2)
+                lblValRes12.Text = ResisPH12.ToString("F3") : lblValRes13.Text = ResisPH13.ToString("F3") : lblValRes23.Text = ResisPH23.ToString("F3")
+                FirstTest = False
+            End If
             For p As Integer = 0 To 2
                 Dim value As Single = 0
                 Dim quality As Short = 0
                 Dim message As String = ""
-                Dim resistance As Single = 0
+                Dim resistance As Single = {ResisPH12, ResisPH13, ResisPH23}(p)
                 If MCERun.CaptureIndPhToPh(CalValue, resistance, phases(p), CShort(TestFreq), value, quality, ASsemblyLocation, message, isPractice) <> 1 Then
                     TestStartError()
                     Exit Sub

@@ -439,7 +439,7 @@ Public Class RICTestForm
     Dim LegendXY As C1.Win.C1Chart.ChartDataSeriesCollection = Me.ChartLegend.ChartGroups(ChGroup_Prm).ChartData.SeriesList
     Dim LegendImbal As C1.Win.C1Chart.ChartDataSeriesCollection = Me.ChartLegend.ChartGroups(ChGroup_Sec).ChartData.SeriesList
 
-    charting.SetMarkerUse(Me.ChartInductance, 0, 3, True)
+    charting.SetMarkerUse(Me.ChartInductance, ChGroup_Prm, 0, 3, True)
     Dim indexSeries As Integer
     For indexSeries = 0 To 2
       LegendXY(indexSeries).LineStyle = FirstSeries(indexSeries).LineStyle

@@ -1,0 +1,55 @@
+''' <summary>
+''' The simplified RIC test as the simplified program runs it: component "1"'s data capture for a RIC set-up
+''' (ShowDataCapture) gives the stackable test form; the first press of Test powers the P-series tester stand-in on
+''' (through MCERunNet) and reads the three phase-to-phase resistances, each press the inductances of one rotor
+''' position; closing saves the test, the resistances among its results, through the data layer over the SQL stand-in.
+''' </summary>
+Public Class RICTestFormRunTests
+
+    <Fact>
+    Public Sub SimplifiedRICTest_ReadsTheResistancesAndEachRotorPosition_AndSavesThem()
+        Using program As New MceProgram
+            ' A motor's rotor (section 2), the RIC test (type 4): set-up frequency 32, increment 91 and span 90; results
+            ' the phase-to-phase resistances 29/117/118, deviation factor 25, average 7, LIR 115 and eccentricity 114
+            ' flags; the readings 1-2, 1-3, 2-3, imbalance and angle (38/119/120/3/105). The set-up the test selection
+            ' hands on: the test location.
+            Dim uuid = program.SelectNewAsset("Motor 6", 2, 4)
+            program.AddTestLocations(uuid, 2, 4, {32, 91, 90}, {29, 117, 118, 25, 7, 115, 114}, {38, 119, 120, 3, 105})
+            Dim setupData As New DataSet
+            With setupData.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
+                .Add("asset_org_site") : .Add("asset_UUID") : .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
+            End With
+            With setupData.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
+                .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
+            End With
+            setupData.Tables(1).Rows.Add("2", "4", "1")
+            Dim setup As New ZenroLin.Mce.Test.RICTestSetup(setupData, ZenroLin.BelmemexSectionType.Rotor, 2, 1)
+            Dim seen As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
+                    window.Show()
+                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    For Each name In {"lblValRes12", "lblValRes13", "lblValRes23"}
+                        seen.Add(CType(ProgramFixture.Member(window, name), Label).Text)
+                    Next
+                    Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    For r As Integer = 1 To 3
+                        seen.Add(String.Join("|", Enumerable.Range(0, 5).Select(Function(c) sheet.Cells(r, c).Text)))
+                    Next
+                    window.Close()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
+            ' The stand-in's winding: 1.25 ohm x (1 + 0.004 x (pair - 1)) for the pairs 12, 13, 23; the inductances 1-2,
+            ' 1-3, 2-3 of the positions 0° and 5° and their imbalance (as in RICTestRunTests); 10° waits for its press.
+            Assert.Equal({"1.305", "1.310", "1.360", "5.0|17.323|17.420|18.395|3.88", "10.0|17.323|17.420|18.395|3.88", "15.0||||"}, seen.ToArray)
+            Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
+            ' The resistances saved as the test's results.
+            Dim saved = {29, 117, 118}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
+            Assert.Equal({"1.305", "1.310", "1.360"}, saved)
+        End Using
+    End Sub
+
+End Class
