@@ -1127,7 +1127,7 @@ Public Class RICTestForm
         End If
       End If
 
-      If InTest Then
+      If InTest OrElse MCEOn Then
         ClsUtil.DisableX(Me)
         SetTestButtonEnabledState(False)
         ' The port is closed only once a test has started.
