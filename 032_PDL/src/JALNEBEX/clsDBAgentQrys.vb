@@ -1717,5 +1717,58 @@ Public Class clsDBAgentQrys
         Return return_dataset.Tables("tz_info").Rows.Count
     End Function
 
+    ''' <summary>
+    ''' The roles of the agents in one group (getAgentGroupRoleList): agent_role rows of the agents that
+    ''' agent_on_group puts in GROUP_ID, with the group's key. COUNT_ONLY as in the other queries.
+    ''' </summary>
+    Public Function q_belmemex_agent_group_role_list(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim l_count_only As Boolean = False
+        Dim l_sqlCommand As New SqlCommand
+        Dim l_where As String = ""
+        For l_counter As Integer = 0 To UBound(sql_parameters, 1)
+            If sql_parameters(l_counter, 1) = "" Then Continue For
+            Select Case UCase(RTrim(sql_parameters(l_counter, 0)))
+                Case "COUNT_ONLY"
+                    If sql_parameters(l_counter, 1) = "1" Then l_count_only = True
+                Case "GROUP_ID"
+                    l_where = " where agent_on_group.agent_group_id = @group_id"
+                    l_sqlCommand.Parameters.AddWithValue("@group_id", CStr(sql_parameters(l_counter, 1)))
+            End Select
+        Next
+        Dim l_from As String = " from agent_role inner join agent_on_group on agent_on_group.agent_uuid = agent_role.agent_uuid" & l_where
+        l_sqlCommand.Connection = sql_connection
+        If l_count_only Then
+            l_sqlCommand.CommandText = "Select count(*)" & l_from
+            Return CInt(l_sqlCommand.ExecuteScalar())
+        End If
+        l_sqlCommand.CommandText = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & l_from
+        Dim l_sql_data_adaptor As New SqlDataAdapter(l_sqlCommand)
+        l_sql_data_adaptor.Fill(return_dataset, "q_belmemex_agent_group_role_list")
+        Return return_dataset.Tables("q_belmemex_agent_group_role_list").Rows.Count
+    End Function
+
+    ''' <summary>
+    ''' An empty agent group row set (getGroupTemplate), filled as the group list's table
+    ''' q_belmemex_agent_group_list in data set getAgentGroupList, as createAgentGroup's insert
+    ''' definition names them. The parameters are not read.
+    ''' </summary>
+    Public Function q_belmemex_agent_group_tmp(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim l_sqlCommand As New SqlCommand("Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " from agent_group where 1 = 2", sql_connection)
+        Dim l_sql_data_adaptor As New SqlDataAdapter(l_sqlCommand)
+        l_sql_data_adaptor.Fill(return_dataset, "q_belmemex_agent_group_list")
+        Return return_dataset.Tables("q_belmemex_agent_group_list").Rows.Count
+    End Function
+
+    ''' <summary>
+    ''' The number of seats taken (getLicensedSeatCount): the agent_info rows of the network (site_code
+    ''' '0') whose logon mode takes a seat (not 8, 6 or 3), counted as the main program's seat check
+    ''' counts them. Only a count: the licensed number itself comes from the licence.
+    ''' </summary>
+    Public Function q_belmemex_licensed_seat_count(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim l_sqlCommand As New SqlCommand("Select count(*) from agent_info where site_code = @site_code and logon_mode not in (8, 6, 3)", sql_connection)
+        l_sqlCommand.Parameters.AddWithValue("@site_code", "0")
+        Return CInt(l_sqlCommand.ExecuteScalar())
+    End Function
+
 End Class
 End Namespace
