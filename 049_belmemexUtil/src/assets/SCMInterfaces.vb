@@ -16,24 +16,42 @@ Namespace belmemex.util
         End Sub
 
         ''' <summary>
-        ''' The channel test setup and SCM configuration of a unit for an asset assignment (the data layer's
-        ''' SCM and channel setup of the unit), stamped with the asset type, multi mode, assignment and
-        ''' segment, ready for createChannelEAMTSAndSCM.
+        ''' A new channel test setup of a unit for an asset assignment, from the data layer's template
+        ''' (getChannelTSAndSCMTemplate): the channel row (asset type, multi mode, assignment; its key left
+        ''' empty for the insert to give), its place on the segment, the asset type's global test setup
+        ''' items, the unit's SCMs and slots of that assignment, and the asset type's test locations
+        ''' (those of a drive when the segment has one), ready for createChannelEAMTSAndSCM.
         ''' </summary>
         Public Function buildChannelEAMTSAndSCM(ByVal belmemex_as_type_id As String, ByVal multi_mode As String, ByVal eam_uuid As String, ByVal asset_assignment As String,
-                                                ByVal segment_site As String, ByVal segment_uuid As String, Optional ByVal show_progress As Boolean = False) As DataSet
-            Dim ds As DataSet = _pdo.getSCMAndChannelTestSetupForEAMByEAM(eam_uuid)
-            Dim values As New Dictionary(Of String, String) From {
-                {"belmemex_as_type_id", belmemex_as_type_id}, {"multi_mode", multi_mode}, {"eam_uuid", eam_uuid},
-                {"channel_on_seg_asset_assignment", asset_assignment}, {"segment_site", segment_site}, {"segment_uuid", segment_uuid}}
-            For Each table As DataTable In ds.Tables
-                For Each row As DataRow In table.Rows
-                    For Each pair In values
-                        If table.Columns.Contains(pair.Key) AndAlso (row.IsNull(pair.Key) OrElse row(pair.Key).ToString = "") Then row(pair.Key) = pair.Value
-                    Next
-                Next
+                                                ByVal segment_site As String, ByVal segment_uuid As String, Optional ByVal has_drive As Boolean = False) As DataSet
+            Dim ds As DataSet = _pdo.getChannelTSAndSCMTemplate(belmemex_as_type_id, multi_mode, eam_uuid, asset_assignment, "", has_drive)
+            Dim channel As DataRow = ds.Tables("q_belmemex_channel").NewRow
+            channel("belmemex_as_type_id") = belmemex_as_type_id
+            channel("multi_mode") = multi_mode
+            channel("asset_assignment") = asset_assignment
+            ds.Tables("q_belmemex_channel").Rows.Add(channel)
+            If segment_uuid <> "" Then ds.Tables("q_belmemex_channel_on_segment").Rows.Add(NewRow(ds, "q_belmemex_channel_on_segment", "segment_UUID", segment_uuid, "asset_assignment", asset_assignment))
+            For Each row As DataRow In ds.Tables("q_belmemex_channel_ts_data_by_belmemex_global").Rows
+                ds.Tables("q_belmemex_ts_channel_num_data").Rows.Add(NewRow(ds, "q_belmemex_ts_channel_num_data", "channel_ts_id", row("channel_ts_id")))
+            Next
+            For Each row As DataRow In ds.Tables("q_belmemex_channel_items_by_belmemex_global").Select("asset_assignment = '" & asset_assignment & "'")
+                ds.Tables("q_belmemex_channel_items").Rows.Add(NewRow(ds, "q_belmemex_channel_items", "belmemex_as_sect_id", row("belmemex_as_sect_id"), "slot", row("slot"), "application_type", row("application_type")))
+                If ds.Tables("q_belmemex_scm_on_channel").Select("scm_serial_number = '" & row("scm_serial_number").ToString & "'").Length = 0 Then
+                    ds.Tables("q_belmemex_scm_on_channel").Rows.Add(NewRow(ds, "q_belmemex_scm_on_channel", "scm_serial_number", row("scm_serial_number")))
+                End If
+            Next
+            For Each row As DataRow In ds.Tables("q_belmemex_test_locations_by_belmemex_asset_type").Select("has_drive = " & If(has_drive, "1", "0"))
+                ds.Tables("q_belmemex_ts_channel_test_location_by_channel_id").Rows.Add(NewRow(ds, "q_belmemex_ts_channel_test_location_by_channel_id", "belmemex_tech_class_id", row("belmemex_tech_class_id"), "belmemex_as_sect_id", row("belmemex_as_sect_id")))
             Next
             Return ds
+        End Function
+
+        Private Shared Function NewRow(ByVal ds As DataSet, ByVal table As String, ByVal ParamArray name_values() As Object) As DataRow
+            Dim row As DataRow = ds.Tables(table).NewRow
+            For i As Integer = 0 To name_values.Length - 2 Step 2
+                row(CStr(name_values(i))) = name_values(i + 1)
+            Next
+            Return row
         End Function
 
         ''' <summary>
