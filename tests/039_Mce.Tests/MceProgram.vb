@@ -51,6 +51,9 @@ Friend NotInheritable Class MceProgram
         Dim settingsType As Type = mceRun.GetType().Assembly.GetType("MCERun.My.MySettings", True)
         Dim settings = CType(settingsType.GetProperty("Default", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Configuration.ApplicationSettingsBase)
         settings("SerialPortName") = Path.Combine(Folder, "COM{0}")
+        ' Component "1" is loaded once for the whole test run: its test selection starts with no set-up, as in a started
+        ' program, not with the one the previous test handed on.
+        Part.Component.testSelection.test_setup = Nothing
         ' The technology's start-up on a tester (TesterStartup): the method its interface file names (the tester's Z number).
         Dim startup As String = form.getStartUpMethodName(Path.Combine(ProgramFolder, "Req", "Mce.xml"))
         Part.Component.methodInterface(startup, Nothing)
