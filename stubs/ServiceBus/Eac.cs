@@ -13,8 +13,9 @@
 //                           (eac_task_package) is written and the row marked completed; the reply is showTaskState
 //                           (task_uuid, local_completed, network_completed) and, for a completed task,
 //                           syncRetrievedData to the task's agent under the task's id. getMeventNumData (the trend
-//                           plot's data) packs the measurements of the EAM: a stand-in EAM has taken none, so its
-//                           package is empty.
+//                           plot's data) packs the measurements of the EAM, getTestHistoryEventPackage (the historian's
+//                           Get Tests) the asset's test events in the time range (a TestHistoryEventPackage): a stand-in
+//                           EAM has taken none, so its package is empty.
 // Other commands get no reply (pingStatus is sent without waiting for one; no screen reads it).
 // Settings (appsettings.json or command line, e.g. --Eac:Uuid=...): "Eac:Uuid" (no EAC runs without one),
 // "Eac:RequestTopic", "Eac:ReplyTopic", "Eac:Eams" (the EAMs on the EAC: Name, Serial, Online), "Eac:Database".
@@ -153,8 +154,12 @@ namespace ServiceBusStandIn
             }
             if (completed == "1") return true;
             var noun = JsonNode.Parse(request, documentOptions: new JsonDocumentOptions { AllowTrailingCommas = true })?.AsObject().First();
-            if (noun?.Key != "getMeventNumData") return false;
-            string package = Reply("showMeventNumData", agent, task_uuid.ToString(), "", new JsonObject { ["message"] = MessageBlock("getMeventNumData"), ["package"] = new JsonArray() });
+            string package;
+            if (noun?.Key == "getMeventNumData")
+                package = Reply("showMeventNumData", agent, task_uuid.ToString(), "", new JsonObject { ["message"] = MessageBlock("getMeventNumData"), ["package"] = new JsonArray() });
+            else if (noun?.Key == "getTestHistoryEventPackage")
+                package = new JsonObject { ["Success"] = 1, ["MessageCode"] = 1, ["MessageText"] = "", ["testEventNumTemplate"] = new JsonArray(), ["testEventScalarTemplate"] = new JsonArray(), ["testEventEntries"] = new JsonArray() }.ToJsonString();
+            else return false;
             using (var write = new SqlCommand("insert into eac_task_package (task_UUID, data_value) values (@task, @data)", connection))
             {
                 write.Parameters.AddWithValue("@task", task_uuid.ToString());

@@ -90,6 +90,71 @@ Public Class EacBusTests
     End Sub
 
     ''' <summary>
+    ''' The historian's Get Tests (its chart's menu, at the cursor's date) on a motor in a folder with an EAM of an EAC:
+    ''' the open navigator queues the test-history task and waits for it; the EAC carries it out and answers; the
+    ''' navigator reads the package and opens the EAC's test history window of the motor; the waiting notice closes.
+    ''' </summary>
+    <Fact>
+    Public Sub HistorianGetTests_IsCarriedOutByTheEacAndOpensItsTestHistory()
+        Dim eac_uuid = Guid.NewGuid.ToString
+        Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007"}, ProgramBehindTheCheck.GetField(program, "_server").ConnectionString(ProgramBehindTheCheck.DatabaseName) & ";Encrypt=False")
+            Dim folder = program.NewFolder("Compressor house")
+            Dim motor = program.NewAsset("Motor 7", folder)
+            Dim now = DateTime.UtcNow
+            For Each reading In {(now.AddDays(-3), 10.0), (now.AddDays(-2), 12.5), (now.AddDays(-1), 14.0)}
+                program.Exec("insert into time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) values (@at, @asset, 69, 1, 13, @value)",
+                             "@at", reading.Item1.ToString("yyyy-MM-dd HH:00:00"), "@asset", motor, "@value", reading.Item2)
+            Next
+            Dim eam_uuid = Guid.NewGuid.ToString
+            program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@eam, @eac)", "@eam", eam_uuid, "@eac", eac_uuid)
+            ' The installed settings file with its series database (tsd_connect_string) at this test's database.
+            Dim settings = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "mcegold.dbc"))
+            Dim series_db = settings.Tables("tsd_connect_string").Rows(0)
+            series_db("server") = "127.0.0.1," & CType(ProgramBehindTheCheck.GetField(program, "_server"), StandInFixture).Port
+            series_db("database") = ProgramBehindTheCheck.DatabaseName
+            Dim ui_folder = Path.Combine(Path.GetTempPath, "historian-" & Guid.NewGuid.ToString("N"))
+            Directory.CreateDirectory(Path.Combine(ui_folder, "Req"))
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(settings.GetXml, Path.Combine(ui_folder, "Req", "mcegold.dbc"))
+            program.Form.SetPdoTimeInfo()
+            Dim bus = StartBus(program)
+            Try
+                Dim history As Form = Nothing
+                Dim boxes = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Compressor house")
+                        ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
+                        HistorianTests.ClickListRow(navigator, "Motor 7")
+                        program.Form.ConstructUIMenus()
+                        Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                        ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ui_folder)
+                        assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Historian").PerformClick()
+                        Application.DoEvents()
+                        program.Form.activeSelection.appMode = Global.belmemex.util.AppMode.Live
+                        Dim historian = ProgramBehindTheCheck.OpenForm("FormHistorian")
+                        Dim dates = CType(ProgramBehindTheCheck.GetField(historian, "datelist"), System.Collections.ICollection)
+                        ProgramBehindTheCheck.SetField(historian, "selectedDateIndexFromCursor", dates.Count - 30)
+                        ProgramBehindTheCheck.Invoke(historian, "GetTests_Click", Nothing, EventArgs.Empty)
+                        history = ProgramBehindTheCheck.OpenForm("FormEACTestHistory")
+                        If history IsNot Nothing Then history.Close()
+                        historian.Close()
+                        navigator.Close()
+                        Application.DoEvents()
+                    End Sub, Function(caption, text) DialogResult.OK, Sub(window) Return, 90000)
+
+                Assert.True(boxes.Count = 0, String.Join(" / ", boxes))
+                Assert.NotNull(history)
+                Assert.Contains("Motor 7", history.Text)
+            Finally
+                ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ProgramBehindTheCheck.ProgramFolder)
+                Directory.Delete(ui_folder, True)
+                CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The navigator's "PdMAEYE System Status" on a folder with an EAM of an EAC (given its EAMs as "name|serial" or
     ''' "name|serial|test state|test mode"), in live mode with the bus started: the status window's rows ("name|serial|
     ''' state|mode") once <paramref name="shown"/> holds for them (or after 30 s).

@@ -51,7 +51,7 @@ Public Class HistorianTests
     End Sub
 
     ''' <summary>Left-clicks an asset's row in the site navigator's list (the row becomes the list's selection).</summary>
-    Private Shared Sub ClickListRow(navigator As Form, asset_name As String)
+    Friend Shared Sub ClickListRow(navigator As Form, asset_name As String)
         Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)
         Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
         For row = 0 To sheet.RowCount - 1

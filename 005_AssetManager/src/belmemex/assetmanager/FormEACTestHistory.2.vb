@@ -59,15 +59,15 @@ Namespace belmemex.assetmanager
 
                 ' ---------------- Load warning table data (ie. asset and global warnings)
                 If _aa.mExceptionDataSet Is Nothing Then
-                    _aa.setExceptionDataSet(_pdo.getMlocExceptionList)
+                    _aa.setExceptionDataSet = _pdo.getMlocExceptionList
                 End If
 
                 If _aa.mOverRangeDataSet Is Nothing Then
-                    _aa.setOverRangeDataSet(_pdo.getMlocOverRangeList)
+                    _aa.setOverRangeDataSet = _pdo.getMlocOverRangeList
                 End If
 
                 If _aa.mTextDataSet Is Nothing Then
-                    _aa.setTextDataSet(_pdo.getMlocTextList)
+                    _aa.setTextDataSet = _pdo.getMlocTextList
                 End If
 
                 Me.Controls.Remove(_leftTabControl)

@@ -477,7 +477,8 @@ Partial Public Class FormHistorian
 
     Private Sub GetTests_Click(sender As Object, e As EventArgs)
         ' Determine the start and end date for the search
-        Dim FormSiteNavigator As New FormSiteNavigator(_ref)
+        ' The open navigator (registered with the bus) queues the task and takes the EAC's answer.
+        Dim FormSiteNavigator As FormSiteNavigator = If(clsFormRef.FormSiteNavigator, New FormSiteNavigator(_ref))
         Dim thisIndex = selectedDateIndexFromCursor
         Dim maxId = datelist.Count
         Dim rightSteps As Integer = 0
