@@ -30,7 +30,7 @@ Public Class EacBusTests
     ''' navigator): the navigator queues the task in the database, tells the EAC and asks for the task's state while it
     ''' shows its waiting notice; the EAC carries the task out (its package row, the queue row marked completed) and
     ''' answers; the navigator reads the package and, the stand-in EAM having taken no measurements, tells the user there
-    ''' is no data for the plot yet. Then the user closes the notice (it stays until its time-out otherwise).
+    ''' is no data for the plot yet; the waiting notice closes by itself soon after the answer (not at its 60 s time-out).
     ''' </summary>
     <Fact>
     Public Sub TrendPlot_OfAFolder_IsCarriedOutByTheEacAndAnswered()
@@ -45,6 +45,8 @@ Public Class EacBusTests
             Dim bus = StartBus(program)
             Try
                 Dim queue As DataTable = Nothing
+                Dim answered As DateTime = DateTime.MaxValue
+                Dim noticeClosed As DateTime
                 Dim boxes = MessageBoxAnswerer.Run(
                     Sub()
                         Dim navigator = program.OpenNavigatorAtSite()
@@ -52,6 +54,7 @@ Public Class EacBusTests
                         ' The user's click in the navigator activates it (no window manager here to do it).
                         ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
                         program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
+                        noticeClosed = DateTime.Now
                         navigator.Close()
                         Application.DoEvents()
                     End Sub, Function(caption, text) DialogResult.OK,
@@ -69,9 +72,10 @@ Public Class EacBusTests
                             Application.DoEvents()
                             Threading.Thread.Sleep(100)
                         Loop
-                        window.Close()
-                    End Sub)
+                        answered = DateTime.Now
+                    End Sub, 90000)
 
+                Assert.True(noticeClosed - answered < TimeSpan.FromSeconds(10), "the waiting notice closed " & (noticeClosed - answered).TotalSeconds & " s after the answer")
                 Assert.Equal(1, boxes.Count)
                 Assert.StartsWith("Trend Plot|No data was found for trend plot chart.", boxes(0))
                 Assert.Equal(1, queue.Rows.Count)
@@ -80,6 +84,71 @@ Public Class EacBusTests
                 Dim package = program.Pdl.getEACTaskPackageList(queue.Rows(0)("task_uuid").ToString).Tables(0)
                 Assert.Contains("showMeventNumData", package.Rows(0)("data_value").ToString)
             Finally
+                CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The historian's Get Tests (its chart's menu, at the cursor's date) on a motor in a folder with an EAM of an EAC:
+    ''' the open navigator queues the test-history task and waits for it; the EAC carries it out and answers; the
+    ''' navigator reads the package and opens the EAC's test history window of the motor; the waiting notice closes.
+    ''' </summary>
+    <Fact>
+    Public Sub HistorianGetTests_IsCarriedOutByTheEacAndOpensItsTestHistory()
+        Dim eac_uuid = Guid.NewGuid.ToString
+        Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007"}, ProgramBehindTheCheck.GetField(program, "_server").ConnectionString(ProgramBehindTheCheck.DatabaseName) & ";Encrypt=False")
+            Dim folder = program.NewFolder("Compressor house")
+            Dim motor = program.NewAsset("Motor 7", folder)
+            Dim now = DateTime.UtcNow
+            For Each reading In {(now.AddDays(-3), 10.0), (now.AddDays(-2), 12.5), (now.AddDays(-1), 14.0)}
+                program.Exec("insert into time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) values (@at, @asset, 69, 1, 13, @value)",
+                             "@at", reading.Item1.ToString("yyyy-MM-dd HH:00:00"), "@asset", motor, "@value", reading.Item2)
+            Next
+            Dim eam_uuid = Guid.NewGuid.ToString
+            program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@eam, @eac)", "@eam", eam_uuid, "@eac", eac_uuid)
+            ' The installed settings file with its series database (tsd_connect_string) at this test's database.
+            Dim settings = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramBehindTheCheck.ProgramFolder, "Req", "mcegold.dbc"))
+            Dim series_db = settings.Tables("tsd_connect_string").Rows(0)
+            series_db("server") = "127.0.0.1," & CType(ProgramBehindTheCheck.GetField(program, "_server"), StandInFixture).Port
+            series_db("database") = ProgramBehindTheCheck.DatabaseName
+            Dim ui_folder = Path.Combine(Path.GetTempPath, "historian-" & Guid.NewGuid.ToString("N"))
+            Directory.CreateDirectory(Path.Combine(ui_folder, "Req"))
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(settings.GetXml, Path.Combine(ui_folder, "Req", "mcegold.dbc"))
+            program.Form.SetPdoTimeInfo()
+            Dim bus = StartBus(program)
+            Try
+                Dim history As Form = Nothing
+                Dim boxes = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Compressor house")
+                        ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
+                        HistorianTests.ClickListRow(navigator, "Motor 7")
+                        program.Form.ConstructUIMenus()
+                        Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                        ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ui_folder)
+                        assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Historian").PerformClick()
+                        Application.DoEvents()
+                        program.Form.activeSelection.appMode = Global.belmemex.util.AppMode.Live
+                        Dim historian = ProgramBehindTheCheck.OpenForm("FormHistorian")
+                        Dim dates = CType(ProgramBehindTheCheck.GetField(historian, "datelist"), System.Collections.ICollection)
+                        ProgramBehindTheCheck.SetField(historian, "selectedDateIndexFromCursor", dates.Count - 30)
+                        ProgramBehindTheCheck.Invoke(historian, "GetTests_Click", Nothing, EventArgs.Empty)
+                        history = ProgramBehindTheCheck.OpenForm("FormEACTestHistory")
+                        If history IsNot Nothing Then history.Close()
+                        historian.Close()
+                        navigator.Close()
+                        Application.DoEvents()
+                    End Sub, Function(caption, text) DialogResult.OK, Sub(window) Return, 90000)
+
+                Assert.True(boxes.Count = 0, String.Join(" / ", boxes))
+                Assert.NotNull(history)
+                Assert.Contains("Motor 7", history.Text)
+            Finally
+                ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ProgramBehindTheCheck.ProgramFolder)
+                Directory.Delete(ui_folder, True)
                 CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
             End Try
         End Using
