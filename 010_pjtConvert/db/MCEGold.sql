@@ -553,7 +553,9 @@ CREATE TABLE [dbo].[belmemex_sp_raw_data] (
     [meas_loc_site] varchar(32) NULL,
     [meas_loc_UUID] uniqueidentifier NULL,
     [raw_data] image NULL,
-    [off_units] int NULL
+    [off_units] int NULL,
+    [max_units] int NULL,
+    [number_of_samples] int NULL
 ) ON [PRIMARY]
 GO
 

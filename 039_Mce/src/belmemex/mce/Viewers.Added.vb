@@ -95,6 +95,11 @@ Partial Class PIData
             If _testDataDS Is Nothing OrElse Not _testDataDS.Tables.Contains("q_belmemex_test_scalar_data") Then Return False
             Me.Text = MultiLang.TranslateFormat(If(mode = 1, "Data History | {0} ({1} - {2})", "Test Results | {0} ({1} - {2})"), _testName, _assetName, _formatedDisDT)
             SetPIDATextBoxes()
+            ' The saved readings (type 50) in the grid, over-range at the test's set-up voltage (71), and on the chart.
+            Dim readings As DataRow = _testDataDS.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = 50")(0)
+            DataGrid.DataSource = GetAlertAlarms(Nothing, _rawData, CInt(MceTestDataLoader.SetupValue(_testDataDS, 71)), readings("max_units"), readings("number_of_samples"))
+            Dim graphing As New MCEGraphing With {.ui = UI, .pdo = PdO, .charting = _chartingObj}
+            graphing.GraphPIDAHistory(Chart, MceTestDataLoader.WithSingleRawData(_testDataDS), _testTypeId, CStr(UI.activeSelection.testhistory.belmemex_as_sect_name))
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
             Return True
         Catch ex As Exception
