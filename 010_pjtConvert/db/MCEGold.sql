@@ -380,7 +380,12 @@ CREATE TABLE [dbo].[asset_model] (
     [model_id] int NULL,
     [model_db_site] varchar(32) NULL,
     [model_db_id] int NULL,
-    [rstat_type_code] int NULL
+    [rstat_type_code] int NULL,
+    [asset_org_site] varchar(32) NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 

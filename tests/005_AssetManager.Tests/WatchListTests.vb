@@ -151,6 +151,60 @@ Public Class WatchListTests
     End Sub
 
     ''' <summary>
+    ''' An asset added from a model (Assets > Add Asset From Model..., on the folder of the asset selected in the navigator) joins a new
+    ''' watch list as one the Add Asset window adds does: the user picks it, Watch Lists, a new list, Add and Save.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAssetAddedFromAModel_JoinsANewWatchList()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset, agentRightsEnum.createWatchlist)
+            program.NewAsset("Motor 3", program.NewFolder("Line 6"))
+            ' A model of the induction motor type, as the add-model window stores it.
+            program.Exec("insert into model (model_id, model_db_site, model_db_id, as_type_code, as_db_site, as_db_id, user_tag_ident, rstat_type_code) values (7, @site, 1, 1, 'BELMEMEX', 1, 'Pump 200 hp', 1)", "@site", ProgramBehindTheCheck.SiteCode)
+            SignInOnTheSite(program)
+            Dim listed As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 6")
+                    SelectAssetRow(navigator, "Motor 3")
+                    program.Form.ConstructUIMenus()
+                    Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Add Asset From Model...").PerformClick()
+                    Application.DoEvents()
+                    Dim add_window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
+                    Dim types = CType(ProgramBehindTheCheck.Member(add_window, "ComboBoxAssetType"), ComboBox)
+                    types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(add_window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
+                    ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(add_window, "TextBoxTemplateName"), TextBox), "Pump 11")
+                    ProgramBehindTheCheck.Click(add_window, "ButtonOk")
+                    PickAssetRow(navigator, "Pump 11")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Watch Lists").PerformClick()
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormWatchList")
+                    ProgramBehindTheCheck.Click(window, "btnAddList")
+                    ProgramBehindTheCheck.Click(window, "btnAddItem")
+                    ProgramBehindTheCheck.Click(window, "btnUpdateList")
+                    listed = ListedRows(window)
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name = "FormWatchListTemplate" Then
+                        CType(ProgramBehindTheCheck.Member(dialog, "textName"), TextBox).Text = "Line 6 pumps"
+                        CType(ProgramBehindTheCheck.Member(dialog, "ButtonApply"), Button).PerformClick()
+                    End If
+                End Sub)
+
+            Assert.Equal("Asset Created|Asset created successfully!", String.Join(" / ", shown))
+            Dim asset_uuid = CStr(program.Scalar("select cast(UUID as varchar(40)) from asset where user_tag_ident = 'Pump 11'"))
+            Assert.Equal(7L, CLng(program.Scalar("select model_id from asset_model where asset_UUID = @uuid", "@uuid", asset_uuid)))
+            Assert.Single(listed)
+            Assert.Contains("|Pump 11|", listed(0))
+            Assert.Contains(asset_uuid, CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 6 pumps'")), StringComparison.OrdinalIgnoreCase)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The warning reference that the Add Asset window gives each asset it adds (its type's global limits: lc_aa_tmp_id the
     ''' type's id, lc_aa_local_as 1), which the watch list reads with each asset's health.
     ''' </summary>

@@ -246,6 +246,7 @@ Public Class AssetFromModelCreator
         asset_template_ds.Tables("asset_on_segment").Rows.Clear()
         Dim dRow As DataRow = asset_template_ds.Tables("asset_on_segment").NewRow()
         dRow.Item("asset_org_site") = segment_site
+        dRow.Item("segment_site") = segment_site
         dRow.Item("segment_uuid") = segment_uuid
         dRow.Item("installed_by_agent_site") = _refs.ActiveSelection.agent.agent_org_site
         dRow.Item("installed_by_agent_uuid") = _refs.ActiveSelection.agent.agent_uuid
@@ -313,6 +314,35 @@ Public Class AssetFromModelCreator
     End Sub
 
     ''' <summary>
+    ''' The template of the model's type comes without rows: the asset row gets what the Add Asset window writes (the
+    ''' type, its global warning and test set-up references, health level 0, pending in life-cycle mode), and the
+    ''' asset's warning limits row is added.
+    ''' </summary>
+    Private Sub AddAssetRows(template As DataSet, params As AssetFromModelCreatorParams)
+        Dim pending As Integer = If(_refs.UI.activeSelection.appMode = AppMode.LifeCycle, 1, 0)
+        If template.Tables("asset").Rows.Count = 0 Then
+            Dim belmemex_as_type_id = _refs.Pdo.getBelmeMexAssetTypesInfo(params.as_db_site, params.as_db_id, params.as_type_code, False).Tables(0).Rows(0)("belmemex_as_type_id")
+            Dim asset_row As DataRow = template.Tables("asset").NewRow
+            asset_row("as_type_code") = params.as_type_code
+            asset_row("as_db_site") = params.as_db_site
+            asset_row("as_db_id") = params.as_db_id
+            asset_row("lc_aa_tmp_id") = belmemex_as_type_id
+            asset_row("lc_aa_local_as") = 1
+            asset_row("lc_health_level_id") = 0
+            asset_row("lc_ts_tmp_id") = belmemex_as_type_id
+            asset_row("lc_ts_local_as") = 1
+            asset_row("lc_test_loc_id") = belmemex_as_type_id
+            asset_row("lc_ispending") = pending
+            template.Tables("asset").Rows.Add(asset_row)
+        End If
+        If template.Tables("q_belmemex_aa_asset_tmp").Rows.Count = 0 Then
+            Dim aa_row As DataRow = template.Tables("q_belmemex_aa_asset_tmp").NewRow
+            aa_row("rstat_type_code") = 1
+            template.Tables("q_belmemex_aa_asset_tmp").Rows.Add(aa_row)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Creates the asset from the model: the model's asset template (nameplate, test setup, warning
     ''' settings) named as the user typed, installed on the folder, written by the data layer's
     ''' createAssetByModel; then its history entry and, on a PdMAEYE folder, the controller's install
@@ -321,7 +351,8 @@ Public Class AssetFromModelCreator
     Public Function CreateNewAssetFromModel(ByVal params As AssetFromModelCreatorParams, ByVal segment_site As String, ByVal segment_uuid As String, ByVal segment_name As String) As Boolean
         Try
             Dim template As DataSet = _refs.Pdo.getAssetTemplateByModel(params.model_id)
-            If template Is Nothing OrElse Not template.Tables.Contains("asset") OrElse template.Tables("asset").Rows.Count = 0 Then Return False
+            If template Is Nothing OrElse Not template.Tables.Contains("asset") Then Return False
+            AddAssetRows(template, params)
             template.Tables("asset").Rows(0)("user_tag_ident") = params.asset_name
             FillOutAssetOnSegment(template, segment_site, segment_uuid)
             Dim keys As New DataSet
