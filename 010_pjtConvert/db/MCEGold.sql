@@ -861,7 +861,7 @@ CREATE TABLE [dbo].[eam] (
     [last_upd_db_id] int NULL,
     [rstat_type_code] int NULL,
     [lc_IsPending] int NULL,
-    [eam_status] int NULL,
+    [eam_status] int NULL DEFAULT 0,
     CONSTRAINT [PK_eam] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO

@@ -51,9 +51,11 @@ Friend NotInheritable Class MceProgram
         Dim settingsType As Type = mceRun.GetType().Assembly.GetType("MCERun.My.MySettings", True)
         Dim settings = CType(settingsType.GetProperty("Default", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Configuration.ApplicationSettingsBase)
         settings("SerialPortName") = Path.Combine(Folder, "COM{0}")
-        ' Component "1" is loaded once for the whole test run: its test selection starts with no set-up, as in a started
-        ' program, not with the one the previous test handed on.
+        ' Component "1"'s commands share one MceInterface for the whole test run: it starts with this program's test
+        ' selection and no set-up, as in a started program, not with the one the previous test handed on.
         Part.Component.testSelection.test_setup = Nothing
+        Dim commands As Object = Part.TypeOf_("Mce.belmemex.mce.MceInterface").GetMethod("GetInstance", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        commands.setTestSelectionRef = Part.Component.testSelection
         ' The technology's start-up on a tester (TesterStartup): the method its interface file names (the tester's Z number).
         Dim startup As String = form.getStartUpMethodName(Path.Combine(ProgramFolder, "Req", "Mce.xml"))
         Part.Component.methodInterface(startup, Nothing)
