@@ -6,7 +6,7 @@ Partial Public Class clsSaveData
     ''' <summary>
     ''' Saves the imported PI/DA test as a test of the asset: the data layer's empty test of the asset's section (its
     ''' template) filled from the test's identity and results (table PIParams of parameter_dataset) and the readings
-    ''' (test_results(0, i), one each 5 s), written with createTest. gmt_event receives the test's time.
+    ''' (test_results(0, i), one each 5 s), written with createTest, which turns the readings into binary as for the PI test window's save. gmt_event receives the test's time.
     ''' </summary>
     Public Function SavePIDATest(ByVal test_results(,) As String, ByVal parameter_dataset As DataSet, ByRef gmt_event As String) As Boolean
         Try
@@ -39,7 +39,7 @@ Partial Public Class clsSaveData
             FillPIDACurrentTestEventNumData(template, 71, 13, tests_completed, test_voltage)
             FillPIDACurrentDynamicData(template, readings, tests_completed)
             FillPIDACurrentScalarData(template, parameter_dataset)
-            _PDO.createTest(template, Nothing, False, False, 1, True, _UI.activeSelection.agent.agent_org_site)
+            _PDO.createTest(template, Nothing, False, True, 1, True, _UI.activeSelection.agent.agent_org_site)
             Return True
         Catch ex As Exception
             Debug.DisplayError(ex, "SavePIDATest")

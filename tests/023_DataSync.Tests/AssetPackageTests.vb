@@ -233,10 +233,10 @@ Public Class AssetPackageTests
 
     ''' <summary>
     ''' Runs the action on a UI thread that answers the file dialog with file_name and every message box with Yes/OK;
-    ''' gives the message boxes shown. The dialog fills its file list from a worker thread: it is answered once it has
+    ''' gives the message boxes shown; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has
     ''' been open a second.
     ''' </summary>
-    Private Shared Function WithFileDialog(file_name As String, action As Action) As List(Of String)
+    Friend Shared Function WithFileDialog(file_name As String, action As Action, Optional window As String = Nothing, Optional ok_button As String = Nothing) As List(Of String)
         Return MessageBoxAnswerer.Run(
             Sub()
                 Dim ticks As New Dictionary(Of Form, Integer)
@@ -244,6 +244,8 @@ Public Class AssetPackageTests
                 AddHandler timer.Tick,
                     Sub()
                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray
+                            ' A window the job opens after the file dialog, confirmed with its OK button.
+                            If window IsNot Nothing AndAlso f.GetType.Name = window AndAlso f.Visible Then CType(f.Controls.Find(ok_button, True).Single(), Button).PerformClick()
                             If f.GetType.Name <> "DialogForm" OrElse Not f.Visible Then Continue For
                             Dim dialog = TryCast(f.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), FileDialog)
                             If dialog Is Nothing Then Continue For
