@@ -167,6 +167,55 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ADownSyncStartedWhenTheNetworkDatabaseCannotBeReachedEndsWithTheProgramsMessageAndCopiesNothing()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            Dim fan = program.NewAsset("Fan 7")
+            SelectAsset(program, fan, "Fan 7")
+            program.Form.ConstructUIMenus()
+            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
+            Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "Req", "sync_record.xml")
+            Dim shipped_record = File.ReadAllText(sync_record)
+            Dim record_after As String = Nothing
+            ' A port of this machine that nothing listens on: the network database's server gone.
+            Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            listener.Start()
+            Dim closed_port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+            listener.Stop()
+
+            ' The DataSync window opened on the network, the fan pasted into the sync list; then the network is lost
+            ' (the data layer's server no longer answers) before Down Sync is clicked.
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    item.PerformClick()
+                    Application.DoEvents()
+                    Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FrmDataSyncNew")
+                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                    program.Pdl.inititializePDO(Global.belmemex.util.AppMode.FieldTesterNetwork, program.Form.Licensing, Nothing, ProgramBehindTheCheck.ProgramFolder,
+                        New Global.belmemex.util.ConnectionToken(Global.belmemex.util.ConnectionToken.connectionType.SQL_Authentication, "sa", SqlServerStandIn.StandInFixture.Password, "127.0.0.1",
+                                                                 ProgramBehindTheCheck.NetworkDatabase, False, CStr(closed_port), "", Global.belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 0, 5))
+                    Try
+                        CType(window.Controls.Find("BtnDownSync", True).Single(), Button).PerformClick()
+                    Finally
+                        window.Close()
+                        record_after = File.ReadAllText(sync_record)
+                        File.WriteAllText(sync_record, shipped_record)
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+
+            ' The sync stops at the first table it cannot read from the network, with the program's messages; no
+            ' down-sync is recorded and the local database is as it was.
+            Assert.Equal({"Error|An error occurred while DataSyncing!", "Sync Complete|DataSync complete."}, boxes)
+            Assert.Equal(shipped_record, record_after)
+            Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from asset")))
+            Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from site")))
+        End Using
+    End Sub
+
     ''' <summary>The asset selected in the site navigator.</summary>
     Private Shared Sub SelectAsset(program As ProgramBehindTheCheck, asset As String, name As String)
         program.Form.activeSelection.NodeType = "asset"
