@@ -242,6 +242,9 @@ Partial Public Class clsPDSProcess
 
             getUserAAByTmpID = _clsDBTest.q_belmemex_aa_user_by_tmp_id(s_conn, incoming_params, qry_params, _
                                                        user_g_aa_id_list_dataset, return_dataset)
+            Dim grp_columns(,) As Object = Nothing
+            General.getQueryInfoFromXML("q_belmemex_aa_mlocs_grp_by_asset_type", level_2_qry_xml, grp_columns)
+            _clsDBTest.q_belmemex_aa_user_tmp_details(s_conn, grp_columns, return_dataset)
 
         Catch ex As Exception
 

@@ -3,7 +3,8 @@ Imports belmemex.util
 Namespace belmemex.assetmanager
 Partial Public Class FormEditTempWarningSettings
 
-    ''' <summary>Lists the user warning templates of the asset type chosen above (the data layer's getUserAAByAsTypeList) and picks the first.</summary>
+    ''' <summary>Lists the user warning templates of the asset type chosen above (the data layer's getUserAAByAsTypeList) and picks the first,
+    ''' the template init loads (mCurrentlySelectedValues; Nothing when the type has none).</summary>
     Private Sub loadComboBoxTemplate()
         Dim templates As DataSet = pdo.getUserAAByAsTypeList(mAsssetTypeListDataSet.as_db_site, mAsssetTypeListDataSet.as_db_id, mAsssetTypeListDataSet.as_type_code)
         ComboBoxTemplate.Items.Clear()
@@ -22,6 +23,7 @@ Partial Public Class FormEditTempWarningSettings
             ComboBoxTemplate.Items.Add(item)
         Next
         If ComboBoxTemplate.Items.Count > 0 Then ComboBoxTemplate.SelectedIndex = 0
+        mCurrentlySelectedValues = ComboBoxTemplate.SelectedItem
     End Sub
 
 End Class

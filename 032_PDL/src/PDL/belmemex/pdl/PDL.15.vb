@@ -392,6 +392,11 @@ Namespace PDL.belmemex.pdl
             ' making any call.
             Dim edit_ds As DataSet = user_aa_dataset.GetChanges(DataRowState.Modified)
             editUserAA = False
+            ' Limits edited row by row (the Edit Template window's q_belmemex_aa_mlocs_by_user_global)
+            ' are sent as their templates, with the edited values written into each data_value.
+            If edit_ds IsNot Nothing AndAlso isValidDatatable(edit_ds, "q_belmemex_aa_mlocs_by_user_global") Then
+                edit_ds = getUserAAWithEditedLimits(edit_ds.Tables("q_belmemex_aa_mlocs_by_user_global"))
+            End If
             If Not isValidDataset(edit_ds) Then
                 Exit Function
             End If
@@ -401,6 +406,39 @@ Namespace PDL.belmemex.pdl
             Catch
                 editUserAA = False
             End Try
+        End Function
+
+        ''' <summary>
+        ''' The templates of the edited limits (getUserAAByTmpID), each with the limits' new values
+        ''' written into its data_value (rows of the same point, section and calc type), as changes.
+        ''' </summary>
+        Private Function getUserAAWithEditedLimits(ByVal edited_limits As DataTable) As DataSet
+            Dim templates As New DataSet
+            Dim ids As New List(Of String)
+            For Each edited As DataRow In edited_limits.Rows
+                If Not ids.Contains(edited("user_g_aa_id").ToString) Then ids.Add(edited("user_g_aa_id").ToString)
+            Next
+            For Each user_g_aa_id As String In ids
+                Dim request As DataSet = BelmemexDataset.GetMultiDataSetForPDOCall("GetUserAAByTmpID")
+                request.Tables(0).Rows.Add(user_g_aa_id)
+                Dim template As DataSet = getUserAAByTmpID(request)
+                If Not isValidDataset(template) Then Continue For
+                Dim inner As DataSet = GetInnerDataSet(template, "data_value")
+                If inner.Tables.Count = 0 Then Continue For
+                For Each edited As DataRow In edited_limits.Rows
+                    If edited("user_g_aa_id").ToString <> user_g_aa_id Then Continue For
+                    For Each limit As DataRow In inner.Tables(0).Rows
+                        If limit("belmemex_mloc_id").ToString = edited("belmemex_mloc_id").ToString AndAlso
+                           limit("belmemex_as_sect_id").ToString = edited("belmemex_as_sect_id").ToString AndAlso
+                           limit("calc_type_id").ToString = edited("calc_type").ToString Then
+                            limit("value") = edited("value")
+                        End If
+                    Next
+                Next
+                template.Tables(0).Rows(0)("data_value") = DataSetToByteArray(inner)
+                templates.Merge(template.Tables(0).GetChanges(DataRowState.Modified))
+            Next
+            Return templates
         End Function
 
         ''' <summary>
