@@ -20,12 +20,18 @@ Partial Public Class FormTestSelection
         Cursor.Current = Cursors.Default
     End Sub
 
-    ''' <summary>The asset's messages with their bodies (the pre-test notes among them, by test type in their data).</summary>
+    ''' <summary>
+    ''' The asset's messages with their tables (getMsgByAsset: q_belmemex_msg, q_belmemex_msg_chr_data, ..., the tables
+    ''' selectNewPreTestNotes reads and editMsg saves); the pre-test notes among them, by test type in their data.
+    ''' An asset with no messages yet gets none of those tables from the data layer: its list is then empty.
+    ''' </summary>
     Private Function getPreTestMsgList() As DataSet
-        ' The single-asset form fills the asset into the dataset it is handed (asset_org_site, asset_UUID).
-        Dim one_asset As New DataSet
-        one_asset.Tables.Add().Columns.AddRange({New DataColumn("asset_org_site"), New DataColumn("asset_UUID")})
-        Return PdO.getAssetMsgListByAsList(False, _assetOrgSite, _assetUUID, , , , , True, one_asset)
+        Dim messages As DataSet = PdO.getMsgByAsset(asset_org_site:=_assetOrgSite, asset_UUID:=_assetUUID)
+        If messages Is Nothing Then Return Nothing
+        For Each table_name As String In {"q_belmemex_msg", "q_belmemex_msg_chr_data"}
+            If Not messages.Tables.Contains(table_name) Then messages.Tables.Add(table_name).Columns.AddRange({New DataColumn("msg_UUID"), New DataColumn("data_value")})
+        Next
+        Return messages
     End Function
 
     ''' <summary>

@@ -160,6 +160,7 @@ Partial Public Class FormTestSelection
             ButtonReset.Enabled = True
             BottonSave.Enabled = True
 
+            createPreTestListDS()
             _dsPreTestList = getPreTestMsgList()
             checkRights()
 
@@ -921,12 +922,12 @@ Partial Public Class FormTestSelection
     End Sub
 
     ''' <summary>
-    ''' Replaces _dsPreTestList with in-memory definitions: title is required with length 1 to 50,
+    ''' Fills _dsPreTestDef with the pre-test note's in-memory definitions: title is required with length 1 to 50,
     ''' and data_value is optional up to 1000.
     ''' </summary>
     Private Sub createPreTestListDS()
         'AssetMsg, title, data_value
-        _dsPreTestList = New DataSet
+        _dsPreTestDef = New DataSet
 
         Dim defDT As DataTable
         Dim msgNewRow As DataRow
@@ -940,7 +941,7 @@ Partial Public Class FormTestSelection
         msgNewRow.Item("data_definition_id") = "0"
         msgNewRow.Item("item_name") = "AssetMsg"
         defDT.Rows.Add(msgNewRow)
-        _dsPreTestList.Tables.Add(defDT)
+        _dsPreTestDef.Tables.Add(defDT)
 
         'create the msg table
         defDT = New DataTable("msg")
@@ -981,8 +982,8 @@ Partial Public Class FormTestSelection
         msgNewRow.Item("data_definition_id") = "0"
         defDT.Rows.Add(msgNewRow)
 
-        _dsPreTestList.Tables.Add(defDT)
-        _dsPreTestList.AcceptChanges()
+        _dsPreTestDef.Tables.Add(defDT)
+        _dsPreTestDef.AcceptChanges()
 
     End Sub
 

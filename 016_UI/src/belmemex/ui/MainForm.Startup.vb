@@ -53,6 +53,8 @@ Partial Public Class MainForm
         ' Licence: MCEGold.dss (the program ends when it is missing or invalid), module activation from Req\MCEGold.cdf.
         Dim dss_memory_stream As New IO.MemoryStream
         _licensing = New Licensing(DSSFile.LoadDSSFile(dss_memory_stream, _uiAssemblyLocation))
+        ' The components read the licence's tables (serial, lockout_ComponentName, emax, mce) as the selection's AppSecurity.
+        activeSelection.AppSecurity = _licensing.LicenseDataset
         _isMSeries = _licensing.isMSeries
         SetSPVersion()
         SetSRVersion()
