@@ -3,10 +3,13 @@
 ''' methodInterface (its registry name): "testpower" (a power test's Retest), "setassetaa" /
 ''' "setmodelaa" (an asset's or model's alert/alarm template, handed as an object with
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
-''' "setmodelts" (their test set-up) and "displaywaterfallgraph" (the history (waterfall) window of the
-''' test history's selected dates, handed as its DataGraphArgs). Any other verb does nothing and gives Nothing.
+''' "setmodelts" (their test set-up), "displaywaterfallgraph" (the history (waterfall) window of the
+''' test history's selected dates, handed as its DataGraphArgs) and "testeccen" (the test selection's Test button on
+''' an eccentricity test: run on the set-up panel the selection shows). Any other verb does nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
+    ''' <summary>The set-up panel last handed to the test selection (testSelection), whose Test button runs its test here.</summary>
+    Private _testSelectController As FormTestSelectController
 
     Public Function methodInterface(ByVal interface_name As String, Optional ByRef interface_object As Object = Nothing) As Object
         Select Case interface_name.ToLower
@@ -24,6 +27,8 @@ Partial Public Class EmaxInterface
                 setModelTS(interface_object)
             Case "displaywaterfallgraph"
                 Call New WaterfallFormInitializer(_refs).DisplayWaterfallGraph(interface_object)
+            Case "testeccen"
+                RunEccenTest(_testSelectController)
         End Select
         Return Nothing
     End Function

@@ -93,14 +93,16 @@ Partial Public Class EmaxInterface
     ''' The EMAX set-up panel of the main program's test selection (which takes its PanelMain, fills it with
     ''' forminitialize(UI, test set-up) and saves the set-up it edits): a new one each call, on the simplified
     ''' or the classic view as the main window runs. The panel reads the tester's capabilities, set here from the
-    ''' signed-in main window (P-series or M-series).
+    ''' signed-in main window (P-series or M-series). The panel is kept: the selection's Test button runs its test on it.
     ''' </summary>
     Public Function testSelection() As FormTestSelectController
         SetHardwareCapabilities()
         If _refs.UI.RunningInSimplified() Then
-            Return New FormTestSelectController(New FormTestSelectSimple)
+            _testSelectController = New FormTestSelectController(New FormTestSelectSimple)
+        Else
+            _testSelectController = New FormTestSelectController(New FormTestSelectOriginal)
         End If
-        Return New FormTestSelectController(New FormTestSelectOriginal)
+        Return _testSelectController
     End Function
 
     Public Function GetTestSelectionRef() As FormTestSelectController

@@ -86,8 +86,8 @@ namespace MCEGoldGUI.Tests
         [Theory]
         [InlineData(BelmemexTechClass.MCE, new[] { "AC Standard", "Polarization Index", "RIC", "Step Voltage" },
             new[] { typeof(ACStandardTestSetupForm), typeof(PolarizationIndexTestSetupForm), typeof(RICTestSetupForm), typeof(StepVoltageTestSetupForm) })]
-        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto" },
-            new[] { typeof(FormBasicTestSetup), typeof(FormPowerTestSetup), typeof(EmaxAutoTestSetupForm) })]
+        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto", "Eccentricity" },
+            new[] { typeof(FormBasicTestSetup), typeof(FormPowerTestSetup), typeof(EmaxAutoTestSetupForm), typeof(FormBasicTestSetup) })]
         public void TestSelectionShowsTheSetupFormOfEachTestTypeOfTheAsset(BelmemexTechClass techClass, string[] testNames, Type[] formTypes)
         {
             _f.NewActiveInductionMotor();

@@ -1,0 +1,73 @@
+''' <summary>
+''' An eccentricity test as the user runs it from the test selection, with the main program behind the licence check
+''' (a P-series EMAX) on the SQL Server stand-in and the P-series board's stand-in: component "2"'s set-up panel opened
+''' on the asset's eccentricity set-up (testSelection, forminitialize), its Test button's command (the method
+''' Req\emaxComp.xml gives the test type, sent to methodInterface), the capture calculated and shown on the start
+''' window, then saved from its File menu through the data layer.
+''' </summary>
+Public Class EccentricityTestTests
+
+    <Fact>
+    Public Sub EccentricityTest_FromTheTestSelection_IsCalculatedShownAndSaved()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = program.NewAsset("Motor 11")
+            program.AddMeasurementLocations(uuid)
+            ' The asset's eccentricity set-up (test type 11): probe 1, a 60 Hz line, a CT of 1 (set-up items 16, 17).
+            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
+                         "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 11, 1, 2, 1, @asset)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            For Each item In {({16, 60}), ({17, 1})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            ' The asset and its eccentricity test picked in the test selection.
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.belmemex_as_type_id = "1"
+                .test.belmemex_as_sect_id = "1"
+                .test.test_type_id = "11"
+                .test.test_name = "Eccentricity"
+                ' The tester the tester finder found (its serial and Z number).
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+            End With
+            program.Emax.loadConfigEmaxXml()
+            Dim command As String = program.Emax.getMethodName("Test", "11")
+
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   Dim panel As Object = program.Emax.testSelection()
+                                                   Dim host As New Form
+                                                   host.Controls.Add(panel.PanelMain)
+                                                   panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                                   program.Emax.methodInterface(command, New Object)
+                                               End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+
+            ' Shown on its spectrum, calculated from the board's motor: 20 A on each phase, balanced, at 60 Hz.
+            Dim spectrum As Object = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormEccenSpectrum")
+            Dim atd As Object = spectrum.ActiveTestData
+            Assert.Equal(1, CInt(atd.eccen.ProbeSetting))
+            Assert.InRange(CSng(atd.eccen.CurrentTotRMSImbal), 0.0, 0.1)
+            Assert.Equal(60.0, CDbl(atd.eccen.MaxAmpFreq1), 1)
+            ' Its test-data grid shows each phase's RMS current (rows 2 to 4).
+            Dim grid As Object = CType(spectrum, Form).Controls.Find("gridTestData", True).Single
+            For row = 2 To 4
+                Assert.InRange(Double.Parse(CStr(grid.ActiveSheet.Cells(row, 1).Text), Globalization.CultureInfo.InvariantCulture), 19.9, 20.1)
+            Next
+
+            ' Saved from the window's File menu: the test event, its results and the three current channels.
+            ' The program confirms the save and offers a message about the test (declined).
+            boxes = MessageBoxAnswerer.Run(Sub() CType(spectrum.SaveTestDataMenu, ToolStripMenuItem).PerformClick(),
+                                           Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Assert.Equal({"Data Saved", "Compose Message"}, boxes.Select(Function(b) b.Split("|"c)(0)).ToArray)
+            Assert.Equal("11", CStr(program.Scalar("select test_type_id from belmemex_test_event")))
+            Assert.Equal(3, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data")))
+            Dim rms1 = program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 57")
+            Assert.InRange(CDbl(rms1), 19.9, 20.1)
+            For Each form In program.Form.MdiChildren
+                form.Close()
+            Next
+        End Using
+    End Sub
+End Class
