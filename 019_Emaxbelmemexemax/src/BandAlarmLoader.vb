@@ -7,7 +7,7 @@ Public Class BandAlarmLoader
     Private _chartingRef As Object
 
     Public Sub New(ByRef atd As ActiveTestData, ByRef chartingRef As Object)
-        ATD = atd
+        Me.ATD = atd
         _chartingRef = chartingRef
     End Sub
 

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The verbs the main program and the other components call on component "2" through
-''' methodInterface (its registry name): "testpower" (a power test's Retest), "setassetaa" /
+''' methodInterface (its registry name): "testpower" (a power test's Retest), "testdemod" (the
+''' demodulation test the test selection's Test starts, on the set-up panel it shows), "setassetaa" /
 ''' "setmodelaa" (an asset's or model's alert/alarm template, handed as an object with
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
 ''' "setmodelts" (their test set-up) and "displaywaterfallgraph" (the history (waterfall) window of the
@@ -12,6 +13,8 @@ Partial Public Class EmaxInterface
         Select Case interface_name.ToLower
             Case "testpower"
                 Return RunPowerRetest()
+            Case "testdemod"
+                RunDemodTest(_testSelectController)
             Case "setassetaa"
                 setAssetAA(interface_object.asset_dataset, interface_object.global_aa_dataSet)
                 Return interface_object

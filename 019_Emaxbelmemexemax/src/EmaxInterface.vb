@@ -27,6 +27,7 @@ Partial Public Class EmaxInterface
     Private _onlineObj As Object
     Private _autoTestController As EmaxAutoTestFormController
     Private _refs As ReferenceObjects
+    Private _testSelectController As FormTestSelectController
     Private _calcLog As CalculationLog
     ''' <summary>
     ''' This field is Shared, so every instance reads the value set by the last call to
@@ -93,14 +94,16 @@ Partial Public Class EmaxInterface
     ''' The EMAX set-up panel of the main program's test selection (which takes its PanelMain, fills it with
     ''' forminitialize(UI, test set-up) and saves the set-up it edits): a new one each call, on the simplified
     ''' or the classic view as the main window runs. The panel reads the tester's capabilities, set here from the
-    ''' signed-in main window (P-series or M-series).
+    ''' signed-in main window (P-series or M-series). The panel is kept: the test selection's Test runs its test on it.
     ''' </summary>
     Public Function testSelection() As FormTestSelectController
         SetHardwareCapabilities()
         If _refs.UI.RunningInSimplified() Then
-            Return New FormTestSelectController(New FormTestSelectSimple)
+            _testSelectController = New FormTestSelectController(New FormTestSelectSimple)
+        Else
+            _testSelectController = New FormTestSelectController(New FormTestSelectOriginal)
         End If
-        Return New FormTestSelectController(New FormTestSelectOriginal)
+        Return _testSelectController
     End Function
 
     Public Function GetTestSelectionRef() As FormTestSelectController
@@ -234,7 +237,13 @@ Partial Public Class EmaxInterface
 
             Dim ref_Calc As New calculations.Demod(ReferenceObjects.CreateReferenceObject(UI), atd, Nothing)
 
-            If Not ref_Calc.CalcSpectrum(True, False, Nothing, False) Then
+            ' The capture is calibrated as the live test it is, then calculated from its samples as a new test (Online2,
+            ' the mode in which CalcSpectrum computes the spectra); it stays a test on demand.
+            If Not New calibration.CalibrationValues(_refs).LoadDemodCalValuesIntoATD(True, atd.demod, atd.com) Then Exit Sub
+            atd.com.m_Mode = Mode.Online2
+            Dim calculated As Boolean = ref_Calc.CalcSpectrum(False, True, Nothing, False)
+            atd.com.m_Mode = Mode.demand
+            If Not calculated Then
                 Exit Sub
             End If
 

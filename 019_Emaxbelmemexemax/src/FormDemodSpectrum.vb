@@ -18,7 +18,7 @@ Partial Public Class FormDemodSpectrum
     Public SaveChangedDataMenu As ToolStripMenuItem
     Private _reCalcMenu As ToolStripMenuItem
     Private _reCalcOriginalMenu As ToolStripMenuItem
-    Private _menuBar As MenuStrip
+    Private _menuBar As New MenuStrip
     ''' <summary>
     ''' Both fields are typed As Object, so the compiler cannot check their members. Any call
     ''' through them needs a cast or late binding.
@@ -66,8 +66,8 @@ Partial Public Class FormDemodSpectrum
     ''' MenuStrip or mixed with the ToolStripMenuItem fields above.
     ''' </summary>
     Public WithEvents showGraphMenu As ContextMenu
-    Public WithEvents ctxtMenuShowGraphOnly As MenuItem
-    Public WithEvents ctxtMenuShowAll As MenuItem
+    Public WithEvents ctxtMenuShowGraphOnly As New MenuItem
+    Public WithEvents ctxtMenuShowAll As New MenuItem
     ''' <summary>
     ''' The FarPoint grids are paired with a SheetView field. Cell access goes through the sheet,
     ''' not the FpSpread itself.

@@ -19,7 +19,7 @@ Partial Public Class ClsFormControlUtil
     Private refs As ReferenceObjects
 
     ''' <summary>
-    ''' refs stays Nothing here, so any later read of UI fails.
+    ''' refs stays Nothing here until setUiRef builds it from the main window.
     ''' </summary>
     Public Sub New()
         Debug.Warning("DONT USE THE NEW WITHOUT PASSING A REFERENCE ARG")
@@ -68,6 +68,7 @@ Partial Public Class ClsFormControlUtil
     ''' every item in it.
     ''' </summary>
     Public Sub setUiRef(ByRef ui_ref As Object)
+        If refs Is Nothing Then refs = ReferenceObjects.CreateReferenceObject(ui_ref)
         If ui_ref.runninginsimplified = False Then
             CreateRelatedWindowsMenuToolstrip()
         End If

@@ -22,6 +22,8 @@ namespace EmaxHW
         public const double SlipHz = 1.0;
 
         private const short Complete = 1;
+        // The data quality the board reports for a clean (low-noise) capture: eDataQuality.LOW, which the demodulation capture takes.
+        private const short LowNoise = 5;
 
         // Component contract of the main program (ComponentInitialization).
         public void setUiRef(ref object ui) { }
@@ -86,11 +88,13 @@ namespace EmaxHW
             return Complete;
         }
 
-        /// <summary>The demodulation capture: the three currents, as CaptureCurrent gives them.</summary>
+        /// <summary>The demodulation capture: the three currents, as CaptureCurrent gives them, reported as a clean capture.</summary>
         public int CaptureDemod(int SampNum, int LineFreq, float SampFreqFactor, ref object RawData, ref float SampFreq, ref short DataQuality,
                                 ref string Message, string Location, object IsPractice, short powerType = 1)
         {
-            return CaptureCurrent(SampNum, LineFreq, SampFreqFactor, ref RawData, ref SampFreq, ref DataQuality, ref Message, Location, IsPractice, null, null, powerType);
+            int result = CaptureCurrent(SampNum, LineFreq, SampFreqFactor, ref RawData, ref SampFreq, ref DataQuality, ref Message, Location, IsPractice, null, null, powerType);
+            DataQuality = LowNoise;
+            return result;
         }
 
         /// <summary>An in-rush capture: the currents of a start, six times the load current falling to it over the first second.</summary>

@@ -1,0 +1,78 @@
+''' <summary>
+''' A demodulation test started as the user starts it from the test selection, with the main program behind the licence
+''' check (a P-series EMAX) on the SQL Server stand-in: component "2"'s set-up panel is shown for the motor's
+''' demodulation test, its Test runs the command the EMAX test list gives test type 15 (Req\emaxComp.xml), which
+''' captures on the P-series board's stand-in, calculates the demodulated spectrum and opens it in the demodulation
+''' spectrum window, whose File > Save Test Data saves it through the data layer.
+''' </summary>
+Public Class DemodTestTests
+
+    <Fact>
+    Public Sub DemodulationTest_FromTheTestSelection_IsCapturedShownAndSaved()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 15", 2)
+            program.AddMeasurementLocations(uuid)
+            ' Its demodulation test's set-up (test type 15): probe 1, a 60 Hz line, a CT of 1 (set-up items 16 and 17).
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            For Each item In {({16, 60}), ({17, 1})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            ' Its nameplate (items of the nameplate group of its asset type): 60 Hz, 1770 rpm, 25 A full load.
+            program.Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')")
+            For Each item In {({31, 60}), ({13, 1770}), ({10, 25})}
+                program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
+                             "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
+                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
+                             "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            ' The motor as the site navigator selects it (its asset type code) and its demodulation test.
+            program.Form.activeSelection.asset.as_type_code = "1"
+            With program.Form.activeSelection.test
+                .test_type_id = "15"
+                .test_name = "Demodulation"
+            End With
+            Dim emax As Object = program.Emax
+            ' The test list's row of the demodulation test (QueryTestTech.get_test_name_List).
+            emax.loadConfigEmaxXml()
+            Dim command As String = emax.getMethodName("Test", "15")
+            Assert.Equal("testdemod", command)
+
+            ' The set-up panel as the test selection shows it (setTestPanel), then its Test (testButtonClick).
+            Dim setup As DataSet = program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)
+            setup.AcceptChanges()
+            Dim window As New Form
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim panel As Object = emax.testSelection()
+                    window.Controls.Add(panel.PanelMain)
+                    panel.forminitialize(program.Form, setup)
+                    emax.methodInterface(command, New Object)
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim spectrum As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum")
+            Dim atd As Object = CType(spectrum, Object).GetActiveTestData()
+            ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 65536 samples, 64 a line cycle) and the
+            ' board's motor: 20 A with a 1 % ripple at twice the slip frequency (2 Hz).
+            ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 262144 samples, 64 a line cycle).
+            Assert.Equal(262144, CInt(atd.demod.SampNum))
+            Assert.Equal(3840.0F, CSng(atd.demod.SampFreq))
+            ' The board's motor: 20 A (2000 counts) with a 1 % ripple at twice the slip frequency (2 Hz). The calculation
+            ' divides the counts by the probe's current scale factor (Req\EmaxCal.xml) and multiplies by the CT.
+            Assert.InRange(CSng(atd.demod.CurrentRMS_1) * CSng(atd.demod.CurrentScaleFactorA) / CSng(atd.demod.CurrentTransformer), 1990, 2010)
+            ' The load varies by the ripple: 1 % at most, 2/pi % on average.
+            ' The load varies by the ripple: 2/pi % on average. The spectrum's line above 0.5 Hz is the ripple's, at 2 Hz.
+            Assert.InRange(CSng(atd.demod.LoadVar), 0.6, 0.67)
+            Dim x As Single(,) = atd.demod.m_xPointData
+            Dim y As Single() = atd.demod.DemodData
+            Dim peak = Enumerable.Range(0, y.Length).Where(Function(i) x(0, i) > 0.5).OrderByDescending(Function(i) y(i)).First()
+            Assert.InRange(x(0, peak), 1.95, 2.05)
+            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
+                form.Close()
+            Next
+            window.Dispose()
+        End Using
+    End Sub
+End Class
