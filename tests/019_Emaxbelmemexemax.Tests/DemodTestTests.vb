@@ -10,10 +10,12 @@ Public Class DemodTestTests
     <Fact>
     Public Sub DemodulationTest_FromTheTestSelection_IsCapturedShownAndSaved()
         Using program As New ProgramBehindTheCheck
-            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 15", 2)
+            ' A motor in a folder of the site, with its measurement locations.
+            Dim uuid = NewAssetThroughPdl(program.Pdl, "Motor 15", ProgramBehindTheCheck.SiteCode, Guid.NewGuid.ToString.ToUpper)
             program.AddMeasurementLocations(uuid)
             ' Its demodulation test's set-up (test type 15): probe 1, a 60 Hz line, a CT of 1 (set-up items 16 and 17).
-            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
+            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
+                         "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each item In {({16, 60}), ({17, 1})}
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
@@ -27,11 +29,18 @@ Public Class DemodTestTests
                              "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
                              "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             Next
-            ' The motor as the site navigator selects it (its asset type code) and its demodulation test.
-            program.Form.activeSelection.asset.as_type_code = "1"
-            With program.Form.activeSelection.test
-                .test_type_id = "15"
-                .test_name = "Demodulation"
+            ' The motor as the site navigator selects it and its demodulation test as the test selection selects it.
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.belmemex_as_type_id = "1"
+                .asset.as_type_code = "1"
+                .test.belmemex_as_sect_id = "1"
+                .test.test_type_id = "15"
+                .test.test_name = "Demodulation"
+                ' The tester the tester finder found (its serial and Z number).
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
             End With
             Dim emax As Object = program.Emax
             ' The test list's row of the demodulation test (QueryTestTech.get_test_name_List).
@@ -69,6 +78,17 @@ Public Class DemodTestTests
             Dim y As Single() = atd.demod.DemodData
             Dim peak = Enumerable.Range(0, y.Length).Where(Function(i) x(0, i) > 0.5).OrderByDescending(Function(i) y(i)).First()
             Assert.InRange(x(0, peak), 1.95, 2.05)
+
+            ' File > Save Test Data: the test, its values (the load variation among them) and its spectrum are stored
+            ' through the data layer; no message is composed.
+            Dim save_item As ToolStripMenuItem = CType(spectrum, Object).SaveTestDataMenu
+            Assert.Equal("Save Test Data", save_item.Text)
+            boxes = MessageBoxAnswerer.Run(Sub() save_item.PerformClick(),
+                                           Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 15", "@asset", New Guid(uuid))))
+            Assert.Equal(CDbl(atd.demod.LoadVar), CDbl(program.Scalar("select d.data_value from mevent_num_data d inner join meas_location l on d.meas_loc_UUID = l.UUID where l.asset_UUID = @asset and l.lc_belmemex_mloc_id = 95", "@asset", New Guid(uuid))), 4)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.asset_UUID = @asset and l.lc_belmemex_mloc_id = 23 and r.raw_data is not null", "@asset", New Guid(uuid))))
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next

@@ -34,7 +34,7 @@ Public Class SavedPowerTestTests
             ' The peak and alarm rows seeded from the first raw channel, which the save posts after the test.
             Assert.Equal(template.Tables("belmemex_sp_raw_data").Rows(0)("meas_loc_UUID").ToString, template.Tables("q_belmemex_spa_peak").Rows(0)("meas_loc_UUID").ToString)
             Assert.Equal(template.Tables("belmemex_sp_raw_data").Rows(0)("meas_loc_UUID").ToString, template.Tables("q_belmemex_spa_alarm_reg").Rows(0)("meas_loc_UUID").ToString)
-            Dim locations = program.Scalar("select count(*) from meas_location where asset_UUID = @asset", "@asset", New Guid(uuid))
+            Dim locations = program.Scalar("select count(*) from meas_location where asset_UUID = @asset and lc_belmemex_mloc_id in (select belmemex_mloc_id from ref_belmemex_test_mloc where test_type_id = 13)", "@asset", New Guid(uuid))
             Assert.Equal(CInt(locations), template.Tables("mevent_num_data").Rows.Cast(Of DataRow).Concat(template.Tables("belmemex_sp_raw_data").Rows.Cast(Of DataRow)).Select(Function(r) r("meas_loc_UUID").ToString).Where(Function(l) l <> "").Distinct.Count)
 
             ' 120 V and 10 A a phase, calculated, then filled into the template as the power windows' Save does.
