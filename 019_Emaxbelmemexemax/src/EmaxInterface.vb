@@ -27,6 +27,7 @@ Partial Public Class EmaxInterface
     Private _onlineObj As Object
     Private _autoTestController As EmaxAutoTestFormController
     Private _refs As ReferenceObjects
+    Private _testSelectController As FormTestSelectController
     Private _calcLog As CalculationLog
     ''' <summary>
     ''' This field is Shared, so every instance reads the value set by the last call to
@@ -236,7 +237,13 @@ Partial Public Class EmaxInterface
 
             Dim ref_Calc As New calculations.Demod(ReferenceObjects.CreateReferenceObject(UI), atd, Nothing)
 
-            If Not ref_Calc.CalcSpectrum(True, False, Nothing, False) Then
+            ' The capture is calibrated as the live test it is, then calculated from its samples as a new test (Online2,
+            ' the mode in which CalcSpectrum computes the spectra); it stays a test on demand.
+            If Not New calibration.CalibrationValues(_refs).LoadDemodCalValuesIntoATD(True, atd.demod, atd.com) Then Exit Sub
+            atd.com.m_Mode = Mode.Online2
+            Dim calculated As Boolean = ref_Calc.CalcSpectrum(False, True, Nothing, False)
+            atd.com.m_Mode = Mode.demand
+            If Not calculated Then
                 Exit Sub
             End If
 
