@@ -89,7 +89,7 @@ Public Class WordTemplateTests
     End Sub
 
     ''' <summary>The template the Word add-in's example writes (Word's part), in the user-defined templates folder.</summary>
-    Private Shared Function TemplateWrittenByTheAddIn() As String
+    Friend Shared Function TemplateWrittenByTheAddIn() As String
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
         Directory.CreateDirectory(templates)
         Dim template As String = Path.Combine(templates, "020_template.docx")
@@ -128,7 +128,7 @@ Public Class WordTemplateTests
     ''' and presses its Save button. The dialog opens in the folder Mono remembers (~/.mono/mwf_config LastFolder, which other
     ''' runs share and may have removed): it is set to the file's folder first.
     ''' </summary>
-    Private Shared Sub SaveDialogAnswer(path As String)
+    Friend Shared Sub SaveDialogAnswer(path As String)
         GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", IO.Path.GetDirectoryName(path)})
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick,

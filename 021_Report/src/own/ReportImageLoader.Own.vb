@@ -30,12 +30,17 @@ Partial Public Class ReportImageLoader
     Private Function getReportObject(ByVal tag As BelmeMexWordImageTag, ByRef chart As C1.Win.C1Chart.C1Chart, ByRef data As DataSet, ByRef spread As Object) As Boolean
         Dim component As Object = _refObjects.UI.getComponentRef(CStr(CInt(tag.component_id)))
         If component Is Nothing Then Return False
+        ' A tag without a date picked by the user shows the asset's last test of its type, as the designer's areas do.
+        If String.IsNullOrEmpty(tag.gmt_event) Then tag.gmt_event = _refObjects.Pdo.getLastTestEventString(tag.asset_org_site, tag.asset_UUID, tag.belmemex_as_test_type, tag.belmemex_as_sect_id)
         Dim info As New methodInterfaceObjects.ChartInfoForReport With {
             .AssetOrgSite = tag.asset_org_site, .AssetUUID = tag.asset_UUID, .TestTypeID = tag.belmemex_as_test_type,
             .GMTTestDateTime = tag.gmt_event, .belmemex_as_sect_id = tag.belmemex_as_sect_id, .GraphID = tag.object_id,
             .ComponentID = CStr(CInt(tag.component_id))}
         Integer.TryParse(tag.image_scale_index, info.image_scale_index)
         Dim result As Object = component.methodinterface("getchartforreport", info)
+        ' The technology components answer with a ChartReportReturnObject (as the designer reads it): its chart and header data.
+        Dim returned As methodInterfaceObjects.ChartReportReturnObject = TryCast(result, methodInterfaceObjects.ChartReportReturnObject)
+        If returned IsNot Nothing Then result = If(TypeOf returned.ReturnObject Is C1.Win.C1Chart.C1Chart, New Object() {returned.ReturnObject, returned.ReturnDataSet}, returned.ReturnObject)
         If result Is Nothing Then Return False
         Dim has_message, message_flag As Boolean
         Dim message As String = ""
@@ -56,9 +61,11 @@ Partial Public Class ReportImageLoader
 
     ''' <summary>The test value named by the tag (the measurement type), from the test's scalar data.</summary>
     Private Sub getTestFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
+        ' A value the test does not hold fills empty (as a nameplate value).
+        word_text = ""
         Try
             Dim scalar As DataSet = _refObjects.Pdo.getBelmeMexTestScalarDataDataSet(word_text_object.asset_org_site, word_text_object.asset_UUID,
-                word_text_object.belmemex_as_sect_id, CStr(word_text_object.test_type_id), word_text_object.gmt_event, word_text_object.gmt_event)
+                word_text_object.belmemex_as_sect_id, CStr(word_text_object.test_type_id), word_text_object.gmt_event, word_text_object.gmt_event, source_filter:="0")
             If General.isValidDataset(scalar) Then
                 For Each table As DataTable In scalar.Tables
                     If table.Columns.Contains("belmemex_ml_type_id") AndAlso table.Columns.Contains("value") Then
