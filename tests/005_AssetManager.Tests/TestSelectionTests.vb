@@ -6,25 +6,7 @@ Public Class TestSelectionTests
     <Fact>
     Public Sub TestSelection_OpensOnTheFirstTest_WithItsPreTestNoteMadeForTheAsset()
         Using program As New ProgramBehindTheCheck()
-            ' The site's enterprise and site numbers (the messages' keys are made from them); the system agent, author of the pre-test notes.
-            program.Exec("update site set enterprise_id = 1, site_id = 1 where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)
-            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values ('00000000-0000-0000-0000-000000000000', 'BelmeMex', '000003F0066FD34F', 0, 1, '000003F0066FD34F', 1)")
-            program.Exec("insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code) values ('00000000-0000-0000-0000-000000000000', 'belmemex', 'BelmeMex', '', 1)")
-            ' Pre-test notes (asset messages of type 8, their test type as text characteristic 2) and the note of the AC Standard test (5).
-            program.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Asset')")
-            program.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (8, 'Pretest Note')")
-            program.Exec("insert into ref_belmemex_msg_group (msg_type_id, msg_class_id) values (8, 1)")
-            program.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, name) values ('R', 1, 0, 'Text')")
-            program.Exec("insert into ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) values (2, 'R', 0, 1, 'C')")
-            program.Exec("insert into ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) values (2, 8)")
-            program.Exec("insert into ref_belmemex_pre_test_msgs (test_type_id, message) values (5, 'Check the cable.')")
-            ' What the check and the login give: the licence's tables (nothing locked out), practice mode, the right to test.
-            program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
-            program.Form.activeSelection.isPractice = 1
-            program.GrantRights(CType(1, agentRightsEnum))
-            Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
-            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
-                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            Dim asset_uuid = SeedAssetWithPreTestNote(program)
             Dim opened As String() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -43,5 +25,58 @@ Public Class TestSelectionTests
             Assert.Equal(1, CInt(program.Scalar("select count(*) from asset_msgs where asset_UUID = @uuid", "@uuid", asset_uuid)))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TestSelection_PreTestNote_EditedAndSaved_IsThereWhenReopened()
+        Using program As New ProgramBehindTheCheck()
+            SeedAssetWithPreTestNote(program)
+            Dim notes As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("testSelection", "AssetManager")
+                    program.Form.executeMethod("testSelection", "AssetManager")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType.Name <> "FormTestSelection" Then Return
+                    Dim note = CType(ProgramBehindTheCheck.Member(window, "rtbPreTestNotes"), RichTextBox)
+                    notes.Add(note.Text)
+                    If notes.Count = 1 Then
+                        ' The user edits the note and clicks Save (the note loses its focus to the button).
+                        note.Text = "Check the cable and the earth."
+                        GetType(Control).GetMethod("OnLostFocus", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(note, {EventArgs.Empty})
+                        CType(ProgramBehindTheCheck.Member(window, "BottonSave"), Button).PerformClick()
+                    End If
+                    window.Close()
+                End Sub)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Check the cable.", "Check the cable and the earth."}, notes)
+        End Using
+    End Sub
+
+    ''' <summary>An asset in a folder of the site, selected, with the pre-test note of the AC Standard test (5) defined; practice mode, the right to test.</summary>
+    Private Function SeedAssetWithPreTestNote(program As ProgramBehindTheCheck) As String
+        ' The site's enterprise and site numbers (the messages' keys are made from them); the system agent, author of the pre-test notes.
+        program.Exec("update site set enterprise_id = 1, site_id = 1 where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)
+        program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values ('00000000-0000-0000-0000-000000000000', 'BelmeMex', '000003F0066FD34F', 0, 1, '000003F0066FD34F', 1)")
+        program.Exec("insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code) values ('00000000-0000-0000-0000-000000000000', 'belmemex', 'BelmeMex', '', 1)")
+        ' Pre-test notes (asset messages of type 8, their test type as text characteristic 2) and the note of the AC Standard test (5).
+        program.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Asset')")
+        program.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (8, 'Pretest Note')")
+        program.Exec("insert into ref_belmemex_msg_group (msg_type_id, msg_class_id) values (8, 1)")
+        program.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, name) values ('R', 1, 0, 'Text')")
+        program.Exec("insert into ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) values (2, 'R', 0, 1, 'C')")
+        program.Exec("insert into ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) values (2, 8)")
+        program.Exec("insert into ref_belmemex_pre_test_msgs (test_type_id, message) values (5, 'Check the cable.')")
+        ' What the check and the login give: the licence's tables (nothing locked out), practice mode, the right to test.
+        program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
+        program.Form.activeSelection.isPractice = 1
+        program.GrantRights(CType(1, agentRightsEnum))
+        Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
+        ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+            .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+        Return asset_uuid
+    End Function
 
 End Class
