@@ -292,7 +292,7 @@ Partial Public Class FormTestHistory
 
     Private Sub loadNamePlatePanel()
 
-        Dim math As Int16
+        Dim math As Integer
         Dim labAsPanel As System.Windows.Forms.Panel
         Dim labAsData As New DataSet
         PanelNamePlate.Controls.Clear()
