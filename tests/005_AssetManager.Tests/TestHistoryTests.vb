@@ -60,6 +60,32 @@ Public Class TestHistoryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PrintPreview_TheHistoryShown_OpensAsItsReport()
+        Using program As New ProgramBehindTheCheck()
+            NewMotorWithTwoPowerTests(program)
+            Dim labels As String() = Nothing
+            Dim sheet_drawn As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim history = OpenPowerHistory(program)
+                    Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
+                    Dim file_menu = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text.Replace("&", "") = "File")
+                    file_menu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Print Preview").PerformClick()
+                    Application.DoEvents()
+                    Dim preview = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType.Name = "FormReportPreview")
+                    Dim report = ProgramBehindTheCheck.Member(preview, "Report")
+                    labels = report.GetType.GetFields().Where(Function(f) f.FieldType.Name = "Label").Select(Function(f) CStr(CallByName(f.GetValue(report), "Text", CallType.Get))).ToArray()
+                    sheet_drawn = CallByName(report, "ImageSpread2", CallType.Get) IsNot Nothing
+                    preview.Close()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Contains("Motor 7", labels)
+            Assert.True(sheet_drawn)
+        End Using
+    End Sub
+
     Private Shared Sub TestMenu(history As Form, item As String)
         Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
         Dim test_menu = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Test")

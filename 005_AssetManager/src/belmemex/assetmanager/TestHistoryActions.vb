@@ -57,7 +57,10 @@ Friend Module TestHistoryActions
         Return ids
     End Function
 
-    ''' <summary>The header of a printed history (table ReportInfo: Name, Display_Name, Value): the asset, its section, the test and the number of tests.</summary>
+    ''' <summary>
+    ''' The header of a printed history (table ReportInfo: Name, Display_Name, Value): the asset, its section, the test and the number of tests;
+    ''' with the report's ChartInfo and GraphInfo tables, which the report component requires, empty (a history prints no chart values or scale).
+    ''' </summary>
     Friend Function ReportInfo(ByVal ui As Object, ByVal test_count As Integer) As DataSet
         Dim th = ui.activeSelection.testHistory
         Dim ds As New DataSet("ReportInfo")
@@ -68,6 +71,8 @@ Friend Module TestHistoryActions
         t.Rows.Add("section", MultiLang.Translate("Section"), th.belmemex_as_sect_name)
         t.Rows.Add("test_name", MultiLang.Translate("Test"), th.test_name)
         t.Rows.Add("test_count", MultiLang.Translate("Tests"), test_count.ToString)
+        ds.Tables.Add("ChartInfo").Columns.AddRange({New DataColumn("Name"), New DataColumn("Value"), New DataColumn("Display_EU_Type"), New DataColumn("Color")})
+        ds.Tables.Add("GraphInfo").Columns.AddRange({New DataColumn("Name"), New DataColumn("Scale_Display_Name"), New DataColumn("Scale")})
         Return ds
     End Function
 
