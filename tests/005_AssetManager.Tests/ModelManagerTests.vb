@@ -50,21 +50,7 @@ Public Class ModelManagerTests
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim manager = OpenManageModels(program)
-                    ' The user clicks the window's Add Model button, picks the class and type, names the model and clicks OK.
-                    Dim toolbar = CType(ProgramBehindTheCheck.Member(manager, "ToolBar1"), ToolBar)
-                    ProgramBehindTheCheck.RaiseOn(toolbar, "OnButtonClick", New ToolBarButtonClickEventArgs(toolbar.Buttons("addModelTBB")))
-                    Application.DoEvents()
-                    Dim add_model = ProgramBehindTheCheck.OpenForm("FormAddModel")
-                    Dim classes = CType(ProgramBehindTheCheck.Member(add_model, "cboModelClass"), ComboBox)
-                    classes.SelectedIndex = classes.Items.Cast(Of ComboBox)().ToList().FindIndex(Function(c) c.Text = "Motor")
-                    Application.DoEvents()
-                    Dim types = CType(ProgramBehindTheCheck.Member(add_model, "cboModelType"), ComboBox)
-                    types.SelectedIndex = types.Items.Cast(Of ComboBox)().ToList().FindIndex(Function(c) c.Text = "Induction Motor")
-                    Application.DoEvents()
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "user_tag_ident"), "Fan 75 hp")
-                    ' The nameplate's horsepower (component 2 sets the model's warning limits from it).
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "data_value"), "75")
-                    ProgramBehindTheCheck.Click(add_model, "btnOk")
+                    AddModelThroughWindow(manager, "Fan 75 hp", "75")
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
                     For Each type_node As TreeNode In tree.Nodes
                         tree_nodes.AddRange(type_node.Nodes.Cast(Of TreeNode)().Select(Function(n) type_node.Text & "/" & n.Text))
@@ -107,6 +93,58 @@ Public Class ModelManagerTests
             Assert.Empty(shown)
             Assert.Equal({"Horsepower=200 HP"}, lines)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddModel_WarningLimits_AreStoredAndShownWhenModelChosenAgain()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
+            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
+            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
+            ' The signed-in user, as the database holds him.
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim limits As New List(Of String)
+
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageModels(program)
+                    AddModelThroughWindow(manager, "Fan 75 hp", "75")
+                    ' The user clicks the new model in the reloaded tree...
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    Application.DoEvents()
+                    ' ... and its technology's tab, which holds the warning points (the first, VoltLtLFundRMSImbal_13, is chosen).
+                    Dim points = ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelAATabControl"), Control)).Single(Function(l) l.Items.Count > 0)
+                    CType(points.Parent.Parent, TabControl).SelectedTab = CType(points.Parent, TabPage)
+                    Application.DoEvents()
+                    For Each box_name In {"TextBoxAlertAbove1", "TextBoxAlertBelow2", "TextBoxAlarmAbove5", "TextBoxAlarmBelow6"}
+                        limits.Add(CType(ProgramBehindTheCheck.Member(manager, box_name), TextBox).Text)
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal(1L, CLng(program.Scalar("select count(*) from model m join aa_user_global g on g.user_g_aa_id = m.lc_aa_tmp_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
+            ' Alert above and alarm above as the model was saved with them; no alert or alarm below.
+            Assert.Equal({"2", "", "3", ""}, limits)
+        End Using
+    End Sub
+
+    ''' <summary>The window's Add Model button: the user picks class Motor and type Induction Motor, names the model, types its horsepower and clicks OK.</summary>
+    Private Shared Sub AddModelThroughWindow(manager As Form, name As String, horsepower As String)
+        Dim toolbar = CType(ProgramBehindTheCheck.Member(manager, "ToolBar1"), ToolBar)
+        ProgramBehindTheCheck.RaiseOn(toolbar, "OnButtonClick", New ToolBarButtonClickEventArgs(toolbar.Buttons("addModelTBB")))
+        Application.DoEvents()
+        Dim add_model = ProgramBehindTheCheck.OpenForm("FormAddModel")
+        Dim classes = CType(ProgramBehindTheCheck.Member(add_model, "cboModelClass"), ComboBox)
+        classes.SelectedIndex = classes.Items.Cast(Of ComboBox)().ToList().FindIndex(Function(c) c.Text = "Motor")
+        Application.DoEvents()
+        Dim types = CType(ProgramBehindTheCheck.Member(add_model, "cboModelType"), ComboBox)
+        types.SelectedIndex = types.Items.Cast(Of ComboBox)().ToList().FindIndex(Function(c) c.Text = "Induction Motor")
+        Application.DoEvents()
+        ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "user_tag_ident"), name)
+        ' The nameplate's horsepower (component 2 sets the model's warning limits from it).
+        ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "data_value"), horsepower)
+        ProgramBehindTheCheck.Click(add_model, "btnOk")
     End Sub
 
     ''' <summary>Manage Models as the Assets menu opens it.</summary>

@@ -328,8 +328,46 @@ Public Class clsDBGlobals
         Return InsertAsset(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, meas_loc_site, use_transaction)
     End Function
 
+    ''' <summary>
+    ''' InsertDS for a model; its warning limits (createModel's model_aa_data_value: the limits data set as
+    ''' XML) become the model's own aa_user_global record, which model.lc_aa_tmp_id names.
+    ''' </summary>
     Public Function InsertModel(ByVal sql_connection As SqlConnection, ByVal data_dataset As DataSet, ByVal def_dataset As DataSet, ByVal table_and_keys(,) As String, ByVal foreign_keys(,) As String, ByVal use_transaction As Boolean, ByVal unused_flag As Boolean) As Object
-        Return InsertDS(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, use_transaction)
+        Dim model_aa_xml As String = ""
+        If data_dataset.Tables.Contains("model_aa_data_value") Then
+            If data_dataset.Tables("model_aa_data_value").Rows.Count > 0 Then model_aa_xml = data_dataset.Tables("model_aa_data_value").Rows(0)("data_value") & ""
+            data_dataset.Tables.Remove("model_aa_data_value")
+        End If
+        Dim new_keys As Object = InsertDS(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, use_transaction)
+        If model_aa_xml = "" OrElse Not data_dataset.Tables.Contains("model") OrElse data_dataset.Tables("model").Rows.Count = 0 Then Return new_keys
+        Dim model_row As DataRow = data_dataset.Tables("model").Rows(0)
+        RunInTransaction(sql_connection, use_transaction,
+            Sub(sql_transaction As SqlTransaction)
+                Dim user_g_aa_id As Integer = GetNextSequentialKey(sql_connection, Nothing, "aa_user_global", "user_g_aa_id", 0, sql_transaction)
+                Using sql_command As New SqlCommand("INSERT INTO aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, by_agent_site, tmp_name, data_value, tmp_id, user_defined, date_created, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, lc_IsPending) " &
+                                                    "SELECT @user_g_aa_id, belmemex_as_type_id, @lc_by_agent_uuid, @lc_by_agent_site, @user_tag_ident, @data_value, belmemex_as_type_id, 0, @gmt_last_updated, @gmt_last_updated, @last_upd_db_site, @last_upd_db_id, @rstat_type_code, @lc_ispending " &
+                                                    "FROM ref_BelmeMex_asset_type WHERE as_db_site = @as_db_site AND as_db_id = @as_db_id AND as_type_code = @as_type_code", sql_connection, sql_transaction)
+                    sql_command.Parameters.AddWithValue("@user_g_aa_id", user_g_aa_id)
+                    For Each column_name As String In {"lc_by_agent_uuid", "lc_by_agent_site", "user_tag_ident", "gmt_last_updated", "last_upd_db_site", "last_upd_db_id", "rstat_type_code", "lc_ispending", "as_db_site", "as_db_id", "as_type_code"}
+                        sql_command.Parameters.AddWithValue("@" & column_name, ModelValue(model_row, column_name))
+                    Next
+                    sql_command.Parameters.Add("@data_value", SqlDbType.Image).Value = Encoding.UTF8.GetBytes(model_aa_xml)
+                    sql_command.ExecuteNonQuery()
+                End Using
+                Using sql_command As New SqlCommand("UPDATE model SET lc_aa_tmp_id = @user_g_aa_id WHERE model_id = @model_id AND model_db_site = @model_db_site AND model_db_id = @model_db_id", sql_connection, sql_transaction)
+                    sql_command.Parameters.AddWithValue("@user_g_aa_id", user_g_aa_id)
+                    For Each column_name As String In {"model_id", "model_db_site", "model_db_id"}
+                        sql_command.Parameters.AddWithValue("@" & column_name, ModelValue(model_row, column_name))
+                    Next
+                    sql_command.ExecuteNonQuery()
+                End Using
+            End Sub)
+        Return new_keys
+    End Function
+
+    Private Shared Function ModelValue(ByVal model_row As DataRow, ByVal column_name As String) As Object
+        If Not model_row.Table.Columns.Contains(column_name) Then Return DBNull.Value
+        Return model_row(column_name)
     End Function
 
     ''' <summary>
