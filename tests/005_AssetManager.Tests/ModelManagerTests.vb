@@ -103,6 +103,8 @@ Public Class ModelManagerTests
             modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
             ' The signed-in user, as the database holds him.
             program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            ' A second motor type, with no warning levels of its own: its folder, the tree's last, is the one chosen when the window opens.
+            program.Exec("insert into ref_BelmeMex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (2, 'BELMEMEX', 2, 2, 1, 'Synchronous Motor')")
             Dim limits As New List(Of String)
 
             Dim shown = MessageBoxAnswerer.Run(

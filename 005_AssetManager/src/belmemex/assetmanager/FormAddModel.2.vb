@@ -36,7 +36,7 @@ Partial Public Class FormAddModel
         _dsModelTemplate = PdO.getModelTemplate(_assetDBSite, _assetDBID, _assetTypeCode, "", , , , _dataDefDS)
         initializeStaticTabs()
         initializeDynamicTabs()
-        _dsGlobalAA = PdO.getGlobalAATemplate(_belmemexASTypeID.ToString)
+        _dsGlobalAA = PdO.getGlobalAATemplate(_assetType)
         _tabsInitialized = True
     End Sub
 
