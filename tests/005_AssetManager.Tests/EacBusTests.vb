@@ -219,6 +219,11 @@ Public Class EacBusTests
     ''' topics and the agent, then the listener and the sender.</summary>
     Private Shared Function StartBus(program As ProgramBehindTheCheck) As Object
         Dim bus = program.Form.getComponentRef("AzureBus")
+        ' The bus keeps the windows it hands each message to in one list for the process (static), as the program's one
+        ' process has. The navigators of earlier tests' programs, left in it on their ended threads, would take each message
+        ' after this test's windows and hold it without end (Invoke to a thread that no longer runs): no later message would
+        ' come. This program's bus starts with none, as in the program's own process.
+        CType(bus.GetType.GetField("_parentObjectList", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Collections.IList).Clear()
         program.Form.BUS_OBJECT = bus
         bus.InitializeBus(BusAddress, ReceiverTopic, SenderTopic, program.AgentUuid.ToString, True)
         bus.InitializeBusListener(120)
