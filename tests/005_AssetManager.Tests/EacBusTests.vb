@@ -30,7 +30,8 @@ Public Class EacBusTests
     ''' navigator): the navigator queues the task in the database, tells the EAC and asks for the task's state while it
     ''' shows its waiting notice; the EAC carries the task out (its package row, the queue row marked completed) and
     ''' answers; the navigator reads the package and, the stand-in EAM having taken no measurements, tells the user there
-    ''' is no data for the plot yet. Then the user closes the notice (it stays until its time-out otherwise).
+    ''' is no data for the plot yet; the waiting notice closes by itself soon after the answer (not at its 60 s time-out),
+    ''' also when the user takes a moment over that message.
     ''' </summary>
     <Fact>
     Public Sub TrendPlot_OfAFolder_IsCarriedOutByTheEacAndAnswered()
@@ -45,6 +46,8 @@ Public Class EacBusTests
             Dim bus = StartBus(program)
             Try
                 Dim queue As DataTable = Nothing
+                Dim answered As DateTime = DateTime.MaxValue
+                Dim noticeClosed As DateTime
                 Dim boxes = MessageBoxAnswerer.Run(
                     Sub()
                         Dim navigator = program.OpenNavigatorAtSite()
@@ -52,9 +55,19 @@ Public Class EacBusTests
                         ' The user's click in the navigator activates it (no window manager here to do it).
                         ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
                         program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
+                        noticeClosed = DateTime.Now
                         navigator.Close()
                         Application.DoEvents()
-                    End Sub, Function(caption, text) DialogResult.OK,
+                    End Sub,
+                    Function(caption, text)
+                        ' The user reads the answer a moment before clicking OK; the program's windows run on meanwhile.
+                        Dim read_until = DateTime.Now.AddSeconds(1.5)
+                        Do While DateTime.Now < read_until
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(50)
+                        Loop
+                        Return DialogResult.OK
+                    End Function,
                     Sub(window)
                         If window.GetType.Name <> "formAwaitingTask" Then Return
                         Dim until = DateTime.Now.AddSeconds(30)
@@ -69,9 +82,10 @@ Public Class EacBusTests
                             Application.DoEvents()
                             Threading.Thread.Sleep(100)
                         Loop
-                        window.Close()
-                    End Sub)
+                        answered = DateTime.Now
+                    End Sub, 90000)
 
+                Assert.True(noticeClosed - answered < TimeSpan.FromSeconds(10), "the waiting notice closed " & (noticeClosed - answered).TotalSeconds & " s after the answer")
                 Assert.Equal(1, boxes.Count)
                 Assert.StartsWith("Trend Plot|No data was found for trend plot chart.", boxes(0))
                 Assert.Equal(1, queue.Rows.Count)
@@ -205,6 +219,11 @@ Public Class EacBusTests
     ''' topics and the agent, then the listener and the sender.</summary>
     Private Shared Function StartBus(program As ProgramBehindTheCheck) As Object
         Dim bus = program.Form.getComponentRef("AzureBus")
+        ' The bus keeps the windows it hands each message to in one list for the process (static), as the program's one
+        ' process has. The navigators of earlier tests' programs, left in it on their ended threads, would take each message
+        ' after this test's windows and hold it without end (Invoke to a thread that no longer runs): no later message would
+        ' come. This program's bus starts with none, as in the program's own process.
+        CType(bus.GetType.GetField("_parentObjectList", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Collections.IList).Clear()
         program.Form.BUS_OBJECT = bus
         bus.InitializeBus(BusAddress, ReceiverTopic, SenderTopic, program.AgentUuid.ToString, True)
         bus.InitializeBusListener(120)
