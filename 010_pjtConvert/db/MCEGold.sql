@@ -574,7 +574,11 @@ CREATE TABLE [dbo].[belmemex_spa_peak] (
     [alarm_db_id] int NULL,
     [eu_db_site] varchar(32) NULL,
     [eu_db_id] int NULL,
-    [eu_type_code] int NULL
+    [eu_type_code] int NULL,
+    [lc_display_ordering_seq] int NULL,
+    [peak_freq] float NULL,
+    [peak_level] float NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2289,7 +2293,14 @@ CREATE TABLE [dbo].[spa_alarm_reg] (
     [min_amplitude] float NULL,
     [pst_sc_db_site] varchar(32) NULL,
     [pst_sc_db_id] int NULL,
-    [pst_sc_type_code] int NULL
+    [pst_sc_type_code] int NULL,
+    [name] nvarchar(255) NULL,
+    [freq_or_order] varchar(1) NULL,
+    [min_in_hz_or_ord] float NULL,
+    [max_in_hz_or_ord] float NULL,
+    [max_amplitude] float NULL,
+    [lc_alert_max_amplitude] float NULL,
+    [rstat_type_code] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -89,6 +89,15 @@ Public Class DemodTestTests
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 15", "@asset", New Guid(uuid))))
             Assert.Equal(CDbl(atd.demod.LoadVar), CDbl(program.Scalar("select d.data_value from mevent_num_data d inner join meas_location l on d.meas_loc_UUID = l.UUID where l.asset_UUID = @asset and l.lc_belmemex_mloc_id = 95", "@asset", New Guid(uuid))), 4)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.asset_UUID = @asset and l.lc_belmemex_mloc_id = 23 and r.raw_data is not null", "@asset", New Guid(uuid))))
+            ' The motor's default bands (Speed, Pole Pass) are stored with their search ranges and a peak each.
+            Dim bands As DataTable = CType(atd.demod.dsBandAlarms, DataSet).Tables("actualTable")
+            For Each band As DataRow In bands.Rows
+                Dim seq As Integer = CInt(band("Ordering_Seq"))
+                Assert.Equal(CStr(band("BandName")), CStr(program.Scalar("select name from spa_alarm_reg where ordering_seq = @seq and rstat_type_code = 1", "@seq", seq)))
+                Assert.Equal(CDbl(band("maxFreq")), CDbl(program.Scalar("select max_in_hz_or_ord from spa_alarm_reg where ordering_seq = @seq", "@seq", seq)), 2)
+                Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_spa_peak where ordering_seq = @seq and rstat_type_code = 1 and peak_freq is not null", "@seq", seq)))
+            Next
+            Assert.Equal({"Speed", "Pole Pass"}, bands.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("BandName"))).ToArray)
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next
