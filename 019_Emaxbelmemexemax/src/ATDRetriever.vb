@@ -477,7 +477,7 @@ Public Class ATDRetriever
             ' share the Startup inrush setup, and motor_rms_current and motor_power_compare
             ' share the Current power setup.
             Select Case .com.m_TestTypeId
-                Case BelmemexTestTypes.breakaway_eccentricity
+                Case BelmemexTestTypes.breakaway_eccentricity, BelmemexTestTypes.Eccentricity
                     Dim ock As New calculations.Eccen(references, active_test_data)
                     ock.InitEccenData()
                 Case BelmemexTestTypes.motor_restart ' inrush

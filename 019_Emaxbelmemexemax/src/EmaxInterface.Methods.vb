@@ -6,7 +6,8 @@
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
 ''' "setmodelts" (their test set-up), "displaywaterfallgraph" (the history (waterfall) window of the
 ''' test history's selected dates, handed as its DataGraphArgs) and "testeccen" (the test selection's Test button on
-''' an eccentricity test: run on the set-up panel the selection shows). Any other verb does nothing and gives Nothing.
+''' an eccentricity test: run on the set-up panel the selection shows), "dataeccen" (the test history's data viewer of a
+''' saved eccentricity test: the selected test opened on its spectrum window). Any other verb does nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
 
@@ -30,9 +31,27 @@ Partial Public Class EmaxInterface
                 Call New WaterfallFormInitializer(_refs).DisplayWaterfallGraph(interface_object)
             Case "testeccen"
                 RunEccenTest(_testSelectController)
+            Case "dataeccen"
+                ShowSavedTest("EccenSpectrum", "eccentricity")
         End Select
         Return Nothing
     End Function
+
+    ''' <summary>
+    ''' The test the test history has selected (activeSelection.testHistory), loaded from the data layer as saved and
+    ''' opened on its start window.
+    ''' </summary>
+    Private Sub ShowSavedTest(ByVal interface_name As String, ByVal control_def_test_name As String)
+        Dim saved As New ActiveTestData
+        saved.setUiRef(UI)
+        saved.assemblyLocation = assemblyLocation
+        saved.setpdoRef(_pdoObj)
+        saved.com.m_Mode = Mode.TestHistory
+        saved.com.m_IsTestSaved = True
+        saved.com.controlDefTestName = control_def_test_name
+        Call New ATDRetriever(_refs).GetCommonActiveData(saved)
+        FormInitializer.InitForm(saved, interface_name).Show()
+    End Sub
 
     ''' <summary>
     ''' A new power test of the selected asset with its stored test set-up, calculated and shown in the

@@ -3,12 +3,12 @@
 ''' (a P-series EMAX) on the SQL Server stand-in and the P-series board's stand-in: component "2"'s set-up panel opened
 ''' on the asset's eccentricity set-up (testSelection, forminitialize), its Test button's command (the method
 ''' Req\emaxComp.xml gives the test type, sent to methodInterface), the capture calculated and shown on the start
-''' window, then saved from its File menu through the data layer.
+''' window, then saved from its File menu through the data layer and reopened from the test history.
 ''' </summary>
 Public Class EccentricityTestTests
 
     <Fact>
-    Public Sub EccentricityTest_FromTheTestSelection_IsCalculatedShownAndSaved()
+    Public Sub EccentricityTest_FromTheTestSelection_IsCalculatedShownSavedAndReopened()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 11")
             program.AddMeasurementLocations(uuid)
@@ -68,6 +68,30 @@ Public Class EccentricityTestTests
             For Each form In program.Form.MdiChildren
                 form.Close()
             Next
+
+            ' Reopened from the asset's test history: the saved test selected there, its data viewer's command
+            ' (Req\emaxComp.xml's Data row of test type 11) opens it on its spectrum with the values saved.
+            With program.Form.activeSelection.testHistory
+                .asset_UUID = uuid
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset_name = "Motor 11"
+                .asset_location = "Plant"
+                .belmemex_as_type_id = "1"
+                .belmemex_as_sect_id = "1"
+                .test_type_id = 11
+                .gmt_date_time = CStr(atd.com.m_GMTTestDateTime)
+            End With
+            Dim viewer As String = program.Emax.getMethodName("Data", "11")
+            boxes = MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface(viewer, 0), Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim reopened As Object = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormEccenSpectrum")
+            Assert.NotSame(spectrum, reopened)
+            Assert.Equal(CDbl(atd.eccen.CurrentTotRMSImbal), CDbl(reopened.ActiveTestData.eccen.CurrentTotRMSImbal), 3)
+            Dim reopened_grid As Object = CType(reopened, Form).Controls.Find("gridTestData", True).Single
+            For row = 2 To 4
+                Assert.Equal(CStr(grid.ActiveSheet.Cells(row, 1).Text), CStr(reopened_grid.ActiveSheet.Cells(row, 1).Text))
+            Next
+            CType(reopened, Form).Close()
         End Using
     End Sub
 End Class
