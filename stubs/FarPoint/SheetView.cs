@@ -164,7 +164,13 @@ namespace FarPoint.Win.Spread
         private SheetSkin activeSkin;
         public SheetSkin ActiveSkin
         {
-            get { return activeSkin; }
+            // A sheet no skin was set on answers with its current look (the getter never gives null).
+            get
+            {
+                return activeSkin ?? new SheetSkin("Default", skinCellBack, skinCellBack, skinCellFore, GridLineColor, GridLines.Both,
+                    ColumnHeader.DefaultStyle.BackColor, ColumnHeader.DefaultStyle.ForeColor, SelectionBackColor, SelectionForeColor,
+                    Color.Empty, Color.Empty, false, false, false, ColumnHeaderVisible, RowHeaderVisible);
+            }
             set { activeSkin = value; if (value != null) value.Apply(this); Invalidate(); }
         }
 
