@@ -296,7 +296,7 @@ Partial Public Class Charting
 
                 With _ui.activeselection
                     If Not .test Is Nothing Then
-                        If .test.test_type_id = 18 Or .test.test_type_id = 19 Then YvalAuto(ChGroup_Third) = False
+                        If Val(.test.test_type_id) = 18 Or Val(.test.test_type_id) = 19 Then YvalAuto(ChGroup_Third) = False
                     End If
                 End With
 

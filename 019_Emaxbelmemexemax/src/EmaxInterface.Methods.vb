@@ -6,7 +6,8 @@
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
 ''' "setmodelts" (their test set-up), "displaywaterfallgraph" (the history (waterfall) window of the
 ''' test history's selected dates, handed as its DataGraphArgs) and "testeccen" (the test selection's Test button on
-''' an eccentricity test: run on the set-up panel the selection shows). Any other verb does nothing and gives Nothing.
+''' an eccentricity test: run on the set-up panel the selection shows), "getchartforreport" (a saved test's chart for a report, as
+''' 021 asks it of each technology component). Any other verb does nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
 
@@ -30,6 +31,8 @@ Partial Public Class EmaxInterface
                 Call New WaterfallFormInitializer(_refs).DisplayWaterfallGraph(interface_object)
             Case "testeccen"
                 RunEccenTest(_testSelectController)
+            Case "getchartforreport"
+                Return getChartForReportObject(interface_object)
         End Select
         Return Nothing
     End Function
@@ -48,5 +51,27 @@ Partial Public Class EmaxInterface
         Dim form = FormInitializer.InitForm(atd, "PowerPhasor")
         form.show()
         Return atd
+    End Function
+
+    ''' <summary>
+    ''' The chart of a saved test for a report: the test the ChartInfoForReport names, loaded in Report mode, and its
+    ''' chart by the report's chart number (ChartForReport: 1301 power time domain, 1501 demodulation spectrum, ...)
+    ''' with the report's header data, as component "1" answers the same verb.
+    ''' </summary>
+    Private Function getChartForReportObject(ByVal info As Object) As Global.belmemex.util.methodInterfaceObjects.ChartReportReturnObject
+        Dim atd As New ActiveTestData
+        atd.assemblyLocation = assemblyLocation
+        atd.setUiRef(UI)
+        atd.setpdoRef(_pdoObj)
+        atd.com.m_Mode = Mode.Report
+        Call New ATDRetriever(_refs).GetCommonActiveData(atd, info, True)
+        Dim data As Object() = getChartForReport(info.GraphID, atd)
+        Dim answer As New Global.belmemex.util.methodInterfaceObjects.ChartReportReturnObject With {.TechClassID = "2", .ReturnTypeID = "0"}
+        If data IsNot Nothing Then
+            answer.ReturnObject = data(0)
+            answer.ReturnDataSet = data(1)
+            If Not TypeOf data(0) Is C1.Win.C1Chart.C1Chart Then answer.ReturnTypeID = "1"
+        End If
+        Return answer
     End Function
 End Class
