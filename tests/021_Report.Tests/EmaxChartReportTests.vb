@@ -1,0 +1,180 @@
+Imports System.Data.SqlClient
+Imports System.IO.Compression
+Imports SqlServerStandIn
+Imports UI.belmemex.ui
+
+''' <summary>
+''' A Word template report that draws an EMAX chart, in the main program behind its licence check (every registry component
+''' loaded, stand-alone mode; the data layer logged in to the SQL Server stand-in): a power test of a motor in a site folder
+''' calculated and saved as the power windows' Save does, a template on which the Word add-in put the Power Graph (chart 1301),
+''' then Reports > Report Selection..., "Word Report Templates": the report asks component "2" for the chart of the motor's
+''' last power test.
+''' </summary>
+Public Class EmaxChartReportTests
+
+    Private Const Site As String = "000003F000000001"
+
+    Private Shared Function LoadedType(assembly As String, name As String) As Type
+        Return AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) a.GetName().Name = assembly).Select(Function(a) a.GetType(name)).First(Function(t) t IsNot Nothing)
+    End Function
+
+    ''' <summary>The add-in's picks and click for an EMAX power graph, in Word's part (the add-in's example), saved as a .docx.</summary>
+    Private Shared Function PowerGraphTemplate() As String
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
+        Directory.CreateDirectory(templates)
+        Dim template As String = Path.Combine(templates, "020_emax_template.docx")
+        Dim addInFolder As String = Path.Combine(ReportComponent.RepoRoot, "install", "WordAddIn")
+        Dim example As Type = Reflection.Assembly.LoadFrom(Path.Combine(addInFolder, "MCEGoldAddInExample.exe")).GetTypes().Single(Function(t) t.Name = "Program")
+        Dim word As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(addInFolder, "Microsoft.Office.Tools.Word.dll")).GetType("Microsoft.Office.Interop.Word.Application", True))
+        Dim addIn As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(addInFolder, "MCEGoldAddIn.dll")).GetType("MCEGoldAddIn.ThisAddIn", True), word)
+        Dim ribbon As Object = addIn.CreateRibbonObjects()(0)
+        ribbon.RaiseLoad()
+        For Each pick As String() In New String()() {({"motorTypeDropDown", "Induction Motor"}), ({"sectionTypeDropDown", "Stator"}), ({"techClassDropDown", "EMAX"}), ({"testTypeDropDown", "Power"}),
+                          ({"chartTypeDropDown", "Graph"}), ({"availableSelectionDropDown", "Power Graph"})}
+            example.GetMethod("Pick").Invoke(Nothing, {ribbon, pick(0), pick(1)})
+        Next
+        example.GetMethod("Click").Invoke(Nothing, {ribbon, "insertImgBtn"})
+        example.GetMethod("SaveAsDocx").Invoke(Nothing, {word.ActiveDocument, template})
+        Return template
+    End Function
+
+    <Fact>
+    Public Sub WordReportOfASavedPowerTestHasThePowerGraph()
+        Dim template As String = PowerGraphTemplate()
+        Dim placeholder As Byte()
+        Using package As ZipArchive = ZipFile.OpenRead(template), stream As New MemoryStream()
+            package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
+            placeholder = stream.ToArray()
+        End Using
+        Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report_power_graph.docx")
+        If File.Exists(saved) Then File.Delete(saved)
+        Using server As New StandInFixture
+            server.CreateDatabaseWithSchema("report_emax_chart")
+            Dim exec = Sub(sql As String, args As Object()) StandInScalar(server, "report_emax_chart", sql, args)
+            exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", {"@site", Site})
+            Dim form As MainForm = NewMainForm()
+            LoadComponents(form)
+            PassCheck(form, Global.belmemex.util.AppMode.StandAlone)
+            SetField(form, "_openformdata", New OpenFormData(form))
+            form.activeSelection.agent.agent_uuid = Guid.NewGuid.ToString
+            form.activeSelection.agent.agent_org_site = Site
+            form.activeSelection.site.site_code = Site
+            ' The program's step after the login that hands its data layer the signed-in agent.
+            Invoke(form, "InitializeLocalPdo", Global.belmemex.util.AppMode.StandAlone, Nothing)
+            Dim pdl As Object = form.getComponentRef("PDL")
+            pdl.inititializePDO(Global.belmemex.util.AppMode.NetworkDesktop, Nothing, Nothing, ProgramFolder, StandInToken(server, "report_emax_chart"))
+            form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
+            form.ReloadPreferences()
+
+            ' The motor in the site folder, with a measurement location for each one the reference tables give its tests.
+            Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 1", Site, Guid.NewGuid.ToString.ToUpper)
+            Dim locations As New DataTable
+            Using c As New SqlConnection(server.ConnectionString("report_emax_chart")), a As New SqlDataAdapter("select distinct m.belmemex_mloc_id, m.ml_db_site, m.ml_db_id, m.ml_type_code from ref_belmemex_test_mloc t inner join ref_belmemex_meas_loc m on t.belmemex_mloc_id = m.belmemex_mloc_id", c)
+                a.Fill(locations)
+            End Using
+            For Each l As DataRow In locations.Rows
+                exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @mloc, @site, @asset, 1, @ml_site, @ml_id, @ml_type, @site, 1)",
+                     {"@mloc", l("belmemex_mloc_id"), "@site", Site, "@asset", New Guid(uuid), "@ml_site", l("ml_db_site"), "@ml_id", l("ml_db_id"), "@ml_type", l("ml_type_code")})
+            Next
+            Dim selection = form.activeSelection
+            selection.nodeType = "asset"
+            selection.setSingleSelectMode()
+            selection.asset.asset_UUID = uuid
+            selection.asset.asset_org_site = Site
+            selection.asset.name = "Motor 1"
+            selection.asset.belmemex_as_type_id = 1
+            selection.asset.belmemex_as_type_name = "Induction Motor"
+            selection.hardware.SerialID = "1234"
+            selection.hardware.ZNumber = "5678"
+
+            ' A power test captured at 120 V and 10 A lagging 30 degrees a phase (counts of 0.1 V and 0.01 A), calculated and saved.
+            Dim refs As Object = GetType(Global.belmemex.util.AppMode).Assembly.GetType("ReferenceObjects", True).GetMethod("CreateReferenceObject").Invoke(Nothing, {form})
+            Dim testTemplate As DataSet = refs.Pdo.getBelmeMexTestTemplate("13", "1", uuid, Site)
+            Dim atd As Object = Activator.CreateInstance(LoadedType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData"))
+            Const samples As Integer = 4096, samples_a_cycle As Integer = 128
+            Dim raw(samples * 6 - 1) As Integer
+            For n = 0 To samples - 1
+                For p = 0 To 2
+                    Dim angle = 2 * Math.PI * n / samples_a_cycle - p * 2 * Math.PI / 3
+                    raw(n * 6 + 2 * p) = CInt(Math.Round(1200 * Math.Sqrt(2) * Math.Cos(angle)))
+                    raw(n * 6 + 2 * p + 1) = CInt(Math.Round(1000 * Math.Sqrt(2) * Math.Cos(angle - Math.PI / 6)))
+                Next
+            Next
+            With atd.power
+                .RawData = raw
+                .SampNum = samples
+                .SampFreq = CSng(samples_a_cycle * 60)
+                .CarrierFreq = 60
+                .VoltageScaleFactorA = 0.1 : .VoltageScaleFactorB = 0.1 : .VoltageScaleFactorC = 0.1
+                .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+                .CurrentTransformer = 1
+                .PotentialTransformer = 1
+                .BelmemexTechTypeId = 2
+                .ProbeSetting = 1
+            End With
+            atd.com.defProbeSetting = 1
+            Dim summary As New DataSet
+            summary.Tables.Add("q_belmemex_as_sum").Columns.AddRange({New DataColumn("eu_db_site"), New DataColumn("eu_db_id"), New DataColumn("belmemex_as_nc_type_id"), New DataColumn("data_value")})
+            atd.com.m_AssetSummary = summary
+            atd.com.m_AssetTypeID = "3"
+            atd.setUiRef(form)
+            atd.setpdoRef(refs.Pdo)
+            atd.com.m_TestDataTemplate = testTemplate
+            atd.com.m_AssetUUID = uuid
+            atd.com.m_AssetOrgSite = Site
+            atd.com.m_BelmemexAssetSectionId = "1"
+            atd.com.m_TestTypeId = 13
+            atd.com.m_BelmemexTechClassId = 2
+            atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
+            Assert.True(Activator.CreateInstance(LoadedType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power"), refs, atd).CalcPower(True, CShort(1)), "calculated")
+            Dim save As Object = Activator.CreateInstance(LoadedType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData"), atd)
+            save.FillPowerTestEventNumData(testTemplate, atd.com.m_GMTTestDateTime, uuid, Site)
+            save.FillPowerScalarData(testTemplate)
+            Dim savedTest As Boolean
+            Dim boxes = MessageBoxAnswerer.Run(Sub() savedTest = save.Save(), Function(caption, text) DialogResult.OK)
+            Assert.True(savedTest, "saved " & String.Join(" / ", boxes))
+
+            Try
+                ' The Word template report of the motor, from the main program's menu command.
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        form.Show()
+                        form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
+                        Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
+                        Try
+                            Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                            list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
+                            Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
+                            templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
+                            WordTemplateTests.SaveDialogAnswer(saved)
+                            CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
+                        Finally
+                            window.Close()
+                        End Try
+                    End Sub,
+                    Function(caption, text) DialogResult.No)
+                Assert.Equal({"Report Saved|View Report?"}, shown)
+            Finally
+                File.Delete(template)
+                CloseProgram(form)
+            End Try
+        End Using
+
+        ' The template's picture is now the power graph, not the add-in's placeholder: its phases' lines in the series' red.
+        Using package As ZipArchive = ZipFile.OpenRead(saved), stream As New MemoryStream()
+            package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
+            Assert.NotEqual(placeholder, stream.ToArray())
+            Using picture As New Drawing.Bitmap(stream)
+                Dim red As Integer = 0
+                For x = 0 To picture.Width - 1
+                    For y = 0 To picture.Height - 1
+                        Dim c As Drawing.Color = picture.GetPixel(x, y)
+                        If c.R > 180 AndAlso c.G < 100 AndAlso c.B < 100 Then red += 1
+                    Next
+                Next
+                Assert.True(red > 50, "the picture holds no chart line")
+            End Using
+        End Using
+    End Sub
+
+End Class
