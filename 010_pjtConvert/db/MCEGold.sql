@@ -2697,6 +2697,7 @@ INSERT INTO [dbo].[ref_belmemex_meas_loc] ([belmemex_mloc_id], [belmemex_as_sect
 INSERT INTO [dbo].[ref_belmemex_test_mloc] ([belmemex_mloc_id], [belmemex_as_sect_id], [test_type_id], [ordering_seq], [mim_tech_id]) VALUES (64, 1, 15, 1, 8), (95, 1, 15, 2, 8), (161, 1, 15, 3, 8), (2, 1, 15, 4, 8), (57, 1, 15, 5, 8), (23, 1, 15, 6, 1)
 INSERT INTO [dbo].[ref_belmemex_test_event_num_prop] ([belmemex_mloc_id], [ordering_seq], [belmemex_as_sect_id], [test_type_id]) VALUES (91, 1, 1, 15), (93, 2, 1, 15), (94, 3, 1, 15), (58, 4, 1, 15), (45, 5, 1, 15), (10, 6, 1, 15), (113, 7, 1, 15), (173, 8, 1, 15)
 INSERT INTO [dbo].[ref_belmemex_meas_loc_type] ([belmemex_mloc_type_id], [belmemex_mloc_base_type_id]) VALUES (95, 95), (161, 161), (113, 113), (173, 173)
+INSERT INTO [dbo].[ref_belmemex_mloc_base_type] ([belmemex_mloc_base_type_id], [belmemex_mloc_type_name]) VALUES (95, 'LoadVar'), (161, 'MaxLoadVar'), (113, 'Demodulation 113'), (173, 'NPOperatingSpeed')
 INSERT INTO [dbo].[meas_loc_type] ([ml_db_site], [ml_db_id], [ml_type_code]) VALUES ('BELMEMEX', 1, 95), ('BELMEMEX', 1, 161), ('BELMEMEX', 1, 113), ('BELMEMEX', 1, 173)
 -- The measurement types of the MCE tests' set-up values Test Voltage (71) and Test Duration (89), which the test screens
 -- save with each test and the summary reports read.

@@ -501,7 +501,7 @@ Public Class ATDRetriever
                 Case BelmemexTestTypes.spec_dist
                     Dim ock As New calculations.RotEval(references, active_test_data)
                     ock.InitRotEvalData(calculations.RotEval.Type.Summary)
-                Case BelmemexTestTypes.motor_bearing_eval
+                Case BelmemexTestTypes.motor_bearing_eval, BelmemexTestTypes.Demodulation
                     Dim ock As New calculations.Demod(references, active_test_data, Nothing)
                     ock.InitDemodData()
             End Select

@@ -7,7 +7,8 @@
 ''' "setmodelts" (their test set-up), "displaywaterfallgraph" (the history (waterfall) window of the
 ''' test history's selected dates, handed as its DataGraphArgs) and "testeccen" (the test selection's Test button on
 ''' an eccentricity test: run on the set-up panel the selection shows), "dataeccen" (the test history's data viewer of a
-''' saved eccentricity test: the selected test opened on its spectrum window) and "getchartforreport" (a saved test's chart
+''' saved eccentricity test: the selected test opened on its spectrum window), "datademod" (the same for a saved
+''' demodulation test) and "getchartforreport" (a saved test's chart
 ''' for a report, as 021 asks it of each technology component). Any other verb does nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
@@ -34,6 +35,8 @@ Partial Public Class EmaxInterface
                 RunEccenTest(_testSelectController)
             Case "dataeccen"
                 ShowSavedTest("EccenSpectrum", "eccentricity")
+            Case "datademod"
+                ShowSavedTest("DemodSpectrum", "demodulation")
             Case "getchartforreport"
                 Return getChartForReportObject(interface_object)
         End Select

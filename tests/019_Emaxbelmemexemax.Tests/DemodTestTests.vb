@@ -101,6 +101,29 @@ Public Class DemodTestTests
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next
+
+            ' Reopened from the motor's test history: the saved test selected there, its data viewer's command
+            ' (Req\emaxComp.xml's Data row of test type 15) opens it on its spectrum with the load variation and the
+            ' operating speed (the nameplate's 1770 rpm) as saved.
+            With program.Form.activeSelection.testHistory
+                .asset_UUID = uuid
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset_name = "Motor 15"
+                .asset_location = "Plant"
+                .belmemex_as_type_id = "1"
+                .as_type_code = "1"
+                .belmemex_as_sect_id = "1"
+                .test_type_id = 15
+                .gmt_date_time = CStr(atd.com.m_GMTTestDateTime)
+            End With
+            Dim viewer As String = emax.getMethodName("Data", "15")
+            boxes = MessageBoxAnswerer.Run(Sub() emax.methodInterface(viewer, 0), Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim reopened As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum" AndAlso f IsNot spectrum)
+            Dim saved As Object = CType(reopened, Object).GetActiveTestData()
+            Assert.Equal(CDbl(atd.demod.LoadVar), CDbl(saved.demod.LoadVar), 4)
+            Assert.Equal(1770.0, CDbl(saved.demod.NPOperatingSpeed))
+            reopened.Close()
             window.Dispose()
         End Using
     End Sub

@@ -47,7 +47,7 @@ Namespace Global.BelmemexTypes.ConstantValues
         RunningSpeedSideband1Frequency = 30
         RunningSpeedSideband2Frequency = 129
         RunningSpeedSideband3Frequency = 130
-        UserEnteredOperatingSpeed = 13
+        UserEnteredOperatingSpeed = 173
         LoadVar = 95
         MaxLoadVar = 161
         PhaseRotationSequence = 101
