@@ -131,6 +131,39 @@ Public Class ModelManagerTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AddModel_TestSetup_IsStoredAndReadWhenModelChosenAgain()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
+            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
+            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
+            ' The signed-in user and a second motor type, as in the warning limits test (the window's selection lists need them).
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into ref_BelmeMex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (2, 'BELMEMEX', 2, 2, 1, 'Synchronous Motor')")
+            Dim locations As New List(Of String)
+
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageModels(program)
+                    AddModelThroughWindow(manager, "Fan 75 hp", "75")
+                    ' The user clicks the new model in the reloaded tree: its test setup is read for the test setup tabs.
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    Application.DoEvents()
+                    Dim test_setup = CType(ProgramBehindTheCheck.Member(manager, "_dsTestSetup"), DataSet)
+                    For Each row As DataRow In test_setup.Tables("q_belmemex_ts_user_test_location").Select("", "test_type_id, belmemex_as_sect_id")
+                        locations.Add(row("test_type_id") & "/" & row("belmemex_as_sect_id") & "/" & row("test_loc_item_id"))
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            ' The test locations the window gave the model (one a test and section of its type), stored under the model's test setup record.
+            Assert.Equal(CLng(locations.Count), CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
+            ' Read back when the model is chosen: its test locations by test type and section (the window's not-assigned items).
+            Assert.Equal({"2/1/1", "4/1/1", "5/1/1", "9/1/1", "11/1/2", "13/1/2", "15/1/2", "16/1/2"}, locations)
+        End Using
+    End Sub
+
     ''' <summary>The window's Add Model button: the user picks class Motor and type Induction Motor, names the model, types its horsepower and clicks OK.</summary>
     Private Shared Sub AddModelThroughWindow(manager As Form, name As String, horsepower As String)
         Dim toolbar = CType(ProgramBehindTheCheck.Member(manager, "ToolBar1"), ToolBar)

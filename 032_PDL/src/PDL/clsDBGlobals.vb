@@ -338,9 +338,19 @@ Public Class clsDBGlobals
             If data_dataset.Tables("model_aa_data_value").Rows.Count > 0 Then model_aa_xml = data_dataset.Tables("model_aa_data_value").Rows(0)("data_value") & ""
             data_dataset.Tables.Remove("model_aa_data_value")
         End If
+        ' The model's test setup (numeric values, probes, test locations) goes into its own ts_user_global record.
+        Dim ts_tables As New List(Of DataTable)
+        For Each table_name As String In {"q_belmemex_ts_user_global_num_data_tmp", "q_belmemex_ts_user_probe", "q_belmemex_ts_user_test_locations"}
+            If data_dataset.Tables.Contains(table_name) Then
+                ts_tables.Add(data_dataset.Tables(table_name))
+                data_dataset.Tables.Remove(table_name)
+            End If
+        Next
         Dim new_keys As Object = InsertDS(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, use_transaction)
-        If model_aa_xml = "" OrElse Not data_dataset.Tables.Contains("model") OrElse data_dataset.Tables("model").Rows.Count = 0 Then Return new_keys
+        If Not data_dataset.Tables.Contains("model") OrElse data_dataset.Tables("model").Rows.Count = 0 Then Return new_keys
         Dim model_row As DataRow = data_dataset.Tables("model").Rows(0)
+        If ts_tables.Exists(Function(t) t.Rows.Count > 0) Then InsertModelTestSetup(sql_connection, model_row, ts_tables, def_dataset, use_transaction)
+        If model_aa_xml = "" Then Return new_keys
         RunInTransaction(sql_connection, use_transaction,
             Sub(sql_transaction As SqlTransaction)
                 Dim user_g_aa_id As Integer = GetNextSequentialKey(sql_connection, Nothing, "aa_user_global", "user_g_aa_id", 0, sql_transaction)
@@ -364,6 +374,39 @@ Public Class clsDBGlobals
             End Sub)
         Return new_keys
     End Function
+
+    ''' <summary>
+    ''' The model's test setup as its ts_user_global record: each row of the given tables goes into the table its
+    ''' definition names (ts_user_global_num_data, ts_user_probe, ts_user_test_location) under the record's
+    ''' user_g_ts_id, which model.lc_ts_tmp_id names.
+    ''' </summary>
+    Private Sub InsertModelTestSetup(ByVal sql_connection As SqlConnection, ByVal model_row As DataRow, ByVal ts_tables As List(Of DataTable), ByVal def_dataset As DataSet, ByVal use_transaction As Boolean)
+        RunInTransaction(sql_connection, use_transaction,
+            Sub(sql_transaction As SqlTransaction)
+                Dim user_g_ts_id As Integer = GetNextSequentialKey(sql_connection, Nothing, "ts_user_global", "user_g_ts_id", 0, sql_transaction)
+                Using sql_command As New SqlCommand("INSERT INTO ts_user_global (user_g_ts_id, by_agent_uuid) VALUES (@user_g_ts_id, @by_agent_uuid)", sql_connection, sql_transaction)
+                    sql_command.Parameters.AddWithValue("@user_g_ts_id", user_g_ts_id)
+                    sql_command.Parameters.AddWithValue("@by_agent_uuid", If(IsEmpty(ModelValue(model_row, "lc_by_agent_uuid")), DBNull.Value, ModelValue(model_row, "lc_by_agent_uuid")))
+                    sql_command.ExecuteNonQuery()
+                End Using
+                For Each ts_table As DataTable In ts_tables
+                    Dim db_table As String = DbTableName(def_dataset, ts_table)
+                    If Not ts_table.Columns.Contains("user_g_ts_id") Then ts_table.Columns.Add("user_g_ts_id", GetType(Integer))
+                    For Each ts_row As DataRow In ts_table.Rows
+                        If ts_row.RowState = DataRowState.Deleted Then Continue For
+                        ts_row("user_g_ts_id") = user_g_ts_id
+                        InsertRow(sql_connection, sql_transaction, db_table, ts_row, Nothing)
+                    Next
+                Next
+                Using sql_command As New SqlCommand("UPDATE model SET lc_ts_tmp_id = @user_g_ts_id WHERE model_id = @model_id AND model_db_site = @model_db_site AND model_db_id = @model_db_id", sql_connection, sql_transaction)
+                    sql_command.Parameters.AddWithValue("@user_g_ts_id", user_g_ts_id)
+                    For Each column_name As String In {"model_id", "model_db_site", "model_db_id"}
+                        sql_command.Parameters.AddWithValue("@" & column_name, ModelValue(model_row, column_name))
+                    Next
+                    sql_command.ExecuteNonQuery()
+                End Using
+            End Sub)
+    End Sub
 
     Private Shared Function ModelValue(ByVal model_row As DataRow, ByVal column_name As String) As Object
         If Not model_row.Table.Columns.Contains(column_name) Then Return DBNull.Value

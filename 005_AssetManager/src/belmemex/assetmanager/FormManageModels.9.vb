@@ -7,7 +7,7 @@ Partial Public Class FormManageModels
     ''' <summary>
     ''' A node chosen in the model tree: the boxes of the previous selection are checked and cleared, the
     ''' chosen asset class and type are kept, and for a model its nameplate, warning-setting tabs (the type's global
-    ''' levels and the model's own limits), test setup tabs and the assets made from it are loaded. An asset type
+    ''' levels and the model's own limits), its test setup and test setup tabs and the assets made from it are loaded. An asset type
     ''' folder shows nothing more.
     ''' </summary>
     Private Sub TreeViewLeft_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeViewLeft.AfterSelect
@@ -27,6 +27,8 @@ Partial Public Class FormManageModels
             _globalAADataSet = PdO.getGlobalAATemplate(CType(TreeViewLeft.SelectedNode.Parent.Tag, TreeViewTag).row("belmemex_as_type_id").ToString)
             _UserAADataSet = PdO.getUserAAByModel(row("model_db_site").ToString, row("model_db_id").ToString, row("model_id").ToString)
             _tabsDataSet = If(General.isValidDataset(_UserAADataSet), General.GetInnerDataSet(_UserAADataSet, "data_value"), BelmemexDataset.GetAssetInnerAADataset())
+            ' The model's own test setup (its ts_user_global record, which model.lc_ts_tmp_id names).
+            _dsTestSetup = PdO.getUserTSByTmpID(row("lc_ts_tmp_id").ToString)
             loadMotorSelectionTabs(row)
             loadTestSetupTabs()
             setAssetList()
