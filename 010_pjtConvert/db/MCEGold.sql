@@ -323,6 +323,7 @@ CREATE TABLE [dbo].[asset] (
     [data_value_gmt] datetime NULL,
     [ordering_seq] int NULL,
     [lc_mtap_id] int NULL,
+    [lc_gmt_mtap_id_last_updated] datetime NULL,
     [lc_model_id] int NULL,
     [lc_circuit] nvarchar(255) NULL,
     [lc_location] nvarchar(255) NULL,

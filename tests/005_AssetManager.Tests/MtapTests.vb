@@ -1,0 +1,60 @@
+Imports belmemex.util
+
+''' <summary>An asset linked to an M-TAP in the M-TAP configuration window, the link stored on the asset through the data layer.</summary>
+Public Class MtapTests
+
+    ''' <summary>
+    ''' With an asset selected in the site navigator, the user opens the M-TAP configuration, presses Manual Entry, types the M-TAP's
+    ''' id and presses OK, then closes the window: the asset carries the id (lc_mtap_id) and the window showed it as the asset's link.
+    ''' </summary>
+    <Fact>
+    Public Sub MtapConfiguration_ManualEntry_LinksTheSelectedAssetToTheEnteredId()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            ' The signed-in agent, which the login hands the data layer (the link is saved in its name).
+            program.Pdl.setAgent = program.Form.activeSelection.agent
+            Dim folder = program.NewFolder("Line 5")
+            Dim asset_uuid = program.NewAsset("Compressor 1", folder)
+            Dim shown_link As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                    SelectAsset(navigator, "Compressor 1")
+                    program.AssetManager.methodInterface("showMtapConfiguration")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    Select Case window.GetType.Name
+                        Case "MtapManualEntry"
+                            CType(ProgramFixture.Member(window, "tboxMtapId"), TextBox).Text = "4711"
+                            ProgramBehindTheCheck.Click(window, "btnOk")
+                        Case "MtapConfiguration"
+                            ProgramBehindTheCheck.Click(window, "btnManual")
+                            shown_link = CType(ProgramFixture.Member(window, "lblCurrentSelectedAssetMtapId"), Label).Text
+                            ProgramBehindTheCheck.Click(window, "btnOkay")
+                    End Select
+                End Sub)
+
+            Assert.Equal(4711, CInt(program.Scalar("select lc_mtap_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+            Assert.Equal("4711", shown_link)
+            Assert.Empty(shown)
+        End Using
+    End Sub
+
+    ''' <summary>Right-clicks an asset's row in the navigator's list: it becomes the selection (its menu that opens is left unused).</summary>
+    Private Shared Sub SelectAsset(navigator As Form, asset_name As String)
+        Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)
+        Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+        For row = 0 To sheet.RowCount - 1
+            For column = 0 To sheet.ColumnCount - 1
+                If sheet.Cells(row, column).Text <> asset_name Then Continue For
+                Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", row, column), Drawing.Rectangle)
+                ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0))
+                Application.DoEvents()
+                Return
+            Next
+        Next
+        Throw New InvalidOperationException("No row of the list shows " & asset_name)
+    End Sub
+
+End Class
