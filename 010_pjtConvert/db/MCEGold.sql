@@ -371,7 +371,16 @@ GO
 
 CREATE TABLE [dbo].[asset_health] (
     [asset_UUID] uniqueidentifier NULL,
-    [health_level_UUID] uniqueidentifier NULL
+    [health_level_UUID] uniqueidentifier NULL,
+    [gmt_assessment] datetime NULL,
+    [gmt_created] datetime NULL,
+    [by_agent_site] varchar(32) NULL,
+    [by_agent_uuid] uniqueidentifier NULL,
+    [gmt_last_updated] datetime NULL,
+    [last_upd_db_site] varchar(32) NULL,
+    [last_upd_db_id] int NULL,
+    [rstat_type_code] int NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2650,7 +2659,7 @@ INSERT INTO [dbo].[ref_asset_type_options] ([belmemex_as_type_id], [drive]) VALU
 -- The manufacturer list the add-asset window offers (getAssetTemplate's manufacturer table; it selects the first).
 INSERT INTO [dbo].[manufacturer] ([lc_manu_id], [rstat_type_code], [manuid], [manuf_trade_name], [company_name]) VALUES (0, 1, '0', 'Unknown', 'Unknown')
 INSERT INTO [dbo].[segment_type] ([sg_db_site], [sg_db_id], [sg_type_code], [name]) VALUES ('000003F0066FD34F', 0, 1, 'Folder'), ('0000000000000000', 0, 0, 'Undetermined')
-INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], [belmemex_health_name], [name]) VALUES (0, '255,255,255', 'Not Assigned', 'Not Assigned'), (2, '255,0,0', 'Severe', 'Severe'), (3, '255,128,0', 'Caution', 'Caution'), (4, '255,255,0', 'Observe', 'Observe'), (5, '0,128,0', 'Good', 'Good')
+INSERT INTO [dbo].[health_level_type] ([health_lev_type_code], [lc_color_code], [belmemex_health_name], [name], [UUID]) VALUES (0, '255,255,255', 'Not Assigned', 'Not Assigned', '7A1D0C00-0000-4000-8000-000000000000'), (2, '255,0,0', 'Severe', 'Severe', '7A1D0C00-0000-4000-8000-000000000002'), (3, '255,128,0', 'Caution', 'Caution', '7A1D0C00-0000-4000-8000-000000000003'), (4, '255,255,0', 'Observe', 'Observe', '7A1D0C00-0000-4000-8000-000000000004'), (5, '0,128,0', 'Good', 'Good', '7A1D0C00-0000-4000-8000-000000000005')
 INSERT INTO [dbo].[ref_belmemex_mim_as_type] ([belmemex_as_type_id], [as_type_code], [as_db_id], [as_db_site]) VALUES (1, 1, 1, 'BELMEMEX')
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name], [drive_enabled]) VALUES (1, 1, 1, 'Stator', 0)
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (5, 'AC Standard'), (2, 'Polarization Index'), (4, 'RIC'), (9, 'Step Voltage'), (15, 'Demodulation'), (13, 'Power'), (16, 'EMAX Auto'), (11, 'Eccentricity')

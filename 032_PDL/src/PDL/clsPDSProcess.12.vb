@@ -305,9 +305,10 @@ Partial Public Class clsPDSProcess
             General.getQueryInfoFromXML("query_as", level_2_qry_xml, queries_array)
             rowCount = _clsDBAsset.query_as(con, incoming_params, queries_array, dsData)
 
-            ' The rename happens whether or not a row was found.
+            ' The rename happens whether or not a row was found; query_as (level2_qrys.xml) already gives the
+            ' asset's UUID under both names, so there the second one is dropped.
             If dsData.Tables(0).Columns.Contains("asset_UUID") Then
-                dsData.Tables(0).Columns("asset_UUID").ColumnName = "UUID"
+                If dsData.Tables(0).Columns.Contains("UUID") Then dsData.Tables(0).Columns.Remove("asset_UUID") Else dsData.Tables(0).Columns("asset_UUID").ColumnName = "UUID"
             End If
 
             If rowCount > 0 Then

@@ -346,6 +346,7 @@ Namespace PDL.belmemex.pdl
                 End If
                 checkForWebServicesReturnValues(ws_result)
                 checkReturnStatus(ws_result)
+                Return True
             Catch ex As Exception
                 Return False
             End Try
