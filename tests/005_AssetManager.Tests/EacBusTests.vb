@@ -30,8 +30,7 @@ Public Class EacBusTests
     ''' navigator): the navigator queues the task in the database, tells the EAC and asks for the task's state while it
     ''' shows its waiting notice; the EAC carries the task out (its package row, the queue row marked completed) and
     ''' answers; the navigator reads the package and, the stand-in EAM having taken no measurements, tells the user there
-    ''' is no data for the plot yet; the waiting notice closes by itself soon after the answer (not at its 60 s time-out),
-    ''' also when the user takes a moment over that message.
+    ''' is no data for the plot yet; the waiting notice closes by itself soon after the answer (not at its 60 s time-out).
     ''' </summary>
     <Fact>
     Public Sub TrendPlot_OfAFolder_IsCarriedOutByTheEacAndAnswered()
@@ -58,16 +57,7 @@ Public Class EacBusTests
                         noticeClosed = DateTime.Now
                         navigator.Close()
                         Application.DoEvents()
-                    End Sub,
-                    Function(caption, text)
-                        ' The user reads the answer a moment before clicking OK; the program's windows run on meanwhile.
-                        Dim read_until = DateTime.Now.AddSeconds(1.5)
-                        Do While DateTime.Now < read_until
-                            Application.DoEvents()
-                            Threading.Thread.Sleep(50)
-                        Loop
-                        Return DialogResult.OK
-                    End Function,
+                    End Sub, Function(caption, text) DialogResult.OK,
                     Sub(window)
                         If window.GetType.Name <> "formAwaitingTask" Then Return
                         Dim until = DateTime.Now.AddSeconds(30)

@@ -25,16 +25,11 @@ Public Class formAwaitingTask
         _timerReceived.Start()
     End Sub
 
-    ''' <summary>
-    ''' Asked again on each tick until the notice has closed: a close asked while another modal window is up
-    ''' (the answer's own message box) is not done.
-    ''' </summary>
     Private Sub _timerReceived_Tick(sender As Object, e As EventArgs) Handles _timerReceived.Tick
-        If _ui.activeSelection.segment.receivedCurrentTask Then Close()
-    End Sub
-
-    Private Sub formAwaitingTask_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        _timerReceived.Stop()
+        If _ui.activeSelection.segment.receivedCurrentTask Then
+            _timerReceived.Stop()
+            Close()
+        End If
     End Sub
 End Class
 End Namespace
