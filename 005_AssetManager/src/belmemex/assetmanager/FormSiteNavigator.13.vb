@@ -85,8 +85,9 @@ Partial Public Class FormSiteNavigator
     End Sub
 
     ''' <summary>
-    ''' While a queued PdMAEYE task is awaited: asks the bus for the task's state again. The answer's
-    ''' receiveBusMessage stops this timer; the waiting notice then closes itself (formAwaitingTask).
+    ''' While a queued PdMAEYE task is awaited: asks the bus for the task's state again; once the
+    ''' answer has come in (receiveBusMessage set receivedCurrentTask), stops both timers and closes
+    ''' the waiting notice.
     ''' </summary>
     Private Sub _timerCheckTaskCompleted_Tick(sender As Object, e As EventArgs) Handles _timerCheckTaskCompleted.Tick
         Try
