@@ -184,11 +184,10 @@ Partial Public Class clsDBTestQrys
         For Each column_name As String In {"user_g_aa_id", "belmemex_as_sect_id", "belmemex_mloc_id", "belmemex_mloc_base_type_id", "severity_rank_id", "calc_type", "value"}
             limits.Columns.Add(column_name)
         Next
-        Dim types_done As New List(Of String)
+        Dim base_types_by_type As New Dictionary(Of String, DataTable)
         For Each template As DataRow In return_dataset.Tables("q_belmemex_aa_user_by_tmp_id").Rows
             Dim type_id As String = template("belmemex_as_type_id").ToString
-            If Not types_done.Contains(type_id) Then
-                types_done.Add(type_id)
+            If Not base_types_by_type.ContainsKey(type_id) Then
                 Dim sections_command As New SqlCommand("SELECT DISTINCT ref_BelmeMex_as_sect_type.belmemex_as_sect_id, ref_BelmeMex_section.belmemex_as_sect_name FROM ref_BelmeMex_as_sect_type " &
                     "INNER JOIN ref_BelmeMex_section ON ref_BelmeMex_as_sect_type.ref_belmemex_as_sect_id = ref_BelmeMex_section.ref_belmemex_as_sect_id " &
                     "WHERE ref_BelmeMex_as_sect_type.belmemex_as_type_id = @type order by ref_BelmeMex_as_sect_type.belmemex_as_sect_id", sql_connection)
@@ -197,6 +196,15 @@ Partial Public Class clsDBTestQrys
                 sections_adapter.Fill(return_dataset, "section_by_asset_id")
                 Dim grp_params(,) As Object = {{"as_db_site", template("as_db_site").ToString}, {"as_db_id", template("as_db_id").ToString}, {"as_type_code", template("as_type_code").ToString}}
                 q_belmemex_aa_mlocs_grp_by_asset_type(sql_connection, grp_params, grp_columns, return_dataset)
+                Dim base_types As New DataTable
+                Dim base_command As New SqlCommand("SELECT ref_BelmeMex_aa_meas_loc.belmemex_as_sect_id, ref_BelmeMex_aa_meas_loc.belmemex_mloc_id, ref_BelmeMex_meas_loc_type.belmemex_mloc_base_type_id FROM ref_BelmeMex_aa_meas_loc " &
+                    "INNER JOIN ref_BelmeMex_meas_loc_type ON ref_BelmeMex_aa_meas_loc.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id " &
+                    "INNER JOIN ref_BelmeMex_as_sect_type ON ref_BelmeMex_aa_meas_loc.belmemex_as_sect_id = ref_BelmeMex_as_sect_type.belmemex_as_sect_id " &
+                    "WHERE ref_BelmeMex_as_sect_type.belmemex_as_type_id = @type", sql_connection)
+                base_command.Parameters.AddWithValue("@type", type_id)
+                Dim base_adapter As New SqlDataAdapter(base_command)
+                base_adapter.Fill(base_types)
+                base_types_by_type.Add(type_id, base_types)
             End If
 
             Dim data_value As Byte() = TryCast(template("data_value"), Byte())
@@ -205,20 +213,11 @@ Partial Public Class clsDBTestQrys
             inner.ReadXml(New System.IO.MemoryStream(data_value))
             If inner.Tables.Count = 0 Then Continue For
 
-            Dim base_types As New DataTable
-            Dim base_command As New SqlCommand("SELECT ref_BelmeMex_aa_meas_loc.belmemex_as_sect_id, ref_BelmeMex_aa_meas_loc.belmemex_mloc_id, ref_BelmeMex_meas_loc_type.belmemex_mloc_base_type_id FROM ref_BelmeMex_aa_meas_loc " &
-                "INNER JOIN ref_BelmeMex_meas_loc_type ON ref_BelmeMex_aa_meas_loc.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id " &
-                "INNER JOIN ref_BelmeMex_as_sect_type ON ref_BelmeMex_aa_meas_loc.belmemex_as_sect_id = ref_BelmeMex_as_sect_type.belmemex_as_sect_id " &
-                "WHERE ref_BelmeMex_as_sect_type.belmemex_as_type_id = @type", sql_connection)
-            base_command.Parameters.AddWithValue("@type", type_id)
-            Dim base_adapter As New SqlDataAdapter(base_command)
-            base_adapter.Fill(base_types)
-
             For Each limit As DataRow In inner.Tables(0).Rows
                 Dim sect_id As String = limit("belmemex_as_sect_id").ToString
                 Dim mloc_id As String = limit("belmemex_mloc_id").ToString
                 Dim base_type_id As Object = DBNull.Value
-                For Each base_type As DataRow In base_types.Rows
+                For Each base_type As DataRow In base_types_by_type(type_id).Rows
                     If base_type(0).ToString = sect_id AndAlso base_type(1).ToString = mloc_id Then base_type_id = base_type(2)
                 Next
                 limits.Rows.Add(template("user_g_aa_id"), sect_id, mloc_id, base_type_id, limit("severity_rank_id"), limit("calc_type_id"), limit("value"))
