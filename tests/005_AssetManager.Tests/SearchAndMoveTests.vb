@@ -1,7 +1,39 @@
 Imports belmemex.util
 
-''' <summary>The move of a folder under another segment.</summary>
+''' <summary>The search by name (Assets menu's Search) and the move of a folder under another segment.</summary>
 Public Class SearchAndMoveTests
+
+    <Fact>
+    Public Sub Search_ByName_ListsTheFolderAndTheMotor_AndSelectsTheMotorClicked()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            Dim folder = program.NewFolder("Line 20")
+            program.NewFolder("Motor 20 bay")
+            Dim motor = program.NewAsset("Motor 20A", folder)
+            program.NewAsset("Pump 20B", folder)
+            Dim listed As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.OpenNavigatorAtSite()
+                    program.AssetManager.methodInterface("showSearch")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormSearch")
+                    CType(ProgramBehindTheCheck.Member(window, "TextBox1"), TextBox).Text = "motor 20"
+                    ProgramBehindTheCheck.Click(window, "ButtonSearch")
+                    Dim list = CType(ProgramBehindTheCheck.Member(window, "ListView1"), ListView)
+                    For Each item As ListViewItem In list.Items
+                        listed.Add(item.Text & " " & item.SubItems(1).Text)
+                    Next
+                    list.Items(1).Selected = True
+                    ProgramBehindTheCheck.RaiseOn(list, "OnClick", EventArgs.Empty)
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A"}, listed)
+            Assert.Equal("asset", program.Form.activeSelection.nodeType)
+            Assert.Equal(motor, program.Form.activeSelection.asset.asset_UUID, StringComparer.OrdinalIgnoreCase)
+        End Using
+    End Sub
 
     <Fact>
     Public Sub MoveFolder_UnderAnotherFolderChosenInTheNavigator_StoresTheNewParent()
