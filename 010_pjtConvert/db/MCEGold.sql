@@ -2444,7 +2444,8 @@ GO
 
 CREATE TABLE [dbo].[ts_user_global] (
     [user_g_ts_id] int NULL,
-    [by_agent_uuid] uniqueidentifier NULL
+    [by_agent_uuid] uniqueidentifier NULL,
+    [belmemex_asset_type] int NULL
 ) ON [PRIMARY]
 GO
 

@@ -140,27 +140,33 @@ Public Class ModelManagerTests
             ' The signed-in user and a second motor type, as in the warning limits test (the window's selection lists need them).
             program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
             program.Exec("insert into ref_BelmeMex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (2, 'BELMEMEX', 2, 2, 1, 'Synchronous Motor')")
-            Dim locations As New List(Of String)
+            ' A warning point on the first technology's tab too (MCE's AC Standard also measuring the voltage imbalance): the window selects
+            ' the first list with points, and Mono keeps no selection in a list on a tab never shown (EMAX's, behind MCE's).
+            program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (82, 1, 5, 1, 1)")
+            Dim seen As New List(Of String)
 
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim manager = OpenManageModels(program)
                     AddModelThroughWindow(manager, "Fan 75 hp", "75")
-                    ' The user clicks the new model in the reloaded tree: its test setup is read for the test setup tabs.
+                    ' The user clicks the type and then the new model in the reloaded tree, then the Test Setup tab.
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = tree.Nodes(0)
+                    Application.DoEvents()
                     tree.SelectedNode = tree.Nodes(0).Nodes(0)
                     Application.DoEvents()
-                    Dim test_setup = CType(ProgramBehindTheCheck.Member(manager, "_dsTestSetup"), DataSet)
-                    For Each row As DataRow In test_setup.Tables("q_belmemex_ts_user_test_location").Select("", "test_type_id, belmemex_as_sect_id")
-                        locations.Add(row("test_type_id") & "/" & row("belmemex_as_sect_id") & "/" & row("test_loc_item_id"))
-                    Next
+                    CType(ProgramBehindTheCheck.Member(manager, "TabControl2"), TabControl).SelectedTab = CType(ProgramBehindTheCheck.Member(manager, "tpTS"), TabPage)
+                    Application.DoEvents()
+                    Dim tests = ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelTSTabControl"), Control)).First(Function(l) l.Visible)
+                    seen.AddRange(tests.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & If(i.Selected, "*", "")))
+                    seen.Add(CType(ProgramBehindTheCheck.Member(manager, "testLocationCB"), ComboBox).Text)
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Empty(shown)
             ' The test locations the window gave the model (one a test and section of its type), stored under the model's test setup record.
-            Assert.Equal(CLng(locations.Count), CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
-            ' Read back when the model is chosen: its test locations by test type and section (the window's not-assigned items).
-            Assert.Equal({"2/1/1", "4/1/1", "5/1/1", "9/1/1", "11/1/2", "13/1/2", "15/1/2", "16/1/2"}, locations)
+            Assert.Equal(8L, CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
+            ' Read back when the model is chosen: the MCE tests, the first chosen, and the test location stored for it among its type's items.
+            Assert.Equal({"AC Standard*", "Polarization Index", "RIC", "Step Voltage", "Motor Control Center"}, seen)
         End Using
     End Sub
 

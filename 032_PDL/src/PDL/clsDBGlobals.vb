@@ -376,7 +376,8 @@ Public Class clsDBGlobals
     End Function
 
     ''' <summary>
-    ''' The model's test setup as its ts_user_global record: each row of the given tables goes into the table its
+    ''' The model's test setup as its ts_user_global record (with the model's type, belmemex_asset_type, which getUserTSByTmpID
+    ''' reads back): each row of the given tables goes into the table its
     ''' definition names (ts_user_global_num_data, ts_user_probe, ts_user_test_location) under the record's
     ''' user_g_ts_id, which model.lc_ts_tmp_id names.
     ''' </summary>
@@ -384,9 +385,13 @@ Public Class clsDBGlobals
         RunInTransaction(sql_connection, use_transaction,
             Sub(sql_transaction As SqlTransaction)
                 Dim user_g_ts_id As Integer = GetNextSequentialKey(sql_connection, Nothing, "ts_user_global", "user_g_ts_id", 0, sql_transaction)
-                Using sql_command As New SqlCommand("INSERT INTO ts_user_global (user_g_ts_id, by_agent_uuid) VALUES (@user_g_ts_id, @by_agent_uuid)", sql_connection, sql_transaction)
+                Using sql_command As New SqlCommand("INSERT INTO ts_user_global (user_g_ts_id, by_agent_uuid, belmemex_asset_type) SELECT @user_g_ts_id, @by_agent_uuid, belmemex_as_type_id " &
+                                                    "FROM ref_BelmeMex_asset_type WHERE as_db_site = @as_db_site AND as_db_id = @as_db_id AND as_type_code = @as_type_code", sql_connection, sql_transaction)
                     sql_command.Parameters.AddWithValue("@user_g_ts_id", user_g_ts_id)
                     sql_command.Parameters.AddWithValue("@by_agent_uuid", If(IsEmpty(ModelValue(model_row, "lc_by_agent_uuid")), DBNull.Value, ModelValue(model_row, "lc_by_agent_uuid")))
+                    For Each column_name As String In {"as_db_site", "as_db_id", "as_type_code"}
+                        sql_command.Parameters.AddWithValue("@" & column_name, ModelValue(model_row, column_name))
+                    Next
                     sql_command.ExecuteNonQuery()
                 End Using
                 For Each ts_table As DataTable In ts_tables
