@@ -35,7 +35,7 @@ Public Class AddInTests
         Assert.Equal("200", CStr(image.image_width))
         Assert.Equal("Polarization Index", CStr(image.tag.test_name))
         Dim fields = CType(parser.getMCEGoldTextFields(template, Nothing), IEnumerable(Of Object)).ToList()
-        Assert.Equal({"3:2|1|chart|100201|1|1|Polarization Index|Stator|1|1", "0:2", "1:1", "2:last_name"},
+        Assert.Equal({"3:2|1|chart|100201|1|1|Polarization Index|Stator|1|1", "0:24", "1:1", "2:last_name"},
                      fields.Select(Function(f) CInt(f.text_box_type) & ":" & CStr(f.tag)).ToArray())
         Assert.Equal("1", CStr(fields(1).belmemex_as_sect_id))
         Assert.Equal("2", CStr(fields(1).test_type_id))

@@ -27,6 +27,7 @@ Public Class MceChartReportTests
         Dim template As String = WordTemplateTests.TemplateWrittenByTheAddIn()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report_pi_chart.docx")
         If File.Exists(saved) Then File.Delete(saved)
+        Dim pi As String
         Using server As New StandInFixture
             server.CreateDatabaseWithSchema("report_mce_chart")
             Dim exec = Sub(sql As String, args As Object()) StandInScalar(server, "report_mce_chart", sql, args)
@@ -115,6 +116,7 @@ Public Class MceChartReportTests
                                              Dim results(1, 119) As Single
                                              For i As Integer = 0 To 119
                                                  results(0, i) = 1000 + 20 * i
+                                                 results(1, i) = results(0, i)
                                              Next
                                              SetField(test, "_testResults", results)
                                              SetField(test, "_testsCompleted", 120)
@@ -122,6 +124,8 @@ Public Class MceChartReportTests
                                                  Dim [property] = test.GetType.GetProperty(status, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
                                                  [property].SetValue(test, [Enum].ToObject([property].PropertyType, 0))
                                              Next
+                                             ' The PI the window calculates at the run's end.
+                                             test.GetType.GetMethod("CalcPIIndex", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(test, Nothing)
                                              SetField(test, "_testEnded", True)
                                              CType(ProgramFixture.Member(test, "_ButtonTest"), Button).Enabled = False
                                              test.Close()
@@ -130,6 +134,7 @@ Public Class MceChartReportTests
                     End Sub,
                     Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
                 Assert.Equal(1, CInt(StandInScalar(server, "report_mce_chart", "select count(*) from belmemex_test_event where asset_UUID = @a", "@a", New Guid(uuid))))
+                pi = CStr(StandInScalar(server, "report_mce_chart", "select d.data_value from mevent_num_data d inner join meas_location l on d.meas_loc_UUID = l.UUID where l.asset_UUID = @a and l.lc_belmemex_mloc_id = 56", "@a", New Guid(uuid)))
 
                 ' The Word template report of the motor, from the main program's menu command.
                 Dim shown = MessageBoxAnswerer.Run(
@@ -157,6 +162,10 @@ Public Class MceChartReportTests
 
         ' The template's picture is now the PI chart: its readings' line (the series' red), not the untested motor's image.
         Using package As ZipArchive = ZipFile.OpenRead(saved), stream As New MemoryStream()
+            ' The template's PI field (the add-in's PI, measurement location type 56) holds the PI the test saved.
+            Using reader As New StreamReader(package.GetEntry("word/document.xml").Open())
+                Assert.Contains("<w:t>" & pi & "</w:t>", reader.ReadToEnd())
+            End Using
             package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
             Using picture As New Drawing.Bitmap(stream)
                 Dim line As Integer = 0

@@ -68,9 +68,9 @@ Partial Public Class ReportImageLoader
                 word_text_object.belmemex_as_sect_id, CStr(word_text_object.test_type_id), word_text_object.gmt_event, word_text_object.gmt_event, source_filter:="0")
             If General.isValidDataset(scalar) Then
                 For Each table As DataTable In scalar.Tables
-                    If table.Columns.Contains("belmemex_ml_type_id") AndAlso table.Columns.Contains("value") Then
-                        For Each row As DataRow In table.Select("belmemex_ml_type_id = '" & word_text_object.tag.Replace("'", "''") & "'")
-                            word_text = row("value").ToString
+                    If table.Columns.Contains("belmemex_mloc_type_id") AndAlso table.Columns.Contains("data_value") Then
+                        For Each row As DataRow In table.Select("belmemex_mloc_type_id = '" & word_text_object.tag.Replace("'", "''") & "'")
+                            word_text = row("data_value").ToString
                             Exit Sub
                         Next
                     End If
