@@ -8,7 +8,7 @@ Imports UI.belmemex.ui
 ''' loaded, stand-alone mode; the data layer logged in to the SQL Server stand-in): a power test of a motor in a site folder
 ''' calculated and saved as the power windows' Save does, a template on which the Word add-in put the Power Graph (chart 1301),
 ''' then Reports > Report Selection..., "Word Report Templates": the report asks component "2" for the chart of the motor's
-''' last power test.
+''' last power test; the same for the Demodulation Spectrum (chart 1501) of a demodulation test run and saved as the user does.
 ''' </summary>
 Public Class EmaxChartReportTests
 
@@ -18,8 +18,8 @@ Public Class EmaxChartReportTests
         Return AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) a.GetName().Name = assembly).Select(Function(a) a.GetType(name)).First(Function(t) t IsNot Nothing)
     End Function
 
-    ''' <summary>The add-in's picks and click for an EMAX power graph, in Word's part (the add-in's example), saved as a .docx.</summary>
-    Private Shared Function PowerGraphTemplate() As String
+    ''' <summary>The add-in's picks and click for an EMAX test's chart, in Word's part (the add-in's example), saved as a .docx.</summary>
+    Private Shared Function ChartTemplate(test As String, chart As String) As String
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
         Directory.CreateDirectory(templates)
         Dim template As String = Path.Combine(templates, "020_emax_template.docx")
@@ -29,8 +29,8 @@ Public Class EmaxChartReportTests
         Dim addIn As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(addInFolder, "MCEGoldAddIn.dll")).GetType("MCEGoldAddIn.ThisAddIn", True), word)
         Dim ribbon As Object = addIn.CreateRibbonObjects()(0)
         ribbon.RaiseLoad()
-        For Each pick As String() In New String()() {({"motorTypeDropDown", "Induction Motor"}), ({"sectionTypeDropDown", "Stator"}), ({"techClassDropDown", "EMAX"}), ({"testTypeDropDown", "Power"}),
-                          ({"chartTypeDropDown", "Graph"}), ({"availableSelectionDropDown", "Power Graph"})}
+        For Each pick As String() In New String()() {({"motorTypeDropDown", "Induction Motor"}), ({"sectionTypeDropDown", "Stator"}), ({"techClassDropDown", "EMAX"}), ({"testTypeDropDown", test}),
+                          ({"chartTypeDropDown", "Graph"}), ({"availableSelectionDropDown", chart})}
             example.GetMethod("Pick").Invoke(Nothing, {ribbon, pick(0), pick(1)})
         Next
         example.GetMethod("Click").Invoke(Nothing, {ribbon, "insertImgBtn"})
@@ -40,17 +40,41 @@ Public Class EmaxChartReportTests
 
     <Fact>
     Public Sub WordReportOfASavedPowerTestHasThePowerGraph()
-        Dim template As String = PowerGraphTemplate()
+        ' The power graph: its phases' lines in the series' red.
+        Using picture As Drawing.Bitmap = WordReportPicture("Power", "Power Graph", AddressOf SavePowerTest)
+            Assert.True(Pixels(picture, Function(c) c.R > 180 AndAlso c.G < 100 AndAlso c.B < 100) > 50, "the picture holds no chart line")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WordReportOfASavedDemodulationTestHasItsSpectrum()
+        ' The demodulation spectrum's chart (its line, axes and labels in black), not the untested motor's blank picture.
+        Using picture As Drawing.Bitmap = WordReportPicture("Demodulation", "Demodulation Spectrum", AddressOf SaveDemodTest)
+            Assert.True(Pixels(picture, Function(c) c.R < 60 AndAlso c.G < 60 AndAlso c.B < 60) > 500, "the picture holds no spectrum")
+        End Using
+    End Sub
+
+    Private Shared Function Pixels(picture As Drawing.Bitmap, counted As Func(Of Drawing.Color, Boolean)) As Integer
+        For x = 0 To picture.Width - 1
+            For y = 0 To picture.Height - 1
+                If counted(picture.GetPixel(x, y)) Then Pixels += 1
+            Next
+        Next
+    End Function
+
+    ''' <summary>The motor's Word template report with the add-in's chart of the test save stores: its picture, not the placeholder.</summary>
+    Private Shared Function WordReportPicture(test As String, chart As String, save As Action(Of MainForm, String, Action(Of String, Object()))) As Drawing.Bitmap
+        Dim template As String = ChartTemplate(test, chart)
         Dim placeholder As Byte()
         Using package As ZipArchive = ZipFile.OpenRead(template), stream As New MemoryStream()
             package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
             placeholder = stream.ToArray()
         End Using
-        Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report_power_graph.docx")
+        Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report_" & test & ".docx")
         If File.Exists(saved) Then File.Delete(saved)
         Using server As New StandInFixture
             server.CreateDatabaseWithSchema("report_emax_chart")
-            Dim exec = Sub(sql As String, args As Object()) StandInScalar(server, "report_emax_chart", sql, args)
+            Dim exec As Action(Of String, Object()) = Sub(sql As String, args As Object()) StandInScalar(server, "report_emax_chart", sql, args)
             exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", {"@site", Site})
             Dim form As MainForm = NewMainForm()
             LoadComponents(form)
@@ -87,52 +111,7 @@ Public Class EmaxChartReportTests
             selection.hardware.SerialID = "1234"
             selection.hardware.ZNumber = "5678"
 
-            ' A power test captured at 120 V and 10 A lagging 30 degrees a phase (counts of 0.1 V and 0.01 A), calculated and saved.
-            Dim refs As Object = GetType(Global.belmemex.util.AppMode).Assembly.GetType("ReferenceObjects", True).GetMethod("CreateReferenceObject").Invoke(Nothing, {form})
-            Dim testTemplate As DataSet = refs.Pdo.getBelmeMexTestTemplate("13", "1", uuid, Site)
-            Dim atd As Object = Activator.CreateInstance(LoadedType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData"))
-            Const samples As Integer = 4096, samples_a_cycle As Integer = 128
-            Dim raw(samples * 6 - 1) As Integer
-            For n = 0 To samples - 1
-                For p = 0 To 2
-                    Dim angle = 2 * Math.PI * n / samples_a_cycle - p * 2 * Math.PI / 3
-                    raw(n * 6 + 2 * p) = CInt(Math.Round(1200 * Math.Sqrt(2) * Math.Cos(angle)))
-                    raw(n * 6 + 2 * p + 1) = CInt(Math.Round(1000 * Math.Sqrt(2) * Math.Cos(angle - Math.PI / 6)))
-                Next
-            Next
-            With atd.power
-                .RawData = raw
-                .SampNum = samples
-                .SampFreq = CSng(samples_a_cycle * 60)
-                .CarrierFreq = 60
-                .VoltageScaleFactorA = 0.1 : .VoltageScaleFactorB = 0.1 : .VoltageScaleFactorC = 0.1
-                .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
-                .CurrentTransformer = 1
-                .PotentialTransformer = 1
-                .BelmemexTechTypeId = 2
-                .ProbeSetting = 1
-            End With
-            atd.com.defProbeSetting = 1
-            Dim summary As New DataSet
-            summary.Tables.Add("q_belmemex_as_sum").Columns.AddRange({New DataColumn("eu_db_site"), New DataColumn("eu_db_id"), New DataColumn("belmemex_as_nc_type_id"), New DataColumn("data_value")})
-            atd.com.m_AssetSummary = summary
-            atd.com.m_AssetTypeID = "3"
-            atd.setUiRef(form)
-            atd.setpdoRef(refs.Pdo)
-            atd.com.m_TestDataTemplate = testTemplate
-            atd.com.m_AssetUUID = uuid
-            atd.com.m_AssetOrgSite = Site
-            atd.com.m_BelmemexAssetSectionId = "1"
-            atd.com.m_TestTypeId = 13
-            atd.com.m_BelmemexTechClassId = 2
-            atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
-            Assert.True(Activator.CreateInstance(LoadedType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power"), refs, atd).CalcPower(True, CShort(1)), "calculated")
-            Dim save As Object = Activator.CreateInstance(LoadedType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData"), atd)
-            save.FillPowerTestEventNumData(testTemplate, atd.com.m_GMTTestDateTime, uuid, Site)
-            save.FillPowerScalarData(testTemplate)
-            Dim savedTest As Boolean
-            Dim boxes = MessageBoxAnswerer.Run(Sub() savedTest = save.Save(), Function(caption, text) DialogResult.OK)
-            Assert.True(savedTest, "saved " & String.Join(" / ", boxes))
+            save(form, uuid, exec)
 
             Try
                 ' The Word template report of the motor, from the main program's menu command.
@@ -160,20 +139,108 @@ Public Class EmaxChartReportTests
             End Try
         End Using
 
-        ' The template's picture is now the power graph, not the add-in's placeholder: its phases' lines in the series' red.
         Using package As ZipArchive = ZipFile.OpenRead(saved), stream As New MemoryStream()
             package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
             Assert.NotEqual(placeholder, stream.ToArray())
-            Using picture As New Drawing.Bitmap(stream)
-                Dim red As Integer = 0
-                For x = 0 To picture.Width - 1
-                    For y = 0 To picture.Height - 1
-                        Dim c As Drawing.Color = picture.GetPixel(x, y)
-                        If c.R > 180 AndAlso c.G < 100 AndAlso c.B < 100 Then red += 1
-                    Next
-                Next
-                Assert.True(red > 50, "the picture holds no chart line")
-            End Using
+            Return New Drawing.Bitmap(New MemoryStream(stream.ToArray()))
+        End Using
+    End Function
+
+    Private Shared Sub SavePowerTest(form As MainForm, uuid As String, exec As Action(Of String, Object()))
+        ' A power test captured at 120 V and 10 A lagging 30 degrees a phase (counts of 0.1 V and 0.01 A), calculated and saved.
+        Dim refs As Object = GetType(Global.belmemex.util.AppMode).Assembly.GetType("ReferenceObjects", True).GetMethod("CreateReferenceObject").Invoke(Nothing, {form})
+        Dim testTemplate As DataSet = refs.Pdo.getBelmeMexTestTemplate("13", "1", uuid, Site)
+        Dim atd As Object = Activator.CreateInstance(LoadedType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData"))
+        Const samples As Integer = 4096, samples_a_cycle As Integer = 128
+        Dim raw(samples * 6 - 1) As Integer
+        For n = 0 To samples - 1
+            For p = 0 To 2
+                Dim angle = 2 * Math.PI * n / samples_a_cycle - p * 2 * Math.PI / 3
+                raw(n * 6 + 2 * p) = CInt(Math.Round(1200 * Math.Sqrt(2) * Math.Cos(angle)))
+                raw(n * 6 + 2 * p + 1) = CInt(Math.Round(1000 * Math.Sqrt(2) * Math.Cos(angle - Math.PI / 6)))
+            Next
+        Next
+        With atd.power
+            .RawData = raw
+            .SampNum = samples
+            .SampFreq = CSng(samples_a_cycle * 60)
+            .CarrierFreq = 60
+            .VoltageScaleFactorA = 0.1 : .VoltageScaleFactorB = 0.1 : .VoltageScaleFactorC = 0.1
+            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .CurrentTransformer = 1
+            .PotentialTransformer = 1
+            .BelmemexTechTypeId = 2
+            .ProbeSetting = 1
+        End With
+        atd.com.defProbeSetting = 1
+        Dim summary As New DataSet
+        summary.Tables.Add("q_belmemex_as_sum").Columns.AddRange({New DataColumn("eu_db_site"), New DataColumn("eu_db_id"), New DataColumn("belmemex_as_nc_type_id"), New DataColumn("data_value")})
+        atd.com.m_AssetSummary = summary
+        atd.com.m_AssetTypeID = "3"
+        atd.setUiRef(form)
+        atd.setpdoRef(refs.Pdo)
+        atd.com.m_TestDataTemplate = testTemplate
+        atd.com.m_AssetUUID = uuid
+        atd.com.m_AssetOrgSite = Site
+        atd.com.m_BelmemexAssetSectionId = "1"
+        atd.com.m_TestTypeId = 13
+        atd.com.m_BelmemexTechClassId = 2
+        atd.com.m_GMTTestDateTime = "2026-12-14 20:00:00"
+        Assert.True(Activator.CreateInstance(LoadedType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power"), refs, atd).CalcPower(True, CShort(1)), "calculated")
+        Dim save As Object = Activator.CreateInstance(LoadedType("Emax.belmemex.emax", "Emax.belmemex.emax.SavePowerData"), atd)
+        save.FillPowerTestEventNumData(testTemplate, atd.com.m_GMTTestDateTime, uuid, Site)
+        save.FillPowerScalarData(testTemplate)
+        Dim savedTest As Boolean
+        Dim boxes = MessageBoxAnswerer.Run(Sub() savedTest = save.Save(), Function(caption, text) DialogResult.OK)
+        Assert.True(savedTest, "saved " & String.Join(" / ", boxes))
+    End Sub
+
+    ''' <summary>
+    ''' A demodulation test as the user runs it (019's test selection on the P-series board's stand-in, then File > Save Test
+    ''' Data), with its set-up (probe 1, a 60 Hz line, a CT of 1) and the nameplate (60 Hz, 1770 rpm, 25 A full load).
+    ''' </summary>
+    Private Shared Sub SaveDemodTest(form As MainForm, uuid As String, exec As Action(Of String, Object()))
+        ' What the licence check gives a P-series EMAX (emax.Modular 0) of board type 214.
+        form.activeSelection.TechComponent = New DataSet
+        form.activeSelection.TechComponent.Tables.Add("emax").Columns.Add("Modular", GetType(Integer))
+        form.activeSelection.TechComponent.Tables(0).Rows.Add(0)
+        form.activeSelection.AppSecurity = New DataSet
+        form.activeSelection.AppSecurity.Tables.Add("emax").Columns.Add("BoardType", GetType(Integer))
+        form.activeSelection.AppSecurity.Tables(0).Rows.Add(214)
+        form.activeSelection.isPractice = CByte(0)
+        exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
+             "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)", {"@asset", New Guid(uuid), "@site", Site})
+        For Each item In {({18, 60}), ({19, 1})}
+            exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)", {"@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", Site})
+        Next
+        exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')", {})
+        For Each item In {({31, 60}), ({13, 1770}), ({10, 25})}
+            exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
+                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
+                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
+                 {"@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", Site})
+        Next
+        form.activeSelection.asset.as_type_code = "1"
+        form.activeSelection.test.belmemex_as_sect_id = "1"
+        form.activeSelection.test.test_type_id = "15"
+        form.activeSelection.test.test_name = "Demodulation"
+        Dim emax As Object = form.getComponentRef("2")
+        emax.loadConfigEmaxXml()
+        Dim setup As DataSet = form.getComponentRef("PDL").getTestSetupDatasetByAsset(Site, uuid)
+        setup.AcceptChanges()
+        Using window As New Form
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim panel As Object = emax.testSelection()
+                    window.Controls.Add(panel.PanelMain)
+                    panel.forminitialize(form, setup)
+                    emax.methodInterface(emax.getMethodName("Test", "15"), New Object)
+                    Dim spectrum As Object = form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum")
+                    spectrum.SaveTestDataMenu.PerformClick()
+                    spectrum.Close()
+                End Sub,
+                Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
         End Using
     End Sub
 
