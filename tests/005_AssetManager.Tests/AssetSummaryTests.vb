@@ -1,0 +1,36 @@
+''' <summary>The asset summary (command "assetSummary", as the Assets menu calls it) with its fault zones from component "Diagnostic".</summary>
+Public Class AssetSummaryTests
+
+    ''' <summary>A motor with a saved power test and its voltage imbalance, whose type has zone Power Quality on that reading (the schema ships no fault-zone template).</summary>
+    <Fact>
+    Public Sub Summary_OfATestedMotor_ShowsItsLastTestAndFaultZone()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = program.NewAsset("Motor 7", program.NewFolder("Line 2"))
+            Dim location = Guid.NewGuid
+            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 82, @site, @asset, 1, 'BELMEMEX', 1, 82, @site, 1)",
+                         "@uuid", location, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+            program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, lc_test_status, UUID, rstat_type_code) values (@asset, '2026-12-01 10:00:00', 13, 1, @site, 2, 1, @uuid, 1)",
+                         "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString)
+            program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, '2026-12-01 10:00:00', 0, 1.5, 'BELMEMEX', 1, 1)",
+                         "@site", ProgramBehindTheCheck.SiteCode, "@location", location)
+            program.Exec("insert into ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) values (6, 'Power Quality', 1)")
+            program.Exec("insert into ref_faultzone_template (faultzone_id, belmemex_mloc_type_id, test_type_id, belmemex_as_type_id, belmemex_as_sect_id, belmemex_mloc_base_type_id, test_ordering_seq) values (6, 82, 13, 1, 1, 82, 1)")
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            Dim tests As String() = Nothing, zones As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.AssetManager.methodInterface("assetSummary")
+                    Application.DoEvents()
+                    Dim summary = ProgramBehindTheCheck.OpenForm("FormAssetSummary")
+                    tests = CType(ProgramBehindTheCheck.Member(summary, "GroupBoxLeft"), Control).Controls.OfType(Of LinkLabel)().Select(Function(l) l.Text.Trim).ToArray()
+                    zones = CType(ProgramBehindTheCheck.Member(summary, "GroupFaultZone"), Control).Controls.OfType(Of LinkLabel)().Select(Function(l) l.Text).ToArray()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Contains("Power", tests)
+            Assert.Equal({"Power Quality", "Normal"}, zones)
+        End Using
+    End Sub
+
+End Class
