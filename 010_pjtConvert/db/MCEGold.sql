@@ -2735,6 +2735,14 @@ INSERT INTO [dbo].[as_num_dat_type] ([an_db_site], [an_db_id], [an_type_code]) V
 INSERT INTO [dbo].[ref_belmemex_as_nc_type] ([belmemex_as_nc_type_id], [anc_type_code], [anc_db_site], [anc_db_id], [num_or_chr], [eu_db_site], [eu_db_id], [eu_type_code], [Is_np_search], [belmemex_point_name], [min_value], [max_value], [decimal_point], [belmemex_eu_name_abbr]) VALUES (34, 16, '0000000000000000', 1, 'N', '0000000000000000', 0, 243, 1, 'Horsepower', 0, 100000, 0, 'HP')
 INSERT INTO [dbo].[ref_belmemex_asset_np_num_props] ([an_db_site], [an_db_id], [an_type_code], [belmemex_as_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [group_id]) VALUES ('0000000000000000', 1, 16, 1, '0000000000000000', 0, 243, 3)
 INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [group_id], [as_db_site], [as_db_id], [as_type_code], [ordering_seq], [belmemex_as_type_id], [required], [is_drive_enabled], [enabled_state]) VALUES (34, 3, 'BELMEMEX', 1, 1, 1, 1, 1, 0, 1)
+-- The induction motor's fault-zone template (037 CalcFaultZone through 032 q_faultzone_report_template: the asset summary,
+-- Diagnostics > Fault Zones, the process layer's fault zones): its zones by the ids the calculator rates them by (2 insulation,
+-- 5 air gap from the eccentricity test's four peaks), each on a stator reading its MCE or EMAX test saves (the types of
+-- CalcFaultZone's mLocTypeName): phase resistance and resistive imbalance of the standard test (5), the PI of the PI test
+-- (2), the voltage imbalance of the power test (13).
+INSERT INTO [dbo].[ref_belmemex_faultzone] ([faultzone_id], [faultzone_name], [zone_ordering_seq]) VALUES (1, 'Stator', 1), (2, 'Insulation', 2), (3, 'Power Circuit', 3), (5, 'Air Gap', 5), (6, 'Power Quality', 6)
+INSERT INTO [dbo].[ref_faultzone_template] ([faultzone_id], [belmemex_mloc_type_id], [test_type_id], [belmemex_as_type_id], [belmemex_as_sect_id], [belmemex_mloc_base_type_id], [test_ordering_seq]) VALUES (1, 29, 5, 1, 1, 29, 1), (2, 56, 2, 1, 1, 56, 1), (3, 4, 5, 1, 1, 4, 1), (5, 48, 11, 1, 1, 48, 1), (5, 133, 11, 1, 1, 133, 2), (5, 134, 11, 1, 1, 134, 3), (5, 166, 11, 1, 1, 166, 4), (6, 82, 13, 1, 1, 82, 1)
+INSERT INTO [dbo].[ref_faultzone_mloc_label] ([belmemex_mloc_type_id], [display_label]) VALUES (29, 'Resistance Ph-Ph'), (56, 'PI'), (4, 'Resistive Imbalance'), (48, 'Peak 1'), (133, 'Peak 2'), (134, 'Peak 3'), (166, 'Peak 4'), (82, 'Voltage Imbalance')
 GO
 -- The agent group types (048 create-group wizard, fillAgentGroupTemplate): 1 enterprise, 0 local.
 INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id], [agent_group_type_name]) VALUES (1, 'Enterprise'), (0, 'Local')

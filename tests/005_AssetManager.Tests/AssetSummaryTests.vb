@@ -1,7 +1,7 @@
 ''' <summary>The asset summary (command "assetSummary", as the Assets menu calls it) with its fault zones from component "Diagnostic".</summary>
 Public Class AssetSummaryTests
 
-    ''' <summary>A motor with a saved power test and its voltage imbalance, whose type has zone Power Quality on that reading (the schema ships no fault-zone template).</summary>
+    ''' <summary>A motor with a saved power test and its voltage imbalance: the shipped template rates Power Quality on it, its other zones are not tested.</summary>
     <Fact>
     Public Sub Summary_OfATestedMotor_ShowsItsLastTestAndFaultZone()
         Using program As New ProgramBehindTheCheck()
@@ -13,8 +13,6 @@ Public Class AssetSummaryTests
                          "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString)
             program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, '2026-12-01 10:00:00', 0, 1.5, 'BELMEMEX', 1, 1)",
                          "@site", ProgramBehindTheCheck.SiteCode, "@location", location)
-            program.Exec("insert into ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) values (6, 'Power Quality', 1)")
-            program.Exec("insert into ref_faultzone_template (faultzone_id, belmemex_mloc_type_id, test_type_id, belmemex_as_type_id, belmemex_as_sect_id, belmemex_mloc_base_type_id, test_ordering_seq) values (6, 82, 13, 1, 1, 82, 1)")
             ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
             Dim tests As String() = Nothing, zones As String() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -29,7 +27,7 @@ Public Class AssetSummaryTests
 
             Assert.Empty(shown)
             Assert.Contains("Power", tests)
-            Assert.Equal({"Power Quality", "Normal"}, zones)
+            Assert.Equal({"Stator", "Insulation", "Power Circuit", "Air Gap", "Power Quality", "Not Tested", "Not Tested", "Not Tested", "Not Tested", "Normal"}, zones)
         End Using
     End Sub
 

@@ -117,12 +117,13 @@ namespace ProcessLayerAPI.Tests
         }
 
         [Fact]
-        public void FaultZones_OfAMotorWithoutResults_AreNotAvailable_WithTheAssetsInfo()
+        public void FaultZones_OfAMotorWithoutResults_AreItsTypesZones_NotTested_WithTheAssetsInfo()
         {
             Guid motor = NewMotor("W500", 405);
             JObject zones = Get("api/Diagnostic/Asset/W500/" + motor + "/FaultZone");
             Assert.Equal(1, (int)zones["Success"]);
-            Assert.Equal("Not Available", (string)zones["Abstract"][0]["FaultZone"]);
+            Assert.Equal(new[] { "Stator|Not Tested", "Insulation|Not Tested", "Power Circuit|Not Tested", "Air Gap|Not Tested", "Power Quality|Not Tested" },
+                zones["Abstract"].Select(z => (string)z["FaultZone"] + "|" + (string)z["Condition"]).ToArray());
             Assert.Equal("Fan motor", (string)zones["AssetInfo"]["AssetName"]);
         }
 

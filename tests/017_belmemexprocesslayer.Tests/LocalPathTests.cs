@@ -57,12 +57,14 @@ namespace ProcessLayer.Tests
         }
 
         [Fact]
-        public void FaultZones_OfAMotorWithoutTests_AreNotAvailable_WithTheAssetsInfo()
+        public void FaultZones_OfAMotorWithoutReadings_AreItsTypesZones_NotTested_WithTheAssetsInfo()
         {
             var s = NewSite("F100");
             var zones = _p.ProcessLayer.Diagnostic.getFaultZone(s.site, s.motor.ToString());
             Assert.Equal(1, (int)zones.Success);
-            Assert.Equal("Not Available", (string)zones.Abstract[0].FaultZone);
+            Assert.Equal(new[] { "Stator", "Insulation", "Power Circuit", "Air Gap", "Power Quality" },
+                ((System.Collections.IEnumerable)zones.Abstract).Cast<dynamic>().Select(z => (string)z.FaultZone).ToArray());
+            Assert.All(((System.Collections.IEnumerable)zones.Abstract).Cast<dynamic>(), z => Assert.Equal("Not Tested", (string)z.Condition));
             Assert.Equal("Fan motor", (string)zones.AssetInfo.AssetName);
             Assert.Equal(s.motor.ToString(), (string)zones.AssetInfo.AssetUUID, StringComparer.OrdinalIgnoreCase);
         }

@@ -13,7 +13,7 @@ namespace ProcessLayer.Tests
 {
     /// <summary>
     /// The components as the main program's ComponentInitialization loads them: the rows of the registry source
-    /// (016_UI/Req/mcegold.xml) for PDL, CalcFaultZone and ProcessLayer, Assembly.LoadFrom + CreateInstance from the
+    /// (016_UI/Req/mcegold.xml) for PDL, Alert Alarm, CalcFaultZone and ProcessLayer, Assembly.LoadFrom + CreateInstance from the
     /// program folder, "PDL" set up first and given the connection the login hands it (a database on the SQL Server
     /// stand-in with the schema), then every other component gets setUiRef, setpdoRef, setReportRef and setLocation.
     /// This class plays the main window handed to them (getComponentRef).
@@ -23,7 +23,7 @@ namespace ProcessLayer.Tests
         public static readonly string ProgramFolder = Path.GetFullPath(Path.Combine(
             Path.GetDirectoryName(new Uri(typeof(ProgramComponents).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI"));
         public const string Database = "processlayer_tests";
-        static readonly string[] Loaded = { "PDL", "CalcFaultZone", "ProcessLayer" };
+        static readonly string[] Loaded = { "PDL", "Alert Alarm", "CalcFaultZone", "ProcessLayer" };
 
         readonly StandInFixture _server = new StandInFixture();
         readonly Dictionary<string, object> _components = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);

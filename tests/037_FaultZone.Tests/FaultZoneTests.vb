@@ -21,8 +21,8 @@ Public Class FaultZoneTests
     ''' A motor (asset type 1, section 1) rated from its alert/alarm template 7: a standard test
     ''' (type 5) on 1 June 2024 and a baseline standard test on 10 January 2024. Zone 1 reads a
     ''' phase resistance over its alarm limit, zone 3 an imbalance 50% above its baseline (alert at
-    ''' 20%), zone 2 a PI with no limit, zone 4 a rotor FP amplitude of 0 (not saved), and zone 6
-    ''' asks for a power test (type 13) that the motor never had.
+    ''' 20%), zone 2 a PI with no limit, zone 4 a rotor FP amplitude of 0 (not saved), and zones 5
+    ''' and 6 ask for an eccentricity and a power test (types 11, 13) that the motor never had.
     ''' </summary>
     Private Sub PutMotorIntoDatabase()
         ' Tech class 1, section 1 (Stator) of asset type 1 and test types 5 (AC Standard, with its MCE stator row) and 13 (Power) are reference rows the schema ships.
@@ -74,11 +74,12 @@ Public Class FaultZoneTests
             _program.Exec("INSERT INTO mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) VALUES ('S300', '" & MlocUuid(r(0)) & "', '" & r(1) & "', 0, " & r(2) & ", 'R', 0, 1)")
         Next
 
-        ' The fault-zone template of asset type 1: zone, name, ordering, test type, meas-loc type and base type.
-        For Each z In {({"1", "Stator", "1", "5", "29"}), ({"2", "Insulation", "2", "5", "56"}), ({"3", "Power Circuit", "3", "5", "4"}), ({"4", "Rotor", "4", "5", "30"}), ({"6", "Power Quality", "6", "13", "82"})}
-            _program.Exec("INSERT INTO ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) VALUES (" & z(0) & ", '" & z(1) & "', " & z(2) & ")")
-            _program.Exec("INSERT INTO ref_faultzone_template (faultzone_id, belmemex_mloc_type_id, test_type_id, belmemex_as_type_id, belmemex_as_sect_id, belmemex_mloc_base_type_id, test_ordering_seq) VALUES (" & z(0) & ", " & z(4) & ", " & z(3) & ", 1, 1, " & z(4) & ", 1)")
-            _program.Exec("INSERT INTO ref_faultzone_mloc_label (belmemex_mloc_type_id, display_label) VALUES (" & z(4) & ", 'Label " & z(4) & "')")
+        ' The fault-zone template of asset type 1 is the schema's (Stator on 29, Insulation on the PI test's 56, Power Circuit
+        ' on 4, Air Gap, Power Quality on 82); the test adds the standard test's PI to Insulation and zone 4 Rotor on 30.
+        _program.Exec("INSERT INTO ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) VALUES (4, 'Rotor', 4)")
+        _program.Exec("INSERT INTO ref_faultzone_mloc_label (belmemex_mloc_type_id, display_label) VALUES (30, 'Label 30')")
+        For Each z In {({"2", "56"}), ({"4", "30"})}
+            _program.Exec("INSERT INTO ref_faultzone_template (faultzone_id, belmemex_mloc_type_id, test_type_id, belmemex_as_type_id, belmemex_as_sect_id, belmemex_mloc_base_type_id, test_ordering_seq) VALUES (" & z(0) & ", " & z(1) & ", 5, 1, 1, " & z(1) & ", 1)")
         Next
     End Sub
 
@@ -94,7 +95,7 @@ Public Class FaultZoneTests
     ''' Each zone gets the caption and colours of its worst reading: the alarm (Severe, red with bold
     ''' white text), the alert against the baseline (Caution, yellow), the PI without a limit (Normal,
     ''' green); the rotor zone whose FP amplitude was not saved is Insufficient Data, the zone whose
-    ''' test is missing Not Tested (both white).
+    ''' tests are missing Not Tested (all white).
     ''' </summary>
     <Fact>
     Public Sub CalcFaultZoneRatesEachZoneFromTheDatabase()
@@ -109,10 +110,11 @@ Public Class FaultZoneTests
         Assert.Equal("Power Circuit|Caution|" & Win32(255, 255, 0) & "|" & Win32(0, 0, 0) & "|False", zones("3"))
         Assert.Equal("Rotor|Insufficient Data|" & Win32(255, 255, 255) & "|" & Win32(0, 0, 0) & "|False", zones("4"))
         Assert.Equal("Power Quality|Not Tested|" & Win32(255, 255, 255) & "|" & Win32(0, 0, 0) & "|False", zones("6"))
-        Assert.Equal(5, zones.Count)
+        Assert.StartsWith("Air Gap|Not Tested|", zones("5"))
+        Assert.Equal(6, zones.Count)
 
-        ' The readings behind them, with the date of the latest test.
-        Dim details = fault_zones.Tables("Details").Rows.Cast(Of DataRow).ToDictionary(Function(r) r("FaultZone_ID").ToString)
+        ' The readings behind them (the first of each zone), with the date of the latest test.
+        Dim details = fault_zones.Tables("Details").Rows.Cast(Of DataRow).GroupBy(Function(r) r("FaultZone_ID").ToString).ToDictionary(Function(g) g.Key, Function(g) g.First)
         Assert.Equal({"12", Win32(255, 0, 0)}, {details("1")("Value"), details("1")("backColor")})
         Assert.Equal({"3", Win32(255, 255, 0)}, {details("3")("Value"), details("3")("backColor")})
         Assert.Equal("Not Saved", details("4")("Value"))
