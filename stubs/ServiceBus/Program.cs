@@ -233,17 +233,32 @@ namespace ServiceBusStandIn
     /// Mono 6.8's SslStream leaves BeginRead/BeginWrite to Stream's defaults, which let one run at a time (mono/mono
     /// issue 18865, mended in Mono 6.10), and the client's TLS transport calls both; so its next frame waits until its
     /// pending read has got something. The empty frames (AMQP 1.0 2.4.5: one may be sent at any time) give it that.
-    /// The client's open names no idle time-out; the listener sends empty frames at half the one it finds there.
+    /// The client's open names no idle time-out; the listener sends empty frames at half the one it finds there. Those
+    /// start with the client's open, which can itself wait behind the client's pending read (on a loaded machine: the
+    /// bus never answered): from the listener's own open until the client's, empty frames are sent here.
     /// </summary>
     public class ListenerEvents : Amqp.Handler.IHandler
     {
         public const uint HeartbeatMs = 20;
 
-        public bool CanHandle(Amqp.Handler.EventId id) => id == Amqp.Handler.EventId.SendDelivery || id == Amqp.Handler.EventId.ConnectionRemoteOpen;
+        public bool CanHandle(Amqp.Handler.EventId id) => id == Amqp.Handler.EventId.SendDelivery || id == Amqp.Handler.EventId.ConnectionRemoteOpen || id == Amqp.Handler.EventId.ConnectionLocalOpen;
 
         public void Handle(Amqp.Handler.Event protocol_event)
         {
-            if (protocol_event.Id == Amqp.Handler.EventId.ConnectionRemoteOpen && protocol_event.Context is Open open)
+            if (protocol_event.Id == Amqp.Handler.EventId.ConnectionLocalOpen)
+            {
+                var connection = protocol_event.Connection;
+                object writer = typeof(Connection).GetField("writer", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(connection);
+                var send = typeof(Connection).Assembly.GetType("Amqp.ITransport").GetMethod("Send");
+                Timer timer = null;
+                timer = new Timer(_ =>
+                {
+                    try { if (connection.ConnectionState < ConnectionState.Opened) { send.Invoke(writer, new object[] { new ByteBuffer(new byte[] { 0, 0, 0, 8, 2, 0, 0, 0 }, 0, 8, 8) }); return; } }
+                    catch (Exception) { }
+                    timer?.Dispose();
+                }, null, HeartbeatMs, HeartbeatMs);
+            }
+            else if (protocol_event.Id == Amqp.Handler.EventId.ConnectionRemoteOpen && protocol_event.Context is Open open)
             {
                 open.IdleTimeOut = 2 * HeartbeatMs;
             }
