@@ -30,7 +30,7 @@ Public Class EacBusTests
     ''' navigator): the navigator queues the task in the database, tells the EAC and asks for the task's state while it
     ''' shows its waiting notice; the EAC carries the task out (its package row, the queue row marked completed) and
     ''' answers; the navigator reads the package and, the stand-in EAM having taken no measurements, tells the user there
-    ''' is no data for the plot yet. Then the user closes the notice (it stays until its time-out otherwise).
+    ''' is no data for the plot yet; the waiting notice closes by itself soon after the answer (not at its 60 s time-out).
     ''' </summary>
     <Fact>
     Public Sub TrendPlot_OfAFolder_IsCarriedOutByTheEacAndAnswered()
@@ -45,6 +45,8 @@ Public Class EacBusTests
             Dim bus = StartBus(program)
             Try
                 Dim queue As DataTable = Nothing
+                Dim answered As DateTime = DateTime.MaxValue
+                Dim noticeClosed As DateTime
                 Dim boxes = MessageBoxAnswerer.Run(
                     Sub()
                         Dim navigator = program.OpenNavigatorAtSite()
@@ -52,6 +54,7 @@ Public Class EacBusTests
                         ' The user's click in the navigator activates it (no window manager here to do it).
                         ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
                         program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
+                        noticeClosed = DateTime.Now
                         navigator.Close()
                         Application.DoEvents()
                     End Sub, Function(caption, text) DialogResult.OK,
@@ -69,9 +72,10 @@ Public Class EacBusTests
                             Application.DoEvents()
                             Threading.Thread.Sleep(100)
                         Loop
-                        window.Close()
-                    End Sub)
+                        answered = DateTime.Now
+                    End Sub, 90000)
 
+                Assert.True(noticeClosed - answered < TimeSpan.FromSeconds(10), "the waiting notice closed " & (noticeClosed - answered).TotalSeconds & " s after the answer")
                 Assert.Equal(1, boxes.Count)
                 Assert.StartsWith("Trend Plot|No data was found for trend plot chart.", boxes(0))
                 Assert.Equal(1, queue.Rows.Count)

@@ -176,6 +176,7 @@ Partial Public Class FormSiteNavigator
                                             Else
                                                 _finishedTask = True
                                                 _timerCheckTaskCompleted.Stop()
+                                                If formAwaiting IsNot Nothing Then formAwaiting.Close()
 
                                                 Dim ds_task_package As New DataSet
                                                 ds_task_package = PdO.getEACTaskPackageList(task_id)
@@ -222,6 +223,7 @@ Partial Public Class FormSiteNavigator
                                             Else
                                                 _finishedTask = True
                                                 _timerCheckTaskCompleted.Stop()
+                                                If formAwaiting IsNot Nothing Then formAwaiting.Close()
 
                                                 Dim ds_task_package As New DataSet
                                                 ds_task_package = PdO.getEACTaskPackageList(task_id)

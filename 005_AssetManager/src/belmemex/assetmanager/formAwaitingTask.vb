@@ -3,7 +3,7 @@ Imports belmemex.util
 Namespace belmemex.assetmanager
 ''' <summary>
 ''' The modal notice FormSiteNavigator shows while it waits for a PdMAEYE task it queued; the
-''' navigator's task timers close it when the task is done or the wait times out.
+''' navigator closes it when the task's answer comes in (receiveBusMessage) or the wait times out.
 ''' </summary>
 Public Class formAwaitingTask
     Inherits Form
