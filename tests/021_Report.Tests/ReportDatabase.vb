@@ -3,7 +3,7 @@ Imports SqlServerStandIn
 
 ''' <summary>
 ''' A database of the SQL Server stand-in with the program's schema (010_pjtConvert/db/MCEGold.sql), one site, one user and
-''' one motor in it, and the component's data layer logged in to it (the connection token the login hands it).
+''' one motor in it (and its version row), and the component's data layer logged in to it (the connection token the login hands it).
 ''' </summary>
 Public NotInheritable Class ReportDatabase
     Implements IDisposable
@@ -16,9 +16,11 @@ Public NotInheritable Class ReportDatabase
 
     Public Sub New()
         _server.CreateDatabaseWithSchema(DatabaseName)
+        Exec("insert into db_info (version_id, db_version) values (1040, '1040.0.0')")
         Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
         Exec("insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code) values (@agent, 'jdoe', 'Jane', 'Doe', 1)", "@agent", AgentUuid)
-        Exec("insert into agent (agent_uuid, name, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 1)", "@agent", AgentUuid, "@site", SiteCode)
+        Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", SiteCode)
+        Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", AgentUuid, "@site", SiteCode)
         AssetUuid = NewAsset(DataLayer(New MainWindow()), "Motor 1")
     End Sub
 

@@ -12,7 +12,7 @@ Public Class WordTemplateTests
     ''' <summary>
     ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote is listed for
     ''' the motor's type; Create Report asks where to save and fills it for the motor: the picture with the untested-asset
-    ''' image, the test date with N/A, the nameplate and user fields replaced, and a message field (tag type 4) with the
+    ''' image, the test date with N/A, the nameplate field with the motor's Rated Voltage, the user field with the agent's first name, and a message field (tag type 4) with the
     ''' motor's last note.
     ''' </summary>
     <Fact>
@@ -20,6 +20,12 @@ Public Class WordTemplateTests
         Dim template As String = TemplateWrittenByTheAddIn()
         AddMessageField(template)
         PutInNote()
+        ' The motor's Rated Voltage (the add-in's numeric nameplate type 1) as the nameplate window keeps it.
+        _db.Exec("insert into ref_belmemex_groups (group_id, group_name) values (2, 'Motor');" &
+                 "insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (1, 1, 'BELMEMEX', 1, 'N');" &
+                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, belmemex_as_type_id) values (1, 2, 'BELMEMEX', 1, 1, 1);" &
+                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @a, 1, 'BELMEMEX', 1, @site, 460, 1)",
+                 "@a", _db.AssetUuid, "@site", ReportDatabase.SiteCode)
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report.docx")
         If File.Exists(saved) Then File.Delete(saved)
         Try
@@ -44,8 +50,8 @@ Public Class WordTemplateTests
             Assert.Contains("<w:t>N/A</w:t>", body)
             ' The motor has no PI test: its PI field keeps the template's text.
             Assert.Contains("&lt;Polarization Index ; PI&gt;", body)
-            Assert.DoesNotContain("&lt;First Name&gt;", body)
-            Assert.DoesNotContain("&lt;Motor ; Rated Voltage&gt;", body)
+            Assert.Contains("<w:t>Jane</w:t>", body)
+            Assert.Contains("<w:t>460</w:t>", body)
             Assert.Contains("Bearing noise checked", body)
         End Using
     End Sub

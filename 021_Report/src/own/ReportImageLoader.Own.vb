@@ -48,11 +48,13 @@ Partial Public Class ReportImageLoader
         Return chart IsNot Nothing OrElse spread IsNot Nothing
     End Function
 
-    ''' <summary>The nameplate value named by the tag, from the asset's summary list.</summary>
+    ''' <summary>The nameplate value named by the tag (the add-in's an_type_code where num_or_char is 0, ac_type_code where 1), from the asset's nameplate data.</summary>
     Private Sub getNameplateFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
         Try
-            Dim summary As DataSet = _refObjects.Pdo.getBelmeMexAssetSummaryList(word_text_object.asset_org_site, word_text_object.asset_UUID)
-            word_text = firstValue(summary, word_text_object.tag, "")
+            Dim summary As DataSet = Nothing
+            If word_text_object.num_or_char = "0" Then summary = _refObjects.Pdo.getAssetNumData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
+            If word_text_object.num_or_char = "1" Then summary = _refObjects.Pdo.getAssetChrData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
+            word_text = firstValue(summary, "data_value", "")
         Catch ex As Exception
             Debug.DisplayError(ex, "getNameplateFieldValue in Report Image Loader Failed")
             word_text = "Failed To get nameplate info"
