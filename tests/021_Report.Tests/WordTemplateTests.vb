@@ -12,13 +12,14 @@ Public Class WordTemplateTests
     ''' <summary>
     ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote is listed for
     ''' the motor's type; Create Report asks where to save and fills it for the motor: the picture with the untested-asset
-    ''' image, the test date with N/A, the nameplate field with the motor's Rated Voltage, the user field with the agent's first name, and a message field (tag type 4) with the
+    ''' image, the test date with N/A, the nameplate fields with the motor's Rated Voltage and name, the user field with the agent's first name, and a message field (tag type 4) with the
     ''' motor's last note.
     ''' </summary>
     <Fact>
     Public Sub WordTemplateWrittenByTheAddInIsFilledForTheSelectedAsset()
         Dim template As String = TemplateWrittenByTheAddIn()
-        AddMessageField(template)
+        AddField(template, "4|note", "&lt;Last Note&gt;")
+        AddField(template, "1|2|user_tag_ident|||", "&lt;Identification ; Asset Name&gt;")
         PutInNote()
         ' The motor's Rated Voltage (the add-in's numeric nameplate type 1) as the nameplate window keeps it.
         _db.Exec("insert into ref_belmemex_groups (group_id, group_name) values (2, 'Motor');" &
@@ -52,12 +53,13 @@ Public Class WordTemplateTests
             Assert.Contains("&lt;Polarization Index ; PI&gt;", body)
             Assert.Contains("<w:t>Jane</w:t>", body)
             Assert.Contains("<w:t>460</w:t>", body)
+            Assert.Contains("<w:t>Motor 1</w:t>", body)
             Assert.Contains("Bearing noise checked", body)
         End Using
     End Sub
 
-    ''' <summary>A message content control (tag type 4, as 021's parser reads it) put into the template's body.</summary>
-    Private Shared Sub AddMessageField(template As String)
+    ''' <summary>A content control with the given tag (a message field, type 4, or a nameplate field the add-in's example does not insert) put into the template's body.</summary>
+    Private Shared Sub AddField(template As String, tag As String, text As String)
         Using package As ZipArchive = ZipFile.Open(template, ZipArchiveMode.Update)
             Dim entry As ZipArchiveEntry = package.GetEntry("word/document.xml")
             Dim xml As String
@@ -65,7 +67,7 @@ Public Class WordTemplateTests
                 xml = reader.ReadToEnd()
             End Using
             Dim start As Integer = xml.IndexOf(">", xml.IndexOf("<w:body")) + 1
-            xml = xml.Insert(start, "<w:sdt><w:sdtPr><w:alias w:val=""MCEGold""/><w:id w:val=""424242""/><w:tag w:val=""4|note""/></w:sdtPr><w:sdtContent><w:p><w:r><w:t>&lt;Last Note&gt;</w:t></w:r></w:p></w:sdtContent></w:sdt>")
+            xml = xml.Insert(start, "<w:sdt><w:sdtPr><w:alias w:val=""MCEGold""/><w:id w:val=""" & (424242 + tag.Length) & """/><w:tag w:val=""" & tag & """/></w:sdtPr><w:sdtContent><w:p><w:r><w:t>" & text & "</w:t></w:r></w:p></w:sdtContent></w:sdt>")
             entry.Delete()
             Using writer As New StreamWriter(package.CreateEntry("word/document.xml").Open())
                 writer.Write(xml)

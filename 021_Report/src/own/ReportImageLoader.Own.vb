@@ -48,13 +48,14 @@ Partial Public Class ReportImageLoader
         Return chart IsNot Nothing OrElse spread IsNot Nothing
     End Function
 
-    ''' <summary>The nameplate value named by the tag (the add-in's an_type_code where num_or_char is 0, ac_type_code where 1), from the asset's nameplate data.</summary>
+    ''' <summary>The nameplate value named by the tag (the add-in's an_type_code where num_or_char is 0, ac_type_code where 1, the asset's column where 2), from the asset's nameplate data or its row.</summary>
     Private Sub getNameplateFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
         Try
             Dim summary As DataSet = Nothing
             If word_text_object.num_or_char = "0" Then summary = _refObjects.Pdo.getAssetNumData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
             If word_text_object.num_or_char = "1" Then summary = _refObjects.Pdo.getAssetChrData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
-            word_text = firstValue(summary, "data_value", "")
+            If word_text_object.num_or_char = "2" Then summary = _refObjects.Pdo.getAssetsListbySite("", word_text_object.asset_UUID)
+            word_text = firstValue(summary, If(word_text_object.num_or_char = "2", word_text_object.tag.Split("|"c)(0), "data_value"), "")
         Catch ex As Exception
             Debug.DisplayError(ex, "getNameplateFieldValue in Report Image Loader Failed")
             word_text = "Failed To get nameplate info"
