@@ -12,14 +12,21 @@ Public Class WordTemplateTests
     ''' <summary>
     ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote is listed for
     ''' the motor's type; Create Report asks where to save and fills it for the motor: the picture with the untested-asset
-    ''' image, the test date with N/A, the nameplate and user fields replaced, and a message field (tag type 4) with the
+    ''' image, the test date with N/A, the nameplate fields with the motor's Rated Voltage and name, the user field with the agent's first name, and a message field (tag type 4) with the
     ''' motor's last note.
     ''' </summary>
     <Fact>
     Public Sub WordTemplateWrittenByTheAddInIsFilledForTheSelectedAsset()
         Dim template As String = TemplateWrittenByTheAddIn()
-        AddMessageField(template)
+        AddField(template, "4|note", "&lt;Last Note&gt;")
+        AddField(template, "1|2|user_tag_ident|||", "&lt;Identification ; Asset Name&gt;")
         PutInNote()
+        ' The motor's Rated Voltage (the add-in's numeric nameplate type 1) as the nameplate window keeps it.
+        _db.Exec("insert into ref_belmemex_groups (group_id, group_name) values (2, 'Motor');" &
+                 "insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (1, 1, 'BELMEMEX', 1, 'N');" &
+                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, belmemex_as_type_id) values (1, 2, 'BELMEMEX', 1, 1, 1);" &
+                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @a, 1, 'BELMEMEX', 1, @site, 460, 1)",
+                 "@a", _db.AssetUuid, "@site", ReportDatabase.SiteCode)
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report.docx")
         If File.Exists(saved) Then File.Delete(saved)
         Try
@@ -44,14 +51,15 @@ Public Class WordTemplateTests
             Assert.Contains("<w:t>N/A</w:t>", body)
             ' The motor has no PI test: its PI field keeps the template's text.
             Assert.Contains("&lt;Polarization Index ; PI&gt;", body)
-            Assert.DoesNotContain("&lt;First Name&gt;", body)
-            Assert.DoesNotContain("&lt;Motor ; Rated Voltage&gt;", body)
+            Assert.Contains("<w:t>Jane</w:t>", body)
+            Assert.Contains("<w:t>460</w:t>", body)
+            Assert.Contains("<w:t>Motor 1</w:t>", body)
             Assert.Contains("Bearing noise checked", body)
         End Using
     End Sub
 
-    ''' <summary>A message content control (tag type 4, as 021's parser reads it) put into the template's body.</summary>
-    Private Shared Sub AddMessageField(template As String)
+    ''' <summary>A content control with the given tag (a message field, type 4, or a nameplate field the add-in's example does not insert) put into the template's body.</summary>
+    Private Shared Sub AddField(template As String, tag As String, text As String)
         Using package As ZipArchive = ZipFile.Open(template, ZipArchiveMode.Update)
             Dim entry As ZipArchiveEntry = package.GetEntry("word/document.xml")
             Dim xml As String
@@ -59,7 +67,7 @@ Public Class WordTemplateTests
                 xml = reader.ReadToEnd()
             End Using
             Dim start As Integer = xml.IndexOf(">", xml.IndexOf("<w:body")) + 1
-            xml = xml.Insert(start, "<w:sdt><w:sdtPr><w:alias w:val=""MCEGold""/><w:id w:val=""424242""/><w:tag w:val=""4|note""/></w:sdtPr><w:sdtContent><w:p><w:r><w:t>&lt;Last Note&gt;</w:t></w:r></w:p></w:sdtContent></w:sdt>")
+            xml = xml.Insert(start, "<w:sdt><w:sdtPr><w:alias w:val=""MCEGold""/><w:id w:val=""" & (424242 + tag.Length) & """/><w:tag w:val=""" & tag & """/></w:sdtPr><w:sdtContent><w:p><w:r><w:t>" & text & "</w:t></w:r></w:p></w:sdtContent></w:sdt>")
             entry.Delete()
             Using writer As New StreamWriter(package.CreateEntry("word/document.xml").Open())
                 writer.Write(xml)
