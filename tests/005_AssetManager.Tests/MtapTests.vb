@@ -1,6 +1,6 @@
 Imports belmemex.util
 
-''' <summary>An asset linked to an M-TAP in the M-TAP configuration window, the link stored on the asset through the data layer.</summary>
+''' <summary>An asset linked to an M-TAP in the M-TAP configuration window (and unlinked), the link stored on the asset through the data layer.</summary>
 Public Class MtapTests
 
     ''' <summary>
@@ -39,6 +39,51 @@ Public Class MtapTests
             Assert.Equal("4711", shown_link)
             Assert.Empty(shown)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The tester's M-TAP (serial 5150 in the M-series tester stand-in's settings), read by the M-TAP configuration, is linked to the
+    ''' selected asset with Link; the window opened again unlinks it with Remove Link (its question answered OK) and links it again.
+    ''' The asset's id follows each step and each leaves the asset a message.
+    ''' </summary>
+    <Fact>
+    Public Sub MtapConfiguration_TestersMtap_IsUnlinkedAndRelinked()
+        Dim settings = Path.GetTempFileName()
+        File.WriteAllText(settings, File.ReadAllText(Path.Combine(ProgramFixture.ProgramFolder, "Req", "McTesterStandIn.xml")).Replace("<MTapSerialNumber>0<", "<MTapSerialNumber>5150<"))
+        Environment.SetEnvironmentVariable("MCI_TESTER_STANDIN", settings)
+        Try
+            Using program As New ProgramBehindTheCheck()
+                program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+                program.Pdl.setAgent = program.Form.activeSelection.agent
+                Dim asset_uuid = program.NewAsset("Compressor 1", program.NewFolder("Line 5"))
+                Dim ids As New List(Of Integer)
+                Dim configure = Sub(window As Form)
+                                    If window.GetType.Name <> "MtapConfiguration" Then Return
+                                    If CType(ProgramFixture.Member(window, "btnRemoveLinkCurrentMtap"), Button).Visible Then
+                                        ProgramBehindTheCheck.Click(window, "btnRemoveLinkCurrentMtap")
+                                        ids.Add(CInt(program.Scalar("select lc_mtap_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+                                    End If
+                                    ProgramBehindTheCheck.Click(window, "btnLinkCurrentSelectedAsset")
+                                    ids.Add(CInt(program.Scalar("select lc_mtap_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+                                    ProgramBehindTheCheck.Click(window, "btnOkay")
+                                End Sub
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                        SelectAsset(navigator, "Compressor 1")
+                        program.AssetManager.methodInterface("showMtapConfiguration")
+                    End Sub, Function(caption, text) DialogResult.OK, configure)
+                shown.AddRange(MessageBoxAnswerer.Run(Sub() program.AssetManager.methodInterface("showMtapConfiguration"), Function(caption, text) DialogResult.OK, configure))
+
+                Assert.Equal({5150, 0, 5150}, ids)
+                Assert.Equal({"Remove Link|Unlink MTAP #5150 from Compressor 1?"}, shown)
+                Assert.Equal(3, CInt(program.Scalar("select count(*) from asset_msgs where asset_UUID = @uuid", "@uuid", asset_uuid)))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("MCI_TESTER_STANDIN", Nothing)
+            File.Delete(settings)
+        End Try
     End Sub
 
     ''' <summary>Right-clicks an asset's row in the navigator's list: it becomes the selection (its menu that opens is left unused).</summary>

@@ -398,7 +398,7 @@ Partial Public Class clsPDSProcess
                         ' When the target asset already holds this ID, it is cleared here and set
                         ' again below. Two edits then run, and with create_message both an unlink
                         ' and a link message are posted.
-                        dst_asset_list.Tables(0).Rows(0)("lc_mtap_id") = ""
+                        dst_asset_list.Tables(0).Rows(0)("lc_mtap_id") = 0
                         dst_asset_list.Tables(0).Rows(0)("lc_gmt_mtap_id_last_updated") = gmt_time
 
 
@@ -482,7 +482,7 @@ Partial Public Class clsPDSProcess
                 returned_data_set.DataSetName = "update_mtap_id"
                 For j = 0 To returned_data_set.Tables(0).Rows.Count - 1
                     Dim old_mtap_id As String = returned_data_set.Tables(0).Rows(j)("lc_mtap_id")
-                    returned_data_set.Tables(0).Rows(j)("lc_mtap_id") = ""
+                    returned_data_set.Tables(0).Rows(j)("lc_mtap_id") = 0
                     returned_data_set.Tables(0).Rows(j)("lc_gmt_mtap_id_last_updated") = gmt_time
                     returned_data_set.Tables(0).Rows(j)("gmt_last_updated") = gmt_time
                     ' Messages are created for each row before the single editDB call below.
