@@ -1,6 +1,6 @@
 Imports belmemex.util
 
-''' <summary>The search by name (Assets menu's Search) and the move of a folder under another segment.</summary>
+''' <summary>The search by name (Assets menu's Search), the move of a folder under another segment and the move windows' refusals.</summary>
 Public Class SearchAndMoveTests
 
     <Fact>
@@ -55,6 +55,40 @@ Public Class SearchAndMoveTests
             Assert.Equal("", String.Join(" / ", shown))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from segment_child where child_segment_uuid = @uuid and rstat_type_code = 1", "@uuid", line)))
             Assert.Equal(hall, program.Scalar("select segment_uuid from segment_child where child_segment_uuid = @uuid and rstat_type_code = 1", "@uuid", line).ToString, StringComparer.OrdinalIgnoreCase)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Move Folder refuses, each with its message: a segment clicked as destination (at once) and OK with none set, the folder
+    ''' itself, one of its own folders, a folder deleted meanwhile; a folder outside it is then taken.
+    ''' </summary>
+    <Fact>
+    Public Sub MoveFolder_Refusals_ThenAFolderOutsideItIsTaken()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            Dim hall = program.NewFolder("Hall 3")
+            program.Exec("update segment_child set segment_uuid = @hall where child_segment_uuid = @bay", "@hall", hall, "@bay", program.NewFolder("Bay 1"))
+            program.Exec("update segment set sg_db_site = '0000000000000000', sg_type_code = 0 where segment_UUID = @uuid", "@uuid", program.NewFolder("Drive 7"))
+            Dim gone = program.NewFolder("Line 8")
+            Dim line = program.NewFolder("Line 30")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Hall 3")
+                    program.AssetManager.methodInterface("moveSegment")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormMoveSegment")
+                    For Each destination In {"Drive 7", "Hall 3", "Bay 1", "Line 8", "Line 30"}
+                        ProgramBehindTheCheck.ClickFolder(navigator, destination)
+                        If destination = "Line 8" Then program.Exec("delete from segment where segment_UUID = @uuid", "@uuid", gone)
+                        ProgramBehindTheCheck.Click(window, "btnOK")
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Move Folder|You can not move a folder under a segment.", "Move Folder|Please select a destination in the Site Navigator.",
+                          "Move Folder|Please select a different destination.", "Move Folder|You can not move a folder under one of its own folders.",
+                          "Invalid Location|The destination location no longer exists."}, shown)
+            Assert.Equal(line, program.Scalar("select segment_uuid from segment_child where child_segment_uuid = @uuid and rstat_type_code = 1", "@uuid", hall).ToString, StringComparer.OrdinalIgnoreCase)
         End Using
     End Sub
 

@@ -7,8 +7,17 @@ Namespace belmemex.util.selection
         Public sg_db_site As String = ""
         Public sg_db_id As String = ""
         Public sg_type_code As String = ""
-        Public isSegment As Boolean
-        Public isFolder As Boolean
+        ''' <summary>A segment or a folder by its type, as the site navigator's tree tells them apart (UpdateActiveSelections sets the type).</summary>
+        Public ReadOnly Property isSegment As Boolean
+            Get
+                Return sg_db_site = "0000000000000000"
+            End Get
+        End Property
+        Public ReadOnly Property isFolder As Boolean
+            Get
+                Return sg_db_site = "000003F0066FD34F" AndAlso sg_db_id = "0"
+            End Get
+        End Property
         Public isDriveSegment As Boolean
         Public hasEAMAttached As Boolean
         Public eamUUID As Guid = Guid.Empty

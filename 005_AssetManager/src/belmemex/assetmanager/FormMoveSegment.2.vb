@@ -6,7 +6,7 @@ Partial Public Class FormMoveSegment
     ''' <summary>
     ''' Moves the folder under the destination chosen in the site navigator (same site), through the data
     ''' layer's moveSegment, then shows it there. The destination must be set, differ from the current
-    ''' parent and still exist.
+    ''' parent, lie outside the folder itself and still exist.
     ''' </summary>
     Private Sub MoveSegment()
         If Not _destinationSet OrElse String.IsNullOrEmpty(_toSegmentUUID) Then
@@ -17,11 +17,12 @@ Partial Public Class FormMoveSegment
             InformUser.Warning(MultiLang.Translate("Please select a different destination."), _msgHeader)
             Exit Sub
         End If
+        If CheckForMoveToOwnChild(_segmentSite, _segmentUUID, _segmentSite, _toSegmentUUID) Then
+            InformUser.Warning(MultiLang.Translate("You can not move a folder under one of its own folders."), _msgHeader)
+            Exit Sub
+        End If
+        If Not CheckParentInDataBase(_segmentSite, _toSegmentUUID) Then Exit Sub
         Try
-            If PdO.getSegment(_toSegmentUUID).Tables("segment").Rows.Count < 1 AndAlso PdO.getSitesList(_segmentSite).Tables("site").Rows.Count < 1 Then
-                MessageBox.Show(MultiLang.Translate("The destination location no longer exists."), _msgHeader, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Exit Sub
-            End If
             PdO.moveSegment(_segmentSite, _segmentUUID, _segmentSite, _fromSegmentUUID, _segmentSite, _toSegmentUUID)
             If clsFormRef.FormSiteNavigator IsNot Nothing Then
                 clsFormRef.FormSiteNavigator.ReloadFolder(_segmentSite, _fromSegmentUUID, False)
