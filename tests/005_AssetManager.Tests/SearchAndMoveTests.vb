@@ -92,4 +92,43 @@ Public Class SearchAndMoveTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Move Asset refuses, each with its message: the command with a folder selected, OK with no destination, the asset's own
+    ''' folder, a folder deleted meanwhile; moved to another folder, its M-TAP link is offered for unlinking (Yes: unlinked).
+    ''' </summary>
+    <Fact>
+    Public Sub MoveAsset_Refusals_ThenTheMoveUnlinksItsMtap()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            program.Pdl.setAgent = program.Form.activeSelection.agent
+            Dim line7 = program.NewFolder("Line 7")
+            Dim gone = program.NewFolder("Line 8")
+            Dim asset_uuid = program.NewAsset("Blower 2", program.NewFolder("Line 6"))
+            program.Pdl.setAssetMTapID(ProgramBehindTheCheck.SiteCode, asset_uuid, "4711")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 6")
+                    program.AssetManager.methodInterface("moveAsset")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Blower 2", "Move Asset")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormMoveAsset")
+                    ProgramBehindTheCheck.Click(window, "btnOK")
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 8")
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 6")
+                    ProgramBehindTheCheck.Click(window, "btnOK")
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 8")
+                    program.Exec("delete from segment where segment_UUID = @uuid", "@uuid", gone)
+                    ProgramBehindTheCheck.Click(window, "btnOK")
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 7")
+                    ProgramBehindTheCheck.Click(window, "btnOK")
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Equal({"No Asset Selected|You must first select an asset!", "Move Asset|Please select a destination folder in the Site Navigator.",
+                          "Move Asset|The asset is already in this folder.", "Invalid Location|The destination location no longer exists.",
+                          "Unlink MTAP?|Do you want to Unlink the asset from its currently linked to MTAP ID?"}, shown)
+            Assert.Equal(0, CInt(program.Scalar("select lc_mtap_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+            Assert.Equal(line7, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid and gmt_removed is null", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
+        End Using
+    End Sub
+
 End Class

@@ -5,7 +5,8 @@ Partial Public Class FormMoveAsset
 
     ''' <summary>
     ''' Moves the asset to the folder chosen in the site navigator: the destination must be set and
-    ''' still there; the data layer's moveAsset ends its place on the old folder and installs it on the
+    ''' still there; the asset's M-TAP link is offered for unlinking (CheckForMtap); the data layer's
+    ''' moveAsset ends its place on the old folder and installs it on the
     ''' new one (same session, placed by GetRelativeOrderingSeq). The move goes into both folders'
     ''' histories, PdMAEYE folders get their controller tasks, and the navigator shows the asset at its
     ''' new place.
@@ -21,6 +22,7 @@ Partial Public Class FormMoveAsset
         End If
         If Not CheckParentInDataBase(_toSiteCode, _toSegmentUUID) Then Exit Sub
 
+        CheckForMtap()
         Cursor = Cursors.WaitCursor
         Try
             Dim relative_seq As Integer = GetRelativeOrderingSeq(_toSegmentUUID, _toSiteCode)
