@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Turns captured counts into engineering units before the calculations: each sample less the channel's
-''' offset, times the channel's scale factor (probe calibration) and the transformer ratio (CT for
+''' offset, over the channel's scale factor (probe calibration, counts a volt or an amp) and times the transformer ratio (CT for
 ''' currents, PT for voltages). Power captures interleave six channels per sample (V1, Ia, V2, Ib, V3, Ic,
 ''' as RawDataFormatter lays them out); current captures interleave three (Ia, Ib, Ic) or hold one.
 ''' The SCM (EAM) forms take the same factors; their channel set-up data set names the slots.
@@ -29,7 +29,7 @@ Public Class RawDataAdjustment
             If values Is Nothing OrElse values.Length < 6 Then Return False
             Dim pt As Double = If(potential_transformer = 0, 1, potential_transformer)
             Dim ct As Double = If(current_transformer = 0, 1, current_transformer)
-            Dim factors() As Double = {v_scale_a * pt, c_scale_a * ct, v_scale_b * pt, c_scale_b * ct, v_scale_c * pt, c_scale_c * ct}
+            Dim factors() As Double = {pt / v_scale_a, ct / c_scale_a, pt / v_scale_b, ct / c_scale_b, pt / v_scale_c, ct / c_scale_c}
             Dim offsets() As Double = {voltage_offset, current_offset, voltage_offset, current_offset, voltage_offset, current_offset}
             Dim result(values.Length - 1) As Double
             For i As Integer = 0 To values.Length - 1
@@ -55,7 +55,7 @@ Public Class RawDataAdjustment
             Dim values = ToDoubles(raw_data)
             If values Is Nothing OrElse values.Length = 0 Then Return False
             Dim ct As Double = If(current_transformer = 0, 1, current_transformer)
-            Dim factors() As Double = {c_scale_a * ct, c_scale_b * ct, c_scale_c * ct}
+            Dim factors() As Double = {ct / c_scale_a, ct / c_scale_b, ct / c_scale_c}
             Dim result(values.Length - 1) As Double
             For i As Integer = 0 To values.Length - 1
                 result(i) = (values(i) - offset) * factors(i Mod 3)

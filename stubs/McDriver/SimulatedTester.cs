@@ -200,15 +200,15 @@ public static class c_MciCmd_EMax
     public const float CountsPerVolt = 20f;
     public const float CountsPerAmp = 400f;
 
-    /// <summary>The EMax module's calibration: volts a count of each voltage channel and amperes a count of each current
+    /// <summary>The EMax module's calibration: counts a volt of each voltage channel and counts an ampere of each current
     /// channel (with a probe of output 1), as Capture fills its samples.</summary>
-    public static bool ReadCalibration(uint handle, float[] voltsPerCount, float[] ampsPerCount)
+    public static bool ReadCalibration(uint handle, float[] countsPerVolt, float[] countsPerAmp)
     {
         if (!SimulatedTester.Ready(handle)) return false;
         for (int c = 0; c < 3; c++)
         {
-            voltsPerCount[c] = 10f / CountsPerVolt;
-            ampsPerCount[c] = 10f / CountsPerAmp;
+            countsPerVolt[c] = CountsPerVolt / 10f;
+            countsPerAmp[c] = CountsPerAmp / 10f;
         }
         return true;
     }

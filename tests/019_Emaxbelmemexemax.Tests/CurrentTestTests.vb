@@ -19,7 +19,7 @@ Public Class CurrentTestTests
         atd.com.m_AssetSummary = ProgramComponents.OneRow("q_belmemex_as_sum", "eu_db_site", "", "eu_db_id", "", "belmemex_as_nc_type_id", "", "data_value", "")
         With atd.RotEval
             .CarrierFreq = 60
-            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .CurrentScaleFactorA = 100 : .CurrentScaleFactorB = 100 : .CurrentScaleFactorC = 100
             .CurrentTransformer = 1
             .WindowsFunction = CShort(0)
         End With
@@ -46,7 +46,7 @@ Public Class CurrentTestTests
         atd.com.m_AssetSummary = ProgramComponents.OneRow("q_belmemex_as_sum", "eu_db_site", "", "eu_db_id", "", "belmemex_as_nc_type_id", "", "data_value", "")
         With atd.eccen
             .CarrierFreq = 60
-            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .CurrentScaleFactorA = 100 : .CurrentScaleFactorB = 100 : .CurrentScaleFactorC = 100
             .CurrentTransformer = 1
             .WindowsFunction = CShort(0)
         End With

@@ -21,9 +21,10 @@ Public Class DemodTestTests
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
                              "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
             Next
-            ' Its nameplate (items of the nameplate group of its asset type): 60 Hz, 1770 rpm, 25 A full load.
+            ' Its nameplate (items of the nameplate group of its asset type): 60 Hz, 1770 rpm, 20 A full load (the board's motor
+            ' runs at full load: its 1 Hz slip gives 1770 rpm).
             program.Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')")
-            For Each item In {({31, 60}), ({13, 1770}), ({10, 25})}
+            For Each item In {({31, 60}), ({13, 1770}), ({10, 20})}
                 program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
                              "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
                              "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
@@ -59,18 +60,24 @@ Public Class DemodTestTests
                     panel.forminitialize(program.Form, setup)
                     emax.methodInterface(command, New Object)
                 End Sub,
-                Function(caption, text) DialogResult.OK)
+                Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    ' The speed verification (the spectrum's speed line is lost in the noise): the pole pass speed taken.
+                    If dialog.GetType.Name <> "FormDemodAutoSpeedWarning" Then Return
+                    ProgramBehindTheCheck.Invoke(dialog, "chkSpeedFromFP_Click", Nothing, EventArgs.Empty)
+                    CType(dialog.Controls.Find("cmdAccept", True).Single, Button).PerformClick()
+                End Sub)
             Assert.Empty(boxes)
             Dim spectrum As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum")
             Dim atd As Object = CType(spectrum, Object).GetActiveTestData()
-            ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 65536 samples, 64 a line cycle) and the
-            ' board's motor: 20 A with a 1 % ripple at twice the slip frequency (2 Hz).
             ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 262144 samples, 64 a line cycle).
             Assert.Equal(262144, CInt(atd.demod.SampNum))
             Assert.Equal(3840.0F, CSng(atd.demod.SampFreq))
-            ' The board's motor: 20 A (2000 counts) with a 1 % ripple at twice the slip frequency (2 Hz). The calculation
-            ' divides the counts by the probe's current scale factor (Req\EmaxCal.xml) and multiplies by the CT.
-            Assert.InRange(CSng(atd.demod.CurrentRMS_1) * CSng(atd.demod.CurrentScaleFactorA) / CSng(atd.demod.CurrentTransformer), 1990, 2010)
+            ' The board's motor: 20 A (2000 counts over the probe's 100 a count, Req\EmaxCal.xml) with a 1 % ripple at twice
+            ' the slip frequency (2 Hz, the pole pass frequency at 1770 rpm), at full load; its verified speed, 1770 rpm.
+            Assert.InRange(CSng(atd.demod.CurrentRMS_1), 19.9, 20.1)
+            Assert.InRange(CSng(atd.demod.PctFLA), 99, 101)
+            Assert.InRange(CSng(atd.demod.Speed), 1769, 1771)
             ' The load varies by the ripple: 1 % at most, 2/pi % on average.
             ' The load varies by the ripple: 2/pi % on average. The spectrum's line above 0.5 Hz is the ripple's, at 2 Hz.
             Assert.InRange(CSng(atd.demod.LoadVar), 0.6, 0.67)

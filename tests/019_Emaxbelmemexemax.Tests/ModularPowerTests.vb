@@ -20,9 +20,9 @@ Public Class ModularPowerTests
             Dim boxes = MessageBoxAnswerer.Run(Sub() atd = program.Emax.methodInterface("testpower"), Function(caption, text) DialogResult.OK)
             Assert.Empty(boxes)
             Assert.NotNull(atd)
-            ' The calibration the tester gives (volts and amperes a count of its front end, probe 1 of output 1).
-            Assert.Equal(0.5F, CSng(atd.power.VoltageScaleFactorA), 5)
-            Assert.Equal(0.025F, CSng(atd.power.CurrentScaleFactorC), 5)
+            ' The calibration the tester gives (counts a volt and an ampere of its front end, probe 1 of output 1).
+            Assert.Equal(2.0F, CSng(atd.power.VoltageScaleFactorA), 5)
+            Assert.Equal(40.0F, CSng(atd.power.CurrentScaleFactorC), 5)
             ' The simulated tester's motor (McTesterStandIn.xml): 480 V line to line, 22 A lagging 30 degrees.
             Dim r As Object = atd.com.vType
             Assert.Equal(480.0, r.VoltLtLFundRMS1_0, 0)

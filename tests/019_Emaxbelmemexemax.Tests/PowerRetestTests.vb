@@ -16,10 +16,10 @@ Public Class PowerRetestTests
             Assert.Empty(boxes)
             Assert.NotNull(atd)
 
-            ' The P-series calibration of probe 1: counts of 0.1 V and 0.01 A.
+            ' The P-series calibration of probe 1: 10 counts a volt, 100 an ampere.
             Assert.Equal(1, CInt(atd.power.ProbeSetting))
-            Assert.Equal(0.1F, CSng(atd.power.VoltageScaleFactorA), 5)
-            Assert.Equal(0.01F, CSng(atd.power.CurrentScaleFactorC), 5)
+            Assert.Equal(10.0F, CSng(atd.power.VoltageScaleFactorA), 5)
+            Assert.Equal(100.0F, CSng(atd.power.CurrentScaleFactorC), 5)
             ' The board's motor: 460 V line to line, 20 A lagging 25 degrees with a 3 % 5th harmonic, so
             ' 3 x 460 / sqrt 3 x 20 x cos 25 = 14.44 kW.
             Dim r As Object = atd.com.vType

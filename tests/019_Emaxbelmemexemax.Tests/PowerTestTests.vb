@@ -27,8 +27,8 @@ Public Class PowerTestTests
             .SampNum = samples
             .SampFreq = CSng(samples_a_cycle * 60)
             .CarrierFreq = 60
-            .VoltageScaleFactorA = 0.1 : .VoltageScaleFactorB = 0.1 : .VoltageScaleFactorC = 0.1
-            .CurrentScaleFactorA = 0.01 : .CurrentScaleFactorB = 0.01 : .CurrentScaleFactorC = 0.01
+            .VoltageScaleFactorA = 10 : .VoltageScaleFactorB = 10 : .VoltageScaleFactorC = 10
+            .CurrentScaleFactorA = 100 : .CurrentScaleFactorB = 100 : .CurrentScaleFactorC = 100
             .CurrentTransformer = 1
             .PotentialTransformer = 1
             .BelmemexTechTypeId = 2

@@ -22,14 +22,14 @@ Public Class SignalRulesTests
     End Function
 
     <Fact>
-    Public Sub PowerCounts_LessTheOffset_TimesScaleAndTransformer_ChannelByChannel()
+    Public Sub PowerCounts_LessTheOffset_OverScale_TimesTransformer_ChannelByChannel()
         ' One sample: V1, I1, V2, I2, V3, I3 in counts.
         Dim raw As Integer() = {1000, 200, 1010, 210, 1020, 220}
-        Dim args As Object() = {raw, Nothing, 0.1, 0.2, 0.3, 0.01, 0.02, 0.03, CSng(5), CSng(2), CSng(10), CSng(20)}
+        Dim args As Object() = {raw, Nothing, 10, 5, 4, 100, 50, 40, CSng(5), CSng(2), CSng(10), CSng(20)}
         Assert.True(CBool(Invoke(Adjustment, "AdjustPowerData", args)))
         Dim adjusted = CType(args(1), Double())
-        ' Volts: (count - 20) * scale * PT 2; amps: (count - 10) * scale * CT 5.
-        Dim expected = {(1000 - 20) * 0.1 * 2, (200 - 10) * 0.01 * 5, (1010 - 20) * 0.2 * 2, (210 - 10) * 0.02 * 5, (1020 - 20) * 0.3 * 2, (220 - 10) * 0.03 * 5}
+        ' Volts: (count - 20) / scale (counts a volt) * PT 2; amps: (count - 10) / scale * CT 5.
+        Dim expected = {(1000 - 20) / 10 * 2, (200 - 10) / 100 * 5, (1010 - 20) / 5 * 2, (210 - 10) / 50 * 5, (1020 - 20) / 4 * 2, (220 - 10) / 40 * 5}
         For i = 0 To 5
             Assert.Equal(expected(i), adjusted(i), 9)
         Next

@@ -109,7 +109,7 @@ namespace CalreLin
         }
 
         /// <summary>
-        /// The voltage channels' calibration read from the tester: volts a count of V1, V2, V3 and the DC offset;
+        /// The voltage channels' calibration read from the tester: counts a volt of V1, V2, V3 and the DC offset;
         /// returns eCaptureStatus Complete (1) when the tester answered, else NoResponse (0).
         /// </summary>
         public short GetVoltageValues([MarshalAs(UnmanagedType.U1)] bool IsPractice, ref float CalValV1, ref float CalValV2, ref float CalValV3, ref float Voltage_Offset)
@@ -126,7 +126,7 @@ namespace CalreLin
 
         /// <summary>
         /// The current channels' calibration read from the tester for a probe of output ProbeOutput (the probe list's
-        /// SGL_OUTPUT, which the amperes a count scale by): C1, C2, C3 and the DC offset; Complete (1) when the tester answered.
+        /// SGL_OUTPUT, which the counts an ampere scale by): C1, C2, C3 and the DC offset; Complete (1) when the tester answered.
         /// </summary>
         public short GetCurrentValues([MarshalAs(UnmanagedType.U1)] bool IsPractice, float ProbeOutput, ref float CalValC1, ref float CalValC2, ref float CalValC3,
                     ref float Current_Offset, float MaximumProbeInput, [MarshalAs(UnmanagedType.U1)] bool IsInRushTest)
@@ -141,7 +141,7 @@ namespace CalreLin
             return (short)eCaptureStatus.Complete;
         }
 
-        /// <summary>The tester's calibration (volts and amperes a count of each channel); false when it did not answer.</summary>
+        /// <summary>The tester's calibration (counts a volt and an ampere of each channel); false when it did not answer.</summary>
         private bool ReadCalibration(float[] volts, float[] amps)
         {
             string message = "";
