@@ -44,8 +44,9 @@ Partial Public Class EmaxInterface
     End Function
 
     ''' <summary>
-    ''' The test the test history has selected (activeSelection.testHistory), loaded from the data layer as saved and
-    ''' opened on its start window.
+    ''' The test the test history has selected (activeSelection.testHistory), loaded from the data layer as saved, its
+    ''' values kept as the defaults the corrections start from and return to (as the display interface does), and opened
+    ''' on its start window.
     ''' </summary>
     Private Sub ShowSavedTest(ByVal interface_name As String, ByVal control_def_test_name As String)
         Dim saved As New ActiveTestData
@@ -56,6 +57,7 @@ Partial Public Class EmaxInterface
         saved.com.m_IsTestSaved = True
         saved.com.controlDefTestName = control_def_test_name
         Call New ATDRetriever(_refs).GetCommonActiveData(saved)
+        EmaxCalculations.SetDefaultValues(saved)
         FormInitializer.InitForm(saved, interface_name).Show()
     End Sub
 

@@ -91,6 +91,28 @@ Public Class EccentricityTestTests
             For row = 2 To 4
                 Assert.Equal(CStr(grid.ActiveSheet.Cells(row, 1).Text), CStr(reopened_grid.ActiveSheet.Cells(row, 1).Text))
             Next
+
+            ' Options, Correct Displayed Data: the CT made 2, OK (not saved yet when the dialog asks): the window shows 40 A a
+            ' phase; File, Save Changed Data stores it. The signed-in agent's group allows starting tests (the dialog's OK asks).
+            Dim groups As New DataTable
+            groups.Columns.Add("rights")
+            groups.Rows.Add("<NewDataSet><user_right_def><right_id>" & CInt(Global.belmemex.util.agentRightsEnum.rightsteststarting) & "</right_id><isAllowed>1</isAllowed></user_right_def></NewDataSet>")
+            ProgramBehindTheCheck.SetField(program.Form.activeSelection.agentrights, "_groups", groups)
+            Dim options = CType(CType(reopened, Form).Controls.OfType(Of MenuStrip).First.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = "Options"), ToolStripMenuItem)
+            boxes = MessageBoxAnswerer.Run(Sub() options.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Correct Displayed Data").PerformClick(),
+                Function(caption, text) DialogResult.No,
+                Sub(dialog)
+                    If dialog.GetType.Name <> "FormCorrectionsDialog" Then Return
+                    dialog.Controls.Find("txtCurrentTransformerScale", True).Single.Text = "2"
+                    CType(dialog.Controls.Find("cmdOK", True).Single, Button).PerformClick()
+                End Sub)
+            Assert.Equal({"Data Changed|Do you want to save the changes?"}, boxes)
+            For row = 2 To 4
+                Assert.InRange(Double.Parse(CStr(reopened_grid.ActiveSheet.Cells(row, 1).Text), Globalization.CultureInfo.InvariantCulture), 39.8, 40.2)
+            Next
+            boxes = MessageBoxAnswerer.Run(Sub() CType(reopened.SaveChangedDataMenu, ToolStripMenuItem).PerformClick(), Function(caption, text) DialogResult.OK)
+            Assert.Equal({"Data Saved|Save Complete!"}, boxes)
+            Assert.InRange(CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 57")), 39.8, 40.2)
             CType(reopened, Form).Close()
         End Using
     End Sub
