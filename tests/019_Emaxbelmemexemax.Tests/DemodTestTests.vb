@@ -130,6 +130,8 @@ Public Class DemodTestTests
             Dim saved As Object = CType(reopened, Object).GetActiveTestData()
             Assert.Equal(CDbl(atd.demod.LoadVar), CDbl(saved.demod.LoadVar), 4)
             Assert.Equal(1770.0, CDbl(saved.demod.NPOperatingSpeed))
+            ' The saved speed's status (0, a verified number), which the window's speed cell shows it by.
+            Assert.Equal(0, CInt(saved.demod.Speed_lc_status))
             reopened.Close()
             window.Dispose()
         End Using

@@ -1699,10 +1699,10 @@ Public Class ActiveTestData
             Try
                 getDatasetValues = New DatasetValueRetriever(atd.com.m_TestDataDataSet)
                 ' Speed is assigned through its setter, so a value at or below zero sets
-                ' Speed_lc_status to 1. The next line then writes Speed_lc_status again, and that
-                ' value is the one that remains.
+                ' Speed_lc_status to 1. The next line then writes the stored status of the speed,
+                ' and that value is the one that remains.
                 getDatasetValues.GetScalarNumData(DataElementNum.SystemSpeed, Speed)
-                getDatasetValues.GetScalarNumData(DataElementNum.SystemSpeed, Speed_lc_status)
+                getDatasetValues.GetScalarNumDataLCStatus(DataElementNum.SystemSpeed, Speed_lc_status)
                 getDatasetValues.GetScalarNumData(DataElementNum.LoadVar, LoadVar)
                 getDatasetValues.GetScalarNumData(DataElementNum.MaxLoadVar, MaxLoadVar)
                 getDatasetValues.GetScalarNumData(DataElementNum.PercentFLC, PctFLA)
