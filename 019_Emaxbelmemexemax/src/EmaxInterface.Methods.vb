@@ -9,7 +9,9 @@
 ''' an eccentricity test: run on the set-up panel the selection shows), "dataeccen" (the test history's data viewer of a
 ''' saved eccentricity test: the selected test opened on its spectrum window), "datademod" (the same for a saved
 ''' demodulation test) and "getchartforreport" (a saved test's chart
-''' for a report, as 021 asks it of each technology component). Any other verb does nothing and gives Nothing.
+''' for a report, as 021 asks it of each technology component) and "findemaxtest" (the start-up on a tester that its interface
+''' file names: looks for the EMAX tester, on the modular path through component "MCIRunM"'s Online). Any other verb does
+''' nothing and gives Nothing.
 ''' </summary>
 Partial Public Class EmaxInterface
 
@@ -39,6 +41,10 @@ Partial Public Class EmaxInterface
                 ShowSavedTest("DemodSpectrum", "demodulation")
             Case "getchartforreport"
                 Return getChartForReportObject(interface_object)
+            Case "findemaxtest"
+                Dim modular_ref As Object = _refs.GetComponentRef("MCIRunM")
+                If modular_ref IsNot Nothing Then setOnline = modular_ref.Online
+                RunFindEmaxTest()
         End Select
         Return Nothing
     End Function

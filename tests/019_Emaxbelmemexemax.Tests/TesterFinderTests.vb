@@ -1,0 +1,33 @@
+Imports UI.belmemex.ui
+
+''' <summary>
+''' The program's tester start-up behind the licence check, as a field tester on the network with an EMAX P-series licence
+''' (emax.Modular 0, board type 214): it runs the start-up method component "2"'s interface file names (Req\Emax.xml), which
+''' looks for the EMAX tester, here the board stand-in (component "EmaxRun"), and shows what it found on the splash.
+''' </summary>
+Public Class TesterFinderTests
+
+    <Fact>
+    Public Sub TesterStartup_FindsTheEmaxBoard()
+        Using program As New ProgramBehindTheCheck
+            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterNetwork)
+            program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "ComponentName", "2", "access_right", 1, "Modular", 0)
+            Dim splash As New Global.UI.SplashScreen
+            BehindTheCheck.SetField(program.Form, "_frmSplash", splash)
+            ' The program runs in its folder, where the registry's interface files lie (Req\...).
+            Dim folder As String = Environment.CurrentDirectory
+            Environment.CurrentDirectory = ProgramFixture.ProgramFolder
+            Try
+                Dim boxes = MessageBoxAnswerer.Run(Sub() TesterInitializerFactory.Create(New UiWrapper(program.Form)).RunModeSpecificTesterInitialization(BehindTheCheck.RegistryStream(program.Form)),
+                                                   Function(caption, text) DialogResult.OK)
+                Assert.Empty(boxes)
+            Finally
+                Environment.CurrentDirectory = folder
+            End Try
+            Assert.True(program.Form.TesterFound)
+            Assert.True(program.Form.TesterMatch)
+            Assert.Equal("A matching tester has been found.", CStr(ProgramFixture.Member(splash, "LabelStatus").Text))
+            splash.Dispose()
+        End Using
+    End Sub
+End Class
