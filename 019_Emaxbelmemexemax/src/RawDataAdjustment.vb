@@ -1,8 +1,9 @@
 ''' <summary>
-''' Turns captured counts into engineering units before the calculations: each sample less the channel's
-''' offset, over the channel's scale factor (probe calibration, counts a volt or an amp) and times the transformer ratio (CT for
-''' currents, PT for voltages). Power captures interleave six channels per sample (V1, Ia, V2, Ib, V3, Ic,
-''' as RawDataFormatter lays them out); current captures interleave three (Ia, Ib, Ic) or hold one.
+''' Turns captured counts into engineering units before the calculations: each sample plus the DC
+''' offset, times the transformer ratio (CT for currents, PT for voltages), over the channel's scale
+''' factor (probe calibration: counts a volt or an amp), as the demodulation and in-rush code scales.
+''' Power captures interleave six channels per sample (V1, Ia, V2, Ib, V3, Ic, as RawDataFormatter lays
+''' them out); current captures interleave three (Ia, Ib, Ic) or hold one.
 ''' The SCM (EAM) forms take the same factors; their channel set-up data set names the slots.
 ''' </summary>
 Public Class RawDataAdjustment
@@ -33,7 +34,7 @@ Public Class RawDataAdjustment
             Dim offsets() As Double = {voltage_offset, current_offset, voltage_offset, current_offset, voltage_offset, current_offset}
             Dim result(values.Length - 1) As Double
             For i As Integer = 0 To values.Length - 1
-                result(i) = (values(i) - offsets(i Mod 6)) * factors(i Mod 6)
+                result(i) = (values(i) + offsets(i Mod 6)) * factors(i Mod 6)
             Next
             adjusted_data = result
             EmaxCalculations.LogCalculation("AdjustPowerData", True, data_mode)
@@ -58,7 +59,7 @@ Public Class RawDataAdjustment
             Dim factors() As Double = {ct / c_scale_a, ct / c_scale_b, ct / c_scale_c}
             Dim result(values.Length - 1) As Double
             For i As Integer = 0 To values.Length - 1
-                result(i) = (values(i) - offset) * factors(i Mod 3)
+                result(i) = (values(i) + offset) * factors(i Mod 3)
             Next
             adjusted_data = result
             EmaxCalculations.LogCalculation("AdjustCurrentData", True, data_mode)
