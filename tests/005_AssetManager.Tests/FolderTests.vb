@@ -23,6 +23,28 @@ Public Class FolderTests
     End Sub
 
     <Fact>
+    Public Sub AddSegment_FromTheSitesMenuInTheNavigator_SavesTheSegmentAndShowsIt()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout)
+            Dim tree As TreeView = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickMenu(navigator, "menuItemAddSegment")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddSegment")
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Line A")
+                    ProgramBehindTheCheck.Click(window, "btnOk")
+                    tree = CType(ProgramBehindTheCheck.Member(navigator, "TreeViewSegment"), TreeView)
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            ' The segment type (0), under the site, in the navigator's tree; no PdMAEYE asked for (this window links none).
+            Assert.Empty(shown)
+            Assert.Equal(0, CInt(program.Scalar("select s.sg_type_code from segment s join segment_child c on c.child_segment_uuid = s.segment_UUID where s.user_tag_ident = 'Line A' and c.segment_uuid = @root", "@root", program.SiteRoot)))
+            Assert.Equal("Line A", tree.Nodes(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RemoveFolder_Confirmed_RemovesTheEmptyFolder()
         Using program As New ProgramBehindTheCheck()
             Dim folder = program.NewFolder("Old store")

@@ -1313,8 +1313,9 @@ Public Class FormAddSegment
     End Sub
 
     ''' <summary>
-    ''' Folders pass without any check. Any exception counts as nothing selected and is followed by
-    ''' the prompt.
+    ''' Folders pass without any check, and so does a segment when the window has no PdMAEYE link box
+    ''' (this window builds none; Edit Folder links one). Any exception counts as nothing selected
+    ''' and is followed by the prompt.
     ''' </summary>
     Private Function CheckForEAMSelection() As Boolean
         Dim eamSelected As Boolean
@@ -1322,7 +1323,7 @@ Public Class FormAddSegment
             If _setUpSegmentType = 1 Then
                 Return True
             End If
-            If _eamCheckBox.Checked Then
+            If _eamCheckBox IsNot Nothing AndAlso _eamCheckBox.Checked Then
                 If _eamCBL.SelectedIndex >= 0 Then
                     eamSelected = True
                 Else
