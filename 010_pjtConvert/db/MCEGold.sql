@@ -810,6 +810,11 @@ CREATE TABLE [dbo].[eac] (
     [user_serial] nvarchar(255) NULL,
     [user_tag_ident] nvarchar(255) NULL,
     [exe] nvarchar(255) NULL,
+    [conn_info] nvarchar(255) NULL,
+    [local_ip] nvarchar(255) NULL,
+    [ip_filter] nvarchar(255) NULL,
+    [enterprise_id] int NULL,
+    [rstat_type_code] int NULL,
     CONSTRAINT [PK_eac] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO

@@ -41,4 +41,28 @@ Public Class EamAddEditTests
         End Using
     End Sub
 
+    ''' <summary>The PdMAEYE Controller Dashboard (Assets menu) reads the site's EAC, the EAM on it and the folder the EAM is linked to into its tree.</summary>
+    <Fact>
+    Public Sub ControllerDashboard_ListsTheSitesEacWithItsEamAndFolder()
+        Using program As New ProgramBehindTheCheck()
+            Dim eac = Guid.NewGuid, eam = Guid.NewGuid
+            program.Exec("insert into eac (UUID, user_serial, user_tag_ident, conn_info, local_ip, rstat_type_code) values (@e, 'EAC-1', 'Main controller', '10.0.0.5', '10.0.0.5', 1)", "@e", eac)
+            program.Exec("insert into eac_on_site (eac_UUID, site_code) values (@e, @s)", "@e", eac, "@s", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into eam (UUID, user_tag_ident, serial, multi_mode, user_serial, conn_info, rstat_type_code) values (@m, 'Motor 7 EAM', 'EM-1007', '0', 'M7', '10.0.0.31', 1)", "@m", eam)
+            program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@m, @e)", "@m", eam, "@e", eac)
+            program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@f, @m, @s, 1)", "@f", program.NewFolder("Compressor house"), "@m", eam, "@s", ProgramBehindTheCheck.SiteCode)
+            Dim tree As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("showEACManager", "AssetManager")
+                    Dim site = CType(ProgramBehindTheCheck.Member(ProgramBehindTheCheck.OpenForm("FormEACSiteManager"), "eacTV"), TreeView).Nodes(0)
+                    tree = String.Join(">", {site.Text, site.Nodes(0).Text, site.Nodes(0).Nodes(0).Text, site.Nodes(0).Nodes(0).Nodes(0).Text})
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal("Plant>Main controller>Motor 7 EAM>Compressor house", tree)
+        End Using
+    End Sub
+
 End Class

@@ -155,7 +155,7 @@ Partial Public Class FormEACSiteManager
                     ' controller's modules, so two rows with the same serial anywhere flag both.
                     ' This overwrites the text from buildEAMNodeTag, dropping any other suffix.
                     ' The image key still comes from eam_status as set there.
-                    If eacOnSiteSCMAndEAMDS.Tables("q_belmemex_eam").Select("serial='" + eam_datarow("serial").ToString.Trim + "'").Length > 1 Then
+                    If eacOnSiteSCMAndEAMDS.Tables(0).Select("serial='" + eam_datarow("serial").ToString.Trim + "'").Length > 1 Then
                         eam_node_tag.eam_status = FormEACSiteManager.eam_status.duplicate_serials
                         _ipOrDuplicateEAM = True
                         eam_treenode.Text = eam_node_tag.user_tag_ident + " <Duplicate Serials>"
