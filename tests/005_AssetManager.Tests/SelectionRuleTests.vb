@@ -16,6 +16,22 @@ Public Class SelectionRuleTests
     End Sub
 
     <Fact>
+    Public Sub AssetCommand_OnAnAssetDeletedMeanwhile_SaysItIsDeleted()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid As String = program.NewAsset("Motor 9", program.NewFolder("Line 9"))
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            ' Another user removes the motor after this user chose it.
+            program.Exec("delete from asset where UUID = @uuid", "@uuid", asset_uuid)
+
+            Dim shown = MessageBoxAnswerer.Run(Sub() program.AssetManager.methodInterface("assetSummary"), Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Deleted Asset|This Asset has been deleted"}, shown)
+            Assert.Null(ProgramBehindTheCheck.OpenForm("FormAssetSummary"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RemoveAsset_WithoutTheRightAtTheAssetsSite_IsRefused()
         Using program As New ProgramBehindTheCheck()
             Dim asset_uuid As String = program.NewAsset("Motor 9", Guid.NewGuid.ToString.ToUpper)

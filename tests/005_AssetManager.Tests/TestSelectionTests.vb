@@ -55,6 +55,40 @@ Public Class TestSelectionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TestSelection_Test_HandsTheTestToComponent1()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = SeedAssetWithPreTestNote(program)
+            ' The licence's MCE voltage limit, the login's preferences, and the tester number the MCE's start-up leaves with no tester.
+            program.Form.activeSelection.AppSecurity.Tables.Add("mce").Columns.Add("Voltage", GetType(Integer))
+            program.Form.activeSelection.AppSecurity.Tables("mce").Rows.Add(5000)
+            program.Form.ReloadPreferences()
+            program.Form.activeSelection.hardWare.ZNumber = "0"
+            program.Form.getComponentRef("MCERunNet").Setup()
+            ' Its rated volts (9), amps (8) and frequency (10), which the MCE scales its readings by, and its test location of the AC Standard test.
+            For Each plate In {({9, 460}), ({8, 50}), ({10, 60})}
+                program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
+                             "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq) values (@id, 3, 'BELMEMEX', 1, 1, @id, @id);" &
+                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, 1)",
+                             "@id", plate(0), "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@value", plate(1))
+            Next
+            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 5, 1, 1, 1, 1)", "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("testSelection", "AssetManager")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType.Name = "FormTestSelection" Then CType(ProgramBehindTheCheck.Member(window, "ButtonTest"), Button).PerformClick()
+                End Sub)
+
+            ' Component "1" (MCE) opened its AC Standard Test on the motor; the selection window closed.
+            Assert.Empty(shown)
+            Assert.StartsWith("AC Standard Test (Motor 4 - ", ProgramBehindTheCheck.OpenForm("StandardTest").Text)
+            Assert.Null(ProgramBehindTheCheck.OpenForm("FormTestSelection"))
+        End Using
+    End Sub
+
     ''' <summary>An asset in a folder of the site, selected, with the pre-test note of the AC Standard test (5) defined; practice mode, the right to test.</summary>
     Private Function SeedAssetWithPreTestNote(program As ProgramBehindTheCheck) As String
         ' The site's enterprise and site numbers (the messages' keys are made from them); the system agent, author of the pre-test notes.
