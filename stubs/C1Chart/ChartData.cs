@@ -293,12 +293,14 @@ namespace C1.Win.C1Chart
         public int Length => _values.Count;
         public int Count => _values.Count;
 
-        /// <summary>Replaces the values with a copy of the given array (or one-dimensional collection).</summary>
+        /// <summary>Replaces the values with a copy of the given array (or one-dimensional collection). Text that is no
+        /// number is no value the chart takes: that point stays at its index, as in a series without X values
+        /// (FormTrendPlotChart gives its X as time labels and reads its points by index).</summary>
         public void CopyDataIn(object data)
         {
             _values.Clear();
             if (data is IEnumerable e && !(data is string))
-                foreach (object o in e) _values.Add(o);
+                foreach (object o in e) _values.Add(o is string s && !double.TryParse(s, out _) ? (double)_values.Count : o);
             else if (data != null)
                 _values.Add(data);
             _owner.Changed();
