@@ -13,19 +13,21 @@
 //                           (eac_task_package) is written and the row marked completed; the reply is showTaskState
 //                           (task_uuid, local_completed, network_completed) and, for a completed task,
 //                           syncRetrievedData to the task's agent under the task's id. getMeventNumData (the trend
-//                           plot's data) packs the measurements of the EAM, getTestHistoryEventPackage (the historian's
-//                           Get Tests) the asset's test events in the time range (a TestHistoryEventPackage): a stand-in
-//                           EAM has taken none, so its package is empty.
+//                           plot's data) packs the asset's stored readings of the test type asked (see MeventNumData),
+//                           getTestHistoryEventPackage (the historian's Get Tests) the asset's test events in the time
+//                           range (a TestHistoryEventPackage): a stand-in EAM has taken none, so its package is empty.
 // Other commands get no reply (pingStatus is sent without waiting for one; no screen reads it).
 // Settings (appsettings.json or command line, e.g. --Eac:Uuid=...): "Eac:Uuid" (no EAC runs without one),
 // "Eac:RequestTopic", "Eac:ReplyTopic", "Eac:Eams" (the EAMs on the EAC: Name, Serial, Online), "Eac:Database".
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using System.Text;
 using System.Text.Json;
 using System.Text.Json.Nodes;
 using System.Threading;
+using System.Xml.Linq;
 using Amqp;
 using Amqp.Framing;
 using Microsoft.Data.SqlClient;
@@ -155,8 +157,9 @@ namespace ServiceBusStandIn
             if (completed == "1") return true;
             var noun = JsonNode.Parse(request, documentOptions: new JsonDocumentOptions { AllowTrailingCommas = true })?.AsObject().First();
             string package;
+            var asked = noun?.Value?["dataArea"]?.AsObject().Skip(1).FirstOrDefault().Value;
             if (noun?.Key == "getMeventNumData")
-                package = Reply("showMeventNumData", agent, task_uuid.ToString(), "", new JsonObject { ["message"] = MessageBlock("getMeventNumData"), ["package"] = new JsonArray() });
+                package = Reply("showMeventNumData", agent, task_uuid.ToString(), "", MeventNumData(connection, (string)asked?["asset_uuid"], (string)asked?["test_type_id"]));
             else if (noun?.Key == "getTestHistoryEventPackage")
                 package = new JsonObject { ["Success"] = 1, ["MessageCode"] = 1, ["MessageText"] = "", ["testEventNumTemplate"] = new JsonArray(), ["testEventScalarTemplate"] = new JsonArray(), ["testEventEntries"] = new JsonArray() }.ToJsonString();
             else return false;
@@ -173,6 +176,33 @@ namespace ServiceBusStandIn
                 mark.ExecuteNonQuery();
             }
             return true;
+        }
+
+        /// <summary>The trend plot's data: the readings the EAC's EAMs took of the asset in tests of the type asked (its
+        /// measurement events: test events of measurement source 3, the mevent_num_data of the asset's measurement
+        /// locations at their times), a package per measurement type whose data is its rows (gmt_event, lc_status,
+        /// data_value) as a DataSet's XML in UTF-16, base64, as FormTrendPlotChart reads it.</summary>
+        JsonObject MeventNumData(SqlConnection connection, string asset, string test_type)
+        {
+            var rows = new List<object[]>();
+            using (var read = new SqlCommand("select r.belmemex_mloc_type_id, r.belmemex_ml_name, d.eu_db_site, d.eu_db_id, d.eu_type_code, d.gmt_event, d.lc_status, d.data_value from belmemex_test_event e" +
+                " join meas_location l on l.asset_UUID = e.asset_UUID and l.lc_belmemex_as_sect_id = e.belmemex_as_sect_id join mevent_num_data d on d.meas_loc_UUID = l.UUID and d.gmt_event = e.gmt_event" +
+                " join ref_belmemex_meas_loc r on r.belmemex_mloc_id = l.lc_belmemex_mloc_id and r.belmemex_as_sect_id = l.lc_belmemex_as_sect_id" +
+                " where e.asset_UUID = @asset and e.test_type_id = @type and e.measurement_source = 3 order by r.belmemex_mloc_type_id, d.gmt_event", connection))
+            {
+                read.Parameters.AddWithValue("@asset", asset ?? "");
+                read.Parameters.AddWithValue("@type", test_type ?? "");
+                using var row = read.ExecuteReader();
+                while (row.Read()) { var values = new object[row.FieldCount]; row.GetValues(values); rows.Add(values); }
+            }
+            var packages = new JsonArray();
+            foreach (var type in rows.GroupBy(r => r[0].ToString()))
+            {
+                var data = new XElement("NewDataSet", type.Select(r => new XElement("Table", new XElement("gmt_event", ((DateTime)r[5]).ToString("s")), new XElement("lc_status", r[6]), new XElement("data_value", Convert.ToString(r[7], CultureInfo.InvariantCulture)))));
+                var first = type.First();
+                packages.Add(new JsonObject { ["belmemex_mloc_type_id"] = type.Key, ["belmemex_ml_name"] = first[1].ToString(), ["eu_db_site"] = first[2].ToString(), ["eu_db_id"] = first[3].ToString(), ["eu_type_code"] = first[4].ToString(), ["data"] = Convert.ToBase64String(Encoding.Unicode.GetBytes(data.ToString())) });
+            }
+            return new JsonObject { ["asset_uuid"] = asset, ["test_type_id"] = test_type, ["package"] = packages, ["message"] = MessageBlock("getMeventNumData") };
         }
 
         /// <summary>data_value as the data layer stores it: UTF-16 text after its mark, or plain ASCII.</summary>

@@ -26,44 +26,65 @@ Public Class EacBusTests
     End Sub
 
     ''' <summary>
-    ''' The trend plot of a folder with an EAM of an EAC (command showCase1TrendPlot, on the folder chosen in the
-    ''' navigator): the navigator queues the task in the database, tells the EAC and asks for the task's state while it
-    ''' shows its waiting notice; the EAC carries the task out (its package row, the queue row marked completed) and
-    ''' answers; the navigator reads the package and, the stand-in EAM having taken no measurements, tells the user there
-    ''' is no data for the plot yet; the waiting notice closes by itself soon after the answer (not at its 60 s time-out).
+    ''' The trend plot of a segment with an EAM of an EAC (command showCase1TrendPlot, on the segment chosen in the
+    ''' navigator, for the test type of the historian's KPI, Total power: 13): the navigator queues the task in the
+    ''' database, tells the EAC and asks for the task's state while it shows its waiting notice; the EAC carries the task
+    ''' out (its package row, the queue row marked completed) from the readings it took of the segment's motor and
+    ''' answers; the navigator reads the package and opens the trend chart, a series a measurement with its two readings;
+    ''' the waiting notice closes by itself soon after the answer (not at its 60 s time-out). Asked for a test type of
+    ''' which the EAC has no readings, the user is told there is no data for the plot.
     ''' </summary>
     <Fact>
-    Public Sub TrendPlot_OfAFolder_IsCarriedOutByTheEacAndAnswered()
+    Public Sub TrendPlot_OfASegment_IsCarriedOutByTheEacAndShowsItsReadings()
         Dim eac_uuid = Guid.NewGuid.ToString
         Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007"}, ProgramBehindTheCheck.GetField(program, "_server").ConnectionString(ProgramBehindTheCheck.DatabaseName) & ";Encrypt=False")
             Dim folder = program.NewFolder("Compressor house")
-            program.NewAsset("Motor 7", folder)
+            program.Exec("update segment set sg_db_site = '0000000000000000', sg_type_code = 0 where segment_UUID = @uuid", "@uuid", folder)
+            Dim motor = program.NewAsset("Motor 7", folder)
+            ' Two power tests the EAM took (measurement source 3), at 10:00 and 10:05, with four of their readings.
+            For i = 0 To 1
+                program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status, UUID, rstat_type_code) values (@asset, @at, 13, 1, @site, 2, 3, 1, @uuid, 1)",
+                             "@asset", motor, "@at", "2026-12-14 10:0" & 5 * i & ":00", "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString)
+            Next
+            For Each mloc In {6, 9, 69, 70}
+                Dim location = Guid.NewGuid
+                program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @asset, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
+                             "@uuid", location, "@mloc", mloc, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(motor))
+                For i = 0 To 1
+                    program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, @at, 0, @value, 'BELMEMEX', 1, 1)",
+                                 "@site", ProgramBehindTheCheck.SiteCode, "@location", location, "@at", "2026-12-14 10:0" & 5 * i & ":00", "@value", mloc + i + 0.5)
+                Next
+            Next
             Dim eam_uuid = Guid.NewGuid.ToString
             program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
             program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@eam, @eac)", "@eam", eam_uuid, "@eac", eac_uuid)
             program.Form.activeSelection.appMode = Global.belmemex.util.AppMode.Live
             Dim bus = StartBus(program)
             Try
-                Dim queue As DataTable = Nothing
                 Dim answered As DateTime = DateTime.MaxValue
-                Dim noticeClosed As DateTime
+                Dim closedAfter As TimeSpan
+                Dim plotted As List(Of String) = Nothing
                 Dim boxes = MessageBoxAnswerer.Run(
                     Sub()
                         Dim navigator = program.OpenNavigatorAtSite()
                         ProgramBehindTheCheck.ClickFolder(navigator, "Compressor house")
                         ' The user's click in the navigator activates it (no window manager here to do it).
                         ProgramBehindTheCheck.RaiseOn(navigator, "OnActivated", EventArgs.Empty)
+                        program.Form.activeSelection.historian.HistorianTestTypeID = 13
                         program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
-                        noticeClosed = DateTime.Now
+                        closedAfter = DateTime.Now - answered
+                        ' The chart's series (the last one is its cursor) and their readings (the minutes between are its holes).
+                        Dim series = ProgramBehindTheCheck.Member(ProgramBehindTheCheck.OpenForm("FormTrendPlotChart"), "C1Chart2").ChartGroups.Group0.ChartData.SeriesList
+                        plotted = Enumerable.Range(0, series.Count - 1).Select(Function(n) CStr(series(n).Label) & ": " & String.Join(" ", CType(series(n).Y, IEnumerable).Cast(Of Object)().Select(Function(y) CDbl(y)).Where(Function(y) y > 0.01))).ToList()
+                        program.Form.activeSelection.historian.HistorianTestTypeID = 11
+                        program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
                         navigator.Close()
                         Application.DoEvents()
                     End Sub, Function(caption, text) DialogResult.OK,
                     Sub(window)
                         If window.GetType.Name <> "formAwaitingTask" Then Return
                         Dim until = DateTime.Now.AddSeconds(30)
-                        Do
-                            queue = program.Pdl.getEACTaskQueue().Tables(0)
-                            If (queue.Rows.Count = 1 AndAlso queue.Rows(0)("completed").ToString = "1") OrElse DateTime.Now > until Then Exit Do
+                        Do While program.Pdl.getEACTaskQueue().Tables(0).Select("completed <> '1'").Length > 0 AndAlso DateTime.Now < until
                             Application.DoEvents()
                             Threading.Thread.Sleep(100)
                         Loop
@@ -75,14 +96,10 @@ Public Class EacBusTests
                         answered = DateTime.Now
                     End Sub, 90000)
 
-                Assert.True(noticeClosed - answered < TimeSpan.FromSeconds(10), "the waiting notice closed " & (noticeClosed - answered).TotalSeconds & " s after the answer")
+                Assert.True(closedAfter < TimeSpan.FromSeconds(10), "the waiting notice closed " & closedAfter.TotalSeconds & " s after the answer")
+                Assert.Equal({"CurrentFundRMSavg_43: 6.5 7.5", "VoltLtLFundRMSavg_12: 9.5 10.5", "KW_PhaseTotal_69: 69.5 70.5", "PF_PhaseAverage_72: 70.5 71.5"}, plotted)
                 Assert.Equal(1, boxes.Count)
                 Assert.StartsWith("Trend Plot|No data was found for trend plot chart.", boxes(0))
-                Assert.Equal(1, queue.Rows.Count)
-                Assert.Contains("getMeventNumData", queue.Rows(0)("data_value").ToString)
-                Assert.Equal("1", queue.Rows(0)("completed").ToString)
-                Dim package = program.Pdl.getEACTaskPackageList(queue.Rows(0)("task_uuid").ToString).Tables(0)
-                Assert.Contains("showMeventNumData", package.Rows(0)("data_value").ToString)
             Finally
                 CType(bus.CloseComponent(), Threading.Tasks.Task).Wait()
             End Try
