@@ -22,14 +22,14 @@ Public Class SignalRulesTests
     End Function
 
     <Fact>
-    Public Sub PowerCounts_LessTheOffset_OverScale_TimesTransformer_ChannelByChannel()
+    Public Sub PowerCounts_PlusTheOffset_TimesTransformerOverScale_ChannelByChannel()
         ' One sample: V1, I1, V2, I2, V3, I3 in counts.
         Dim raw As Integer() = {1000, 200, 1010, 210, 1020, 220}
-        Dim args As Object() = {raw, Nothing, 10, 5, 4, 100, 50, 40, CSng(5), CSng(2), CSng(10), CSng(20)}
+        Dim args As Object() = {raw, Nothing, 10.0, 5.0, 2.0, 100.0, 50.0, 20.0, CSng(5), CSng(2), CSng(10), CSng(20)}
         Assert.True(CBool(Invoke(Adjustment, "AdjustPowerData", args)))
         Dim adjusted = CType(args(1), Double())
-        ' Volts: (count - 20) / scale (counts a volt) * PT 2; amps: (count - 10) / scale * CT 5.
-        Dim expected = {(1000 - 20) / 10 * 2, (200 - 10) / 100 * 5, (1010 - 20) / 5 * 2, (210 - 10) / 50 * 5, (1020 - 20) / 4 * 2, (220 - 10) / 40 * 5}
+        ' Volts: (count + 20) * PT 2 / scale (counts a volt); amps: (count + 10) * CT 5 / scale (counts an amp), as the in-rush code scales.
+        Dim expected = {(1000 + 20) * 2 / 10, (200 + 10) * 5 / 100, (1010 + 20) * 2 / 5, (210 + 10) * 5 / 50, (1020 + 20) * 2 / 2, (220 + 10) * 5 / 20}
         For i = 0 To 5
             Assert.Equal(expected(i), adjusted(i), 9)
         Next
