@@ -97,19 +97,19 @@ namespace EmaxHW
             return result;
         }
 
-        /// <summary>An in-rush capture: the currents of a start, six times the load current falling to it over the first second.</summary>
+        /// <summary>An in-rush capture: the current of the asked channel (Area 1 to 3) over SampNum line cycles of SampFreqFactor
+        /// samples each (as EmaxCalculations.Startup reads it), a start at six times the load current falling to it over the first second.</summary>
         public int CaptureInRush(int SampNum, int LineFreq, float SampFreqFactor, ref object RawData, ref float SampFreq, ref short DataQuality,
                                  short Area, int TriggerType, object TriggerCurrent, float CalValue, float CurrentTransformer, int PreTriggerLengthIndex,
                                  ref string Message, string Location, object IsPractice, short powerType = 1)
         {
             SampFreq = SampFreqFactor * LineFreq;
-            var data = new int[SampNum * 3];
-            for (int n = 0; n < SampNum; n++)
+            var data = new int[SampNum * (int)SampFreqFactor];
+            for (int n = 0; n < data.Length; n++)
             {
                 double t = n / (double)SampFreq;
                 double envelope = 1 + 5 * Math.Max(0, 1 - t);
-                for (int p = 0; p < 3; p++)
-                    data[n * 3 + p] = Counts(envelope * Current(p, t, LineFreq), AmpsPerCount);
+                data[n] = Counts(envelope * Current(Area - 1, t, LineFreq), AmpsPerCount);
             }
             RawData = data;
             Message = "";

@@ -1,11 +1,12 @@
 ''' <summary>
-''' The current tests (rotor evaluation) captured on the P-series board's stand-in through ClsTest and calculated
+''' The current tests (rotor evaluation, eccentricity, in-rush) captured on the P-series board's stand-in through ClsTest and calculated
 ''' (calculations.RotEval), as EmaxInterface runs them.
 ''' </summary>
 Public Class CurrentTestTests
     Private Shared ReadOnly Test As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ClsTest")
     Private Shared ReadOnly RotorCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.RotEval")
     Private Shared ReadOnly EccentricityCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Eccen")
+    Private Shared ReadOnly InRushCalculation As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.InRush")
     Private Shared ReadOnly TestData As Type = ProgramComponents.LibraryType("ZenroLin.belmemex", "ZenroLin.belmemex.emax.ActiveTestData")
 
     <Fact>
@@ -59,5 +60,37 @@ Public Class CurrentTestTests
         Assert.InRange(CSng(atd.eccen.CurrentTotRMS2), 19.95, 20.05)
         Assert.InRange(CSng(atd.eccen.CurrentTotRMSImbal), 0.0, 0.05)
         Assert.Equal(60.0, CDbl(atd.eccen.MaxAmpFreq1), 2)
+    End Sub
+    <Fact>
+    Public Sub InRush_CapturedOnTheBoard_GivesTheStartsCurrentCycleByCycle()
+        Using program As New ProgramBehindTheCheck
+            Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
+            ' The tester's capabilities, which the test selection's set-up panel sets (a P-series board).
+            program.Emax.testSelection()
+            Dim atd As Object = Activator.CreateInstance(TestData)
+            atd.setUiRef(program.Form)
+            atd.com.m_TestTypeId = 12
+            atd.com.m_Mode = ZenroLin.belmemex.emax.Mode.demand
+            With atd.inrush
+                .CarrierFreq = 60
+                .CaptureLength = 2
+                .CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.OVERSAMPLING
+                .ProbeSetting = 1
+                .CurrentTransformer = 1
+            End With
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   Assert.True(Activator.CreateInstance(Test, refs).InRushCapture(atd, CShort(1)))
+                                                   Assert.True(Activator.CreateInstance(InRushCalculation, refs, atd).CalcSpectrum(False, CShort(1)))
+                                               End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            ' 2 s of 60 Hz cycles (16 samples each, 960 a second), the RMS of each: the start at six times the board's
+            ' 20 A (its peak, at 0 s), falling to the 20 A of the running motor (with its 1 % ripple) after a second.
+            Dim rms As Double() = atd.inrush.RMSData
+            Assert.Equal(120, rms.Length)
+            Assert.InRange(rms(0), 118.0, 122.0)
+            Assert.InRange(rms(119), 19.8, 20.4)
+            Assert.Equal(rms(0), CDbl(atd.inrush.m_PeakAmp), 3)
+            Assert.Equal(0.0, CDbl(atd.inrush.m_PeakTime))
+        End Using
     End Sub
 End Class
