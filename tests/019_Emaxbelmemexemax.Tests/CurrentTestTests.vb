@@ -1,5 +1,5 @@
 ''' <summary>
-''' The current tests (rotor evaluation, eccentricity, in-rush) captured on the P-series board's stand-in through ClsTest and calculated
+''' The current tests (rotor evaluation, DC current, eccentricity, in-rush) captured on the P-series board's stand-in through ClsTest and calculated
 ''' (calculations.RotEval), as EmaxInterface runs them.
 ''' </summary>
 Public Class CurrentTestTests
@@ -36,6 +36,29 @@ Public Class CurrentTestTests
         Assert.InRange(CSng(atd.RotEval.Spec.CurrentTotRMS3_Spectrum), 19.95, 20.05)
         Assert.Equal(60.0, CDbl(atd.RotEval.Spec.MaxAmpFreq1_Spectrum), 2)
         Assert.InRange(CDbl(atd.RotEval.Spec.MaxAmp1_Spectrum), 20 * Math.Sqrt(2) * 0.99, 20 * Math.Sqrt(2) * 1.01)
+    End Sub
+    <Fact>
+    Public Sub DcCurrent_CapturedOnTheBoard_GivesEachPhasesLevel()
+        Dim program = ProgramComponents.WithPSeriesBoard()
+        Dim refs As Object = program.References()
+        Dim atd As Object = Activator.CreateInstance(TestData)
+        atd.setUiRef(program)
+        atd.com.m_TestTypeId = 20
+        atd.com.m_AssetSummary = ProgramComponents.OneRow("q_belmemex_as_sum", "eu_db_site", "", "eu_db_id", "", "belmemex_as_nc_type_id", "", "data_value", "")
+        With atd.RotEval
+            .CarrierFreq = 60
+            .CurrentScaleFactorA = 100 : .CurrentScaleFactorB = 100 : .CurrentScaleFactorC = 100
+            .CurrentTransformer = 1
+            .WindowsFunction = CShort(0)
+        End With
+        Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                               Assert.True(Activator.CreateInstance(Test, refs).RotEvalCurrentCapture(atd, CShort(2)))
+                                               Assert.True(Activator.CreateInstance(RotorCalculation, refs, atd).CalcSpectrum(False, False, CShort(2)))
+                                           End Sub, Function(caption, text) DialogResult.OK)
+        Assert.Empty(boxes)
+        ' The board's DC supply: 20 A on each phase.
+        Assert.Equal(20.0, CDbl(atd.RotEval.Spec.CurrentTotRMS1_Spectrum), 3)
+        Assert.Equal(20.0, CDbl(atd.RotEval.Spec.CurrentTotRMS3_Spectrum), 3)
     End Sub
     <Fact>
     Public Sub Eccentricity_CapturedOnTheBoard_GivesItsCurrentsAndTheirBalance()
