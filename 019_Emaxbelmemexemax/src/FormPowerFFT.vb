@@ -512,13 +512,17 @@ Partial Public Class FormPowerFFT
 
             ' SelectOptLinear first resets PlotMode to LinearPlot. Without it, PlotMode would
             ' still be dBPlot here, so SelectOptDB would return on its guard and leave the freshly
-            ' calculated data unconverted.
+            ' calculated data unconverted. The fresh data is linear, so it runs as before
+            ' initialization (no conversion from dB).
+            isFormInitialize = False
             If optLinear.Checked Then
                 SelectOptLinear()
             Else
                 SelectOptLinear()
+                isFormInitialize = True
                 SelectOptDB()
             End If
+            isFormInitialize = True
 
             lblValProbeSetting.Text = FormControlSharedMethods.GetProbeIdDisplay(Me, atd.power.ProbeSetting, Nothing)
             _chartingRef.EditChartInfo(atd.power.Pw_FFT.dsChartXML, lblProbeSetting.Text, lblValProbeSetting.Text, "", True)

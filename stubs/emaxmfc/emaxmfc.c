@@ -341,8 +341,10 @@ static int power_results(const double *raw, double *r, int seq, int config, int 
  * Chart type 14 fills the power results (the ClsVariableType slots; for a DC test, PowerType 2, the levels
  * are kept and there is no fundamental); chart type 1 gives the
  * instantaneous power of each phase and their sum (4 values a sample, in kW); chart type 15 the same
- * per-phase power; chart type 16 the fundamental phasors (RMS, degrees) of V1, V2, V3, I1, I2, I3
- * (12 values). Any other chart type is not calculated (returns 0). */
+ * per-phase power; chart type 4 the spectrum of each phase's instantaneous power (kW, three values a line:
+ * phases 1-3, lines 0..NumSamples/2-1, as the Power FFT window and its waterfall read them); chart type 16
+ * the fundamental phasors (RMS, degrees) of V1, V2, V3, I1, I2, I3 (12 values). Any other chart type is not
+ * calculated (returns 0). */
 int CalcPowerItems(double *arr, double *arr2, int ChartType, short PhaseSeq, short PhaseConfig, int missingCurrent,
                    int NumSamples, float SampFreq, short Windowf, short PowerType, short TechType)
 {
@@ -362,6 +364,16 @@ int CalcPowerItems(double *arr, double *arr2, int ChartType, short PhaseSeq, sho
             arr2[i * 4 + 3] = total;
         }
         return 1;
+    case 4: {
+        double *x = (double *)malloc(sizeof(double) * (size_t)n), *spec = (double *)malloc(sizeof(double) * (size_t)(n / 2));
+        for (int p = 0; p < 3; p++) {
+            for (int i = 0; i < n; i++) x[i] = arr[i * 6 + 2 * p] * arr[i * 6 + 2 * p + 1] / 1000.0;
+            amplitude_spectrum(x, n, Windowf, spec);
+            for (int k = 0; k < n / 2; k++) arr2[k * 3 + p] = spec[k];
+        }
+        free(x); free(spec);
+        return 1;
+    }
     case 16: {
         double *x = (double *)malloc(sizeof(double) * (size_t)n);
         for (int i = 0; i < n; i++) x[i] = arr[i * 6];

@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' A saved power test corrected in its result window, with the main program behind the licence check on the SQL Server
 ''' stand-in: opened from the history (waterfall) view's "Open Test Data", corrected through Options, Correct Displayed
-''' Data (FormCorrectionsDialog), recalculated, and stored through File, Save Changed Data (the data layer's postTestChanges),
+''' Data (FormCorrectionsDialog), recalculated and redrawn, and stored through File, Save Changed Data (the data layer's postTestChanges),
 ''' its swapped channels with it (the test's raw data re-saved).
 ''' </summary>
 Public Class CorrectionTests
@@ -60,6 +60,9 @@ Public Class CorrectionTests
             Assert.Empty(MessageBoxAnswerer.Run(Sub() ProgramBehindTheCheck.Invoke(waterfall, "OpenTestDataToolStripMenuItem_Click", Nothing, EventArgs.Empty), Function(caption, text) DialogResult.OK))
             Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormPowerFFT")
 
+            ' Its Power FFT: phase 1's power (V1 x I1) has its line at twice the line frequency, 120 V x 10 A = 1.2 kW.
+            Assert.Equal(1.2, PowerFftAt120Hz(window, atd), 2)
+
             ' Options, Correct Displayed Data: the PT ratio made 2, the currents I1 and I2 swapped, OK (and not saved yet when the dialog asks on closing).
             Dim boxes = MessageBoxAnswerer.Run(Sub() MenuItem(window, "Options", "Correct Displayed Data").PerformClick(), Function(caption, text) DialogResult.No,
                 Sub(dialog)
@@ -75,6 +78,8 @@ Public Class CorrectionTests
             Assert.Equal(2.0F, CSng(atd.power.PotentialTransformer))
             Assert.Equal(240.0, CDbl(atd.com.vType.VoltLtLFundRMS1_0) / Math.Sqrt(3), 1)
             Assert.False(CBool(atd.com.m_IsChangeSaved))
+            ' The window redrawn with them: V1 (240 V) x I2 (swapped in), 2.4 kW.
+            Assert.Equal(2.4, PowerFftAt120Hz(window, atd), 2)
 
             ' File, Save Changed Data: the corrected results stored (240 V line to neutral), the corrected PT ratio with the
             ' test's own values (location 97), the test's header (belmemex_test_event) stamped with the time of the change, and
@@ -92,6 +97,13 @@ Public Class CorrectionTests
             waterfall.Close()
         End Using
     End Sub
+
+    ''' <summary>The Power FFT window's phase 1 line at 120 Hz (its chart's X in hertz), in kW.</summary>
+    Private Shared Function PowerFftAt120Hz(window As Form, atd As Object) As Double
+        Dim series As Object = CType(window.Controls.Find("chart", True).First, Object).ChartGroups(CInt(atd.power.Pw_FFT.chGroup_Prm)).ChartData.SeriesList(0)
+        Dim x = CType(series.X, IEnumerable).Cast(Of Object).Select(Function(v) CDbl(v)).ToList
+        Return CDbl(CType(series.Y, IEnumerable).Cast(Of Object).ElementAt(x.FindIndex(Function(f) Math.Abs(f - 120) < 0.01)))
+    End Function
 
     Private Shared Function LineToNeutralVolts(program As ProgramBehindTheCheck) As Double
         Return CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 79"))
