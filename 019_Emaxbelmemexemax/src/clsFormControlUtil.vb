@@ -679,7 +679,7 @@ Partial Public Class ClsFormControlUtil
                     Me.RefreshTestHistory(atd.com.m_AssetUUID)
                     ' History is refreshed and the data marked saved only after Save returns True;
                     ' the message prompt follows.
-                    setDataSaved(atd)
+                    setDataSaved(atd, True)
                     createTestMessage(atd.com.m_AssetOrgSite, atd.com.m_AssetUUID, atd.com.m_BelmemexAssetSectionId, atd.com.m_TestTypeId, atd.com.m_AssetName)
                 Else
                     InformUser.ProgramError(MultiLang.Translate("Saving Data Failed"), MultiLang.Translate("Error"))

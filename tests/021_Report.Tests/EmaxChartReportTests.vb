@@ -239,14 +239,14 @@ Public Class EmaxChartReportTests
                     spectrum.SaveTestDataMenu.PerformClick()
                     spectrum.Close()
                 End Sub,
-                Function(caption, text) If(caption = "Compose Message" OrElse caption = "Data Changed", DialogResult.No, DialogResult.OK),
+                Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK),
                 Sub(speed_warning)
                     ' The speed check asks which speed to take: the pole pass speed.
                     If speed_warning.GetType.Name <> "FormDemodAutoSpeedWarning" Then Return
                     speed_warning.GetType.GetMethod("chkSpeedFromFP_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(speed_warning, {Nothing, EventArgs.Empty})
                     CType(speed_warning.Controls.Find("cmdAccept", True).Single, Button).PerformClick()
                 End Sub)
-            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes.Take(2))
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
         End Using
     End Sub
 
