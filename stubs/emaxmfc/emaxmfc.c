@@ -337,11 +337,30 @@ static int power_results(const double *raw, double *r, int seq, int config, int 
     return 1;
 }
 
+/* Channel c of a power capture in the order the V/C windows read: V1, I1, V2, I2, V3, I3, V1-2, V2-3, V3-1. */
+static void vc_channel(const double *arr, int n, int c, double *x)
+{
+    for (int i = 0; i < n; i++)
+        x[i] = c < 6 ? arr[i * 6 + c] : arr[i * 6 + 2 * (c - 6)] - arr[i * 6 + 2 * ((c - 5) % 3)];
+}
+
+/* Harmonic h of x at the fundamental f (cycles a sample): peak amplitude and angle; order 0 is the mean;
+ * 0 at or past half the sampling rate. */
+static void harmonic(const double *x, int n, double f, int h, double *amp, double *ang)
+{
+    *amp = 0; *ang = 0;
+    if (h == 0) *amp = mean_of(x, n);
+    else if (f > 0 && h * f < 0.5) phasor(x, n, h * f, amp, ang);
+}
+
 /* The power calculations of a capture (six interleaved channels, NumSamples samples at SampFreq).
  * Chart type 14 fills the power results (the ClsVariableType slots; for a DC test, PowerType 2, the levels
  * are kept and there is no fundamental); chart type 1 gives the
  * instantaneous power of each phase and their sum (4 values a sample, in kW); chart type 15 the same
- * per-phase power; chart type 4 the spectrum of each phase's instantaneous power (kW, three values a line:
+ * per-phase power; chart type 2 the spectrum (peak amplitudes) of the nine V/C channels (nine values a line, in
+ * vc_channel's order, lines 0..NumSamples/2-1: the V/C FFT window and its waterfalls); chart type 3 their
+ * harmonics (RMS, nine values an order, orders 0..50: the V/C Harmonics window); chart type 5 each phase's
+ * power at the harmonic orders 0..24 (kW, three values an order: the Power Harmonics window); chart type 4 the spectrum of each phase's instantaneous power (kW, three values a line:
  * phases 1-3, lines 0..NumSamples/2-1, as the Power FFT window and its waterfall read them); chart type 16
  * the fundamental phasors (RMS, degrees) of V1, V2, V3, I1, I2, I3 (12 values). Any other chart type is not
  * calculated (returns 0). */
@@ -372,6 +391,30 @@ int CalcPowerItems(double *arr, double *arr2, int ChartType, short PhaseSeq, sho
             for (int k = 0; k < n / 2; k++) arr2[k * 3 + p] = spec[k];
         }
         free(x); free(spec);
+        return 1;
+    }
+    case 2:
+    case 3:
+    case 5: {
+        double *x = (double *)malloc(sizeof(double) * (size_t)n), *y = (double *)malloc(sizeof(double) * (size_t)n);
+        vc_channel(arr, n, 0, x);
+        double f = crossing_frequency(x, n), a, t, b, u;
+        for (int c = 0; c < (ChartType == 5 ? 3 : 9); c++) {
+            vc_channel(arr, n, ChartType == 5 ? 2 * c : c, x);
+            if (ChartType == 2) {
+                amplitude_spectrum(x, n, Windowf, y);
+                for (int k = 0; k < n / 2; k++) arr2[k * 9 + c] = y[k];
+            } else if (ChartType == 3) {
+                for (int h = 0; h <= 50; h++) { harmonic(x, n, f, h, &a, &t); arr2[h * 9 + c] = h ? a / sqrt(2.0) : a; }
+            } else {
+                vc_channel(arr, n, 2 * c + 1, y);
+                for (int h = 0; h <= 24; h++) {
+                    harmonic(x, n, f, h, &a, &t); harmonic(y, n, f, h, &b, &u);
+                    arr2[h * 3 + c] = (h ? a * b / 2 * cos(t - u) : a * b) / 1000.0;
+                }
+            }
+        }
+        free(x); free(y);
         return 1;
     }
     case 16: {
