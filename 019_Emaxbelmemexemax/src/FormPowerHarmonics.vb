@@ -351,7 +351,7 @@ Public Class FormPowerHarmonics
             ' one from UI.
             _chartingRef = UI.getComponentRef("Charting")
 
-            power = New calculations.Power(UI, atd)
+            power = New calculations.Power(_refs, atd)
 
             ' Call subroutine that plots the chart
             _powerGraphs.Harmonics(chart, ChartLegend, atd)
@@ -446,6 +446,8 @@ Public Class FormPowerHarmonics
             ' ----------Initialize slider bar for zoom -----------------------------
             _chartingRef.SetSlider(chart.ChartArea.AxisX, chart.ChartGroups(CInt(atd.power.pw_Harm.chGroup_Prm)), ScrollHChart, cboScale.SelectedIndex)
             ' -------------Initialize switches (on, shows data ------------
+            ' The freshly calculated data is linear, so the switch runs as at the form's opening (no conversion from dB).
+            isFormInitialize = False
             optLinear.Checked = True
             ScrollHChart.Value = 0
 
@@ -455,6 +457,7 @@ Public Class FormPowerHarmonics
                 SelectOptLinear()
                 SelectOptDB()
             End If
+            isFormInitialize = True
             lblValProbeSetting.Text = FormControlSharedMethods.GetProbeIdDisplay(Me, atd.power.ProbeSetting, Nothing)
             _chartingRef.EditChartInfo(atd.power.pw_Harm.dsChartXML, lblProbeSetting.Text, lblValProbeSetting.Text, "", True)
         Catch ex As Exception

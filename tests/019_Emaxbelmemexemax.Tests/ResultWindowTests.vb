@@ -46,4 +46,46 @@ Public Class ResultWindowTests
             Next
         End Using
     End Sub
+
+    ''' <summary>Y of a window's chart series at X (the window's group: its test data's chGroup_Prm).</summary>
+    Private Shared Function ChartValue(window As Form, group As Object, series As Integer, x As Double) As Double
+        Dim s As Object = CType(window.Controls.Find("chart", True).First, Object).ChartGroups(CInt(group.chGroup_Prm)).ChartData.SeriesList(series)
+        Dim xs = CType(s.X, IEnumerable).Cast(Of Object).Select(Function(v) CDbl(v)).ToList
+        Return CDbl(CType(s.Y, IEnumerable).Cast(Of Object).ElementAt(xs.FindIndex(Function(f) Math.Abs(f - x) < 0.01)))
+    End Function
+
+    <Fact>
+    Public Sub PowerTest_ItsVCFftAndHarmonicsWindows_ShowTheBoardsSignal()
+        Using program As New ProgramBehindTheCheck
+            Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
+            Dim atd As Object = PowerTestTests.CapturedPowerTest()
+            atd.power.RawData = Nothing
+            atd.setUiRef(program.Form)
+            atd.assemblyLocation = ProgramFixture.ProgramFolder
+            atd.setpdoRef(program.Pdl)
+            atd.com.controlDefTestName = "Power"
+            atd.com.m_TestTypeId = 13
+            Assert.True(Activator.CreateInstance(Test, refs).PowerCapture(atd, CShort(1)))
+            Assert.True(Activator.CreateInstance(ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.Power"), refs, atd).CalcPower(True, CShort(1)))
+            Dim windows As New Dictionary(Of String, Form)
+            Assert.Empty(MessageBoxAnswerer.Run(Sub()
+                                                    For Each name In {"PowerVCFFT", "PowerVCHarmonics", "PowerPowerHarmonics"}
+                                                        windows(name) = Initializer.GetMethod("InitForm").Invoke(Nothing, {atd, name})
+                                                        windows(name).Show()
+                                                    Next
+                                                End Sub, Function(caption, text) DialogResult.OK))
+            ' The board's motor: 20 A a phase (28.3 A peak at 60 Hz on the V/C FFT, shown Linear) with a 3 % 5th harmonic,
+            ' 460 V line to line lagging 25 degrees: 265.6 V x 20 A x cos 25 = 4.81 kW a phase at the fundamental.
+            CType(windows("PowerVCFFT").Controls.Find("optLinear", True).First, RadioButton).Checked = True
+            Assert.Equal(20 * Math.Sqrt(2), ChartValue(windows("PowerVCFFT"), atd.power.vc_FFT, 0, 60), 1)
+            Assert.Equal(3.0, ChartValue(windows("PowerVCHarmonics"), atd.power.vc_Harm, 0, 5), 1)
+            Assert.Equal(4.81, ChartValue(windows("PowerPowerHarmonics"), atd.power.pw_Harm, 0, 1), 1)
+            ' Redrawn after a correction (Options, Correct Displayed Data), the power harmonics stay in kW.
+            CType(windows("PowerPowerHarmonics"), Object).DisplayChanged()
+            Assert.Equal(4.81, ChartValue(windows("PowerPowerHarmonics"), atd.power.pw_Harm, 0, 1), 1)
+            For Each form In program.Form.MdiChildren
+                form.Close()
+            Next
+        End Using
+    End Sub
 End Class
