@@ -280,7 +280,7 @@ Public Class PowerFFTWaterfall
 
       ' Calculate the data according to the passed in File Header
       Dim phaseData(1) As Double
-      ' This calls the nested CalculateData (voltage/current FFT, mode 2), not the form's method
+      ' This calls the nested CalculateData (the power FFT, chart type 4), not the form's method
       ' of the same name.
       If CalculateData(testData, phaseData) Then
         ' One point per bin up to a quarter of SampNum; for example SampNum 1024 gives j = 0..255.
@@ -289,16 +289,13 @@ Public Class PowerFFTWaterfall
         Dim serTwo = New DataVisualization.Charting.Series
         Dim serThree = New DataVisualization.Charting.Series
         For j As Integer = 0 To max
-          ' Bin j is at (j + 1) * SampFreq / SampNum; for example SampFreq 5000 and SampNum 1024
-          ' put j = 0 at about 4.88 Hz.
-          Dim freq As Double = (j + 1) * testData.power.SampFreq / testData.power.SampNum
+          ' Bin j is at j * SampFreq / SampNum.
+          Dim freq As Double = j * testData.power.SampFreq / testData.power.SampNum
 
-          ' The buffer holds nine values per bin; offsets 1, 3 and 5 are the three phases, and the
-          ' first block of nine is skipped. The highest index read, for SampNum 1024, is 256 * 9 +
-          ' 5 = 2309.
-          Me.PhaseOne.Points.AddXY(freq, VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 1), 20))
-          Me.PhaseTwo.Points.AddXY(freq, VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 3), 20))
-          Me.PhaseThree.Points.AddXY(freq, VoltageCurrentConversion.ConvertToDecibelVC(phaseData((j + 1) * 9 + 5), 20))
+          ' The buffer holds three values per bin, phases 1 to 3, in kW.
+          Me.PhaseOne.Points.AddXY(freq, phaseData(j * 3))
+          Me.PhaseTwo.Points.AddXY(freq, phaseData(j * 3 + 1))
+          Me.PhaseThree.Points.AddXY(freq, phaseData(j * 3 + 2))
         Next
         SetSeriesProperties(Me.PhaseOne, testData)
         SetSeriesProperties(Me.PhaseTwo, testData)
@@ -313,12 +310,10 @@ Public Class PowerFFTWaterfall
 
     Private Function CalculateData(ByRef testData As ActiveTestData, ByRef displayData As Double()) As Boolean
       Dim pwr = New calculations.Power(Me.refs, testData)
-      If pwr.Calc_vc_FFT Then
-        ' The upper bound is SampNum * 9 / 2 (4608 for SampNum 1024), which is above every index
-        ' the point loop reads.
-        ReDim displayData(CType(testData.power.SampNum * 9 / 2, Integer))
+      If pwr.Calc_pw_FFT Then
+        ReDim displayData(CType(testData.power.SampNum * 3, Integer))
         With testData.power
-          MfcLibrary.CalcPower(.m_AdjustedRawData, displayData, 2, .PhaseRotationSeq, .PhaseConfiguration,
+          MfcLibrary.CalcPower(.m_AdjustedRawData, displayData, 4, .PhaseRotationSeq, .PhaseConfiguration,
                     .MissingCurrents, .PhaseAngle, .SampNum, .SampFreq, 0, .BelmemexTechTypeId, 1, Mode.Normal)
         End With
         Return True

@@ -40,15 +40,13 @@ Partial Public Class VCFFTWaterfall
                 Dim seriesThree = New Series()
 
                 For mindex = 0 To arrayLength
-                    ' Bin spacing is SampFreq/SampNum. For example, 8000 Hz over 4096 samples
-                    ' is about 1.95 Hz per point, so the last x is about 1998 Hz.
-                    Dim frequency = mindex * testData.power.SampFreq / testData.power.SampNum
-                    ' displayData interleaves the three phases, with phase p of bin m at
-                    ' m*3+p. The highest index read is 3*SampNum/4 - 1, which fits inside the
-                    ' array sized in CalculateData.
-                    PhaseOne.Points.AddXY(frequency, displayData(mindex * 3))
-                    PhaseTwo.Points.AddXY(frequency, displayData(mindex * 3 + 1))
-                    PhaseThree.Points.AddXY(frequency, displayData(mindex * 3 + 2))
+                    ' Bin spacing is SampFreq/SampNum; the first bin (DC) is skipped.
+                    Dim frequency = (mindex + 1) * testData.power.SampFreq / testData.power.SampNum
+                    ' displayData holds nine values per bin (V1, I1, V2, I2, V3, I3, then the line
+                    ' voltages); offsets 1, 3 and 5 are the phases' currents, shown in dB.
+                    PhaseOne.Points.AddXY(frequency, VoltageCurrentConversion.ConvertToDecibelVC(displayData((mindex + 1) * 9 + 1), 20))
+                    PhaseTwo.Points.AddXY(frequency, VoltageCurrentConversion.ConvertToDecibelVC(displayData((mindex + 1) * 9 + 3), 20))
+                    PhaseThree.Points.AddXY(frequency, VoltageCurrentConversion.ConvertToDecibelVC(displayData((mindex + 1) * 9 + 5), 20))
                 Next
 
                 SetSeriesProperties(PhaseOne, testData)

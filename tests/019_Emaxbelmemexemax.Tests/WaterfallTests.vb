@@ -81,6 +81,15 @@ Public Class WaterfallTests
                 Assert.NotEqual(list.Items(0).Text, list.Items(1).Text)
                 Assert.Equal(6, CInt(chart.Series.Count))
                 Assert.Equal(1024, CInt(list.Items(0).Tag.PhaseOne.Points.Count))
+                ' Phase 1's power (120 V x 10 A) has its line at 120 Hz (bin 64 of 1.875 Hz): 1.2 kW.
+                Assert.Equal(1.2, CDbl(list.Items(0).Tag.PhaseOne.Points(64).YValues(0)), 2)
+                ' Its Voltage Current FFT menu opens the V/C FFT waterfall: I1's 14.1 A peak at 60 Hz, 23 dB.
+                ProgramBehindTheCheck.Invoke(window, "VoltageCurrentFFTToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+                Dim vc As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "VCFFTWaterfall")
+                Dim i1 As Object = CType(vc.Controls.Find("listChartData", True).Single, ListView).Items(0).Tag.PhaseOne
+                vc.Close()
+                Assert.Equal(60.0, CDbl(i1.Points(31).XValue), 3)
+                Assert.Equal(20 * Math.Log10(10 * Math.Sqrt(2)), CDbl(i1.Points(31).YValues(0)), 1)
                 Assert.Equal(2, CInt(chart.ActiveSeries.Count))
                 ' The latest test is highlighted when the window opens: its row red, the other black.
                 Assert.Equal(Drawing.Color.Red, RowColor(list, 1))
