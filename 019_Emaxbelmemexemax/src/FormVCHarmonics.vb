@@ -493,13 +493,17 @@ Public Class FormVCHarmonics
       cboScale.SelectedIndex = 2            ' x 4
       _chartingRef.SetSlider(chart.ChartArea.AxisX, chart.ChartGroups(atd.power.vc_Harm.chGroup_Prm), ScrollHChart, cboScale.SelectedIndex)
       ' Both branches run SelectOptLinear first, which resets the zoom to x 4 and centres on the
-      ' first point. In dB mode the dB plot is then applied on top.
+      ' first point. In dB mode the dB plot is then applied on top. The fresh data is linear, so
+      ' SelectOptLinear runs as before initialization (no conversion from dB).
+      isFormInitialize = False
       If optLinear.Checked = True Then
         SelectOptLinear()
       Else
         SelectOptLinear()
+        isFormInitialize = True
         SelectOptDB()
       End If
+      isFormInitialize = True
 
       ' Unlike FormInitialize, no server probe list is passed here.
       lblValProbeSetting.Text = getProbeIdDisplay(Me, atd.power.ProbeSetting, Nothing)

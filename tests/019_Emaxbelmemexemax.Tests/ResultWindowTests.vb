@@ -80,9 +80,11 @@ Public Class ResultWindowTests
             Assert.Equal(20 * Math.Sqrt(2), ChartValue(windows("PowerVCFFT"), atd.power.vc_FFT, 0, 60), 1)
             Assert.Equal(3.0, ChartValue(windows("PowerVCHarmonics"), atd.power.vc_Harm, 0, 5), 1)
             Assert.Equal(4.81, ChartValue(windows("PowerPowerHarmonics"), atd.power.pw_Harm, 0, 1), 1)
-            ' Redrawn after a correction (Options, Correct Displayed Data), the power harmonics stay in kW.
+            ' Redrawn after a correction (Options, Correct Displayed Data), they keep kW and percent.
             CType(windows("PowerPowerHarmonics"), Object).DisplayChanged()
+            CType(windows("PowerVCHarmonics"), Object).DisplayChanged()
             Assert.Equal(4.81, ChartValue(windows("PowerPowerHarmonics"), atd.power.pw_Harm, 0, 1), 1)
+            Assert.Equal(3.0, ChartValue(windows("PowerVCHarmonics"), atd.power.vc_Harm, 0, 5), 1)
             For Each form In program.Form.MdiChildren
                 form.Close()
             Next
