@@ -6,7 +6,8 @@
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
 ''' "setmodelts" (their test set-up), "displaywaterfallgraph" (the history (waterfall) window of the
 ''' test history's selected dates, handed as its DataGraphArgs) and "testeccen" (the test selection's Test button on
-''' an eccentricity test: run on the set-up panel the selection shows), "dataeccen" (the test history's data viewer of a
+''' an eccentricity test: run on the set-up panel the selection shows; "testrotor", "testinrush", "testdcpower" and
+''' "testdccurrent" the same for a rotor evaluation, in-rush, DC power and DC current test), "dataeccen" (the test history's data viewer of a
 ''' saved eccentricity test: the selected test opened on its spectrum window), "datademod" (the same for a saved
 ''' demodulation test) and "getchartforreport" (a saved test's chart
 ''' for a report, as 021 asks it of each technology component) and "findemaxtest" (the start-up on a tester that its interface
@@ -35,6 +36,14 @@ Partial Public Class EmaxInterface
                 Call New WaterfallFormInitializer(_refs).DisplayWaterfallGraph(interface_object)
             Case "testeccen"
                 RunEccenTest(_testSelectController)
+            Case "testrotor"
+                RunCurrentTest(_testSelectController)
+            Case "testinrush"
+                RunInRushTest(_testSelectController)
+            Case "testdcpower"
+                RunDCPower(_testSelectController)
+            Case "testdccurrent"
+                RunDCCurrentTest(_testSelectController)
             Case "dataeccen"
                 ShowSavedTest("EccenSpectrum", "eccentricity")
             Case "datademod"

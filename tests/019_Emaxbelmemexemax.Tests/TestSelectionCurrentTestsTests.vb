@@ -1,0 +1,58 @@
+''' <summary>
+''' The rotor evaluation, in-rush, DC power and DC current tests as the user starts them from the test selection, behind
+''' the licence check (a P-series EMAX) on the SQL Server stand-in and the board's stand-in: each test type's Test command
+''' (Req\emaxComp.xml) run on component "2"'s set-up panel opens the test's start window (Req\FormControlDef.xml).
+''' </summary>
+Public Class TestSelectionCurrentTestsTests
+
+    <Fact>
+    Public Sub CurrentTests_FromTheTestSelection_OpenTheirWindows()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = program.NewAsset("Motor 14")
+            program.AddMeasurementLocations(uuid)
+            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1')")
+            ' Its nameplate: 60 Hz, 1770 rpm, 20 A full load.
+            program.Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')")
+            For Each item In {({31, 60}), ({13, 1770}), ({10, 20})}
+                program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
+                             "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
+                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
+                             "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            program.Emax.loadConfigEmaxXml()
+            ' The DC power's PT of 1 (set-up item 28); each test type, name, its set-up items (60 Hz line, CT 1) and window.
+            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 28, @asset, 1, @site, 1)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            For Each t In {({"14", "Rotor Evaluation", "20", "FormCurrentSpectrum"}), ({"12", "In-Rush", "22", "FormInRush"}),
+                           ({"19", "DC Power", "24", "FormDCPowerTimeDomain"}), ({"20", "DC Current", "26", "FormDCCurrentSpectrum"})}
+                program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, @type, 1, 2, 1, @asset);" &
+                             "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, 60, @site, 1), (newid(), @ts + 1, @asset, 1, @site, 1)",
+                             "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@type", CInt(t(0)), "@ts", CInt(t(2)))
+                With program.Form.activeSelection
+                    .asset.asset_UUID = uuid
+                    .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                    .asset.belmemex_as_type_id = "1"
+                    .asset.as_type_code = "1"
+                    .test.belmemex_as_sect_id = "1"
+                    .test.test_type_id = t(0)
+                    .test.test_name = t(1)
+                    .hardware.SerialID = "1234"
+                    .hardware.ZNumber = "5678"
+                End With
+                Dim command As String = program.Emax.getMethodName("Test", t(0))
+                Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                       Dim panel As Object = program.Emax.testSelection()
+                                                       Dim host As New Form
+                                                       host.Controls.Add(panel.PanelMain)
+                                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                                       program.Emax.methodInterface(command, New Object)
+                                                   End Sub, Function(caption, text) DialogResult.OK)
+                ' No message for the in-rush and DC current; the rotor evaluation's (swirl markers without a speed on demand) and
+                ' the DC power's (imbalance of the board's one DC phase) are open questions, not asserted.
+                If t(0) = "12" Or t(0) = "20" Then Assert.Empty(boxes)
+                Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
+                window.Close()
+            Next
+        End Using
+    End Sub
+End Class
