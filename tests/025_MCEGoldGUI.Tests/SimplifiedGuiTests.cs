@@ -86,8 +86,9 @@ namespace MCEGoldGUI.Tests
         [Theory]
         [InlineData(BelmemexTechClass.MCE, new[] { "AC Standard", "Polarization Index", "RIC", "Step Voltage" },
             new[] { typeof(ACStandardTestSetupForm), typeof(PolarizationIndexTestSetupForm), typeof(RICTestSetupForm), typeof(StepVoltageTestSetupForm) })]
-        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto", "Eccentricity" },
-            new[] { typeof(FormBasicTestSetup), typeof(FormPowerTestSetup), typeof(EmaxAutoTestSetupForm), typeof(FormBasicTestSetup) })]
+        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto", "Eccentricity", "Rotor Evaluation", "In-Rush", "DC Power", "DC Current" },
+            new[] { typeof(FormBasicTestSetup), typeof(FormPowerTestSetup), typeof(EmaxAutoTestSetupForm), typeof(FormBasicTestSetup),
+                    typeof(FormBasicTestSetup), typeof(MCEGoldGUI.Emax.Simplified.TestSetup.Forms.InRushTestSetupForm), typeof(FormBasicDCTestSetup), typeof(FormBasicDCTestSetup) })]
         public void TestSelectionShowsTheSetupFormOfEachTestTypeOfTheAsset(BelmemexTechClass techClass, string[] testNames, Type[] formTypes)
         {
             _f.NewActiveInductionMotor();
