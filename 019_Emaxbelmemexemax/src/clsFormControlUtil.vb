@@ -718,7 +718,7 @@ Partial Public Class ClsFormControlUtil
             If result Then
                 InformUser.Info(MultiLang.Translate("Save Complete!"), MultiLang.Translate("Data Saved"))
                 Me.RefreshTestHistory(atd_obj.com.m_AssetUUID)
-                setDataSaved(atd_obj)
+                setDataSaved(atd_obj, True)
             Else
                 InformUser.Info(MultiLang.Translate("Saving Data Failed"), MultiLang.Translate("Test Data Updated"))
             End If

@@ -113,6 +113,8 @@ Public Class EccentricityTestTests
             boxes = MessageBoxAnswerer.Run(Sub() CType(reopened.SaveChangedDataMenu, ToolStripMenuItem).PerformClick(), Function(caption, text) DialogResult.OK)
             Assert.Equal({"Data Saved|Save Complete!"}, boxes)
             Assert.InRange(CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 57")), 39.8, 40.2)
+            ' Saved, nothing is left to save: the menu item is off.
+            Assert.False(CType(reopened.SaveChangedDataMenu, ToolStripMenuItem).Enabled)
             CType(reopened, Form).Close()
         End Using
     End Sub
