@@ -52,9 +52,11 @@ Partial Public Class ReportImageLoader
     Private Sub getNameplateFieldValue(ByRef word_text As String, ByVal word_text_object As MicrosoftWordTextBoxObject)
         Try
             Dim summary As DataSet = Nothing
-            If word_text_object.num_or_char = "0" Then summary = _refObjects.Pdo.getAssetNumData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
-            If word_text_object.num_or_char = "1" Then summary = _refObjects.Pdo.getAssetChrData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
-            If word_text_object.num_or_char = "2" Then summary = _refObjects.Pdo.getAssetsListbySite("", word_text_object.asset_UUID)
+            Select Case word_text_object.num_or_char
+                Case "0" : summary = _refObjects.Pdo.getAssetNumData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
+                Case "1" : summary = _refObjects.Pdo.getAssetChrData(word_text_object.asset_org_site, word_text_object.asset_UUID, word_text_object.tag)
+                Case "2" : summary = _refObjects.Pdo.getAssetsListbySite("", word_text_object.asset_UUID)
+            End Select
             word_text = firstValue(summary, If(word_text_object.num_or_char = "2", word_text_object.tag.Split("|"c)(0), "data_value"), "")
         Catch ex As Exception
             Debug.DisplayError(ex, "getNameplateFieldValue in Report Image Loader Failed")
