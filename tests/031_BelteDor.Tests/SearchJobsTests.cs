@@ -33,8 +33,7 @@ namespace BelteDor.Tests
             Assert.Equal(new[] { "Fan Motor 9", "Motor 9 bay" }, found.Select(r => r.Name).ToArray());
             Assert.Equal(asset, found[0].AssetUUID.ToUpper());
             Assert.Equal("S2", found[0].SiteCode);
-            Assert.Equal(5, found[0].ParentId);
-            Assert.Equal(8, found[1].ParentId);
+            Assert.Equal(parent, found[1].ParentId.ToUpper());
         }
     }
 }

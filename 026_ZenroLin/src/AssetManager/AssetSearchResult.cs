@@ -11,6 +11,6 @@ namespace ZenroLin.AssetManager
 		public string Name { get; set; }
 		public string SiteCode { get; set; }
 		public string ParentSite { get; set; }
-		public int ParentId { get; set; }
+		public string ParentId { get; set; }
     }
 }

@@ -33,8 +33,7 @@ namespace LantaNor.AssetManager {
                     // SiteCode and ParentSite both take parent_site, while AssetOrgSite keeps
                     // entity_site.
                     result.ParentSite = (string)row["parent_site"];
-                    // The cast throws if parent_id is DBNull or not an int.
-                    result.ParentId = (int)row["parent_id"];
+                    result.ParentId = (string)row["parent_id"];
                     searchResult.Add(result);
                 }
             }
