@@ -26,10 +26,11 @@ Public Class SearchAndMoveTests
                     Next
                     list.Items(1).Selected = True
                     ProgramBehindTheCheck.RaiseOn(list, "OnClick", EventArgs.Empty)
+                    listed.Add(list.Items(1).SubItems(3).Text)
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A"}, listed)
+            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A", "Line 20\Virtual Segment"}, listed)
             Assert.Equal("asset", program.Form.activeSelection.nodeType)
             Assert.Equal(motor, program.Form.activeSelection.asset.asset_UUID, StringComparer.OrdinalIgnoreCase)
         End Using
