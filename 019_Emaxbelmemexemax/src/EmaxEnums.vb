@@ -172,7 +172,8 @@ Public Class ClsUEsensors
         LP = 9
     End Enum
     Public Enum enumLCcodes
-        lc_status_gp = 8
+        ' A good (found) value: the status 0 that calcSpeed sets for a calculated speed.
+        lc_status_gp = 0
     End Enum
 End Class
 

@@ -47,10 +47,12 @@ Public Class TestSelectionCurrentTestsTests
                                                        panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
                                                        program.Emax.methodInterface(command, New Object)
                                                    End Sub, Function(caption, text) DialogResult.OK)
-                ' No message for the in-rush and DC current; the rotor evaluation's (swirl markers without a speed on demand) and
-                ' the DC power's (imbalance of the board's one DC phase) are open questions, not asserted.
-                If t(0) = "12" Or t(0) = "20" Then Assert.Empty(boxes)
+                ' No message but the DC power's (imbalance of the board's one DC phase), an open question, not asserted.
+                If t(0) <> "19" Then Assert.Empty(boxes)
                 Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
+                ' The rotor evaluation's speed estimated from the nameplate (1770 rpm at full load).
+                Dim grid = Function(name As String) CType(window.Controls.Find(name, True).Single, Object).ActiveSheet
+                If t(0) = "14" Then Assert.Equal("1769.98", grid("gridTestData").Cells(10, 1).Text)
                 window.Close()
             Next
         End Using

@@ -39,7 +39,8 @@ Public Enum Mode
     Insight = 32
     Live = 33
     LoadFromFile = 34
-    MANUAL = 35
+    ' The test started by hand is the one taken on demand (the rotor evaluation estimates its speed under this name).
+    MANUAL = ActiveSelection
     Modular = 36
     Monitor = 37
     None = 38
