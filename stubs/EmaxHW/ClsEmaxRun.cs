@@ -46,7 +46,7 @@ namespace EmaxHW
 
         private static int Counts(double value, double per_count) => (int)Math.Round(value / per_count);
 
-        /// <summary>Six channels a sample (V1, I1, V2, I2, V3, I3); SampFreq = SampFreqFactor x LineFreq. DC tests (powerType 2) hold the DC level of phase 1 only.</summary>
+        /// <summary>Six channels a sample (V1, I1, V2, I2, V3, I3); SampFreq = SampFreqFactor x LineFreq. DC tests (powerType 2) hold the DC levels on each phase, as CaptureCurrent and the M-series tester give them.</summary>
         public int CapturePower(int SampNum, int LineFreq, float SampFreqFactor, ref object RawData, ref float SampFreq, ref short DataQuality,
                                 ref string Message, string Location, object IsPractice, object Unused1 = null, object Unused2 = null, short powerType = 1)
         {
@@ -59,8 +59,8 @@ namespace EmaxHW
                 {
                     if (powerType == 2)
                     {
-                        data[n * 6 + 2 * p] = p == 0 ? Counts(LineToLineVolts, VoltsPerCount) : 0;
-                        data[n * 6 + 2 * p + 1] = p == 0 ? Counts(LoadAmps, AmpsPerCount) : 0;
+                        data[n * 6 + 2 * p] = Counts(LineToLineVolts, VoltsPerCount);
+                        data[n * 6 + 2 * p + 1] = Counts(LoadAmps, AmpsPerCount);
                     }
                     else
                     {

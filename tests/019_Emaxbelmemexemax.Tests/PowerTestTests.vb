@@ -102,10 +102,10 @@ Public Class PowerTestTests
         Dim calculation As Object = Activator.CreateInstance(PowerCalculation, refs, atd)
         Assert.True(calculation.CalcPower(True, CShort(2)))
         Dim r As Object = atd.com.vType
-        ' The board's DC supply: 460 V and 20 A on the first channels, so 9.2 kW, and no fundamental.
+        ' The board's DC supply: 460 V and 20 A on each phase, so 9.2 kW a phase, and no fundamental.
         Assert.Equal(460.0, r.VoltLtNTotRMS1_18, 3)
         Assert.Equal(20.0, r.CurrentTotRMS1_32, 3)
-        Assert.Equal(9.2, r.KW_PhaseTotal_69, 3)
+        Assert.Equal(9.2, r.KW_Phase1_57, 3)
         Assert.Equal(0.0, r.VoltLtNFundRMS1_17, 3)
     End Sub
 End Class

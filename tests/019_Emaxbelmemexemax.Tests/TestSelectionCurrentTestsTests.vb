@@ -47,12 +47,12 @@ Public Class TestSelectionCurrentTestsTests
                                                        panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
                                                        program.Emax.methodInterface(command, New Object)
                                                    End Sub, Function(caption, text) DialogResult.OK)
-                ' No message but the DC power's (imbalance of the board's one DC phase), an open question, not asserted.
-                If t(0) <> "19" Then Assert.Empty(boxes)
+                Assert.Empty(boxes)
                 Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
-                ' The rotor evaluation's speed estimated from the nameplate (1770 rpm at full load).
+                ' The rotor evaluation's speed estimated from the nameplate (1770 rpm at full load); the DC power's two currents.
                 Dim grid = Function(name As String) CType(window.Controls.Find(name, True).Single, Object).ActiveSheet
                 If t(0) = "14" Then Assert.Equal("1769.98", grid("gridTestData").Cells(10, 1).Text)
+                If t(0) = "19" Then Assert.Equal({"20.00", "20.00"}, {grid("gridRMSData").Cells(1, 1).Text, grid("gridRMSData").Cells(2, 1).Text})
                 window.Close()
             Next
         End Using
