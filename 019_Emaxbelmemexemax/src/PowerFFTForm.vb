@@ -490,6 +490,8 @@ Public Class PowerFFTForm
                                     chart.ChartGroups(atd.power.Pw_FFT.chGroup_Prm),
                                     ScrollHChart, cboScale.SelectedIndex)
 
+            ' The fresh data is linear, so SelectOptLinear runs as before initialization (no conversion from dB).
+            isFormInitialize = False
             If optLinear.Checked = True Then
                 SelectOptLinear()
             Else
@@ -497,8 +499,10 @@ Public Class PowerFFTForm
                 ' SelectOptDB alone would exit early. SelectOptLinear first sets PlotMode to
                 ' LinearPlot, which lets SelectOptDB convert again.
                 SelectOptLinear()
+                isFormInitialize = True
                 SelectOptDB()
             End If
+            isFormInitialize = True
 
 
             lblValProbeSetting.Text = FormControlSharedMethods.GetProbeIdDisplay(Me, atd.power.ProbeSetting)

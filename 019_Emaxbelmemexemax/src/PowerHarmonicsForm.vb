@@ -407,11 +407,14 @@ Public Class PowerHarmonicsForm
             cboScale.SelectedIndex = 0
             _chartingRef.SetSlider(chart.ChartArea.AxisX, chart.ChartGroups(CInt(atd.power.pw_Harm.chGroup_Prm)),
                                    ScrollHChart, cboScale.SelectedIndex)
+            ' The freshly calculated data is linear, so the switch runs as at the form's opening (no conversion from dB).
+            isFormInitialize = False
             optLinear.Checked = True
             ScrollHChart.Value = 0
             ' If PlotMode was already linear, the assignment above raises no replot because
             ' optLinear_Checked exits early. The explicit call replots the new data.
             If optLinear.Checked Then SelectOptLinear() Else SelectOptLinear() : SelectOptDB()
+            isFormInitialize = True
 
             lblValProbeSetting.Text = FormControlSharedMethods.GetProbeIdDisplay(Me, CShort(atd.power.ProbeSetting), Nothing)
             ' Updates the probe entry that AddChartInfo put into dsChartXML, instead of adding

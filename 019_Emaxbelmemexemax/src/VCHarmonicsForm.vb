@@ -253,13 +253,17 @@ Public Class VCHarmonicsForm
             _chartingRef.SetSlider(chart.ChartArea.AxisX, chart.ChartGroups(atd.power.vc_Harm.chGroup_Prm), ScrollHChart, cboScale.SelectedIndex)
             ' The dB branch also runs SelectOptLinear first, because that is what resets the
             ' zoom to x 4 and recentres the axis. SelectOptDB changes only the plotted values
-            ' and PlotMode.
+            ' and PlotMode. The fresh data is linear, so SelectOptLinear runs as before
+            ' initialization (no conversion from dB).
+            isFormInitialize = False
             If optLinear.Checked = True Then
                 SelectOptLinear()
             Else
                 SelectOptLinear()
+                isFormInitialize = True
                 SelectOptDB()
             End If
+            isFormInitialize = True
             lblValProbeSetting.Text = FormControlSharedMethods.GetProbeIdDisplay(Me, atd.power.ProbeSetting, Nothing)
             ' On a display change the chart info already in the dataset is edited rather than
             ' added again.

@@ -85,6 +85,18 @@ Public Class ResultWindowTests
             CType(windows("PowerVCHarmonics"), Object).DisplayChanged()
             Assert.Equal(4.81, ChartValue(windows("PowerPowerHarmonics"), atd.power.pw_Harm, 0, 1), 1)
             Assert.Equal(3.0, ChartValue(windows("PowerVCHarmonics"), atd.power.vc_Harm, 0, 5), 1)
+            ' The simplified windows, as 025's PowerFormRepository opens them, redrawn the same; the Power FFT's
+            ' phase 1 at twice the line frequency: 265.6 V x 20 A = 5.31 kW.
+            Assert.Empty(MessageBoxAnswerer.Run(Sub()
+                                                    For Each name In {"PowerHarmonicsForm", "VCHarmonicsForm", "PowerFFTForm"}
+                                                        windows(name) = Activator.CreateInstance(ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax." & name), refs, atd)
+                                                        CType(windows(name), Object).FormInitialize()
+                                                        CType(windows(name), Object).DisplayChanged()
+                                                    Next
+                                                End Sub, Function(caption, text) DialogResult.OK))
+            Assert.Equal(4.81, ChartValue(windows("PowerHarmonicsForm"), atd.power.pw_Harm, 0, 1), 1)
+            Assert.Equal(3.0, ChartValue(windows("VCHarmonicsForm"), atd.power.vc_Harm, 0, 5), 1)
+            Assert.Equal(5.31, ChartValue(windows("PowerFFTForm"), atd.power.Pw_FFT, 0, 120), 1)
             For Each form In program.Form.MdiChildren
                 form.Close()
             Next
