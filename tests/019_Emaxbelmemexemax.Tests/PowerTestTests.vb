@@ -53,10 +53,18 @@ Public Class PowerTestTests
         Dim refs As Object = References.GetMethod("CreateReferenceObject").Invoke(Nothing, {program})
         Dim atd = CapturedPowerTest()
         Dim calculation As Object = Activator.CreateInstance(PowerCalculation, refs, atd)
+        ' The drive's nameplate (asset summary types 6 PF, 8 HP, 9 volts, 10 full load amps).
+        For Each np In {"6|0.85", "8|5", "9|460", "10|10"}
+            atd.com.m_AssetSummary.Tables(0).Rows.Add("0000000000000000", "0", np.Split("|"c)(0), np.Split("|"c)(1))
+        Next
 
         Assert.True(calculation.CalcPower(True, CShort(1)))
 
         Dim r As Object = atd.com.vType
+        ' Efficiency (EmaxCalculations.Efficiency): S = 460 V x 10 A x 0.85 x sqrt 3 = 6772.3, a = ln(S / 5) = 7.2112,
+        ' b = (5 HP x 745.56 - 0.1 a) / (S - a) = 3727.08 / 6765.11 = 0.55093, c = 3727.8 - b S = -3.252; the measured
+        ' input 10 A x cos 30 x 207.85 V x sqrt 3 = 3117.7 W gives (b x 3117.7 + c) / 3117.7 = 54.99 %.
+        Assert.Equal(54.99, CDbl(r.ApproxEfficiency_77), 1)
         Assert.Equal(120.0, r.VoltLtNTotRMS1_18, 1)
         Assert.Equal(120 * Math.Sqrt(3), r.VoltLtLTotRMSavg_102, 1)
         Assert.Equal(10.0, r.CurrentTotRMSavg_44, 2)
