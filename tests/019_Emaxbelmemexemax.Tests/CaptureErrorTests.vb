@@ -36,4 +36,23 @@ Public Class CaptureErrorTests
         Assert.False(captured)
         Assert.Contains(boxes, Function(b) b.EndsWith("|Invalid Test Data"))
     End Sub
+
+    <Fact>
+    Public Sub OnAnMSeriesTester_CancelPressedWhileTheCaptureIsLogged_NoTestComesOfIt()
+        Using program As New ProgramBehindTheCheck
+            ' Behind the check as an M-series EMAX (as MSeriesPowerTests), a motor set up for its power test.
+            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0))
+            program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
+            BehindTheCheck.SetField(program.Form, "_isMSeries", program.Form.Licensing.isMSeries)
+            PowerRetestTests.NewPowerTestAsset(program, "Motor 9", 5)
+            program.Emax.testSelection()
+            Dim atd As Object = Nothing
+            ' The capture's "Logging Power Data" window: its Cancel pressed.
+            Dim boxes = MessageBoxAnswerer.Run(Sub() atd = program.Emax.methodInterface("testpower"), Function(caption, text) DialogResult.OK,
+                                               Sub(window) If window.GetType.Name = "LogDataForm" Then CType(window.Controls.Find("Cancel", True).Single, Button).PerformClick())
+            Assert.Equal({"Power Capture|Data Logging Cancelled by User"}, boxes)
+            Assert.Null(atd)
+            Assert.Empty(program.Form.MdiChildren)
+        End Using
+    End Sub
 End Class
