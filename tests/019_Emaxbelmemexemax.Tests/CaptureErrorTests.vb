@@ -55,4 +55,21 @@ Public Class CaptureErrorTests
             Assert.Empty(program.Form.MdiChildren)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ThreePhaseMotorSetUpAsSinglePhase_ThePowerTestWarnsOfAnInvalidCapture()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 10", 2)
+            ' The set-up's phase configuration (item 5) single phase, on the board's three-phase motor.
+            program.Exec("update ts_asset_num_data set data_value = 1 where ts_id = 5 and asset_UUID = @asset", "@asset", New Guid(uuid))
+            Dim kept As Boolean = True
+            ' Component "2"'s pre-EMAX power test (RunPreEmaxPowerTest, the simplified GUI's): its Quick Power window answered Cancel.
+            Dim boxes = MessageBoxAnswerer.Run(Sub() kept = program.Emax.RunPreEmaxPowerTest(program.Emax.testSelection(), True, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)),
+                                               Function(caption, text) DialogResult.OK,
+                                               Sub(window) If window.GetType.Name = "FormQuickPower" Then CType(window.Controls.Find("btnCancel", True).Single, Button).PerformClick())
+            ' Phases 2 and 3 read as 0 V: the voltage imbalance is 200 %.
+            Assert.Single(boxes, Function(b) b.StartsWith("Invalid Data Capture|Voltage Imbalance is > 30%"))
+            Assert.False(kept)
+        End Using
+    End Sub
 End Class
