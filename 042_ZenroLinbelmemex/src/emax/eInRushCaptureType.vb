@@ -5,7 +5,8 @@ Namespace emax
 Public Enum eInRushCaptureType
     SingleChannel
     AllChannels
-    ' Other names the capture code uses: the six-channel capture is AllChannels.
+    ' Other names the capture code uses: the six-channel capture is AllChannels; the single-channel current capture
+    ' (stored as 1: the test selection's IInRush, calculated as OVERSAMPLING, saved as point) is SingleChannel.
     SixChannel = AllChannels
     SixChannelInRush = AllChannels
     SixChannelWaveform = AllChannels
@@ -14,11 +15,11 @@ Public Enum eInRushCaptureType
     FileLoadRaw = 4
     FileLoadRms = 5
     Gate = 6
-    IInRush = 7
+    IInRush = SingleChannel
     Iabc = 8
     Locked_Rotor = 9
     Normal = 10
-    OVERSAMPLING = 11
+    OVERSAMPLING = SingleChannel
     PostCapturedLongDuration = 12
     RAW = 13
     RMS = 14
@@ -32,6 +33,6 @@ Public Enum eInRushCaptureType
     UserSelected = 22
     VInRush = 23
     mcm = 24
-    point = 25
+    point = SingleChannel
 End Enum
 End Namespace
