@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The rotor evaluation, in-rush, DC power and DC current tests as the user starts them from the test selection, behind
 ''' the licence check (a P-series EMAX) on the SQL Server stand-in and the board's stand-in: each test type's Test command
-''' (Req\emaxComp.xml) run on component "2"'s set-up panel opens the test's start window (Req\FormControlDef.xml).
+''' (Req\emaxComp.xml) run on component "2"'s set-up panel opens the test's start window (Req\FormControlDef.xml), whose
+''' File > Save Test Data saves it.
 ''' </summary>
 Public Class TestSelectionCurrentTestsTests
 
@@ -20,8 +21,9 @@ Public Class TestSelectionCurrentTestsTests
                              "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             Next
             program.Emax.loadConfigEmaxXml()
-            ' The DC power's PT of 1 (set-up item 28); each test type, name, its set-up items (60 Hz line, CT 1) and window.
-            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 28, @asset, 1, @site, 1)",
+            ' The DC power's PT of 1 and the in-rush's 15 s capture (set-up items 28, 29); each test type, name, its set-up
+            ' items (60 Hz line, CT 1) and window.
+            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 28, @asset, 1, @site, 1), (newid(), 29, @asset, 15, @site, 1)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each t In {({"14", "Rotor Evaluation", "20", "FormCurrentSpectrum"}), ({"12", "In-Rush", "22", "FormInRush"}),
                            ({"19", "DC Power", "24", "FormDCPowerTimeDomain"}), ({"20", "DC Current", "26", "FormDCCurrentSpectrum"})}
@@ -51,6 +53,13 @@ Public Class TestSelectionCurrentTestsTests
                 ' the DC power's (imbalance of the board's one DC phase) are open questions, not asserted.
                 If t(0) = "12" Or t(0) = "20" Then Assert.Empty(boxes)
                 Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
+                ' File > Save Test Data stores it on the motor's measurement locations (their events keyed by the second: the
+                ' next test a second later).
+                boxes = MessageBoxAnswerer.Run(Sub() CType(window, Object).SaveTestDataMenu.PerformClick(),
+                                               Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+                Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
+                Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = @type", "@asset", New Guid(uuid), "@type", CInt(t(0)))))
+                Threading.Thread.Sleep(1000)
                 window.Close()
             Next
         End Using
