@@ -20,19 +20,19 @@ Public Class ComboTestRunTests
             program.Exec("insert into ref_belmemex_tech_mloc_range (belmemex_mloc_type_id, belmemex_mloc_ovr_id, belmemex_tech_class_id, belmemex_tech_type_id, ref_value, ovr_value, plot_value, display, display_color, boundary) values (56, 1, 1, 4, '500', '5000', '5000', '>5000', '255,255,255', '1')")
             Dim uuid = program.SelectNewAsset("DC Motor 2", 4, 7)
             ' The DC standard test's set-up values and results (as the AC standard test's) on the armature, and on the field
-            ' on locations of their own (mloc 300 + type); the PI's 56 (which the over-range list reads by).
+            ' on locations of their own (mloc 600 + type); the PI's 56 (which the over-range list reads by).
             Dim setup = {13, 71, 39, 32}, results = {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46, 56}
             program.AddTestLocations(uuid, 4, 7, setup, results)
             For Each type In setup.Concat(results)
                 program.Exec("insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
                              "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 5, @id, @type, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                             "@id", 300 + type, "@type", type, "@name", "MCE field " & type)
+                             "@id", 600 + type, "@type", type, "@name", "MCE field " & type)
                 If setup.Contains(type) Then
-                    program.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @id, 5, 7)", "@id", 300 + type)
+                    program.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @id, 5, 7)", "@id", 600 + type)
                 Else
                     program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 5, 7, @id, 8);" &
                                  "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 5, 'BELMEMEX', 1, @id, @site, 1)",
-                                 "@id", 300 + type, "@site", MceProgram.SiteCode, "@asset", New Guid(uuid))
+                                 "@id", 600 + type, "@site", MceProgram.SiteCode, "@asset", New Guid(uuid))
                 End If
             Next
             ' The asset's test set-up: each section's charge time of the resistance to ground (setting 17), 5 s.
@@ -68,7 +68,7 @@ Public Class ComboTestRunTests
             Next
             Dim saved As Func(Of Integer, Double) = Function(mloc) CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = @mloc", "@mloc", mloc))
             Assert.Equal(2200.0, saved(50))
-            Assert.Equal(2200.0, saved(350))
+            Assert.Equal(2200.0, saved(650))
         End Using
     End Sub
 
