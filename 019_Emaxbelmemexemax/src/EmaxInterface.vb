@@ -144,6 +144,12 @@ Partial Public Class EmaxInterface
         Return power_test.RunPreEmaxAutoPowerTest(use_test_setup_dataset, test_setup_dataset, mtap_connected)
     End Function
 
+    'Run power test before the simplified GUI's EMAX auto test, on the set-up it hands over (its M Tap choice as the auto test's capture takes it)
+    Public Function RunPreEmaxPowerTest(test_setup As ITestSetup) As Boolean
+        Dim power_test As New PowerTest(Nothing, _refs)
+        Return power_test.RunPreEmaxAutoPowerTest(True, test_setup.TestSetupDS, CType(test_setup, ZenroLin.Emax.Test.BaseEmaxTestSetup).UseMtap2Voltage)
+    End Function
+
     Public Sub RunPowerTest(ByRef test_select_controller As FormTestSelectController)
         Dim start_form As DataRow = test_select_controller.StartForm(0)
         Dim power_test As New PowerTest(test_select_controller, _refs)

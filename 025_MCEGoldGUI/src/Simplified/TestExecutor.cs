@@ -78,7 +78,7 @@ namespace MCEGoldGUI.Simplified
                 SetActiveSelectionPropertiesLegacy(testSetup);
                 object emaxComponent = this.References.GetComponentRef("2");
                 Type emaxType = emaxComponent.GetType();
-                MethodInfo preEmaxPowerTestInfo = emaxType.GetMethod("RunPreEmaxPowerTest");
+                MethodInfo preEmaxPowerTestInfo = emaxType.GetMethod("RunPreEmaxPowerTest", new[] { typeof(ITestSetup) });
                 return (bool)preEmaxPowerTestInfo.Invoke(emaxComponent, new object[] { testSetup });
             }
             catch (Exception ex)
