@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The verbs the main program and the other components call on component "2" through
-''' methodInterface (its registry name): "testpower" (a power test's Retest), "testdemod" (the
+''' methodInterface (its registry name): "testpower" (the test selection's power test, run on the set-up panel it
+''' shows; a power window's Retest where no power test is set up there), "testdemod" (the
 ''' demodulation test the test selection's Test starts, on the set-up panel it shows), "setassetaa" /
 ''' "setmodelaa" (an asset's or model's alert/alarm template, handed as an object with
 ''' asset_dataset and global_aa_dataSet, given back filled, as the callers read it) and "setassetts" /
@@ -19,7 +20,9 @@ Partial Public Class EmaxInterface
     Public Function methodInterface(ByVal interface_name As String, Optional ByRef interface_object As Object = Nothing) As Object
         Select Case interface_name.ToLower
             Case "testpower"
-                Return RunPowerRetest()
+                Dim start_form As DataRow = _testSelectController?.StartForm?(0)
+                If start_form Is Nothing OrElse CInt(start_form("TestTypeId")) <> BelmemexTestTypes.PowerTest Then Return RunPowerRetest()
+                RunPowerTest(_testSelectController)
             Case "testdemod"
                 RunDemodTest(_testSelectController)
             Case "setassetaa"

@@ -1,32 +1,61 @@
 ''' <summary>
-''' A power test run from component "2" as the power windows' Retest runs it (methodInterface "testpower"), with the
-''' main program behind the licence check (a P-series EMAX) on the SQL Server stand-in and the P-series board's
-''' stand-in: the capture's counts are turned into volts and amps with the P-series calibration shipped in the
-''' program's folder (EmaxCal.xml) for the probe of the asset's test set-up.
+''' A power test as the user runs it from the test selection, with the main program behind the licence check (a P-series
+''' EMAX) on the SQL Server stand-in and the P-series board's stand-in: component "2"'s set-up panel on the asset's power
+''' set-up, the PT typed on it, its Test command (Req\emaxComp.xml, testpower) run on the panel (RunPowerTest: the start
+''' window, then the imbalance check); the counts turned into volts and amps with the P-series calibration shipped in the
+''' program's folder (EmaxCal.xml), saved from the window's File menu, then the window's Retest.
 ''' </summary>
 Public Class PowerRetestTests
 
     <Fact>
-    Public Sub PowerRetest_OnThePSeriesBoard_IsCalculatedWithTheShippedCalibration()
+    Public Sub PowerTest_FromTheTestSelection_IsCalculatedWithThePanelsSetUp_SavedAndRetested()
         Using program As New ProgramBehindTheCheck
             Dim uuid = NewPowerTestAsset(program, "Motor 5", 2)
-
-            Dim atd As Object = Nothing
-            Dim boxes = MessageBoxAnswerer.Run(Sub() atd = program.Emax.methodInterface("testpower"), Function(caption, text) DialogResult.OK)
+            program.AddMeasurementLocations(uuid)
+            ' Its power-test set-up (test type 13, items 9 to 15: 60 Hz, CT and PT of 1, phase to ground, clockwise, the
+            ' first angle, no missing current) on probe 1.
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            For Each item In {({9, 60}), ({10, 1}), ({11, 1}), ({12, 0}), ({13, 0}), ({14, 0}), ({15, 0})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            program.Form.activeSelection.test.test_type_id = "13"
+            program.Form.activeSelection.hardware.SerialID = "1234"
+            program.Form.activeSelection.hardware.ZNumber = "5678"
+            program.Emax.loadConfigEmaxXml()
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   Dim panel As Object = program.Emax.testSelection()
+                                                   Dim host As New Form
+                                                   host.Controls.Add(panel.PanelMain)
+                                                   panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                                   ' A PT of 2 typed on the panel (not saved).
+                                                   Dim pt As Control = host.Controls.Find("txtPotentialTrans", True).Single
+                                                   pt.Text = "2"
+                                                   ProgramBehindTheCheck.Invoke(panel, "txtPotentialTrans_LostFocus", pt, EventArgs.Empty)
+                                                   program.Emax.methodInterface(program.Emax.getMethodName("Test", "13"), New Object)
+                                               End Sub, Function(caption, text) DialogResult.OK)
             Assert.Empty(boxes)
-            Assert.NotNull(atd)
-
+            Dim phasor As Object = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormPowerPhasor")
+            Dim atd As Object = phasor.ActiveTestData
             ' The P-series calibration of probe 1: 10 counts a volt, 100 an ampere.
-            Assert.Equal(1, CInt(atd.power.ProbeSetting))
             Assert.Equal(10.0F, CSng(atd.power.VoltageScaleFactorA), 5)
             Assert.Equal(100.0F, CSng(atd.power.CurrentScaleFactorC), 5)
-            ' The board's motor: 460 V line to line, 20 A lagging 25 degrees with a 3 % 5th harmonic, so
-            ' 3 x 460 / sqrt 3 x 20 x cos 25 = 14.44 kW.
+            ' The board's motor: 460 V line to line through the PT of 2, 20 A lagging 25 degrees, so
+            ' 3 x 920 / sqrt 3 x 20 x cos 25 = 28.88 kW.
             Dim r As Object = atd.com.vType
-            Assert.Equal(460.0, r.VoltLtLFundRMS1_0, 0)
+            Assert.Equal(920.0, r.VoltLtLFundRMS1_0, 0)
             Assert.InRange(CDbl(r.CurrentFundRMS1_31), 19.9, 20.1)
-            Assert.InRange(CDbl(r.PF_Phase1_60), 0.904, 0.908)
-            Assert.InRange(CDbl(r.KW_PhaseTotal_69), 14.3, 14.6)
+            Assert.InRange(CDbl(r.KW_PhaseTotal_69), 28.6, 29.2)
+
+            boxes = MessageBoxAnswerer.Run(Sub() CType(phasor.SaveTestDataMenu, ToolStripMenuItem).PerformClick(),
+                                           Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Assert.Equal("Data Saved|Save Complete!", boxes(0))
+            Assert.Equal("13", CStr(program.Scalar("select test_type_id from belmemex_test_event")))
+
+            ' The window's Retest: a new test on a new window.
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() ProgramBehindTheCheck.Invoke(phasor, "btnRetest_Click", Nothing, EventArgs.Empty), Function(caption, text) DialogResult.OK))
+            Assert.Equal(2, program.Form.MdiChildren.Count(Function(f) f.GetType.Name = "FormPowerPhasor"))
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next
