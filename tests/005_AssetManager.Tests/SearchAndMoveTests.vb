@@ -8,6 +8,7 @@ Public Class SearchAndMoveTests
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
             Dim folder = program.NewFolder("Line 20")
+            program.Exec("update segment_child set segment_uuid = @hall where child_segment_uuid = @line", "@hall", program.NewFolder("Hall 2"), "@line", folder)
             program.NewFolder("Motor 20 bay")
             Dim motor = program.NewAsset("Motor 20A", folder)
             program.NewAsset("Pump 20B", folder)
@@ -30,7 +31,7 @@ Public Class SearchAndMoveTests
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A", "Line 20\Virtual Segment"}, listed)
+            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A", "Virtual Segment\Hall 2\Line 20"}, listed)
             Assert.Equal("asset", program.Form.activeSelection.nodeType)
             Assert.Equal(motor, program.Form.activeSelection.asset.asset_UUID, StringComparer.OrdinalIgnoreCase)
         End Using

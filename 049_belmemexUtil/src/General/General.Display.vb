@@ -6,7 +6,7 @@ Namespace belmemex.util
 
         ''' <summary>
         ''' A segment's place in the plant for display: the names of the segment and its parents from the top
-        ''' down (the data layer's getBelmeMexSegmentParentsList, deepest level first), "\"-separated, then
+        ''' down (the data layer's getBelmeMexSegmentParentsList, segment_level 0 at the site's top), "\"-separated, then
         ''' display_name when one is given.
         ''' </summary>
         Public Shared Function GetDisplayPathIncludingSegment(ByRef pdl As Object, ByVal segment_site As String, ByVal segment_uuid As String, Optional ByVal display_name As String = "") As String
@@ -15,7 +15,7 @@ Namespace belmemex.util
                 If Not String.IsNullOrEmpty(segment_uuid) Then
                     Dim parents As DataSet = pdl.getBelmeMexSegmentParentsList(segment_site, segment_uuid)
                     If isValidDataset(parents) Then
-                        Dim rows = parents.Tables(0).Select("", If(parents.Tables(0).Columns.Contains("segment_level"), "segment_level DESC", ""))
+                        Dim rows = parents.Tables(0).Select("", If(parents.Tables(0).Columns.Contains("segment_level"), "segment_level ASC", ""))
                         For Each row In rows
                             Dim name = row("user_tag_ident").ToString
                             If name <> "" Then names.Add(name)
