@@ -13,6 +13,7 @@ Public Class AddAssetTests
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
             Dim folder = program.NewFolder("Line 9")
+            Dim location As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim navigator = program.OpenNavigatorAtSite()
@@ -26,9 +27,12 @@ Public Class AddAssetTests
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 7")
                     ProgramBehindTheCheck.TypeInto(NameplateBox(window, "16"), "250")
                     ProgramBehindTheCheck.Click(window, "btnOk")
+                    location = CType(ProgramBehindTheCheck.Member(navigator, "TextLocationBar"), TextBox).Text
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
+            ' The folder reloaded with its new asset keeps its path in the location bar.
+            Assert.Equal("Plant\Line 9", location)
             Dim asset_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Motor 7'")
             Assert.NotNull(asset_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)

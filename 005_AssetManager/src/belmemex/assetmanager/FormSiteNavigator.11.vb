@@ -84,7 +84,7 @@ Partial Public Class FormSiteNavigator
             End Try
 
             loadAllSegmentsChildrenNodes(site_code, segment_uuid, new_node, False, layout)
-            UpdateSelection(TagDataTreeList.itemTypes.segment, True, False, site_code, segment_uuid, "0000000000000000", "", "", "", "", "")
+            UpdateSelection(TagDataTreeList.itemTypes.segment, True, False, site_code, segment_uuid, "0000000000000000", "", "", "", new_node.FullPath, TreeViewRS.SelectedNode.FullPath)
 
         Catch ex As Exception
             Debug.DisplayError(ex)
