@@ -47,9 +47,18 @@ Public Class CaptureErrorTests
             PowerRetestTests.NewPowerTestAsset(program, "Motor 9", 5)
             program.Emax.testSelection()
             Dim atd As Object = Nothing
-            ' The capture's "Logging Power Data" window: its Cancel pressed.
-            Dim boxes = MessageBoxAnswerer.Run(Sub() atd = program.Emax.methodInterface("testpower"), Function(caption, text) DialogResult.OK,
-                                               Sub(window) If window.GetType.Name = "LogDataForm" Then CType(window.Controls.Find("Cancel", True).Single, Button).PerformClick())
+            ' The capture's "Logging Power Data" window: its Cancel pressed as soon as it shows (its logging of the 4096
+            ' samples ends within the answerer's 100 ms look for windows, so a timer of its own looks).
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    Using look As New Timer With {.Interval = 1, .Enabled = True}
+                        AddHandler look.Tick, Sub()
+                                                  Dim window = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "LogDataForm")
+                                                  If window IsNot Nothing Then look.Stop() : CType(window.Controls.Find("Cancel", True).Single, Button).PerformClick()
+                                              End Sub
+                        atd = program.Emax.methodInterface("testpower")
+                    End Using
+                End Sub, Function(caption, text) DialogResult.OK)
             Assert.Equal({"Power Capture|Data Logging Cancelled by User"}, boxes)
             Assert.Null(atd)
             Assert.Empty(program.Form.MdiChildren)
