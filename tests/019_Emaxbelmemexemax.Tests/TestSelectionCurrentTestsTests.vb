@@ -2,7 +2,7 @@
 ''' The rotor evaluation, in-rush, DC power and DC current tests as the user starts them from the test selection, behind
 ''' the licence check (a P-series EMAX) on the SQL Server stand-in and the board's stand-in: each test type's Test command
 ''' (Req\emaxComp.xml) run on component "2"'s set-up panel opens the test's start window (Req\FormControlDef.xml), whose
-''' File > Save Test Data saves it.
+''' File > Save Test Data saves it; the test history's Data command of its type reopens it.
 ''' </summary>
 Public Class TestSelectionCurrentTestsTests
 
@@ -25,8 +25,8 @@ Public Class TestSelectionCurrentTestsTests
             ' items (60 Hz line, CT 1) and window.
             program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 28, @asset, 1, @site, 1), (newid(), 29, @asset, 15, @site, 1)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-            For Each t In {({"14", "Rotor Evaluation", "20", "FormCurrentSpectrum"}), ({"12", "In-Rush", "22", "FormInRush"}),
-                           ({"19", "DC Power", "24", "FormDCPowerTimeDomain"}), ({"20", "DC Current", "26", "FormDCCurrentSpectrum"})}
+            For Each t In {({"14", "Rotor Evaluation", "20", "FormCurrentSpectrum", "gridTestData", "10"}), ({"12", "In-Rush", "22", "FormInRush", "gridSpectrum", "2"}),
+                           ({"19", "DC Power", "24", "FormDCPowerTimeDomain", "gridRMSData", "1"}), ({"20", "DC Current", "26", "FormDCCurrentSpectrum", "gridTestData", "2"})}
                 program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, @type, 1, 2, 1, @asset);" &
                              "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, 60, @site, 1), (newid(), @ts + 1, @asset, 1, @site, 1)",
                              "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@type", CInt(t(0)), "@ts", CInt(t(2)))
@@ -61,7 +61,27 @@ Public Class TestSelectionCurrentTestsTests
                                                Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
                 Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = @type", "@asset", New Guid(uuid), "@type", CInt(t(0)))))
+                ' Its main value: the speed, the in-rush's peak, the DC power's Current 1, the DC current's RMS.
+                Dim shown As String = grid(t(4)).Cells(CInt(t(5)), 1).Text
+                Dim saved_at As String = CStr(CType(window, Object).ActiveTestData.com.m_GMTTestDateTime)
                 Threading.Thread.Sleep(1000)
+                window.Close()
+                ' Reopened from the motor's test history: its Data command (Req\emaxComp.xml) opens the saved test on its window.
+                With program.Form.activeSelection.testHistory
+                    .asset_UUID = uuid
+                    .asset_org_site = ProgramBehindTheCheck.SiteCode
+                    .asset_name = "Motor 14"
+                    .asset_location = "Plant"
+                    .belmemex_as_type_id = "1"
+                    .belmemex_as_sect_id = "1"
+                    .test_type_id = CInt(t(0))
+                    .test_name = t(1)
+                    .gmt_date_time = saved_at
+                End With
+                boxes = MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface(program.Emax.getMethodName("Data", t(0)), 0), Function(caption, text) DialogResult.OK)
+                Assert.Empty(boxes)
+                window = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).Single(Function(f) f.GetType.Name = t(3))
+                Assert.Equal(shown, grid(t(4)).Cells(CInt(t(5)), 1).Text)
                 window.Close()
             Next
         End Using

@@ -11,10 +11,10 @@ Namespace calculations
     ''' asset type held in ATD.com.
     ''' </summary>
     Public Class Power
-        ''' <summary>The kinds of power test ATDRetriever loads (RMS current, power); each is an AC capture, power type 1.</summary>
+        ''' <summary>The kinds of power test ATDRetriever loads: power (an AC capture, power type 1), current (a DC power test, capture design 2, PowerTest's DCCurrent).</summary>
         Public Enum Type As Short
             Power = 1
-            Current = 1
+            Current = 2
         End Enum
 
         Dim _chartingRef As Object

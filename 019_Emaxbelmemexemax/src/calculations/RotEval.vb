@@ -3,10 +3,10 @@ Imports ZenroLin.belmemex.emax
 
 Namespace calculations
 Public Class RotEval
-    ''' <summary>The kinds of rotor evaluation ATDRetriever loads (standard, summary); each is an AC capture, power type 1.</summary>
+    ''' <summary>The kinds of rotor evaluation ATDRetriever loads: standard (an AC capture, power type 1), summary (a DC current test, power type 2, as RunDCCurrentTest calculates it).</summary>
     Public Enum Type As Short
         Standard = 1
-        Summary = 1
+        Summary = 2
     End Enum
     Private atd_val As ActiveTestData
     Private charting As Object

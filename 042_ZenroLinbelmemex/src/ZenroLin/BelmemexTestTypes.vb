@@ -115,13 +115,13 @@ Public Enum BelmemexTestTypes
     OnlineCapture = 41
     breakaway_eccentricity = 52
     motor_restart = 53
-    motor_startup = 54
+    motor_startup = INRUSH_INV ' A saved in-rush is set up from the history under this name (ATDRetriever).
     comp_start = 55
     motor_rms_current = 56
-    motor_power_compare = 57
+    motor_power_compare = PMAC ' A saved DC power test, as load_tie a power test.
     load_tie = POWER_ACTIVE ' A saved power test is set up from the history under this name (ATDRetriever).
-    motor_noload = 59
-    spec_dist = 60
+    motor_noload = FAST_ROTOR_TSA ' A saved rotor evaluation.
+    spec_dist = HIPOT_DCCURANLYSIS ' A saved DC current test.
     motor_bearing_eval = 61
     Shaft_Diff = 68
     AutoLeft = 91
