@@ -97,6 +97,25 @@ namespace EmaxHW
             return result;
         }
 
+        /// <summary>The auto test's capture, one test a column of EmaxTestdef (test type id, SampNum, SampFreqFactor; as
+        /// EmaxDefinition.GetTestDefArray gives it): power (13) as CapturePower, eccentricity (11) as CaptureCurrent,
+        /// demodulation (15) as CaptureDemod; the rotor evaluation (14) is taken by the program from the demodulation's.</summary>
+        public int CaptureMultiTest(string[,] EmaxTestdef, int LineFreq, ref object PowerRawData, ref float PowerSampFreq, ref object EccenRawData,
+                                    ref float EccenSampFreq, ref object DemodRawData, ref float DemodSampFreq, ref short DataQuality,
+                                    ref string Message, string Location, object IsPractice, short powerType = 1)
+        {
+            for (int i = 0; i <= EmaxTestdef.GetUpperBound(1); i++)
+            {
+                int samples = int.Parse(EmaxTestdef[1, i]);
+                float factor = float.Parse(EmaxTestdef[2, i], System.Globalization.CultureInfo.InvariantCulture);
+                if (EmaxTestdef[0, i] == "13") CapturePower(samples, LineFreq, factor, ref PowerRawData, ref PowerSampFreq, ref DataQuality, ref Message, Location, IsPractice, null, null, powerType);
+                if (EmaxTestdef[0, i] == "11") CaptureCurrent(samples, LineFreq, factor, ref EccenRawData, ref EccenSampFreq, ref DataQuality, ref Message, Location, IsPractice, null, null, powerType);
+                if (EmaxTestdef[0, i] == "15") CaptureDemod(samples, LineFreq, factor, ref DemodRawData, ref DemodSampFreq, ref DataQuality, ref Message, Location, IsPractice, powerType);
+            }
+            DataQuality = LowNoise;
+            return Complete;
+        }
+
         /// <summary>An in-rush capture: the current of the asked channel (Area 1 to 3) over SampNum line cycles of SampFreqFactor
         /// samples each (as EmaxCalculations.Startup reads it), a start at six times the load current falling to it over the first second.</summary>
         public int CaptureInRush(int SampNum, int LineFreq, float SampFreqFactor, ref object RawData, ref float SampFreq, ref short DataQuality,
