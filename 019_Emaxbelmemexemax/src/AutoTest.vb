@@ -63,6 +63,8 @@ Public Class AutoTest
         Dim power_freq, eccen_freq, demod_freq, rot_eval_freq, rot_eval_factor As Single
         Dim rot_eval_samples As Long
         Dim carrier_freq As Integer = GetTempCarrierFrequency(test_setup_dataset)
+        ' The rotor evaluation is taken from the demodulation capture at its own definition's rate and length.
+        If Not emax_def.GetTestDef(BelmemexTestTypes.FAST_ROTOR_TSA, rot_eval_samples, rot_eval_factor) Then Return False
         Dim test As New ClsTest(_refs)
         If Not test.AutoCapture(test_defs, carrier_freq, power_raw, power_freq, eccen_raw, eccen_freq, demod_raw, demod_freq,
                                 rot_eval_raw, rot_eval_freq, rot_eval_samples, rot_eval_factor, ATD, is_scheduled, 1) Then Return False
@@ -71,22 +73,27 @@ Public Class AutoTest
         Dim tech_summary As DataSet = _refs.Pdo.getBelmeMexTechSummaryByAssetList(_refs.ActiveAsset.asset_UUID)
         Dim location_id As Integer = GetSelectedTestLocation(test_setup_dataset)
 
+        ' Each test's samples as its definition gives them.
         PrepareTest(DemodATD, BelmemexTestTypes.DEMOD, tech_summary, test_setup_dataset, test_date, location_id)
         DemodATD.demod.rawData = demod_raw
         DemodATD.demod.SampFreq = demod_freq
+        emax_def.GetTestDef(BelmemexTestTypes.DEMOD, DemodATD.demod.SampNum, DemodATD.demod.SampFreqFactor)
         CalculateDemodTest(DemodATD, test_setup_dataset, test_date, test_selection)
 
-        PrepareTest(PowerATD, BelmemexTestTypes.POWER_ACTIVE, tech_summary, test_setup_dataset, test_date, location_id)
+        ' The tests a second apart: they share measurement locations (speed, currents), whose events are keyed by location and time.
+        PrepareTest(PowerATD, BelmemexTestTypes.POWER_ACTIVE, tech_summary, test_setup_dataset, test_date.AddSeconds(1), location_id)
         PowerATD.power.RawData = power_raw
         PowerATD.power.SampFreq = power_freq
+        emax_def.GetTestDef(BelmemexTestTypes.POWER_ACTIVE, PowerATD.power.SampNum, PowerATD.power.SampFreqFactor)
         CalculatePowerTest(PowerATD)
 
-        PrepareTest(EccenATD, BelmemexTestTypes.TEF, tech_summary, test_setup_dataset, test_date, location_id)
+        PrepareTest(EccenATD, BelmemexTestTypes.TEF, tech_summary, test_setup_dataset, test_date.AddSeconds(2), location_id)
         EccenATD.eccen.rawData = eccen_raw
         EccenATD.eccen.SampFreq = eccen_freq
+        emax_def.GetTestDef(BelmemexTestTypes.TEF, EccenATD.eccen.SampNum, EccenATD.eccen.SampFreqFactor)
         CalculateEccentricityTest(EccenATD, DemodATD.demod)
 
-        PrepareTest(RotEvalATD, BelmemexTestTypes.FAST_ROTOR_TSA, tech_summary, test_setup_dataset, test_date, location_id)
+        PrepareTest(RotEvalATD, BelmemexTestTypes.FAST_ROTOR_TSA, tech_summary, test_setup_dataset, test_date.AddSeconds(3), location_id)
         RotEvalATD.RotEval.rawData = rot_eval_raw
         RotEvalATD.RotEval.SampFreq = rot_eval_freq
         RotEvalATD.RotEval.SampNum = rot_eval_samples

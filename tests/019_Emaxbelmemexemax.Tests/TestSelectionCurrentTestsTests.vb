@@ -66,4 +66,32 @@ Public Class TestSelectionCurrentTestsTests
             Next
         End Using
     End Sub
+
+    ''' <summary>The AC auto test (type 16, Test command testauto) on the motor's auto-test set-up: one capture of every
+    ''' channel, its power, eccentricity and rotor evaluation tests calculated and saved, each on its own second.</summary>
+    <Fact>
+    Public Sub AutoTest_FromTheTestSelection_SavesItsTests()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 16", 2)
+            program.AddMeasurementLocations(uuid)
+            With program.Form.activeSelection
+                .test.test_type_id = "16"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+                .nodeType = "asset"
+            End With
+            program.Emax.loadConfigEmaxXml()
+            MessageBoxAnswerer.Run(Sub()
+                                       Dim panel As Object = program.Emax.testSelection()
+                                       Dim host As New Form
+                                       host.Controls.Add(panel.PanelMain)
+                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                       program.Emax.methodInterface(program.Emax.getMethodName("Test", "16"), New Object)
+                                   End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Equal(3, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14)", "@asset", New Guid(uuid))))
+            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
+                form.Close()
+            Next
+        End Using
+    End Sub
 End Class
