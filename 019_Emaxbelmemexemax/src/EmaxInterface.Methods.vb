@@ -10,7 +10,7 @@
 ''' an eccentricity test: run on the set-up panel the selection shows; "testrotor", "testinrush", "testdcpower" and
 ''' "testdccurrent" the same for a rotor evaluation, in-rush, DC power and DC current test), "dataeccen" (the test history's data viewer of a
 ''' saved eccentricity test: the selected test opened on its spectrum window), "datademod" (the same for a saved
-''' demodulation test; "datarotor", "datainrush", "datadcpower" and "datadccurrent" the same for the other four) and "getchartforreport" (a saved test's chart
+''' demodulation test; "datarotor", "datainrush", "datadcpower", "datadccurrent" and "datapower" the same for the other five) and "getchartforreport" (a saved test's chart
 ''' for a report, as 021 asks it of each technology component) and "findemaxtest" (the start-up on a tester that its interface
 ''' file names: looks for the EMAX tester, on the modular path through component "MCIRunM"'s Online). Any other verb does
 ''' nothing and gives Nothing.
@@ -59,6 +59,8 @@ Partial Public Class EmaxInterface
                 ShowSavedTest("DCPowerTimeDomain", "DCPower")
             Case "datadccurrent"
                 ShowSavedTest("DCCurrentSpectrum", "DCCurrent")
+            Case "datapower"
+                ShowSavedTest("PowerPhasor", "Power")
             Case "getchartforreport"
                 Return getChartForReportObject(interface_object)
             Case "findemaxtest"

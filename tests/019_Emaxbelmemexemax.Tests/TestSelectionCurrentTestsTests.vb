@@ -1,5 +1,5 @@
 ''' <summary>
-''' The rotor evaluation, in-rush, DC power and DC current tests as the user starts them from the test selection, behind
+''' The rotor evaluation, in-rush, DC power, DC current and power tests as the user starts them from the test selection, behind
 ''' the licence check (a P-series EMAX) on the SQL Server stand-in and the board's stand-in: each test type's Test command
 ''' (Req\emaxComp.xml) run on component "2"'s set-up panel opens the test's start window (Req\FormControlDef.xml), whose
 ''' File > Save Test Data saves it; the test history's Data command of its type reopens it.
@@ -21,12 +21,14 @@ Public Class TestSelectionCurrentTestsTests
                              "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             Next
             program.Emax.loadConfigEmaxXml()
-            ' The DC power's PT of 1 and the in-rush's 15 s capture (set-up items 28, 29); each test type, name, its set-up
-            ' items (60 Hz line, CT 1) and window.
-            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 28, @asset, 1, @site, 1), (newid(), 29, @asset, 15, @site, 1)",
+            ' The DC power's PT of 1 and the in-rush's 15 s capture (set-up items 28, 29), the power test's PT of 1, phase to
+            ' ground, clockwise, first angle, no missing current (11 to 15); each test type, name, its set-up items (60 Hz line, CT 1) and window.
+            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 28, @asset, 1, @site, 1), (newid(), 29, @asset, 15, @site, 1), " &
+                         "(newid(), 11, @asset, 1, @site, 1), (newid(), 12, @asset, 0, @site, 1), (newid(), 13, @asset, 0, @site, 1), (newid(), 14, @asset, 0, @site, 1), (newid(), 15, @asset, 0, @site, 1)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each t In {({"14", "Rotor Evaluation", "20", "FormCurrentSpectrum", "gridTestData", "10"}), ({"12", "In-Rush", "22", "FormInRush", "gridSpectrum", "2"}),
-                           ({"19", "DC Power", "24", "FormDCPowerTimeDomain", "gridRMSData", "1"}), ({"20", "DC Current", "26", "FormDCCurrentSpectrum", "gridTestData", "2"})}
+                           ({"19", "DC Power", "24", "FormDCPowerTimeDomain", "gridRMSData", "1"}), ({"20", "DC Current", "26", "FormDCCurrentSpectrum", "gridTestData", "2"}),
+                           ({"13", "Power", "9", "FormPowerPhasor", "gridPhasor", "1"})}
                 program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, @type, 1, 2, 1, @asset);" &
                              "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, 60, @site, 1), (newid(), @ts + 1, @asset, 1, @site, 1)",
                              "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@type", CInt(t(0)), "@ts", CInt(t(2)))
@@ -61,7 +63,7 @@ Public Class TestSelectionCurrentTestsTests
                                                Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
                 Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = @type", "@asset", New Guid(uuid), "@type", CInt(t(0)))))
-                ' Its main value: the speed, the in-rush's peak, the DC power's Current 1, the DC current's RMS.
+                ' Its main value: the speed, the in-rush's peak, the DC power's Current 1, the DC current's RMS, the power's I1.
                 Dim shown As String = grid(t(4)).Cells(CInt(t(5)), 1).Text
                 Dim saved_at As String = CStr(CType(window, Object).ActiveTestData.com.m_GMTTestDateTime)
                 Threading.Thread.Sleep(1000)
@@ -82,6 +84,8 @@ Public Class TestSelectionCurrentTestsTests
                 Assert.Empty(boxes)
                 window = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).Single(Function(f) f.GetType.Name = t(3))
                 Assert.Equal(shown, grid(t(4)).Cells(CInt(t(5)), 1).Text)
+                ' The power test's V12, 460 V on the board.
+                If t(0) = "13" Then Assert.Equal("460.00", grid("gridPhasor").Cells(7, 1).Text)
                 window.Close()
             Next
         End Using
