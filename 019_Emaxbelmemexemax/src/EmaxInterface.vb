@@ -150,6 +150,29 @@ Partial Public Class EmaxInterface
         Return power_test.RunPreEmaxAutoPowerTest(True, test_setup.TestSetupDS, CType(test_setup, ZenroLin.Emax.Test.BaseEmaxTestSetup).UseMtap2Voltage)
     End Function
 
+    'Whether an M Tap is on the tester, for the simplified GUI's stand-alone auto test
+    Public Function IsTesterConnectedToMtap() As Boolean
+        Return Mtap.IsConnected(_refs.GetComponentRef("MCIRunM"))
+    End Function
+
+    'Capture and calculate the simplified GUI's test by its set-up type. The AC auto test has no capture here (AutoTestCapture has no run step), so it gives Nothing
+    Public Function RunDataCapture(test_setup As ITestSetup, verify_pre_test_mtap_linking As Boolean) As ActiveTestData
+        Dim capture As New EmaxDataCapture(_refs)
+        Select Case True
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.PowerTestSetup : Return capture.Power(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.DCPowerTestSetup : Return capture.DCPower(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.DemodTestSetup : Return capture.Demod(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.RotorEvaluationTestSetup : Return capture.RotorEval(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.InRushTestSetup : Return capture.InRush(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.EccentricityTestSetup : Return capture.Eccentricity(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.DCCurrentAnalysisTestSetup : Return capture.DCCurrentAnalysis(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.DriveInputTestSetup : Return capture.DriveInput(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.DCInRushTestSetup : Return capture.DCInRush(test_setup)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.DCEmaxAutoTestSetup : Return New DCAutoTestCapture(test_setup, _refs).RunDCAutoTest(test_setup.TestName)
+        End Select
+        Return Nothing
+    End Function
+
     Public Sub RunPowerTest(ByRef test_select_controller As FormTestSelectController)
         Dim start_form As DataRow = test_select_controller.StartForm(0)
         Dim power_test As New PowerTest(test_select_controller, _refs)
