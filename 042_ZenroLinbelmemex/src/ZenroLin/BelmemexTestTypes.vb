@@ -100,13 +100,15 @@ Public Enum BelmemexTestTypes
     SFrotPreAnal = 10
     StaticVoltageTest_Historical = 24
     servovd = 24
+    ' The simplified GUI's result windows (025 TestResultsFormRepository) by these names: the power
+    ' window for the power and drive input tests, the DC power, DC current and plain in-rush windows.
+    SURGE = POWER_ACTIVE
+    DCTIMESERIES = PMAC
+    DC = HIPOT_DCCURANLYSIS
+    DCRUNNINGSURGE = INRUSH_DC
+    HIGHPOT = PA_WAV_DRIVE_IN
     ' Invented: the code gives no id for the names below; each keeps a number no test type uses.
-    SURGE = 25
-    DCTIMESERIES = 26
-    DC = 27
-    DCRUNNINGSURGE = 28
     STEPSURGE = 29
-    HIGHPOT = 30
     FAULTZONES = 31
     MCEFAULTZONES = 32
     CollectorMode = 33
