@@ -3,14 +3,14 @@ Imports ZenroLin.belmemex.emax.ActiveTestData
 
 Module DataTechType
     ''' <summary>
-    ''' Offline data is judged by its stored scalar rows, and live data by the licence on uiRef.
+    ''' Offline data is judged by its stored scalar rows, and live data (a test on demand, or EmaxDataCapture's Mode.Test) by the licence on uiRef.
     ''' uiRef is late-bound and must expose licensing.isModular.
     ''' </summary>
     Public Function IsPSeries(commonATD As clsCommon, ByRef uiRef As Object) As Boolean
         Select Case commonATD.m_Mode
             Case Mode.eOffline
                 Return ATDDataIsPSeries(commonATD)
-            Case Mode.eLive
+            Case Mode.eLive, Mode.Test
                 Return LiveDataIsPSeries(uiRef)
         End Select
 

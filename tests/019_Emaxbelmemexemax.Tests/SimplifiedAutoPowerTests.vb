@@ -27,20 +27,23 @@ Public Class SimplifiedAutoPowerTests
         End Using
     End Sub
 
-    ''' <summary>The simplified GUI's power test (its set-up from the test selection) captured by component "2" as 025's TestExecutor asks for it: Captured lets the GUI go on to its result window.</summary>
+    ''' <summary>The simplified GUI's power test (its set-up from the test selection), run as its Run button runs it: captured by component "2" and shown in its power window.</summary>
     <Fact>
-    Public Sub SimplifiedPowerTest_IsCapturedByComponent2()
+    Public Sub SimplifiedPowerTest_ShowsTheBoardsValuesInItsPowerWindow()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 12", 2)
             ' The power test's own set-up (test type 13, items 9 to 15) as the auto test's.
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset);" &
                          "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id + 7, asset_UUID, data_value, asset_org_site, 1 from ts_asset_num_data where asset_UUID = @asset",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
             Dim setup As New ZenroLin.Emax.Test.PowerTestSetup(program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)) With {
                 .SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid)}
-            Dim atd As Object = Nothing
-            MessageBoxAnswerer.Run(Sub() atd = program.Emax.RunDataCapture(setup, False), Function(caption, text) DialogResult.OK)
-            Assert.Equal(ZenroLin.belmemex.emax.eCaptureStatus.eCaptureStatus_Captured, atd.CaptureStatus)
+            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Form.SimpleContainer.RunEmaxTest(Nothing, setup), Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim sheet As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
+            ' The board's motor: 20 A, 460 V line to line.
+            Assert.Equal({"20.02", "460.00"}, {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text})
         End Using
     End Sub
 End Class
