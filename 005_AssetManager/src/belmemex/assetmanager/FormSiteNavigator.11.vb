@@ -153,7 +153,8 @@ Partial Public Class FormSiteNavigator
             For Each child_treenode In tree_nodes  'Look at child nodes
                 tag = child_treenode.Tag  'get info stored in this node
                 If Not tag Is Nothing Then
-                    If tag.Id = node_id And tag.siteCode = original_site_code Then
+                    ' Uuids compare without case: a new folder's key comes upper case, the tree's ids lower.
+                    If String.Equals(tag.Id, node_id, StringComparison.OrdinalIgnoreCase) And tag.siteCode = original_site_code Then
                         response_treenode = child_treenode ' we found it
                     Else 'else look in children nodes
                         response_treenode = RecursiveSegmentNodeFind(child_treenode.Nodes, node_id, original_site_code)
@@ -247,7 +248,9 @@ Partial Public Class FormSiteNavigator
                                 TreeViewSegment.SelectedNode = new_node 'make node in tree treeview selected
                             End If
                         End If
-                        UpdateSelection(TagDataTreeList.itemTypes.segment, True, False, site_code, node_id, "0000000000000000", "", "", "", "", "")
+                        ' The folder node found gets its paths, as the folder tree's AfterSelect gives them; the site node or none keeps them empty.
+                        Dim found = new_node IsNot Nothing AndAlso new_node.TreeView Is TreeViewSegment
+                        UpdateSelection(TagDataTreeList.itemTypes.segment, True, False, site_code, node_id, "0000000000000000", "", "", "", If(found, new_node.FullPath, ""), If(found, TreeViewRS.SelectedNode.FullPath, ""))
 
                     Case node_type.asset
                         new_node = FindSegmentInTree(site_code, as_segment_uuid)
