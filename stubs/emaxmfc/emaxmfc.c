@@ -356,8 +356,8 @@ static void harmonic(const double *x, int n, double f, int h, double *amp, doubl
 /* The power calculations of a capture (six interleaved channels, NumSamples samples at SampFreq).
  * Chart type 14 fills the power results (the ClsVariableType slots; for a DC test, PowerType 2, the levels
  * are kept and there is no fundamental); chart type 1 gives the
- * instantaneous power of each phase and their sum (4 values a sample, in kW); chart type 15 the same
- * per-phase power; chart type 2 the spectrum (peak amplitudes) of the nine V/C channels (nine values a line, in
+ * instantaneous power of each phase and their sum (4 values a sample, in kW); chart type 15 the
+ * per-phase power alone (3 values a sample: the Instantaneous Power window); chart type 2 the spectrum (peak amplitudes) of the nine V/C channels (nine values a line, in
  * vc_channel's order, lines 0..NumSamples/2-1: the V/C FFT window and its waterfalls); chart type 3 their
  * harmonics (RMS, nine values an order, orders 0..50: the V/C Harmonics window); chart type 5 each phase's
  * power at the harmonic orders 0..24 (kW, three values an order: the Power Harmonics window); chart type 4 the spectrum of each phase's instantaneous power (kW, three values a line:
@@ -378,9 +378,9 @@ int CalcPowerItems(double *arr, double *arr2, int ChartType, short PhaseSeq, sho
             double total = 0;
             for (int p = 0; p < 3; p++) {
                 double pw = arr[i * 6 + 2 * p] * arr[i * 6 + 2 * p + 1] / 1000.0;
-                arr2[i * 4 + p] = pw; total += pw;
+                arr2[i * (ChartType == 15 ? 3 : 4) + p] = pw; total += pw;
             }
-            arr2[i * 4 + 3] = total;
+            if (ChartType == 1) arr2[i * 4 + 3] = total;
         }
         return 1;
     case 4: {
