@@ -113,6 +113,7 @@ Public Class AutoTest
         test_atd.assemblyLocation = _refs.Location
         test_atd.setpdoRef(_refs.Pdo)
         test_atd.com.isAutoTest = True
+        test_atd.com.FormSizeIsCompact = True
         test_atd.com.m_IsTestSaved = False
         test_atd.com.m_Mode = Mode.demand
         test_atd.com.m_TestTypeId = test_type_id

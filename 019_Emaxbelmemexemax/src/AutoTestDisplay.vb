@@ -111,7 +111,9 @@ Public Class AutoTestDisplay
 
             manager.FormInitialize(_refs.UI)
             manager.Dock = DockStyle.Fill
-            _refs.UI.addform(manager)
+            ' Out of the top level for the container's panel below, not as a child of the main window (UI.addform):
+            ' .NET drops that MDI parent again in the panel, Mono refuses the form.
+            manager.TopLevel = False
 
             atcontroller.SetFormAsWorkplaceManagerForm(manager.Name, manager)
 

@@ -112,6 +112,13 @@ Public Class TestSelectionCurrentTestsTests
                                        panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
                                        program.Emax.methodInterface(program.Emax.getMethodName("Test", "16"), New Object)
                                    End Sub, Function(caption, text) DialogResult.OK)
+            ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
+            ' window; the phasor's V12, 460 V on the board.
+            Dim container = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormAutoTestContainer")
+            Dim windows = Application.OpenForms.Cast(Of Form).ToList
+            Assert.Equal({"formAutoTestManager", "FormPowerPhasor", "FormPowerTimeDomain", "FormPowerResults", "FormInstantPower", "FormPowerHarmonics", "FormPowerFFT"}, windows.Select(Function(f) f.GetType.Name))
+            Assert.True(windows.All(Function(f) container.Contains(f)))
+            Assert.Equal("460.00", CType(windows(1).Controls.Find("gridPhasor", True).Single, Object).ActiveSheet.Cells(7, 1).Text)
             Assert.Equal(3, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14)", "@asset", New Guid(uuid))))
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
