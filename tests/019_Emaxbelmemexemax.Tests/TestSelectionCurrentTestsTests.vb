@@ -92,13 +92,15 @@ Public Class TestSelectionCurrentTestsTests
     End Sub
 
     ''' <summary>The AC auto test (type 16, Test command testauto) on the motor's auto-test set-up: one capture of every
-    ''' channel, its power, eccentricity and rotor evaluation tests calculated and saved, each on its own second.</summary>
+    ''' channel, its demodulation, power, eccentricity and rotor evaluation tests calculated and saved, each on its own second.</summary>
     <Fact>
     Public Sub AutoTest_FromTheTestSelection_SavesItsTests()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 16", 2)
             program.AddMeasurementLocations(uuid)
+            DemodTestTests.AddNameplate(program, uuid)
             With program.Form.activeSelection
+                .asset.as_type_code = "1"
                 .test.test_type_id = "16"
                 .hardware.SerialID = "1234"
                 .hardware.ZNumber = "5678"
@@ -112,7 +114,7 @@ Public Class TestSelectionCurrentTestsTests
                                        panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
                                        program.Emax.methodInterface(program.Emax.getMethodName("Test", "16"), New Object)
                                    End Sub, Function(caption, text) DialogResult.OK)
-            Assert.Equal(3, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14)", "@asset", New Guid(uuid))))
+            Assert.Equal(4, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next

@@ -47,7 +47,8 @@ Public Enum Mode
     Normal = 39
     OFFLINE = 40
     Online1 = 41
-    Online2 = 42
+    ' A new capture, calculated as it is taken (Demod.CalcSpectrum computes its spectra), is the live test taken on demand.
+    Online2 = ActiveSelection
     Prism = 43
     Relative = 44
     Running = 45
