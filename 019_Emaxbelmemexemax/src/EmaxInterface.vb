@@ -266,13 +266,7 @@ Partial Public Class EmaxInterface
 
             Dim ref_Calc As New calculations.Demod(ReferenceObjects.CreateReferenceObject(UI), atd, Nothing)
 
-            ' The capture is calibrated as the live test it is, then calculated from its samples as a new test (Online2,
-            ' the mode in which CalcSpectrum computes the spectra); it stays a test on demand.
-            If Not New calibration.CalibrationValues(_refs).LoadDemodCalValuesIntoATD(True, atd.demod, atd.com) Then Exit Sub
-            atd.com.m_Mode = Mode.Online2
-            Dim calculated As Boolean = ref_Calc.CalcSpectrum(False, True, Nothing, False)
-            atd.com.m_Mode = Mode.demand
-            If Not calculated Then
+            If Not ref_Calc.CalcSpectrum(True, False, Nothing, False) Then
                 Exit Sub
             End If
 
