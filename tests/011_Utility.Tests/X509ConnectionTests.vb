@@ -51,9 +51,7 @@ Public Class X509ConnectionTests
         Dim clientPfx = Path.Combine(root, "client.pfx")
         Dim serverCer = Path.Combine(root, "server.cer")
         MakeClientCertificate(root, clientPfx)
-        ' The file dialogs open in the folder Mono remembers (~/.mono/mwf_config LastFolder, which earlier tests may have
-        ' removed): it is set to the test's folder first.
-        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", root})
+        MessageBoxAnswerer.OpenFileDialogsIn(root)
         ' The file dialogs in the order the page opens them: the server certificate's save, the local certificate's open.
         Dim answers As New Queue(Of String)({serverCer, clientPfx})
         Dim shown = MessageBoxAnswerer.Run(

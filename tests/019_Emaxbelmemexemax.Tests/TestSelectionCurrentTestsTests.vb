@@ -12,14 +12,7 @@ Public Class TestSelectionCurrentTestsTests
             Dim uuid = program.NewAsset("Motor 14")
             program.AddMeasurementLocations(uuid)
             program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1')")
-            ' Its nameplate: 60 Hz, 1770 rpm, 20 A full load.
-            program.Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')")
-            For Each item In {({31, 60}), ({13, 1770}), ({10, 20})}
-                program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
-                             "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
-                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
-                             "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-            Next
+            DemodTestTests.AddNameplate(program, uuid)
             program.Emax.loadConfigEmaxXml()
             ' The DC power's PT of 1 and the in-rush's 15 s capture (set-up items 28, 29), the power test's PT of 1, phase to
             ' ground, clockwise, first angle, no missing current (11 to 15); each test type, name, its set-up items (60 Hz line, CT 1) and window.

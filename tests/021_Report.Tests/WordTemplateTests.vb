@@ -133,13 +133,10 @@ Public Class WordTemplateTests
 
     ''' <summary>
     ''' Answers the next file dialog on this thread (Mono draws it as a managed form): types the path into its file name box
-    ''' and presses its Save button. The dialog opens in the folder Mono remembers (~/.mono/mwf_config LastFolder, which other
-    ''' runs share and may have removed): it is set first to an empty folder of the tests' own, as the shared temp folder, with
-    ''' thousands of entries, makes Mono's file list fail to paint (GDI+ GenericError), which ends the dialog with Cancel.
+    ''' and presses its Save button. The dialog opens in an empty folder of the tests' own.
     ''' </summary>
     Friend Shared Sub SaveDialogAnswer(path As String)
-        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetDirectoryName(path), "021_save_dialog")).FullName
-        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", folder})
+        MessageBoxAnswerer.OpenFileDialogsIn(IO.Path.Combine(IO.Path.GetDirectoryName(path), "021_save_dialog"))
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick,
             Sub()

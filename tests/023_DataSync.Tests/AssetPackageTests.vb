@@ -234,13 +234,10 @@ Public Class AssetPackageTests
     ''' <summary>
     ''' Runs the action on a UI thread that answers the file dialog with file_name and every message box with Yes/OK;
     ''' gives the message boxes shown; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has
-    ''' been open a second. It opens in the folder Mono remembers (~/.mono/mwf_config LastFolder, shared by every run and
-    ''' maybe removed): that is set first to an empty folder of the tests' own (the shared temp folder's thousands of entries
-    ''' make Mono's file list fail to paint, which ends the dialog with Cancel).
+    ''' been open a second. It opens in an empty folder of the tests' own.
     ''' </summary>
     Friend Shared Function WithFileDialog(file_name As String, action As Action, Optional window As String = Nothing, Optional ok_button As String = Nothing) As List(Of String)
-        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetDirectoryName(file_name), "023_file_dialog")).FullName
-        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", folder})
+        MessageBoxAnswerer.OpenFileDialogsIn(Path.Combine(Path.GetDirectoryName(file_name), "023_file_dialog"))
         Return MessageBoxAnswerer.Run(
             Sub()
                 Dim ticks As New Dictionary(Of Form, Integer)

@@ -112,4 +112,14 @@ Public Class MessageBoxAnswerer
         Next
     End Sub
 
+    ''' <summary>
+    ''' Mono's file dialogs open in the folder it remembers (~/.mono/mwf_config LastFolder, shared by every run and maybe
+    ''' removed): it is set to folder, made where missing. A folder of the test's own, not the shared temp folder, whose
+    ''' thousands of entries make Mono's file list fail to paint (GDI+ GenericError), which ends the dialog with Cancel.
+    ''' </summary>
+    Public Shared Sub OpenFileDialogsIn(folder As String)
+        IO.Directory.CreateDirectory(folder)
+        GetType(Form).Assembly.GetType("System.Windows.Forms.MWFConfig").GetMethod("SetValue", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", folder})
+    End Sub
+
 End Class
