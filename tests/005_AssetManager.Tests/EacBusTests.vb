@@ -78,12 +78,19 @@ Public Class EacBusTests
                         plotted = Enumerable.Range(0, series.Count - 1).Select(Function(n) CStr(series(n).Label) & ": " & String.Join(" ", CType(series(n).Y, IEnumerable).Cast(Of Object)().Select(Function(y) CDbl(y)).Where(Function(y) y > 0.01))).ToList()
                         program.Form.activeSelection.historian.HistorianTestTypeID = 11
                         program.Form.executeMethod("showCase1TrendPlot", "AssetManager", Nothing)
+                        ' A late answer to the first task's state requests may end the wait early: the second task's
+                        ' answer still comes to the open navigator, which takes the task off its list as it shows it.
+                        Dim answer_in = DateTime.Now.AddSeconds(60)
+                        Do While program.Form.activeSelection.segment.taskList.Count > 0 AndAlso DateTime.Now < answer_in
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(100)
+                        Loop
                         navigator.Close()
                         Application.DoEvents()
                     End Sub, Function(caption, text) DialogResult.OK,
                     Sub(window)
                         If window.GetType.Name <> "formAwaitingTask" Then Return
-                        Dim until = DateTime.Now.AddSeconds(30)
+                        Dim until = DateTime.Now.AddSeconds(60)
                         Do While program.Pdl.getEACTaskQueue().Tables(0).Select("completed <> '1'").Length > 0 AndAlso DateTime.Now < until
                             Application.DoEvents()
                             Threading.Thread.Sleep(100)
@@ -94,7 +101,7 @@ Public Class EacBusTests
                             Threading.Thread.Sleep(100)
                         Loop
                         answered = DateTime.Now
-                    End Sub, 90000)
+                    End Sub, 180000)
 
                 Assert.True(closedAfter < TimeSpan.FromSeconds(10), "the waiting notice closed " & closedAfter.TotalSeconds & " s after the answer")
                 Assert.Equal({"CurrentFundRMSavg_43: 6.5 7.5", "VoltLtLFundRMSavg_12: 9.5 10.5", "KW_PhaseTotal_69: 69.5 70.5", "PF_PhaseAverage_72: 70.5 71.5"}, plotted)

@@ -146,10 +146,12 @@ Public Class PjtConvertTests
                 attach.Parameters.AddWithValue("@filename1", Path.Combine(root, "DataSync", "db", "default", "default.mdf"))
                 attach.ExecuteNonQuery()
             End Using
-            Using d As New SqlConnection(_server.ConnectionString("winvis_default") & ";Pooling=false"), insert As New SqlCommand("insert into ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (3, 'BELMEMEX', 1, 3, 1, 'Induction Motor'); insert into ref_belmemex_ts_setup (ts_nc_id, test_type_id, ts_id, belmemex_as_sect_id, eu_db_site, eu_db_id, eu_type_code, ts_list_id, ordering_seq, belmemex_as_type_id, decimal_point, min_value, max_value) values (19, 13, 31, 6, 'BELMEMEX', 1, 1, 19, 1, 3, 0, 50, 60)", d)
-                d.Open()
+            ' On the same connection: a second one, closed, may still be open on the server when the detach comes.
+            c.ChangeDatabase("winvis_default")
+            Using insert As New SqlCommand("insert into ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (3, 'BELMEMEX', 1, 3, 1, 'Induction Motor'); insert into ref_belmemex_ts_setup (ts_nc_id, test_type_id, ts_id, belmemex_as_sect_id, eu_db_site, eu_db_id, eu_type_code, ts_list_id, ordering_seq, belmemex_as_type_id, decimal_point, min_value, max_value) values (19, 13, 31, 6, 'BELMEMEX', 1, 1, 19, 1, 3, 0, 50, 60)", c)
                 insert.ExecuteNonQuery()
             End Using
+            c.ChangeDatabase("master")
             Using detach As New SqlCommand("sp_detach_db", c) With {.CommandType = CommandType.StoredProcedure}
                 detach.Parameters.AddWithValue("@dbname", "winvis_default")
                 detach.ExecuteNonQuery()
