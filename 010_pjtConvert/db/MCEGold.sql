@@ -2693,6 +2693,8 @@ INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], 
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (24, 'DC Line Frequency', 'DC Line Frequency', 'Hz', 1)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (24, 19, 30, 1, 'BELMEMEX', 1, 1, 24, 4, 1, 0, 50, 60)
 INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (24, '50', 1, 18, '50'), (24, '60', 2, 19, '60')
+-- The DC current's DC line frequency (set-up item 24 of test type 20, ts 32), which the simplified GUI's DC current set-up reads.
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (24, 20, 32, 1, 'BELMEMEX', 1, 1, 24, 3, 1, 0, 50, 60)
 INSERT INTO [dbo].[belmemex_test_location] ([test_loc_id], [belmemex_as_type_id], [belmemex_tech_class_id], [belmemex_as_sect_id], [has_drive], [excite_type]) VALUES (1, 1, 1, 1, 0, 0), (2, 1, 2, 1, 0, 0)
 INSERT INTO [dbo].[belmemex_test_loc_items] ([Test_Loc_ID], [Test_Loc_Item_ID], [Test_Loc_Type_ID], [ordering_seq], [name], [display]) VALUES (1, 1, 0, -1, 'Motor Control Center', 1), (2, 2, 0, -1, 'Motor Control Center', 1)
 -- The measurement locations of the EMAX power test (test type 13, motor section 1): the ids SavePowerData stores each

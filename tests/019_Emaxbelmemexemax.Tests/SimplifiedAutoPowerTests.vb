@@ -51,23 +51,44 @@ Public Class SimplifiedAutoPowerTests
     <Fact>
     Public Sub SimplifiedDCPowerTest_ShowsTheBoardsValuesInItsWindow()
         Using program As New ProgramBehindTheCheck
-            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 13", 2)
-            ' Its probe, DC line frequency 60 Hz, CT and PT of 1 (set-up items 30, 25, 28).
-            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 19, 1, 2, 1, @asset);" &
-                         "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 30, @asset, 60, @site, 1), (newid(), 25, @asset, 1, @site, 1), (newid(), 28, @asset, 1, @site, 1)",
-                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-            BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
-            ' Its set-up window as the test selection builds it (DC line frequency list, CT, PT), whose Start runs it.
-            Dim view = MCEGoldGUI.Simplified.TestSetup.TestSetupFormRepository.GetTestSetupForm(ZenroLin.BelmemexTestTypes.DCPowerAnalysis, ZenroLin.BelmemexSectionType.Stator,
-                program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid), Nothing)
-            view.TestSetup.SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid)
-            AddHandler view.RunTestRequested, AddressOf program.Form.SimpleContainer.RunEmaxTest
-            CType(view, Form).Show()
-            Dim boxes = MessageBoxAnswerer.Run(Sub() CType(CType(view, Form).Controls.Find("btnStart", True).Single, Button).PerformClick(), Function(caption, text) DialogResult.OK)
-            Assert.Empty(boxes)
-            Dim sheet As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridRMSData", True).Single, Object).Sheets(0)
+            ' Its DC line frequency 60 Hz, CT and PT of 1 (set-up items 30, 25, 28).
+            Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCPowerAnalysis, {30, 25, 28}, "gridRMSData")
             ' The board's two currents (RMS) as its power capture gives them: EmaxDataCapture.DCPower captures with PowerType 1.
             Assert.Equal({"20.02", "20.02"}, {sheet.Cells(1, 1).Text, sheet.Cells(2, 1).Text})
         End Using
     End Sub
+
+    ''' <summary>The simplified GUI's DC current test (test type 20), run the same way: shown in its DC current spectrum window.</summary>
+    <Fact>
+    Public Sub SimplifiedDCCurrentTest_ShowsTheBoardsCurrentInItsSpectrumWindow()
+        Using program As New ProgramBehindTheCheck
+            ' Its DC line frequency 60 Hz and CT of 1 (set-up items 32, 27).
+            Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCCurrentAnalysis, {32, 27}, "gridTestData")
+            ' The board's 20 A (RMS) as the rotor evaluation capture of EmaxDataCapture.DCCurrentAnalysis gives it.
+            Assert.Equal({"I1", "20.00"}, {sheet.Cells(2, 0).Text, sheet.Cells(2, 1).Text})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A new motor with the DC test's probe and set-up items (the first 60, the others 1), its set-up window as the test
+    ''' selection builds it, whose Start runs it; gives the first sheet of the result window's grid.
+    ''' </summary>
+    Private Shared Function RunDCSetupWindow(program As ProgramBehindTheCheck, test_type As ZenroLin.BelmemexTestTypes, ts_ids As Integer(), grid As String) As Object
+        Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 13", 2)
+        program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, @type, 1, 2, 1, @asset)",
+                     "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@type", CInt(test_type))
+        For Each ts_id In ts_ids
+            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                         "@ts", ts_id, "@asset", New Guid(uuid), "@value", If(ts_id = ts_ids(0), 60, 1), "@site", ProgramBehindTheCheck.SiteCode)
+        Next
+        BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+        Dim view = MCEGoldGUI.Simplified.TestSetup.TestSetupFormRepository.GetTestSetupForm(test_type, ZenroLin.BelmemexSectionType.Stator,
+            program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid), Nothing)
+        view.TestSetup.SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid)
+        AddHandler view.RunTestRequested, AddressOf program.Form.SimpleContainer.RunEmaxTest
+        CType(view, Form).Show()
+        Dim boxes = MessageBoxAnswerer.Run(Sub() CType(CType(view, Form).Controls.Find("btnStart", True).Single, Button).PerformClick(), Function(caption, text) DialogResult.OK)
+        Assert.Empty(boxes)
+        Return CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find(grid, True).Single, Object).Sheets(0)
+    End Function
 End Class
