@@ -6,7 +6,8 @@ Public Class FolderTests
     <Fact>
     Public Sub AddFolder_FromTheSitesMenuInTheNavigator_SavesTheFolderUnderTheSite()
         Using program As New ProgramBehindTheCheck()
-            program.GrantRights(agentRightsEnum.procstruct_layout)
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
+            program.NewFolder("Old line")
             Dim location As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -16,10 +17,21 @@ Public Class FolderTests
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Pump house")
                     ProgramBehindTheCheck.Click(window, "btnOk")
                     location = CType(ProgramBehindTheCheck.Member(navigator, "TextLocationBar"), TextBox).Text
+                    ProgramBehindTheCheck.FolderMenu(navigator, "Pump house", "Add Asset")
+                    Dim asset_window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
+                    CType(ProgramBehindTheCheck.Member(asset_window, "cboAssetClass"), ComboBox).SelectedIndex = 0
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(asset_window, "cboAssetType"), ComboBox).SelectedIndex = 0
+                    Application.DoEvents()
+                    ProgramBehindTheCheck.TypeInto(asset_window.Controls.Find("16", True).OfType(Of TextBox)().Single(), "250")
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(asset_window, "user_tag_ident"), "Motor 3")
+                    ProgramBehindTheCheck.Click(asset_window, "btnOk")
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Empty(shown)
             Assert.Equal("Plant\Pump house", location)
+            ' Add Asset from the new folder's menu puts the asset in that folder.
+            Assert.Equal("Pump house", program.Scalar("select s.user_tag_ident from asset a join asset_on_segment o on o.asset_UUID = a.UUID join segment s on s.segment_UUID = o.segment_uuid where a.user_tag_ident = 'Motor 3'"))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from segment s join segment_child c on c.child_segment_uuid = s.segment_UUID join segment_on_site o on o.segment_UUID = s.segment_UUID " &
                                                 "where s.user_tag_ident = 'Pump house' and c.segment_uuid = @root and o.site_code = @site", "@root", program.SiteRoot, "@site", ProgramBehindTheCheck.SiteCode)))
         End Using

@@ -7,7 +7,7 @@ Partial Public Class FormAddSegment
     ''' Saves the new segment or folder under the chosen parent: the checks first (required fields, the
     ''' parent still there, a duplicate name confirmed, a PdMAEYE picked when linking is on), then the
     ''' segment, its child link, its site row and its drive through the data layer's createSegment. The
-    ''' new segment is shown in the site navigator. False when a check refuses or the save fails.
+    ''' new segment is shown in the site navigator and becomes the selection. False when a check refuses or the save fails.
     ''' </summary>
     Private Function AddSegment() As Boolean
         If Not CheckRequired() Then Return False
@@ -33,6 +33,8 @@ Partial Public Class FormAddSegment
 
             If clsFormRef.FormSiteNavigator IsNot Nothing Then
                 clsFormRef.FormSiteNavigator.ReloadFolderAndDisplaySegment(_siteCode, new_segment_uuid, _parentSegmentUUID)
+                ' The navigator shows the new folder selected without handing it on (its right-click menu acts on the selection): it becomes the selection.
+                AssetInterface.GetInstance().updateSegmentActiveSelections(_siteCode, new_segment_uuid)
             End If
             Return True
         Catch ex As Exception
