@@ -13,6 +13,7 @@ Public Class NameplateTests
             ' The induction motor's required horsepower, as the add window saves it.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid", "@uuid", asset_uuid)
             Dim shown_value As String = Nothing
+            Dim listed As Boolean
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim navigator = program.OpenNavigatorAtSite()
@@ -22,11 +23,16 @@ Public Class NameplateTests
                     Dim box = ProgramBehindTheCheck.FieldBox(nameplate, "serial_number")
                     shown_value = box.Text
                     ProgramBehindTheCheck.TypeInto(box, "SN-200")
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(nameplate, "user_tag_ident"), "Fan 5")
                     ProgramBehindTheCheck.Click(nameplate, "buttonOk")
+                    Dim sheet = ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets").ActiveSheet
+                    listed = Enumerable.Range(0, sheet.RowCount * sheet.ColumnCount).Any(Function(i) sheet.Cells(i \ sheet.ColumnCount, i Mod sheet.ColumnCount).Text = "Fan 5")
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Empty(shown)
             Assert.Equal("SN-100", shown_value)
+            ' The renamed asset shows its new name in the list.
+            Assert.True(listed)
             Assert.Equal("SN-200", program.Scalar("select serial_number from asset where UUID = @uuid", "@uuid", asset_uuid))
         End Using
     End Sub
