@@ -157,6 +157,7 @@ Partial Public Class EmaxInterface
 
     'Capture and calculate the simplified GUI's test by its set-up type. The AC auto test has no capture here (AutoTestCapture has no run step), so it gives Nothing
     Public Function RunDataCapture(test_setup As ITestSetup, verify_pre_test_mtap_linking As Boolean) As ActiveTestData
+        SetHardwareCapabilities() 'the simplified GUI opens no test selection panel (testSelection), and the in-rush calculation reads them
         Dim capture As New EmaxDataCapture(_refs)
         Select Case True
             Case TypeOf test_setup Is ZenroLin.Emax.Test.PowerTestSetup : Return capture.Power(test_setup)
