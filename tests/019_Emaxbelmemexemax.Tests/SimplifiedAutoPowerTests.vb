@@ -69,6 +69,17 @@ Public Class SimplifiedAutoPowerTests
         End Using
     End Sub
 
+    ''' <summary>The simplified GUI's DC in-rush test (test type 22), run the same way: its in-rush window shows the board's peak current.</summary>
+    <Fact>
+    Public Sub SimplifiedDCInRushTest_ShowsTheBoardsPeakCurrentInItsWindow()
+        Using program As New ProgramBehindTheCheck
+            ' Its DC line frequency 60 Hz, the other set-up items (ts 34-39) their first choice.
+            Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCInRush, {33, 34, 35, 36, 37, 38, 39}, "gridSpectrum")
+            ' The board's start current; without the tester's capabilities the in-rush calculation failed and showed .00.
+            Assert.Equal("120.59", sheet.Cells(2, 1).Text)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A new motor with the DC test's probe and set-up items (the first 60, the others 1), its set-up window as the test
     ''' selection builds it, whose Start runs it; gives the first sheet of the result window's grid.
