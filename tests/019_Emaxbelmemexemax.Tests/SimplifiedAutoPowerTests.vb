@@ -44,6 +44,11 @@ Public Class SimplifiedAutoPowerTests
             Dim sheet As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
             ' The board's motor: 20 A, 460 V line to line.
             Assert.Equal({"20.02", "460.00"}, {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text})
+            ' Its Results button (a motor with no alert/alarm settings) opens the Results view: the average current.
+            Dim btn = program.Form.SimpleContainer.GetContainerForm().Controls.Find("btnResults", True).Single
+            MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(btn, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK)
+            Dim results As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridCurrent", True).Single, Object).Sheets(0)
+            Assert.StartsWith("20.02", results.Cells(6, 2).Text)
         End Using
     End Sub
 

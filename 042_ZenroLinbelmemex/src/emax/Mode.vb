@@ -15,7 +15,8 @@ Public Enum Mode
     DEM = 9
     ' A test taken from the tester on its cable (the calibration is read from the tester): the live test taken on demand.
     Cable = ActiveSelection
-    ActiveSelection = 11
+    ' The test of the selected asset is the test mode (EmaxDataCapture sets Test for GetCommonActiveData's ActiveSelection branch; inrushForm reads it as 2).
+    ActiveSelection = Test
     EVALUATION = 12
     Group = 13
     MODE_INITIALIZED = 14
