@@ -24,7 +24,6 @@ Public Class SimplifiedAutoPowerTests
             Assert.Empty(boxes)
             ' The board's motor: 460 V line to line, 20 A with its 5th harmonic and ripple.
             Assert.Equal({"20.02", "460.00"}, cells)
-            CloseWindows()
         End Using
     End Sub
 
@@ -50,7 +49,6 @@ Public Class SimplifiedAutoPowerTests
             MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(btn, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK)
             Dim results As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridCurrent", True).Single, Object).Sheets(0)
             Assert.StartsWith("20.02", results.Cells(6, 2).Text)
-            CloseWindows()
         End Using
     End Sub
 
@@ -62,7 +60,6 @@ Public Class SimplifiedAutoPowerTests
             Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCPowerAnalysis, {30, 25, 28}, "gridRMSData")
             ' The board's two currents (RMS) as its power capture gives them: EmaxDataCapture.DCPower captures with PowerType 1.
             Assert.Equal({"20.02", "20.02"}, {sheet.Cells(1, 1).Text, sheet.Cells(2, 1).Text})
-            CloseWindows()
         End Using
     End Sub
 
@@ -74,7 +71,6 @@ Public Class SimplifiedAutoPowerTests
             Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCCurrentAnalysis, {32, 27}, "gridTestData")
             ' The board's 20 A (RMS) as the rotor evaluation capture of EmaxDataCapture.DCCurrentAnalysis gives it.
             Assert.Equal({"I1", "20.00"}, {sheet.Cells(2, 0).Text, sheet.Cells(2, 1).Text})
-            CloseWindows()
         End Using
     End Sub
 
@@ -86,7 +82,6 @@ Public Class SimplifiedAutoPowerTests
             Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCInRush, {33, 34, 35, 36, 37, 38, 39}, "gridSpectrum")
             ' The board's start current; without the tester's capabilities the in-rush calculation failed and showed .00.
             Assert.Equal("120.59", sheet.Cells(2, 1).Text)
-            CloseWindows()
         End Using
     End Sub
 
@@ -112,11 +107,4 @@ Public Class SimplifiedAutoPowerTests
         Assert.Empty(boxes)
         Return CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find(grid, True).Single, Object).Sheets(0)
     End Function
-
-    ''' <summary>Closes the windows the simplified GUI opened on the test's thread (its home screen, the set-up and result windows), as the other tests close theirs: the next test reads the open windows.</summary>
-    Private Shared Sub CloseWindows()
-        For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
-            form.Close()
-        Next
-    End Sub
 End Class
