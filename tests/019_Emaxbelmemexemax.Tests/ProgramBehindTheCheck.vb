@@ -16,11 +16,15 @@ Public NotInheritable Class ProgramBehindTheCheck
 
     Public Const DatabaseName As String = "emax_tests"
     Public Const SiteCode As String = "000003F000000001"
+    ''' <summary>The site's folder the assets stand on, as the add-folder window saves it.</summary>
+    Public ReadOnly Folder As String = Guid.NewGuid.ToString
 
     Public Sub New()
         MyBase.New()
         _server.CreateDatabaseWithSchema(DatabaseName)
         Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
+        Exec("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) values (@uuid, 'BELMEMEX', 0, 1, 'Line 1', 'Line 1', 1, 0);" &
+             "insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @uuid, 1)", "@uuid", Folder, "@site", SiteCode)
 
         ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests).
         LoadComponents(Form, verify_paths:=False)
@@ -48,9 +52,9 @@ Public NotInheritable Class ProgramBehindTheCheck
         End Get
     End Property
 
-    ''' <summary>A new asset on the site, made through the data layer as the add-asset window makes it; its UUID.</summary>
+    ''' <summary>A new asset on the site's folder, made through the data layer as the add-asset window makes it; its UUID.</summary>
     Public Function NewAsset(name As String) As String
-        Return NewAssetThroughPdl(Pdl, name, SiteCode)
+        Return NewAssetThroughPdl(Pdl, name, SiteCode, Folder)
     End Function
 
     ''' <summary>The asset's measurement locations, one for each location the reference tables give a test of its motor section.</summary>

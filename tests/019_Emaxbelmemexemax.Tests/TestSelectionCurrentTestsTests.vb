@@ -100,13 +100,14 @@ Public Class TestSelectionCurrentTestsTests
                 .nodeType = "asset"
             End With
             program.Emax.loadConfigEmaxXml()
-            MessageBoxAnswerer.Run(Sub()
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
                                        Dim panel As Object = program.Emax.testSelection()
                                        Dim host As New Form
                                        host.Controls.Add(panel.PanelMain)
                                        panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
                                        program.Emax.methodInterface(program.Emax.getMethodName("Test", "16"), New Object)
                                    End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
             ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
             ' window; the phasor's V12, 460 V on the board.
             Dim container = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormAutoTestContainer")
