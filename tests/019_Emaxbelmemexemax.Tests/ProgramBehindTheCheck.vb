@@ -76,4 +76,10 @@ Public NotInheritable Class ProgramBehindTheCheck
     Public Sub Exec(sql As String, ParamArray name_values() As Object)
         Scalar(sql, name_values)
     End Sub
+
+    ''' <summary>The windows the test left open closed, as the program's exit closes them, so that the next test finds only its own.</summary>
+    Public Overrides Sub Dispose()
+        CloseProgram(Form)
+        MyBase.Dispose()
+    End Sub
 End Class
