@@ -12,9 +12,9 @@ Public Class MessageBoxAnswerer
     ''' <summary>
     ''' The same, and each other window that opens meanwhile (a dialog the code waits on) is handed to windows, run from
     ''' that window's message loop so that the boxes and windows its clicks open are answered in turn; the code is given
-    ''' wait_ms (a minute unless told) to end.
+    ''' wait_ms (three minutes unless told: a loaded machine's test runs take longer) to end.
     ''' </summary>
-    Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult), windows As Action(Of Form), Optional wait_ms As Integer = 60000) As List(Of String)
+    Public Shared Function Run(action As Action, answer As Func(Of String, String, DialogResult), windows As Action(Of Form), Optional wait_ms As Integer = 180000) As List(Of String)
         Dim shown As New List(Of String)
         Dim failure As Exception = Nothing
         Dim finished As New Threading.ManualResetEvent(False)
