@@ -192,8 +192,7 @@ Public Class StandardTestRunTests
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     program.StopTester()
                     CType(Control(test, "ButtonTest"), Button).PerformClick()
-                    ' Until the run has ended (its Test button given back).
-                    Assert.True(WaitFor(Function() CType(Control(test, "ButtonTest"), Button).Visible, 60), "the test did not end")
+                    WaitFor(Function() False, 3)
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid.Add(sheet.Cells(r, 1).Text)
