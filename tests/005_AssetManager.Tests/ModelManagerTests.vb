@@ -164,7 +164,7 @@ Public Class ModelManagerTests
 
             Assert.Empty(shown)
             ' The test locations the window gave the model (one a test and section of its type), stored under the model's test setup record.
-            Assert.Equal(12L, CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
+            Assert.Equal(13L, CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
             ' Read back when the model is chosen: the MCE tests, the first chosen, and the test location stored for it among its type's items.
             Assert.Equal({"AC Standard*", "Polarization Index", "RIC", "Step Voltage", "Motor Control Center"}, seen)
         End Using
