@@ -134,10 +134,14 @@ Friend NotInheritable Class MceProgram
         Scalar(sql, name_values)
     End Sub
 
-    ''' <summary>The tester switched off (its stand-in ended, the port gone).</summary>
+    ''' <summary>
+    ''' The tester switched off (its stand-in ended, the port gone): its link is removed too, as the device of an unplugged
+    ''' port goes; left, it names a pseudo-terminal number the next one made (another test's tester) takes again.
+    ''' </summary>
     Public Sub StopTester()
         If Not _tester.HasExited Then _tester.Kill()
         _tester.WaitForExit(5000)
+        File.Delete(Path.Combine(Folder, "COM1"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
