@@ -19,6 +19,17 @@ Public Class StandardTestRunTests
         Return form.GetType.GetField("_" & name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form)
     End Function
 
+    ''' <summary>A control's place in its window's client area.</summary>
+    Private Shared Function InWindow(c As Control) As Drawing.Rectangle
+        Dim place As Drawing.Rectangle = c.Bounds
+        Dim p As Control = c.Parent
+        Do Until TypeOf p Is Form
+            place.Offset(p.Location)
+            p = p.Parent
+        Loop
+        Return place
+    End Function
+
     <Fact>
     Public Sub ACStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
         Using program As New MceProgram
@@ -35,6 +46,14 @@ Public Class StandardTestRunTests
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
+                    Next
+                    ' The grid in sight with its header and every reading's row, Save and the log beside it.
+                    Dim readings = InWindow(CType(Control(test, "DataGrid"), Control))
+                    Dim rows = sheet.ColumnHeader.Rows(0).Height + Enumerable.Range(0, sheet.RowCount).Where(Function(r) sheet.Rows(r).Visible).Sum(Function(r) sheet.Rows(r).Height)
+                    Assert.True(test.ClientRectangle.Contains(readings) AndAlso readings.Height >= rows, "the readings are out of sight: " & readings.ToString)
+                    For Each name In {"btnSave", "TestText"}
+                        Dim place = InWindow(CType(Control(test, name), Control))
+                        Assert.True(test.ClientRectangle.Contains(place) AndAlso Not place.IntersectsWith(readings), name & " is out of sight: " & place.ToString)
                     Next
                     ' Closed without saving.
                     test.Close()
