@@ -53,6 +53,17 @@ namespace eacMangement.Tests
             {
                 using (var form = _eac.NewConsole())
                 {
+                    // The command box, Send and the log in sight in the console, none over another.
+                    Func<string, System.Drawing.Rectangle> place = name =>
+                    {
+                        var control = Field<Control>(form, name);
+                        var bounds = control.Bounds;
+                        for (var parent = control.Parent; !(parent is Form); parent = parent.Parent) bounds.Offset(parent.Location);
+                        return bounds;
+                    };
+                    var places = new[] { "sendTB", "sendBtn", "mainRTB" }.Select(place).ToArray();
+                    Assert.All(places, p => Assert.True(form.ClientRectangle.Contains(p) && p.Width > 50, p.ToString()));
+                    Assert.False(places[0].IntersectsWith(places[1]) || places[0].IntersectsWith(places[2]) || places[1].IntersectsWith(places[2]));
                     Field<TextBox>(form, "sendTB").Text = "getEACStatus";
                     Call(form, "sendBtn_Click", form, EventArgs.Empty);
                     Func<bool> command_received = () => received.Any(m => new eacDefinitions.bodInterface(m).getInterfaceName == "getEACStatus");
