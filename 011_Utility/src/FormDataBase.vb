@@ -58,7 +58,7 @@ Public Class FormDataBase
 
     End Sub
 
-    Private Sub btn_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles updateDBBtn.MouseLeave, convertDBBtn.MouseLeave, localEditorBtn.MouseLeave, diagnosticsBtn.MouseLeave, attachDBBtn.MouseLeave, detachDBBtn.MouseLeave, backupBtn.MouseLeave
+    Private Sub btn_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles updateDBBtn.MouseLeave, updateDBBtn.Leave, convertDBBtn.MouseLeave, localEditorBtn.MouseLeave, diagnosticsBtn.MouseLeave, attachDBBtn.MouseLeave, detachDBBtn.MouseLeave, backupBtn.MouseLeave
         ' The cursor is changed on MainForm, not on this form.
         MainForm.Cursor = Cursors.Default
     End Sub

@@ -94,6 +94,13 @@ Partial Public Class ContinuousPower
         End Try
     End Sub
 
+    ' Display the count of the asset's power tests
+    Private Sub DisplayTestCount()
+        Dim test_count As String = ""
+        refs.Pdo.getTestEventsByAssetList(AssetOrgSite, AssetUUID, , , refs.UI.activeSelection.test.belmemex_as_sect_id, "13", , , True, test_count)
+        lblTestCount.Text = test_count
+    End Sub
+
     ' Add status message
     Private Sub AddStatusMessage(message As String)
         listBoxStatusHistory.Items.Add(message)

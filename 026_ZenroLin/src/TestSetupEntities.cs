@@ -123,9 +123,10 @@ namespace ZenroLin
         Armature = 4,
         Field = 5,
         WoundGenerator = 7,
-        // Brush sections of DC machines, and the power section of an Emax power test.
+        // Brush sections of DC machines.
         Brush = 8,
         Brush2 = 9,
-        Power = 10,
+        // The section of an Emax power test: the stator's, where the schema sets the EMAX tests.
+        Power = 1,
     }
 }

@@ -25,22 +25,22 @@ Public NotInheritable Class TestLoopDelaySplashScreen
    ''' </summary>
    Private Sub TestLoopDelaySplashScreen_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
-      If My.Application.Info.Title <> "" Then
-         TimeRemaining.Text = My.Application.Info.Title
+      If Global.Emax.belmemex.emax.My.Application.Info.Title <> "" Then
+         TimeRemaining.Text = Global.Emax.belmemex.emax.My.Application.Info.Title
       Else
-         TimeRemaining.Text = System.IO.Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName)
+         TimeRemaining.Text = System.IO.Path.GetFileNameWithoutExtension(Global.Emax.belmemex.emax.My.Application.Info.AssemblyName)
       End If
 
       Version.Text = System.String.Format(Version.Text, _
-                                          My.Application.Info.Version.Major, _
-                                          My.Application.Info.Version.Minor, _
-                                          My.Application.Info.Version.Build, _
-                                          My.Application.Info.Version.Revision)
+                                          Global.Emax.belmemex.emax.My.Application.Info.Version.Major, _
+                                          Global.Emax.belmemex.emax.My.Application.Info.Version.Minor, _
+                                          Global.Emax.belmemex.emax.My.Application.Info.Version.Build, _
+                                          Global.Emax.belmemex.emax.My.Application.Info.Version.Revision)
       Version.Text = System.String.Format(Version.Text, _
-                                          My.Application.Info.Version.Major, _
-                                          My.Application.Info.Version.Minor)
+                                          Global.Emax.belmemex.emax.My.Application.Info.Version.Major, _
+                                          Global.Emax.belmemex.emax.My.Application.Info.Version.Minor)
 
-      Copyright.Text = My.Application.Info.Copyright
+      Copyright.Text = Global.Emax.belmemex.emax.My.Application.Info.Copyright
 
    End Sub
 
