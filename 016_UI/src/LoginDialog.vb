@@ -145,8 +145,9 @@ Public Class LoginDialog
         _appMode = CType(appModeIndex, AppMode)
         _selectedDisplayMode = NORMALDISPLAYMODE
 
+        ' A start in Local mode left the server list empty: it is filled as a start in another mode fills it.
+        If cboxServer.SelectedItem Is Nothing Then fillServerComboBox(_dbcfile.SelectedAlias)
         SelectAppropriateScreenForAppMode(appModeIndex)
-        ' Reads the selected server, so cboxServer must have a selection when the mode changes.
         _sConnectTokenHolder = cboxServer.SelectedItem.Tag
         _sConnectNetworkTokenHolder = cboxServer.SelectedItem.Tag
         _selectedAuthMode = getLogInAuthenticationMethod()

@@ -20,4 +20,32 @@ Public Class LoginModeTests
         Assert.Throws(Of Exception)(Function() factory.GetMode(Global.belmemex.util.AppMode.AccountManager))
     End Sub
 
+    <Fact>
+    Public Sub AfterAStandAloneLogin_ChoosingNetworkDesktop_ListsTheServersAndLogsIn()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            ' The Stand Alone log-in left its mode (1) in mcegold.dbc.
+            Dim dbc_file = Path.Combine(db.DbcFolder, "mcegold.dbc")
+            Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_file)
+            dbc.Tables("application").Rows(0)("mode") = CInt(Global.belmemex.util.AppMode.StandAlone)
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, dbc_file)
+            Dim servers As ComboBox = Nothing
+            Dim logged_in As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = LoginTests.OpenLoginDialog(form, db, Global.belmemex.util.AppMode.StandAlone, Global.belmemex.util.AppMode.NetworkDesktop)
+                    Dim modes = CType(GetField(login, "_cboxLoginMode"), ComboBox)
+                    modes.SelectedItem = modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = Global.belmemex.util.AppMode.NetworkDesktop)
+                    servers = CType(GetField(login, "_cboxServer"), ComboBox)
+                    CType(GetField(login, "_tboxPassword"), TextBox).Text = LoginDatabase.AgentPassword
+                    login.LogIntoMceGold()
+                    logged_in = login.isLoginOk AndAlso login.loginStatusIsOk AndAlso login.AppModeSelected = Global.belmemex.util.AppMode.NetworkDesktop
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"MCEGold (this machine)"}, servers.Items.Cast(Of Object).Select(Function(i) i.Text.ToString))
+            Assert.Equal(0, servers.SelectedIndex)
+            Assert.True(logged_in, String.Join(" / ", shown))
+        End Using
+    End Sub
+
 End Class

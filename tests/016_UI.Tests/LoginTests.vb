@@ -9,12 +9,17 @@ Public Class LoginTests
 
     ''' <summary>
     ''' The main window as the licence check leaves it (licence for app_mode of the database's
-    ''' enterprise), its seat manager, and the login dialog as OpenLoginScreen makes it, filled from
+    ''' enterprise; licensed_too: a further mode the licence allows), its seat manager, and the login dialog as OpenLoginScreen makes it, filled from
     ''' the test's copy of mcegold.dbc.
     ''' </summary>
-    Friend Shared Function OpenLoginDialog(form As MainForm, db As LoginDatabase, Optional app_mode As Global.belmemex.util.AppMode = Global.belmemex.util.AppMode.NetworkDesktop) As LoginDialog
+    Friend Shared Function OpenLoginDialog(form As MainForm, db As LoginDatabase, Optional app_mode As Global.belmemex.util.AppMode = Global.belmemex.util.AppMode.NetworkDesktop,
+                                           Optional licensed_too As Global.belmemex.util.AppMode = Global.belmemex.util.AppMode.NONE) As LoginDialog
         LoadComponents(form)
         PassCheck(form, app_mode)
+        If licensed_too <> Global.belmemex.util.AppMode.NONE Then
+            form.Licensing.LicenseDataset.Tables("appmode").Rows.Add(CInt(licensed_too))
+            SetField(form, "_licensing", New Global.belmemex.util.Licensing(form.Licensing.LicenseDataset))
+        End If
         form.Licensing.EnterpriseID = LoginDatabase.EnterpriseId
         Dim seats As New SeatManagement(GetField(form, "_pdo"))
         SetField(form, "_seatManagement", seats)
