@@ -31,7 +31,7 @@ Public Class LoginTests
         Return login
     End Function
 
-    Private Shared Function SignIn(login As LoginDialog, password As String) As Boolean
+    Friend Shared Function SignIn(login As LoginDialog, password As String) As Boolean
         CType(GetField(login, "_tboxPassword"), TextBox).Text = password
         login.LogIntoMceGold()
         Return login.isLoginOk AndAlso login.loginStatusIsOk

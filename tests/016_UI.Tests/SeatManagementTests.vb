@@ -84,6 +84,27 @@ Public Class SeatManagementTests
     End Sub
 
     <Fact>
+    Public Sub ASeatReleased_IsRemoved_SoTheAgentLogsInAgain()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            Dim released, again As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = LoginTests.OpenLoginDialog(form, db)
+                    Assert.True(LoginTests.SignIn(login, LoginDatabase.AgentPassword))
+                    ' As the main window releases it on closing: the agent and its session.
+                    Dim seats = CType(GetField(form, "_seatManagement"), SeatManagement)
+                    released = seats.ReleaseSeat(form.activeSelection.agent.agent_org_site, form.activeSelection.agent.agent_uuid, form.activeSelection.sessionID)
+                    again = LoginTests.SignIn(login, LoginDatabase.AgentPassword)
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.True(released, String.Join(" / ", shown))
+            Assert.True(again, String.Join(" / ", shown))
+            Assert.Equal(1, CInt(db.Scalar("select count(*) from agent_info")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ServiceModes_TakeNoSeat()
         Dim seats As New SeatManagement(New DataLayerDouble)
         Assert.False(seats.doesApplicationModeTakeASeat(Global.belmemex.util.AppMode.pdacom))
