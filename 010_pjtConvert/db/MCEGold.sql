@@ -2183,6 +2183,7 @@ CREATE TABLE [dbo].[site] (
     [st_db_id] int NULL,
     [name] nvarchar(255) NULL,
     [is_virtual] bit NULL,
+    [template_yn] varchar(1) NULL,
     CONSTRAINT [PK_site] PRIMARY KEY CLUSTERED ([site_code])
 ) ON [PRIMARY]
 GO

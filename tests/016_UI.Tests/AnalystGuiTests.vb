@@ -7,41 +7,56 @@ Imports UI.belmemex.ui
 ''' </summary>
 Public Class AnalystGuiTests
 
+    ''' <summary>
+    ''' The Stand Alone log-in with the display mode MCEGold Lite and the steps after it as the main window's
+    ''' constructor runs them (the tester's site update, then SetupDisplayMode): the docked container. Its messages go to shown.
+    ''' </summary>
+    Private Shared Function StartAsTester(form As MainForm, db As LoginDatabase, shown As List(Of String)) As Form
+        ' This machine's local database is the stand-in's database (the test's copy of mcegold.dbc).
+        Dim dbc_file = Path.Combine(db.DbcFolder, "mcegold.dbc")
+        Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_file)
+        Dim connection = dbc.Tables("connectionstring").Rows(0)
+        dbc.Tables("localserver").Rows(0)("server") = connection("server").ToString & "," & connection("port").ToString
+        Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, dbc_file)
+        ' A tester's local Administrator has no password: the Stand Alone login hides the box and sends none.
+        db.Scalar("update belmemex_agent set password = null")
+
+        Dim container As Form = Nothing
+        shown.AddRange(MessageBoxAnswerer.Run(
+            Sub()
+                Dim login = LoginTests.OpenLoginDialog(form, db, Global.belmemex.util.AppMode.Tester)
+                ' The tester's serial number, as its licence gives it.
+                form.Licensing.SerialNumber = "4660"
+                ' The user picks the Stand Alone mode and the display mode MCEGold Lite, then OK.
+                Dim modes = CType(GetField(login, "_cboxLoginMode"), ComboBox)
+                modes.SelectedItem = modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = Global.belmemex.util.AppMode.Tester)
+                Dim display_modes = CType(GetField(login, "_cboxAnalystDisplayMode"), ComboBox)
+                display_modes.SelectedItem = display_modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = BelmemexDisplayMode.Tester)
+                login.LogIntoMceGold()
+                Assert.True(login.isLoginOk AndAlso login.loginStatusIsOk)
+
+                Dim app_mode = login.AppModeSelected
+                SetField(form, "_appmode", app_mode)
+                Invoke(form, "InitializeLocalPdo", app_mode, GetField(form, "_localPDO"))
+                Assert.Equal(0, form.RunDatabaseChecksAndUpdates(UIMode.MCEGold))
+                form.InitAgentRights()
+                form.ReloadPreferences()
+                SetField(form, "_fileSaveLocation", New FileSaveLocation(form.AgentPreferences))
+                ' The tester's start (InitializeTester) first looks for the tester, a hardware check that ends the
+                ' program where no tester or USB key answers; then it records the tester's site, as here.
+                Invoke(form, "updateSiteInfoForTesters")
+                Invoke(form, "SetupDisplayMode")
+                container = form.SimpleContainer.GetContainerForm()
+            End Sub, Function(caption, text) DialogResult.OK))
+        Return container
+    End Function
+
     <Fact>
     Public Sub TesterLoginWithLiteDisplayMode_DocksTheContainerWithItsHomeScreen()
         Dim form = NewMainForm()
         Using db As New LoginDatabase
-            ' This machine's local database is the stand-in's database (the test's copy of mcegold.dbc).
-            Dim dbc_file = Path.Combine(db.DbcFolder, "mcegold.dbc")
-            Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_file)
-            Dim connection = dbc.Tables("connectionstring").Rows(0)
-            dbc.Tables("localserver").Rows(0)("server") = connection("server").ToString & "," & connection("port").ToString
-            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, dbc_file)
-            ' A tester's local Administrator has no password: the Stand Alone login hides the box and sends none.
-            db.Scalar("update belmemex_agent set password = null")
-
-            Dim container As Form = Nothing
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim login = LoginTests.OpenLoginDialog(form, db, Global.belmemex.util.AppMode.Tester)
-                    ' The user picks the Stand Alone mode and the display mode MCEGold Lite, then OK.
-                    Dim modes = CType(GetField(login, "_cboxLoginMode"), ComboBox)
-                    modes.SelectedItem = modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = Global.belmemex.util.AppMode.Tester)
-                    Dim display_modes = CType(GetField(login, "_cboxAnalystDisplayMode"), ComboBox)
-                    display_modes.SelectedItem = display_modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = BelmemexDisplayMode.Tester)
-                    login.LogIntoMceGold()
-                    Assert.True(login.isLoginOk AndAlso login.loginStatusIsOk)
-
-                    Dim app_mode = login.AppModeSelected
-                    SetField(form, "_appmode", app_mode)
-                    Invoke(form, "InitializeLocalPdo", app_mode, GetField(form, "_localPDO"))
-                    Assert.Equal(0, form.RunDatabaseChecksAndUpdates(UIMode.MCEGold))
-                    form.InitAgentRights()
-                    form.ReloadPreferences()
-                    SetField(form, "_fileSaveLocation", New FileSaveLocation(form.AgentPreferences))
-                    Invoke(form, "SetupDisplayMode")
-                    container = form.SimpleContainer.GetContainerForm()
-                End Sub, Function(caption, text) DialogResult.OK)
+            Dim shown As New List(Of String)
+            Dim container = StartAsTester(form, db, shown)
 
             Assert.True(shown.Count = 0, String.Join(" / ", shown))
             Assert.True(form.IsMdiContainer)
@@ -51,6 +66,8 @@ Public Class AnalystGuiTests
             Assert.IsType(Of MCEGoldGUI.Simplified.Home)(home)
             Assert.Single(home.Controls.Find("watchListTree", True))
             Assert.Single(home.Controls.Find("txtSearch", True))
+            ' The tester's start records the tester as a site of its enterprise: site code enterprise and serial number in hex.
+            Assert.Equal("N", db.Scalar("select template_yn from site where site_code = '000003F000001234'"))
         End Using
     End Sub
 
