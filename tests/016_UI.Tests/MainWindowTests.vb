@@ -19,6 +19,28 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub AMovedInstallation_RewritesItsRegistryFile_SoTheComponentsLoadFromTheNewFolder()
+        ' The installed registry file, in a copy of the installation in another folder (<base>/UI/Req).
+        Dim base = Path.Combine(Path.GetTempPath(), "mcegold-moved-" & Guid.NewGuid.ToString("N"))
+        Dim program_folder = Path.Combine(base, "UI")
+        Directory.CreateDirectory(Path.Combine(program_folder, "Req"))
+        File.Copy(Path.Combine(ProgramFolder, "Req", "mcegold.reg"), Path.Combine(program_folder, "Req", "mcegold.reg"))
+        Try
+            Dim form = NewMainForm()
+            SetField(form, "_uiAssemblyLocation", program_folder)
+            Invoke(form, "LoadRegistryFile", UIMode.MCEGold)
+            Assert.True(form.VerifyPathsExistenceInRegFile())
+
+            ' The next start reads the components' places from the rewritten file.
+            Dim components = CType(Invoke(form, "LoadComponentList", Invoke(form, "getRegistryToMemoryStream", program_folder, "mcegold.reg")), List(Of ComponentAttributes))
+            Assert.Equal(base, form.activeSelection.BasePath)
+            Assert.All(components, Sub(c) Assert.StartsWith(base, c.ServiceLocation))
+        Finally
+            Directory.Delete(base, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub InterfaceFiles_GiveTheMenus_AndAClickRunsItsMethod()
         Dim form = NewMainForm()
         LoadComponents(form)

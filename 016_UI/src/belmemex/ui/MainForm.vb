@@ -1168,7 +1168,7 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
             If Application.StartupPath.ToLower().EndsWith("bin") Then
                 General.WriteEncodedXMLFile(ds.GetXml, System.IO.Path.Combine(Application.StartupPath, Me._regFileName))
             Else
-                General.WriteEncodedXMLFile(ds.GetXml, System.IO.Path.Combine(Application.StartupPath, "req", Me._regFileName))
+                General.WriteEncodedXMLFile(ds.GetXml, System.IO.Path.Combine(Me._uiAssemblyLocation, "Req", Me._regFileName))
             End If
 
         End If
