@@ -71,4 +71,32 @@ Public Class AnalystGuiTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AWatchListOfUntestedAssets_ListsThemOnTheHomeScreen()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            ' A motor never tested, in a folder of the site and on a watch list (as the user made them).
+            Dim motor = Guid.NewGuid.ToString.ToUpper
+            db.Scalar("insert into segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code) values (@folder, 'BELMEMEX', 1, 1, 'Line 1', 'Line 1', 1);" &
+                      "insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @folder, 1);" &
+                      "insert into asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) values (@uuid, 1, 'BELMEMEX', 1, @site, 'Feed pump', 5, 1);" &
+                      "insert into asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, lc_status, rstat_type_code) values (@uuid, @folder, '2024-01-01', @site, @site, 1, 1)",
+                      "@uuid", motor, "@site", LoginDatabase.SiteCode, "@folder", Guid.NewGuid.ToString.ToUpper)
+            Dim items = $"<NewDataSet><item><asset_org_site>{LoginDatabase.SiteCode}</asset_org_site><asset_UUID>{motor}</asset_UUID><ordering_seq>1</ordering_seq></item></NewDataSet>"
+            db.Scalar("insert into belmemex_watch_list (belmemex_agent_uuid, name, is_shared, site_code, data_value, gmt_created, gmt_last_updated, rstat_type_code) values (@agent, 'New motors', 1, @site, @items, '2024-04-01', '2024-04-01', 1)",
+                      "@agent", db.AgentUuid, "@site", LoginDatabase.SiteCode, "@items", Text.Encoding.ASCII.GetBytes(items))
+            Dim shown As New List(Of String)
+            Dim home = StartAsTester(form, db, shown).Controls.Find("mainPanel", True).Single().Controls(0)
+
+            ' The main window shown, the user picks the watch list under its site.
+            form.Show()
+            Dim tree = CType(home.Controls.Find("watchListTree", True).Single(), TreeView)
+            tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Plant").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "New motors")
+            Dim assets = CType(home.Controls.Find("assetListView", True).Single(), ListView)
+            Assert.Equal({"Feed pump"}, assets.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Equal("", assets.Items(0).SubItems(3).Text)
+            CloseProgram(form)
+        End Using
+    End Sub
+
 End Class

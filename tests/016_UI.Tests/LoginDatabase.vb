@@ -57,9 +57,12 @@ Public NotInheritable Class LoginDatabase
         Return bytes
     End Function
 
-    ''' <summary>One value read from the test's database.</summary>
-    Public Function Scalar(sql As String) As Object
+    ''' <summary>One value read from the test's database; the SQL's values as parameters, given as name, value, name, value, ...</summary>
+    Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Using c As New SqlConnection(_server.ConnectionString(_database)), cmd As New SqlCommand(sql, c)
+            For i = 0 To name_values.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(CStr(name_values(i)), name_values(i + 1))
+            Next
             c.Open()
             Return cmd.ExecuteScalar()
         End Using

@@ -41,9 +41,9 @@ namespace LantaNor.AssetManager {
                     // DataTable filter expression.
                     string filter = string.Format("asset_UUID = '{0}' AND asset_org_site='{1}'", EscapeFilterValue(a.AssetUUID), EscapeFilterValue(a.AssetOrgSite));
 
-                    // The condition-change table may be absent, so the table count is checked
-                    // before indexing it by name.
-                    if (assetHealthLevelSource.Tables.Count > 0) {
+                    // The condition changes are null where no listed asset has a test, and their table may
+                    // be absent, so both are checked before indexing it by name.
+                    if (assetHealthLevelSource != null && assetHealthLevelSource.Tables.Count > 0) {
                         DataRow[] lastHealthLevelChange = assetHealthLevelSource.Tables["q_belmemex_last_health_level_change"].Select(filter);
                         if (lastHealthLevelChange.Length > 0) {
                             // Only the first 19 characters are parsed, e.g. "2019-03-04
