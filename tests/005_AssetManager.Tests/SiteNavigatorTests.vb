@@ -10,6 +10,7 @@ Public Class SiteNavigatorTests
             program.Form.activeSelection.belmemexLogonSiteList = program.Pdl.getSitesList()
             Dim navigator As Form = Nothing
             Dim tree_sites As New List(Of String)
+            Dim tree_icons As Integer
 
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -25,12 +26,15 @@ Public Class SiteNavigatorTests
                     If navigator IsNot Nothing Then
                         Dim tree = CType(navigator.GetType.GetProperty("TreeViewRS", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(navigator), TreeView)
                         tree_sites.AddRange(tree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+                        tree_icons = tree.ImageList.Images.Count
                     End If
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Empty(shown)
             Assert.NotNull(navigator)
             Assert.Equal({"Mill", "Plant"}, tree_sites)
+            ' Its 11 tree icons, those not shipped as the program's default icon (Icons/default.ico): none left out.
+            Assert.Equal(11, tree_icons)
         End Using
     End Sub
 
