@@ -11,6 +11,7 @@ Public Class AccountManagerTests
 
             ' The navigator opens in the main window (an MDI child).
             Dim navigator = program.Form.MdiChildren.Single(Function(f) f.GetType().Name = "frmListManager")
+            Assert.Equal("Account Navigator", navigator.Text)
             Dim tree = CType(navigator.Controls.Find("TreeViewManager", True).Single(), TreeView)
             Dim root = tree.Nodes.Cast(Of TreeNode)().Single()
             Assert.Equal({"Accounts", "Enterprise Groups", "Sites"}, root.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray())
