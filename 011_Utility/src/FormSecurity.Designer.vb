@@ -59,7 +59,7 @@ Partial Class FormSecurity
         Me.PanelChild.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PanelChild.Location = New System.Drawing.Point(0, 0)
         Me.PanelChild.Name = "PanelChild"
-        Me.PanelChild.Size = New System.Drawing.Size(814, 505)
+        Me.PanelChild.Size = New System.Drawing.Size(814, 420)
         Me.PanelChild.TabIndex = 1
         '
         'submitBtn
@@ -69,7 +69,7 @@ Partial Class FormSecurity
         Me.submitBtn.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.submitBtn.Font = New System.Drawing.Font("Lucida Sans", 10.0!)
         Me.submitBtn.ImeMode = System.Windows.Forms.ImeMode.NoControl
-        Me.submitBtn.Location = New System.Drawing.Point(619, 396)
+        Me.submitBtn.Location = New System.Drawing.Point(619, 355)
         Me.submitBtn.Name = "submitBtn"
         Me.submitBtn.Size = New System.Drawing.Size(113, 59)
         Me.submitBtn.TabIndex = 84
@@ -117,9 +117,9 @@ Partial Class FormSecurity
         '
         Me.GroupBox2.Controls.Add(Me.getWSSecurity)
         Me.GroupBox2.Controls.Add(Me.serverSecurityLabel)
-        Me.GroupBox2.Location = New System.Drawing.Point(12, 362)
+        Me.GroupBox2.Location = New System.Drawing.Point(12, 338)
         Me.GroupBox2.Name = "GroupBox2"
-        Me.GroupBox2.Size = New System.Drawing.Size(588, 102)
+        Me.GroupBox2.Size = New System.Drawing.Size(588, 76)
         Me.GroupBox2.TabIndex = 50
         Me.GroupBox2.TabStop = False
         Me.GroupBox2.Text = "Server Security"
@@ -133,7 +133,7 @@ Partial Class FormSecurity
         Me.getWSSecurity.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.getWSSecurity.Font = New System.Drawing.Font("Lucida Sans", 10.0!)
         Me.getWSSecurity.ImeMode = System.Windows.Forms.ImeMode.NoControl
-        Me.getWSSecurity.Location = New System.Drawing.Point(415, 34)
+        Me.getWSSecurity.Location = New System.Drawing.Point(415, 22)
         Me.getWSSecurity.Name = "getWSSecurity"
         Me.getWSSecurity.Size = New System.Drawing.Size(167, 44)
         Me.getWSSecurity.TabIndex = 77
@@ -144,7 +144,7 @@ Partial Class FormSecurity
         '
         Me.serverSecurityLabel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.serverSecurityLabel.ImeMode = System.Windows.Forms.ImeMode.NoControl
-        Me.serverSecurityLabel.Location = New System.Drawing.Point(15, 34)
+        Me.serverSecurityLabel.Location = New System.Drawing.Point(15, 22)
         Me.serverSecurityLabel.Name = "serverSecurityLabel"
         Me.serverSecurityLabel.Size = New System.Drawing.Size(389, 38)
         Me.serverSecurityLabel.TabIndex = 49
@@ -161,9 +161,9 @@ Partial Class FormSecurity
         Me.GroupBox1.Controls.Add(Me.x509LB)
         Me.GroupBox1.Controls.Add(Me.FromCertFileLocationRB)
         Me.GroupBox1.Controls.Add(Me.localX509FromStoreRB)
-        Me.GroupBox1.Location = New System.Drawing.Point(12, 92)
+        Me.GroupBox1.Location = New System.Drawing.Point(12, 80)
         Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(588, 264)
+        Me.GroupBox1.Size = New System.Drawing.Size(588, 252)
         Me.GroupBox1.TabIndex = 49
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Local Security"
@@ -280,8 +280,8 @@ Partial Class FormSecurity
         'FormSecurity
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(814, 505)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
+        Me.ClientSize = New System.Drawing.Size(814, 420)
         Me.Controls.Add(Me.PanelChild)
         Me.Name = "FormSecurity"
         Me.Text = "FormSecurity"

@@ -86,6 +86,12 @@ Public Class X509ConnectionTests
                     ' Test: the server asks for X509; the answer Yes loads the Security page into the main window's panel.
                     page.GetType.GetMethod("testServerPic_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
                     main.Show()
+                    ' The page's buttons lie inside the main window's page area.
+                    Dim area As Control = CObj(main).PanelChild
+                    For Each name In {"getWSSecurity", "submitBtn"}
+                        Dim button = main.Controls.Find(name, True)(0)
+                        Assert.True(area.ClientRectangle.Contains(area.RectangleToClient(button.RectangleToScreen(button.ClientRectangle))), name & " out of sight")
+                    Next
                     Dim click = Sub(name As String) CType(main.Controls.Find(name, True)(0), Button).PerformClick()
                     click("getWSSecurity")
                     CType(main.Controls.Find("FromCertFileLocationRB", True)(0), RadioButton).Checked = True
