@@ -125,6 +125,8 @@ Public Class FaultZoneTests
             Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
             Try
                 Dim chart = CType(MainWindow.Member(window, "Chart1"), System.Windows.Forms.DataVisualization.Charting.Chart)
+                ' The chart fits in its panel beside the right-hand panel.
+                Assert.True(chart.Parent.ClientRectangle.Contains(chart.Bounds) AndAlso chart.Parent.Right <= CType(MainWindow.Member(window, "rightPNL"), Control).Left, chart.Bounds.ToString & " outside " & chart.Parent.Bounds.ToString)
                 Dim zones = chart.Series("INNER_SERIES").Points.Where(Function(p) p.YValues(0) > 0).ToList
                 Assert.Equal({"Power Quality", "Stator", "Rotor"}, zones.Select(Function(p) p.AxisLabel))
                 Assert.Equal({Drawing.Color.Lime.ToArgb, Drawing.Color.Red.ToArgb, Drawing.Color.Yellow.ToArgb}, zones.Select(Function(p) p.Color.ToArgb))
