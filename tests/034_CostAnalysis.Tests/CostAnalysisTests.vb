@@ -70,6 +70,7 @@ Public Class CostAnalysisTests
             Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
             Dim existing As Object = Nothing
             Dim voltage, efficiency, input_kw As Double
+            Dim captions As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     ' From the main program's menu: Tools > Energy Cost Analysis...
@@ -78,6 +79,15 @@ Public Class CostAnalysisTests
                     Dim tools = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Tools")
                     tools.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Energy Cost Analysis...").PerformClick()
                     Dim form = w.Form.MdiChildren.First(Function(f) f.GetType.Name = "FormCostAnalysis")
+                    ' The captions (labels without a data tag) read as captions, not as placeholder numbers.
+                    Dim controls As New Stack(Of Control)({form})
+                    While controls.Count > 0
+                        Dim control = controls.Pop()
+                        If TypeOf control Is Label AndAlso String.IsNullOrEmpty(CStr(control.Tag)) Then captions.Add(control.Text)
+                        For Each child As Control In control.Controls
+                            controls.Push(child)
+                        Next
+                    End While
                     existing = MainWindow.GetField(form, "CAO").ExistingAsset
                     voltage = existing.Asset.NameplateValues.Voltage
                     efficiency = existing.Asset.NameplateValues.Efficiency
@@ -92,6 +102,8 @@ Public Class CostAnalysisTests
                     tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).First(Function(p) p.Name = "tp_costanalysis")
                 End Sub, Function(c, t) DialogResult.OK)
             Assert.Empty(shown)
+            Assert.Contains("Motor name:", captions)
+            Assert.DoesNotContain(captions, Function(t) IsNumeric(t))
             Assert.Equal(460.0, voltage)
             Assert.Equal(0.936, efficiency, 5)
             ' Input power: 50 HP x 0.746 = 37.3 kW at the shaft, / 0.936 = 39.850 kW.
