@@ -23,6 +23,8 @@ Public Class TemplateDesignerTests
         Dim captions As New List(Of String)
         Dim listed As New List(Of String)
         Dim pages As Integer = -1
+        Dim designer_size, preview_size As Drawing.Size
+        Dim remark_buttons As String() = Nothing
         Try
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -46,8 +48,25 @@ Public Class TemplateDesignerTests
                             listed.Add(saved.Cells(row, 1).Text & "|" & saved.Cells(row, 3).Text)
                             If saved.Cells(row, 1).Text = name Then saved.ActiveRowIndex = row
                         Next
+                        ' Preview of the saved template: the detail preview, whose File > Add Comments opens the remarks dialog.
+                        CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                        Dim preview As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "FormDetailReportPreview")
+                        preview_size = preview.ClientSize
+                        Dim ask As New Timer With {.Interval = 200}
+                        AddHandler ask.Tick,
+                            Sub()
+                                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "RemarksDialog" AndAlso f.Visible)
+                                If dialog Is Nothing Then Exit Sub
+                                ask.Stop()
+                                remark_buttons = {"Button1", "Button2", "Button3"}.Select(Function(n) dialog.Controls.Find(n, True).Single().Text).ToArray()
+                                dialog.Close()
+                            End Sub
+                        ask.Start()
+                        CType(preview.GetType().GetProperty("remarks", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(preview), MenuItem).PerformClick()
+                        preview.Close()
                         Dim reopened As Form = Design(window, "ButtonEdit")
                         captions.Add(reopened.Text)
+                        designer_size = reopened.ClientSize
                         pages = DesignPages(reopened)
                     Finally
                         For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
@@ -66,6 +85,10 @@ Public Class TemplateDesignerTests
         Assert.Contains(name & "|Induction Motor", listed)
         ' The saved template's page, read from its file.
         Assert.Equal(1, pages)
+        ' The designer and the preview open at a working size; the remarks dialog's buttons carry their texts.
+        Assert.True(designer_size.Width >= 800 AndAlso designer_size.Height >= 600, designer_size.ToString)
+        Assert.True(preview_size.Width >= 800 AndAlso preview_size.Height >= 600, preview_size.ToString)
+        Assert.Equal({"OK", "Clear", "Cancel"}, remark_buttons)
     End Sub
 
     ''' <summary>
