@@ -585,9 +585,9 @@ Public Class FormDataBase
         Dim dbUpdate As New FormDBUpdate
         Dim relPath As String
 
-        ' The Req folder sits in the same folder as dbcFullPath. For example, "C:\App\Data\db.dbc"
-        ' gives "C:\App\Data\Req".
-        relPath = Path.Combine(Directory.GetParent(CStr(MainForm.dbcFullPath)).ToString(), "Req")
+        ' The Req folder that holds dbcFullPath (UI\Req\mcegold.dbc gives UI\Req); in the bin layout the dbc lies in UI,
+        ' whose Req subfolder clsDBUpdate looks in.
+        relPath = Directory.GetParent(CStr(MainForm.dbcFullPath)).ToString()
 
         dbUpdate.formInitialize(_localConnectToken, _installedIntendedDBVersion, relPath)
 

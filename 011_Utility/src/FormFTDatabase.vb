@@ -1633,7 +1633,7 @@ Public Class FormFTDatabase
         MainForm.Cursor = Cursors.WaitCursor
         If MessageBox.Show(belmemex.util.MultiLang.TranslateFormat("Clearing the database will remove all data on the local database.{0}Do you wish to clear the local database?", Environment.NewLine), belmemex.util.MultiLang.Translate("Clear local database?"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.Yes Then
             clearOutLocal()
-            Dim sync_history_path As String = _dbcFullPath.ToLower.Replace("\ui\", "\datasync\")
+            Dim sync_history_path As String = _dbcFullPath.ToLower.Replace(IO.Path.DirectorySeparatorChar & "ui" & IO.Path.DirectorySeparatorChar, IO.Path.DirectorySeparatorChar & "datasync" & IO.Path.DirectorySeparatorChar)
             sync_history_path = sync_history_path.Replace("mcegold.dbc", "sync_record.xml")
             synchHistory.setSyncHistory(sync_history_path, "", "", belmemex.util.General.getCurrentGMTFormat)
         End If
@@ -1651,7 +1651,7 @@ Public Class FormFTDatabase
     Private Sub removeDB_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles detachDBBtn.Click
         MainForm.Cursor = Cursors.WaitCursor
         detachLocal()
-        Dim sync_history_path As String = _dbcFullPath.ToLower.Replace("\ui\", "\datasync\")
+        Dim sync_history_path As String = _dbcFullPath.ToLower.Replace(IO.Path.DirectorySeparatorChar & "ui" & IO.Path.DirectorySeparatorChar, IO.Path.DirectorySeparatorChar & "datasync" & IO.Path.DirectorySeparatorChar)
         sync_history_path = sync_history_path.Replace("mcegold.dbc", "sync_record.xml")
         synchHistory.setSyncHistory(sync_history_path, "", "", "")
         MainForm.Cursor = Cursors.Default

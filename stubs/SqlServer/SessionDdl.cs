@@ -603,16 +603,16 @@ namespace SqlServerStandIn
                     };
                     break;
                 case "sys.syslogins":
-                    cols = new List<string> { "name sysname", "loginname sysname", "sid varbinary(85)", "dbname sysname", "sysadmin int" };
-                    rows = new[] { new object[] { User, User, Encoding.Unicode.GetBytes(User), CurrentDatabase, 1L } };
+                    cols = new List<string> { "name sysname", "loginname sysname", "sid varbinary(85)", "dbname sysname", "denylogin int", "hasaccess int", "sysadmin int", "dbcreator int" };
+                    rows = new[] { new object[] { User, User, Encoding.Unicode.GetBytes(User), CurrentDatabase, 0L, 1L, 1L, 1L } };
                     break;
                 case "sys.database_role_members":
                     cols = new List<string> { "role_principal_id int", "member_principal_id int" };
                     rows = new[] { new object[] { 16384L, 1L } };
                     break;
                 case "sys.database_permissions":
-                    cols = new List<string> { "class int", "grantee_principal_id int", "permission_name nvarchar(128)", "state_desc nvarchar(60)", "major_id int" };
-                    rows = new object[0][];
+                    cols = new List<string> { "class int", "class_desc nvarchar(60)", "grantee_principal_id int", "permission_name nvarchar(128)", "state_desc nvarchar(60)", "major_id int" };
+                    rows = new[] { new object[] { 0L, "DATABASE", 1L, "CONNECT", "GRANT", 0L } };
                     break;
                 default: return;
             }

@@ -55,17 +55,32 @@ Public Class DBUpdateTests
         Return folder
     End Function
 
-    <Fact>
-    Public Sub AutoRunWithSqlConnection_BringsAnOlderDatabaseToTheProgramsVersion()
-        Dim database = NewDatabase("1039.-1.-1")
-        Dim folder = ProgramCopy()
-        Dim arguments = """" & Path.Combine(folder, "DBUpdate.exe") & """ -auto_run -auto_close -specific_site=S1 -sql_connection=sa:" & StandInFixture.Password & ":127.0.0.1," & _server.Port & ":" & database
+    ''' <summary>Runs DBUpdate.exe of the folder with -auto_run -auto_close on the database, until it ends by itself.</summary>
+    Private Sub AutoRun(ByVal folder As String, ByVal database As String, ByVal more_arguments As String)
+        Dim arguments = """" & Path.Combine(folder, "DBUpdate.exe") & """ -auto_run -auto_close " & more_arguments & " -sql_connection=sa:" & StandInFixture.Password & ":127.0.0.1," & _server.Port & ":" & database
         Using program = Process.Start(New ProcessStartInfo("mono", arguments) With {.UseShellExecute = False})
             Dim ended = program.WaitForExit(120000)
             If Not ended Then program.Kill()
             Assert.True(ended, "DBUpdate.exe did not end by itself")
             Assert.Equal(0, program.ExitCode)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheShippedDeltaListBringsADatabaseOfThePreviousVersionToTheSchemasVersion()
+        Dim database = NewDatabase("1039.0.0")
+        AutoRun(ProgramFolder, database, "")
+        Assert.Equal("1040.0.0", Scalar(database, "select db_version from db_info where version_id = 1039"))
+        Dim text As String = ""
+        Assert.True(General.getEncodedXMLFile(CType(Scalar(database, "select data_value from db_info where version_id = 1039"), Byte()), text))
+        Assert.Contains("<user_right_def>", text)
+    End Sub
+
+    <Fact>
+    Public Sub AutoRunWithSqlConnection_BringsAnOlderDatabaseToTheProgramsVersion()
+        Dim database = NewDatabase("1039.-1.-1")
+        Dim folder = ProgramCopy()
+        AutoRun(folder, database, "-specific_site=S1")
 
         Assert.Equal("1040.0.0", Scalar(database, "select db_version from db_info where version_id = 1039"))
         Assert.Equal("S1", Scalar(database, "select note from ref_belmemex_groups where group_id = 1"))
@@ -95,6 +110,8 @@ Public Class DBUpdateTests
         Dim database = NewDatabase("1041.0.0")
         Dim shown = RunUpdate("127.0.0.1," & _server.Port, database, "1040.0.0")
         Assert.Contains("Status|Database is newer than this update version allows. Please contact Tech Support.", shown)
+        ' The log-in's rights (db_owner, the database's CONNECT grant) pass the check before it.
+        Assert.DoesNotContain(shown, Function(s) s.StartsWith("Insufficient Rights|"))
         Assert.Equal("1041.0.0", Scalar(database, "select db_version from db_info where version_id = 1039"))
     End Sub
 

@@ -26,6 +26,29 @@ Public Class ConnectionPageTests
         Return folder
     End Function
 
+    ''' <summary>Opens the page on the connection file as the network desktop's start page does (mode 4), types the server, database and SQL log-in, clicks the button; gives the boxes shown.</summary>
+    Private Shared Function Click(ByVal dbc As String, ByVal server As String, ByVal database As String, ByVal password As String, ByVal handler As String) As List(Of String)
+        Return MessageBoxAnswerer.Run(
+            Sub()
+                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
+                    CObj(main).dbcFullPath = dbc
+                    page.GetType.GetField("MainForm").SetValue(page, main)
+                    page.GetType.GetField("MyParent").SetValue(page, main)
+                    CObj(page).formInitialize(Nothing, Nothing, dbc, "", CType(4, belmemex.util.AppMode))
+                    page.Show()
+                    page.Controls.Find("serverTB", True)(0).Text = server
+                    page.Controls.Find("databaseTB", True)(0).Text = database
+                    page.Controls.Find("logInTB", True)(0).Text = "sa"
+                    page.Controls.Find("passwordTB", True)(0).Text = password
+                    CType(page.Controls.Find("secSqlRB", True)(0), RadioButton).Checked = True
+                    page.GetType.GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                End Using
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+    End Function
+
     <Fact>
     Public Sub SubmitSavesTheTestedConnectionInTheConnectionFile()
         Dim database = "utilityconn" & Guid.NewGuid.ToString("N").Substring(0, 8)
@@ -40,29 +63,11 @@ Public Class ConnectionPageTests
         End Using
         Dim folder = ConnectionFolder()
         Dim dbc = Path.Combine(folder, "mcegold.dbc")
-        belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
+        ' The connection file as shipped.
+        File.Copy(Path.Combine(ProgramFolder, "..", "UI", "Req", "mcegold.dbc"), dbc)
 
-        Dim shown = MessageBoxAnswerer.Run(
-            Sub()
-                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
-                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
-                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
-                    CObj(main).dbcFullPath = dbc
-                    page.GetType.GetField("MainForm").SetValue(page, main)
-                    page.GetType.GetField("MyParent").SetValue(page, main)
-                    ' A network desktop licence (mode 4): the page without local database tools.
-                    CObj(page).formInitialize(Nothing, Nothing, dbc, "", CType(4, belmemex.util.AppMode))
-                    page.Show()
-                    page.Controls.Find("serverTB", True)(0).Text = "127.0.0.1," & _server.Port
-                    page.Controls.Find("databaseTB", True)(0).Text = database
-                    page.Controls.Find("logInTB", True)(0).Text = "sa"
-                    page.Controls.Find("passwordTB", True)(0).Text = StandInFixture.Password
-                    CType(page.Controls.Find("secSqlRB", True)(0), RadioButton).Checked = True
-                    page.GetType.GetMethod("submit_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
-                End Using
-            End Sub,
-            Function(caption, text) DialogResult.OK)
-
+        Dim shown = Click(dbc, "127.0.0.1," & _server.Port, database, StandInFixture.Password, "submit_Click")
+        Assert.DoesNotContain(shown, Function(box) box.StartsWith("Invalid database connection information."))
         Dim saved As DataSet = belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc)
         Dim row = saved.Tables("connectionstring").Rows(0)
         Assert.True("127.0.0.1," & _server.Port = CStr(row("server")), "boxes: " & String.Join(" / ", shown))
@@ -76,26 +81,21 @@ Public Class ConnectionPageTests
         Dim folder = ConnectionFolder()
         Dim dbc = Path.Combine(folder, "mcegold.dbc")
         belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
-        Dim shown = MessageBoxAnswerer.Run(
-            Sub()
-                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
-                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
-                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
-                    CObj(main).dbcFullPath = dbc
-                    page.GetType.GetField("MainForm").SetValue(page, main)
-                    CObj(page).formInitialize(Nothing, Nothing, dbc, "", CType(4, belmemex.util.AppMode))
-                    page.Show()
-                    page.Controls.Find("serverTB", True)(0).Text = "127.0.0.1,1"
-                    page.Controls.Find("databaseTB", True)(0).Text = "nowhere"
-                    page.Controls.Find("logInTB", True)(0).Text = "sa"
-                    page.Controls.Find("passwordTB", True)(0).Text = "x"
-                    CType(page.Controls.Find("secSqlRB", True)(0), RadioButton).Checked = True
-                    page.GetType.GetMethod("submit_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
-                End Using
-            End Sub,
-            Function(caption, text) DialogResult.OK)
+        Dim shown = Click(dbc, "127.0.0.1,1", "nowhere", "x", "submit_Click")
         Assert.Contains(shown, Function(s) s.StartsWith("Connection failed|"))
         Assert.Equal("old-server", CStr(belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc).Tables("connectionstring").Rows(0)("server")))
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(folder)), True)
+    End Sub
+
+    <Fact>
+    Public Sub TestRightsFindsTheSqlLoginsRightsSufficient()
+        Dim database = "utilityrights" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        _server.CreateDatabaseWithSchema(database)
+        Dim folder = ConnectionFolder()
+        Dim dbc = Path.Combine(folder, "mcegold.dbc")
+        File.Copy(Path.Combine(ProgramFolder, "..", "UI", "Req", "mcegold.dbc"), dbc)
+        Dim shown = Click(dbc, "127.0.0.1," & _server.Port, database, StandInFixture.Password, "rightsTestBtn_Click")
+        Assert.Contains("Sufficient account rights|This account has the necessary rights required for MCEGold to run properly.", shown)
         Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(folder)), True)
     End Sub
 

@@ -4,6 +4,8 @@ Imports SqlServerStandIn
 ''' <summary>
 ''' The configuration tool's local database diagnostics (FormDiagnostics, opened from the database page for the local
 ''' database) on a database of the SQL Server stand-in: the scan goes through the database's sites and assets and finds nothing to repair in a clean one.
+''' The database page's update button brings a database of the previous version to the program's (Setup.isn beside the tool)
+''' with the delta list and rights list beside the installed connection file (UI\Req).
 ''' </summary>
 Public Class DatabasePageTests
     Implements IClassFixture(Of StandInFixture)
@@ -50,6 +52,51 @@ Public Class DatabasePageTests
             insert.ExecuteNonQuery()
         End Using
         Assert.Equal("No faulty data was found.", Scan(database))
+    End Sub
+
+    <Fact>
+    Public Sub TheUpdateButtonBringsADatabaseOfThePreviousVersionToTheProgramsVersion()
+        Dim database = "utilityupdate" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        _server.CreateDatabaseWithSchema(database)
+        Dim document As Byte() = Nothing
+        belmemex.util.General.WriteEncodedXMLFile("<db_info><seats><licensed>1</licensed></seats></db_info>", document)
+        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("insert into db_info (version_id, db_version, data_value) values (1039, '1039.0.0', @d)", c)
+            c.Open()
+            insert.Parameters.Add("@d", SqlDbType.Image).Value = document
+            insert.ExecuteNonQuery()
+        End Using
+        ' The tool reads Setup.isn from the folder it starts from: here the test host's.
+        Dim setup_isn = Path.Combine(Application.StartupPath, "Setup.isn")
+        File.Copy(Path.Combine(ProgramFolder, "Setup.isn"), setup_isn, True)
+        Dim title As String = ""
+        Try
+            MessageBoxAnswerer.Run(
+                Sub()
+                    Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                    Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                          page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormDataBase")), Form)
+                        CObj(main).dbcFullPath = Path.Combine(ProgramFolder, "..", "UI", "Req", "mcegold.dbc")
+                        page.GetType.GetField("MainForm").SetValue(page, main)
+                        CObj(page).formInitialize(New belmemex.util.ConnectionToken(belmemex.util.ConnectionToken.connectionType.sql, "sa", StandInFixture.Password,
+                                                                   "127.0.0.1," & _server.Port, database, True, "1433", "", belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15))
+                        page.Show()
+                        page.GetType.GetMethod("updateDBBtn_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                    End Using
+                End Sub,
+                Function(caption, text) DialogResult.Yes,
+                Sub(window)
+                    ' The update window: its Update button.
+                    title = window.Text
+                    CType(window.Controls.Find("updateDBBtn", True)(0), Button).PerformClick()
+                End Sub)
+        Finally
+            File.Delete(setup_isn)
+        End Try
+        Assert.Equal("Database Update - 1040.0.0", title)
+        Using c As New SqlConnection(_server.ConnectionString(database)), query As New SqlCommand("select db_version from db_info where version_id = 1039", c)
+            c.Open()
+            Assert.Equal("1040.0.0", query.ExecuteScalar())
+        End Using
     End Sub
 
 End Class

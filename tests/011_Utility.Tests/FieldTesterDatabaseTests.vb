@@ -5,8 +5,9 @@ Imports SqlServerStandIn
 ''' The configuration tool's field tester database page (FormFTDatabase, for a field tester licence, mode 2) on the SQL
 ''' Server stand-in: its attach button attaches the local database MCEGold_FT from DataSync\db\MCEGold_FT, made from the
 ''' default database when its files are missing; its clear button puts a fresh copy of the default database in place of the
-''' attached one, without sites. The page finds DataSync's folder through the registry file beside the connection file
-''' (the shipped one: its DataSync row \DataSync\DataSync.dll), under the parent of the folder the program starts from (here the test host's).
+''' attached one, without sites. The page reads the installed connection file UI\Req\mcegold.dbc and finds DataSync's folder
+''' through the registry file beside it (its DataSync row \DataSync\DataSync.dll), under the parent of the folder the program
+''' starts from (here the test host's); the clearing time goes to the installed DataSync\Req\sync_record.xml.
 ''' </summary>
 Public MustInherit Class FieldTesterDatabasePage
     Implements IClassFixture(Of StandInFixture)
@@ -28,23 +29,17 @@ Public MustInherit Class FieldTesterDatabasePage
         End Get
     End Property
 
-    ''' <summary>The installation's default database under DataSync\db\default, and a connection file with the shipped registry file in a folder the test made.</summary>
+    ''' <summary>The installation's default database under DataSync\db\default; gives the installed connection file.</summary>
     Protected Shared Function Installation() As String
         If Directory.Exists(DataSyncFolder) Then Directory.Delete(DataSyncFolder, True)
         Directory.CreateDirectory(Path.Combine(DataSyncFolder, "db", "default"))
         For Each name In {"default.mdf", "default.ldf"}
             File.Copy(Path.Combine(ProgramFolder, "DataSync", "db", "default", name), Path.Combine(DataSyncFolder, "db", "default", name))
         Next
-        Dim folder = Path.Combine(Path.GetTempPath(), "utility-ft-" & Guid.NewGuid.ToString("N"), "ui", "req")
-        Directory.CreateDirectory(folder)
-        File.Copy(Path.Combine(ProgramFolder, "UI", "Req", "mcegold.reg"), Path.Combine(folder, "mcegold.reg"))
-        Dim dbc = Path.Combine(folder, "mcegold.dbc")
-        belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>old-server</server><database>old</database><userid>sa</userid><password>x</password><isSQL>1</isSQL><usePort>0</usePort><port>1433</port></connectionstring></connection>", dbc)
-        Return dbc
+        Return Path.Combine(ProgramFolder, "UI", "Req", "mcegold.dbc")
     End Function
 
     Protected Shared Sub CleanUp(ByVal dbc As String)
-        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(Path.GetDirectoryName(dbc))), True)
         If Directory.Exists(DataSyncFolder) Then Directory.Delete(DataSyncFolder, True)
     End Sub
 
@@ -110,6 +105,16 @@ Public Class FieldTesterAttachTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SecurityOpensItsPage()
+        Dim dbc = Installation()
+        Try
+            Assert.DoesNotContain(ClickOnPage(dbc, "securityBtn_Click"), Function(box) box.StartsWith("Invalid Registry Setup|"))
+        Finally
+            CleanUp(dbc)
+        End Try
+    End Sub
+
 End Class
 
 Public Class FieldTesterClearTests
@@ -131,11 +136,17 @@ Public Class FieldTesterClearTests
                 insert.Parameters.AddWithValue("@name", "North Plant")
                 insert.ExecuteNonQuery()
             End Using
+            Dim record = Path.Combine(ProgramFolder, "DataSync", "Req", "sync_record.xml")
+            Dim shipped = File.ReadAllText(record)
             Dim shown = ClickOnPage(dbc, "clearDB_Click")
+            Dim cleared As String = "", up As String = "", down As String = ""
+            belmemex.util.synchHistory.getSyncHistory(record, up, down, cleared)
+            File.WriteAllText(record, shipped)
             Assert.Contains(shown, Function(box) box.StartsWith("Clear local database?|Clearing the database will remove all data on the local database."))
             Assert.Contains("MCEGold|Local database cleared", shown)
             Assert.True(File.Exists(FieldTesterFile))
             Assert.Equal(0, CInt(Scalar("select count(*) from site")))
+            Assert.StartsWith(DateTime.UtcNow.Year.ToString, cleared)
         Finally
             CleanUp(dbc)
         End Try
