@@ -407,10 +407,10 @@ closeout:
                         Dim sessionId = Random_number(2000000000)
                         Dim sAssetUuid As String = ds2.Tables(0).Rows(0).Item("asset_uuid").ToString()
                         ' The two literal 1s fill lc_install_status_id and rstat_type_code. The
-                        ' ten @p markers match the ten values passed below, in order.
-                        sInst = "@p0, @p1, @p2, @p3, @p4, @p5, @p6, 1, @p7, @p8, @p9, 1"
-                        sIns = "Insert into asset_on_segment (asset_org_site, asset_uuid, segment_site, segment_id, lc_ordering_seq, gmt_installed, lc_session_id, lc_install_status_id, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values (" & sInst & ")" & vbCrLf
-                        ExecuteBoundNonQuery(sIns, mGlobal.mGlobal_iSiteCode, sAssetUuid, mGlobal.mGlobal_iSiteCode, sParent, iOrdering_seq, sGMTValue, sessionId, sGMTNow, mGlobal.mGlobal_iSiteCode, mGlobal.mGlobal_iDbId)
+                        ' eleven @p markers match the eleven values passed below, in order.
+                        sInst = "@p0, @p1, @p2, @p3, @p4, @p5, @p6, 1, @p7, @p8, @p9, 1, @p10"
+                        sIns = "Insert into asset_on_segment (asset_org_site, asset_uuid, segment_site, segment_id, lc_ordering_seq, gmt_installed, lc_session_id, lc_install_status_id, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, segment_uuid) values (" & sInst & ")" & vbCrLf
+                        ExecuteBoundNonQuery(sIns, mGlobal.mGlobal_iSiteCode, sAssetUuid, mGlobal.mGlobal_iSiteCode, sParent, iOrdering_seq, sGMTValue, sessionId, sGMTNow, mGlobal.mGlobal_iSiteCode, mGlobal.mGlobal_iDbId, getSegmentUUIDFromGlobalDataTable(sParent))
 
                         sIns = "Update asset set lc_active_session_id = @p0 where asset_org_site = @p1 and UUID = @p2"
                         ExecuteBoundNonQuery(sIns, sessionId, mGlobal.mGlobal_iSiteCode, sAssetUuid)

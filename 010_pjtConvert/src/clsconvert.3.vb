@@ -50,7 +50,7 @@ Partial Public Class clsconvert
 
    ''' <summary>
    ''' Both columns are added without a type, so they hold strings. Calling this again discards any
-   ''' rows collected so far.
+   ''' rows collected so far. The WinVis root folder (1) is the new database's virtual segment.
    ''' </summary>
    Public Sub initilizeGlobalSegmentDataTable()
       'SegmentUUIDRefernce
@@ -58,6 +58,8 @@ Partial Public Class clsconvert
       _segmentUUIDReferceDT = New DataTable("segment_refernces")
       _segmentUUIDReferceDT.Columns.Add("segment_id")
       _segmentUUIDReferceDT.Columns.Add("segment_uuid")
+      Dim virtualSegment As New SqlClient.SqlDataAdapter("select '1' as segment_id, segment_uuid from segment where is_virtual = 1", _sqlConnection)
+      virtualSegment.Fill(_segmentUUIDReferceDT)
       _segmentUUIDReferceDT.AcceptChanges()
 
    End Sub

@@ -165,13 +165,9 @@ Partial Public Class clsconvert
                     Dim safeFoldName As String = Trim(item("FoldName"))
                     Dim safeSegmentId As String = item("FoldNum")
                     segmentIsVirtual = 0
-                    ' A folder whose parent is 1 is top level. It is written as segment 0, marked
-                    ' virtual, and gets no Segment_Child row. Every such folder maps to the same
-                    ' id and therefore the same UUID.
-                    If item("foldparent") = 1 Then
-                        safeSegmentId = 0
-                        segmentIsVirtual = 1
-                    End If
+                    ' A folder keeps its WinVis number as its segment id, whose UUID its motors and
+                    ' sub-folders are then written under; a top-level folder (parent 1, the WinVis
+                    ' root) goes under the site's virtual segment, which stands for that root.
 
                     segment_uuid = getSegmentUUIDFromGlobalDataTable(safeSegmentId)
 
@@ -181,16 +177,11 @@ Partial Public Class clsconvert
                     sInsertSET = "Insert into segment_on_site(site_code, segment_uuid, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values ('" & mGlobal_iSiteCode & "','" & segment_uuid & "', '" & sTime & "', '" & mGlobal_iSiteCode & "', " & mGlobal_iDbId & ", 1)"
 
 
-                    If item("foldparent") = 1 Then
-                    Else
-
-                        ' The same id-to-UUID map is used for the parent, so the UUID in
-                        ' Segment_Child matches the one inserted when that parent folder was
-                        ' processed.
-                        child_segment_uuid = getSegmentUUIDFromGlobalDataTable(segment_parent_id)
-                        sInsertRelation = "Insert into Segment_Child (Segment_site, Segment_id, child_sg_site, child_sg_id, ordering_seq, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, segment_uuid, child_segment_uuid) values ('" & mGlobal_iSiteCode & "', " & segment_parent_id & ", '" & mGlobal_iSiteCode & "', " & safeSegmentId & "," & counter & ",'" & sTime & "', '000003F0066FD34F', 0 , 1,'" & child_segment_uuid & "','" & segment_uuid & "')"
-
-                    End If
+                    ' The same id-to-UUID map is used for the parent, so the UUID in
+                    ' Segment_Child matches the one inserted when that parent folder was
+                    ' processed.
+                    child_segment_uuid = getSegmentUUIDFromGlobalDataTable(segment_parent_id)
+                    sInsertRelation = "Insert into Segment_Child (Segment_site, Segment_id, child_sg_site, child_sg_id, ordering_seq, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, segment_uuid, child_segment_uuid) values ('" & mGlobal_iSiteCode & "', " & segment_parent_id & ", '" & mGlobal_iSiteCode & "', " & safeSegmentId & "," & counter & ",'" & sTime & "', '000003F0066FD34F', 0 , 1,'" & child_segment_uuid & "','" & segment_uuid & "')"
                     ' Segment must be inserted before segment_on_site and Segment_Child, because
                     ' those rows refer to its UUID.
                     clsUtil.ExecuteNonQuery(_sqlConnection, sInsertTreefolder, "")
@@ -207,9 +198,7 @@ Partial Public Class clsconvert
                     getMotors(safeSegmentId, safeFoldName, oParent, oParentName, AccessOleConnection, ifilenum)
 
                     ' Recursion is depth first: the folder row, then its machines, then its
-                    ' subfolders. For a top-level folder the id passed here is 0, so the call
-                    ' takes the loose-machine branch instead of reading child folders. Failures
-                    ' deeper down are logged there and do not stop the siblings.
+                    ' subfolders. Failures deeper down are logged there and do not stop the siblings.
                     getChild(safeSegmentId, safeFoldName, segment_parent_id, sFolder, AccessOleConnection, ifilenum)
 
                 Next
@@ -310,7 +299,7 @@ Partial Public Class clsconvert
 
             Dim partOfInsertToSegmentSql As String = "'" & mGlobal_iSiteCode & "', " & loose_motor_segment_id & ", '000003F0066FD34F', 0, 1, 'N','" & Trim(strSegmentEntityCode) & "', '" & Trim(strSegmentEntityCode) & "','" & sTime & "', '" & mGlobal_iSiteCode & "', " & mGlobal_iDbId & ", 1"
 
-            newSegementSql = "Insert into Segment (Segment_site, Segment_id, sg_db_site, sg_db_id, sg_type_code, segment_group_yn, user_tag_ident, name, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values (" & partOfInsertToSegmentSql & ")"
+            newSegementSql = "Insert into Segment (Segment_site, Segment_id, sg_db_site, sg_db_id, sg_type_code, segment_group_yn, user_tag_ident, name, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, segment_uuid) values (" & partOfInsertToSegmentSql & ",'" & getSegmentUUIDFromGlobalDataTable(loose_motor_segment_id) & "')"
 
 
             'Create Segment_Child
@@ -333,12 +322,13 @@ Partial Public Class clsconvert
             Dim partOfNewSegementChildSql As String = "'" & mGlobal_iSiteCode & "', " & "0" & ", '" & mGlobal_iSiteCode & "', " & loose_motor_segment_id & "," & iOrder & _
                    ", '" & sTime & "', '000003F0066FD34F', 0, 1"
 
-            newSegmentChildSql = "Insert into Segment_Child (Segment_site, Segment_id, child_sg_site, child_sg_id, ordering_seq, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values (" & partOfNewSegementChildSql & ")" + vbCrLf
+            newSegmentChildSql = "Insert into Segment_Child (Segment_site, Segment_id, child_sg_site, child_sg_id, ordering_seq, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, segment_uuid, child_segment_uuid) values (" & partOfNewSegementChildSql & ",'" & getSegmentUUIDFromGlobalDataTable("1") & "','" & getSegmentUUIDFromGlobalDataTable(loose_motor_segment_id) & "')" + vbCrLf
 
 
             ' The segment row goes in before its Segment_Child link, and both go in before the
             ' machines are attached to it.
             clsUtil.ExecuteNonQuery(_sqlConnection, newSegementSql, "")
+            RunSqlCommand("Insert into segment_on_site (site_code, segment_uuid, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values (@site, @segment_uuid, @time, @site, @db_id, 1)", New SqlClient.SqlParameter("@site", mGlobal_iSiteCode), New SqlClient.SqlParameter("@segment_uuid", getSegmentUUIDFromGlobalDataTable(loose_motor_segment_id)), New SqlClient.SqlParameter("@time", sTime), New SqlClient.SqlParameter("@db_id", mGlobal_iDbId))
             System.Windows.Forms.Application.DoEvents()
 
             If Not newSegmentChildSql = "" Then

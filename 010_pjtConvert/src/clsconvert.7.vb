@@ -83,9 +83,9 @@ Partial Public Class clsconvert
                                & ", " & iOrder & ", '" & sDateInst & "', " & i & ",1,'" & sSeverity & "', '" & mGlobal_iSiteCode _
                                & "', " & mGlobal_iDbId & ", 1"
 
-                        sMiscSQL = "Insert into asset_on_segment (asset_org_site, asset_uuid, segment_site, segment_id, lc_ordering_seq, gmt_installed, lc_session_id, lc_install_status_id, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values (" & sSQL & ")" & vbNewLine
-                        ' segment_id is bound to sParent, the value the motors were selected by.
-                        RunSqlCommand(sMiscSQL, New SqlParameter("@asset_uuid", sAssetUUID), New SqlParameter("@segment_id", sParent))
+                        sMiscSQL = "Insert into asset_on_segment (asset_org_site, asset_uuid, segment_site, segment_id, lc_ordering_seq, gmt_installed, lc_session_id, lc_install_status_id, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, segment_uuid) values (" & sSQL & ", @segment_uuid)" & vbNewLine
+                        ' segment_id is bound to sParent, the value the motors were selected by, segment_uuid to its segment's UUID.
+                        RunSqlCommand(sMiscSQL, New SqlParameter("@asset_uuid", sAssetUUID), New SqlParameter("@segment_id", sParent), New SqlParameter("@segment_uuid", getSegmentUUIDFromGlobalDataTable(sParent)))
 
                         sMiscSQL = "Update asset set lc_active_session_id = " & i & " where asset_org_site = '" & mGlobal_iSiteCode & "' and UUID = @asset_uuid"
                         RunSqlCommand(sMiscSQL, New SqlParameter("@asset_uuid", sAssetUUID))

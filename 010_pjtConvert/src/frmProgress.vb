@@ -402,11 +402,10 @@ Public Class frmProgress
 
             BeginConversion(dsAccess, AccessOleConnection, mGlobal.mGlobal_sOrigDB, mGlobal.mGlobal_sOrigDB, Me)
 
-            ' The machines BeginConversion gave keys to, with their motor types.
+            ' The machines BeginConversion gave keys to, with their motor types and the asset UUIDs their folders' placements read back.
             Dim keyRefs As New OleDb.OleDbDataAdapter("Select keyval, asset_UUID, motor_type from KeyRefs order by keyval", AccessOleConnection)
             dsAccess = New DataSet
             keyRefs.Fill(dsAccess, "KeyRefs")
-            getAssetUUIDs(dsAccess)
 
             runConversion(AccessOleConnection, dsAccess, oConvert, tcount, int1, iNoErrors, bNoErrors, aryNPValues)
         Catch ex As Exception

@@ -163,8 +163,9 @@ Public Class PjtConvertTests
                  New Object() {"M-200", 3, "4160", New DateTime(2004, 5, 2), DBNull.Value, DBNull.Value, DBNull.Value, "", "Feed Fan", "", "", ""})
         AddTable(winvis, "Test Setup", "KeyVal,MtrSection:int,DefProbeSetting:int,Def TestLoc,DefCarrierFreq:int",
                  New Object() {"M-100", 51, 0, "1", 50}, New Object() {"M-200", 51, 0, "1", 60})
-        AddTable(winvis, "Treefolder", "FoldNum:int,FoldName,foldParent:int,FoldPrev:int,FoldNext:int", New Object() {2, "Pump House", 1, 0, 0})
-        AddTable(winvis, "TreeMotor", "KeyVal,MotParent:int,CondCode:int,MotPrev,MotNext", New Object() {"M-100", 2, 0, "0", "M-200"}, New Object() {"M-200", 2, 0, "M-100", "0"})
+        ' A top folder (under the WinVis root, 1) with a sub-folder, a motor in each.
+        AddTable(winvis, "Treefolder", "FoldNum:int,FoldName,foldParent:int,FoldPrev:int,FoldNext:int", New Object() {2, "Pump House", 1, 0, 0}, New Object() {3, "Line 1", 2, 0, 0})
+        AddTable(winvis, "TreeMotor", "KeyVal,MotParent:int,CondCode:int,MotPrev,MotNext", New Object() {"M-100", 2, 0, "0", "0"}, New Object() {"M-200", 3, 0, "0", "0"})
         AddTable(winvis, "Test Info", "KeyVal,TestDateTime:date,MtrSection:int,Test Type:int")
         ' The conversion's own tables beside them: test locations (of the motor type's location 3, WinVis point 1), section
         ' mapping (none here), measurement locations made, the set-up points' WinVis columns.
@@ -187,8 +188,8 @@ Public Class PjtConvertTests
             Assert.True(output.Result.StartsWith("Conversion Complete: 2 Asset"), output.Result & log)
         End Using
         Assert.Equal("Cooling Pump|Feed Fan", String.Join("|", From r In Rows("select user_tag_ident from asset order by user_tag_ident") Select r(0)))
-        ' Placed on the segment made from their WinVis folder.
-        Assert.Equal("Pump House", String.Join("|", From r In Rows("select name from segment where name <> 'Virtual Segment'") Select r(0)))
+        ' Placed on the segments made from their WinVis folders: the top folder under the site's virtual segment, its sub-folder under it.
+        Assert.Equal("Cooling Pump Pump House Virtual Segment|Feed Fan Line 1 Pump House", String.Join("|", From r In Rows("select a.user_tag_ident, s.name, p.name from asset a inner join asset_on_segment o on o.asset_UUID = a.UUID inner join segment s on s.segment_UUID = o.segment_uuid inner join segment_child c on c.child_segment_UUID = s.segment_UUID inner join segment p on p.segment_UUID = c.segment_UUID order by a.user_tag_ident") Select String.Join(" ", r)))
         ' Each motor's test location from its test set-up's point: the stator's MCE test at the location item of point 1.
         Assert.Equal("Cooling Pump 5 6 7|Feed Fan 5 6 7", String.Join("|", From r In Rows("select a.user_tag_ident, t.test_type_id, t.belmemex_as_sect_id, t.test_loc_item_id from ts_test_location t inner join asset a on a.UUID = t.asset_UUID order by a.user_tag_ident") Select String.Join(" ", r)))
         ' Each motor's set-up value from its WinVis test set-up, in a row of its own UUID.
