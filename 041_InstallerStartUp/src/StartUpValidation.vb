@@ -64,7 +64,7 @@ Module StartUpValidation
     End Function
 
     Private Sub startMceGoldInstallation()
-        Dim mceInstallerPath As String = Path.Combine(Application.StartupPath, "Installations\ObroTo.exe")
+        Dim mceInstallerPath As String = Path.Combine(Application.StartupPath, "Installations", "ObroTo.exe")
         ' This call does not wait. Main returns as soon as the product installer is launched.
         Diagnostics.Process.Start(mceInstallerPath)
 

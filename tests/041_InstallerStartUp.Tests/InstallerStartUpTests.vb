@@ -29,28 +29,46 @@ Public Class InstallerStartUpTests
         End Using
     End Sub
 
+    ''' <summary>Titles of the windows on the X display the tests run on.</summary>
+    Private Shared Function WindowTitles() As String
+        Using xwininfo = Process.Start(New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim text = xwininfo.StandardOutput.ReadToEnd()
+            xwininfo.WaitForExit()
+            Return text
+        End Using
+    End Function
+
     <Fact>
     Public Sub StartsInstallationsObroToWhenTheFrameworkIsThere()
         SetInstalledRelease(528040) ' 4.8
+        ' A copy of the media: the start-up program, and the installer with its libraries in Installations.
         Dim dir As String = Path.Combine(Path.GetTempPath(), "InstallerStartUp.Tests." & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(Path.Combine(dir, "Installations"))
+        Directory.CreateDirectory(Path.Combine(dir, "Installations", "license"))
         File.Copy(Path.Combine(ProgramBin, "InstallerStartUp.exe"), Path.Combine(dir, "InstallerStartUp.exe"))
-        ' A stand-in ObroTo.exe: a shell script, which Mono's Process.Start runs as it is.
-        Dim started As String = Path.Combine(dir, "started.txt")
-        Dim obroTo As String = Path.Combine(dir, "Installations", "ObroTo.exe")
-        File.WriteAllText(obroTo, "#!/bin/sh" & vbLf & "echo started > """ & started & """" & vbLf)
-        Process.Start("chmod", "+x """ & obroTo & """").WaitForExit()
-
-        Using program As Process = Process.Start(New ProcessStartInfo(Path.Combine(dir, "InstallerStartUp.exe")) With {.UseShellExecute = False})
-            Assert.True(program.WaitForExit(60000), "the start-up program did not end (a message box?)")
-        End Using
-
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
-        Do Until File.Exists(started) OrElse DateTime.Now > deadline
-            Threading.Thread.Sleep(100)
-        Loop
-        Assert.True(File.Exists(started), "Installations/ObroTo.exe was not started")
-        Directory.Delete(dir, True)
+        For Each file_path In Directory.GetFiles(Path.Combine(ProgramBin, "Installations")).Concat(Directory.GetFiles(Path.Combine(ProgramBin, "Installations", "license")))
+            File.Copy(file_path, file_path.Replace(ProgramBin, dir))
+        Next
+        Dim installer = Path.Combine(dir, "Installations", "ObroTo.exe")
+        Try
+            Using program As Process = Process.Start(New ProcessStartInfo(Path.Combine(dir, "InstallerStartUp.exe")) With {.UseShellExecute = False})
+                Assert.True(program.WaitForExit(60000), "the start-up program did not end (a message box?)")
+            End Using
+            ' The installer runs as when started by itself: its window shows.
+            Dim deadline As DateTime = DateTime.Now.AddSeconds(60)
+            Do Until WindowTitles().Contains("""ObroTo - ") OrElse DateTime.Now > deadline
+                Threading.Thread.Sleep(200)
+            Loop
+            Assert.Contains("""ObroTo - ", WindowTitles())
+        Finally
+            ' The installer started from the copy, found by its command line, is ended.
+            For Each process_folder In Directory.GetDirectories("/proc").Where(Function(d) Path.GetFileName(d).All(AddressOf Char.IsDigit))
+                Try
+                    If File.ReadAllText(Path.Combine(process_folder, "cmdline")).Contains(installer) Then Process.GetProcessById(CInt(Path.GetFileName(process_folder))).Kill()
+                Catch ex As Exception
+                End Try
+            Next
+            Directory.Delete(dir, True)
+        End Try
     End Sub
 
     ' Run in this process, the program's folder is the test host's: no framework installer, no ObroTo there.
