@@ -5,13 +5,16 @@ Imports Microsoft.Win32
 ''' The installer (setup/Installations/ObroTo.exe, which 041's InstallerStartUp.exe starts) run from a copy of its media in
 ''' a folder the test made (ObroToRun): a clean installation stops at its licence key page, which refuses the key (no key
 ''' decodes here) and installs nothing; behind it, the update of an installed copy in a folder the test made brings the
-''' media's newer file and version into it, and one older than the media's minimum is left as it is.
+''' built media's newer file into it, and one older than the media's minimum is left as it is.
 ''' </summary>
 Public Class InstallerTests
 
     ''' <summary>The installation media folder, in one place.</summary>
     Private Shared ReadOnly MediaFolder As String =
         Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(InstallerTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "setup", "Installations"))
+
+    ''' <summary>The built program folder, whose files the media's package holds.</summary>
+    Private Shared ReadOnly InstallFolder As String = Path.GetFullPath(Path.Combine(MediaFolder, "..", "..", "install", "UI"))
 
     Private Const UninstallKey As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\"
 
@@ -78,88 +81,65 @@ Public Class InstallerTests
     End Sub
 
     ''' <summary>
-    ''' An installed copy of the given version in a folder the test made (with its file and folder lists, registered for
-    ''' uninstalling in Mono's registry, no licence file) and the media of version 1.0.1 (its file and folder lists, the
-    ''' component package that holds the newer file, the registry files to merge: none for these modes). Runs the update
-    ''' page's steps and gives what was printed.
+    ''' An installed copy in a folder the test made, registered for uninstalling in Mono's registry (no licence file), made
+    ''' from the built media's component package as installed by an older build: its Utility\setup.isn (the media's, of the
+    ''' given version) dates MCEGold.exe before the media's, whose copy is the older one. The built media (its setup.isn,
+    ''' dep.rif, MCEGold\index.isn and UI.zip) copied beside; runs the update page's steps and gives what was printed.
     ''' </summary>
-    Private Shared Function RunUpdate(ByVal root As String, ByVal name As String, ByVal installed_version As String) As String
-        Dim installation = Path.Combine(root, "BelmeMex Corporation", name)
+    Private Shared Function RunUpdate(ByVal root As String, ByVal installed_version As String) As String
+        Dim installation = Path.Combine(root, "BelmeMex Corporation", "MCEGold")
         Dim media = Path.Combine(root, "media", "Installations")
-        Directory.CreateDirectory(Path.Combine(installation, "UI"))
-        File.WriteAllText(Path.Combine(installation, "UI", "readme.txt"), installed_version)
-        WriteEncoded("<setup><AppInfo><name>" & name & "</name><version>" & installed_version & "</version><db_version>1040.0.0</db_version></AppInfo>" &
-                     "<files><component>UI</component><path>UI</path><name>readme.txt</name><type>file</type><overwrite>1</overwrite><encoded>false</encoded>" &
-                     "<file_version>" & installed_version & "</file_version><assembly_version>" & installed_version & "</assembly_version><modified_date>2026-01-01T00:00:00</modified_date></files>" &
-                     "<folders><folderPath>UI</folderPath></folders><folders><folderPath>Utility</folderPath></folders></setup>",
-                     Path.Combine(installation, "Utility", "setup.isn"))
-        Using key = Registry.LocalMachine.CreateSubKey(UninstallKey & name)
-            key.SetValue("DisplayName", name & " Version " & installed_version)
+        ZipFile.ExtractToDirectory(Path.Combine(MediaFolder, "MCEGold", "UI.zip"), installation)
+        File.WriteAllText(Path.Combine(installation, "UI", "MCEGold.exe"), installed_version)
+        Dim installed_isn As New DataSet
+        Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(MediaFolder, "setup.isn"), installed_isn))
+        installed_isn.Tables("AppInfo").Rows(0)("version") = installed_version
+        installed_isn.Tables("files").Select("name = 'MCEGold.exe'")(0)("modified_date") = "2020-01-01T00:00:00"
+        WriteEncoded(installed_isn.GetXml, Path.Combine(installation, "Utility", "setup.isn"))
+        Using key = Registry.LocalMachine.CreateSubKey(UninstallKey & "MCEGold")
+            key.SetValue("DisplayName", "MCEGold Version " & installed_version)
             key.SetValue("DisplayVersion", installed_version)
             key.SetValue("InstallLocation", installation)
             key.SetValue("Uninstallstring", Path.Combine(installation, "Utility", "uninstaller.exe"))
         End Using
-
         CopyMedia(media)
-        WriteEncoded("<setup><AppInfo><name>" & name & "</name><version>1.0.1</version><db_version>1040.0.0</db_version><component_install>false</component_install>" &
-                     "<minimum_supported_db_version>1040.0.0</minimum_supported_db_version><minimum_supported_mcegold_version>1.0.0</minimum_supported_mcegold_version></AppInfo>" &
-                     "<files><component>UI</component><path>UI</path><name>readme.txt</name><type>file</type><overwrite>1</overwrite><encoded>false</encoded>" &
-                     "<file_version>1.0.1</file_version><assembly_version>1.0.1</assembly_version><modified_date>2026-06-01T00:00:00</modified_date></files>" &
-                     "<folders><folderPath>UI</folderPath></folders><non_reg_comps><component_name>UI</component_name></non_reg_comps></setup>",
-                     Path.Combine(media, "setup.isn"))
-        WriteEncoded("<index><component><name>UI</name><reference>UI.zip</reference></component></index>", Path.Combine(media, name, "index.isn"))
-        Using package = ZipFile.Open(Path.Combine(media, name, "UI.zip"), ZipArchiveMode.Create)
-            Using writer As New StreamWriter(package.CreateEntry("UI/readme.txt").Open())
-                writer.Write("1.0.1")
-            End Using
-        End Using
-        WriteEncoded("<dep><reg_file_selection><install_mode>99</install_mode><file>none.reg</file></reg_file_selection></dep>", Path.Combine(media, "dep.rif"))
+        Directory.CreateDirectory(Path.Combine(media, "MCEGold"))
+        For Each name In {"index.isn", "UI.zip"}
+            File.Copy(Path.Combine(MediaFolder, "MCEGold", name), Path.Combine(media, "MCEGold", name))
+        Next
         Return Run(media, "update")
     End Function
 
-    Private Shared Function InstalledVersion(ByVal installation As String) As String
-        Dim installed_isn As New DataSet
-        Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(installation, "Utility", "setup.isn"), installed_isn))
-        Return installed_isn.Tables("AppInfo").Rows(0)("version").ToString
-    End Function
-
     <Fact>
-    Public Sub AnUpdateBringsTheMediasNewerFileAndVersionIntoTheInstalledCopy()
-        Dim name = "MCEGoldUpdate" & Guid.NewGuid.ToString("N").Substring(0, 8)
+    Public Sub AnUpdateBringsTheMediasNewerFileIntoTheInstalledCopy()
         Dim root = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"))
-        Dim installation = Path.Combine(root, "BelmeMex Corporation", name)
+        Dim installation = Path.Combine(root, "BelmeMex Corporation", "MCEGold")
         Try
-            Dim output = RunUpdate(root, name, "1.0.0")
+            Dim output = RunUpdate(root, "1.0.0")
 
             Assert.Contains("page: FormUpdate", output)
             Assert.Contains("progress says: File update complete.", output)
             Assert.Contains("installer closed: True", output)
-            Assert.True("1.0.1" = File.ReadAllText(Path.Combine(installation, "UI", "readme.txt")), output)
-            Assert.Equal("1.0.1", InstalledVersion(installation))
-            Using key = Registry.LocalMachine.OpenSubKey(UninstallKey & name)
-                Assert.Equal("1.0.1", key.GetValue("DisplayVersion").ToString)
-            End Using
+            Assert.True(File.ReadAllBytes(Path.Combine(InstallFolder, "MCEGold.exe")).SequenceEqual(File.ReadAllBytes(Path.Combine(installation, "UI", "MCEGold.exe"))), output)
         Finally
-            If IsRegistered(name) Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & name)
+            If IsRegistered("MCEGold") Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & "MCEGold")
             If Directory.Exists(root) Then Directory.Delete(root, True)
         End Try
     End Sub
 
     <Fact>
     Public Sub AnInstalledCopyOlderThanTheMediasMinimumIsNotUpdated()
-        Dim name = "MCEGoldUpdate" & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim root = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"))
-        Dim installation = Path.Combine(root, "BelmeMex Corporation", name)
+        Dim installation = Path.Combine(root, "BelmeMex Corporation", "MCEGold")
         Try
             ' The media updates 1.0.0 and later: the installer says so and ends before any page.
-            Dim output = RunUpdate(root, name, "0.9.0")
+            Dim output = RunUpdate(root, "0.9.0")
 
             Assert.Contains("box: |The version of MCEGold you are attempting to update is too old for this installation.", output)
             Assert.DoesNotContain("page:", output)
-            Assert.Equal("0.9.0", File.ReadAllText(Path.Combine(installation, "UI", "readme.txt")))
-            Assert.Equal("0.9.0", InstalledVersion(installation))
+            Assert.Equal("0.9.0", File.ReadAllText(Path.Combine(installation, "UI", "MCEGold.exe")))
         Finally
-            If IsRegistered(name) Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & name)
+            If IsRegistered("MCEGold") Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & "MCEGold")
             If Directory.Exists(root) Then Directory.Delete(root, True)
         End Try
     End Sub

@@ -13,6 +13,7 @@
 Module RegFileWriter
 
     Function Main(ByVal args As String()) As Integer
+        If args.Length = 4 AndAlso args(0) = "media" Then Return MediaPackage.Write(IO.Path.GetFullPath(args(1)).TrimEnd(IO.Path.DirectorySeparatorChar), args(2), args(3))
         If args.Length <> 3 Then
             Console.Error.WriteLine("usage: RegFileWriter source.xml target.reg program_folder")
             Return 2
