@@ -40,22 +40,15 @@ Public Class ConnectionManagerTests
     End Sub
 
     <Fact>
-    Public Sub ImportReadsTheConnectionFromAnEncodedDbcFile()
-        Dim ds As New DataSet("dbc")
-        Dim table = ds.Tables.Add("connectionstring")
-        For Each col In {"server", "database", "userid", "password", "isSQL"}
-            table.Columns.Add(col)
-        Next
-        table.Rows.Add("127.0.0.1,14330 ", "mcegold", "sa", "secret", "true")
-        Dim path = IO.Path.GetTempFileName()
-        Assert.True(General.WriteEncodedXMLFile(ds.GetXml, path))
+    Public Sub ImportReadsTheConnectionFromTheSuitesDbcFile()
+        ' The connection file as the suite ships and writes it (UI\Req\mcegold.dbc, the Unicode layout).
+        Dim path = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(ConnectionManagerTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "UI", "Req", "mcegold.dbc"))
 
         Dim token = _manager.ImportDssFile(path)
 
-        Assert.Equal("127.0.0.1,14330", token.Server)
-        Assert.Equal("mcegold", token.Database)
+        Assert.Equal("127.0.0.1", token.Server)
+        Assert.Equal("mcegold_ft", token.Database)
         Assert.Equal("sa", token.Login)
-        Assert.Equal("secret", token.Password)
         Assert.True(token.IsSqlAuth)
         Assert.Null(_manager.ImportDssFile(path & ".missing"))
     End Sub

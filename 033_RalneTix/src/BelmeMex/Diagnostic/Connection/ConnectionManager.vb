@@ -89,17 +89,15 @@ Namespace BelmeMex.Diagnostic.Connection
         End Function
 
         ''' <summary>
-        ''' Reads an encoded connection file (mcegold.dbc) into a token; Nothing when the file
-        ''' can't be read or holds no connection.
+        ''' Reads an encoded connection file (mcegold.dbc, in the Unicode layout the suite writes it in, or the older ASCII
+        ''' one) into a token; Nothing when the file can't be read or holds no connection.
         ''' </summary>
         Public Function ImportDssFile(ByVal path As String) As ConnectionToken
             Try
-                Dim ms As New MemoryStream
-                If Not General.getEncodedXMLFile(path, ms) Then
+                Dim ds As DataSet = General.getEncodedXMLFileWithUnknownEncoding(path)
+                If ds Is Nothing Then
                     Return Nothing
                 End If
-                Dim ds As New DataSet
-                ds.ReadXml(ms)
                 Return New ConnectionToken(ds)
             Catch ex As Exception
                 Return Nothing
