@@ -35,8 +35,8 @@ Partial Public Class clsSaveData
             Dim template As DataSet = _PDO.getBelmeMexTestTemplate(CStr(_TestTypeId), CStr(_BelmemexAssetSectionId), _AssetUUID, _AssetOrgSite)
             FillTestEventData(template)
             FillGMTEvent(template)
-            ' The test voltage (71) and the duration (13).
-            FillPIDACurrentTestEventNumData(template, 71, 13, tests_completed, test_voltage)
+            ' The test voltage (71) and the duration (89, as the PI/DA summary report reads it).
+            FillPIDACurrentTestEventNumData(template, 71, 89, tests_completed, test_voltage)
             FillPIDACurrentDynamicData(template, readings, tests_completed)
             FillPIDACurrentScalarData(template, parameter_dataset)
             _PDO.createTest(template, Nothing, False, True, 1, True, _UI.activeSelection.agent.agent_org_site)

@@ -85,7 +85,7 @@ Partial Public Class ClsSaveMCEData
             Dim template As DataSet = GetTemplate(_TestTypeId)
             FillTestEventData(template)
             FillGMTEvent(template)
-            FillPIDACurrentTestEventNumData(template, 71, 13, tests_completed)
+            FillPIDACurrentTestEventNumData(template, 71, 89, tests_completed)
             FillPIDACurrentDynamicData(template, raw, tests_completed)
             FillPIDACurrentScalarData(template)
             Return WriteTest(template)
