@@ -2847,7 +2847,9 @@ INSERT INTO [dbo].[ref_belmemex_test_event_num_prop] ([belmemex_mloc_id], [order
 GO
 -- The PI's over-range (039 PIData/PIDataForm/MceTestDataStore, 023's MIT1020 import: the first row of PI type 56 at the
 -- test voltage for the tester's phase-to-ground tech type, 4 P-series, 7 M-series, 6 MIT1020): 10 MOhm a volt; and the
--- status text of a cancelled test (ref_belmemex_exception 1, which the PI viewer shows for a PI stopped before its end).
+-- status texts of the data statuses a test stores in place of a reading (ref_belmemex_exception by 039 DataStatus and
+-- MceDataStatusValues: 1 stopped by the user, which the PI viewer shows for a PI stopped before its end, 2 over range, 3 not
+-- done, 4 machine warning, 5 tripped).
 INSERT INTO [dbo].[ref_belmemex_tech_mloc_range] ([belmemex_mloc_type_id], [belmemex_mloc_ovr_id], [belmemex_tech_class_id], [belmemex_tech_type_id], [ref_value], [ovr_value], [plot_value], [display], [display_color], [boundary]) VALUES (56, 1, 1, 4, '250', '2500', '2500', '>2500', '255,255,255', 'U'), (56, 1, 1, 4, '500', '5000', '5000', '>5000', '255,255,255', 'U'), (56, 1, 1, 4, '1000', '10000', '10000', '>10000', '255,255,255', 'U'), (56, 1, 1, 4, '2500', '25000', '25000', '>25000', '255,255,255', 'U'), (56, 1, 1, 4, '5000', '50000', '50000', '>50000', '255,255,255', 'U'), (56, 1, 1, 6, '250', '2500', '2500', '>2500', '255,255,255', 'U'), (56, 1, 1, 6, '500', '5000', '5000', '>5000', '255,255,255', 'U'), (56, 1, 1, 6, '1000', '10000', '10000', '>10000', '255,255,255', 'U'), (56, 1, 1, 6, '2500', '25000', '25000', '>25000', '255,255,255', 'U'), (56, 1, 1, 6, '5000', '50000', '50000', '>50000', '255,255,255', 'U'), (56, 1, 1, 7, '250', '2500', '2500', '>2500', '255,255,255', 'U'), (56, 1, 1, 7, '500', '5000', '5000', '>5000', '255,255,255', 'U'), (56, 1, 1, 7, '1000', '10000', '10000', '>10000', '255,255,255', 'U'), (56, 1, 1, 7, '2500', '25000', '25000', '>25000', '255,255,255', 'U'), (56, 1, 1, 7, '5000', '50000', '50000', '>50000', '255,255,255', 'U')
-INSERT INTO [dbo].[ref_belmemex_exception] ([belmemex_exc_id], [display]) VALUES (1, 'User Cancelled')
+INSERT INTO [dbo].[ref_belmemex_exception] ([belmemex_exc_id], [display]) VALUES (1, 'User Cancelled'), (2, 'Over Range'), (3, 'Not Tested'), (4, 'Machine Warning'), (5, 'Tripped')
 GO

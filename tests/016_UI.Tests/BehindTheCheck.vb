@@ -113,11 +113,19 @@ Friend Module BehindTheCheck
     ''' <summary>
     ''' A new asset on the site, made through the data layer as the add-asset window makes it (asset template, asset and,
     ''' given a folder, its place on the folder); its UUID. manufacturer: the one the window's list selects, if any.
+    ''' nameplate: the values typed in the window's Nameplate tab, by the type code of their field (an_type_code).
+    ''' as_type_code: the asset type picked (1 the induction motor, 4 the DC motor).
     ''' </summary>
-    Friend Function NewAssetThroughPdl(pdl As Object, name As String, site_code As String, Optional segment_uuid As String = Nothing, Optional manufacturer As Object = Nothing) As String
-        Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
+    Friend Function NewAssetThroughPdl(pdl As Object, name As String, site_code As String, Optional segment_uuid As String = Nothing, Optional manufacturer As Object = Nothing,
+                                       Optional nameplate As Dictionary(Of Integer, Double) = Nothing, Optional as_type_code As Integer = 1) As String
+        Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", CStr(as_type_code), "")
+        For Each field As DataRow In template.Tables("asset_num_tmp").Rows
+            If nameplate Is Nothing OrElse Not nameplate.ContainsKey(CInt(field("an_type_code"))) Then Continue For
+            field("data_value") = nameplate(CInt(field("an_type_code")))
+            field("asset_org_site") = site_code
+        Next
         Dim asset_row As DataRow = template.Tables("asset").NewRow
-        asset_row("as_type_code") = 1
+        asset_row("as_type_code") = as_type_code
         asset_row("as_db_site") = "BELMEMEX"
         asset_row("as_db_id") = 1
         asset_row("user_tag_ident") = name
@@ -140,6 +148,20 @@ Friend Module BehindTheCheck
         pdl.createAsset(template, "", site_code, keys)
         Return keys.Tables("keys").Rows(0)("value").ToString
     End Function
+
+    ''' <summary>
+    ''' The asset's measurement locations (meas_location): one for each location of the tests on its type's sections
+    ''' (ref_belmemex_test_mloc), as asset creation is to make them; those the asset has are kept.
+    ''' </summary>
+    Friend Sub AddMeasurementLocations(server As StandInFixture, database As String, asset_uuid As String)
+        StandInScalar(server, database,
+            "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) " &
+            "select newid(), l.belmemex_mloc_id, a.asset_org_site, a.UUID, l.belmemex_as_sect_id, l.ml_db_site, l.ml_db_id, l.ml_type_code, a.asset_org_site, 1 from asset a " &
+            "join ref_belmemex_asset_type t on t.as_db_site = a.as_db_site and t.as_db_id = a.as_db_id and t.as_type_code = a.as_type_code " &
+            "join ref_belmemex_as_sect_type s on s.belmemex_as_type_id = t.belmemex_as_type_id join ref_belmemex_meas_loc l on l.belmemex_as_sect_id = s.belmemex_as_sect_id " &
+            "where a.UUID = @asset and exists (select 1 from ref_belmemex_test_mloc m where m.belmemex_mloc_id = l.belmemex_mloc_id) " &
+            "and not exists (select 1 from meas_location x where x.asset_UUID = a.UUID and x.lc_belmemex_mloc_id = l.belmemex_mloc_id)", "@asset", New Guid(asset_uuid))
+    End Sub
 
     ''' <summary>The program's windows closed as the user closes them (a component forgets a window when it closes), then the main window.</summary>
     Friend Sub CloseProgram(form As MainForm)

@@ -60,26 +60,7 @@ Public Class AutoTestRunTests
         Using program As New MceProgram
             ' A motor's stator (section 1) with the auto test (type 17) selected.
             Dim uuid = program.SelectNewAsset("Motor 11", 1, 17)
-            program.AddTestLocations(uuid, 1, 5, {13, 71, 39, 32}, {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46})
-            ' The PI's (type 2) on locations of their own: its voltage and length (mloc 271, 213 of the types 71, 13), DA 24
-            ' and PI 56, its readings (mloc 250 of type 50).
-            program.AddTestLocations(uuid, 1, 2, {}, {24, 56})
-            For Each mloc In {New Object() {271, 71, 0}, New Object() {213, 13, 0}, New Object() {250, 50, 1}}
-                program.Exec("insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                             "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 1, @id, @type, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                             "@id", mloc(0), "@type", mloc(1), "@name", "MCE PI " & CStr(mloc(1)))
-                If CInt(mloc(2)) = 0 Then
-                    program.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @id, 1, 2)", "@id", mloc(0))
-                Else
-                    program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 1, 2, 3, 1);" &
-                                 "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 1, 'BELMEMEX', 1, @id, @site, 1)",
-                                 "@id", mloc(0), "@site", MceProgram.SiteCode, "@asset", New Guid(uuid))
-                End If
-            Next
             program.Part.Component.testSelection.test_setup = TestSetup()
-            ' The auto test on the motor type's stator, beside the tests the schema lists there.
-            program.Exec("insert into ref_belmemex_test_type (test_type_id, test_name) values (17, 'MCE Auto Test');" &
-                         "insert into ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) values (1, 17, 1, 5, 1, 1)")
             Dim asked As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -111,8 +92,8 @@ Public Class AutoTestRunTests
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 5", "@asset", New Guid(uuid))))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 2", "@asset", New Guid(uuid))))
             Assert.Equal(1.305, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 29")), 3)
-            Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 271")))
-            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 250 and r.raw_data is not null")))
+            Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71 and test_type_id = 2")))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 1050 and r.raw_data is not null")))
         End Using
     End Sub
 

@@ -13,20 +13,19 @@ Public Class BarToBarTestFormRunTests
             ' What the licence check gives an M-series tester (isMSeries); MCERunNet set up on it, as at the program's start.
             ProgramFixture.SetField(program.Part.Form, "_isMSeries", True)
             program.Part.Form.getComponentRef("MCERunNet").methodinterface("setup", Nothing)
-            ' A motor's stator (section 1), the bar-to-bar test (type 1): set-up span 63, the readings' bars 106 and
-            ' resistances 107; the set-up the test selection hands on: span 12 and the test location.
-            Dim uuid = program.SelectNewAsset("Motor 10", 1, 1)
-            program.AddTestLocations(uuid, 1, 1, {63}, {}, {106, 107})
+            ' A DC motor's armature (section 4), the bar-to-bar test (type 1); the set-up the test selection hands on:
+            ' span 12 and the test location.
+            Dim uuid = program.SelectNewAsset("Motor 10", 4, 1, 4)
             Dim setupData As New DataSet
             With setupData.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
                 .Add("asset_org_site") : .Add("asset_UUID") : .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
             End With
-            setupData.Tables(0).Rows.Add(MceProgram.SiteCode, uuid, "1", "1", "20", "12")
+            setupData.Tables(0).Rows.Add(MceProgram.SiteCode, uuid, "4", "1", "20", "12")
             With setupData.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
                 .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
             End With
-            setupData.Tables(1).Rows.Add("1", "1", "1")
-            Dim setup As New ZenroLin.Mce.Test.BarToBarTestSetup(setupData, ZenroLin.BelmemexSectionType.Stator, 1, 1)
+            setupData.Tables(1).Rows.Add("4", "1", "1")
+            Dim setup As New ZenroLin.Mce.Test.BarToBarTestSetup(setupData, ZenroLin.BelmemexSectionType.Armature, 4, 1)
 
             ' Message boxes answered on this thread: save, then OK.
             Dim shown As New List(Of String)
@@ -66,7 +65,7 @@ Public Class BarToBarTestFormRunTests
             Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
             ' The test event, its span and its readings (bars and resistances).
             Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
-            Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 63")))
+            Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 4063")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
         End Using
     End Sub

@@ -16,21 +16,19 @@ Public Class BarToBarTestRunTests
         With setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
             .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
         End With
-        setup.Tables(0).Rows.Add("1", "1", "20", CStr(span))
+        setup.Tables(0).Rows.Add("4", "1", "20", CStr(span))
         With setup.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
             .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
         End With
-        setup.Tables(1).Rows.Add("1", "1", "1")
+        setup.Tables(1).Rows.Add("4", "1", "1")
         Return setup
     End Function
 
     <Fact>
     Public Sub BarToBarTest_FromComponent1_ReadsBarsUntilPaused_ContinuesAndSaves()
         Using program As New MceProgram
-            ' A motor's stator (section 1), the bar-to-bar test (type 1): set-up span 63, the readings' bars 106 and
-            ' resistances 107.
-            Dim uuid = program.SelectNewAsset("Motor 9", 1, 1)
-            program.AddTestLocations(uuid, 1, 1, {63}, {}, {106, 107})
+            ' A DC motor's armature (section 4), the bar-to-bar test (type 1).
+            Dim uuid = program.SelectNewAsset("Motor 9", 4, 1, 4)
             program.Part.Component.testSelection.test_setup = TestSetup(12)
             Dim paused As Integer = 0
             Dim readings As New List(Of String)
@@ -73,7 +71,7 @@ Public Class BarToBarTestRunTests
                     Dim history = program.Part.Form.activeSelection.testhistory
                     history.asset_org_site = MceProgram.SiteCode
                     history.asset_UUID = uuid
-                    history.belmemex_as_sect_id = "1"
+                    history.belmemex_as_sect_id = "4"
                     history.test_type_id = 1
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 1)
                     program.Part.Component.methodInterface("showbartobardata", Nothing)
@@ -93,7 +91,7 @@ Public Class BarToBarTestRunTests
             Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
             ' The test event, its span and its readings (bars and resistances).
             Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
-            Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 63")))
+            Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 4063")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
             ' Reopened from the test history: the bars read, with their span and resistances.
             Assert.Equal(readings.Take(paused + 1).ToArray, viewed.ToArray)

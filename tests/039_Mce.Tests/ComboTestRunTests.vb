@@ -10,35 +10,11 @@ Public Class ComboTestRunTests
     <Fact>
     Public Sub DCComboTest_FromComponent1_TestsArmatureThenField_AndSavesBoth()
         Using program As New MceProgram
-            ' A motor (the schema's asset type 1) with an armature (section 4) and a field (section 5), each with the DC
-            ' standard test (type 7).
-            program.Exec("insert into ref_belmemex_section (ref_belmemex_as_sect_id, belmemex_as_sect_name) values (4, 'Armature'), (5, 'Field');" &
-                         "insert into ref_belmemex_as_sect_type (belmemex_as_sect_id, belmemex_as_type_id, ref_belmemex_as_sect_id, ref_belmemex_as_sect_name) values (4, 1, 4, 'Armature'), (5, 1, 5, 'Field');" &
-                         "insert into ref_belmemex_test_type (test_type_id, test_name) values (7, 'DC Standard');" &
-                         "insert into ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) values (1, 7, 4, 1, 2, 1), (1, 7, 5, 1, 3, 1)")
-            ' The insulation's over-range at 500 V (P-series phase to ground, tech type 4; mloc type 56): 5000 MOhm.
-            program.Exec("insert into ref_belmemex_tech_mloc_range (belmemex_mloc_type_id, belmemex_mloc_ovr_id, belmemex_tech_class_id, belmemex_tech_type_id, ref_value, ovr_value, plot_value, display, display_color, boundary) values (56, 1, 1, 4, '500', '5000', '5000', '>5000', '255,255,255', '1')")
-            Dim uuid = program.SelectNewAsset("DC Motor 2", 4, 7)
-            ' The DC standard test's set-up values and results (as the AC standard test's) on the armature, and on the field
-            ' on locations of their own (mloc 600 + type); the PI's 56 (which the over-range list reads by).
-            Dim setup = {13, 71, 39, 32}, results = {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46, 56}
-            program.AddTestLocations(uuid, 4, 7, setup, results)
-            For Each type In setup.Concat(results)
-                program.Exec("insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                             "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 5, @id, @type, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                             "@id", 600 + type, "@type", type, "@name", "MCE field " & type)
-                If setup.Contains(type) Then
-                    program.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @id, 5, 7)", "@id", 600 + type)
-                Else
-                    program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 5, 7, @id, 8);" &
-                                 "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 5, 'BELMEMEX', 1, @id, @site, 1)",
-                                 "@id", 600 + type, "@site", MceProgram.SiteCode, "@asset", New Guid(uuid))
-                End If
-            Next
-            ' The asset's test set-up: each section's charge time of the resistance to ground (setting 17), 5 s.
-            program.Exec("insert into ref_belmemex_ts_nc_type (ts_nc_id, wv_ts_name, ts_point_name, ts_point_name_abbr, rstat_type_code) values (17, 'Charge Time', 'Charge Time', 's', 1);" &
-                         "insert into ref_belmemex_ts_setup (ts_nc_id, test_type_id, ts_id, belmemex_as_sect_id, eu_db_site, eu_db_id, eu_type_code, ordering_seq, belmemex_as_type_id) values (17, 7, 704, 4, 'BELMEMEX', 1, 1, 1, 1), (17, 7, 705, 5, 'BELMEMEX', 1, 1, 1, 1);" &
-                         "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 704, @asset, 5, @site, 1), (newid(), 705, @asset, 5, @site, 1)",
+            ' A DC motor (asset type 4) with its armature (section 4) and field (section 5), each with the DC standard test
+            ' (type 7); the asset's test set-up: each section's charge time of the resistance to ground, 5 s.
+            Dim uuid = program.SelectNewAsset("DC Motor 2", 4, 7, 4)
+            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 7, 5, 1, 1, 1);" &
+                         "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id, @asset, 5, @site, 1 from ref_belmemex_ts_setup where test_type_id = 7 and ts_nc_id = 17",
                          "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
             Dim grid As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
@@ -67,8 +43,8 @@ Public Class ComboTestRunTests
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 7 and belmemex_as_sect_id = @section", "@asset", New Guid(uuid), "@section", section)))
             Next
             Dim saved As Func(Of Integer, Double) = Function(mloc) CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = @mloc", "@mloc", mloc))
-            Assert.Equal(2200.0, saved(50))
-            Assert.Equal(2200.0, saved(650))
+            Assert.Equal(2200.0, saved(4050))
+            Assert.Equal(2200.0, saved(5050))
         End Using
     End Sub
 

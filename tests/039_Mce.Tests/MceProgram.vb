@@ -67,18 +67,16 @@ Friend NotInheritable Class MceProgram
         End Get
     End Property
 
-    ''' <summary>A new motor on a folder of the site, made through the data layer as the add-asset window makes it, and selected with its section and test type.</summary>
-    Public Function SelectNewAsset(name As String, section_id As Integer, test_type_id As Integer) As String
-        Dim uuid As String = NewAssetThroughPdl(Pdl, name, SiteCode, Guid.NewGuid.ToString.ToUpper)
-        ' Its nameplate (rated volts 9, amps 8, frequency 10, as the asset window keeps them) and the test
-        ' location of the test type on the section (its test setup).
-        For Each plate In {New Object() {9, 460.0}, New Object() {8, 50.0}, New Object() {10, 60.0}}
-            Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) select @id, @id, 'BELMEMEX', 1, 'N' where not exists (select 1 from ref_belmemex_as_nc_type where belmemex_as_nc_type_id = @id);" &
-                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq) select @id, 1, 'BELMEMEX', 1, 1, @id, @id where not exists (select 1 from ref_belmemex_grp_as_nc_type where belmemex_as_nc_type_id = @id);" &
-                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, 1)",
-                 "@id", plate(0), "@asset", uuid, "@site", SiteCode, "@value", plate(1))
-        Next
-        Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) select 1, 1, 'Nameplate' where not exists (select 1 from ref_belmemex_groups where group_id = 1)")
+    ''' <summary>
+    ''' A new motor on a folder of the site, made through the data layer as the add-asset window makes it with its
+    ''' nameplate (voltage 460 V, 50 HP, 60 A full load), its measurement locations and the test location of the test
+    ''' type on the section (its test setup), and selected with its section and test type. as_type: 1 the induction
+    ''' motor (stator 1), 4 the DC motor (armature 4, field 5).
+    ''' </summary>
+    Public Function SelectNewAsset(name As String, section_id As Integer, test_type_id As Integer, Optional as_type As Integer = 1) As String
+        Dim uuid As String = NewAssetThroughPdl(Pdl, name, SiteCode, Guid.NewGuid.ToString.ToUpper, Nothing,
+                                                New Dictionary(Of Integer, Double) From {{98, 460.0}, {96, 50.0}, {115, 60.0}}, as_type)
+        AddMeasurementLocations(_server, DatabaseName, uuid)
         Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, @type, @section, 1, 1, 1)",
              "@asset", uuid, "@site", SiteCode, "@type", test_type_id, "@section", section_id)
         Dim selection = Part.Form.activeSelection
@@ -88,43 +86,17 @@ Friend NotInheritable Class MceProgram
         selection.asset.name = name
         selection.asset.as_db_site = "BELMEMEX"
         selection.asset.as_db_id = "1"
-        selection.asset.as_type_code = "1"
-        selection.asset.belmemex_as_type_id = 1
+        selection.asset.as_type_code = CStr(as_type)
+        selection.asset.belmemex_as_type_id = as_type
         selection.asset.lc_health_level_id = "5"
         selection.asset.belmemex_health_name = "Good"
         selection.asset.lc_color_code = "0,128,0"
-        selection.test.belmemex_as_sect_name = "Stator"
+        selection.test.belmemex_as_sect_name = If(section_id = 4, "Armature", If(section_id = 5, "Field", "Stator"))
         selection.test.belmemex_as_sect_id = section_id
         selection.test.test_type_id = test_type_id
         selection.test.belmemex_class_name = "MCE"
         Return uuid
     End Function
-
-    ''' <summary>
-    ''' The reference rows of a test type on a section, as the test's save fills them (ClsSaveMCEData): its set-up
-    ''' values (belmemex_test_event_num_data), its scalar results (mevent_num_data, mim_tech_id 8) and its readings
-    ''' (belmemex_sp_raw_data, mim_tech_id 1), each its own measurement type; and the asset's measurement location
-    ''' of each result and reading.
-    ''' </summary>
-    Public Sub AddTestLocations(asset_uuid As String, section_id As Integer, test_type_id As Integer, setup As Integer(), results As Integer(), Optional readings As Integer() = Nothing)
-        readings = If(readings, New Integer() {})
-        For Each mloc In setup.Concat(results).Concat(readings)
-            Exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
-                 "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                 "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, @section, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                 "@id", mloc, "@section", section_id, "@name", "MCE " & mloc)
-        Next
-        For i As Integer = 0 To setup.Length - 1
-            Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, @section, @type)",
-                 "@id", setup(i), "@seq", i + 1, "@section", section_id, "@type", test_type_id)
-        Next
-        Dim located = results.Select(Function(m) New Integer() {m, 8}).Concat(readings.Select(Function(m) New Integer() {m, 1})).ToArray
-        For i As Integer = 0 To located.Length - 1
-            Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, @section, @type, @seq, @tech);" &
-                 "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, @section, 'BELMEMEX', 1, @id, @site, 1)",
-                 "@id", located(i)(0), "@tech", located(i)(1), "@seq", i + 1, "@section", section_id, "@type", test_type_id, "@site", SiteCode, "@asset", New Guid(asset_uuid))
-        Next
-    End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Return StandInScalar(_server, DatabaseName, sql, name_values)

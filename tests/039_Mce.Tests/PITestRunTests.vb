@@ -38,13 +38,9 @@ Public Class PITestRunTests
     <Fact>
     Public Sub PITest_FromComponent1_ReadsTheInsulationEvery5s_StoppedAndSaved()
         Using program As New MceProgram
-            ' A motor's stator (section 1), the PI test (type 2): set-up voltage 71 and length 13, results DA 24 and
-            ' PI 56, the readings 50.
+            ' A motor's stator (section 1), the PI test (type 2): set-up voltage 71 and duration 89, results DA 24 and
+            ' PI 56, the readings (type 50).
             Dim uuid = program.SelectNewAsset("Motor 7", 1, 2)
-            program.AddTestLocations(uuid, 1, 2, {71, 13}, {24, 56}, {50})
-            ' The base types of the results, which the saved test's scalar data joins, and the text of a cancelled test's status.
-            program.Exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (24, 'DARatio'), (56, 'PolarizationIndex')")
-            program.Exec("insert into ref_belmemex_exception (belmemex_exc_id, display) values (1, 'User Cancelled')")
             program.Part.Component.testSelection.test_setup = TestSetup(500)
             Dim readings As New List(Of String)
             Dim ratios As New List(Of String)

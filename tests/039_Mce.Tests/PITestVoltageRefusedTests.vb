@@ -22,7 +22,6 @@ Public Class PITestVoltageRefusedTests
     Public Sub PITest_VoltageRefusedByTheTester_CancelledClosedAndNotSaved()
         Using program As New MceProgram
             Dim uuid = program.SelectNewAsset("Motor 8", 1, 2)
-            program.AddTestLocations(uuid, 1, 2, {71, 13}, {24, 56}, {50})
             ' The voltages offered (list 15) and the asset's PI voltage, 6000 V.
             Dim setup As New DataSet
             With setup.Tables.Add("q_belmemex_ts_list_values").Columns

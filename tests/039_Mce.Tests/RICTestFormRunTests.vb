@@ -9,12 +9,8 @@ Public Class RICTestFormRunTests
     <Fact>
     Public Sub SimplifiedRICTest_ReadsTheResistancesAndEachRotorPosition_AndSavesThem()
         Using program As New MceProgram
-            ' A motor's rotor (section 2), the RIC test (type 4): set-up frequency 32, increment 91 and span 90; results
-            ' the phase-to-phase resistances 29/117/118, deviation factor 25, average 7, LIR 115 and eccentricity 114
-            ' flags; the readings 1-2, 1-3, 2-3, imbalance and angle (38/119/120/3/105). The set-up the test selection
-            ' hands on: the test location.
-            Dim uuid = program.SelectNewAsset("Motor 6", 2, 4)
-            program.AddTestLocations(uuid, 2, 4, {32, 91, 90}, {29, 117, 118, 25, 7, 115, 114}, {38, 119, 120, 3, 105})
+            ' A motor's stator (section 1), the RIC test (type 4). The set-up the test selection hands on: the test location.
+            Dim uuid = program.SelectNewAsset("Motor 6", 1, 4)
             Dim setupData As New DataSet
             With setupData.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
                 .Add("asset_org_site") : .Add("asset_UUID") : .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
@@ -22,8 +18,8 @@ Public Class RICTestFormRunTests
             With setupData.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
                 .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
             End With
-            setupData.Tables(1).Rows.Add("2", "4", "1")
-            Dim setup As New ZenroLin.Mce.Test.RICTestSetup(setupData, ZenroLin.BelmemexSectionType.Rotor, 2, 1)
+            setupData.Tables(1).Rows.Add("1", "4", "1")
+            Dim setup As New ZenroLin.Mce.Test.RICTestSetup(setupData, ZenroLin.BelmemexSectionType.Stator, 1, 1)
             Dim seen As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()

@@ -18,18 +18,8 @@ Public Class RICTestRunTests
     <Fact>
     Public Sub RICTest_FromComponent1_OpensWithItsLegend_ReadsEachRotorPosition_SavedAndReopened()
         Using program As New MceProgram
-            ' A motor's rotor (section 2), the RIC test (type 4): set-up frequency 32, increment 91 and span 90; results
-            ' the phase-to-phase resistances 29/117/118, deviation factor 25, average 7, LIR 115 and eccentricity 114 flags; the
-            ' readings 1-2, 1-3, 2-3, imbalance and angle (38/119/120/3/105).
-            Dim uuid = program.SelectNewAsset("Motor 6", 2, 4)
-            program.AddTestLocations(uuid, 2, 4, {32, 91, 90}, {29, 117, 118, 25, 7, 115, 114}, {38, 119, 120, 3, 105})
-            ' The readings' measurement locations carry their own measurement type codes (ml_type_code), which the
-            ' viewer and the history graph read them by (MCEGraphing.GraphRICHistory pairs 46 with type 38).
-            For Each code In {New Integer() {38, 46}, New Integer() {119, 48}, New Integer() {120, 47}, New Integer() {3, 49}, New Integer() {105, 191}}
-                program.Exec("update ref_belmemex_meas_loc set ml_type_code = @code where belmemex_mloc_id = @id and belmemex_as_sect_id = 2", "@code", code(1), "@id", code(0))
-            Next
-            ' The base types of the results, which the saved test's scalar data joins.
-            program.Exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (29, 'Res12'), (117, 'Res13'), (118, 'Res23'), (25, 'DeviationFactor'), (7, 'AverageInductance'), (115, 'LIR'), (114, 'Eccentricity')")
+            ' A motor's stator (section 1), the RIC test (type 4).
+            Dim uuid = program.SelectNewAsset("Motor 6", 1, 4)
             Dim legend As String = ""
             Dim rows As New List(Of String)
             Dim viewed As New List(Of String)
@@ -57,7 +47,7 @@ Public Class RICTestRunTests
                     Dim history = program.Part.Form.activeSelection.testhistory
                     history.asset_org_site = MceProgram.SiteCode
                     history.asset_UUID = uuid
-                    history.belmemex_as_sect_id = "2"
+                    history.belmemex_as_sect_id = "1"
                     history.test_type_id = 4
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 4)
                     program.Part.Component.methodInterface("showricdata", Nothing)

@@ -18,11 +18,6 @@ Public Class ReportChartTests
     Public Sub SavedPITest_ChartForReport_HoldsItsReadings()
         Using program As New MceProgram
             Dim uuid = program.SelectNewAsset("Motor 5", 1, 2)
-            program.AddTestLocations(uuid, 1, 2, {71, 13}, {24, 56}, {50})
-            program.Exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (24, 'DARatio'), (56, 'PolarizationIndex')")
-            program.Exec("insert into ref_belmemex_exception (belmemex_exc_id, display) values (1, 'User Cancelled')")
-            ' The over-range of the PI readings at 500 V on the P-series tester (tech type 4).
-            program.Exec("insert into ref_belmemex_tech_mloc_range (belmemex_mloc_type_id, belmemex_mloc_ovr_id, belmemex_tech_class_id, belmemex_tech_type_id, ref_value, ovr_value, plot_value, display, display_color, boundary) values (56, 1, 1, 4, '500', '5000', '5000', '>5000', '255,255,255', 'U')")
             Dim setup As New DataSet
             setup.Tables.Add("q_belmemex_ts_list_values").Columns.AddRange({New DataColumn("ts_list_id"), New DataColumn("ts_list_value")})
             setup.Tables(0).Rows.Add("15", "500")

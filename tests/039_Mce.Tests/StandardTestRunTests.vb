@@ -60,22 +60,10 @@ Public Class StandardTestRunTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' The reference rows of the AC standard test (type 5) on a motor's stator (section 1), as ClsSaveMCEData fills them:
-    ''' its set-up values (charge time 13, voltage 71, motor temperature 39, frequency 32) and its scalar results
-    ''' (resistance 50, corrected resistance 15, capacitance 88, resistances 29/117/118, inductances 38/119/120,
-    ''' mean inductance 7, imbalances 4 and 3, corrected resistance details 46); and the asset's measurement
-    ''' location of each result.
-    ''' </summary>
-    Private Shared Sub AddStandardTestLocations(program As MceProgram, asset_uuid As String)
-        program.AddTestLocations(asset_uuid, 1, 5, {13, 71, 39, 32}, {50, 15, 88, 29, 117, 118, 38, 119, 120, 7, 4, 3, 46})
-    End Sub
-
     <Fact>
     Public Sub ACStandardTest_SavedWithTheSaveButton_IsInTheDatabase()
         Using program As New MceProgram
             Dim uuid = program.SelectNewAsset("Motor 3", 1, 5)
-            AddStandardTestLocations(program, uuid)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -107,7 +95,6 @@ Public Class StandardTestRunTests
     Public Sub ACStandardTest_Saved_ReopensFromTheTestHistory_WithItsValues()
         Using program As New MceProgram
             Dim uuid = program.SelectNewAsset("Motor 4", 1, 5)
-            AddStandardTestLocations(program, uuid)
             MainWindow.GrantRights(program.Part.Form, Global.belmemex.util.agentRightsEnum.CreateStandardData)
             Dim temperature As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -153,8 +140,8 @@ Public Class StandardTestRunTests
     <Fact>
     Public Sub DCStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
         Using program As New MceProgram
-            ' A DC motor's armature (section 4), the DC standard test (type 6).
-            program.SelectNewAsset("DC Motor 1", 4, 6)
+            ' A DC motor's armature (section 4), the DC standard test (type 7).
+            program.SelectNewAsset("DC Motor 1", 4, 7, 4)
             Dim grid As New Dictionary(Of Integer, String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -171,12 +158,12 @@ Public Class StandardTestRunTests
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
             Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
-            ' Two leads and ground, one winding: leads, capacitance, resistance and inductance of leads 1 to 2.
-            Assert.Equal("Lead Res. Ph 2|PASSED|", grid(1))
+            ' The armature's two leads and ground, one winding: leads, capacitance, resistance and inductance of A1 to A2.
+            Assert.Equal("Lead Res. A2|PASSED|", grid(1))
             Assert.Equal("Lead Res. Gnd|PASSED|", grid(2))
-            Assert.Equal("Cap. Ph 1 to Gnd|24.500|pF", grid(3))
-            Assert.Equal("Res. Ph 1 to 2|1.305|ohms", grid(4))
-            Assert.Equal("Ind. Ph 1 to 2|17.323|mH", grid(5))
+            Assert.Equal("Cap. A1 to Gnd|24.500|pF", grid(3))
+            Assert.Equal("Res. A1 to A2|1.305|ohms", grid(4))
+            Assert.Equal("Ind. A1 to A2|17.323|mH", grid(5))
         End Using
     End Sub
 

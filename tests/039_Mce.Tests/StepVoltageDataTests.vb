@@ -45,25 +45,11 @@ Public Class StepVoltageDataTests
             form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
             form.ReloadPreferences()
 
-            ' A motor's stator (section 1) with the step voltage test (type 9): set-up start, reached and increment voltages
-            ' 71, 72 and 83, readings 14 (the current at each step) and 12 (the current of each reading), each its own type.
+            ' A motor's stator (section 1) with the step voltage test (type 9) and its measurement locations.
             Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 9", Site, Guid.NewGuid.ToString.ToUpper)
+            AddMeasurementLocations(server, "mce_step_data", uuid)
             exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 9, 1, 1, 1, 1)",
                  {"@asset", uuid, "@site", Site})
-            For Each mloc In {71, 72, 83, 14, 12}
-                exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
-                     "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                     "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 1, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                     {"@id", mloc, "@name", "MCE " & mloc})
-            Next
-            For Each setup In {New Integer() {71, 1}, New Integer() {72, 2}, New Integer() {83, 3}}
-                exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, 1, 9)", {"@id", setup(0), "@seq", setup(1)})
-            Next
-            For Each reading In {New Integer() {14, 1}, New Integer() {12, 2}}
-                exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 1, 9, @seq, 1);" &
-                     "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 1, 'BELMEMEX', 1, @id, @site, 1)",
-                     {"@id", reading(0), "@seq", reading(1), "@site", Site, "@asset", New Guid(uuid)})
-            Next
             Dim selection = form.activeSelection
             selection.nodeType = "asset"
             selection.asset.asset_UUID = uuid

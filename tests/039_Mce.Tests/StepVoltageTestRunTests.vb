@@ -23,10 +23,8 @@ Public Class StepVoltageTestRunTests
     <Fact>
     Public Sub StepVoltageTest_FromComponent1_ReadsTheCurrentAtTheStartVoltage_StoppedAndSaved()
         Using program As New MceProgram
-            ' A motor's stator (section 1), the step voltage test (type 9): set-up start, final and increment voltages
-            ' 71, 72 and 83, the readings: the current at each step 14 and of each reading 12.
+            ' A motor's stator (section 1), the step voltage test (type 9).
             Dim uuid = program.SelectNewAsset("Motor 8", 1, 9)
-            program.AddTestLocations(uuid, 1, 9, {71, 72, 83}, {}, {14, 12})
             ' The asset's test setup, as the test selection window reads it from the data layer.
             program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim readings As New List(Of String)

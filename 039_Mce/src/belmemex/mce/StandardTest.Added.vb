@@ -40,6 +40,8 @@ Partial Class StandardTest
             CalculateScaleFactor(assetSummary)
             ClsUtil.GetCalValues(AssemblyLocation, _calibrationValue, UI.ActiveSelection.hardWare.ZNumber)
             SetGlobalBelmemexMlocTypeIds()
+            ' The test's template: its locations decide which results the run takes (DCStandard: the corrected resistance 46).
+            _testDataTemplateDataSet = PdO.getBelmeMexTestTemplate(CStr(_testTypeId), CStr(_belmemexAssetSectionId), _assetUUID, _assetSiteId)
             FillOutDataGrid()
             PopulateVoltageBox()
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
