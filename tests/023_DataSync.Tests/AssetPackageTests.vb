@@ -63,7 +63,7 @@ Public Class AssetPackageTests
                 program.Form.activeSelection.CurrentDBVersion = "1040.0.0"
                 program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
                 program.Form.ConstructUIMenus()
-                Dim asset = program.NewAsset("Pump A")
+                Dim asset = program.NewAsset("Pump A", New Dictionary(Of Integer, Double) From {{96, 200.0}})
                 ' The technician who made the asset's test: an account with a password, saved as the account wizard saves it.
                 Dim account As DataSet = program.Pdl.getBelmeMexAgentTemplate()
                 account.Tables("q_belmemex_belmemex_agent").Rows.Add(account.Tables("q_belmemex_belmemex_agent").NewRow())
@@ -79,9 +79,8 @@ Public Class AssetPackageTests
                 Dim tech = New Guid(keys.Tables("keys").Rows(0)("value").ToString)
                 program.Exec(ProgramBehindTheCheck.NetworkDatabase, "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'tech', @site, 0, 3, @site, 1, 1)",
                              "@uuid", tech, "@site", ProgramBehindTheCheck.SiteCode)
-                ' Its nameplate horsepower (200) and a power test, as saved on the network.
+                ' A power test of it, as saved on the network.
                 program.Exec(ProgramBehindTheCheck.NetworkDatabase,
-                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1);" &
                              "insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, '2026-12-01 10:00:00', 13, 1, @site, 2, 1, 0, 1, newid(), @agent, @site, 1, 1)",
                              "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode, "@agent", tech)
                 ' The asset selected in the site navigator, exported from the DataSync menu.
@@ -120,7 +119,7 @@ Public Class AssetPackageTests
 
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
                 Assert.Equal("Pump A", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
-                Assert.Equal(200.0, CDbl(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 8", "@a", asset)))
+                Assert.Equal(200.0, CDbl(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 96", "@a", asset)))
                 Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from belmemex_test_event where asset_UUID = @a and test_type_id = 13", "@a", asset)))
                 ' The exporting agent and the test's technician came with the package, the password as the network holds it.
                 Assert.Equal("Administrator", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select logon from belmemex_agent where agent_uuid = @u", "@u", program.AgentUuid))
@@ -142,7 +141,7 @@ Public Class AssetPackageTests
             "<user_tag_ident>Fan B</user_tag_ident><model_number>M-7</model_number><revision_number>2</revision_number>" &
             "<serial_number>SN-42</serial_number><lc_manu_id>1</lc_manu_id><lc_criticality>2</lc_criticality>" &
             "<lc_user_as_tag>FAN-B</lc_user_as_tag><lc_circuit>C-3</lc_circuit><lc_gmt_receiving>2026-11-02T00:00:00</lc_gmt_receiving></asset>" &
-            "<asset_num_data><an_type_code>16</an_type_code><data_value>250</data_value></asset_num_data>" &
+            "<asset_num_data><an_type_code>96</an_type_code><data_value>250</data_value></asset_num_data>" &
             "<asset_chr_data><ac_type_code>0</ac_type_code><data_value></data_value></asset_chr_data></asset_import>")
         Try
             Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
@@ -161,7 +160,7 @@ Public Class AssetPackageTests
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
                 Dim asset = program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select a.UUID from asset a join asset_on_segment s on s.asset_UUID = a.UUID where a.user_tag_ident = 'Fan B' and s.segment_uuid = @sg", "@sg", program.VirtualSegment)
                 Assert.Equal("SN-42", program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select serial_number from asset where UUID = @a", "@a", asset))
-                Assert.Equal(250.0, CDbl(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 16", "@a", asset)))
+                Assert.Equal(250.0, CDbl(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select data_value from asset_num_data where asset_UUID = @a and an_type_code = 96", "@a", asset)))
             End Using
         Finally
             File.Delete(xml_file)
@@ -176,7 +175,7 @@ Public Class AssetPackageTests
             "<asset_import><asset><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><as_type_code>1</as_type_code>" &
             "<user_tag_ident>Fan C</user_tag_ident><model_number /><revision_number /><serial_number /><lc_manu_id>1</lc_manu_id>" &
             "<lc_criticality>2</lc_criticality><lc_user_as_tag /><lc_circuit /><lc_gmt_receiving>2026-11-02T00:00:00</lc_gmt_receiving></asset>" &
-            "<asset_num_data><an_type_code>16</an_type_code><data_value>200000</data_value></asset_num_data>" &
+            "<asset_num_data><an_type_code>96</an_type_code><data_value>200000</data_value></asset_num_data>" &
             "<asset_chr_data><ac_type_code>0</ac_type_code><data_value></data_value></asset_chr_data></asset_import>")
         Try
             Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)

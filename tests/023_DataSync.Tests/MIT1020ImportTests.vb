@@ -17,26 +17,10 @@ Public Class MIT1020ImportTests
                 program.Form.activeSelection.agent.agent_name = "Administrator"
                 Dim asset = program.NewAsset("Motor 2")
                 Dim db = ProgramBehindTheCheck.NetworkDatabase
-                ' The motor's stator (section 1) is set up for the PI test (type 2): set-up voltage 71 and length 13,
-                ' results DA 24 and PI 56, readings 50; at 500 V (MIT1020, tech type 6) 5000 MΩ is over range.
+                ' The motor's measurement locations and its stator (section 1) set up for the PI test (type 2).
+                program.AddMeasurementLocations(asset)
                 program.Exec(db, "insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 2, 1, 1, 1, 1)",
                              "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode)
-                For Each mloc In {71, 13, 24, 56, 50}
-                    program.Exec(db, "insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
-                                 "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                                 "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 1, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                                 "@id", mloc, "@name", "MCE " & mloc)
-                Next
-                For Each setup In {New Integer() {71, 1}, New Integer() {13, 2}}
-                    program.Exec(db, "insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, 1, 2)", "@id", setup(0), "@seq", setup(1))
-                Next
-                For Each located In {New Integer() {24, 8, 1}, New Integer() {56, 8, 2}, New Integer() {50, 1, 3}}
-                    program.Exec(db, "insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 1, 2, @seq, @tech);" &
-                                 "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 1, 'BELMEMEX', 1, @id, @site, 1)",
-                                 "@id", located(0), "@tech", located(1), "@seq", located(2), "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset))
-                Next
-                program.Exec(db, "insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (24, 'DARatio'), (56, 'PolarizationIndex');" &
-                             "insert into ref_belmemex_tech_mloc_range (belmemex_mloc_type_id, belmemex_mloc_ovr_id, belmemex_tech_class_id, belmemex_tech_type_id, ref_value, ovr_value, plot_value, display, display_color, boundary) values (56, 1, 1, 6, '500', '5000', '5000', '>5000', '255,255,255', 'U')")
                 ' The asset selected in the site navigator.
                 program.Form.activeSelection.NodeType = "asset"
                 program.Form.activeSelection.setSingleSelectMode()
@@ -60,8 +44,8 @@ Public Class MIT1020ImportTests
                 ' The PI test of the stator: its set-up voltage, its length (three readings, one each 5 s) and the readings.
                 Assert.Equal(1L, CLng(program.Scalar(db, "select count(*) from belmemex_test_event where asset_UUID = @a and test_type_id = 2 and belmemex_as_sect_id = 1", "@a", New Guid(asset))))
                 Assert.Equal(500.0, CDbl(program.Scalar(db, "select data_value from belmemex_test_event_num_data where asset_UUID = @a and test_type_id = 2 and belmemex_mloc_id = 71", "@a", New Guid(asset))))
-                Assert.Equal(15.0, CDbl(program.Scalar(db, "select data_value from belmemex_test_event_num_data where asset_UUID = @a and test_type_id = 2 and belmemex_mloc_id = 13", "@a", New Guid(asset))))
-                Dim raw = CType(program.Scalar(db, "select r.raw_data from belmemex_sp_raw_data r join meas_location m on m.UUID = r.meas_loc_UUID where m.asset_UUID = @a and m.lc_belmemex_mloc_id = 50", "@a", New Guid(asset)), Byte())
+                Assert.Equal(15.0, CDbl(program.Scalar(db, "select data_value from belmemex_test_event_num_data where asset_UUID = @a and test_type_id = 2 and belmemex_mloc_id = 89", "@a", New Guid(asset))))
+                Dim raw = CType(program.Scalar(db, "select r.raw_data from belmemex_sp_raw_data r join meas_location m on m.UUID = r.meas_loc_UUID where m.asset_UUID = @a and m.lc_belmemex_mloc_id = 1050", "@a", New Guid(asset)), Byte())
                 Assert.Equal({1500.0F, 2200.0F, 2600.0F}, Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToSingle(raw, i * 4)))
             End Using
         Finally

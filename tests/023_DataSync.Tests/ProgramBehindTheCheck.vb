@@ -71,10 +71,18 @@ Public NotInheritable Class ProgramBehindTheCheck
         Return StandInToken(_server, database)
     End Function
 
-    ''' <summary>A new asset on the site's folder, made through the data layer as the add-asset window makes it (asset template, asset and its place on the folder).</summary>
-    Public Function NewAsset(name As String) As String
-        Return NewAssetThroughPdl(Pdl, name, SiteCode, VirtualSegment.ToString)
+    ''' <summary>
+    ''' A new asset on the site's folder, made through the data layer as the add-asset window makes it (asset template, asset
+    ''' and its place on the folder) with the nameplate values typed in (by their type codes).
+    ''' </summary>
+    Public Function NewAsset(name As String, Optional nameplate As Dictionary(Of Integer, Double) = Nothing) As String
+        Return NewAssetThroughPdl(Pdl, name, SiteCode, VirtualSegment.ToString, Nothing, nameplate)
     End Function
+
+    ''' <summary>The asset's measurement locations on the network database, as asset creation is to make them.</summary>
+    Public Sub AddMeasurementLocations(asset As String)
+        BehindTheCheck.AddMeasurementLocations(_server, NetworkDatabase, asset)
+    End Sub
 
     Public Function Scalar(database As String, sql As String, ParamArray name_values() As Object) As Object
         Return StandInScalar(_server, database, sql, name_values)
