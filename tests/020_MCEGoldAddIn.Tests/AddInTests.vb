@@ -21,7 +21,7 @@ Public Class AddInTests
         addIn.Click("insertImgBtn")
         addIn.Pick("testTextFieldsDropDown", "DA")
         addIn.Click("insertTestTBBtn")
-        addIn.Pick("groupTypeDropDown", "Motor")
+        addIn.Pick("groupTypeDropDown", "Nameplate")
         addIn.Pick("namePlateTypeDropDown", "Manufacturer")
         addIn.Click("insertNPTBBtn")
         addIn.Pick("agentFieldDropDown", "Last Name")

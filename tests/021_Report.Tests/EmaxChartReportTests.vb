@@ -90,16 +90,9 @@ Public Class EmaxChartReportTests
             form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
             form.ReloadPreferences()
 
-            ' The motor in the site folder, with a measurement location for each one the reference tables give its tests.
+            ' The motor in the site folder, with its measurement locations.
             Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 1", Site, Guid.NewGuid.ToString.ToUpper)
-            Dim locations As New DataTable
-            Using c As New SqlConnection(server.ConnectionString("report_emax_chart")), a As New SqlDataAdapter("select distinct m.belmemex_mloc_id, m.ml_db_site, m.ml_db_id, m.ml_type_code from ref_belmemex_test_mloc t inner join ref_belmemex_meas_loc m on t.belmemex_mloc_id = m.belmemex_mloc_id", c)
-                a.Fill(locations)
-            End Using
-            For Each l As DataRow In locations.Rows
-                exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @mloc, @site, @asset, 1, @ml_site, @ml_id, @ml_type, @site, 1)",
-                     {"@mloc", l("belmemex_mloc_id"), "@site", Site, "@asset", New Guid(uuid), "@ml_site", l("ml_db_site"), "@ml_id", l("ml_db_id"), "@ml_type", l("ml_type_code")})
-            Next
+            AddMeasurementLocations(server, "report_emax_chart", uuid)
             Dim selection = form.activeSelection
             selection.nodeType = "asset"
             selection.setSingleSelectMode()
@@ -208,17 +201,13 @@ Public Class EmaxChartReportTests
         form.activeSelection.AppSecurity.Tables.Add("emax").Columns.Add("BoardType", GetType(Integer))
         form.activeSelection.AppSecurity.Tables(0).Rows.Add(214)
         form.activeSelection.isPractice = CByte(0)
-        exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-             "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)", {"@asset", New Guid(uuid), "@site", Site})
+        exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)", {"@asset", New Guid(uuid), "@site", Site})
         For Each item In {({18, 60}), ({19, 1})}
             exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)", {"@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", Site})
         Next
-        exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')", {})
-        For Each item In {({31, 60}), ({13, 1770}), ({10, 25})}
-            exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
-                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
-                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
-                 {"@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", Site})
+        ' Its nameplate as edited: line frequency (code 4), speed (123) and full-load amps (115).
+        For Each item In {({4, 60}), ({123, 1770}), ({115, 25})}
+            exec("update asset_num_data set data_value = @value where asset_UUID = @asset and an_type_code = @code", {"@code", item(0), "@value", item(1), "@asset", New Guid(uuid)})
         Next
         form.activeSelection.asset.as_type_code = "1"
         form.activeSelection.test.belmemex_as_sect_id = "1"

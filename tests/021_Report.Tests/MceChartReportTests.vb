@@ -52,30 +52,13 @@ Public Class MceChartReportTests
             form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
             form.ReloadPreferences()
 
-            ' A motor (its warning template that of its type, as the add-asset window sets it) whose stator (section 1) has
-            ' the PI test (type 2): set-up voltage 71 and length 13, results DA 24 and PI 56, readings 50.
+            ' A motor (its warning template that of its type, as the add-asset window sets it, and its measurement locations)
+            ' whose stator (section 1) has the PI test (type 2).
             Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 1", Site, Guid.NewGuid.ToString.ToUpper)
+            AddMeasurementLocations(server, "report_mce_chart", uuid)
             exec("update asset set lc_aa_tmp_id = 1 where UUID = @asset", {"@asset", uuid})
             exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 2, 1, 1, 1, 1)",
                  {"@asset", uuid, "@site", Site})
-            For Each mloc In {71, 13, 24, 56, 50}
-                exec("insert into ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) values (@id, @id);" &
-                     "insert into meas_loc_type (ml_db_site, ml_db_id, ml_type_code) values ('BELMEMEX', 1, @id);" &
-                     "insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@id, 1, @id, @id, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                     {"@id", mloc, "@name", "MCE " & mloc})
-            Next
-            For Each setup In {New Integer() {71, 1}, New Integer() {13, 2}}
-                exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@id, @seq, 1, 2)", {"@id", setup(0), "@seq", setup(1)})
-            Next
-            For Each located In {New Integer() {24, 8, 1}, New Integer() {56, 8, 2}, New Integer() {50, 1, 3}}
-                exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@id, 1, 2, @seq, @tech);" &
-                     "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (newid(), @id, @site, @asset, 1, 'BELMEMEX', 1, @id, @site, 1)",
-                     {"@id", located(0), "@tech", located(1), "@seq", located(2), "@site", Site, "@asset", New Guid(uuid)})
-            Next
-            exec("insert into ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) values (24, 'DARatio'), (56, 'PolarizationIndex')", {})
-            exec("insert into ref_belmemex_exception (belmemex_exc_id, display) values (1, 'User Cancelled')", {})
-            ' The over-range of the PI readings at 500 V on the P-series tester (tech type 4).
-            exec("insert into ref_belmemex_tech_mloc_range (belmemex_mloc_type_id, belmemex_mloc_ovr_id, belmemex_tech_class_id, belmemex_tech_type_id, ref_value, ovr_value, plot_value, display, display_color, boundary) values (56, 1, 1, 4, '500', '5000', '5000', '>5000', '255,255,255', 'U')", {})
             Dim selection = form.activeSelection
             selection.nodeType = "asset"
             selection.setSingleSelectMode()

@@ -22,7 +22,18 @@ Public NotInheritable Class ReportDatabase
         Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", SiteCode)
         Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", AgentUuid, "@site", SiteCode)
         AssetUuid = NewAsset(DataLayer(New MainWindow()), "Motor 1")
+        AddMeasurementLocations(_server, DatabaseName, AssetUuid)
     End Sub
+
+    ''' <summary>The motor's measurement location of a location id.</summary>
+    Public Function Location(mloc As Integer) As Guid
+        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand("select UUID from meas_location where asset_UUID = @a and lc_belmemex_mloc_id = @m", c)
+            cmd.Parameters.AddWithValue("@a", New Guid(AssetUuid))
+            cmd.Parameters.AddWithValue("@m", mloc)
+            c.Open()
+            Return CType(cmd.ExecuteScalar(), Guid)
+        End Using
+    End Function
 
     ''' <summary>The data layer (component "PDL" from the program folder) logged in to this database.</summary>
     Private Function DataLayer(main_window As MainWindow) As Object
@@ -35,9 +46,18 @@ Public NotInheritable Class ReportDatabase
         Return pdl
     End Function
 
-    ''' <summary>A motor on a folder of the site, made through the data layer as the add-asset window makes it.</summary>
+    ''' <summary>
+    ''' A motor on a folder of the site, made through the data layer as the add-asset window makes it, with its nameplate
+    ''' typed in (voltage 460, HP 50, FLA 62.5, speed 1780).
+    ''' </summary>
     Private Shared Function NewAsset(pdl As Object, name As String) As String
         Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
+        Dim nameplate As New Dictionary(Of Integer, Double) From {{98, 460.0}, {96, 50.0}, {115, 62.5}, {123, 1780.0}}
+        For Each field As DataRow In template.Tables("asset_num_tmp").Rows
+            If Not nameplate.ContainsKey(CInt(field("an_type_code"))) Then Continue For
+            field("data_value") = nameplate(CInt(field("an_type_code")))
+            field("asset_org_site") = SiteCode
+        Next
         Dim asset_row As DataRow = template.Tables("asset").NewRow
         asset_row("as_type_code") = 1
         asset_row("as_db_site") = "BELMEMEX"

@@ -13,7 +13,6 @@ Public Class SummaryReportTests
         SyncLock Prepared
             If Prepared.Add(db) Then
                 PutInNameplate()
-                PutInSetUpLocations()
                 PutInPiTest()
                 PutInMceTest()
                 PutInNote()
@@ -21,102 +20,62 @@ Public Class SummaryReportTests
         End SyncLock
     End Sub
 
-    ''' <summary>
-    ''' The motor's line and its place on the site, and its nameplate as the add-asset window keeps it: voltage (98), HP (96),
-    ''' FLA (115) and speed (123), with their nameplate types.
-    ''' </summary>
+    ''' <summary>The motor's line and its place on the site (its nameplate typed in when it was made: voltage, HP, FLA and speed).</summary>
     Private Sub PutInNameplate()
         _db.Exec("insert into segment (segment_UUID, user_tag_ident, name, rstat_type_code) select segment_uuid, 'Line 1', 'Line 1', 1 from asset_on_segment where asset_UUID = @a", "@a", _db.AssetUuid)
         _db.Exec("insert into segment_on_site (site_code, segment_UUID, rstat_type_code) select @site, segment_uuid, 1 from asset_on_segment where asset_UUID = @a", "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
-        For Each np In {({98, 9, 460.0}), ({96, 34, 50.0}), ({115, 10, 62.5}), ({123, 7, 1780.0})}
-            _db.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @code, 'BELMEMEX', 1, 'N')", "@id", CInt(np(1)), "@code", CInt(np(0)))
-            _db.Exec("insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, 1)", "@id", CInt(np(1)))
-            _db.Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (@uuid, @a, @code, 'BELMEMEX', 1, @site, @value, 1)",
-                     "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@code", CInt(np(0)), "@site", ReportDatabase.SiteCode, "@value", np(2))
-        Next
         ' An EMAX power test of the motor's stator: its event and its voltage results (line-to-line voltage 9, its imbalance 82,
         ' the phases' crest factors 78/147/148 and harmonic distortions 80/151/152) at their measurement locations, as the EMAX
         ' test screen saves them.
         _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 13, 1, @site, 2, 0, 1)",
                  "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", PowerTestTime, "@site", ReportDatabase.SiteCode)
         For Each result In {({9, 461.3}), ({82, 1.25}), ({78, 1.4}), ({147, 1.42}), ({148, 1.44}), ({80, 2.1}), ({151, 2.4}), ({152, 2.7})}
-            Dim location As Guid = Guid.NewGuid
-            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
-                     "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
-            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 2)",
-                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", PowerTestTime, "@value", result(1))
+            PutInResult(CInt(result(0)), PowerTestTime, result(1), 2)
         Next
+    End Sub
+
+    ''' <summary>A result at the motor's measurement location of its location id, as the test screens save it.</summary>
+    Private Sub PutInResult(mloc As Integer, tested As DateTime, value As Object, tech_type As Integer)
+        _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, @tech)",
+                 "@site", ReportDatabase.SiteCode, "@uuid", _db.Location(mloc), "@when", tested, "@value", value, "@tech", tech_type)
     End Sub
 
     Private Shared ReadOnly PowerTestTime As New DateTime(2024, 3, 1, 10, 0, 0)
 
-    ''' <summary>A PI test of the motor's stator with its PI (56) and DA (24) results, and those results' measurement locations.</summary>
+    ''' <summary>A PI test of the motor's stator with its PI (56) and DA (24) results.</summary>
     Private Sub PutInPiTest()
         Dim tested As New DateTime(2024, 2, 1, 9, 0, 0)
         _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 2, 1, @site, 1, 0, 1)",
                  "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", tested, "@site", ReportDatabase.SiteCode)
         For Each result In {({56, 4.8}), ({24, 1.6})}
-            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                     "@mloc", CInt(result(0)), "@name", If(CInt(result(0)) = 56, "PI", "DA"))
-            _db.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@mloc, 1, 2, 1, 8)", "@mloc", CInt(result(0)))
-            Dim location As Guid = Guid.NewGuid
-            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
-                     "@uuid", location, "@mloc", CInt(result(0)), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
-            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
-                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", tested, "@value", result(1))
-            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
-                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", PiBaselineTime, "@value", CDbl(result(1)) + 1)
+            PutInResult(CInt(result(0)), tested, result(1), 1)
+            PutInResult(CInt(result(0)), PiBaselineTime, CDbl(result(1)) + 1, 1)
         Next
         PutInSetUpValue(2, tested, 71, 2, 1000)
         PutInSetUpValue(2, tested, 89, 3, 600)
         ' The stator's baseline PI test (its PI and DA put in above), an earlier one marked baseline, with its Test Voltage.
         _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 2, 1, @site, 1, 1, 1)",
                  "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", PiBaselineTime, "@site", ReportDatabase.SiteCode)
-        _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, 71, 2, @a, 'BELMEMEX', 1, 2, 950)",
-                 "@when", PiBaselineTime, "@a", _db.AssetUuid)
+        PutInSetUpValue(2, PiBaselineTime, 71, 2, 950)
     End Sub
 
     Private Shared ReadOnly PiBaselineTime As New DateTime(2023, 6, 5, 9, 0, 0)
 
     ''' <summary>
     ''' An MCE AC standard test of the motor's stator as the MCE test screen saves it: its resistance (29) and inductance (38)
-    ''' and their imbalances (4, 3), resistance (15) and capacitance (88) to ground at their measurement locations.
+    ''' and their imbalances (4, 3), resistance (15) and capacitance (88) to ground.
     ''' </summary>
     Private Sub PutInMceTest()
         _db.Exec("insert into belmemex_test_event (UUID, asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@uuid, @a, @when, 5, 1, @site, 1, 0, 1)",
                  "@uuid", Guid.NewGuid, "@a", _db.AssetUuid, "@when", MceTestTime, "@site", ReportDatabase.SiteCode)
-        For Each result In {({29, "Resistance", 1.234}), ({38, "Inductance", 12.3}), ({4, "ResistanceImbalance", 0.85}), ({3, "InductanceImbalance", 2.4}), ({15, "RTG", 550.0}), ({88, "CTG", 1200.0})}
-            Dim mloc As Integer = CInt(result(0))
-            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, 1, @name)",
-                     "@mloc", mloc, "@name", result(1))
-            _db.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (@mloc, 1, 5, 1, 8)", "@mloc", mloc)
-            Dim location As Guid = Guid.NewGuid
-            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
-                     "@uuid", location, "@mloc", mloc, "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
-            _db.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code, lc_belmemex_tech_type_id) values (@site, @uuid, @when, 0, @value, 'BELMEMEX', 1, 1, 1)",
-                     "@site", ReportDatabase.SiteCode, "@uuid", location, "@when", MceTestTime, "@value", result(2))
+        For Each result In {({29, 1.234}), ({38, 12.3}), ({4, 0.85}), ({3, 2.4}), ({15, 550.0}), ({88, 1200.0})}
+            PutInResult(CInt(result(0)), MceTestTime, result(1), 1)
         Next
         PutInSetUpValue(5, MceTestTime, 71, 2, 500)
     End Sub
 
-    ''' <summary>
-    ''' The set-up values' measurement locations on the motor's stator, Test Voltage (71, in volts) and Test Duration (89, in
-    ''' seconds), with their units.
-    ''' </summary>
-    Private Sub PutInSetUpLocations()
-        _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 2, 1, 1, 'Volts')")
-        _db.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name) values ('BELMEMEX', 3, 1, 1, 'Seconds')")
-        For Each location In {({71, 2, "TestVoltage"}), ({89, 3, "TestDuration"})}
-            _db.Exec("insert into ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) values (@mloc, 1, @mloc, @mloc, 'BELMEMEX', 1, 'BELMEMEX', 1, @eu, @name)",
-                     "@mloc", location(0), "@eu", location(1), "@name", location(2))
-            _db.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @a, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
-                     "@uuid", Guid.NewGuid, "@mloc", location(0), "@site", ReportDatabase.SiteCode, "@a", _db.AssetUuid)
-        Next
-    End Sub
-
-    ''' <summary>A test's set-up value (the test's event values, as the test screens save them) and its property row for the test type.</summary>
+    ''' <summary>A test's set-up value (the test's event values, as the test screens save them, with their unit: 2 volts, 3 seconds).</summary>
     Private Sub PutInSetUpValue(test_type As Integer, tested As DateTime, mloc As Integer, eu As Integer, value As Double)
-        _db.Exec("insert into ref_belmemex_test_event_num_prop (belmemex_mloc_id, ordering_seq, belmemex_as_sect_id, test_type_id) values (@mloc, 1, 1, @type)", "@mloc", mloc, "@type", test_type)
         _db.Exec("insert into belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) values (@when, 1, @mloc, @type, @a, 'BELMEMEX', 1, @eu, @value)",
                  "@when", tested, "@mloc", mloc, "@type", test_type, "@a", _db.AssetUuid, "@eu", eu, "@value", value)
     End Sub
@@ -214,8 +173,6 @@ Public Class SummaryReportTests
     ''' <summary>A note on the motor as the notes window saves it: its title, and its text in the message's data (ASCII).</summary>
     Private Sub PutInNote()
         Dim note As Guid = Guid.NewGuid
-        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Note')")
-        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (1, 'User')")
         _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, 'Bearing inspection', 1, @a)",
                  "@uuid", note, "@when", New DateTime(2024, 2, 10, 14, 30, 0), "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes("Bearing noise checked"), "@a", _db.AssetUuid)
         _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)

@@ -291,8 +291,6 @@ Public Class TemplateDesignerTests
     ''' <summary>Writes a note (message of class Note) on the test motor at the given time; returns its id.</summary>
     Private Function AddNote(written As DateTime, title As String, body As String) As Guid
         Dim note As Guid = Guid.NewGuid
-        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) select 1, 'Note' where not exists (select 1 from ref_belmemex_msg_class where msg_class_id = 1)")
-        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) select 1, 'User' where not exists (select 1 from ref_belmemex_msg_type where msg_type_id = 1)")
         _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, @title, 1, @a)",
                  "@uuid", note, "@when", written, "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes(body), "@title", title, "@a", _db.AssetUuid)
         _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)

@@ -12,7 +12,7 @@ Public Class WordTemplateTests
     ''' <summary>
     ''' Reports > Report Selection..., "Word Report Templates": the user-defined template the Word add-in wrote is listed for
     ''' the motor's type; Create Report asks where to save and fills it for the motor: the picture with the untested-asset
-    ''' image, the test date with N/A, the nameplate fields with the motor's Rated Voltage and name, the user field with the agent's first name, and a message field (tag type 4) with the
+    ''' image, the test date with N/A, the nameplate fields with the motor's voltage and name, the user field with the agent's first name, and a message field (tag type 4) with the
     ''' motor's last note.
     ''' </summary>
     <Fact>
@@ -21,12 +21,6 @@ Public Class WordTemplateTests
         AddField(template, "4|note", "&lt;Last Note&gt;")
         AddField(template, "1|2|user_tag_ident|||", "&lt;Identification ; Asset Name&gt;")
         PutInNote()
-        ' The motor's Rated Voltage (the add-in's numeric nameplate type 1) as the nameplate window keeps it.
-        _db.Exec("insert into ref_belmemex_groups (group_id, group_name) values (2, 'Motor');" &
-                 "insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (1, 1, 'BELMEMEX', 1, 'N');" &
-                 "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, belmemex_as_type_id) values (1, 2, 'BELMEMEX', 1, 1, 1);" &
-                 "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @a, 1, 'BELMEMEX', 1, @site, 460, 1)",
-                 "@a", _db.AssetUuid, "@site", ReportDatabase.SiteCode)
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report.docx")
         If File.Exists(saved) Then File.Delete(saved)
         Try
@@ -78,8 +72,6 @@ Public Class WordTemplateTests
     ''' <summary>A note on the motor, as the Notes window keeps it.</summary>
     Private Sub PutInNote()
         Dim note As Guid = Guid.NewGuid
-        _db.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Note')")
-        _db.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (1, 'User')")
         _db.Exec("insert into messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code, asset_UUID) values (@uuid, @when, 1, @agent, 1, @text, 'Bearing inspection', 1, @a)",
                  "@uuid", note, "@when", New DateTime(2024, 2, 10, 14, 30, 0), "@agent", _db.AgentUuid, "@text", Text.Encoding.ASCII.GetBytes("Bearing noise checked"), "@a", _db.AssetUuid)
         _db.Exec("insert into asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) values (@a, @uuid, @site, 1)", "@a", _db.AssetUuid, "@uuid", note, "@site", ReportDatabase.SiteCode)
