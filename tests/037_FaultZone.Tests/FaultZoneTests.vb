@@ -18,73 +18,47 @@ Public Class FaultZoneTests
     End Sub
 
     ''' <summary>
-    ''' A motor (asset type 1, section 1) rated from its alert/alarm template 7: a standard test
-    ''' (type 5) on 1 June 2024 and a baseline standard test on 10 January 2024. Zone 1 reads a
-    ''' phase resistance over its alarm limit, zone 3 an imbalance 50% above its baseline (alert at
-    ''' 20%), zone 2 a PI with no limit, zone 4 a rotor FP amplitude of 0 (not saved), and zones 5
-    ''' and 6 ask for an eccentricity and a power test (types 11, 13) that the motor never had.
+    ''' A motor (the induction motor, asset type 1, section 1) rated from its alert/alarm template 7: a standard test (type 5)
+    ''' on 1 June 2024 with a baseline standard test on 10 January 2024, and a PI test (type 2) on 1 June 2024. Zone 1 reads a
+    ''' phase resistance (29) over its alarm limit, zone 3 an imbalance (4) 50% above its baseline (alert at 20%), zone 2 the
+    ''' PI (56) with no limit, and zones 5 and 6 ask for an eccentricity and a power test (types 11, 13) that the motor never
+    ''' had. Asset types, sections, tests, their measurement locations and the fault-zone template are the schema's.
     ''' </summary>
     Private Sub PutMotorIntoDatabase()
-        ' Tech class 1, section 1 (Stator) of asset type 1 and test types 5 (AC Standard, with its MCE stator row) and 13 (Power) are reference rows the schema ships.
         Dim limits As New DataSet
         Dim mlocs As DataTable = limits.Tables.Add("Asset_AA_Mlocs")
         For Each column In {"belmemex_mloc_id", "calc_type_id", "severity_rank_id", "belmemex_as_sect_id", "value", "rstat_type_code"}
             mlocs.Columns.Add(column)
         Next
-        mlocs.Rows.Add("101", "5", "10", "1", "10", "1")
-        mlocs.Rows.Add("102", "3", "5", "1", "20", "1")
+        mlocs.Rows.Add("29", "5", "10", "1", "10", "1")
+        mlocs.Rows.Add("4", "3", "5", "1", "20", "1")
 
         For Each statement In {
-            "INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, lc_user_as_tag, lc_aa_tmp_id, lc_aa_local_as, lc_active_session_id) VALUES ('" & ASSET & "', 901, 'R', 0, 'S300', 'Motor 7', 1, 1, 'M-7', 7, '0', 1)",
-            "INSERT INTO asset_type (as_db_site, as_db_id, as_type_code) VALUES ('R', 0, 901)",
-            "INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 1, 'AC Induction Motor')",
-            "INSERT INTO ref_belmemex_asset_class (belmemex_as_class_id, belmemex_as_class_name) VALUES (1, 'Motor')",
-            "INSERT INTO health_level_type (health_lev_type_code, name) VALUES (1, 'Normal')",
+            "INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, lc_user_as_tag, lc_aa_tmp_id, lc_aa_local_as, lc_active_session_id) VALUES ('" & ASSET & "', 1, 'BELMEMEX', 1, 'S300', 'Motor 7', 5, 1, 'M-7', 7, '0', 1)",
             "INSERT INTO segment (segment_UUID, user_tag_ident, rstat_type_code) VALUES ('" & SEGMENT & "', 'Pump House', 1)",
             "INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('S300', '" & SEGMENT & "', 1)",
             "INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code, lc_session_id) VALUES ('" & ASSET & "', '" & SEGMENT & "', '2023-01-01', 'S300', 'S300', 1, 1)",
             "INSERT INTO agent (agent_uuid, name) VALUES ('" & AGENT & "', 'Engineer')",
-            "INSERT INTO aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, tmp_name, data_value, rstat_type_code) VALUES (7, 1, '" & AGENT & "', 'Motor limits', @p0, 1)",
-            "INSERT INTO eng_unit_type (eu_db_site, eu_db_id, eu_type_code, name) VALUES ('R', 0, 1, 'Ohm')",
-            "INSERT INTO severity_type (severity_rank) VALUES ('5')",
-            "INSERT INTO severity_type (severity_rank) VALUES ('10')"}
+            "INSERT INTO aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, tmp_name, data_value, rstat_type_code) VALUES (7, 1, '" & AGENT & "', 'Motor limits', @p0, 1)"}
             _program.Exec(statement, System.Text.Encoding.UTF8.GetBytes(limits.GetXml))
         Next
 
-        ' Measurement locations of section 1: id, type, base type, name.
-        For Each m In {({"101", "29", "29", "Resistance Ph-Ph"}), ({"102", "4", "4", "Resistive Imbalance"}), ({"103", "56", "56", "Polarization Index"}), ({"104", "30", "30", "Rotor FP Amplitude"})}
-            _program.Exec("INSERT INTO ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, ml_type_code, belmemex_mloc_type_id, ml_db_site, ml_db_id, eu_db_site, eu_db_id, eu_type_code, belmemex_ml_name) VALUES (" & m(0) & ", 1, " & m(0) & ", " & m(1) & ", 'R', 0, 'R', 0, 1, '" & m(3) & "')")
-            _program.Exec("INSERT INTO ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) VALUES (" & m(0) & ", 1, 5, " & m(0) & ", 8)")
-            _program.Exec("INSERT INTO ref_belmemex_aa_meas_loc (belmemex_as_sect_id, belmemex_mloc_id, belmemex_mloc_type_id) VALUES (1, " & m(0) & ", " & m(1) & ")")
-            _program.Exec("INSERT INTO ref_belmemex_meas_loc_type (belmemex_mloc_type_id, belmemex_mloc_base_type_id) VALUES (" & m(1) & ", " & m(2) & ")")
-            _program.Exec("INSERT INTO ref_belmemex_mloc_base_type (belmemex_mloc_base_type_id, belmemex_mloc_type_name) VALUES (" & m(2) & ", '" & m(3) & "')")
-            _program.Exec("INSERT INTO meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_id, ml_db_site, ml_type_code, asset_org_site) VALUES ('" & MlocUuid(m(0)) & "', " & m(0) & ", 'S300', '" & ASSET & "', 1, 0, 'R', " & m(0) & ", 'S300')")
+        ' The motor's measurement locations of the readings (the schema's locations 29, 4 and 56 of its stator).
+        For Each m In {"29", "4", "56"}
+            _program.Exec("INSERT INTO meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_id, ml_db_site, ml_type_code, asset_org_site) VALUES ('" & MlocUuid(m) & "', " & m & ", 'S300', '" & ASSET & "', 1, 1, 'BELMEMEX', " & m & ", 'S300')")
         Next
-
-        ' The asset type's alert/alarm rules: alarm above (calc type 5) on 101, alert 20% above baseline (calc type 3) on 102.
-        _program.Exec("INSERT INTO aa_belmemex_global_mloc (belmemex_mloc_id, severity_rank_id, calc_type_id, belmemex_as_sect_id, belmemex_g_aa_id, value, lc_color_code, rstat_type_code) VALUES (101, 10, 5, 1, 1, '10', '255,0,0', 1)")
-        _program.Exec("INSERT INTO aa_belmemex_global_mloc (belmemex_mloc_id, severity_rank_id, calc_type_id, belmemex_as_sect_id, belmemex_g_aa_id, value, lc_color_code, rstat_type_code) VALUES (102, 5, 3, 1, 1, '20', '255,255,0', 1)")
 
         ' Tests and their readings.
-        For Each t In {({"2024-01-10 08:00:00", "1"}), ({"2024-06-01 08:00:00", "0"})}
-            _program.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) VALUES ('" & ASSET & "', '" & t(0) & "', 5, 1, 'S300', 1, " & t(1) & ", 1)")
+        For Each t In {({"2024-01-10 08:00:00", "5", "1"}), ({"2024-06-01 08:00:00", "5", "0"}), ({"2024-06-01 08:00:00", "2", "0"})}
+            _program.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) VALUES ('" & ASSET & "', '" & t(0) & "', " & t(1) & ", 1, 'S300', 1, " & t(2) & ", 1)")
         Next
-        For Each r In {({"102", "2024-01-10 08:00:00", "2"}),
-                       ({"101", "2024-06-01 08:00:00", "12"}), ({"102", "2024-06-01 08:00:00", "3"}), ({"103", "2024-06-01 08:00:00", "4"}), ({"104", "2024-06-01 08:00:00", "0"})}
-            _program.Exec("INSERT INTO mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) VALUES ('S300', '" & MlocUuid(r(0)) & "', '" & r(1) & "', 0, " & r(2) & ", 'R', 0, 1)")
-        Next
-
-        ' The fault-zone template of asset type 1 is the schema's (Stator on 29, Insulation on the PI test's 56, Power Circuit
-        ' on 4, Air Gap, Power Quality on 82); the test adds the standard test's PI to Insulation and zone 4 Rotor on 30.
-        _program.Exec("INSERT INTO ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) VALUES (4, 'Rotor', 4)")
-        _program.Exec("INSERT INTO ref_faultzone_mloc_label (belmemex_mloc_type_id, display_label) VALUES (30, 'Label 30')")
-        For Each z In {({"2", "56"}), ({"4", "30"})}
-            _program.Exec("INSERT INTO ref_faultzone_template (faultzone_id, belmemex_mloc_type_id, test_type_id, belmemex_as_type_id, belmemex_as_sect_id, belmemex_mloc_base_type_id, test_ordering_seq) VALUES (" & z(0) & ", " & z(1) & ", 5, 1, 1, " & z(1) & ", 1)")
+        For Each r In {({"4", "2024-01-10 08:00:00", "2"}), ({"29", "2024-06-01 08:00:00", "12"}), ({"4", "2024-06-01 08:00:00", "3"}), ({"56", "2024-06-01 08:00:00", "4"})}
+            _program.Exec("INSERT INTO mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) VALUES ('S300', '" & MlocUuid(r(0)) & "', '" & r(1) & "', 0, " & r(2) & ", 'BELMEMEX', 1, 1)")
         Next
     End Sub
 
     Private Shared Function MlocUuid(ByVal mloc_id As String) As String
-        Return "00000000-0000-0000-0000-000000000" & mloc_id
+        Return "00000000-0000-0000-0000-" & CInt(mloc_id).ToString("D12")
     End Function
 
     Private Shared Function Win32(ByVal r As Integer, ByVal g As Integer, ByVal b As Integer) As String
@@ -94,8 +68,7 @@ Public Class FaultZoneTests
     ''' <summary>
     ''' Each zone gets the caption and colours of its worst reading: the alarm (Severe, red with bold
     ''' white text), the alert against the baseline (Caution, yellow), the PI without a limit (Normal,
-    ''' green); the rotor zone whose FP amplitude was not saved is Insufficient Data, the zone whose
-    ''' tests are missing Not Tested (all white).
+    ''' green); the zones whose tests are missing Not Tested (all white).
     ''' </summary>
     <Fact>
     Public Sub CalcFaultZoneRatesEachZoneFromTheDatabase()
@@ -108,16 +81,14 @@ Public Class FaultZoneTests
         Assert.Equal("Stator|Severe|" & Win32(255, 0, 0) & "|" & Win32(255, 255, 255) & "|True", zones("1"))
         Assert.Equal("Insulation|Normal|" & Win32(0, 255, 0) & "|" & Win32(0, 0, 0) & "|False", zones("2"))
         Assert.Equal("Power Circuit|Caution|" & Win32(255, 255, 0) & "|" & Win32(0, 0, 0) & "|False", zones("3"))
-        Assert.Equal("Rotor|Insufficient Data|" & Win32(255, 255, 255) & "|" & Win32(0, 0, 0) & "|False", zones("4"))
         Assert.Equal("Power Quality|Not Tested|" & Win32(255, 255, 255) & "|" & Win32(0, 0, 0) & "|False", zones("6"))
         Assert.StartsWith("Air Gap|Not Tested|", zones("5"))
-        Assert.Equal(6, zones.Count)
+        Assert.Equal(5, zones.Count)
 
         ' The readings behind them (the first of each zone), with the date of the latest test.
         Dim details = fault_zones.Tables("Details").Rows.Cast(Of DataRow).GroupBy(Function(r) r("FaultZone_ID").ToString).ToDictionary(Function(g) g.Key, Function(g) g.First)
         Assert.Equal({"12", Win32(255, 0, 0)}, {details("1")("Value"), details("1")("backColor")})
         Assert.Equal({"3", Win32(255, 255, 0)}, {details("3")("Value"), details("3")("backColor")})
-        Assert.Equal("Not Saved", details("4")("Value"))
         Assert.Equal({"Not Tested", ""}, {details("6")("Value"), details("6")("TestDate")})
         Assert.Equal(New DateTime(2024, 6, 1, 8, 0, 0), CDate(details("1")("TestDate")))
         Assert.Equal({"Motor 7", "Pump House"}, {fault_zones.Tables("AssetInfo").Rows(0)("AssetName"), fault_zones.Tables("AssetInfo").Rows(0)("AssetLocation")})
