@@ -8,32 +8,18 @@ Public Class CostAnalysisTests
 
     ''' <summary>
     ''' The nameplate of a motor as the data layer keeps it: asset_num_data rows whose an_type_code
-    ''' the value types (ref_belmemex_as_nc_type) map to the nameplate ids the screen reads.
+    ''' the schema's value types (ref_belmemex_as_nc_type) map to the nameplate ids the screen reads.
     ''' </summary>
     Private Shared Sub Nameplate(w As MainWindow, asset_uuid As String, values As Dictionary(Of Integer, Double))
         For Each value In values
-            w.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) VALUES (@p0, @p1, @p2, 'R', 0, @p3, @p4, 1)",
+            w.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) VALUES (@p0, @p1, @p2, '0000000000000000', 1, @p3, @p4, 1)",
                    Guid.NewGuid.ToString, asset_uuid, NameplateCodes(value.Key), MainWindow.Site, value.Value)
         Next
     End Sub
 
-    ''' <summary>Nameplate id (belmemex_as_nc_type_id) and the an_type_code it is stored under.</summary>
+    ''' <summary>Nameplate id (belmemex_as_nc_type_id) and the an_type_code the schema stores it under.</summary>
     Private Shared ReadOnly NameplateCodes As New Dictionary(Of Integer, Integer) From {
-        {9, 98}, {8, 96}, {7, 61}, {10, 115}, {13, 123}, {11, 118}, {12, 119}, {6, 120}, {4, 4}}
-
-    Private Shared Sub ReferenceRows(w As MainWindow)
-        w.Exec("INSERT INTO ref_belmemex_groups (group_id, np_ordering_seq, group_name) VALUES (1, 1, 'Nameplate')")
-        For Each code In NameplateCodes
-            w.Exec("INSERT INTO ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr, list_style) VALUES (@p0, @p1, 'R', 0, 'N', '1')", code.Key, code.Value)
-            w.Exec("INSERT INTO ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, belmemex_as_type_id) VALUES (@p0, 1, 'R', 0, 901, @p0, 1)", code.Key)
-        Next
-        ' The motor's sections and tests; the screen takes the section of its power test (test type 13).
-        w.Exec("INSERT INTO ref_belmemex_section (ref_belmemex_as_sect_id, belmemex_as_sect_name) VALUES (1, 'Motor')")
-        w.Exec("INSERT INTO ref_belmemex_as_sect_type (belmemex_as_sect_id, belmemex_as_type_id, ref_belmemex_as_sect_id, ref_belmemex_as_sect_name) VALUES (3, 1, 1, 'Motor')")
-        w.Exec("INSERT INTO ref_belmemex_tech_class (belmemex_tech_class_id, name) VALUES (2, 'EMAX')")
-        w.Exec("INSERT INTO ref_belmemex_test_type (test_type_id, test_name) VALUES (13, 'Power')")
-        w.Exec("INSERT INTO ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) VALUES (2, 13, 3, 1, 1, 1)")
-    End Sub
+        {9, 98}, {8, 96}, {7, 61}, {10, 115}, {13, 123}, {11, 118}, {12, 119}, {6, 120}, {31, 4}}
 
     Private Shared Function OpenCostAnalysis(w As MainWindow, screen As FormsOnScreen) As Form
         Dim form As Form = Nothing
@@ -64,10 +50,9 @@ Public Class CostAnalysisTests
     <Fact>
     Public Sub CostAnalysisOfAMotor_OpensFromTheToolsMenu_TakesItsNameplate_AndGivesItsInputPowerAndYearlyEnergyCost()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
             ' 460 V, 50 HP, 60 A, 1750 rpm, 93.6 % efficient, service factor 1.15, power factor 0.85, 60 Hz.
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim existing As Object = Nothing
             Dim voltage, efficiency, input_kw As Double
             Dim shown = MessageBoxAnswerer.Run(
@@ -115,10 +100,9 @@ Public Class CostAnalysisTests
     <Fact>
     Public Sub MissingNameplateData_IsAskedFor_AndCancellingClosesTheAnalysis()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim motor = w.SelectNewAsset("Old motor")
             ' No efficiency, service factor or power factor on the nameplate.
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {13, 1750}, {4, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {13, 1750}, {31, 60}})
             Dim asked As Boolean = False
             Dim screen As New FormsOnScreen
             screen.WhenShown("FormInsufficientData", Sub(ask)
@@ -134,7 +118,6 @@ Public Class CostAnalysisTests
     <Fact>
     Public Sub ReplacementSearch_FindsTheMotorsWithinTheGivenRanges()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim spare = w.SelectNewAsset("Spare motor 60 HP")
             Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}})
             Dim small = w.SelectNewAsset("Fan motor 10 HP")
@@ -142,7 +125,7 @@ Public Class CostAnalysisTests
             ' The motor to replace is the one selected last. Every listed motor has its kW and FLA: the results window stops
             ' filling at the first row without them, and the search gives its rows in no set order.
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {7, 37.3}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {7, 37.3}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             ' 50 HP plus or minus 15 HP.
             MainWindow.Member(form, "tbox_RepMtr_horsePower").Text = "50"
