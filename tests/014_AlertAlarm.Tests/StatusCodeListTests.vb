@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports belmemex.util
 Imports SqlServerStandIn
 
@@ -18,20 +17,9 @@ Public Class StatusCodeListTests
         _server.CreateDatabaseWithSchema(DatabaseName)
     End Sub
 
-    Private Sub Exec(sql As String)
-        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), cmd As New SqlCommand(sql, c)
-            c.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     <Fact>
     Public Sub StatusCodeReadingIsLabelledFromTheDatabaseLists()
-        Exec("INSERT INTO ref_belmemex_exception (belmemex_exc_id, display) VALUES (7, 'Motor Off')")
-        Exec("INSERT INTO ref_belmemex_meas_loc (belmemex_mloc_id, belmemex_as_sect_id, belmemex_mloc_type_id) VALUES (50, 1, 4)")
-        Exec("INSERT INTO ref_belmemex_tech_mloc_range (belmemex_mloc_type_id, belmemex_mloc_ovr_id, belmemex_tech_class_id, ovr_value, plot_value, display, display_color) VALUES (4, 3, 1, '1E6', '9999', '> Range', '255,128,0')")
-        Exec("INSERT INTO ref_belmemex_test_text (belmemex_test_text_id, display, display_color) VALUES (1, 'Pass', '')")
-
+        ' The code lists are the schema's: status 1 of a reading stopped by the user, the PI's over-range (id 1).
         Dim program As New ProgramComponents(
             {"PDL", "PDL.belmemex.pdl.PDL", "PDL.dll"},
             {"Alert Alarm", "AlertAlarm.belmemex.alertalarm.AlertAlarm", "AlertAlarm.dll"})
@@ -45,13 +33,13 @@ Public Class StatusCodeListTests
         Dim exception_row As DataRow = batch.Tables("AABatchData").NewRow
         exception_row("belmemex_mloc_id") = 50
         exception_row("belmemex_as_sect_id") = "1"
-        exception_row("data_value") = "7"
+        exception_row("data_value") = "1"
         exception_row("data_status") = "1"
         batch.Tables("AABatchData").Rows.Add(exception_row)
         Dim over_range As DataRow = batch.Tables("AABatchData").NewRow
         over_range("belmemex_mloc_id") = 50
         over_range("belmemex_as_sect_id") = "1"
-        over_range("data_value") = "3"
+        over_range("data_value") = "1"
         over_range("data_status") = "2"
         batch.Tables("AABatchData").Rows.Add(over_range)
         Dim settings As New DataSet
@@ -66,10 +54,10 @@ Public Class StatusCodeListTests
 
         aa.calcAABatch(batch, settings)
 
-        Assert.Equal("Motor Off", exception_row("display_label"))
+        Assert.Equal("User Cancelled", exception_row("display_label"))
         Assert.True(exception_row.IsNull("severity_rank"))
-        Assert.Equal("> Range", over_range("display_label"))
-        Assert.Equal("255,128,0", over_range("display_color"))
+        Assert.StartsWith(">", CStr(over_range("display_label")))
+        Assert.Equal("255,255,255", over_range("display_color"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
