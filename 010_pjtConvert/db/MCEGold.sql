@@ -2675,6 +2675,11 @@ INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test
 -- test locations the conversion writes for it.
 INSERT INTO [dbo].[ref_belmemex_as_sect_type] ([belmemex_as_sect_id], [belmemex_as_type_id], [ref_belmemex_as_sect_id], [ref_belmemex_as_sect_name], [drive_enabled]) VALUES (6, 3, 1, 'Stator', 0)
 INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 5, 6, 1, 1, 3)
+-- Its asset type row (the conversion writes its motors as type code 3) and the carrier frequency of its power test's
+-- set-up (WinVis DefCarrierFreq, set-up item 19 of test type 13 on section 6, ts 31), which the conversion fills.
+INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (3, 'BELMEMEX', 1, 3, 1, 'Wound Rotor Motor')
+INSERT INTO [dbo].[asset_type] ([as_db_site], [as_db_id], [as_type_code]) VALUES ('BELMEMEX', 1, 3)
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (19, 13, 31, 6, 'BELMEMEX', 1, 1, 19, 1, 3, 0, 50, 60)
 INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code]) VALUES ('BELMEMEX', 1, 1, 1)
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (15, 'Voltage', 'Voltage', 'V', 1)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 2, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)

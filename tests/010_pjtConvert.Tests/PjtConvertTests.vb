@@ -137,26 +137,6 @@ Public Class PjtConvertTests
             Dim target = Path.Combine(root, "Utility", Path.GetFileName(file_path))
             If Not File.Exists(target) Then File.Copy(file_path, target)
         Next
-        ' The default database the conversion starts from gets the motors' type (WinVis type 3 is type 3, its stator section 6)
-        ' and the stator's set-up point carrier frequency for test type 13, as ts_id 31 (it ships set-up points of type 1 only).
-        Using c As New SqlConnection(_server.ConnectionString("master"))
-            c.Open()
-            Using attach As New SqlCommand("sp_attach_db", c) With {.CommandType = CommandType.StoredProcedure}
-                attach.Parameters.AddWithValue("@dbname", "winvis_default")
-                attach.Parameters.AddWithValue("@filename1", Path.Combine(root, "DataSync", "db", "default", "default.mdf"))
-                attach.ExecuteNonQuery()
-            End Using
-            ' On the same connection: a second one, closed, may still be open on the server when the detach comes.
-            c.ChangeDatabase("winvis_default")
-            Using insert As New SqlCommand("insert into ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (3, 'BELMEMEX', 1, 3, 1, 'Induction Motor'); insert into ref_belmemex_ts_setup (ts_nc_id, test_type_id, ts_id, belmemex_as_sect_id, eu_db_site, eu_db_id, eu_type_code, ts_list_id, ordering_seq, belmemex_as_type_id, decimal_point, min_value, max_value) values (19, 13, 31, 6, 'BELMEMEX', 1, 1, 19, 1, 3, 0, 50, 60)", c)
-                insert.ExecuteNonQuery()
-            End Using
-            c.ChangeDatabase("master")
-            Using detach As New SqlCommand("sp_detach_db", c) With {.CommandType = CommandType.StoredProcedure}
-                detach.Parameters.AddWithValue("@dbname", "winvis_default")
-                detach.ExecuteNonQuery()
-            End Using
-        End Using
         Dim winvis As New DataSet("WinVis")
         AddTable(winvis, "machine", "KeyVal,mtrtype:int,vlt,Date:date,ManuID,DateMan:date,DateInst:date,manumodel,Tag,Desc,machserial,AssetID",
                  New Object() {"M-100", 3, "480", New DateTime(2004, 3, 1), DBNull.Value, DBNull.Value, DBNull.Value, "", "Cooling Pump", "Pump house", "", ""},
