@@ -49,8 +49,8 @@ Public Class DBUpdateTests
         Next
         File.WriteAllText(Path.Combine(folder, clsDBUpdate.DELTA_FILE),
             "<dbupdate>" &
-            "<delta version='1040.000.000' kind='structure'>alter table ref_belmemex_groups add note nvarchar(50) NULL</delta>" &
-            "<delta version='1040.000.000' kind='update'>insert into ref_belmemex_groups (group_id, group_name, note) values (1, 'first', @site_code)</delta>" &
+            "<delta version='1040.000.000' kind='structure'>alter table manufacturer add note nvarchar(50) NULL</delta>" &
+            "<delta version='1040.000.000' kind='update'>insert into manufacturer (lc_manu_id, manuf_trade_name, note) values (1, 'first', @site_code)</delta>" &
             "</dbupdate>")
         Return folder
     End Function
@@ -68,7 +68,7 @@ Public Class DBUpdateTests
         End Using
 
         Assert.Equal("1040.0.0", Scalar(database, "select db_version from db_info where version_id = 1039"))
-        Assert.Equal("S1", Scalar(database, "select note from ref_belmemex_groups where group_id = 1"))
+        Assert.Equal("S1", Scalar(database, "select note from manufacturer where lc_manu_id = 1"))
         ' The licence document keeps what it held and gains the program's rights list.
         Dim text As String = ""
         Assert.True(General.getEncodedXMLFile(CType(Scalar(database, "select data_value from db_info where version_id = 1039"), Byte()), text))

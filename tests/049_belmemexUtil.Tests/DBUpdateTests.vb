@@ -56,9 +56,9 @@ Public Class DBUpdateTests
     Public Sub DeltasBringTheDatabaseToTheTargetVersion()
         Dim token = NewDatabase("1037.-1.-1")
         Dim req = ReqFolder(
-            "<delta version='1038.000.000' kind='structure'>alter table ref_belmemex_groups add note nvarchar(50) NULL</delta>" &
-            "<delta version='1038.001.001' kind='insert'>insert into ref_belmemex_groups (group_id, group_name, note) values (2, 'second', @site_code)</delta>" &
-            "<delta version='1038.001.000' kind='update'>insert into ref_belmemex_groups (group_id, group_name) values (1, 'first')" & vbLf & "GO" & vbLf & "update ref_belmemex_groups set note = 'u' where group_id = 1</delta>")
+            "<delta version='1038.000.000' kind='structure'>alter table manufacturer add note nvarchar(50) NULL</delta>" &
+            "<delta version='1038.001.001' kind='insert'>insert into manufacturer (lc_manu_id, manuf_trade_name, note) values (2, 'second', @site_code)</delta>" &
+            "<delta version='1038.001.000' kind='update'>insert into manufacturer (lc_manu_id, manuf_trade_name) values (1, 'first')" & vbLf & "GO" & vbLf & "update manufacturer set note = 'u' where lc_manu_id = 1</delta>")
         ' As the Analyst start runs it: the database is backed up before its first script.
         Dim update As New clsDBUpdate(Nothing, 1, req, token)
         Assert.True(update.doesUpdateVersionExistInScripts("1038.001.001"))
@@ -84,8 +84,8 @@ Public Class DBUpdateTests
         Assert.Equal("1038.1.1", current)
         Assert.True(update.setDBInfoDBVersion(current))
         Assert.Equal("1038.1.1", Scalar(token, "select db_version from db_info where version_id = 1038"))
-        Assert.Equal("u", Scalar(token, "select note from ref_belmemex_groups where group_id = 1"))
-        Assert.Equal("S1", Scalar(token, "select note from ref_belmemex_groups where group_id = 2"))
+        Assert.Equal("u", Scalar(token, "select note from manufacturer where lc_manu_id = 1"))
+        Assert.Equal("S1", Scalar(token, "select note from manufacturer where lc_manu_id = 2"))
 
         ' The licence document keeps what it held and gains the rights list and no integration accounts.
         Dim text As String = ""
@@ -101,15 +101,15 @@ Public Class DBUpdateTests
     Public Sub AFailingScriptStopsAtTheLastGoodVersion_AndANewerDatabaseIsRefused()
         Dim token = NewDatabase("1038.000.000")
         Dim req = ReqFolder(
-            "<delta version='1038.001.000' kind='update'>insert into ref_belmemex_groups (group_id) values (1)</delta>" &
-            "<delta version='1038.002.000' kind='update'>insert into ref_belmemex_groups (group_id) values (2)" & vbLf & "GO" & vbLf & "insert into no_such_table (x) values (1)</delta>")
+            "<delta version='1038.001.000' kind='update'>insert into manufacturer (lc_manu_id) values (1)</delta>" &
+            "<delta version='1038.002.000' kind='update'>insert into manufacturer (lc_manu_id) values (2)" & vbLf & "GO" & vbLf & "insert into no_such_table (x) values (1)</delta>")
         Dim update As New clsDBUpdate(Nothing, 0, req, token)
 
         Dim current = "1038.000.000"
         Assert.True(update.checkReferencesUpdateRoutine(current, "1038.002.000", True, Nothing, Nothing, False, "", Nothing, Nothing))
         Assert.Equal("1038.1.0", current)
         ' The failing script's first batch is rolled back with it.
-        Assert.Equal(1, CInt(Scalar(token, "select count(*) from ref_belmemex_groups where group_id in (1, 2)")))
+        Assert.Equal(1, CInt(Scalar(token, "select count(*) from manufacturer where lc_manu_id in (1, 2)")))
 
         Dim structure_changed, references_to_check As Boolean
         Assert.Equal(-1, update.checkDBStructure(DBInfo("1039.-1.-1"), AppMode.Analyst, "1038.002.000", structure_changed, references_to_check, Nothing, Nothing, Nothing, Nothing))
