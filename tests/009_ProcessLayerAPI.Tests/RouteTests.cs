@@ -28,7 +28,7 @@ namespace ProcessLayerAPI.Tests
         {
             Guid line = Guid.NewGuid(), motor = Guid.NewGuid();
             _site.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES ('W100', 7, 401, 'W100', 'W100', 1)");
-            _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, 'Line 1', 'Line 1', 1, 0)", line);
+            _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, '000003F0066FD34F', 0, 1, 'Line 1', 'Line 1', 1, 0)", line);
             _site.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('W100', @p0, 1)", line);
             _site.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, 'W100', 'Fan motor', 2, 1)", motor);
             _site.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status) VALUES (@p0, '2024-03-01 10:00:00', 13, 1, 'W100', 1, 1, 1)", motor);
@@ -45,10 +45,9 @@ namespace ProcessLayerAPI.Tests
         {
             Guid plant = Guid.NewGuid(), line = Guid.NewGuid();
             _site.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES ('W200', 7, 402, 'W200', 'W200', 1)");
-            _site.Exec("INSERT INTO segment_type (sg_db_site, sg_db_id, sg_type_code, name) SELECT 'R', 0, 3, 'Line' WHERE NOT EXISTS (SELECT 1 FROM segment_type WHERE sg_type_code = 3)");
             foreach (var sg in new[] { (plant, "Plant"), (line, "Line 1") })
             {
-                _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, @p1, @p1, 1, 0)", sg.Item1, sg.Item2);
+                _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, '000003F0066FD34F', 0, 1, @p1, @p1, 1, 0)", sg.Item1, sg.Item2);
                 _site.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('W200', @p0, 1)", sg.Item1);
             }
             _site.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) VALUES (@p0, @p1, 1, 1)", plant, line);
@@ -88,7 +87,7 @@ namespace ProcessLayerAPI.Tests
         {
             Guid line = Guid.NewGuid(), motor = Guid.NewGuid();
             _site.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, @p1, @p0, @p0, 1)", site, site_id);
-            _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, 'Line 1', 'Line 1', 1, 0)", line);
+            _site.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, '000003F0066FD34F', 0, 1, 'Line 1', 'Line 1', 1, 0)", line);
             _site.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", site, line);
             _site.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Fan motor', 2, 1)", motor, site);
             _site.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status) VALUES (@p0, '2024-05-02 08:30:00', 13, 1, @p1, 1, 1, 1)", motor, site);

@@ -19,10 +19,9 @@ namespace ProcessLayer.Tests
         {
             Guid plant = Guid.NewGuid(), line = Guid.NewGuid(), motor = Guid.NewGuid();
             _p.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, 400, @p0, @p0, 1)", site);
-            _p.Exec("INSERT INTO segment_type (sg_db_site, sg_db_id, sg_type_code, name) SELECT 'R', 0, 3, 'Line' WHERE NOT EXISTS (SELECT 1 FROM segment_type WHERE sg_type_code = 3)");
             foreach (var sg in new[] { (plant, "Plant"), (line, "Line 1") })
             {
-                _p.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, @p1, @p1, 1, 0)", sg.Item1, sg.Item2);
+                _p.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, '000003F0066FD34F', 0, 1, @p1, @p1, 1, 0)", sg.Item1, sg.Item2);
                 _p.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", site, sg.Item1);
             }
             _p.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) VALUES (@p0, @p1, 1, 1)", plant, line);
