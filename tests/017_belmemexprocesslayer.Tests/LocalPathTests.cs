@@ -34,6 +34,26 @@ namespace ProcessLayer.Tests
         }
 
         [Fact]
+        public void Parents_OfAnAssetAndOfASegment_AreTheFoldersFromTheSitesTopDown()
+        {
+            var s = NewSite("P100");
+            // The site's virtual segment above its top folder, as the site's creation makes it.
+            Guid top = Guid.NewGuid();
+            _p.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, name, rstat_type_code, is_virtual) VALUES (@p0, 'R', 0, 3, 'Virtual Segment', 'Virtual Segment', 1, 1)", top);
+            _p.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", s.site, top);
+            _p.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, rstat_type_code, ordering_seq) VALUES (@p0, @p1, 1, 1)", top, s.plant);
+            // Another motor on the same line, whose place is no parent of the first.
+            var other = NewSite("P101");
+            _p.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, @p2)", other.motor, s.line, s.site);
+            var expected = new[] { (top, "Virtual Segment"), (s.plant, "Plant"), (s.line, "Line 1") };
+            var asset = _p.ProcessLayer.AssParents.getSegmentParents(s.site, s.motor.ToString());
+            Assert.Equal(1, (int)asset.oMessage.Success);
+            Assert.Equal(expected, ((System.Collections.IEnumerable)asset.oParents.SegmentList).Cast<dynamic>().Select(g => (new Guid((string)g.SegmentUUID), (string)g.Tag)).ToArray());
+            var segment = _p.ProcessLayer.SegParents.getSegmentParents(s.site, s.line.ToString());
+            Assert.Equal(expected, ((System.Collections.IEnumerable)segment.oParents.SegmentList).Cast<dynamic>().Select(g => (new Guid((string)g.SegmentUUID), (string)g.Tag)).ToArray());
+        }
+
+        [Fact]
         public void SiteLayout_GivesTheSegmentTreeOfTheSite()
         {
             var s = NewSite("L100");

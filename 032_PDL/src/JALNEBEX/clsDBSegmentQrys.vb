@@ -2149,6 +2149,23 @@ Public Class clsDBSegmentQrys
 
 
     End Function
+    ''' <summary>
+    ''' The folders above an asset (getBelmeMexAssetParentsList), one row a segment as q_belmemex_parents_by_segment gives
+    ''' them for the segment the asset stands on: from the site's virtual segment down to that segment.
+    ''' </summary>
+    Public Function q_belmemex_parents_by_asset(sql_connection As System.Data.SqlClient.SqlConnection, _
+                         sql_parameters(,) As Object, return_columns(,) As Object, _
+                           Optional ByVal return_dataset As DataSet = Nothing) As Integer
+        Dim da As New SqlClient.SqlDataAdapter("SELECT segment_uuid FROM asset_on_segment WHERE asset_UUID = @asset_uuid AND rstat_type_code = 1", sql_connection)
+        For idx As Integer = 0 To UBound(sql_parameters, 1)
+            If UCase(RTrim(sql_parameters(idx, 0))) = "ASSET_UUID_LIST" Then da.SelectCommand.Parameters.AddWithValue("@asset_uuid", sql_parameters(idx, 1))
+        Next
+        Dim ds As New DataSet
+        da.Fill(ds)
+        Dim segment_uuid As String = If(ds.Tables(0).Rows.Count > 0, ds.Tables(0).Rows(0)("segment_uuid").ToString, "")
+        Return q_belmemex_parents_by_segment(sql_connection, New Object(,) {{"segment_uuid", segment_uuid}}, return_columns, return_dataset)
+    End Function
+
     Public Function q_belmemex_parents_by_asset_list(sql_connection As System.Data.SqlClient.SqlConnection, _
                          sql_parameters(,) As Object, return_columns(,) As Object, _
                            Optional ByVal return_dataset As DataSet = Nothing) As Integer

@@ -80,7 +80,7 @@ Partial Public Class clsPDSProcess
     End Function
 
     Public Function getBelmeMexAssetParentsList(connection_string As String, incoming_params(,) As String, ByVal level_2_qry_xml As System.Xml.XmlDocument, ByRef row_count As String) As DataSet
-        Dim old_params As String() = {"asset_org_site", "asset_UUID", "count_only"}
+        Dim old_params As String() = {"asset_org_site", "asset_UUID_list", "count_only"}
         Dim req_params As String(,) = changeParams(incoming_params, old_params)
         getBelmeMexAssetParentsList = getListFromDBUsingLookupXML("getBelmeMexAssetParentsList", connection_string, req_params, level_2_qry_xml, row_count)
         ' AcceptChanges leaves every returned row Unchanged, so the caller sees no pending edits.

@@ -104,7 +104,7 @@ Namespace belmemex.util
         Public Shared Function GetAssetParentDisplayPath(ByRef pdl As Object, ByVal asset_uuid As String, ByVal asset_org_site As String, ByVal display_name As String) As String
             Dim names As New List(Of String)
             Try
-                Dim parents As DataSet = pdl.getBelmeMexAssetParentsList(asset_org_site, asset_uuid)
+                Dim parents As DataSet = pdl.getBelmeMexAssetParentsByAssetList(asset_org_site, asset_uuid)
                 If isValidDataset(parents) Then
                     names.Add(parents.Tables(0).Rows(0)("segment_name_path").ToString)
                 End If
