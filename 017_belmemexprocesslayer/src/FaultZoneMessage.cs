@@ -108,7 +108,7 @@ namespace belmemex.processlayer
                 DataSet mds_master_fz_list        = ((dynamic)_pdl).getBelmeMexFaultZoneList(asset_type_id);
                 DataSet mds_master_mloc_base_type = ((dynamic)_pdl).getBelmemexMlocBaseTypeList(asset_type_id);
 
-                DataSet asset_data                = ((dynamic)_pdl).getAssetsList(asset_org_site, asset_uuid, false, out jsonstr);
+                DataSet asset_data                = ((dynamic)_pdl).getAssetsList(asset_org_site, asset_uuid, false, ref jsonstr);
 
                 // Only the first row of the "asset" table is read; an empty table throws here and
                 // the catch returns a no-response message rather than null.

@@ -90,6 +90,20 @@ namespace ProcessLayer.Tests
         }
 
         [Fact]
+        public void FaultZoneTexts_OfAMotor_AreItsWarningTemplatesTexts_WithTheTypesMeasurements()
+        {
+            var s = NewSite("F200");
+            // The motor's own warning template (77), with the texts its administrator wrote.
+            _p.Exec("UPDATE asset SET lc_aa_tmp_id = 77, lc_aa_local_as = '0' WHERE UUID = @p0", s.motor);
+            _p.Exec("INSERT INTO user_faultzone_rec (user_g_aa_id, faultzone_id, severity_rank, recommendation, rstat_type_code) VALUES (77, 1, '10', 'Rewind the stator', 1)");
+            _p.Exec("INSERT INTO user_mloc_base_type_desc (user_g_aa_id, belmemex_mloc_base_type_id, description, rstat_type_code) VALUES (77, 82, 'Line voltage imbalance', 1)");
+            var texts = _p.ProcessLayer.FaultZoneMessage.getFaultZoneMessage(s.site, s.motor.ToString(), "1");
+            Assert.Equal(1, (int)texts.Success);
+            Assert.Equal("1|10|Rewind the stator", string.Join(";", ((System.Collections.IEnumerable)texts.Recommendation).Cast<dynamic>().Select(r => (string)r.FaultZoneId + "|" + (string)r.SeverityRank + "|" + (string)r.Recommendation)));
+            Assert.Equal("Line voltage imbalance", (string)((System.Collections.IEnumerable)texts.MlocBaseType).Cast<dynamic>().Single(m => (string)m.belmemexMlocBaseTypeId == "82").Description);
+        }
+
+        [Fact]
         public void LastTestEvents_GiveTheLastMceTest_AndNoEmaxTest()
         {
             var s = NewSite("T100");
