@@ -67,4 +67,37 @@ Public Class AddAssetTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An asset added from a model gets its EMAX probe rows as the Add Asset window's asset does, so that its test set-up
+    ''' (component ProcessLayer's, which the Web API serves) answers with its probe (it threw: no row at position 0).
+    ''' </summary>
+    <Fact>
+    Public Sub AddAssetFromModel_GetsItsProbes_AndItsTestSetupAnswers()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
+            program.NewFolder("Line 11")
+            program.Exec("insert into model (model_id, model_db_site, model_db_id, as_type_code, as_db_site, as_db_id, user_tag_ident, rstat_type_code) values (8, @site, 1, 1, 'BELMEMEX', 1, 'Fan 50 hp', 1)", "@site", ProgramBehindTheCheck.SiteCode)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 11")
+                    ProgramBehindTheCheck.FolderMenu(navigator, "Line 11", "Add Asset From Model")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
+                    Dim types = CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox)
+                    types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
+                    ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox), "Fan 12")
+                    ProgramBehindTheCheck.Click(window, "ButtonOk")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("Asset Created|Asset created successfully!", String.Join(" / ", shown))
+            Dim asset_uuid = CStr(program.Scalar("select cast(UUID as varchar(40)) from asset where user_tag_ident = 'Fan 12'"))
+            Dim setup As Object = program.Form.getComponentRef("ProcessLayer").TestSetup.getAssetTSSSummary(ProgramBehindTheCheck.SiteCode, asset_uuid)
+            Assert.Equal(1, CInt(setup.Message.Success))
+            Dim probe As Object = Assert.Single(CType(setup.TSProbes, IEnumerable).Cast(Of Object)())
+            Assert.Equal("16|1", CStr(probe.TSTestType.TestTypeID) & "|" & CStr(probe.TSAssetSectionType.AssetSectionID))
+        End Using
+    End Sub
+
 End Class

@@ -316,7 +316,7 @@ Public Class AssetFromModelCreator
     ''' <summary>
     ''' The template of the model's type comes without rows: the asset row gets what the Add Asset window writes (the
     ''' type, its global warning and test set-up references, health level 0, pending in life-cycle mode), and the
-    ''' asset's warning limits row is added.
+    ''' asset's warning limits row and its probe rows are added.
     ''' </summary>
     Private Sub AddAssetRows(template As DataSet, params As AssetFromModelCreatorParams)
         Dim pending As Integer = If(_refs.UI.activeSelection.appMode = AppMode.LifeCycle, 1, 0)
@@ -339,6 +339,19 @@ Public Class AssetFromModelCreator
             Dim aa_row As DataRow = template.Tables("q_belmemex_aa_asset_tmp").NewRow
             aa_row("rstat_type_code") = 1
             template.Tables("q_belmemex_aa_asset_tmp").Rows.Add(aa_row)
+        End If
+        ' The probes of the type's EMAX tests, none chosen yet, as the Add Asset window gives them (its test set-up reads one).
+        If template.Tables("q_belmemex_ts_probe").Rows.Count = 0 Then
+            For Each test As DataRow In _refs.Pdo.getBelmeMexTechSummaryByAssetTypeList(params.as_db_site, params.as_db_id, params.as_type_code).Tables("q_belmemex_tech_summary_by_asset_type").Select("belmemex_tech_class_id = '2'")
+                Dim probe_row As DataRow = template.Tables("q_belmemex_ts_probe").NewRow
+                probe_row("probe_id") = 0
+                probe_row("test_type_id") = test("test_type_id")
+                probe_row("belmemex_as_sect_id") = test("belmemex_as_sect_id")
+                probe_row("belmemex_tech_class_id") = test("belmemex_tech_class_id")
+                probe_row("rstat_type_code") = 1
+                probe_row("lc_IsPending") = pending
+                template.Tables("q_belmemex_ts_probe").Rows.Add(probe_row)
+            Next
         End If
     End Sub
 
