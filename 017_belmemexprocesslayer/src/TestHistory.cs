@@ -60,9 +60,10 @@ namespace belmemex.processlayer
                         max_gmt_datetime = getURLGMTFormat(max_gmt_datetime);
                         // The route is built from all eight inputs in this exact order, and no
                         // escaping is applied. An empty segment would collapse the path, which is
-                        // why the time bounds go through getURLGMTFormat first.
+                        // why the time bounds go through getURLGMTFormat first and no source filter
+                        // goes as "0" (all sources).
                         string url = "api/Test/Asset/" + asset_org_site + "/" + asset_uuid + "/TestHistory/" + belmemex_as_sect_id + "/" + test_type_id +
-                                                "/" + include_additional_baseline + "/" + min_gmt_datetime + "/" + max_gmt_datetime + "/" + source_filter;
+                                                "/" + include_additional_baseline + "/" + min_gmt_datetime + "/" + max_gmt_datetime + "/" + (string.IsNullOrEmpty(source_filter) ? "0" : source_filter);
 
 
                         webAPIInterfaces w = new webAPIInterfaces();
@@ -90,7 +91,7 @@ namespace belmemex.processlayer
 
             private string getURLGMTFormat(string incoming_gmt_string)
             {
-                string gmt_string = incoming_gmt_string;
+                string gmt_string = convertGMTStringToFormat(incoming_gmt_string); // "yyyy-MM-ddTHH:mm:ss.000000000", whatever form the bound came in
 
                 if (string.IsNullOrEmpty(gmt_string))
                 {

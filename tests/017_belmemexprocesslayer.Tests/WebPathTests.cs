@@ -98,6 +98,44 @@ namespace ProcessLayer.Tests
             Assert.Equal("3", (string)asset.oHealthAssessment.oHealthLevelType.HealthScale);
         }
 
+        /// <summary>
+        /// The calls that answered 500 or never reached their route in web-services mode, on one motor: the previous
+        /// days of a series before an event, the test history between bounds as the program's callers give them (a
+        /// date in the culture's form, no source filter), the test set-up with the probe row the Add Asset window
+        /// writes, and the fault-zone texts of the motor's warning template.
+        /// </summary>
+        [Fact]
+        public void PreviousSeries_TestHistory_TestSetup_AndFaultZoneTexts_ComeFromTheWebApi()
+        {
+            Guid line = Guid.NewGuid(), motor = Guid.NewGuid();
+            _p.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('WEB2', @p0, 1)", line);
+            _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, lc_aa_tmp_id, lc_aa_local_as) VALUES (@p0, 1, 'BELMEMEX', 1, 'WEB2', 'Web motor', 3, 1, 78, '0')", motor);
+            _p.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, 'WEB2')", motor, line);
+            _p.Exec("INSERT INTO ts_probe (UUID, probe_id, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, lc_IsPending) VALUES (@p0, 0, @p1, 'WEB2', 16, 1, 2, 1, 0)", Guid.NewGuid(), motor);
+            foreach (var (at, value) in new[] { ("2024-06-01 08:00:00", 10.0), ("2024-06-02 08:00:00", 11.0), ("2024-06-02 16:00:00", 13.0), ("2024-06-04 09:00:00", 20.0) })
+                _p.Exec("INSERT INTO time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) VALUES (@p0, @p1, 5, 1, 13, @p2)", at, motor, value);
+            foreach (string at in new[] { "2024-03-01 10:00:00", "2024-05-01 10:00:00" })
+                _p.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, lc_test_status, test_loc_item_id, rstat_type_code) VALUES (@p0, @p1, 13, 1, 'WEB2', 2, 1, 1, 1, 1)", motor, at);
+            _p.Exec("INSERT INTO user_faultzone_rec (user_g_aa_id, faultzone_id, severity_rank, recommendation, rstat_type_code) VALUES (78, 2, '10', 'Test the insulation', 1)");
+            dynamic web = WebServicesProcessLayer();
+
+            var series = web.TimeSeries_interface.getPreviousSeriesByDays(motor.ToString(), "5", "1", 3, "2024-06-04T00:00:00", "0", "0");
+            var days = System.Xml.Linq.XDocument.Parse(System.Text.Encoding.UTF8.GetString(Convert.FromBase64String((string)series.data))).Root.Elements()
+                .Select(e => (DateTime.Parse((string)e.Element("og_interval")), (string)e.Element("Value"))).ToList();
+            Assert.Equal(new[] { (new DateTime(2024, 6, 1), "10"), (new DateTime(2024, 6, 2), "12") }, days);
+
+            var history = web.TestHistory.getTestHistoryTestEvents("WEB2", motor.ToString(), "1", "13", "1", new DateTime(2024, 2, 1).ToString(), new DateTime(2024, 4, 1).ToString(), "");
+            Assert.Equal(new[] { new DateTime(2024, 3, 1, 10, 0, 0) }, ((System.Collections.IEnumerable)history.testEventEntries).Cast<dynamic>().Select(t => DateTime.Parse((string)t.testEventDataVal.gmt_event)));
+
+            var setup = web.TestSetup.getAssetTSSSummary("WEB2", motor.ToString());
+            Assert.Equal(1, (int)setup.Message.Success);
+            Assert.Equal("16", (string)((System.Collections.IEnumerable)setup.TSProbes).Cast<dynamic>().Single().TSTestType.TestTypeID);
+
+            var texts = web.FaultZoneMessage.getFaultZoneMessage("WEB2", motor.ToString(), "1");
+            Assert.Equal(1, (int)texts.Success);
+            Assert.Equal("2|Test the insulation", string.Join(";", ((System.Collections.IEnumerable)texts.Recommendation).Cast<dynamic>().Select(r => (string)r.FaultZoneId + "|" + (string)r.Recommendation)));
+        }
+
         public void Dispose()
         {
             WebRequest.DefaultWebProxy = _proxyBefore;

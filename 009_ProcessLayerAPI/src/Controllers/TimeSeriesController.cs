@@ -126,13 +126,13 @@ namespace ProcessLayerAPI.Controllers
                         // Get the previous certain weeks of event backwards
                         if (type == "asset")
                         {
-                            // The previous-by-weeks methods take interval but not eventDate. The
-                            // converted event date is never used on this route.
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByWeeks(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            // The previous-by-weeks methods take eventDate but no test type or
+                            // interval.
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByWeeks(uuid, pdmamloctypeid, pdmaassectid, duration, eventDate, timezoneoffset, aggregatefunction);
                         }
                         else if (type == "segment")
                         {
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByWeeksOnSegment(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByWeeksOnSegment(uuid, pdmamloctypeid, pdmaassectid, duration, eventDate, timezoneoffset, aggregatefunction);
                         }
                         break;
 
@@ -166,12 +166,12 @@ namespace ProcessLayerAPI.Controllers
                         // Get the previous certain days of event backwards
                         if (type == "asset")
                         {
-                            // Previous-by-days passes interval but no eventDate.
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByDays(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            // Previous-by-days passes eventDate, and its ids as text.
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByDays(uuid, pdmamloctypeid.ToString(), pdmaassectid.ToString(), duration, eventDate, timezoneoffset.ToString(), aggregatefunction.ToString());
                         }
                         else if (type == "segment")
                         {
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByDaysOnSegment(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByDaysOnSegment(uuid, pdmamloctypeid.ToString(), pdmaassectid.ToString(), duration.ToString(), eventDate, timezoneoffset.ToString(), aggregatefunction.ToString());
                         }
                         break;
 
@@ -206,13 +206,12 @@ namespace ProcessLayerAPI.Controllers
                         // Get the previous certain hours of event backwards
                         if (type == "asset")
                         {
-                            // Previous-by-hours passes interval but no eventDate, the same as
-                            // weeks and days.
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByHours(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            // Previous-by-hours passes interval and eventDate, the same as newer.
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByHours(uuid, pdmamloctypeid, pdmaassectid, duration, interval, eventDate, timezoneoffset, aggregatefunction);
                         }
                         else if (type == "segment")
                         {
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByHoursOnSegment(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByHoursOnSegment(uuid, pdmamloctypeid, pdmaassectid, duration, interval, eventDate, timezoneoffset, aggregatefunction);
                         }
                         break;
 
@@ -245,13 +244,12 @@ namespace ProcessLayerAPI.Controllers
                         // Get the previous certain minutes of event backwards
                         if (type == "asset")
                         {
-                            // Previous-by-minutes passes no eventDate. Every previous route except
-                            // ticks follows this rule.
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByMinutes(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            // Previous-by-minutes takes the test type after hours and minutes.
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByMinutes(uuid, pdmamloctypeid, pdmaassectid, duration, interval, testtypeid, eventDate, timezoneoffset, aggregatefunction);
                         }
                         else if (type == "segment")
                         {
-                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByMinutesOnSegment(uuid, pdmamloctypeid, pdmaassectid, testtypeid, duration, interval, timezoneoffset, aggregatefunction);
+                            resultopbject = processlayer.TimeSeries_interface.getPreviousSeriesByMinutesOnSegment(uuid, pdmamloctypeid, pdmaassectid, duration, interval, eventDate, timezoneoffset, aggregatefunction);
                         }
                         break;
 

@@ -58,8 +58,8 @@ namespace belmemex.processlayer.timeseries
                 if (apiContext.connectToken.isWebServices)
                 {
                     int reqType = 1;
-                    string uri = "api/timeseries/previousseriesbyweeks/asset/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString() + "/" + weeks.ToString() + "/"
-                        + lastevent + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                    string uri = "api/timeseries/previousseriesbyweeks/asset/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString() + "/13/" + weeks.ToString() + "/1/"
+                        + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
 
                     webAPIInterfaces webAPICall = new webAPIInterfaces();
                     string ret = webAPICall.runAPICall(ref apiContext, reqType, uri);
@@ -133,8 +133,8 @@ namespace belmemex.processlayer.timeseries
                 if (apiContext.connectToken.isWebServices)
                 {
                     int reqType = 1;
-                    string uri = "api/timeseries/previousseriesbyweeks/segment/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString() + "/" + weeks.ToString() + "/"
-                        + lastevent + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                    string uri = "api/timeseries/previousseriesbyweeks/segment/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString() + "/13/" + weeks.ToString() + "/1/"
+                        + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
 
                     webAPIInterfaces webAPICall = new webAPIInterfaces();
                     string ret = webAPICall.runAPICall(ref apiContext, reqType, uri);

@@ -57,10 +57,9 @@ namespace belmemex.processlayer.timeseries
                 if (apiContext.connectToken.isWebServices)
                 {
                     int method = 1;
-                    // On the asset route testTypeID comes after hours and minutes. lastevent is
-                    // concatenated unencoded, so characters such as '/' in it change the path.
+                    // lastevent loses its '-' and ':' (yyyyMMddTHHmmss) to fit one path segment.
                     string url = "api/timeseries/previousseriesbyminutes/asset/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString()
-                        + "/" + hours.ToString() + "/" + minutes.ToString() + "/" + testTypeID.ToString() + "/" + lastevent + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                        + "/" + testTypeID.ToString() + "/" + hours.ToString() + "/" + minutes.ToString() + "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
                     belmemex.util.webAPIInterfaces wai = new util.webAPIInterfaces();
                     string result = wai.runAPICall(ref apiContext, method, url);
 
@@ -155,7 +154,7 @@ namespace belmemex.processlayer.timeseries
                 {
                     int method = 1;
                     string url = "api/timeseries/previousseriesbyminutes/segment/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString()
-                        + "/" + hours.ToString() + "/" + minutes.ToString() + "/" + lastevent + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                        + "/13/" + hours.ToString() + "/" + minutes.ToString() + "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
                     belmemex.util.webAPIInterfaces wai = new util.webAPIInterfaces();
                     string result = wai.runAPICall(ref apiContext, method, url);
 

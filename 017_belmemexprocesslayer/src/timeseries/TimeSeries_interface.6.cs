@@ -107,14 +107,13 @@ namespace belmemex.processlayer.timeseries
                 {
                     int actionType = 1; // get action
 
-                    // lastevent is inserted as is; a date string with '/' or ':' alters the path
-                    // the service sees.
+                    // lastevent loses its '-' and ':' (yyyyMMddTHHmmss) to fit one path segment.
                     String URL = "api/timeseries/previousseriesbyhours/asset/" + UUID +
                                                             "/" + belmemexMlocTypeId.ToString() +
-                                                            "/" + belmemexAsSectId.ToString() +
+                                                            "/" + belmemexAsSectId.ToString() + "/13" +
                                                             "/" + days.ToString() +
                                                             "/" + hours.ToString() +
-                                                            "/" + lastevent +
+                                                            "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") +
                                                             "/" + timeZoneOffset.ToString() +
                                                             "/" + aggregateFunction.ToString();
 
@@ -276,10 +275,10 @@ namespace belmemex.processlayer.timeseries
 
                     String URL = "api/timeseries/previousseriesbyhours/segment/" + UUID +
                                                             "/" + belmemexMlocTypeId.ToString() +
-                                                            "/" + belmemexAsSectId.ToString() +
+                                                            "/" + belmemexAsSectId.ToString() + "/13" +
                                                             "/" + days.ToString() +
                                                             "/" + hours.ToString() +
-                                                            "/" + lastevent +
+                                                            "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") +
                                                             "/" + timeZoneOffset.ToString() +
                                                             "/" + aggregateFunction.ToString();
 
