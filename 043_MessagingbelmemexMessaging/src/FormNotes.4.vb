@@ -278,7 +278,7 @@ Partial Public Class FormNotes
                     ' The icon is picked by position using the row's "order". This only lines up
                     ' when orders run 0, 1, 2… and every image loaded, because a failed image
                     ' shifts every later icon down by one.
-                    m_ListItem = MenuListView.Items.Add("", CInt(dbRow("order").ToString))
+                    m_ListItem = MenuListView.Items.Add(m_ListItem.Text, CInt(dbRow("order").ToString))
                     Dim m_TagData As New MsgTagData
                     m_TagData.msg_class_id = dbRow("msg_class_id")
                     m_TagData.msg_type_id = dbRow("msg_type_id")

@@ -557,7 +557,7 @@ Public Class MessagingInterface
                 FormCMD.setpdoRef(pdo)
                 FormCMD.forminitialize()
 
-                FormCMD.Show(True)
+                FormCMD.ShowDialog()
                 data_ds = GetTemporaryNotesBlobDataset(assemblyLocation)
                 data_ds_copy = data_ds.Copy
                 If FormCMD.isSaved Then

@@ -150,7 +150,7 @@ Public Class MessagingTests
                     messages.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Message Center").PerformClick()
                     Application.DoEvents()
                     notes = MessageCenter(w.Component("Messaging"))
-                    folders.AddRange(CType(MainWindow.Member(notes, "MenuListView"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.ToolTipText))
+                    folders.AddRange(CType(MainWindow.Member(notes, "MenuListView"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                     notes.Close()
                 End Sub, AddressOf Answer)
             Assert.Empty(shown)
@@ -375,6 +375,32 @@ Public Class MessagingTests
             Assert.Equal({"Delete Message|Are you sure you want to send this message to the trash can.", "Restore Message|Are you sure you want to restore this message?"}, shown)
             Assert.Equal(1, CInt(w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", msg_uuid)))
             Assert.Contains("Pretest Note", in_folder)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ComposeMessage_FromTheMainProgramsMenu_OpensItsWindow_AndSavesTheNote()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Pump 8")
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.composeMsgs)
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormCompose",
+                Sub(compose)
+                    MainWindow.Member(compose, "txtSubject").Text = "Oil leak"
+                    MainWindow.Member(compose, "rtbMessage").Text = "Drive end seal."
+                    MainWindow.Member(compose, "btnSave").PerformClick()
+                End Sub)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.ConstructUIMenus()
+                    w.Form.Show()
+                    Dim messages = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Messages")
+                    messages.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Compose Message...").PerformClick()
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.Equal("Oil leak", w.Scalar("SELECT m.title FROM messages m JOIN asset_msgs a ON a.msg_UUID = m.UUID WHERE a.asset_UUID = @p0", asset_uuid))
         End Using
     End Sub
 
