@@ -1025,6 +1025,7 @@ CREATE TABLE [dbo].[event_message] (
     [event_message_type_id] int NULL,
     [asset_uuid] uniqueidentifier NULL,
     [agent_uuid] uniqueidentifier NULL,
+    [data_value] image NULL,
     CONSTRAINT [PK_event_message] PRIMARY KEY CLUSTERED ([uuid])
 ) ON [PRIMARY]
 GO
@@ -1544,6 +1545,7 @@ GO
 
 CREATE TABLE [dbo].[ref_belmemex_event_type] (
     [UUID] uniqueidentifier NOT NULL,
+    [event_type_name] nvarchar(255) NULL,
     CONSTRAINT [PK_ref_belmemex_event_type] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO

@@ -404,4 +404,34 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub EventMessage_IsListedWithItsDate_AndSelectingItShowsItsTextAndAgent()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Pump 10")
+            ' What the controller reported on the asset an hour ago, sent by the signed-in agent.
+            w.Exec("INSERT INTO event_message (uuid, gmt_event, asset_uuid, segment_uuid, agent_uuid, data_value) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", Guid.NewGuid.ToString,
+                   DateTime.UtcNow.AddHours(-1), asset_uuid, w.Form.activeSelection.asset.asset_segment_uuid, w.AgentUuid, Text.Encoding.ASCII.GetBytes("Phase B current above its alarm limit."))
+            Dim dated As String = Nothing, body As String = Nothing, agent As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.Show()
+                    Dim messaging As Object = w.Component("Messaging")
+                    messaging.methodInterface("showinterfaceselection", Nothing)
+                    Dim notes = MessageCenter(messaging)
+                    ClickFolder(notes, "Event Messages")
+                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
+                    dated = list.Items(0).SubItems(2).Text
+                    list.Items(0).Selected = True
+                    Application.DoEvents()
+                    body = MainWindow.Member(notes, "rtbMessage").Text
+                    agent = MainWindow.Member(notes, "lblAgent").Text
+                    notes.Close()
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.True(Date.TryParse(dated, New Date))
+            Assert.Equal("Phase B current above its alarm limit.", body)
+            Assert.Equal("Lee, Ann", agent)
+        End Using
+    End Sub
+
 End Class
