@@ -2782,6 +2782,9 @@ INSERT INTO [dbo].[ref_faultzone_mloc_label] ([belmemex_mloc_type_id], [display_
 GO
 -- The agent group types (048 create-group wizard, fillAgentGroupTemplate): 1 enterprise, 0 local.
 INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id], [agent_group_type_name]) VALUES (1, 'Enterprise'), (0, 'Local')
+-- The type of the accounts the account manager creates (048 frmCreateAgentWizard: agent_db_site 0000000000000000, db id 1,
+-- type 3), which the agent list joins (032 q_belmemex_agent_list: the schedule message's agents, the account lists).
+INSERT INTO [dbo].[agent_type] ([agent_db_site], [agent_db_id], [agent_type_code]) VALUES ('0000000000000000', 1, 3)
 GO
 -- The group rights set-up lists (032 getGroupRightsSetUp, 048 FormGroupRights): the rights categories, numbered 1 on
 -- in list order (the window takes a category's place in its list as its right_group_id; 7 holds the user interfaces),

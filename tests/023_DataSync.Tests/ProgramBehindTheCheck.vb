@@ -31,7 +31,7 @@ Public NotInheritable Class ProgramBehindTheCheck
              "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
              "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
              "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg);" &
-             "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 3), ('0000000000000000', 1, 3);" &
+             "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 3);" &
              "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', @site, 0, 3, @site, 1, 1);" &
              "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'Administrator', 'Ada', 'Admin', 1, '', '1', 1);" &
              "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (0, @uuid, @role_site, 0, @site);" &

@@ -434,4 +434,30 @@ Public Class MessagingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ScheduleMessageWindow_ListsTheAgents()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim asset_uuid = w.SelectNewAsset("Compressor 4")
+            Dim agents As New List(Of String)
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormComposeScheduleMessage",
+                Sub(schedule)
+                    Dim list As ComboBox = MainWindow.Member(schedule, "CBAgent")
+                    agents.AddRange(list.Items.Cast(Of Object).Select(Function(i) CStr(i.Text).Trim))
+                    schedule.Close()
+                End Sub)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.Show()
+                    w.Component("Messaging").methodInterface("composeScheduleMsg", New Global.belmemex.util.methodInterfaceObjects.composeScheduleMsg With {
+                        .TestsDS = New DataSet, .Subject = "Power test due", .Body = "Next shutdown.", .AgentID = w.AgentUuid,
+                        .AssetOrgSite = MainWindow.Site, .AssetUUID = asset_uuid, .MsgTypeId = "9", .show = True})
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.Equal({"", "Ann"}, agents)
+        End Using
+    End Sub
+
 End Class
