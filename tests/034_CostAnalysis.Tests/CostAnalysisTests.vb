@@ -136,7 +136,7 @@ Public Class CostAnalysisTests
         Using w As New MainWindow
             ReferenceRows(w)
             Dim spare = w.SelectNewAsset("Spare motor 60 HP")
-            Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}})
+            Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}, {11, 95.0}, {12, 1.15}, {6, 0.86}, {4, 60}})
             Dim small = w.SelectNewAsset("Fan motor 10 HP")
             Nameplate(w, small, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 10}, {7, 7.5}, {10, 12}, {13, 1780}})
             ' The motor to replace is the one selected last. Every listed motor has its kW and FLA: the results window stops
@@ -157,6 +157,45 @@ Public Class CostAnalysisTests
             Next
             Assert.Contains("Spare motor 60 HP", names)
             Assert.DoesNotContain("Fan motor 10 HP", names)
+
+            ' Select takes the chosen motor as the replacement, with its nameplate.
+            sheet.AddSelection(names.IndexOf("Spare motor 60 HP"), 0, 1, 1)
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() CType(MainWindow.Member(results, "Button1"), Button).PerformClick(), Function(c, t) DialogResult.OK))
+            Assert.Equal(60.0, CDbl(MainWindow.GetField(form, "CAO").ReplacementAsset.Asset.NameplateValues.OutputShaftHP))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintReport_ShowsTheCostAnalysisReportsPreview()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim motor = w.SelectNewAsset("Pump motor 50 HP")
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Dim form = OpenCostAnalysis(w, New FormsOnScreen)
+            Dim tabs As TabControl = MainWindow.Member(form, "tc_MotorReplacementTabControl")
+            tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).First(Function(p) p.Name = "tp_costanalysis")
+            Dim shown = MessageBoxAnswerer.Run(Sub() CType(MainWindow.Member(form, "btnPrintReport"), Button).PerformClick(), Function(c, t) DialogResult.OK)
+            Assert.Empty(shown)
+            Dim preview = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormReportPreview")
+            Assert.Equal("Cost Analysis", preview.Text)
+            preview.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InterestRate_IsTakenAsAPercent_AndKeptWhenItsBoxIsLeft()
+        Using w As New MainWindow
+            ReferenceRows(w)
+            Dim motor = w.SelectNewAsset("Pump motor 50 HP")
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Dim form = OpenCostAnalysis(w, New FormsOnScreen)
+            Dim rate As TextBox = MainWindow.Member(form, "tbox_interestRate")
+            rate.Text = "6"
+            ' Enter takes the rate and moves on; leaving the box then reads it again as it shows.
+            MainWindow.Invoke(form, "handler_COSTANALYSIS_InterestRate_TextBoxes_KeyDown", rate, New KeyEventArgs(Keys.Enter))
+            MainWindow.Invoke(form, "handler_COSTANALYSIS_InterestRate_TextBoxes_Leave", rate, EventArgs.Empty)
+            Assert.Equal(0.06, CDbl(MainWindow.GetField(form, "CAO").AccountingInfo.InterestRate), 6)
+            Assert.Equal(FormatPercent(0.06), rate.Text)
         End Using
     End Sub
 

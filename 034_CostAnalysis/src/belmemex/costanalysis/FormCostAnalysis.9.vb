@@ -566,8 +566,18 @@ Partial Class FormCostAnalysis
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Prints the cost analysis through the report component (showCostAnaylsisReport), or shows its print preview:
+    ''' the existing motor's values as chosen (0 nameplate, 1 measured), the replacement's (0 nameplate, 1 estimated),
+    ''' prepared by the signed-in agent.
+    ''' </summary>
+    Private Sub print(ByVal preview As Boolean)
+        Report.showCostAnaylsisReport(CAO, preview, CShort(If(RadioButton1.Checked, 0, 1)), CShort(If(RadioButton3.Checked, 0, 1)), ui.activeSelection.agent.agent_name)
+    End Sub
+
     Private Sub handler_COSTANALYSIS_InterestRate_TextBoxes_KeyDown(sender As Object, e As KeyEventArgs)
         If e.KeyCode = Keys.Enter Then
+            CheckForPercent(sender)
             Dim valid_number As Single
             If TextBoxHandlerHelper(sender, valid_number) Then
                 ' Payback is recalculated only when the entry parses. Enter and Leave both do
@@ -581,6 +591,8 @@ Partial Class FormCostAnalysis
     End Sub
 
     Private Sub handler_COSTANALYSIS_InterestRate_TextBoxes_Leave(sender As Object, e As EventArgs)
+        ' The box shows the rate as a percent ("6.00%"): its sign goes before parsing, as in the existing motor's boxes.
+        CheckForPercent(sender)
         Dim valid_number As Single
         If TextBoxHandlerHelper(sender, valid_number) Then
             CAO.AccountingInfo.RunPaybackCalculations()

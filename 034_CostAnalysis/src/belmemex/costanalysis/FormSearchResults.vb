@@ -678,7 +678,7 @@ Public Class FormSearchResults
             tdtDatasetRow.as_type_code = incoming_datarow("as_type_code")
 
             tdtDatasetRow.asset_segmentsite = incoming_datarow("segment_site")
-            tdtDatasetRow.asset_segment_uuid = incoming_datarow("segment_uuid")
+            tdtDatasetRow.asset_segment_uuid = incoming_datarow("segment_uuid").ToString
             tdtDatasetRow.lc_health_level_id = incoming_datarow("lc_health_level_id")
             Return tdtDatasetRow
 
