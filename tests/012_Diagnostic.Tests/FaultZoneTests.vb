@@ -151,6 +151,34 @@ Public Class FaultZoneTests
     End Sub
 
     <Fact>
+    Public Sub SetAssetHealth_FromTheFaultZoneList_SetsTheAssetsHealthLevel()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Fan motor 3")
+            GiveFaultZones(w, motor)
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.agentAssetUpdate)
+            ' Diagnostics > Fault Zones, its list view, then Options > Set Asset Health > Severe.
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.ConstructUIMenus()
+                    w.Form.Show()
+                    Dim diagnostics = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Diagnostics")
+                    diagnostics.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Fault Zones").PerformClick()
+                    Application.DoEvents()
+                    Dim chart As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
+                    CType(MainWindow.Member(chart, "FaultZoneListViewToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+                    Dim list As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormFaultZones")
+                    Dim health As ToolStripMenuItem = MainWindow.Member(list, "HealthLevelMenu")
+                    health.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Severe").PerformClick()
+                    list.Close()
+                    chart.Close()
+                End Sub, Function(c, t) DialogResult.OK)
+            Assert.Empty(shown)
+            ' The level's change as the data layer records it: by the signed-in agent, to Severe.
+            Assert.Equal("Severe", w.Scalar("SELECT t.name FROM asset_health h JOIN health_level_type t ON t.UUID = h.health_level_UUID WHERE h.asset_UUID = @p0 AND h.by_agent_uuid = @p1", motor, w.AgentUuid))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WithoutFaultZoneData_TheSelectionGetsTheNoDataNotice_AndNothing()
         Using w As New MainWindow
             w.SelectNewAsset("New motor")

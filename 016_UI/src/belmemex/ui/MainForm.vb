@@ -2876,6 +2876,24 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Sets an asset's health level through the data layer, by the signed-in agent (Diagnostic's fault-zone list, Set
+    ''' Asset Health, which passes the name and level it showed), and shows the new level in the open windows that show
+    ''' asset health (their UpdateAssetHealth).
+    ''' </summary>
+    Public Sub UpdateAssetHealthLevel(ByVal asset_UUID As String, ByVal asset_org_site As String, ByVal health_level_id As Integer, ByVal health_name As String, ByVal health_level As String, ByVal pdo As Object)
+        If Not pdo.editAssetHealthLevel(asset_org_site, asset_UUID, health_level_id, activeSelection.agent.agent_org_site, activeSelection.agent.agent_uuid, activeSelection.site.site_code) Then Exit Sub
+        Dim health_color As String = ""
+        Global.belmemex.util.General.GetHealthLevel(pdo, asset_org_site, asset_UUID, health_level_id, health_name, health_color)
+        For Each window_form As Object In Me.MdiChildren
+            Try
+                window_form.UpdateAssetHealth(asset_UUID, asset_org_site, health_name, health_color, health_level_id.ToString)
+            Catch ex As Exception
+                ' Windows that show no asset health have no UpdateAssetHealth.
+            End Try
+        Next
+    End Sub
+
 #Region " Process Method Interface "
 
     Public Sub AssetSelectionNotification(Optional ByVal override_cache As Boolean = False, _
