@@ -381,7 +381,6 @@ Public Class MessagingTests
     <Fact>
     Public Sub ComposeMessage_FromTheMainProgramsMenu_OpensItsWindow_AndSavesTheNote()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("Pump 8")
             w.GrantRights(Global.belmemex.util.agentRightsEnum.composeMsgs)
             Dim screen As New FormsOnScreen
@@ -437,7 +436,6 @@ Public Class MessagingTests
     <Fact>
     Public Sub ScheduleMessageWindow_ListsTheAgents()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("Compressor 4")
             Dim agents As New List(Of String)
             Dim screen As New FormsOnScreen
