@@ -150,7 +150,7 @@ Public Class MessagingTests
                     messages.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Message Center").PerformClick()
                     Application.DoEvents()
                     notes = MessageCenter(w.Component("Messaging"))
-                    folders.AddRange(CType(MainWindow.Member(notes, "MenuListView"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.ToolTipText))
+                    folders.AddRange(CType(MainWindow.Member(notes, "MenuListView"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                     notes.Close()
                 End Sub, AddressOf Answer)
             Assert.Empty(shown)
@@ -375,6 +375,86 @@ Public Class MessagingTests
             Assert.Equal({"Delete Message|Are you sure you want to send this message to the trash can.", "Restore Message|Are you sure you want to restore this message?"}, shown)
             Assert.Equal(1, CInt(w.Scalar("SELECT rstat_type_code FROM messages WHERE UUID = @p0", msg_uuid)))
             Assert.Contains("Pretest Note", in_folder)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ComposeMessage_FromTheMainProgramsMenu_OpensItsWindow_AndSavesTheNote()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Pump 8")
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.composeMsgs)
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormCompose",
+                Sub(compose)
+                    MainWindow.Member(compose, "txtSubject").Text = "Oil leak"
+                    MainWindow.Member(compose, "rtbMessage").Text = "Drive end seal."
+                    MainWindow.Member(compose, "btnSave").PerformClick()
+                End Sub)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.ConstructUIMenus()
+                    w.Form.Show()
+                    Dim messages = w.Form.Menu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Messages")
+                    messages.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Compose Message...").PerformClick()
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.Equal("Oil leak", w.Scalar("SELECT m.title FROM messages m JOIN asset_msgs a ON a.msg_UUID = m.UUID WHERE a.asset_UUID = @p0", asset_uuid))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EventMessage_IsListedWithItsDate_AndSelectingItShowsItsTextAndAgent()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Pump 10")
+            ' What the controller reported on the asset an hour ago, sent by the signed-in agent.
+            w.Exec("INSERT INTO event_message (uuid, gmt_event, asset_uuid, segment_uuid, agent_uuid, data_value) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)", Guid.NewGuid.ToString,
+                   DateTime.UtcNow.AddHours(-1), asset_uuid, w.Form.activeSelection.asset.asset_segment_uuid, w.AgentUuid, Text.Encoding.ASCII.GetBytes("Phase B current above its alarm limit."))
+            Dim dated As String = Nothing, body As String = Nothing, agent As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.Show()
+                    Dim messaging As Object = w.Component("Messaging")
+                    messaging.methodInterface("showinterfaceselection", Nothing)
+                    Dim notes = MessageCenter(messaging)
+                    ClickFolder(notes, "Event Messages")
+                    Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
+                    dated = list.Items(0).SubItems(2).Text
+                    list.Items(0).Selected = True
+                    Application.DoEvents()
+                    body = MainWindow.Member(notes, "rtbMessage").Text
+                    agent = MainWindow.Member(notes, "lblAgent").Text
+                    notes.Close()
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.True(Date.TryParse(dated, New Date))
+            Assert.Equal("Phase B current above its alarm limit.", body)
+            Assert.Equal("Lee, Ann", agent)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleMessageWindow_ListsTheAgents()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Compressor 4")
+            Dim agents As New List(Of String)
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormComposeScheduleMessage",
+                Sub(schedule)
+                    Dim list As ComboBox = MainWindow.Member(schedule, "CBAgent")
+                    agents.AddRange(list.Items.Cast(Of Object).Select(Function(i) CStr(i.Text).Trim))
+                    schedule.Close()
+                End Sub)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.Show()
+                    w.Component("Messaging").methodInterface("composeScheduleMsg", New Global.belmemex.util.methodInterfaceObjects.composeScheduleMsg With {
+                        .TestsDS = New DataSet, .Subject = "Power test due", .Body = "Next shutdown.", .AgentID = w.AgentUuid,
+                        .AssetOrgSite = MainWindow.Site, .AssetUUID = asset_uuid, .MsgTypeId = "9", .show = True})
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.Equal({"", "Ann"}, agents)
         End Using
     End Sub
 
