@@ -29,6 +29,8 @@ Public Class DataSyncTests
             program.Form.ConstructUIMenus()
             Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
             Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Remove Site...")
+            ' No site selected: the notice, and nothing removed.
+            Assert.Equal({"Delete Site|Please Select an Active Site"}, MessageBoxAnswerer.Run(Sub() item.PerformClick(), Function(caption, text) DialogResult.OK))
             ' The site selected in the site navigator.
             program.Form.activeSelection.NodeType = "site"
             program.Form.activeSelection.site.site_code = ProgramBehindTheCheck.SiteCode
@@ -36,7 +38,7 @@ Public Class DataSyncTests
 
             Dim boxes = MessageBoxAnswerer.Run(Sub() item.PerformClick(), Function(caption, text) DialogResult.Yes)
 
-            Assert.Contains(boxes, Function(b) b.StartsWith("Delete Site|You are about to delete Site Plant."))
+            Assert.Equal({"Delete Site|You are about to delete Site Plant. THIS WILL DELETE ALL THE DATA TIED TO THAT SITE. Do you wish to continue?"}, boxes)
             Assert.Equal(3L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select rstat_type_code from site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from agent_on_site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
         End Using

@@ -560,7 +560,7 @@ Namespace belmemex.datasync
         Friend Sub initpdmaremovesite()
 
             If _UI.activeSelection.nodeType <> "site" Then
-                InformUser.Warning(MultiLang.Translate("Please Select an Active Site"), MultiLang.Translate("Single Asset Export"))
+                InformUser.Warning(MultiLang.Translate("Please Select an Active Site"), MultiLang.Translate("Delete Site"))
                 Exit Sub
             End If
 

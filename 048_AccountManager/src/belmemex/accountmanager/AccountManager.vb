@@ -163,19 +163,18 @@ Namespace belmemex.accountmanager
                     ' group and site do nothing.
                     Select Case incoming_account_interface_object.refreshInterfaceName.ToLower()
                         Case "agent"
-                            If Not (clsFormRef.frmListManager Is Nothing) Then
+                            If clsFormRef.frmListManager.Count > 0 Then
                                 ' The shared agent dataset is reloaded before the navigator
-                                ' redraws, so the redraw shows current data. This branch does not
-                                ' check Count, so with no navigator open Item(0) throws.
+                                ' redraws, so the redraw shows current data.
                                 clsListManagerInformation.BelmeMexAgentList_DataSet = clsAccountManagerUtil.pdo.getBELMEMEXAgentList
                                 clsFormRef.frmListManager.Item(0).AgentRefresh(incoming_account_interface_object.agentID)
                             End If
                         Case "group"
-                            If Not (clsFormRef.frmListManager Is Nothing) Then
+                            If clsFormRef.frmListManager.Count > 0 Then
                                 clsFormRef.frmListManager.Item(0).GroupRefresh(incoming_account_interface_object.agentGroupID)
                             End If
                         Case "site"
-                            If Not (clsFormRef.frmListManager Is Nothing) Then
+                            If clsFormRef.frmListManager.Count > 0 Then
                                 ' In Visual Basic, Nothing equals "", so a missing site code also
                                 ' takes the no-argument refresh.
                                 If incoming_account_interface_object.siteCode <> "" Then
