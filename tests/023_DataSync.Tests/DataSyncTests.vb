@@ -218,6 +218,26 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClearDBOnAFreshInstallationLeavesAFreshLocalDatabase()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            program.Exec(ProgramBehindTheCheck.LocalDatabase, "insert into site (site_code, name, user_tag_ident) values (@site, 'Plant', 'Plant')", "@site", ProgramBehindTheCheck.SiteCode)
+            ' No local database folder yet under DataSync\db, as installed.
+            Dim folder = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "db", "MCEGold_FT")
+            Try
+                Dim boxes = SyncThroughTheWindow(program, "BtnClearDB", False)
+
+                Assert.Equal({"Clear Local Data|There are no assets on your local database. Do you still want to clear the local database?",
+                              "Database Cleared|Local Database has been cleared. Please restart the DataSync."}, boxes)
+                Assert.True(File.Exists(Path.Combine(folder, "belmemex_db_ft.mdf")))
+                Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from site")))
+            Finally
+                If Directory.Exists(folder) Then Directory.Delete(folder, True)
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>The asset selected in the site navigator.</summary>
     Private Shared Sub SelectAsset(program As ProgramBehindTheCheck, asset As String, name As String)
         program.Form.activeSelection.NodeType = "asset"
@@ -259,7 +279,7 @@ Public Class DataSyncTests
                     File.WriteAllText(sync_record, shipped_record)
                 End Try
             End Sub,
-            Function(caption, text) DialogResult.OK)
+            Function(caption, text) If(text.StartsWith("There are no assets"), DialogResult.Yes, DialogResult.OK))
         ' The window is closed and the main window usable again.
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.GetType().Name = "FrmDataSyncNew")
         Assert.True(program.Form.Enabled)

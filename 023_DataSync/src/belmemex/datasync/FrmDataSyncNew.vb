@@ -1336,7 +1336,8 @@ Public Class FrmDataSyncNew
                 MessageBox.Show(msg, title, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 results = False
             Else
-                'copy files over then attach
+                'copy files over then attach, into the folder made where it is missing
+                System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(db_mdf))
                 General.CopyFileAndRights(db_default_mdf, db_mdf)
                 General.CopyFileAndRights(db_default_ldf, db_ldf)
 
