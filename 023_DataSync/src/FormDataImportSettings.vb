@@ -156,9 +156,9 @@ Public Class FormDataImportSettings
         currentLocationID = Me.cboSection.SelectedIndex
         locationArray = test_setup_dataset.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = " & "'2'" & " and belmemex_as_sect_id = " & "'" & Me.cboSection.Items(currentLocationID).tag & "'")
 
-        ' Only the first matching row sets the location to preselect; with no matching row this
-        ' indexing throws.
-        currentLocationID = locationArray(0).Item("test_loc_item_id")
+        ' Only the first matching row sets the location to preselect; with none (the asset's PI
+        ' test not set up) the first item is preselected.
+        If locationArray.Length > 0 Then currentLocationID = locationArray(0).Item("test_loc_item_id")
         ' Every location item is listed, not just those of the section; the section only decides
         ' which entry starts selected.
         locationArray = test_setup_dataset.Tables("q_belmemex_test_loc_items_by_location").Select() ' (select all)

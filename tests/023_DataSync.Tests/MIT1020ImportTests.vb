@@ -59,6 +59,8 @@ Public Class MIT1020ImportTests
                 Assert.Equal({"Megger MIT1020 Import|Do you want to Import MIT1020 Data into this Asset - Motor 2", "PI Data Import|PI data import completed"}, boxes)
                 ' The PI test of the stator: its set-up voltage, its length (three readings, one each 5 s) and the readings.
                 Assert.Equal(1L, CLng(program.Scalar(db, "select count(*) from belmemex_test_event where asset_UUID = @a and test_type_id = 2 and belmemex_as_sect_id = 1", "@a", New Guid(asset))))
+                ' At the location the settings window offers first: the one the asset's PI test is set up at.
+                Assert.Equal(1L, CLng(program.Scalar(db, "select test_loc_item_id from belmemex_test_event where asset_UUID = @a", "@a", New Guid(asset))))
                 Assert.Equal(500.0, CDbl(program.Scalar(db, "select data_value from belmemex_test_event_num_data where asset_UUID = @a and test_type_id = 2 and belmemex_mloc_id = 71", "@a", New Guid(asset))))
                 Assert.Equal(15.0, CDbl(program.Scalar(db, "select data_value from belmemex_test_event_num_data where asset_UUID = @a and test_type_id = 2 and belmemex_mloc_id = 13", "@a", New Guid(asset))))
                 Dim raw = CType(program.Scalar(db, "select r.raw_data from belmemex_sp_raw_data r join meas_location m on m.UUID = r.meas_loc_UUID where m.asset_UUID = @a and m.lc_belmemex_mloc_id = 50", "@a", New Guid(asset)), Byte())
