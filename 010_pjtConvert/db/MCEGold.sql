@@ -2184,6 +2184,7 @@ CREATE TABLE [dbo].[site] (
     [name] nvarchar(255) NULL,
     [is_virtual] bit NULL,
     [template_yn] varchar(1) NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_site] PRIMARY KEY CLUSTERED ([site_code])
 ) ON [PRIMARY]
 GO
@@ -2197,6 +2198,8 @@ CREATE TABLE [dbo].[site_database] (
     [last_upd_db_id] int NULL,
     [name] nvarchar(255) NULL,
     [rstat_type_code] int NULL,
+    [uuid] uniqueidentifier NULL,
+    [lc_IsPending] int NULL,
     CONSTRAINT [PK_site_database] PRIMARY KEY CLUSTERED ([db_site], [db_id])
 ) ON [PRIMARY]
 GO

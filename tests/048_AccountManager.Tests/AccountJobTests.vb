@@ -202,6 +202,39 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ASiteCreatedInTheWizardIsSavedWithItsDatabasesAndFolder()
+        Using program As New ProgramBehindTheCheck()
+            SelectNode(Navigator(program), "Sites", "Plant")
+            ' The wizard opens beside the navigator (not as a dialog).
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    program.AccountManager.methodInterface("createsitewizard", Nothing)
+                    Dim wizard = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmCreateSiteWizard")
+                    Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Depot"
+                    Click(wizard, "btnCreate")
+                    ' The last page (groups and accounts of the new site) follows the creation.
+                    Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible, "last page not shown")
+                    Click(wizard, "btnCancel")
+                End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim site = CStr(program.Scalar("select site_code from site where user_tag_ident = 'Depot' and rstat_type_code = 1 and enterprise_id = 1008"))
+            Assert.NotNull(site)
+            Assert.Equal(2, CInt(program.Scalar("select count(*) from site_database where db_site = @site", "@site", site)))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from segment_on_site where site_code = @site", "@site", site)))
+            ' Its edit window (as the navigator's "edit site" link sends it) renames it.
+            boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    program.AccountManager.internalMethodInterface("editsite", New Global.belmemex.util.accountInterfaceObject With {.siteCode = site})
+                    Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "formEditSite")
+                    Find(Of TextBox)(window, "txtBoxDisplayName").Text = "North Depot"
+                    Click(window, "btnOK")
+                End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Assert.Equal("North Depot", program.Scalar("select user_tag_ident from site where site_code = @site", "@site", site))
+        End Using
+    End Sub
+
     Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
         For Each c As Control In parent.Controls
             Yield c

@@ -24,6 +24,9 @@ Public NotInheritable Class ProgramBehindTheCheck
         _server.CreateDatabaseWithSchema(DatabaseName)
         ' The logged-in administrator, the site, the account roles and the server's settings.
         Dim virtual_segment = Guid.NewGuid
+        ' The server's settings as the data layer keeps them (encoded).
+        Dim info As Byte() = Nothing
+        Global.belmemex.util.General.WriteEncodedXMLFile("<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise><seats><licensed>5</licensed></seats><sites><licensed>5</licensed></sites></db_info>", info)
         Exec("insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, '1040.0.0', @info, @acm);" &
              "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
              "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
@@ -34,7 +37,7 @@ Public NotInheritable Class ProgramBehindTheCheck
              "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (0, @uuid, @role_site, 0, @site);" &
              "insert into agent_role_type (ag_role_type_code, ag_role_db_site, ag_role_db_id, name) values (0, @role_site, 0, 'Global Administrator'), (1, @role_site, 0, 'Administrator'), (2, @role_site, 0, 'User');" &
              "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)",
-             "@info", "<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise><seats><licensed>5</licensed></seats><sites><licensed>5</licensed></sites></db_info>",
+             "@info", info,
              "@acm", password_policy, "@site", SiteCode, "@sg", virtual_segment, "@uuid", AgentUuid, "@role_site", RoleSite)
 
         ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests), from the
@@ -50,14 +53,20 @@ Public NotInheritable Class ProgramBehindTheCheck
         Next
         component.GetType("AccountManager.belmemex.accountmanager.clsAccountManagerUtil").GetField("ASI").SetValue(Nothing, Activator.CreateInstance(component.GetType("AccountManager.belmemex.accountmanager.ActiveSelection")))
 
-        ' What the licence check gives: the account-manager mode allowed and every module activated.
-        PassCheck(Form, Global.belmemex.util.AppMode.AccountManager)
+        ' What the licence check gives: the account-manager mode allowed, the enterprise and every module activated.
+        Dim dss As New DataSet
+        dss.Tables.Add("serial").Columns.Add("number")
+        dss.Tables("serial").Rows.Add("1001")
+        dss.Tables.Add("enterprise_info").Columns.Add("id")
+        dss.Tables("enterprise_info").Rows.Add("1008")
+        PassCheck(Form, Global.belmemex.util.AppMode.AccountManager, dss)
 
         ' What the login gives: the agent and the data layer's connection to the database.
         Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
         Form.activeSelection.agent.agent_org_site = SiteCode
         Form.activeSelection.site.site_code = SiteCode
         Pdl.inititializePDO(Global.belmemex.util.AppMode.AccountManager, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
+        Invoke(Form, "InitializeLocalPdo", Global.belmemex.util.AppMode.AccountManager, Nothing)
     End Sub
 
     ''' <summary>The start-up components of the registry file, as the constructor starts them after the log-in.</summary>

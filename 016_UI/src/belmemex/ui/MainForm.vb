@@ -3491,8 +3491,10 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
     Private Sub InitializeLocalPdo(ByVal app_mode As Global.belmemex.util.AppMode, ByRef local_pdo As Object)
 
-        ' The data layer puts the signed-in agent on the tests it is given to save (its AgentId).
+        ' The data layer puts the signed-in agent on the tests it is given to save (its AgentId), and the licence's
+        ' enterprise and serial number on the rows it makes (a new site's code).
         _pdo.setAgent = activeSelection.agent
+        _pdo.setLicensing = _licensing
         ' Only Technician gets a local pdo. It is taken from the login dialog and initialized in
         ' Tester mode, and every other mode clears it.
         If app_mode = Global.belmemex.util.AppMode.Technician Then
