@@ -10,7 +10,7 @@ Public Class AccountJobTests
     End Function
 
     ''' <summary>Fills the create-account wizard's first page and asks for the next.</summary>
-    Private Shared Sub FillAccount(wizard As Form, logon As String, password As String)
+    Friend Shared Sub FillAccount(wizard As Form, logon As String, password As String)
         Find(Of TextBox)(wizard, "txtBoxLogonID").Text = logon
         Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Bo Tester"
         Find(Of TextBox)(wizard, "txtBoxFirstName").Text = "Bo"

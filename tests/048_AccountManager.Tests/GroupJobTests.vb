@@ -7,15 +7,20 @@ Public Class GroupJobTests
     <Fact>
     Public Sub AGroupCreatedInTheWizardIsSavedOnItsSiteWithTheAccountPutIntoIt()
         Using program As New ProgramBehindTheCheck()
-            ' The site's administrators' group, the signed-in administrator in it.
-            program.Exec("insert into agent_group (agent_group_id, belmemex_agent_group_type_id, name, group_description) values (1, 0, 'Administrators', '');" &
-                         "insert into agent_group_on_site (agent_group_id, site_code, agent_group_name, group_description) values (1, @site, 'Administrators', '');" &
-                         "insert into agent_on_group (agent_group_id, agent_uuid, org_agent_site) values (1, @uuid, @site)",
-                         "@site", ProgramBehindTheCheck.SiteCode, "@uuid", program.AgentUuid)
             ' The signed-in administrator's role, as the login gives it (global administrator).
             program.Form.activeSelection.agent.agent_role_type_code = "0"
             program.StartUpComponents()
             SelectNode(program.Form.MdiChildren.Single(Function(f) f.GetType().Name = "frmListManager"), "Sites", "Plant")
+            ' An account just made on the site, in no group yet (the site has none).
+            MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("createagentwizard", Nothing), Function(caption, text) DialogResult.OK,
+                Sub(wizard)
+                    AccountJobTests.FillAccount(wizard, "newbie", "Secret123")
+                    Find(Of Control)(wizard, "PanelAccountTypes").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "User").Checked = True
+                    Click(wizard, "btnCreate")
+                    Click(wizard, "btnCancel")
+                End Sub)
+            Dim newbie = program.Scalar("select agent_uuid from belmemex_agent where logon = 'newbie'").ToString
             Dim windows As New List(Of String)
             Dim boxes = MessageBoxAnswerer.Run(
                 Sub() program.AccountManager.methodInterface("creategroupwizard", Nothing), Function(caption, text) DialogResult.OK,
@@ -34,7 +39,7 @@ Public Class GroupJobTests
                             Click(window, "btnCancel")
                         Case "FormAgentOnGroupfromgroup"
                             ' The accounts the administrator may put in the group, each a check box.
-                            Find(Of Control)(window, "PanelGroupsList").Controls.OfType(Of CheckBox)().Single(Function(c) c.Text = "Administrator").Checked = True
+                            Find(Of Control)(window, "PanelGroupsList").Controls.OfType(Of CheckBox)().Single(Function(c) c.Text = "newbie").Checked = True
                             Click(window, "ButtonOK")
                     End Select
                 End Sub)
@@ -42,13 +47,13 @@ Public Class GroupJobTests
             Assert.Empty(boxes)
             Assert.Equal({"frmCreateGroupWizard", "FormAgentOnGroupfromgroup"}, windows)
             Dim group_id = program.Scalar("select agent_group_id from agent_group where name = 'Testers' and group_description = 'Plant testers' and belmemex_agent_group_type_id = 0")
-            Assert.Equal(2, CInt(group_id))
             Assert.NotNull(group_id)
+            Assert.Equal(1, CInt(group_id))
             Assert.Equal(ProgramBehindTheCheck.SiteCode, program.Scalar("select site_code from agent_group_on_site where agent_group_id = @g", "@g", group_id))
-            Assert.Equal(program.AgentUuid.ToString, program.Scalar("select agent_uuid from agent_on_group where agent_group_id = @g", "@g", group_id).ToString, ignoreCase:=True)
-            ' The main program's look-up of the signed-in agent's groups finds the group on its site.
-            Dim groups As DataSet = program.Pdl.getAgentOnGroupList(ProgramBehindTheCheck.SiteCode, "", program.AgentUuid.ToString)
-            Assert.Equal({"Administrators", "Testers"}, groups.Tables("q_belmemex_agent_on_group").Rows.Cast(Of DataRow)().Select(Function(r) r("agent_group_name").ToString).OrderBy(Function(n) n).ToArray())
+            Assert.Equal(newbie, program.Scalar("select agent_uuid from agent_on_group where agent_group_id = @g", "@g", group_id).ToString, ignoreCase:=True)
+            ' The main program's look-up of the account's groups, as its log-in reads them, finds the group on its site.
+            Dim groups As DataSet = program.Pdl.getAgentOnGroupList(ProgramBehindTheCheck.SiteCode, "", newbie)
+            Assert.Equal({"Testers"}, groups.Tables("q_belmemex_agent_on_group").Rows.Cast(Of DataRow)().Select(Function(r) r("agent_group_name").ToString).ToArray())
         End Using
     End Sub
 

@@ -72,6 +72,8 @@ Public Class FormAgentOnGroupfromgroup
             Else
                 _dsAgentOnGroupList = ASI.dsAgentOnGroupList
             End If
+            ' With no account in a group yet the list comes back without its table: the template gives it.
+            If Not _dsAgentOnGroupList.Tables.Contains("q_belmemex_agent_on_group") Then _dsAgentOnGroupList = pdo.getAgentOnGroupTemplate
             ' Clone copies only the table structure, so the removal list starts empty but can take
             ' ImportRow from the membership table.
             _dsRemoveAgentOnGroupList = _dsAgentOnGroupList.Clone
