@@ -29,6 +29,8 @@ Public Class DataSyncTests
             program.Form.ConstructUIMenus()
             Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
             Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Remove Site...")
+            ' No site selected: the notice, and nothing removed.
+            Assert.Equal({"Delete Site|Please Select an Active Site"}, MessageBoxAnswerer.Run(Sub() item.PerformClick(), Function(caption, text) DialogResult.OK))
             ' The site selected in the site navigator.
             program.Form.activeSelection.NodeType = "site"
             program.Form.activeSelection.site.site_code = ProgramBehindTheCheck.SiteCode
@@ -36,7 +38,7 @@ Public Class DataSyncTests
 
             Dim boxes = MessageBoxAnswerer.Run(Sub() item.PerformClick(), Function(caption, text) DialogResult.Yes)
 
-            Assert.Contains(boxes, Function(b) b.StartsWith("Delete Site|You are about to delete Site Plant."))
+            Assert.Equal({"Delete Site|You are about to delete Site Plant. THIS WILL DELETE ALL THE DATA TIED TO THAT SITE. Do you wish to continue?"}, boxes)
             Assert.Equal(3L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select rstat_type_code from site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from agent_on_site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
         End Using
@@ -216,6 +218,26 @@ Public Class DataSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ClearDBOnAFreshInstallationLeavesAFreshLocalDatabase()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            program.Exec(ProgramBehindTheCheck.LocalDatabase, "insert into site (site_code, name, user_tag_ident) values (@site, 'Plant', 'Plant')", "@site", ProgramBehindTheCheck.SiteCode)
+            ' No local database folder yet under DataSync\db, as installed.
+            Dim folder = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "db", "MCEGold_FT")
+            Try
+                Dim boxes = SyncThroughTheWindow(program, "BtnClearDB", False)
+
+                Assert.Equal({"Clear Local Data|There are no assets on your local database. Do you still want to clear the local database?",
+                              "Database Cleared|Local Database has been cleared. Please restart the DataSync."}, boxes)
+                Assert.True(File.Exists(Path.Combine(folder, "belmemex_db_ft.mdf")))
+                Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from site")))
+            Finally
+                If Directory.Exists(folder) Then Directory.Delete(folder, True)
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>The asset selected in the site navigator.</summary>
     Private Shared Sub SelectAsset(program As ProgramBehindTheCheck, asset As String, name As String)
         program.Form.activeSelection.NodeType = "asset"
@@ -257,7 +279,7 @@ Public Class DataSyncTests
                     File.WriteAllText(sync_record, shipped_record)
                 End Try
             End Sub,
-            Function(caption, text) DialogResult.OK)
+            Function(caption, text) If(text.StartsWith("There are no assets"), DialogResult.Yes, DialogResult.OK))
         ' The window is closed and the main window usable again.
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.GetType().Name = "FrmDataSyncNew")
         Assert.True(program.Form.Enabled)
