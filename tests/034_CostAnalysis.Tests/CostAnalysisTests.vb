@@ -131,7 +131,7 @@ Public Class CostAnalysisTests
     Public Sub ReplacementSearch_FindsTheMotorsWithinTheGivenRanges()
         Using w As New MainWindow
             Dim spare = w.SelectNewAsset("Spare motor 60 HP")
-            Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}, {11, 95.0}, {12, 1.15}, {6, 0.86}, {4, 60}})
+            Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 60}, {7, 44.8}, {10, 70}, {13, 1780}, {11, 95.0}, {12, 1.15}, {6, 0.86}, {31, 60}})
             Dim small = w.SelectNewAsset("Fan motor 10 HP")
             Nameplate(w, small, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 10}, {7, 7.5}, {10, 12}, {13, 1780}})
             ' The motor to replace is the one selected last. Every listed motor has its kW and FLA: the results window stops
@@ -163,9 +163,8 @@ Public Class CostAnalysisTests
     <Fact>
     Public Sub PrintReport_ShowsTheCostAnalysisReportsPreview()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             Dim tabs As TabControl = MainWindow.Member(form, "tc_MotorReplacementTabControl")
             tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).First(Function(p) p.Name = "tp_costanalysis")
@@ -180,9 +179,8 @@ Public Class CostAnalysisTests
     <Fact>
     Public Sub InterestRate_IsTakenAsAPercent_AndKeptWhenItsBoxIsLeft()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {4, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             Dim rate As TextBox = MainWindow.Member(form, "tbox_interestRate")
             rate.Text = "6"
