@@ -128,6 +128,7 @@ Partial Public Class FormNamePlateChild
       Return
     End Try
     PanelMiddle.Controls.AddRange(New Control() {_tabControl})
+    _tabControl.Dock = DockStyle.Fill
     buttonApply.Enabled = _editRights
     buttonOk.Enabled = _editRights
   End Sub
