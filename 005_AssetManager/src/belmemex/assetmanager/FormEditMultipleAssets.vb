@@ -67,6 +67,8 @@ Namespace belmemex.assetmanager
             LoadToolBarButton(1, MultiLang.Translate("Set to Local"), "settolocal")
             LoadToolBarButton(2, MultiLang.Translate("Set to User Template"), "settouser")
             ListView1.Items.Clear()
+            ListView1.Columns.Add(MultiLang.Translate("Asset"), 250)
+            ListView1.Columns.Add(MultiLang.Translate("Warning Template"), 250)
             For Each row As DataRow In asset_ds.Tables("asset").Rows
                 Dim item As New ListViewItem(row("user_tag_ident").ToString)
                 item.SubItems.Add(TemplateName)
