@@ -8,12 +8,19 @@ Public Class TestHistoryTests
         Using program As New ProgramBehindTheCheck()
             NewMotorWithTwoPowerTests(program)
             Dim listed As String() = Nothing
+            Dim sheet_share As Double
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    listed = Columns(PowerSheet(OpenPowerHistory(program)))
+                    Dim history = OpenPowerHistory(program)
+                    Dim spread As Control = PowerSheet(history)
+                    listed = Columns(spread)
+                    ' The sheet's share of the window the user sees it in.
+                    sheet_share = spread.Width * spread.Height / (history.ClientSize.Width * history.ClientSize.Height)
                 End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
+            ' The tabs and their sheet fill most of the window, beside the nameplate column and under the button bar.
+            Assert.InRange(sheet_share, 0.5, 1.0)
             Assert.Empty(shown)
         End Using
     End Sub
