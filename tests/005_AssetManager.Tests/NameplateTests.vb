@@ -41,14 +41,15 @@ Public Class NameplateTests
         End Using
     End Sub
 
+    ''' <summary>The box lies wholly in its page, the pages' panel and its window (the window's place among the others aside).</summary>
     Private Shared Function WhollyShown(box As Control) As Boolean
         Dim area = box.RectangleToScreen(box.ClientRectangle)
         Dim parent = box.Parent
-        While parent IsNot Nothing
+        Do
             If Not parent.RectangleToScreen(parent.ClientRectangle).Contains(area) Then Return False
+            If parent Is box.FindForm() Then Return True
             parent = parent.Parent
-        End While
-        Return True
+        Loop
     End Function
 
 End Class
