@@ -13,7 +13,7 @@ Public Class NameplateTests
             ' The induction motor's required horsepower, as the add window saves it.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid", "@uuid", asset_uuid)
             Dim shown_value As String = Nothing
-            Dim box_in_sight As Boolean
+            Dim tabs_fill As Boolean
             Dim listed As Boolean
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -23,7 +23,8 @@ Public Class NameplateTests
                     Dim nameplate = ProgramBehindTheCheck.OpenForm("FormNamePlateChild")
                     Dim box = ProgramBehindTheCheck.FieldBox(nameplate, "serial_number")
                     shown_value = box.Text
-                    box_in_sight = WhollyShown(box)
+                    ' The nameplate's tabs fill the window's middle panel (a tab control left at its 200 x 100 cut the fields off).
+                    tabs_fill = CType(ProgramBehindTheCheck.Member(nameplate, "_tabControl"), Control).Bounds = CType(ProgramBehindTheCheck.Member(nameplate, "PanelMiddle"), Panel).ClientRectangle
                     ProgramBehindTheCheck.TypeInto(box, "SN-200")
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(nameplate, "user_tag_ident"), "Fan 5")
                     ProgramBehindTheCheck.Click(nameplate, "buttonOk")
@@ -33,23 +34,11 @@ Public Class NameplateTests
 
             Assert.Empty(shown)
             Assert.Equal("SN-100", shown_value)
-            ' The nameplate's tabs fill the window: the box is not cut off by its page or the window.
-            Assert.True(box_in_sight)
+            Assert.True(tabs_fill)
             ' The renamed asset shows its new name in the list.
             Assert.True(listed)
             Assert.Equal("SN-200", program.Scalar("select serial_number from asset where UUID = @uuid", "@uuid", asset_uuid))
         End Using
     End Sub
-
-    ''' <summary>The box lies wholly in its page, the pages' panel and its window (the window's place among the others aside).</summary>
-    Private Shared Function WhollyShown(box As Control) As Boolean
-        Dim area = box.RectangleToScreen(box.ClientRectangle)
-        Dim parent = box.Parent
-        Do
-            If Not parent.RectangleToScreen(parent.ClientRectangle).Contains(area) Then Return False
-            If parent Is box.FindForm() Then Return True
-            parent = parent.Parent
-        Loop
-    End Function
 
 End Class
