@@ -13,6 +13,7 @@ Public Class NameplateTests
             ' The induction motor's required horsepower, as the add window saves it.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid", "@uuid", asset_uuid)
             Dim shown_value As String = Nothing
+            Dim tabs_fill As Boolean
             Dim listed As Boolean
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -22,6 +23,8 @@ Public Class NameplateTests
                     Dim nameplate = ProgramBehindTheCheck.OpenForm("FormNamePlateChild")
                     Dim box = ProgramBehindTheCheck.FieldBox(nameplate, "serial_number")
                     shown_value = box.Text
+                    ' The nameplate's tabs fill the window's middle panel (a tab control left at its 200 x 100 cut the fields off).
+                    tabs_fill = CType(ProgramBehindTheCheck.Member(nameplate, "_tabControl"), Control).Bounds = CType(ProgramBehindTheCheck.Member(nameplate, "PanelMiddle"), Panel).ClientRectangle
                     ProgramBehindTheCheck.TypeInto(box, "SN-200")
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(nameplate, "user_tag_ident"), "Fan 5")
                     ProgramBehindTheCheck.Click(nameplate, "buttonOk")
@@ -31,6 +34,7 @@ Public Class NameplateTests
 
             Assert.Empty(shown)
             Assert.Equal("SN-100", shown_value)
+            Assert.True(tabs_fill)
             ' The renamed asset shows its new name in the list.
             Assert.True(listed)
             Assert.Equal("SN-200", program.Scalar("select serial_number from asset where UUID = @uuid", "@uuid", asset_uuid))
