@@ -1544,6 +1544,7 @@ GO
 
 CREATE TABLE [dbo].[ref_belmemex_event_type] (
     [UUID] uniqueidentifier NOT NULL,
+    [event_type_name] nvarchar(255) NULL,
     CONSTRAINT [PK_ref_belmemex_event_type] PRIMARY KEY CLUSTERED ([UUID])
 ) ON [PRIMARY]
 GO
@@ -2800,4 +2801,49 @@ INSERT INTO [dbo].[ref_belmemex_rights_id] ([right_id], [right_group_id], [name]
     (60, 1, 'procstruct_layout', 'Plant layout', 60, 0), (61, 5, 'setcc', 'Set cc', 61, 0), (62, 2, 'testSetup', 'Test setup', 62, 0),
     (63, 2, 'testSetupEdit', 'Edit test setup', 63, 0), (64, 1, 'writeasset', 'Write assets', 64, 0), (65, 5, 'EditInvestigation', 'Edit investigations', 65, 0),
     (66, 6, 'AgentComponent', 'Account component', 66, 0)
+-- Issue 44, EMAX: the probe the shipped calibration files name (019 EmaxCal.xml, emaxprb.xml: index 1, 'Probe 1'),
+-- which the test set-up's probe list offers (032 q_belmemex_test_probe).
+INSERT INTO [dbo].[ref_belmemex_probes] ([probe_id], [name]) VALUES (1, 'Probe 1')
+-- The AC in-rush (test type 12): the set-up items its test selection panels and capture read besides line frequency,
+-- CT and capture length (019 FormTestSelectController Load_PanelPotentialTrans/PhaseConfig/InRushTop/InrushPreTrigger,
+-- PowerTest getTestSetUp): PT 7, phase configuration 8, channel 4 (I1-I3 as 0-2), pre-trigger length 6, trigger
+-- type 2, trigger factor 3, as ts 40-45.
+INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (4, 'Channel Number', 'Channel Number', 'CH', 1)
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (7, 12, 40, 1, 'BELMEMEX', 1, 1, 7, 4, 1, 0, 1, 10000), (8, 12, 41, 1, 'BELMEMEX', 1, 1, 8, 5, 1, 0, 0, 1), (4, 12, 42, 1, 'BELMEMEX', 1, 1, 4, 6, 1, 0, 0, 2), (6, 12, 43, 1, 'BELMEMEX', 1, 1, 6, 7, 1, 0, 1, 10), (2, 12, 44, 1, 'BELMEMEX', 1, 1, 2, 8, 1, 0, 0, 1), (3, 12, 45, 1, 'BELMEMEX', 1, 1, 3, 9, 1, 0, 1, 10)
+INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (4, '0', 1, 25, 'I1'), (4, '1', 2, 26, 'I2'), (4, '2', 3, 27, 'I3')
+-- The induction motor's PdMAEYE channel (005 FormEditSegment's link to an EAM): its SCM slot default (current on
+-- slot 1 of the stator), its single-mode mapping, and its global channel test set-up (ts_belmemex_global 1, by the
+-- system agent) with the channel set-up items of the power test, CT (1) and PT (7), as channel ts 1 and 2.
+INSERT INTO [dbo].[ref_belmemex_scm_asset_config_defaults] ([belmemex_as_type_id], [application_type], [belmemex_as_sect_id], [slot], [has_drive]) VALUES (1, 'current', 1, '1', '0')
+INSERT INTO [dbo].[ref_belmemex_channel_mapping] ([belmemex_as_type_id], [multi_mode], [belmemex_channel_mapping], [enable_mapping]) VALUES (1, '1', 'M1', '1')
+INSERT INTO [dbo].[ts_belmemex_global] ([belmemex_g_ts_id], [belmemex_as_type_id], [by_agent_uuid]) VALUES (1, 1, '00000000-0000-0000-0000-000000000001')
+INSERT INTO [dbo].[ref_belmemex_channel_ts_setup] ([ts_nc_id], [channel_ts_id], [eu_db_site], [eu_db_id], [eu_type_code], [test_type_id], [belmemex_as_sect_id], [ordering_seq]) VALUES (1, 1, 'BELMEMEX', 1, 1, 13, 1, 1), (7, 2, 'BELMEMEX', 1, 1, 13, 1, 2)
+INSERT INTO [dbo].[ts_belmemex_channel_global_num_data] ([belmemex_channel_g_ts_id], [channel_ts_id]) VALUES (1, 1), (1, 2)
+-- Issue 44, messaging (043, 025): the message classes (1 asset notes, 2 event messages) and types by the numbers of
+-- 043 messageTypes, each in its class; the message characteristics (q_belmemex_msg_chr_tmp / _num_tmp, by
+-- belmemex_msg_nc_type_id): 1 the section and 2 the test type of a diagnostic note (FormCompose.SaveNotesInfo), the
+-- section of a warning settings change, the test type of a pretest note (005 createPreTestMsg), and the numeric 3, the
+-- new health level of a health level change (composeHealthLevelChangeMsg).
+INSERT INTO [dbo].[ref_belmemex_msg_class] ([msg_class_id], [description]) VALUES (1, 'Asset'), (2, 'Event')
+INSERT INTO [dbo].[ref_belmemex_msg_type] ([msg_type_id], [msg_type_name]) VALUES (1, 'Diagnostic'), (2, 'Alarm Detection'), (3, 'Fault Detection'), (4, 'Fault Report'), (5, 'Repair Report'), (6, 'Warning Settings Change'), (7, 'Health Level Change'), (8, 'Pretest Note'), (9, 'Asset Schedule'), (10, 'Segment Schedule'), (11, 'Schedule Audit'), (12, 'Event Message')
+INSERT INTO [dbo].[ref_belmemex_msg_group] ([msg_type_id], [msg_class_id]) VALUES (1, 1), (2, 1), (3, 1), (4, 1), (5, 1), (6, 1), (7, 1), (8, 1), (9, 1), (10, 1), (11, 1), (12, 2)
+INSERT INTO [dbo].[ref_belmemex_msg_nc_type] ([belmemex_msg_nc_type_id], [eu_db_site], [eu_db_id], [eu_type_code], [num_or_chr]) VALUES (1, 'BELMEMEX', 1, 1, 'C'), (2, 'BELMEMEX', 1, 1, 'C'), (3, 'BELMEMEX', 1, 1, 'N')
+INSERT INTO [dbo].[ref_belmemex_grp_msg_nc_type] ([belmemex_msg_nc_type_id], [msg_type_id]) VALUES (1, 1), (2, 1), (1, 6), (3, 7), (2, 8)
+-- The pretest notes a new asset gets (043 insertNewAssetMsgs, 005 createPreTestMsg), for the standard test and the power test.
+INSERT INTO [dbo].[ref_belmemex_pre_test_msgs] ([test_type_id], [message]) VALUES (5, 'Check the test leads and that the motor is de-energized.'), (13, 'Check the current clamps before the power test.')
+-- The schedule audit states (043 FormAudit, 031 scheduler; 13, completed, the one offered in the message inbox).
+INSERT INTO [dbo].[ref_belmemex_schedule_audit_type] ([sched_audit_db_site], [sched_audit_db_id], [sched_audit_type_code], [name], [lc_isUsed]) VALUES ('0000000000000000', 0, 12, 'Pending', 1), ('0000000000000000', 0, 13, 'Completed', 1)
+-- The event types of the EAC's event messages, with the name the Message Center's event list shows (event_type_name).
+INSERT INTO [dbo].[ref_belmemex_event_type] ([UUID], [event_type_name]) VALUES ('E7E00000-0000-4000-8000-000000000001', 'Asset test due at [Site Name]'), ('E7E00000-0000-4000-8000-000000000002', 'Agent schedule changed'), ('E7E00000-0000-4000-8000-000000000003', 'Asset alarm'), ('E7E00000-0000-4000-8000-000000000004', 'Asset all clear')
+-- The induction motor's fault zones (getBelmeMexFaultZoneList) and the default texts a new warning template copies
+-- (043 insertNewUserAATmpMsgs): a description and an alarm recommendation for each zone, a description for each
+-- measurement type of its warning settings (82 voltage imbalance, 19 current imbalance).
+INSERT INTO [dbo].[ref_belmemex_asset_faultzone_type] ([faultzone_id], [belmemex_as_type_id]) VALUES (1, 1), (2, 1), (3, 1), (5, 1), (6, 1)
+INSERT INTO [dbo].[ref_belmemex_faultzone_desc] ([faultzone_id], [belmemex_as_type_id], [description]) VALUES (1, 1, 'Stator windings and their turn-to-turn insulation.'), (2, 1, 'Insulation of the windings to ground.'), (3, 1, 'Connections and cables from the motor control center to the motor.'), (5, 1, 'Air gap between rotor and stator.'), (6, 1, 'Quality of the supply voltage.')
+INSERT INTO [dbo].[ref_belmemex_faultzone_rec] ([faultzone_id], [belmemex_as_type_id], [severity_rank], [recommendation]) VALUES (1, 1, '10', 'Test the stator windings and plan a rewind.'), (2, 1, '10', 'Dry or clean the windings and test the insulation again.'), (3, 1, '10', 'Check and tighten the connections.'), (5, 1, '10', 'Check the bearings and the rotor alignment.'), (6, 1, '10', 'Check the supply voltages and their balance.')
+INSERT INTO [dbo].[ref_belmemex_mloc_base_type_desc] ([belmemex_mloc_base_type_id], [belmemex_as_type_id], [description]) VALUES (82, 1, 'Voltage imbalance between the phases.'), (19, 1, 'Current imbalance between the phases.')
+-- The induction motor's MCE warning point (005 Manage Models shows the first technology's points first and selects its
+-- first, FormManageModels.4): the resistive imbalance (4) of the standard test on the stator, settable from 0 to 100 %.
+INSERT INTO [dbo].[ref_belmemex_aa_meas_loc] ([belmemex_as_sect_id], [belmemex_mloc_id], [belmemex_mloc_type_id], [min_value], [max_value], [decimal_point]) VALUES (1, 4, 4, 0, 100, 2)
+INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_mloc_type_id], [ordering_seq]) VALUES (1, 4, 3)
 GO

@@ -6,9 +6,7 @@ Public Class AssetSummaryTests
     Public Sub Summary_OfATestedMotor_ShowsItsLastTestAndFaultZone()
         Using program As New ProgramBehindTheCheck()
             Dim asset_uuid = program.NewAsset("Motor 7", program.NewFolder("Line 2"))
-            Dim location = Guid.NewGuid
-            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 82, @site, @asset, 1, 'BELMEMEX', 1, 82, @site, 1)",
-                         "@uuid", location, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+            Dim location = program.Location(asset_uuid, 82)
             program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, lc_test_status, UUID, rstat_type_code) values (@asset, '2026-12-01 10:00:00', 13, 1, @site, 2, 1, @uuid, 1)",
                          "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString)
             program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, '2026-12-01 10:00:00', 0, 1.5, 'BELMEMEX', 1, 1)",

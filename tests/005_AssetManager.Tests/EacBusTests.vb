@@ -47,9 +47,7 @@ Public Class EacBusTests
                              "@asset", motor, "@at", "2026-12-14 10:0" & 5 * i & ":00", "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString)
             Next
             For Each mloc In {6, 9, 69, 70}
-                Dim location = Guid.NewGuid
-                program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @asset, 1, 'BELMEMEX', 1, @mloc, @site, 1)",
-                             "@uuid", location, "@mloc", mloc, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(motor))
+                Dim location = program.Location(motor, mloc)
                 For i = 0 To 1
                     program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, @at, 0, @value, 'BELMEMEX', 1, 1)",
                                  "@site", ProgramBehindTheCheck.SiteCode, "@location", location, "@at", "2026-12-14 10:0" & 5 * i & ":00", "@value", mloc + i + 0.5)

@@ -17,12 +17,8 @@ Public Class EamLinkTests
             program.Exec("insert into eac_on_site (eac_UUID, site_code) values (@uuid, @site)", "@uuid", eac_uuid, "@site", ProgramBehindTheCheck.SiteCode)
             program.Exec("insert into eam (UUID, user_tag_ident, serial, multi_mode, user_serial, conn_info, rstat_type_code, eam_status) values (@uuid, 'Pump EAM', 'EM-1001', '1', 'P-01', '127.0.0.1', 1, 0)", "@uuid", eam_uuid)
             program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid, rstat_type_code) values (@eam, @eac, 1)", "@eam", eam_uuid, "@eac", eac_uuid)
-            ' The induction motor's channel set-up: its SCM slot defaults, single-mode mapping and global test set-up items 11 and 12.
-            program.Exec("insert into ref_belmemex_scm_asset_config_defaults (belmemex_as_type_id, application_type, belmemex_as_sect_id, slot, has_drive) values (1, 'current', 1, '1', '0')")
-            program.Exec("insert into ref_belmemex_channel_mapping (belmemex_as_type_id, multi_mode, belmemex_channel_mapping, enable_mapping) values (1, '1', 'M1', '1')")
-            program.Exec("insert into ts_belmemex_global (belmemex_g_ts_id, belmemex_as_type_id) values (5, 1)")
-            program.Exec("insert into ts_belmemex_channel_global_num_data (belmemex_channel_g_ts_id, channel_ts_id) values (5, 11), (5, 12)")
-
+            ' The induction motor's channel set-up is the schema's: its SCM slot default, single-mode mapping and global channel
+            ' test set-up items 1 and 2.
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.SelectFolder(folder)
@@ -40,7 +36,7 @@ Public Class EamLinkTests
             Assert.Equal(1, CInt(program.Scalar("select count(*) from eam_on_segment where segment_UUID = @segment and eam_uuid = @eam", "@segment", folder, "@eam", eam_uuid)))
             Dim channel = program.Scalar("select channel_UUID from channel_on_segment where segment_UUID = @segment and asset_assignment = '1'", "@segment", folder).ToString
             Assert.Equal(1, CInt(program.Scalar("select count(*) from channel where UUID = @uuid and belmemex_as_type_id = 1 and multi_mode = '1'", "@uuid", channel)))
-            Assert.Equal("11,12", program.Scalar("select group_concat(channel_ts_id) from (select channel_ts_id from ts_channel_num_data where channel_UUID = @uuid order by channel_ts_id)", "@uuid", channel).ToString)
+            Assert.Equal("1,2", program.Scalar("select group_concat(channel_ts_id) from (select channel_ts_id from ts_channel_num_data where channel_UUID = @uuid order by channel_ts_id)", "@uuid", channel).ToString)
             Assert.Equal(2, CInt(program.Scalar("select count(*) from ts_channel_test_location where channel_UUID = @uuid", "@uuid", channel)))
         End Using
     End Sub

@@ -103,8 +103,6 @@ Public Class ModelManagerTests
             modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
             ' The signed-in user, as the database holds him.
             program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
-            ' A second motor type, with no warning levels of its own: its folder, the tree's last, is the one chosen when the window opens.
-            program.Exec("insert into ref_BelmeMex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (2, 'BELMEMEX', 2, 2, 1, 'Synchronous Motor')")
             Dim limits As New List(Of String)
 
             Dim shown = MessageBoxAnswerer.Run(
@@ -116,7 +114,7 @@ Public Class ModelManagerTests
                     tree.SelectedNode = tree.Nodes(0).Nodes(0)
                     Application.DoEvents()
                     ' ... and its technology's tab, which holds the warning points (the first, VoltLtLFundRMSImbal_13, is chosen).
-                    Dim points = ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelAATabControl"), Control)).Single(Function(l) l.Items.Count > 0)
+                    Dim points = ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelAATabControl"), Control)).Single(Function(l) l.Items.Cast(Of ListViewItem)().Any(Function(i) i.Text = "VoltLtLFundRMSImbal_13"))
                     CType(points.Parent.Parent, TabControl).SelectedTab = CType(points.Parent, TabPage)
                     Application.DoEvents()
                     For Each box_name In {"TextBoxAlertAbove1", "TextBoxAlertBelow2", "TextBoxAlarmAbove5", "TextBoxAlarmBelow6"}
@@ -137,12 +135,8 @@ Public Class ModelManagerTests
             program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
             Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
             modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
-            ' The signed-in user and a second motor type, as in the warning limits test (the window's selection lists need them).
+            ' The signed-in user, as in the warning limits test (the window's selection lists need him).
             program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
-            program.Exec("insert into ref_BelmeMex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) values (2, 'BELMEMEX', 2, 2, 1, 'Synchronous Motor')")
-            ' A warning point on the first technology's tab too (MCE's AC Standard also measuring the voltage imbalance): the window selects
-            ' the first list with points, and Mono keeps no selection in a list on a tab never shown (EMAX's, behind MCE's).
-            program.Exec("insert into ref_belmemex_test_mloc (belmemex_mloc_id, belmemex_as_sect_id, test_type_id, ordering_seq, mim_tech_id) values (82, 1, 5, 1, 1)")
             Dim seen As New List(Of String)
 
             Dim shown = MessageBoxAnswerer.Run(
@@ -164,9 +158,13 @@ Public Class ModelManagerTests
 
             Assert.Empty(shown)
             ' The test locations the window gave the model (one a test and section of its type), stored under the model's test setup record.
-            Assert.Equal(13L, CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
-            ' Read back when the model is chosen: the MCE tests, the first chosen, and the test location stored for it among its type's items.
-            Assert.Equal({"AC Standard*", "Polarization Index", "RIC", "Step Voltage", "Motor Control Center"}, seen)
+            Assert.Equal(CLng(program.Scalar("select count(*) from ref_belmemex_sect_test_type where belmemex_as_type_id = 1")),
+                         CLng(program.Scalar("select count(*) from ts_user_test_location l join model m on m.lc_ts_tmp_id = l.user_g_ts_id where m.user_tag_ident = @name", "@name", "Fan 75 hp")))
+            ' Read back when the model is chosen: the MCE tests of the type (AC Standard, Polarization Index, RIC, Step Voltage, ...),
+            ' the first chosen, and the test location stored for it among its type's items.
+            Dim mce_tests = CStr(program.Scalar("select group_concat(test_name, '|') from (select t.test_name from ref_belmemex_sect_test_type s join ref_belmemex_test_type t on t.test_type_id = s.test_type_id where s.belmemex_as_type_id = 1 and s.belmemex_tech_class_id = 1 order by s.test_ordering_seq)")).Split("|"c)
+            Assert.Equal("AC Standard", mce_tests(0))
+            Assert.Equal(mce_tests.Select(Function(t, i) If(i = 0, t & "*", t)).Concat({"Motor Control Center"}), seen)
         End Using
     End Sub
 

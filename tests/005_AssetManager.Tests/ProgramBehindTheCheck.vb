@@ -172,6 +172,11 @@ Public NotInheritable Class ProgramBehindTheCheck
         Application.DoEvents()
     End Sub
 
+    ''' <summary>The asset's measurement location of a result (belmemex_mloc_id), which the asset got when it was made.</summary>
+    Public Function Location(asset_uuid As String, mloc_id As Integer) As Guid
+        Return CType(Scalar("select UUID from meas_location where asset_UUID = @asset and lc_belmemex_mloc_id = @mloc", "@asset", New Guid(asset_uuid), "@mloc", mloc_id), Guid)
+    End Function
+
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function

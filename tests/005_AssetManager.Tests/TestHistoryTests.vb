@@ -99,9 +99,7 @@ Public Class TestHistoryTests
         Dim folder = program.NewFolder("Line 2")
         Dim asset_uuid = program.NewAsset("Motor 7", folder)
         ' The asset's measurement location of the power test's first result (line-to-line voltage, mloc 87).
-        Dim location = Guid.NewGuid
-        program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, 87, @site, @asset, 1, 'BELMEMEX', 1, 87, @site, 1)",
-                     "@uuid", location, "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+        Dim location = program.Location(asset_uuid, 87)
         ' Two power tests (type 13, section 1, EMAX, at the motor control center) with their voltage, as a saved test leaves them.
         For Each test In {({"2026-12-01 10:00:00", "41.5"}), ({"2026-12-10 10:00:00", "43.25"})}
             program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, @gmt, 13, 1, @site, 2, 1, 0, 1, @uuid, @agent, @site, 1, 1)",

@@ -21,7 +21,7 @@ Public Class TestSelectionTests
                 End Sub)
 
             Assert.Empty(shown)
-            Assert.Equal({"5", "Check the cable.", "True"}, opened)
+            Assert.Equal({"5", "Check the test leads and that the motor is de-energized.", "True"}, opened)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from asset_msgs where asset_UUID = @uuid", "@uuid", asset_uuid)))
         End Using
     End Sub
@@ -51,7 +51,7 @@ Public Class TestSelectionTests
                 End Sub)
 
             Assert.Empty(shown)
-            Assert.Equal({"Check the cable.", "Check the cable and the earth."}, notes)
+            Assert.Equal({"Check the test leads and that the motor is de-energized.", "Check the cable and the earth."}, notes)
         End Using
     End Sub
 
@@ -65,12 +65,11 @@ Public Class TestSelectionTests
             program.Form.ReloadPreferences()
             program.Form.activeSelection.hardWare.ZNumber = "0"
             program.Form.getComponentRef("MCERunNet").Setup()
-            ' Its rated volts (9), amps (8) and frequency (10), which the MCE scales its readings by, and its test location of the AC Standard test.
-            For Each plate In {({9, 460}), ({8, 50}), ({10, 60})}
-                program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
-                             "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq) values (@id, 3, 'BELMEMEX', 1, 1, @id, @id);" &
-                             "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, 1)",
-                             "@id", plate(0), "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@value", plate(1))
+            ' Its nameplate as typed in the Nameplate tab (460 V, 50 HP, 60 A full load: items 9, 8 and 10, which the MCE scales its
+            ' readings by, stored under codes 98, 96 and 115 with their units), and its test location of the AC Standard test.
+            For Each plate In {({98, 244, 460}), ({96, 243, 50}), ({115, 245, 60})}
+                program.Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @code, '0000000000000000', 1, @site, @value, '0000000000000000', 0, @eu, 1)",
+                             "@code", plate(0), "@eu", plate(1), "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@value", plate(2))
             Next
             program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 5, 1, 1, 1, 1)", "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode)
             Dim shown = MessageBoxAnswerer.Run(
@@ -89,20 +88,12 @@ Public Class TestSelectionTests
         End Using
     End Sub
 
-    ''' <summary>An asset in a folder of the site, selected, with the pre-test note of the AC Standard test (5) defined; practice mode, the right to test.</summary>
+    ''' <summary>An asset in a folder of the site, selected (the schema holds the pre-test note of its AC Standard test, 5); practice mode, the right to test.</summary>
     Private Function SeedAssetWithPreTestNote(program As ProgramBehindTheCheck) As String
         ' The site's enterprise and site numbers (the messages' keys are made from them); the system agent, author of the pre-test notes.
         program.Exec("update site set enterprise_id = 1, site_id = 1 where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)
         program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values ('00000000-0000-0000-0000-000000000000', 'BelmeMex', '000003F0066FD34F', 0, 1, '000003F0066FD34F', 1)")
         program.Exec("insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code) values ('00000000-0000-0000-0000-000000000000', 'belmemex', 'BelmeMex', '', 1)")
-        ' Pre-test notes (asset messages of type 8, their test type as text characteristic 2) and the note of the AC Standard test (5).
-        program.Exec("insert into ref_belmemex_msg_class (msg_class_id, description) values (1, 'Asset')")
-        program.Exec("insert into ref_belmemex_msg_type (msg_type_id, msg_type_name) values (8, 'Pretest Note')")
-        program.Exec("insert into ref_belmemex_msg_group (msg_type_id, msg_class_id) values (8, 1)")
-        program.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, name) values ('R', 1, 0, 'Text')")
-        program.Exec("insert into ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) values (2, 'R', 0, 1, 'C')")
-        program.Exec("insert into ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) values (2, 8)")
-        program.Exec("insert into ref_belmemex_pre_test_msgs (test_type_id, message) values (5, 'Check the cable.')")
         ' What the check and the login give: the licence's tables (nothing locked out), practice mode, the right to test.
         program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
         program.Form.activeSelection.isPractice = 1

@@ -12,7 +12,6 @@ Public Class CorrectionTests
     Public Sub SavedPowerTest_WithACorrectedPTRatioAndSwappedCurrents_IsRecalculatedAndStored()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 3")
-            program.AddMeasurementLocations(uuid)
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode

@@ -13,12 +13,8 @@ Public Class DemandTestDataTests
     Public Sub TestOnDemand_IsOfTheSelectedAsset_WithItsNameplate()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 4")
-            ' The asset's nameplate horsepower (item 8, in the nameplate group of its asset type), 200 HP.
-            program.Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate');" &
-                         "insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (8, 8, 'BELMEMEX', 1, 'N');" &
-                         "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (8, 1, 'BELMEMEX', 1, 1, 1, 1, 1);" &
-                         "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, 8, 'BELMEMEX', 1, @site, 200, '0000000000000000', 0, 1, 1)",
-                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            ' The asset's nameplate horsepower (item 8, stored under type code 96), 200 HP.
+            program.AddNameplateValue(uuid, 96, 243, 200)
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode

@@ -12,10 +12,8 @@ Public Class DemodTestTests
         Using program As New ProgramBehindTheCheck
             ' A motor in a folder of the site, with its measurement locations.
             Dim uuid = NewAssetThroughPdl(program.Pdl, "Motor 15", ProgramBehindTheCheck.SiteCode, Guid.NewGuid.ToString.ToUpper)
-            program.AddMeasurementLocations(uuid)
             ' Its demodulation test's set-up (test type 15): probe 1, a 60 Hz line, a CT of 1 (set-up items 18 and 19).
-            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-                         "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each item In {({18, 60}), ({19, 1})}
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
@@ -129,15 +127,11 @@ Public Class DemodTestTests
         End Using
     End Sub
 
-    ''' <summary>The motor's nameplate (items of the nameplate group of its asset type): 60 Hz, 1770 rpm, 20 A full load (the
-    ''' board's motor runs at full load: its 1 Hz slip gives 1770 rpm).</summary>
+    ''' <summary>The motor's nameplate: 60 Hz, 1770 rpm, 20 A full load (the board's motor runs at full load: its 1 Hz slip
+    ''' gives 1770 rpm).</summary>
     Friend Shared Sub AddNameplate(program As ProgramBehindTheCheck, uuid As String)
-        program.Exec("insert into ref_belmemex_groups (group_id, np_ordering_seq, group_name) values (1, 1, 'Nameplate')")
-        For Each item In {({31, 60}), ({13, 1770}), ({10, 20})}
-            program.Exec("insert into ref_belmemex_as_nc_type (belmemex_as_nc_type_id, anc_type_code, anc_db_site, anc_db_id, num_or_chr) values (@id, @id, 'BELMEMEX', 1, 'N');" &
-                         "insert into ref_belmemex_grp_as_nc_type (belmemex_as_nc_type_id, group_id, as_db_site, as_db_id, as_type_code, ordering_seq, np_sum_ordering_seq, belmemex_as_type_id) values (@id, 1, 'BELMEMEX', 1, 1, @id, @id, 1);" &
-                         "insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @id, 'BELMEMEX', 1, @site, @value, '0000000000000000', 0, 1, 1)",
-                         "@id", item(0), "@value", item(1), "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-        Next
+        program.AddNameplateValue(uuid, 4, 247, 60)
+        program.AddNameplateValue(uuid, 123, 246, 1770)
+        program.AddNameplateValue(uuid, 115, 245, 20)
     End Sub
 End Class

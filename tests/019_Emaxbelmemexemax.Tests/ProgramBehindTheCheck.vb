@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.Reflection
 Imports SqlServerStandIn
 Imports UI.belmemex.ui
@@ -57,16 +56,14 @@ Public NotInheritable Class ProgramBehindTheCheck
         Return NewAssetThroughPdl(Pdl, name, SiteCode, Folder)
     End Function
 
-    ''' <summary>The asset's measurement locations, one for each location the reference tables give a test of its motor section.</summary>
-    Public Sub AddMeasurementLocations(asset_uuid As String)
-        Dim locations As New DataTable
-        Using c As New SqlConnection(_server.ConnectionString(DatabaseName)), a As New SqlDataAdapter("select distinct m.belmemex_mloc_id, m.ml_db_site, m.ml_db_id, m.ml_type_code from ref_belmemex_test_mloc t inner join ref_belmemex_meas_loc m on t.belmemex_mloc_id = m.belmemex_mloc_id", c)
-            a.Fill(locations)
-        End Using
-        For Each l As DataRow In locations.Rows
-            Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) values (@uuid, @mloc, @site, @asset, 1, @ml_site, @ml_id, @ml_type, @site, 1)",
-                 "@uuid", Guid.NewGuid, "@mloc", l("belmemex_mloc_id"), "@site", SiteCode, "@asset", New Guid(asset_uuid), "@ml_site", l("ml_db_site"), "@ml_id", l("ml_db_id"), "@ml_type", l("ml_type_code"))
-        Next
+    ''' <summary>
+    ''' A value typed in the asset's Nameplate tab, as the add-asset window stores it (asset_num_data): under the type code
+    ''' of its field and the field's unit (the schema's motor nameplate: 96 HP, 98 volts, 115 full-load amps, 123 speed, 4
+    ''' line frequency, units 243-247 of site 0000000000000000).
+    ''' </summary>
+    Public Sub AddNameplateValue(asset_uuid As String, an_type_code As Integer, eu_type_code As Integer, value As Double)
+        Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @code, '0000000000000000', 1, @site, @value, '0000000000000000', 0, @eu, 1)",
+             "@asset", New Guid(asset_uuid), "@code", an_type_code, "@site", SiteCode, "@value", value, "@eu", eu_type_code)
     End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object

@@ -13,7 +13,6 @@ Public Class ReportChartTests
         Using program As New ProgramBehindTheCheck
             ' The motor in a site folder, as the asset list the report loads it from holds it.
             Dim uuid = NewAssetThroughPdl(program.Pdl, "Motor 1", ProgramBehindTheCheck.SiteCode, Guid.NewGuid.ToString.ToUpper)
-            program.AddMeasurementLocations(uuid)
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode

@@ -14,7 +14,6 @@ Public Class SavedPowerTestTests
     Public Sub PowerTest_CalculatedFromItsCounts_IsSavedOnTheAssetsMeasurementLocations()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 1")
-            program.AddMeasurementLocations(uuid)
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode

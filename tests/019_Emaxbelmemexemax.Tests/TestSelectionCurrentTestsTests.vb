@@ -10,8 +10,6 @@ Public Class TestSelectionCurrentTestsTests
     Public Sub CurrentTests_FromTheTestSelection_OpenTheirWindows()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 14")
-            program.AddMeasurementLocations(uuid)
-            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1')")
             DemodTestTests.AddNameplate(program, uuid)
             program.Emax.loadConfigEmaxXml()
             ' The DC power's PT of 1 and the in-rush's 15 s capture (set-up items 28, 29), the power test's PT of 1, phase to
@@ -90,7 +88,6 @@ Public Class TestSelectionCurrentTestsTests
     Public Sub AutoTest_FromTheTestSelection_SavesItsTests()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 16", 2)
-            program.AddMeasurementLocations(uuid)
             DemodTestTests.AddNameplate(program, uuid)
             With program.Form.activeSelection
                 .asset.as_type_code = "1"

@@ -43,7 +43,6 @@ Public Class WaterfallTests
     Public Sub PowerFftWaterfall_ListsEachSavedTest_AndStepsTheHighlightThroughThem()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 1")
-            program.AddMeasurementLocations(uuid)
             program.Form.activeSelection.asset.asset_UUID = uuid
             program.Form.activeSelection.asset.asset_org_site = ProgramBehindTheCheck.SiteCode
             program.Form.activeSelection.asset.name = "Motor 1"

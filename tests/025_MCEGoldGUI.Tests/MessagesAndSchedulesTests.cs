@@ -74,12 +74,7 @@ namespace MCEGoldGUI.Tests
             string asset = _f.NewActiveInductionMotor();
             // The site the message is written from (its enterprise stamps the rows).
             _f.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, rstat_type_code) VALUES (@p0, 7, 1, 'Plant', 1)", AnalystGuiFixture.AssetSite);
-            // The asset note (message class 1, type 1) with the section and test it is about (characteristics 1 and 2).
-            _f.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (1, 'Asset')");
-            _f.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (1, 'Note')");
-            _f.Exec("INSERT INTO ref_belmemex_msg_group (msg_type_id, msg_class_id) VALUES (1, 1)");
-            _f.Exec("INSERT INTO ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) VALUES (1, 'BELMEMEX', 1, 1, 'C'), (2, 'BELMEMEX', 1, 1, 'C')");
-            _f.Exec("INSERT INTO ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) VALUES (1, 1), (2, 1)");
+            // The asset note (message class 1, type 1) carries the section and test it is about as its characteristics 1 and 2 (the schema's).
             SimpleContainerController controller = _f.NewController();
             Form view = controller.GetContainerForm();
             view.Show();
@@ -130,9 +125,8 @@ namespace MCEGoldGUI.Tests
             _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code) VALUES (@p0, @p1, '2024-01-01', @p2, @p2, 1)",
                 asset, Guid.NewGuid().ToString(), AnalystGuiFixture.AssetSite);
             string msg = Guid.NewGuid().ToString().ToUpper();
-            _f.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (5, 'schedule')");
-            _f.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (5, 'Schedule')");
-            _f.Exec("INSERT INTO messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code) VALUES (@p0, '2024-02-01 08:00:00', 5, @p1, 5, @p2, 'Check', 1)",
+            // The schedule's message (an asset schedule note: class 1, type 9).
+            _f.Exec("INSERT INTO messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code) VALUES (@p0, '2024-02-01 08:00:00', 9, @p1, 1, @p2, 'Check', 1)",
                 msg, planner, Encoding.ASCII.GetBytes("Bring the clamp meter."));
             // The tests assigned to the schedule, as the schedule editor writes them.
             string detail = "<NewDataSet><actions><belmemex_tech_class_id>1</belmemex_tech_class_id><test_type_id>2</test_type_id><belmemex_as_sect_id>1</belmemex_as_sect_id></actions></NewDataSet>";

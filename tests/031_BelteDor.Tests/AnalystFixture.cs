@@ -28,18 +28,13 @@ namespace BelteDor.Tests
                 false, _server.Port.ToString(), "", ConnectionToken.security_mode.None, null, null, 0, 15);
             LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(Root, "install", "UI"), token);
 
-            // One asset type (an induction motor of the motor class) and the health levels every asset joins.
-            Exec("INSERT INTO ref_belmemex_asset_class (belmemex_as_class_id, belmemex_as_class_name) VALUES (1, 'Motor')");
-            Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 1, 'Induction Motor')");
-            Exec("INSERT INTO asset_type (as_db_site, as_db_id, as_type_code) VALUES ('R', 0, 901)");
-            Exec("INSERT INTO health_level_type (health_lev_type_code, belmemex_health_name, name) VALUES (1, 'Good', 'Good')");
         }
 
-        /// <summary>An installed motor on a new segment of the site; returns its UUID.</summary>
+        /// <summary>An installed motor (the schema's induction motor, asset type code 1 of BELMEMEX) in good health (5) on a new segment of the site; returns its UUID.</summary>
         public string AddAsset(string site, string name)
         {
             string asset = Guid.NewGuid().ToString().ToUpper(), segment = Guid.NewGuid().ToString().ToUpper();
-            Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, gmt_last_updated) VALUES (@p0, 901, 'R', 0, @p1, @p2, 1, 1, '2024-02-01 09:10:11')", asset, site, name);
+            Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, gmt_last_updated) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, @p2, 5, 1, '2024-02-01 09:10:11')", asset, site, name);
             Exec("INSERT INTO segment (segment_UUID, user_tag_ident, rstat_type_code) VALUES (@p0, 'Line 1', 1)", segment);
             Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", site, segment);
             Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, segment_id, rstat_type_code) VALUES (@p0, @p1, '2024-01-01', @p2, @p2, 5, 1)", asset, segment, site);

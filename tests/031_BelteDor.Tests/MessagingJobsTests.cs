@@ -30,9 +30,7 @@ namespace BelteDor.Tests
             string asset = _f.AddAsset("S1", "Pump 7");
             string agent = _f.AddAgent("jdoe", "John", "Doe");
             string msg = Guid.NewGuid().ToString().ToUpper();
-            _f.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (1, 'asset')");
-            _f.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (3, 'Note')");
-            _f.Exec("INSERT INTO messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code) VALUES (@p0, '2024-05-06 07:08:09', 3, @p1, 1, @p2, 'Bearing noise', 1)",
+            _f.Exec("INSERT INTO messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code) VALUES (@p0, '2024-05-06 07:08:09', 1, @p1, 1, @p2, 'Bearing noise', 1)",
                 msg, agent, Encoding.ASCII.GetBytes("Noise at the drive end."));
             _f.Exec("INSERT INTO asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) VALUES (@p0, @p1, 'S1', 1)", asset, msg);
             _f.Exec("INSERT INTO msg_blob_data (msg_UUID, msg_blob_data_id, name, extension, image_data, gmt_created, rstat_type_code, lc_IsPending) VALUES (@p0, 41, 'photo', 'png', @p1, '2024-05-06 07:08:10', 1, 0)",
@@ -41,7 +39,7 @@ namespace BelteDor.Tests
             var list = messages.GetAssetMessages(asset, "S1", "");
             var listed = Assert.Single(list);
             Assert.Equal("Bearing noise", listed.Subject);
-            Assert.Equal("Note", listed.MessageTypeName);
+            Assert.Equal("Diagnostic", listed.MessageTypeName);
             Assert.Equal("Pump 7", listed.AssetName);
             Assert.Equal("Doe", listed.AgentLastName);
 

@@ -23,8 +23,7 @@ namespace BelteDor.Tests
             _f.Exec("INSERT INTO as_schedule (asset_UUID, asset_org_site, user_tag_ident, gmt_created, scheduled_date, by_agent_uuid, assigned_agent_uuid, agent_uuid, as_sched_config_id) VALUES (@p0, 'S4', 'Quarterly check', '2024-02-01', '2024-03-01', @p1, @p2, @p1, 0)",
                 asset, planner, tester);
             int id = System.Convert.ToInt32(_f.Scalar("SELECT MAX(as_schedule_id) FROM as_schedule"));
-            _f.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name) VALUES ('R', 0, 2, 'Completed')");
-            _f.Exec("INSERT INTO as_schedule_audit (as_schedule_id, asset_UUID, asset_org_site, gmt_audit, as_sched_audit_db_site, as_sched_audit_db_id, as_sched_audit_type_code, by_agent_uuid, by_agent_site, ordering_seq) VALUES (@p0, @p1, 'S4', '2024-03-02', 'R', 0, 2, @p2, 'S4', 1)",
+            _f.Exec("INSERT INTO as_schedule_audit (as_schedule_id, asset_UUID, asset_org_site, gmt_audit, as_sched_audit_db_site, as_sched_audit_db_id, as_sched_audit_type_code, by_agent_uuid, by_agent_site, ordering_seq) VALUES (@p0, @p1, 'S4', '2024-03-02', '0000000000000000', 0, 13, @p2, 'S4', 1)",
                 id, asset, tester);
 
             var schedule = Assert.Single(scheduler.GetAsScheduleSummaryList("S4", asset, false));

@@ -23,8 +23,7 @@ namespace BelteDor.Tests
             string asset = _f.AddAsset("S2", "Fan Motor 9");
             _f.AddAsset("S3", "Fan Motor 9");
             string parent = Guid.NewGuid().ToString().ToUpper(), bay = Guid.NewGuid().ToString().ToUpper();
-            _f.Exec("INSERT INTO segment_type (sg_db_id, sg_db_site, sg_type_code, name) VALUES (0, 'R', 77, 'Bay')");
-            _f.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, rstat_type_code) VALUES (@p0, 'R', 0, 77, 'Motor 9 bay', 1)", bay);
+            _f.Exec("INSERT INTO segment (segment_UUID, sg_db_site, sg_db_id, sg_type_code, user_tag_ident, rstat_type_code) VALUES (@p0, '000003F0066FD34F', 0, 1, 'Motor 9 bay', 1)", bay);
             _f.Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES ('S2', @p0, 1)", bay);
             _f.Exec("INSERT INTO segment_child (segment_uuid, child_segment_uuid, Segment_site, Segment_id, rstat_type_code) VALUES (@p0, @p1, 'S2', 8, 1)", parent, bay);
 

@@ -19,14 +19,14 @@ Public Class AssetTests
         Dim segment_uuid As String = Guid.NewGuid().ToString().ToUpper()
         ' 005 FormAddAsset: the template of the chosen asset type, one asset row, then
         ' FillOutAssetOnSegment's asset_on_segment row.
-        Dim template As DataSet = pdl.getAssetTemplate("R", "0", "901", "")
+        Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", "1", "")
         Dim asset_row As DataRow = template.Tables("asset").NewRow
-        asset_row("as_type_code") = 901
-        asset_row("as_db_site") = "R"
-        asset_row("as_db_id") = 0
+        asset_row("as_type_code") = 1
+        asset_row("as_db_site") = "BELMEMEX"
+        asset_row("as_db_id") = 1
         asset_row("user_tag_ident") = "Motor 1"
         asset_row("serial_number") = "SN-1"
-        asset_row("lc_health_level_id") = 1
+        asset_row("lc_health_level_id") = 5
         asset_row("asset_org_site") = "S300"
         template.Tables("asset").Rows.Add(asset_row)
         Dim aos_row As DataRow = template.Tables("asset_on_segment").NewRow
@@ -45,6 +45,11 @@ Public Class AssetTests
 
         ' The new asset key was carried into its place on the segment.
         Assert.Equal(1, CInt(_f.Scalar("SELECT COUNT(*) FROM asset_on_segment WHERE asset_UUID = '" & asset_uuid & "' AND segment_uuid = '" & segment_uuid & "'")))
+        ' Its measurement locations, one for each location the tests of the induction motor's stator store values under
+        ' (the EMAX power test's line-to-line voltage 87 among them), on the asset's site.
+        Assert.Equal(CInt(_f.Scalar("SELECT COUNT(DISTINCT t.belmemex_mloc_id) FROM ref_belmemex_test_mloc t JOIN ref_belmemex_meas_loc l ON l.belmemex_mloc_id = t.belmemex_mloc_id WHERE t.belmemex_as_sect_id = 1")),
+                     CInt(_f.Scalar("SELECT COUNT(*) FROM meas_location WHERE asset_UUID = '" & asset_uuid & "'")))
+        Assert.Equal("S300", _f.Scalar("SELECT meas_loc_site FROM meas_location WHERE asset_UUID = '" & asset_uuid & "' AND lc_belmemex_mloc_id = 87"))
         Dim where As String = "where UUID = '" & asset_uuid & "'"
         Dim assets As DataSet = pdl.getTableDataList("asset", , where)
         Assert.Equal("Motor 1", assets.Tables("asset").Rows(0)("user_tag_ident"))

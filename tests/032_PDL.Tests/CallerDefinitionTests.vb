@@ -19,17 +19,12 @@ Public Class CallerDefinitionTests
 
     <Fact>
     Public Sub FaultZonesOfAnAssetType_AreListedWithTheirNames()
-        _f.Exec("INSERT INTO ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) VALUES (701, 'Bearings', 1)")
-        _f.Exec("INSERT INTO ref_belmemex_faultzone (faultzone_id, faultzone_name, zone_ordering_seq) VALUES (702, 'Stator', 2)")
-        _f.Exec("INSERT INTO ref_belmemex_asset_faultzone_type (faultzone_id, belmemex_as_type_id) VALUES (701, 71)")
-        _f.Exec("INSERT INTO ref_belmemex_asset_faultzone_type (faultzone_id, belmemex_as_type_id) VALUES (702, 71)")
-        _f.Exec("INSERT INTO ref_belmemex_asset_faultzone_type (faultzone_id, belmemex_as_type_id) VALUES (701, 72)")
-
-        Dim zones As DataSet = _f.Pdl.getBelmeMexFaultZoneList("71")
+        ' The induction motor's fault zones (the schema's); the wound-rotor motor (type 3) has none.
+        Dim zones As DataSet = _f.Pdl.getBelmeMexFaultZoneList("1")
         Dim listed = zones.Tables("q_belmemex_faultzone_list").Rows.Cast(Of DataRow).Select(Function(r) r("faultzone_id").ToString & " " & r("name").ToString).OrderBy(Function(s) s)
-        Assert.Equal({"701 Bearings", "702 Stator"}, listed)
-        Dim other As DataSet = _f.Pdl.getBelmeMexFaultZoneList("72")
-        Assert.Equal({"Bearings"}, other.Tables("q_belmemex_faultzone_list").Rows.Cast(Of DataRow).Select(Function(r) r("name").ToString))
+        Assert.Equal({"1 Stator", "2 Insulation", "3 Power Circuit", "5 Air Gap", "6 Power Quality"}, listed)
+        Dim other As DataSet = _f.Pdl.getBelmeMexFaultZoneList("3")
+        Assert.Empty(other.Tables("q_belmemex_faultzone_list").Rows)
     End Sub
 
     <Fact>
@@ -85,17 +80,11 @@ Public Class CallerDefinitionTests
 
     <Fact>
     Public Sub GlobalWarningSettingsOfAnAssetType_GiveItsTypeAndState()
-        Dim agent_uuid As String = Guid.NewGuid().ToString().ToUpper()
-        _f.Exec("INSERT INTO agent (agent_uuid, name, org_agent_site) VALUES ('" & agent_uuid & "', 'Ann', 'S300')")
-        _f.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (981, 'R', 0, 81, 'Pump')")
-        _f.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (982, 'R', 0, 82, 'Fan')")
-        _f.Exec("INSERT INTO aa_belmemex_global (belmemex_as_type_id, by_agent_uuid, rstat_type_code) VALUES (81, '" & agent_uuid & "', 1)")
-        _f.Exec("INSERT INTO aa_belmemex_global (belmemex_as_type_id, by_agent_uuid, rstat_type_code) VALUES (82, '" & agent_uuid & "', 1)")
-
+        ' The induction motor's global warning settings, the schema's (by the system agent).
         ' As 005 FormAddTemplate asks for the chosen asset type (site, id and code of its row).
-        Dim found As DataSet = _f.Pdl.getAAPDMAGlobalByAsTypeList("R", "0", "981", "")
+        Dim found As DataSet = _f.Pdl.getAAPDMAGlobalByAsTypeList("BELMEMEX", "1", "1", "")
         Assert.Equal(1, found.Tables(0).Rows.Count)
-        Assert.Equal(81, CInt(found.Tables(0).Rows(0)("belmemex_as_type_id")))
+        Assert.Equal(1, CInt(found.Tables(0).Rows(0)("belmemex_as_type_id")))
         Assert.Equal(1, CInt(found.Tables(0).Rows(0)("rstat_type_code")))
     End Sub
 

@@ -18,13 +18,10 @@ Public Class MessageTests
         Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
         ' The site createAssetMsg stamps the message from, and the asset it is about.
         _f.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, rstat_type_code) VALUES ('S400', 7, 400, 'Plant 4', 1)")
-        _f.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) VALUES ('" & asset_uuid & "', 901, 'R', 0, 'S400', 'Pump 4', 1)")
-        ' What the asset message list joins: the asset's type and place, the message class and type, the author.
+        _f.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) VALUES ('" & asset_uuid & "', 1, 'BELMEMEX', 1, 'S400', 'Pump 4', 1)")
+        ' What the asset message list joins besides the schema's asset type and message class and type: the asset's place, the author.
         Dim agent_uuid As String = Guid.NewGuid().ToString().ToUpper()
         _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code) VALUES ('" & asset_uuid & "', '" & Guid.NewGuid().ToString() & "', '2024-01-01', 'S400', 'S400', 1)")
-        _f.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 'Motor')")
-        _f.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (1, 'Asset')")
-        _f.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (1, 'Note')")
         _f.Exec("INSERT INTO agent (agent_uuid, name) VALUES ('" & agent_uuid & "', 'Ann')")
         _f.Exec("INSERT INTO belmemex_agent (agent_uuid, first_name, last_name) VALUES ('" & agent_uuid & "', 'Ann', 'Lee')")
 

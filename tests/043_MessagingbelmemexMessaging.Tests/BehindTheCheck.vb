@@ -31,11 +31,6 @@ Public NotInheritable Class MainWindow
         Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, 400, 'Plant 4', 'Plant 4', 1)", Site)
         Exec("INSERT INTO agent (agent_uuid, name, org_agent_site, rstat_type_code) VALUES (@p0, 'Ann', @p1, 1)", AgentUuid, Site)
         Exec("INSERT INTO belmemex_agent (agent_uuid, first_name, last_name, logon, rstat_type_code) VALUES (@p0, 'Ann', 'Lee', 'ann', 1)", AgentUuid)
-        ' One asset type (an induction motor of the motor class) and the health level the assets join.
-        Exec("INSERT INTO ref_belmemex_asset_class (belmemex_as_class_id, belmemex_as_class_name) VALUES (1, 'Motor')")
-        Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_class_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 1, 'Induction Motor')")
-        Exec("INSERT INTO asset_type (as_db_site, as_db_id, as_type_code) VALUES ('R', 0, 901)")
-        Exec("INSERT INTO health_level_type (health_lev_type_code, belmemex_health_name, name) VALUES (1, 'Good', 'Good')")
         With Form.activeSelection
             .agent.agent_uuid = AgentUuid
             .agent.agent_org_site = Site
@@ -48,11 +43,11 @@ Public NotInheritable Class MainWindow
         Return Form.getComponentRef(name)
     End Function
 
-    ''' <summary>An asset of type 1 (AC induction motor) on a segment of the site, made the selected asset.</summary>
+    ''' <summary>An induction motor (the schema's asset type 1, code 1 of BELMEMEX) in good health on a segment of the site, made the selected asset.</summary>
     Public Function SelectNewAsset(ByVal name As String) As String
         Dim uuid As String = Guid.NewGuid.ToString.ToUpper
         Dim segment As String = Guid.NewGuid.ToString.ToUpper
-        Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 901, 'R', 0, @p1, @p2, 1, 1)", uuid, Site, name)
+        Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, @p2, 5, 1)", uuid, Site, name)
         Exec("INSERT INTO segment (segment_UUID, user_tag_ident, rstat_type_code) VALUES (@p0, 'Line 1', 1)", segment)
         Exec("INSERT INTO segment_on_site (site_code, segment_UUID, rstat_type_code) VALUES (@p0, @p1, 1)", Site, segment)
         Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, segment_id, rstat_type_code) VALUES (@p0, @p1, '2024-01-01', @p2, @p2, 5, 1)", uuid, segment, Site)
@@ -61,9 +56,9 @@ Public NotInheritable Class MainWindow
             .asset.asset_UUID = uuid
             .asset.asset_org_site = Site
             .asset.name = name
-            .asset.as_type_code = "901"
-            .asset.as_db_site = "R"
-            .asset.as_db_id = "0"
+            .asset.as_type_code = "1"
+            .asset.as_db_site = "BELMEMEX"
+            .asset.as_db_id = "1"
             .asset.belmemex_as_type_id = "1"
             .asset.asset_segmentsite = Site
             .asset.asset_segment_uuid = segment

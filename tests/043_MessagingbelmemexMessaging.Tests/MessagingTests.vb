@@ -6,11 +6,6 @@ Imports UI.belmemex.ui
 ''' </summary>
 Public Class MessagingTests
 
-    Private Shared Sub ReferenceRows(w As MainWindow)
-        w.Exec("INSERT INTO ref_belmemex_msg_class (msg_class_id, description) VALUES (1, 'Asset')")
-        w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (1, 'Diagnostic')")
-    End Sub
-
     Private Shared Function Answer(caption As String, text As String) As DialogResult
         Return If(text.Contains("Are you sure") OrElse text.Contains("permanently"), DialogResult.Yes, DialogResult.OK)
     End Function
@@ -38,7 +33,6 @@ Public Class MessagingTests
     <Fact>
     Public Sub DiagnosticMessage_IsComposedWithAnAttachment_ListedInTheMessageCenter_AndItsAttachmentFetched()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("Pump 4")
             w.GrantRights(Global.belmemex.util.agentRightsEnum.UserCanComposeAssetMsg, Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
             Dim attachment = Path.Combine(Path.GetTempPath, "bearing-" & Guid.NewGuid.ToString("N") & ".txt")
@@ -49,6 +43,11 @@ Public Class MessagingTests
                 Sub(compose)
                     MainWindow.Member(compose, "txtSubject").Text = "Bearing noise"
                     MainWindow.Member(compose, "rtbMessage").Text = "Noise at 3 kHz on the drive end."
+                    ' The section and the test the note is about, from the asset's sections and the section's tests.
+                    Dim sections As ComboBox = MainWindow.Member(compose, "cbSection")
+                    sections.SelectedItem = sections.Items.Cast(Of Object).Single(Function(i) i.Text = "Stator")
+                    Dim test_types As ComboBox = MainWindow.Member(compose, "cbTestType")
+                    test_types.SelectedItem = test_types.Items.Cast(Of Object).Single(Function(i) i.Text = "Power")
                     ' What the Add Attachment button does once its file dialog returns the file.
                     MainWindow.Member(compose, "attachbox").Items.Add(Path.GetFileName(attachment))
                     MainWindow.Invoke(compose, "AddDataToTEMPBlob", messaging.GetType.GetMethod("attach").Invoke(Nothing, {attachment}), attachment)
@@ -62,6 +61,7 @@ Public Class MessagingTests
                 End Sub)
             Dim listed As New List(Of String)
             Dim body As String = Nothing
+            Dim section_and_test As String = Nothing
             Dim attachments As New List(Of String)
             Dim temp_copy As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -80,6 +80,7 @@ Public Class MessagingTests
                     list.Items(0).Selected = True
                     Application.DoEvents()
                     body = MainWindow.Member(notes, "rtbMessage").Text
+                    section_and_test = MainWindow.Member(notes, "lblNCData1").Text & " " & MainWindow.Member(notes, "lblNCData2").Text
                     Dim files As ComboBox = MainWindow.Member(notes, "ComboBox1")
                     attachments.AddRange(files.Items.Cast(Of Object).Select(Function(i) i.Text.ToString))
                     ' Choosing the attachment fetches it from the database into the Temp folder and asks Open or Save.
@@ -90,11 +91,11 @@ Public Class MessagingTests
 
                 End Sub, AddressOf Answer)
 
-            ' The diagnostic message has no section and test (no message characteristics are defined in the data layer yet),
-            ' so the Message Center says it cannot fill them in; everything else shows.
-            Assert.Equal({"Error|Fill Message Content failed!"}, shown)
+            Assert.Empty(shown)
             Assert.Equal({"Bearing noise"}, listed)
             Assert.Equal("Noise at 3 kHz on the drive end.", body)
+            ' The section (1, the stator) and the test (13, the power test) saved with the note, as its characteristics 1 and 2.
+            Assert.Equal("1 13", section_and_test)
             Assert.Equal({Path.GetFileName(attachment)}, attachments)
             Assert.Equal("spectrum at 3 kHz", temp_copy)
             Assert.Equal(Path.GetFileName(attachment), question_asked)
@@ -104,7 +105,6 @@ Public Class MessagingTests
     <Fact>
     Public Sub Composing_IsRefusedWithoutTheRight_AndForAnAssetDeletedMeanwhile()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("Fan 2")
             Dim messaging As Object = w.Component("Messaging")
             Dim composed As Boolean = False
@@ -162,26 +162,11 @@ Public Class MessagingTests
 
     ''' <summary>The pretest notes of a new asset, made as the asset manager makes them when it adds the asset.</summary>
     Private Shared Function MakePretestNotes(w As MainWindow, asset_uuid As String, ByRef made As Object) As List(Of String)
-        ' Asset type 1 (code 901) has the power test (13) and the standard test (1); only the power test has a pretest note.
-        w.Exec("INSERT INTO ref_belmemex_asset_type (as_type_code, as_db_site, as_db_id, belmemex_as_type_id, belmemex_as_type_name) VALUES (901, 'R', 0, 1, 'AC Induction Motor')")
-        w.Exec("INSERT INTO ref_belmemex_section (ref_belmemex_as_sect_id, belmemex_as_sect_name) VALUES (1, 'Motor')")
-        w.Exec("INSERT INTO ref_belmemex_as_sect_type (belmemex_as_sect_id, belmemex_as_type_id, ref_belmemex_as_sect_id, ref_belmemex_as_sect_name) VALUES (3, 1, 1, 'Motor')")
-        w.Exec("INSERT INTO ref_belmemex_tech_class (belmemex_tech_class_id, name) VALUES (2, 'EMAX')")
-        For Each test In {13, 1}
-            w.Exec("INSERT INTO ref_belmemex_test_type (test_type_id, test_name) VALUES (@p0, 'Test')", test)
-            w.Exec("INSERT INTO ref_belmemex_sect_test_type (belmemex_tech_class_id, test_type_id, belmemex_as_sect_Id, test_ordering_seq, section_ordering_seq, belmemex_as_type_id) VALUES (2, @p0, 3, 1, 1, 1)", test)
-        Next
-        w.Exec("INSERT INTO ref_belmemex_pre_test_msgs (test_type_id, message) VALUES (13, 'Check the current clamps before the power test.')")
-        ' Pretest messages (type 8) of the asset class carry the test type as their text characteristic 2.
-        w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (8, 'Pretest Note')")
-        w.Exec("INSERT INTO ref_belmemex_msg_group (msg_type_id, msg_class_id) VALUES (8, 1)")
-        w.Exec("INSERT INTO eng_unit_type (eu_db_site, eu_type_code, eu_db_id, name) VALUES ('R', 1, 0, 'Text')")
-        w.Exec("INSERT INTO ref_belmemex_msg_nc_type (belmemex_msg_nc_type_id, eu_db_site, eu_db_id, eu_type_code, num_or_chr) VALUES (2, 'R', 0, 1, 'C')")
-        w.Exec("INSERT INTO ref_belmemex_grp_msg_nc_type (belmemex_msg_nc_type_id, msg_type_id) VALUES (2, 8)")
+        ' The induction motor's tests with a pretest note: the standard test (5) and the power test (13).
         Dim result As Object = Nothing
         Dim shown = MessageBoxAnswerer.Run(
             Sub() result = w.Component("Messaging").methodInterface("insertNewAssetMsgs", New Global.belmemex.util.methodInterfaceObjects.insertNewAssetMsgs With {
-                .as_db_site = "R", .as_db_id = "0", .As_Type_Code = "901", .segment_site = MainWindow.Site, .AssetUUID = asset_uuid}), AddressOf Answer)
+                .as_db_site = "BELMEMEX", .as_db_id = "1", .As_Type_Code = "1", .segment_site = MainWindow.Site, .AssetUUID = asset_uuid}), AddressOf Answer)
         made = result
         Return shown
     End Function
@@ -189,20 +174,58 @@ Public Class MessagingTests
     <Fact>
     Public Sub PretestNotes_AreMadeForANewAsset_OneForEachOfItsTestsThatHasOne()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("New motor")
             Dim made As Object = Nothing
             Dim shown = MakePretestNotes(w, asset_uuid, made)
             Assert.Empty(shown)
             Assert.True(CBool(made))
-            Assert.Equal(1, CInt(w.Scalar("SELECT COUNT(*) FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid)))
+            Assert.Equal(2, CInt(w.Scalar("SELECT COUNT(*) FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HealthLevelChange_IsNotedOnTheAssetWithItsNewLevel()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Pump 5")
+            Dim made As Object = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub() made = w.Component("Messaging").methodInterface("composeHealthLevelChangeMsg", New Global.belmemex.util.methodInterfaceObjects.assethealthlevelchange With {
+                    .new_HealthLevelID = "2", .new_HealthLevelName = "Severe", .old_HealthLevelID = "5", .old_HealthLevelName = "Good",
+                    .asset_org_site = MainWindow.Site, .asset_UUID = asset_uuid}), AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.True(CBool(made))
+            ' The note (message type 7) and the new level as its numeric characteristic 3.
+            Dim note = w.Scalar("SELECT m.UUID FROM messages m JOIN asset_msgs a ON a.msg_UUID = m.UUID WHERE a.asset_UUID = @p0 AND m.msg_type_id = 7", asset_uuid)
+            Assert.Equal(2.0, CDbl(w.Scalar("SELECT data_value FROM msg_num_data WHERE msg_UUID = @p0 AND belmemex_msg_nc_type_id = 3", note)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EventMessages_AreListedWithTheNameOfTheirEventType()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Pump 6")
+            ' An alarm the controller reported an hour ago on the asset's segment (event type "Asset alarm" of the schema).
+            w.Exec("INSERT INTO event_message (uuid, gmt_event, event_type_UUID, asset_uuid, segment_uuid) VALUES (@p0, @p1, 'E7E00000-0000-4000-8000-000000000003', @p2, @p3)",
+                   Guid.NewGuid.ToString, DateTime.UtcNow.AddHours(-1), asset_uuid, w.Form.activeSelection.asset.asset_segment_uuid)
+            Dim listed As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    w.Form.Show()
+                    Dim messaging As Object = w.Component("Messaging")
+                    messaging.methodInterface("showinterfaceselection", Nothing)
+                    Dim notes = MessageCenter(messaging)
+                    ClickFolder(notes, "Event Messages")
+                    listed.AddRange(CType(MainWindow.Member(notes, "SubjectListView"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+                    notes.Close()
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Assert.Equal({"Asset alarm"}, listed)
         End Using
     End Sub
 
     <Fact>
     Public Sub ScheduleMessage_IsSavedOnTheAssetWithoutBeingShown()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("Compressor 3")
             Dim saved As Object = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -218,16 +241,9 @@ Public Class MessagingTests
     <Fact>
     Public Sub ScheduleAudit_ListsTheSchedulesTests_AndSavesItsNoteAndTheAuditOfTheSchedule()
         Using w As New MainWindow
-            ReferenceRows(w)
             Dim asset_uuid = w.SelectNewAsset("Pump 9")
-            ' The asset's type (901) is the induction motor of the schema's reference rows, whose stator section (1) has the
-            ' EMAX (2) power test (13).
-            w.Exec("INSERT INTO ref_belmemex_mim_as_type (belmemex_as_type_id, as_type_code, as_db_id, as_db_site) VALUES (1, 901, 0, 'R')")
-            ' Schedule audit notes (message type 11) and the audit states, one no longer in use.
-            w.Exec("INSERT INTO ref_belmemex_msg_type (msg_type_id, msg_type_name) VALUES (11, 'Schedule Audit')")
-            w.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name, lc_isUsed) VALUES ('R', 0, 12, 'Pending', 1)")
-            w.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name, lc_isUsed) VALUES ('R', 0, 13, 'Completed', 1)")
-            w.Exec("INSERT INTO ref_belmemex_schedule_audit_type (sched_audit_db_site, sched_audit_db_id, sched_audit_type_code, name, lc_isUsed) VALUES ('R', 0, 14, 'Obsolete', 0)")
+            ' The asset's type is the induction motor, whose stator section (1) has the EMAX (2) power test (13); the audit
+            ' states of the schema, Pending and Completed.
             ' The asset's schedule: the power test, its detail stored as the data layer stores it (ASCII bytes).
             Dim detail = "<NewDataSet><actions><belmemex_tech_class_id>2</belmemex_tech_class_id><belmemex_as_sect_id>1</belmemex_as_sect_id><test_type_id>13</test_type_id></actions></NewDataSet>"
             w.Exec("INSERT INTO as_schedule (asset_UUID, asset_org_site, user_tag_ident, gmt_created, gmt_scheduled, by_agent_uuid, assigned_agent_uuid, schedule_detail) VALUES (@p0, @p1, 'Quarterly', '2026-12-01', '2026-12-20', @p2, @p2, @p3)",
@@ -288,12 +304,7 @@ Public Class MessagingTests
     <Fact>
     Public Sub NewWarningTemplate_GetsItsOwnCopyOfTheAssetTypesFaultZoneAndMeasurementTexts()
         Using w As New MainWindow
-            ' The texts of asset type 1 (and one of type 2, which the template of type 1 does not take).
-            w.Exec("INSERT INTO ref_belmemex_faultzone_desc (faultzone_id, belmemex_as_type_id, description) VALUES (1, 1, 'Bearing wear')")
-            w.Exec("INSERT INTO ref_belmemex_faultzone_desc (faultzone_id, belmemex_as_type_id, description) VALUES (1, 2, 'Gear wear')")
-            w.Exec("INSERT INTO ref_belmemex_faultzone_rec (faultzone_id, belmemex_as_type_id, severity_rank, recommendation) VALUES (1, 1, '3', 'Replace the bearing')")
-            w.Exec("INSERT INTO ref_belmemex_mloc_base_type_desc (belmemex_mloc_base_type_id, belmemex_as_type_id, description) VALUES (97, 1, 'Line voltage')")
-
+            ' The texts of the induction motor (asset type 1) the schema holds.
             ' What 005's new-template and copy-template windows send once the template (here id 42) is stored.
             Dim made As Object = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -302,10 +313,10 @@ Public Class MessagingTests
 
             Assert.Empty(shown)
             Assert.True(CBool(made))
-            Assert.Equal("Bearing wear", w.Scalar("SELECT description FROM user_faultzone_desc WHERE user_g_aa_id = 42 AND faultzone_id = 1"))
-            Assert.Equal(1, CInt(w.Scalar("SELECT COUNT(*) FROM user_faultzone_desc WHERE user_g_aa_id = 42")))
-            Assert.Equal("Replace the bearing", w.Scalar("SELECT recommendation FROM user_faultzone_rec WHERE user_g_aa_id = 42 AND severity_rank = '3'"))
-            Assert.Equal("Line voltage", w.Scalar("SELECT description FROM user_mloc_base_type_desc WHERE user_g_aa_id = 42 AND belmemex_mloc_base_type_id = 97"))
+            Assert.Equal("Stator windings and their turn-to-turn insulation.", w.Scalar("SELECT description FROM user_faultzone_desc WHERE user_g_aa_id = 42 AND faultzone_id = 1"))
+            Assert.Equal(5, CInt(w.Scalar("SELECT COUNT(*) FROM user_faultzone_desc WHERE user_g_aa_id = 42")))
+            Assert.Equal("Check the bearings and the rotor alignment.", w.Scalar("SELECT recommendation FROM user_faultzone_rec WHERE user_g_aa_id = 42 AND faultzone_id = 5 AND severity_rank = '10'"))
+            Assert.Equal("Voltage imbalance between the phases.", w.Scalar("SELECT description FROM user_mloc_base_type_desc WHERE user_g_aa_id = 42 AND belmemex_mloc_base_type_id = 82"))
             Assert.Equal(w.AgentUuid, w.Scalar("SELECT agent_uuid FROM user_mloc_base_type_desc WHERE user_g_aa_id = 42").ToString.ToUpper)
         End Using
     End Sub
@@ -315,15 +326,13 @@ Public Class MessagingTests
     ''' menu command); then, on the same thread, and_then with the Message Center, its list and the note's UUID. The boxes shown.
     ''' </summary>
     Private Shared Function TrashPretestNote(w As MainWindow, asset_name As String, ByRef msg_uuid As String, and_then As Action(Of Form, ListView, String)) As List(Of String)
-        ReferenceRows(w)
         Dim asset_uuid = w.SelectNewAsset(asset_name)
         w.GrantRights(Global.belmemex.util.agentRightsEnum.MessageCreate, Global.belmemex.util.agentRightsEnum.MessageDelete)
         Dim made As Object = Nothing
         Assert.Empty(MakePretestNotes(w, asset_uuid, made))
-        Dim uuid As String = w.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset_uuid).ToString
-        msg_uuid = uuid
+        Dim uuid As String = Nothing
         Dim messaging As Object = w.Component("Messaging")
-        Return MessageBoxAnswerer.Run(
+        Dim shown = MessageBoxAnswerer.Run(
             Sub()
                 w.Form.Show()
                 messaging.methodInterface("showinterfaceselection", Nothing)
@@ -331,10 +340,13 @@ Public Class MessagingTests
                 Dim list As ListView = MainWindow.Member(notes, "SubjectListView")
                 ClickFolder(notes, "Pretest Notes")
                 list.Items(0).Selected = True
+                uuid = CObj(list.Items(0).Tag).msg_UUID
                 MainWindow.Invoke(notes, "menu_deleteMsg", Nothing, EventArgs.Empty)
                 and_then(notes, list, uuid)
                 notes.Close()
             End Sub, AddressOf Answer)
+        msg_uuid = uuid
+        Return shown
     End Function
 
     <Fact>

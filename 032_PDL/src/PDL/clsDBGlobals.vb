@@ -317,11 +317,32 @@ Public Class clsDBGlobals
     End Sub
 
     ''' <summary>
-    ''' InsertDS for an asset: empty meas_loc_site columns take the given measurement site.
+    ''' InsertDS for an asset: empty meas_loc_site columns take the given measurement site. Each new asset then gets its
+    ''' measurement locations (meas_location), on the given measurement site or else its own: one for each location of the
+    ''' tests on its type's sections (ref_belmemex_test_mloc, ref_belmemex_meas_loc), those the test saves store their
+    ''' values under, as the catch-up of an imported asset makes them (clsDBImportCatchupProcess.measLocationCatchupOnAsset).
     ''' </summary>
     Public Function InsertAsset(ByVal sql_connection As SqlConnection, ByVal data_dataset As DataSet, ByVal def_dataset As DataSet, ByVal table_and_keys(,) As String, ByVal foreign_keys(,) As String, ByVal meas_loc_site As String, ByVal use_transaction As Boolean) As Object
         SetEmptyColumn(data_dataset, "meas_loc_site", meas_loc_site)
-        Return InsertDS(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, use_transaction)
+        Dim keys As Object = InsertDS(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, use_transaction)
+        If Not data_dataset.Tables.Contains("asset") Then Return keys
+        RunInTransaction(sql_connection, use_transaction,
+            Sub(sql_transaction As SqlTransaction)
+                For Each asset_row As DataRow In data_dataset.Tables("asset").Rows
+                    If asset_row.RowState = DataRowState.Deleted OrElse IsEmpty(asset_row("UUID")) Then Continue For
+                    Using sql_command As New SqlCommand("INSERT INTO meas_location (UUID, meas_loc_site, ml_db_site, ml_db_id, ml_type_code, segment_or_asset, asset_org_site, user_tag_ident, lc_belmemex_mloc_id, lc_belmemex_as_sect_id, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, lc_IsPending, asset_UUID) " &
+                                                        "SELECT NEWID(), ISNULL(NULLIF(@meas_loc_site, ''), a.asset_org_site), l.ml_db_site, l.ml_db_id, l.ml_type_code, 'A', a.asset_org_site, l.belmemex_ml_name, l.belmemex_mloc_id, l.belmemex_as_sect_id, a.gmt_last_updated, a.last_upd_db_site, a.last_upd_db_id, 1, a.lc_IsPending, a.UUID FROM asset a " &
+                                                        "INNER JOIN ref_belmemex_asset_type t ON t.as_db_site = a.as_db_site AND t.as_db_id = a.as_db_id AND t.as_type_code = a.as_type_code " &
+                                                        "INNER JOIN ref_belmemex_as_sect_type s ON s.belmemex_as_type_id = t.belmemex_as_type_id INNER JOIN ref_belmemex_meas_loc l ON l.belmemex_as_sect_id = s.belmemex_as_sect_id " &
+                                                        "WHERE a.UUID = @asset_uuid AND EXISTS (SELECT 1 FROM ref_belmemex_test_mloc m WHERE m.belmemex_mloc_id = l.belmemex_mloc_id AND m.belmemex_as_sect_id = l.belmemex_as_sect_id) " &
+                                                        "AND NOT EXISTS (SELECT 1 FROM meas_location x WHERE x.asset_UUID = a.UUID AND x.lc_belmemex_mloc_id = l.belmemex_mloc_id)", sql_connection, sql_transaction)
+                        sql_command.Parameters.AddWithValue("@meas_loc_site", meas_loc_site & "")
+                        sql_command.Parameters.AddWithValue("@asset_uuid", New Guid(asset_row("UUID").ToString))
+                        sql_command.ExecuteNonQuery()
+                    End Using
+                Next
+            End Sub)
+        Return keys
     End Function
 
     Public Function InsertAssetByModel(ByVal sql_connection As SqlConnection, ByVal data_dataset As DataSet, ByVal def_dataset As DataSet, ByVal table_and_keys(,) As String, ByVal foreign_keys(,) As String, ByVal meas_loc_site As String, ByVal use_transaction As Boolean) As Object
