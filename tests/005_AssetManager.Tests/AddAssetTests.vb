@@ -20,12 +20,9 @@ Public Class AddAssetTests
                     ProgramBehindTheCheck.ClickFolder(navigator, "Line 9")
                     ProgramBehindTheCheck.FolderMenu(navigator, "Line 9", "Add Asset")
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
-                    CType(ProgramBehindTheCheck.Member(window, "cboAssetClass"), ComboBox).SelectedIndex = 0
-                    Application.DoEvents()
-                    CType(ProgramBehindTheCheck.Member(window, "cboAssetType"), ComboBox).SelectedIndex = 0
-                    Application.DoEvents()
+                    ProgramBehindTheCheck.ChooseInductionMotor(window)
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 7")
-                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, "16"), "250")
+                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, program.HorsepowerCode), "250")
                     ProgramBehindTheCheck.Click(window, "btnOk")
                     location = CType(ProgramBehindTheCheck.Member(navigator, "TextLocationBar"), TextBox).Text
                 End Sub, Function(caption, text) DialogResult.OK)
@@ -36,7 +33,9 @@ Public Class AddAssetTests
             Dim asset_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Motor 7'")
             Assert.NotNull(asset_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
-            Assert.Equal(250.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 16", "@uuid", asset_uuid)))
+            Assert.Equal(250.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)))
+            ' Its measurement locations, those its tests save their values under (the power test's line-to-line voltage, 87, among them).
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from meas_location where asset_UUID = @uuid and lc_belmemex_mloc_id = 87", "@uuid", asset_uuid)))
         End Using
     End Sub
 
@@ -46,7 +45,7 @@ Public Class AddAssetTests
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
             Dim folder = program.NewFolder("Line 10")
             Dim source_uuid = program.NewAsset("Pump 8", folder)
-            program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = 16", "@uuid", source_uuid)
+            program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = @code", "@uuid", source_uuid, "@code", program.HorsepowerCode)
             Dim shown_value As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -54,7 +53,7 @@ Public Class AddAssetTests
                     ProgramBehindTheCheck.ClickFolder(navigator, "Line 10")
                     ProgramBehindTheCheck.AssetMenu(navigator, "Pump 8", "Copy Asset")
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
-                    shown_value = NameplateBox(window, "16").Text
+                    shown_value = NameplateBox(window, program.HorsepowerCode).Text
                     ProgramBehindTheCheck.Click(window, "btnOk")
                 End Sub, Function(caption, text) DialogResult.OK)
 
@@ -63,7 +62,7 @@ Public Class AddAssetTests
             Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
             Assert.NotNull(copy_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)
-            Assert.Equal(75.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 16", "@uuid", copy_uuid)))
+            Assert.Equal(75.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = @code", "@uuid", copy_uuid, "@code", program.HorsepowerCode)))
         End Using
     End Sub
 

@@ -22,10 +22,12 @@ Public Class EditTemplateTests
                 Sub()
                     program.Form.Show()
                     Dim window = OpenEditTemplate(program)
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
                     first_shown = ShownLimits(window)
                     ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox), "6")
                     ProgramBehindTheCheck.Click(window, "ButtonOk")
                     window = OpenEditTemplate(program)
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
                     reopened = ShownLimits(window)
                     window.Close()
                 End Sub, Function(caption, text) DialogResult.OK)
@@ -39,10 +41,13 @@ Public Class EditTemplateTests
     Private Shared Function OpenEditTemplate(program As ProgramBehindTheCheck) As Form
         program.Form.executeMethod("editTempWarningSettingsAsset", "AssetManager")
         Application.DoEvents()
-        Return ProgramBehindTheCheck.OpenForm("FormEditTempWarningSettings")
+        ' The user picks the induction motor's templates.
+        Dim window = ProgramBehindTheCheck.OpenForm("FormEditTempWarningSettings")
+        ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxAssetType", "Induction Motor")
+        Return window
     End Function
 
-    ''' <summary>The template shown and the alert-above and alarm-above limits of its first warning point.</summary>
+    ''' <summary>The template shown and the alert-above and alarm-above limits of the warning point shown.</summary>
     Private Shared Function ShownLimits(window As Form) As String()
         Return {CType(ProgramBehindTheCheck.Member(window, "ComboBoxTemplate"), ComboBox).Text,
                 CType(ProgramBehindTheCheck.Member(window, "TextBoxAlertAbove1"), TextBox).Text,

@@ -19,11 +19,8 @@ Public Class FolderTests
                     location = CType(ProgramBehindTheCheck.Member(navigator, "TextLocationBar"), TextBox).Text
                     ProgramBehindTheCheck.FolderMenu(navigator, "Pump house", "Add Asset")
                     Dim asset_window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
-                    CType(ProgramBehindTheCheck.Member(asset_window, "cboAssetClass"), ComboBox).SelectedIndex = 0
-                    Application.DoEvents()
-                    CType(ProgramBehindTheCheck.Member(asset_window, "cboAssetType"), ComboBox).SelectedIndex = 0
-                    Application.DoEvents()
-                    ProgramBehindTheCheck.TypeInto(asset_window.Controls.Find("16", True).OfType(Of TextBox)().Single(), "250")
+                    ProgramBehindTheCheck.ChooseInductionMotor(asset_window)
+                    ProgramBehindTheCheck.TypeInto(asset_window.Controls.Find(program.HorsepowerCode, True).OfType(Of TextBox)().Single(), "250")
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(asset_window, "user_tag_ident"), "Motor 3")
                     ProgramBehindTheCheck.Click(asset_window, "btnOk")
                 End Sub, Function(caption, text) DialogResult.OK)

@@ -24,9 +24,10 @@ Public Class ModelManagerTests
                         tree_nodes.AddRange(type_node.Nodes.Cast(Of TreeNode)().Select(Function(n) type_node.Text & "/" & n.Text))
                     Next
                     ' The user clicks the type, then the model.
-                    tree.SelectedNode = tree.Nodes(0)
+                    Dim motor = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor")
+                    tree.SelectedNode = motor
                     Application.DoEvents()
-                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    tree.SelectedNode = motor.Nodes(0)
                     Application.DoEvents()
                     For Each list In ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelAATabControl"), Control))
                         points.AddRange(list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
@@ -34,8 +35,9 @@ Public Class ModelManagerTests
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Empty(shown)
-            Assert.Equal({"Induction Motor", "Induction Motor/Pump 200 hp"}, tree_nodes)
-            Assert.Equal({"VoltLtLFundRMSImbal_13", "CurrentFundRMSImbal_47"}, points)
+            Assert.Equal({"Induction Motor", "Induction Motor/Pump 200 hp"}, tree_nodes.Where(Function(n) n.StartsWith("Induction Motor")))
+            ' The EMAX points come after the MCE ones.
+            Assert.Equal({"VoltLtLFundRMSImbal_13", "CurrentFundRMSImbal_47"}, points.Skip(points.Count - 2))
         End Using
     End Sub
 
@@ -59,7 +61,7 @@ Public Class ModelManagerTests
 
             Assert.Empty(shown)
             Assert.Equal(1L, CLng(program.Scalar("select count(*) from model where user_tag_ident = @name and model_db_site = @site and as_type_code = 1 and rstat_type_code = 1", "@name", "Fan 75 hp", "@site", ProgramBehindTheCheck.SiteCode)))
-            Assert.Equal(75.0, CDbl(program.Scalar("select d.data_value from model_num_data d join model m on m.model_id = d.model_id and m.model_db_site = d.model_db_site where m.user_tag_ident = @name and d.an_type_code = 16", "@name", "Fan 75 hp")))
+            Assert.Equal(75.0, CDbl(program.Scalar("select d.data_value from model_num_data d join model m on m.model_id = d.model_id and m.model_db_site = d.model_db_site where m.user_tag_ident = @name and d.an_type_code = @code", "@name", "Fan 75 hp", "@code", program.HorsepowerCode)))
             Assert.Equal({"Induction Motor/Fan 75 hp"}, tree_nodes)
         End Using
     End Sub
@@ -70,17 +72,16 @@ Public Class ModelManagerTests
             program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
             Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
             modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
-            ' The induction motor's horsepower on the nameplate summary, and a model of the type with its horsepower, as the add-model window stores them.
-            program.Exec("update ref_belmemex_grp_as_nc_type set np_sum_ordering_seq = 1 where belmemex_as_nc_type_id = 34")
+            ' A model of the induction motor type with its horsepower (on the type's nameplate summary), as the add-model window stores them.
             program.Exec("insert into model (model_id, model_db_site, model_db_id, as_type_code, as_db_site, as_db_id, user_tag_ident, rstat_type_code) values (7, @site, 1, 1, 'BELMEMEX', 1, 'Pump 200 hp', 1)", "@site", ProgramBehindTheCheck.SiteCode)
-            program.Exec("insert into model_num_data (model_id, model_db_site, model_db_id, an_db_site, an_db_id, an_type_code, eu_db_site, eu_db_id, eu_type_code, data_value, rstat_type_code) values (7, @site, 1, '0000000000000000', 1, 16, '0000000000000000', 0, 243, 200, 1)", "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into model_num_data (model_id, model_db_site, model_db_id, an_db_site, an_db_id, an_type_code, eu_db_site, eu_db_id, eu_type_code, data_value, rstat_type_code) values (7, @site, 1, '0000000000000000', 1, @code, '0000000000000000', 0, 243, 200, 1)", "@site", ProgramBehindTheCheck.SiteCode, "@code", program.HorsepowerCode)
             Dim lines As New List(Of String)
 
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim manager = OpenManageModels(program)
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
-                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    tree.SelectedNode = InductionMotor(tree).Nodes(0)
                     Application.DoEvents()
                     ' The nameplate grid (a spread) of the window's nameplate panel.
                     Dim nameplate As Object = CType(ProgramBehindTheCheck.Member(manager, "panelNP"), Panel).Controls(0).Controls(0)
@@ -111,7 +112,7 @@ Public Class ModelManagerTests
                     AddModelThroughWindow(manager, "Fan 75 hp", "75")
                     ' The user clicks the new model in the reloaded tree...
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
-                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    tree.SelectedNode = InductionMotor(tree).Nodes(0)
                     Application.DoEvents()
                     ' ... and its technology's tab, which holds the warning points (the first, VoltLtLFundRMSImbal_13, is chosen).
                     Dim points = ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelAATabControl"), Control)).Single(Function(l) l.Items.Cast(Of ListViewItem)().Any(Function(i) i.Text = "VoltLtLFundRMSImbal_13"))
@@ -145,9 +146,9 @@ Public Class ModelManagerTests
                     AddModelThroughWindow(manager, "Fan 75 hp", "75")
                     ' The user clicks the type and then the new model in the reloaded tree, then the Test Setup tab.
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
-                    tree.SelectedNode = tree.Nodes(0)
+                    tree.SelectedNode = InductionMotor(tree)
                     Application.DoEvents()
-                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    tree.SelectedNode = InductionMotor(tree).Nodes(0)
                     Application.DoEvents()
                     CType(ProgramBehindTheCheck.Member(manager, "TabControl2"), TabControl).SelectedTab = CType(ProgramBehindTheCheck.Member(manager, "tpTS"), TabPage)
                     Application.DoEvents()
@@ -167,6 +168,11 @@ Public Class ModelManagerTests
             Assert.Equal(mce_tests.Select(Function(t, i) If(i = 0, t & "*", t)).Concat({"Motor Control Center"}), seen)
         End Using
     End Sub
+
+    ''' <summary>The induction motor's node of the tree (the types are its top nodes).</summary>
+    Private Shared Function InductionMotor(tree As TreeView) As TreeNode
+        Return tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor")
+    End Function
 
     ''' <summary>The window's Add Model button: the user picks class Motor and type Induction Motor, names the model, types its horsepower and clicks OK.</summary>
     Private Shared Sub AddModelThroughWindow(manager As Form, name As String, horsepower As String)

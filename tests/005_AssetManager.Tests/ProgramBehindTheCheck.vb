@@ -161,6 +161,46 @@ Public NotInheritable Class ProgramBehindTheCheck
     End Function
 
     ''' <summary>Types a value into a box and presses Enter, as the user does.</summary>
+    ''' <summary>The type code of the horsepower field of the induction motor's nameplate (the schema's 'Horsepower'), by which the add-asset window names its box and the value is stored.</summary>
+    Public ReadOnly Property HorsepowerCode As String
+        Get
+            Return CStr(Scalar("select anc_type_code from ref_belmemex_as_nc_type where belmemex_point_name = 'Horsepower'"))
+        End Get
+    End Property
+
+    ''' <summary>The user picks class Motor and type Induction Motor in an add-asset window.</summary>
+    Public Shared Sub ChooseInductionMotor(window As Form)
+        ChooseInCombo(window, "cboAssetClass", "Motor")
+        ChooseInCombo(window, "cboAssetType", "Induction Motor")
+    End Sub
+
+    ''' <summary>The user picks an item of a window's combo box by its text.</summary>
+    Public Shared Sub ChooseInCombo(window As Form, combo_name As String, text As String)
+        Dim combo = CType(Member(window, combo_name), ComboBox)
+        combo.SelectedIndex = combo.Items.Cast(Of Object)().ToList().FindIndex(Function(i) CStr(i.Text) = text)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' The user clicks the technology tab of a warning settings window that lists the point (its first point is then shown:
+    ''' the induction motor's MCE points come on the first tab, before the EMAX ones).
+    ''' </summary>
+    Public Shared Sub ShowTabOfPoint(window As Control, point As String)
+        Dim list = AllListViews(window).First(Function(l) l.Items.Cast(Of ListViewItem)().Any(Function(i) i.Text = point))
+        Dim page = CType(list.Parent, TabPage)
+        CType(page.Parent, TabControl).SelectedTab = page
+        Application.DoEvents()
+    End Sub
+
+    Public Shared Iterator Function AllListViews(parent As Control) As IEnumerable(Of ListView)
+        For Each child As Control In parent.Controls
+            If TypeOf child Is ListView Then Yield CType(child, ListView)
+            For Each list In AllListViews(child)
+                Yield list
+            Next
+        Next
+    End Function
+
     Public Shared Sub TypeInto(box As TextBox, text As String)
         box.Text = text
         GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(box, {New KeyEventArgs(Keys.Enter)})

@@ -65,11 +65,11 @@ Public Class TestSelectionTests
             program.Form.ReloadPreferences()
             program.Form.activeSelection.hardWare.ZNumber = "0"
             program.Form.getComponentRef("MCERunNet").Setup()
-            ' Its nameplate as typed in the Nameplate tab (460 V, 50 HP, 60 A full load: items 9, 8 and 10, which the MCE scales its
-            ' readings by, stored under codes 98, 96 and 115 with their units), and its test location of the AC Standard test.
-            For Each plate In {({98, 244, 460}), ({96, 243, 50}), ({115, 245, 60})}
-                program.Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @code, '0000000000000000', 1, @site, @value, '0000000000000000', 0, @eu, 1)",
-                             "@code", plate(0), "@eu", plate(1), "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@value", plate(2))
+            ' Its nameplate as typed in the Nameplate tab and saved (460 V, 50 HP, 60 A full load: items 9, 8 and 10, which the MCE
+            ' scales its readings by, stored under codes 98, 96 and 115), and its test location of the AC Standard test.
+            For Each plate In {({98, 460}), ({96, 50}), ({115, 60})}
+                program.Exec("update asset_num_data set data_value = @value, asset_org_site = @site where asset_UUID = @asset and an_type_code = @code",
+                             "@code", plate(0), "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@value", plate(1))
             Next
             program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 5, 1, 1, 1, 1)", "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode)
             Dim shown = MessageBoxAnswerer.Run(

@@ -25,6 +25,8 @@ Public Class WarningSettingsTests
                     ProgramBehindTheCheck.AssetMenu(navigator, "Motor 9", "Show Warning Settings")
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAssetAA")
                     points = ListedItems(window).ToArray()
+                    ' The user clicks the EMAX tab: its first point, the voltage imbalance, is shown.
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
                     Dim alarm = CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox)
                     shown_alarm = alarm.Text
                     ProgramBehindTheCheck.TypeInto(alarm, "4")
@@ -32,7 +34,8 @@ Public Class WarningSettingsTests
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal({"Alert Alarm|Alert Alarm Settings have been Updated"}, shown)
-            Assert.Equal({"VoltLtLFundRMSImbal_13", "CurrentFundRMSImbal_47"}, points)
+            ' The EMAX points come after the MCE ones.
+            Assert.Equal({"VoltLtLFundRMSImbal_13", "CurrentFundRMSImbal_47"}, points.Skip(points.Length - 2))
             Assert.Equal("3", shown_alarm)
             Dim saved As New DataSet
             saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", Guid.Parse(asset_uuid)), Byte())))

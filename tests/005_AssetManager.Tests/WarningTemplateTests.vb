@@ -20,19 +20,21 @@ Public Class WarningTemplateTests
                         tree_nodes.Add(type_node.Text)
                         tree_nodes.AddRange(type_node.Nodes.Cast(Of TreeNode)().Select(Function(n) type_node.Text & "/" & n.Text))
                     Next
-                    ' Its first warning point (voltage imbalance) is shown; its alarm level typed in and saved with OK.
+                    ' The EMAX tab's first warning point (voltage imbalance) is shown; its alarm level typed in and saved with OK.
+                    ProgramBehindTheCheck.ShowTabOfPoint(manager, "VoltLtLFundRMSImbal_13")
                     ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(manager, "TextBoxAlarmAbove5"), TextBox), "4")
                     ProgramBehindTheCheck.Click(manager, "ButtonOk")
                 End Sub, Function(caption, text) DialogResult.OK,
                 Sub(window)
                     If window.GetType.Name <> "FormAddTemplate" Then Return
+                    ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxAssetType", "Induction Motor")
                     CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Pumps"
                     ProgramBehindTheCheck.Click(window, "ButtonOk")
                     If window.Visible Then window.Close()
                 End Sub)
 
             Assert.Empty(shown)
-            Assert.Equal({"Induction Motor", "Induction Motor/Pumps"}, tree_nodes)
+            Assert.Equal({"Induction Motor", "Induction Motor/Pumps"}, tree_nodes.Where(Function(n) n.StartsWith("Induction Motor")))
             Dim saved As New DataSet
             saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_user_global where tmp_name = 'Pumps'"), Byte())))
             Assert.Equal("4", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
@@ -86,11 +88,12 @@ Public Class WarningTemplateTests
                     Dim manager = OpenManageTemplates(program)
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
                     ' Copy: the template chosen in the tree, copied under the name the copy window proposes.
-                    tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
+                    Dim motor = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor")
+                    tree.SelectedNode = motor.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
                     Application.DoEvents()
                     ClickToolBar(manager, "Copy")
                     ' Delete: the original chosen again and deleted (the question answered Yes).
-                    tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
+                    tree.SelectedNode = motor.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
                     Application.DoEvents()
                     ClickToolBar(manager, "Delete")
                     For Each type_node As TreeNode In tree.Nodes

@@ -14,7 +14,7 @@ Public Class DemandTestDataTests
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 4")
             ' The asset's nameplate horsepower (item 8, stored under type code 96), 200 HP.
-            program.AddNameplateValue(uuid, 96, 243, 200)
+            program.AddNameplateValue(uuid, 96, 200)
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode

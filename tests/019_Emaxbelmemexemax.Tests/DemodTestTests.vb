@@ -130,8 +130,8 @@ Public Class DemodTestTests
     ''' <summary>The motor's nameplate: 60 Hz, 1770 rpm, 20 A full load (the board's motor runs at full load: its 1 Hz slip
     ''' gives 1770 rpm).</summary>
     Friend Shared Sub AddNameplate(program As ProgramBehindTheCheck, uuid As String)
-        program.AddNameplateValue(uuid, 4, 247, 60)
-        program.AddNameplateValue(uuid, 123, 246, 1770)
-        program.AddNameplateValue(uuid, 115, 245, 20)
+        program.AddNameplateValue(uuid, 4, 60)
+        program.AddNameplateValue(uuid, 123, 1770)
+        program.AddNameplateValue(uuid, 115, 20)
     End Sub
 End Class

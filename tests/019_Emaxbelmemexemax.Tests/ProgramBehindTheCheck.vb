@@ -57,13 +57,13 @@ Public NotInheritable Class ProgramBehindTheCheck
     End Function
 
     ''' <summary>
-    ''' A value typed in the asset's Nameplate tab, as the add-asset window stores it (asset_num_data): under the type code
-    ''' of its field and the field's unit (the schema's motor nameplate: 96 HP, 98 volts, 115 full-load amps, 123 speed, 4
-    ''' line frequency, units 243-247 of site 0000000000000000).
+    ''' A value typed in the asset's Nameplate tab and saved (asset_num_data): the row of its field, which the asset got from
+    ''' its type's template when it was made, by the field's type code (the schema's motor nameplate: 96 HP, 98 volts, 115
+    ''' full-load amps, 123 speed, 4 line frequency).
     ''' </summary>
-    Public Sub AddNameplateValue(asset_uuid As String, an_type_code As Integer, eu_type_code As Integer, value As Double)
-        Exec("insert into asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) values (newid(), @asset, @code, '0000000000000000', 1, @site, @value, '0000000000000000', 0, @eu, 1)",
-             "@asset", New Guid(asset_uuid), "@code", an_type_code, "@site", SiteCode, "@value", value, "@eu", eu_type_code)
+    Public Sub AddNameplateValue(asset_uuid As String, an_type_code As Integer, value As Double)
+        Exec("update asset_num_data set data_value = @value, asset_org_site = @site where asset_UUID = @asset and an_type_code = @code",
+             "@asset", New Guid(asset_uuid), "@code", an_type_code, "@site", SiteCode, "@value", value)
     End Sub
 
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object

@@ -145,8 +145,10 @@ Partial Public Class FormEditTempWarningSettings
         End Try
 
         ' mCurrentlySelectedValues is set in runComboBoxTemplate. While it is Nothing no alert
-        ' data is loaded, and the Load handler skips selecting a list view.
+        ' data is loaded, and the Load handler skips selecting a list view; the form counts as
+        ' loaded, so that another asset type (one with templates) can be chosen.
         If mCurrentlySelectedValues Is Nothing Then
+            isFormLoaded = True
             Cursor.Current = Cursors.AppStarting
             Return False
         Else
