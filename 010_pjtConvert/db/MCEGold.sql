@@ -1070,6 +1070,7 @@ CREATE TABLE [dbo].[meas_event] (
     [mc_db_id] int NULL,
     [mc_db_site] varchar(32) NULL,
     [mc_type_code] int NULL,
+    [gmt_last_updated] datetime NULL,
     CONSTRAINT [PK_meas_event] PRIMARY KEY CLUSTERED ([meas_loc_UUID], [gmt_event])
 ) ON [PRIMARY]
 GO
@@ -1150,6 +1151,7 @@ CREATE TABLE [dbo].[mevent_num_data] (
     [meas_loc_id] int NULL,
     [lc_belmemex_tech_type_id] int NULL,
     [lc_belmemex_class_type_id] int NULL,
+    [gmt_last_updated] datetime NULL,
     CONSTRAINT [PK_mevent_num_data] PRIMARY KEY CLUSTERED ([meas_loc_site], [meas_loc_UUID], [gmt_event])
 ) ON [PRIMARY]
 GO
