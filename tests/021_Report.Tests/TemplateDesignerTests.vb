@@ -247,6 +247,8 @@ Public Class TemplateDesignerTests
         Dim reopened_text As String = Nothing
         Dim before As String = Nothing
         Dim inserted As String = Nothing
+        Dim previewed As String = Nothing
+        Dim listed_preview As String = Nothing
         notes.Add(AddNote(New DateTime(2030, 3, 1, 9, 0, 0), "Alignment", "Shaft aligned"))
         Try
             Dim shown = MessageBoxAnswerer.Run(
@@ -268,6 +270,9 @@ Public Class TemplateDesignerTests
                         Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertLastMessage", True).Single(), LinkLabel)
                         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
                         inserted = CStr(area.Text)
+                        ' File > Print Preview: the detail preview of the page.
+                        MenuItems(designer).First(Function(i) i.Text = "Print Preview").PerformClick()
+                        previewed = PreviewText()
                         SaveDialogAnswer(name)
                         MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
                         designer.Close()
@@ -281,6 +286,8 @@ Public Class TemplateDesignerTests
                         For row = 0 To listed.RowCount - 1
                             If listed.Cells(row, 1).Text = name Then listed.ActiveRowIndex = row
                         Next
+                        CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                        listed_preview = PreviewText()
                         Dim reopened As Form = Design(window, "ButtonEdit")
                         Dim reopened_page As Object = reopened.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(reopened)
                         reopened_text = CStr(reopened_page.Report.Sections("Detail").Controls("RichTextBox_Slot1").Text)
@@ -309,7 +316,23 @@ Public Class TemplateDesignerTests
         Assert.Contains("<ShapeBorder_Slot1>", saved_content)
         Assert.Contains("<Type>Message</Type>", saved_content)
         Assert.Contains("Vibration within limits", reopened_text)
+        ' The designer's preview shows the area's note (it showed nothing: a one-page run), and so does the Preview of the
+        ' saved template from the list, with the newest note.
+        Assert.Contains("Shaft aligned", previewed)
+        Assert.Contains("Vibration within limits", listed_preview)
     End Sub
+
+    ''' <summary>The text of the detail preview just opened (its document written as HTML), the preview then closed.</summary>
+    Private Shared Function PreviewText() As String
+        Dim preview As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType().Name = "FormDetailReportPreview")
+        Dim html As String = Path.Combine(Path.GetTempPath(), "021_detail_preview.html")
+        Try
+            CallByName(preview, "Report", CallType.Get).exportHTML(html)
+        Finally
+            preview.Close()
+        End Try
+        Return File.ReadAllText(html)
+    End Function
 
     ''' <summary>Writes a note (message of class Note) on the test motor at the given time; returns its id.</summary>
     Private Function AddNote(written As DateTime, title As String, body As String) As Guid

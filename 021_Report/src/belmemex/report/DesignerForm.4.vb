@@ -361,11 +361,11 @@ Partial Public Class DesignerForm
                 oBaseReport.SaveLayout(msLayout)
                 msLayout.Position = 0
                 oBaseReport.Run()
-                ' Page 1 is removed before page 0 so that index 0 still points at the original
-                ' first page. This empties the run document so the designer pages can be inserted
-                ' in its place.
-                If oBaseReport.Document.Pages(1) IsNot Nothing Then oBaseReport.Document.Pages.Remove(oBaseReport.Document.Pages(1))
-                If oBaseReport.Document.Pages(0) IsNot Nothing Then oBaseReport.Document.Pages.Remove(oBaseReport.Document.Pages(0))
+                ' Page 1 (where the run gave one) is removed before page 0 so that index 0 still points
+                ' at the original first page. This empties the run document so the designer pages can
+                ' be inserted in its place.
+                If oBaseReport.Document.Pages.Count > 1 Then oBaseReport.Document.Pages.Remove(oBaseReport.Document.Pages(1))
+                If oBaseReport.Document.Pages.Count > 0 Then oBaseReport.Document.Pages.Remove(oBaseReport.Document.Pages(0))
 
                 ' Each designer page is saved, reloaded and run as its own report, and only the
                 ' first page of that run is kept. Inserting at idx makes the preview's page order
