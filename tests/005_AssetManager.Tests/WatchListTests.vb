@@ -58,11 +58,13 @@ Public Class WatchListTests
                     tree.SelectedNode = FindNode(tree.Nodes, "Line 5 motors")
                     Application.DoEvents()
                     read_back = ListedRows(window)
-                    ' File > Print Preview: the report's preview shows the list; the user exports it to HTML and closes it.
+                    ' File > Print Preview: the report's preview shows the list; the user adds a comment (File > Add Comment),
+                    ' exports it to HTML and closes it.
                     Dim menu_bar = CType(ProgramBehindTheCheck.Member(window, "_menuBar"), MenuStrip)
                     menu_bar.Items.OfType(Of ToolStripMenuItem)().SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)()).Single(Function(m) m.Text = "Print Preview").PerformClick()
                     Application.DoEvents()
                     Dim preview = ProgramBehindTheCheck.OpenForm("FormMultiPageReportPreview")
+                    CType(ProgramBehindTheCheck.Member(preview, "remarks"), MenuItem).PerformClick()
                     Dim html = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".html")
                     ProgramBehindTheCheck.Member(preview, "Viewer1").Report.exportHTML(html)
                     preview.Close()
@@ -78,6 +80,9 @@ Public Class WatchListTests
                     If dialog.GetType.Name = "FormWatchListTemplate" Then
                         CType(ProgramBehindTheCheck.Member(dialog, "textName"), TextBox).Text = "Line 5 motors"
                         CType(ProgramBehindTheCheck.Member(dialog, "ButtonApply"), Button).PerformClick()
+                    ElseIf dialog.GetType.Name = "RemarksDialog" Then
+                        CType(ProgramBehindTheCheck.Member(dialog, "remarksBox"), TextBox).Text = "Checked on the round"
+                        CType(ProgramBehindTheCheck.Member(dialog, "Button1"), Button).PerformClick()
                     End If
                 End Sub)
 
@@ -89,6 +94,7 @@ Public Class WatchListTests
             Assert.Contains("|Motor 3|", read_back(0))
             Assert.Contains("Motor 3", printed)
             Assert.Contains("Line 5 motors", printed)
+            Assert.Contains("Checked on the round", printed)
             Assert.Empty(after_remove)
             Assert.DoesNotContain(asset_uuid, CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'")), StringComparison.OrdinalIgnoreCase)
         End Using
