@@ -66,6 +66,42 @@ Public Class ReportTests
         Assert.True(System.Text.RegularExpressions.Regex.Matches(text, "/Subtype\s*/Image").Count >= 2)
     End Sub
 
+    ''' <summary>
+    ''' The history graph report as the test history's graph window asks for it (showHistoryGraphReport: the graph, the
+    ''' nameplate grid, its header rows and the number of tests): the report is built from its designer and .resx (its style
+    ''' sheet), the pictures and header are in the preview's document.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryGraphReportShowsTheGraphAndItsHeader()
+        Dim report As New ReportComponent()
+        Dim chart As New C1Chart() With {.Size = New Drawing.Size(400, 300)}
+        Dim series As ChartDataSeries = chart.ChartGroups(0).ChartData.SeriesList.AddNewSeries()
+        series.X.CopyDataIn(New Double() {1, 2})
+        series.Y.CopyDataIn(New Double() {41.5, 43.25})
+        Dim grid As New FpSpread()
+        grid.Sheets.Add(New SheetView())
+        grid.ActiveSheet.RowCount = 1
+        grid.ActiveSheet.ColumnCount = 2
+        grid.ActiveSheet.SetValue(0, 0, "Voltage")
+        Dim data As New DataSet()
+        data.Tables.Add("ReportInfo").Columns.AddRange({New DataColumn("Name"), New DataColumn("Display_Name"), New DataColumn("Value")})
+        data.Tables("ReportInfo").Rows.Add("AssetName", "Asset", "Motor 7")
+        data.Tables.Add("ChartInfo").Columns.AddRange({New DataColumn("Name"), New DataColumn("Value"), New DataColumn("Display_EU_Type"), New DataColumn("Color")})
+        data.Tables.Add("GraphInfo").Columns.AddRange({New DataColumn("Name"), New DataColumn("Scale_Display_Name"), New DataColumn("Scale")})
+        Dim html As String = Path.Combine(Path.GetTempPath(), "021_history_graph.html")
+        Assert.True(CBool(report.Ref.showHistoryGraphReport(chart, grid, data, True, "2")))
+        Dim preview As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType().Name = "FormReportPreview")
+        Try
+            CallByName(preview, "Report", CallType.Get).exportHTML(html)
+        Finally
+            preview.Close()
+        End Try
+        Dim page As String = File.ReadAllText(html)
+        Assert.Contains("Motor 7", page)
+        Assert.Contains("Number of test: 2", page)
+        Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(page, "<img").Count)
+    End Sub
+
     ''' <summary>Reports > Report Selection... with an asset selected opens the Report Selection window with its reports.</summary>
     <Fact>
     Public Sub ReportSelectionOpensFromTheMenuCommand()
