@@ -82,6 +82,8 @@ Public Class TestHistoryTests
 
             Assert.Empty(shown)
             Assert.Contains("Motor 7", labels)
+            ' The number of tests is that of the sheet shown (its two tests).
+            Assert.Contains("Number of test: 2", labels)
             Assert.True(sheet_drawn)
         End Using
     End Sub
