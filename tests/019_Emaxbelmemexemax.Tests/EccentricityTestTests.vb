@@ -55,6 +55,18 @@ Public Class EccentricityTestTests
             For row = 2 To 4
                 Assert.InRange(Double.Parse(CStr(grid.ActiveSheet.Cells(row, 1).Text), Globalization.CultureInfo.InvariantCulture), 19.9, 20.1)
             Next
+            ' A click on the chart (the window's own MouseDown handler) puts the cursor on the spectrum's line under the point
+            ' clicked, a third of the way along the axis shown, halfway up; the cursor column of the spectrum grid shows its frequency.
+            Dim chart As Object = CType(spectrum, Form).Controls.Find("chart", True).Single
+            Dim group As Object = chart.ChartGroups(CInt(atd.eccen.Spec.chGroup_Prm))
+            Dim clicked As Double = (2 * CDbl(chart.ChartArea.AxisX.Min) + CDbl(chart.ChartArea.AxisX.Max)) / 3
+            Dim px, py As Integer
+            group.DataCoordToCoord(clicked, (CDbl(group.ChartData.MinY) + CDbl(group.ChartData.MaxY)) / 2, px, py)
+            ProgramBehindTheCheck.Invoke(chart, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, px, py, 0))
+            Dim cursor As Double = CDbl(ProgramBehindTheCheck.Member(spectrum, "cLineChart_VLine").X(0))
+            Dim shown As Double = CDbl(chart.ChartArea.AxisX.Max) - CDbl(chart.ChartArea.AxisX.Min)
+            Assert.InRange(cursor, clicked - shown / 200, clicked + shown / 200)
+            Assert.Equal(Format(cursor, "#.000"), CStr(CType(CType(spectrum, Form).Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet.Cells(1, 2).Text))
 
             ' Saved from the window's File menu: the test event, its results and the three current channels.
             ' The program confirms the save and offers a message about the test (declined).
