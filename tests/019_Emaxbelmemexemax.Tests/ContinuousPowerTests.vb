@@ -9,7 +9,6 @@ Public Class ContinuousPowerTests
     Public Sub ContinuousPower_Start_SavesAReadingAndCountsIt()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 6", 2)
-            program.AddMeasurementLocations(uuid)
             ' Its power-test set-up (test type 13, items 9 to 15: 60 Hz, CT and PT of 1, phase to ground, clockwise, the
             ' first angle, no missing current) on probe 1.
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset)",

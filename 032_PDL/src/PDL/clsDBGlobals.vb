@@ -320,7 +320,8 @@ Public Class clsDBGlobals
     ''' InsertDS for an asset: empty meas_loc_site columns take the given measurement site. Each new asset then gets its
     ''' measurement locations (meas_location), on the given measurement site or else its own: one for each location of the
     ''' tests on its type's sections (ref_belmemex_test_mloc, ref_belmemex_meas_loc), those the test saves store their
-    ''' values under, as the catch-up of an imported asset makes them (clsDBImportCatchupProcess.measLocationCatchupOnAsset).
+    ''' values under, as the catch-up of an imported asset makes them (clsDBImportCatchupProcess.measLocationCatchupOnAsset),
+    ''' and one for each of their set-up values (ref_belmemex_test_event_num_prop), which the test summaries join.
     ''' </summary>
     Public Function InsertAsset(ByVal sql_connection As SqlConnection, ByVal data_dataset As DataSet, ByVal def_dataset As DataSet, ByVal table_and_keys(,) As String, ByVal foreign_keys(,) As String, ByVal meas_loc_site As String, ByVal use_transaction As Boolean) As Object
         SetEmptyColumn(data_dataset, "meas_loc_site", meas_loc_site)
@@ -334,7 +335,8 @@ Public Class clsDBGlobals
                                                         "SELECT NEWID(), ISNULL(NULLIF(@meas_loc_site, ''), a.asset_org_site), l.ml_db_site, l.ml_db_id, l.ml_type_code, 'A', a.asset_org_site, l.belmemex_ml_name, l.belmemex_mloc_id, l.belmemex_as_sect_id, a.gmt_last_updated, a.last_upd_db_site, a.last_upd_db_id, 1, a.lc_IsPending, a.UUID FROM asset a " &
                                                         "INNER JOIN ref_belmemex_asset_type t ON t.as_db_site = a.as_db_site AND t.as_db_id = a.as_db_id AND t.as_type_code = a.as_type_code " &
                                                         "INNER JOIN ref_belmemex_as_sect_type s ON s.belmemex_as_type_id = t.belmemex_as_type_id INNER JOIN ref_belmemex_meas_loc l ON l.belmemex_as_sect_id = s.belmemex_as_sect_id " &
-                                                        "WHERE a.UUID = @asset_uuid AND EXISTS (SELECT 1 FROM ref_belmemex_test_mloc m WHERE m.belmemex_mloc_id = l.belmemex_mloc_id AND m.belmemex_as_sect_id = l.belmemex_as_sect_id) " &
+                                                        "WHERE a.UUID = @asset_uuid AND (EXISTS (SELECT 1 FROM ref_belmemex_test_mloc m WHERE m.belmemex_mloc_id = l.belmemex_mloc_id AND m.belmemex_as_sect_id = l.belmemex_as_sect_id) " &
+                                                        "OR EXISTS (SELECT 1 FROM ref_belmemex_test_event_num_prop p WHERE p.belmemex_mloc_id = l.belmemex_mloc_id AND p.belmemex_as_sect_id = l.belmemex_as_sect_id)) " &
                                                         "AND NOT EXISTS (SELECT 1 FROM meas_location x WHERE x.asset_UUID = a.UUID AND x.lc_belmemex_mloc_id = l.belmemex_mloc_id)", sql_connection, sql_transaction)
                         sql_command.Parameters.AddWithValue("@meas_loc_site", meas_loc_site & "")
                         sql_command.Parameters.AddWithValue("@asset_uuid", New Guid(asset_row("UUID").ToString))
