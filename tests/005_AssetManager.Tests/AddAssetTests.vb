@@ -67,4 +67,49 @@ Public Class AddAssetTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Add Asset From Model from the Assets menu, a folder chosen in the navigator: the new asset goes into that folder (was
+    ''' refused with "You must first select an asset!"), and Manage Models, its model chosen, lists it on its Assets tab.
+    ''' </summary>
+    <Fact>
+    Public Sub AddAssetFromModel_FromTheAssetsMenuOnAFolder_IsSavedThereAndListedUnderItsModel()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset, CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
+            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
+            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
+            Dim folder = program.NewFolder("Line 11")
+            Dim listed As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = ModelManagerTests.OpenManageModels(program)
+                    ModelManagerTests.AddModelThroughWindow(manager, "Fan 75 hp", "75")
+                    manager.Close()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 11")
+                    Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Add Asset From Model...").PerformClick()
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
+                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox).SelectedIndex = 0
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
+                    CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Fan 11"
+                    ProgramBehindTheCheck.Click(window, "ButtonOk")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Models...").PerformClick()
+                    Application.DoEvents()
+                    manager = ProgramBehindTheCheck.OpenForm("FormManageModels")
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    Application.DoEvents()
+                    listed = CType(ProgramBehindTheCheck.Member(manager, "lvAssetList"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Asset Created|Asset created successfully!"}, shown)
+            Dim asset_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Fan 11'")
+            Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
+            ' Manage Models loads the model's tabs through to its asset list (it stopped at the first, empty, technology's warning tab).
+            Assert.Equal({"Fan 11"}, listed)
+        End Using
+    End Sub
+
 End Class

@@ -171,7 +171,7 @@ Public Class ModelManagerTests
     End Sub
 
     ''' <summary>The window's Add Model button: the user picks class Motor and type Induction Motor, names the model, types its horsepower and clicks OK.</summary>
-    Private Shared Sub AddModelThroughWindow(manager As Form, name As String, horsepower As String)
+    Friend Shared Sub AddModelThroughWindow(manager As Form, name As String, horsepower As String)
         Dim toolbar = CType(ProgramBehindTheCheck.Member(manager, "ToolBar1"), ToolBar)
         ProgramBehindTheCheck.RaiseOn(toolbar, "OnButtonClick", New ToolBarButtonClickEventArgs(toolbar.Buttons("addModelTBB")))
         Application.DoEvents()
@@ -189,7 +189,7 @@ Public Class ModelManagerTests
     End Sub
 
     ''' <summary>Manage Models as the Assets menu opens it.</summary>
-    Private Shared Function OpenManageModels(program As ProgramBehindTheCheck) As Form
+    Friend Shared Function OpenManageModels(program As ProgramBehindTheCheck) As Form
         program.Form.ConstructUIMenus()
         Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
         program.Form.Show()

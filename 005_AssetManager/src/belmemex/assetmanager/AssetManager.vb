@@ -393,6 +393,7 @@ Namespace belmemex.assetmanager
             Dim specialMethods As New List(Of String) From {
                 "addModel",
                 "addAsset",
+                "addAssetFromModel",
                 "addSegment",
                 "addFolder",
                 "closecomponent",

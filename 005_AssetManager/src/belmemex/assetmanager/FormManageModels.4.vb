@@ -375,7 +375,7 @@ Partial Public Class FormManageModels
 
 		_currentlyAASelectedListView = listViewAARef
 
-		Dim listItem As ListViewItem = _currentlyAASelectedListView.Items(_currentlyAASelectedListView.SelectedIndices(0))
+		Dim listItem As ListViewItem = listViewAARef.Items(0)
 		Dim model_tag As MyAAListViewTag = CType(listItem.Tag, MyAAListViewTag)
 
 		loadAAMLocTextBoxes(model_tag.key, model_tag.belmemex_eu_name, model_tag.belmemex_as_sect_id)
