@@ -10,11 +10,15 @@ Public Class TestHistoryTests
             Dim listed As String() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    listed = Columns(PowerSheet(OpenPowerHistory(program)))
+                    Dim history = OpenPowerHistory(program)
+                    listed = Columns(PowerSheet(history))
+                    ' Back returns to the navigator: the history closes.
+                    ProgramBehindTheCheck.Click(history, "btnBack")
                 End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
             Assert.Empty(shown)
+            Assert.Null(ProgramBehindTheCheck.OpenForm("FormTestHistory"))
         End Using
     End Sub
 
@@ -83,6 +87,50 @@ Public Class TestHistoryTests
             Assert.Empty(shown)
             Assert.Contains("Motor 7", labels)
             Assert.True(sheet_drawn)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TestHistory_FromTheAnalystGuisButton_ListsTheSavedTests()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program)
+            Dim listed As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    ProgramBehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+                    ' Its Test History button asks the component for the simplified history of the motor (get_test_history_simple).
+                    ProgramBehindTheCheck.RaiseOn(program.Form.SimpleContainer.GetContainerForm().Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    Dim history = ProgramBehindTheCheck.OpenForm("TestHistoryForm")
+                    ProgramBehindTheCheck.Click(history, "btnEMAX")
+                    ClickTab(history, "Power")
+                    listed = Columns(PowerSheet(history))
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A report's chart of a saved test, drawn by its component ("1"'s getChartForReport): the test becomes the asset manager's
+    ''' test history selection, for a motor with no warning template (lc_aa_tmp_id null) too.
+    ''' </summary>
+    <Fact>
+    Public Sub ChartForReport_OfAMotorWithoutWarningTemplate_SelectsItsTest()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+                    program.Form.getComponentRef("1").methodInterface("getChartForReport", New methodInterfaceObjects.ChartInfoForReport With {
+                        .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid, .TestTypeID = "2", .belmemex_as_sect_id = "1", .GraphID = "100201", .GMTTestDateTime = "2026-12-01 10:00:00"})
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Motor 4", "Polarization Index", "1"}, {program.Form.activeSelection.testHistory.asset_name, program.Form.activeSelection.testHistory.test_name, program.Form.activeSelection.testHistory.belmemex_as_type_id})
         End Using
     End Sub
 

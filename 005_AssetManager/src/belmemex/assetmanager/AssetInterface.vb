@@ -550,9 +550,10 @@ Public Class AssetInterface
             Return Nothing
         End If
 
-        ' Relies on _simpleHistoryForm having been created by
-        ' GetSimpleTestHistoryByTestTypeAndSection. Otherwise it is Nothing here.
+        ' A new history of the selected asset, on its first technology.
+        _simpleHistoryForm = New TestHistoryForm(_refs, container_form, selection_identifier, activeAsset.as_db_site, activeAsset.as_db_id, activeAsset.as_type_code, activeAsset.name)
         _simpleHistoryForm.FormInitialize()
+        _simpleHistoryForm.start()
         Return _simpleHistoryForm
     End Function
 

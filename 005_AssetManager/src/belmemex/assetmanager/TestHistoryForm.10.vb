@@ -3,9 +3,14 @@ Imports belmemex.util
 Namespace belmemex.assetmanager
 Partial Public Class TestHistoryForm
 
-    ''' <summary>Gets the components the history uses (charting) before start loads it.</summary>
+    ''' <summary>Gets the components the history uses (charting), its menus and the asset's technologies and tests before start loads it (as FormTestHistory.FormInitialize).</summary>
     Public Sub FormInitialize()
         If _charting Is Nothing Then _charting = _ui.getComponentRef("Charting")
+        If _menuBar.Items.Count = 0 Then
+            initMenu()
+            Controls.Add(_menuBar)
+        End If
+        _belmemexTechSummaryListDS = _pdo.getBelmeMexTechSummaryByAssetList(AssetUUID)
     End Sub
 
     ''' <summary>Starts on the given technology, test type and section.</summary>

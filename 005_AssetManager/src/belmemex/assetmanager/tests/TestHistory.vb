@@ -133,15 +133,15 @@ Public Class TestHistory
             ActiveSelection.testHistory.as_db_id = as_db_id
             ActiveSelection.testHistory.as_type_code = as_type_code
 
-            ' A missing row, or a DBNull in any column, makes CStr throw. The error is reported
-            ' here and not rethrown.
+            ' A missing row throws; a null column reads as "". The error is reported here and
+            ' not rethrown.
             With i_ds.Tables("asset").Rows(0)
-                ActiveSelection.testHistory.asset_name = CStr(.Item("user_tag_ident"))
-                ActiveSelection.testHistory.lc_color_code = CStr(.Item("lc_color_code"))
-                ActiveSelection.testHistory.belmemex_health_name = CStr(.Item("belmemex_health_name"))
-                ActiveSelection.testHistory.lc_health_level_id = CStr(.Item("lc_health_level_id"))
-                ActiveSelection.testHistory.lc_aa_tmp_id = CStr(.Item("lc_aa_tmp_id"))
-                ActiveSelection.testHistory.belmemex_as_type_id = CStr(.Item("belmemex_as_type_id"))
+                ActiveSelection.testHistory.asset_name = .Item("user_tag_ident").ToString
+                ActiveSelection.testHistory.lc_color_code = .Item("lc_color_code").ToString
+                ActiveSelection.testHistory.belmemex_health_name = .Item("belmemex_health_name").ToString
+                ActiveSelection.testHistory.lc_health_level_id = .Item("lc_health_level_id").ToString
+                ActiveSelection.testHistory.lc_aa_tmp_id = .Item("lc_aa_tmp_id").ToString
+                ActiveSelection.testHistory.belmemex_as_type_id = .Item("belmemex_as_type_id").ToString
             End With
             ' The panel comes from the active asset, not from the arguments.
             ActiveSelection.testHistory.assetSummaryPanel = ActiveAsset.assetSummaryPanel
