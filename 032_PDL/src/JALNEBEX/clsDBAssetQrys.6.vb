@@ -222,10 +222,10 @@ Partial Public Class clsDBAssetQrys
         sql_command.Connection = sql_connection
 
         sql_dataadapter.SelectCommand = sql_command
-        sql_dataadapter.Fill(return_dataset, "q_belmemex_asset_on_segment")
+        sql_dataadapter.Fill(return_dataset, "asset_on_segment")
 
 
-        Return return_dataset.Tables("q_belmemex_asset_on_segment").Rows.Count
+        Return return_dataset.Tables("asset_on_segment").Rows.Count
 
     End Function
 

@@ -303,8 +303,8 @@ Public Class AssetInterface
 
                     Dim asset_summary_dataset As DataSet
                     asset_summary_dataset = _pdo.getAssetDataSet(node_uuid, as_db_site, as_db_id, as_type_code)
-                    segment_site_parent = asset_summary_dataset.Tables("q_belmemex_asset_on_segment").Rows(0).Item("segment_site")
-                    segment_uuid_parent = asset_summary_dataset.Tables("q_belmemex_asset_on_segment").Rows(0).Item("segment_uuid").ToString
+                    segment_site_parent = asset_summary_dataset.Tables("asset_on_segment").Rows(0).Item("segment_site")
+                    segment_uuid_parent = asset_summary_dataset.Tables("asset_on_segment").Rows(0).Item("segment_uuid").ToString
 
 
                     ' Loop through all of the form controls.
