@@ -27,6 +27,7 @@ Friend Module BehindTheCheck
         SetField(form, "_menuItemRefArrayList", New ArrayList)
         SetField(form, "_componentRefArrayList", New List(Of ComponentRefAttributes))
         SetField(form, "_toolBar1", New ToolBar)
+        SetField(form, "_simplifiedData", New Global.belmemex.simplified.SimplifiedData)
         SetField(form, "_startMode", start_mode)
         Return form
     End Function

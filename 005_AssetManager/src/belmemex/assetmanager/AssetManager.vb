@@ -538,9 +538,9 @@ Namespace belmemex.assetmanager
 
                 Case "testSelection"
 
-                    ' Without an argument the selection mode defaults to 1. The EAM variant below
-                    ' always uses 2.
-                    If Not argument_object Is Nothing Then
+                    ' Without a numeric argument (the menu hands its items) the selection mode
+                    ' defaults to 1. The EAM variant below always uses 2.
+                    If IsNumeric(argument_object) Then
                         _assetInterface.testSelection(argument_object)
                     Else
                         _assetInterface.testSelection(1)

@@ -298,12 +298,12 @@ Partial Public Class FormTestSelection
 
         Dim dr() As DataRow
         Dim dRow As DataRow
-        'Teardown record found but teardowntype set to 0
+        'Phase configuration record found without its value (0 is phase to ground)
         dr = test_setup_dataset.Tables(0).Select("ts_nc_id = 8")
         Dim showAllCoef = True
         For Each dRow In dr
-            ' If any ts_nc_id = 8 row holds 0, the correction block below runs.
-            If dRow("data_value") = 0 Then
+            ' If any ts_nc_id = 8 row has no value, the correction block below runs.
+            If IsDBNull(dRow("data_value")) Then
                 showAllCoef = False
             End If
         Next

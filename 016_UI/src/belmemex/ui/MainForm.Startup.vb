@@ -22,6 +22,8 @@ Partial Public Class MainForm
         _componentRefArrayList = New List(Of ComponentRefAttributes)
         _toolBar1 = New ToolBar
         _lblStatus = New Label
+        ' The shop settings of the session (station tester voltage and temperature), which the simplified test selection edits.
+        _simplifiedData = New Global.belmemex.simplified.SimplifiedData
 
         _startMode = UIMode.MCEGold
         ParseCommandLineArgs()

@@ -34,7 +34,7 @@ Namespace belmemex.assetmanager.simplified
                 tech_summary_attrib = CType(loadTechTypeArray.Item(i), belmemexTechSummaryAttribs)
                 Dim component = ui_ref.getComponentRef(tech_summary_attrib.belmemex_tech_class_id)
                 If Not IsNothing(component) Then
-                    component.methodInterface("checkTestSetupLockout", "", test_setup_dataset)
+                    component.methodInterface("checkTestSetupLockout", test_setup_dataset)
                 End If
             Next
         End Sub
@@ -48,12 +48,12 @@ Namespace belmemex.assetmanager.simplified
         ' Otherwise (for a nominal voltage of 480V) set ts_nc_id=8 data_value to 1, ts_nc_id=21 data_value to 1, ts_nc_id=12 data_value to zero.
         ' Once the test setup data has been modified then save it and refresh the asset test setup dataset
         Public Shared Sub CheckTestupData(ByRef test_setup_dataset As DataSet, ByRef asset_summary_dataset As DataSet, asset_org_site As String, asset_uuid As String, ByRef ref_objects As ReferenceObjects)
-            ' Defaults are rewritten only when some ts_nc_id 8 row has data_value 0. With no such
-            ' rows, nothing changes and nothing is saved.
+            ' Defaults are rewritten only when some ts_nc_id 8 row has no value (0 is phase to
+            ' ground). With no such rows, nothing changes and nothing is saved.
             Dim rows As DataRow() = test_setup_dataset.Tables(0).Select("ts_nc_id = 8")
             Dim checkData As Boolean = True
             For Each row As DataRow In rows
-                If row("data_value") = 0 Then
+                If IsDBNull(row("data_value")) Then
                     checkData = False
                 End If
             Next
