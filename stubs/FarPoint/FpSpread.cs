@@ -68,7 +68,7 @@ namespace FarPoint.Win.Spread
         public FpSpread()
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint |
-                     ControlStyles.ResizeRedraw | ControlStyles.Selectable, true);
+                     ControlStyles.ResizeRedraw | ControlStyles.Selectable | ControlStyles.SupportsTransparentBackColor, true);
             Sheets = new SheetViewCollection(this);
             BackColor = SystemColors.Control;
             vbar.Visible = false; hbar.Visible = false;

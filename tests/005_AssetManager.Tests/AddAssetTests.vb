@@ -48,11 +48,14 @@ Public Class AddAssetTests
             Dim source_uuid = program.NewAsset("Pump 8", folder)
             program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = 16", "@uuid", source_uuid)
             Dim shown_value As String = Nothing
+            Dim previews As Integer
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim navigator = program.OpenNavigatorAtSite()
                     ProgramBehindTheCheck.ClickFolder(navigator, "Line 10")
                     ProgramBehindTheCheck.AssetMenu(navigator, "Pump 8", "Copy Asset")
+                    ' The navigator's preview shows the chosen asset's nameplate (the grid took no transparent background).
+                    previews = CType(ProgramBehindTheCheck.Member(navigator, "pnlNameplate"), Panel).Controls.Count
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
                     shown_value = NameplateBox(window, "16").Text
                     ProgramBehindTheCheck.Click(window, "btnOk")
@@ -60,6 +63,7 @@ Public Class AddAssetTests
 
             Assert.Equal("", String.Join(" / ", shown))
             Assert.Equal("75", shown_value)
+            Assert.Equal(1, previews)
             Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
             Assert.NotNull(copy_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)
