@@ -134,6 +134,82 @@ Public Class TestHistoryTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An EMAX power test as the user takes it on a P-series tester (the board's stand-in, component "EmaxRun"): Test
+    ''' Selection on the motor (its power set-up phase to ground), Test, the power window's File > Save Test Data; then the
+    ''' motor's test history lists it on its EMAX Power tab, and a double-click on its column opens it in its power window.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedPowerTest_IsListedInTheHistory_AndOpensInItsWindowOnDoubleClick()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, CType(1, agentRightsEnum))
+            ' What the check gives for a P-series EMAX (emax.BoardType 214, Modular 0) and the tester start-up finds (the board, matching).
+            program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
+            program.Form.activeSelection.AppSecurity.Tables.Add("emax").Columns.Add("BoardType", GetType(Integer))
+            program.Form.activeSelection.AppSecurity.Tables("emax").Rows.Add(214)
+            program.Form.activeSelection.TechComponent = New DataSet
+            program.Form.activeSelection.TechComponent.Tables.Add("emax").Columns.Add("Modular", GetType(Integer))
+            program.Form.activeSelection.TechComponent.Tables("emax").Rows.Add(0)
+            program.Form.TesterMatch = True
+            program.Form.activeSelection.hardWare.SerialID = "1234"
+            program.Form.activeSelection.hardWare.ZNumber = "5678"
+            ' The log-in's step that hands the data layer the signed-in agent (InitializeLocalPdo), as the save needs it.
+            ProgramBehindTheCheck.Invoke(program.Form, "InitializeLocalPdo", AppMode.NetworkDesktop, Nothing)
+            program.Pdl.inititializePDO(AppMode.NetworkDesktop, Nothing, Nothing, ProgramFixture.ProgramFolder, StandInToken(CType(ProgramBehindTheCheck.GetField(program, "_server"), SqlServerStandIn.StandInFixture), ProgramBehindTheCheck.DatabaseName))
+            Dim asset_uuid = program.NewAsset("Motor 5", program.NewFolder("Line 2"))
+            ' The motor's measurement locations of its power test, its probe, power set-up (60 Hz, CT and PT 1, phase to ground, clockwise, 120 degrees, no missing current) and test location.
+            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) " &
+                         "select distinct newid(), m.belmemex_mloc_id, @site, @asset, 1, m.ml_db_site, m.ml_db_id, m.ml_type_code, @site, 1 from ref_belmemex_test_mloc t join ref_belmemex_meas_loc m on t.belmemex_mloc_id = m.belmemex_mloc_id where t.test_type_id = 13",
+                         "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset)", "@asset", New Guid(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            For Each item In {({9, 60}), ({10, 1}), ({11, 1}), ({12, 0}), ({13, 0}), ({14, 0}), ({15, 0})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(asset_uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 13, 1, 2, 1, 1)", "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            program.Form.getComponentRef("2").loadConfigEmaxXml()
+            Dim measured, reopened As String() ' Current 1 to 3 and Voltage 1-2 of the power window
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    ' Test Selection on the EMAX tests, the Power test chosen, Test.
+                    program.AssetManager.methodInterface("testSelection", 2)
+                    Dim phasor = ProgramBehindTheCheck.OpenForm("FormPowerPhasor")
+                    measured = PhasorValues(phasor)
+                    CType(CType(phasor, Object).SaveTestDataMenu, ToolStripMenuItem).PerformClick()
+                    phasor.Close()
+                    ' The motor's test history, its EMAX Power tab; the test's column header double-clicked.
+                    program.Form.executeMethod("showTestHistory", "AssetManager")
+                    Dim history = ProgramBehindTheCheck.OpenForm("FormTestHistory")
+                    ProgramBehindTheCheck.Click(history, "btnEMAX")
+                    ClickTab(history, "Power")
+                    Dim spread As Control = PowerSheet(history)
+                    Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+                    reopened = PhasorValues(ProgramBehindTheCheck.OpenForm("FormPowerPhasor"))
+                End Sub, Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK),
+                Sub(window)
+                    If window.GetType.Name <> "FormTestSelection" Then Return
+                    Dim list = CType(ProgramBehindTheCheck.Member(window, "ListTestType"), ListBox)
+                    list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) CStr(CallByName(i, "Text", CallType.Get)).Trim = "Power")
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(window, "ButtonTest"), Button).PerformClick()
+                End Sub)
+
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, shown)
+            ' The board's balanced motor: 20 A on each phase, 460 V line to line (was 0 on phases 2 and 3 and 'Voltage Imbalance is > 30%' once the set-up check had turned phase to ground into 1).
+            Assert.Equal({"20.02", "20.02", "20.02", "460.00"}, measured)
+            Assert.Equal(measured, reopened)
+        End Using
+    End Sub
+
+    Private Shared Function PhasorValues(phasor As Form) As String()
+        Dim sheet As Object = CType(phasor.Controls.Find("gridPhasor", True).Single, Object).ActiveSheet
+        Return {1, 2, 3, 7}.Select(Function(row) CStr(sheet.Cells(row, 1).Text)).ToArray()
+    End Function
+
     Private Shared Sub TestMenu(history As Form, item As String)
         Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
         Dim test_menu = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Test")

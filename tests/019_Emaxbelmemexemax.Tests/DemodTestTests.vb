@@ -14,8 +14,7 @@ Public Class DemodTestTests
             Dim uuid = NewAssetThroughPdl(program.Pdl, "Motor 15", ProgramBehindTheCheck.SiteCode, Guid.NewGuid.ToString.ToUpper)
             program.AddMeasurementLocations(uuid)
             ' Its demodulation test's set-up (test type 15): probe 1, a 60 Hz line, a CT of 1 (set-up items 18 and 19).
-            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-                         "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each item In {({18, 60}), ({19, 1})}
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",

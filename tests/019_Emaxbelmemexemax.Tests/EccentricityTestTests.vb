@@ -13,8 +13,7 @@ Public Class EccentricityTestTests
             Dim uuid = program.NewAsset("Motor 11")
             program.AddMeasurementLocations(uuid)
             ' The asset's eccentricity set-up (test type 11): probe 1, a 60 Hz line, a CT of 1 (set-up items 16, 17).
-            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-                         "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 11, 1, 2, 1, @asset)",
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 11, 1, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each item In {({16, 60}), ({17, 1})}
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",

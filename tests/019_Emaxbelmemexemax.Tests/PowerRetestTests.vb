@@ -69,8 +69,7 @@ Public Class PowerRetestTests
     ''' </summary>
     Friend Shared Function NewPowerTestAsset(program As ProgramBehindTheCheck, name As String, tech_class_id As Integer) As String
         Dim uuid = program.NewAsset(name)
-        program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-                     "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 16, 1, @tech, 1, @asset)",
+        program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 16, 1, @tech, 1, @asset)",
                      "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@tech", tech_class_id)
         For Each item In {({2, 60}), ({3, 1}), ({4, 1}), ({5, 0}), ({6, 0}), ({7, 0}), ({8, 0})}
             program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",

@@ -11,7 +11,6 @@ Public Class TestSelectionCurrentTestsTests
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 14")
             program.AddMeasurementLocations(uuid)
-            program.Exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1')")
             DemodTestTests.AddNameplate(program, uuid)
             program.Emax.loadConfigEmaxXml()
             ' The DC power's PT of 1 and the in-rush's 15 s capture (set-up items 28, 29), the power test's PT of 1, phase to

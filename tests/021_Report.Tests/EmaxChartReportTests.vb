@@ -208,8 +208,7 @@ Public Class EmaxChartReportTests
         form.activeSelection.AppSecurity.Tables.Add("emax").Columns.Add("BoardType", GetType(Integer))
         form.activeSelection.AppSecurity.Tables(0).Rows.Add(214)
         form.activeSelection.isPractice = CByte(0)
-        exec("insert into ref_belmemex_probes (probe_id, name) values (1, 'Probe 1');" &
-             "insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)", {"@asset", New Guid(uuid), "@site", Site})
+        exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 15, 1, 2, 1, @asset)", {"@asset", New Guid(uuid), "@site", Site})
         For Each item In {({18, 60}), ({19, 1})}
             exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)", {"@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", Site})
         Next
