@@ -16,12 +16,15 @@ Public Class TestHistoryTests
                     listed = Columns(spread)
                     ' The sheet's share of the window the user sees it in.
                     sheet_share = spread.Width * spread.Height / (history.ClientSize.Width * history.ClientSize.Height)
+                    ' Back returns to the navigator: the history closes.
+                    ProgramBehindTheCheck.Click(history, "btnBack")
                 End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
             ' The tabs and their sheet fill most of the window, beside the nameplate column and under the button bar.
             Assert.InRange(sheet_share, 0.5, 1.0)
             Assert.Empty(shown)
+            Assert.Null(ProgramBehindTheCheck.OpenForm("FormTestHistory"))
         End Using
     End Sub
 
@@ -94,6 +97,126 @@ Public Class TestHistoryTests
             Assert.True(sheet_drawn)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TestHistory_FromTheAnalystGuisButton_ListsTheSavedTests()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program)
+            Dim listed As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    ProgramBehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+                    ' Its Test History button asks the component for the simplified history of the motor (get_test_history_simple).
+                    ProgramBehindTheCheck.RaiseOn(program.Form.SimpleContainer.GetContainerForm().Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    Dim history = ProgramBehindTheCheck.OpenForm("TestHistoryForm")
+                    ProgramBehindTheCheck.Click(history, "btnEMAX")
+                    ClickTab(history, "Power")
+                    listed = Columns(PowerSheet(history))
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A report's chart of a saved test, drawn by its component ("1"'s getChartForReport): the test becomes the asset manager's
+    ''' test history selection, for a motor with no warning template (lc_aa_tmp_id null) too.
+    ''' </summary>
+    <Fact>
+    Public Sub ChartForReport_OfAMotorWithoutWarningTemplate_SelectsItsTest()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+                    program.Form.getComponentRef("1").methodInterface("getChartForReport", New methodInterfaceObjects.ChartInfoForReport With {
+                        .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid, .TestTypeID = "2", .belmemex_as_sect_id = "1", .GraphID = "100201", .GMTTestDateTime = "2026-12-01 10:00:00"})
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Motor 4", "Polarization Index", "1"}, {program.Form.activeSelection.testHistory.asset_name, program.Form.activeSelection.testHistory.test_name, program.Form.activeSelection.testHistory.belmemex_as_type_id})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An EMAX power test as the user takes it on a P-series tester (the board's stand-in, component "EmaxRun"): Test
+    ''' Selection on the motor (its power set-up phase to ground), Test, the power window's File > Save Test Data; then the
+    ''' motor's test history lists it on its EMAX Power tab, and a double-click on its column opens it in its power window.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedPowerTest_IsListedInTheHistory_AndOpensInItsWindowOnDoubleClick()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, CType(1, agentRightsEnum))
+            ' What the check gives for a P-series EMAX (emax.BoardType 214, Modular 0) and the tester start-up finds (the board, matching).
+            program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
+            program.Form.activeSelection.AppSecurity.Tables.Add("emax").Columns.Add("BoardType", GetType(Integer))
+            program.Form.activeSelection.AppSecurity.Tables("emax").Rows.Add(214)
+            program.Form.activeSelection.TechComponent = New DataSet
+            program.Form.activeSelection.TechComponent.Tables.Add("emax").Columns.Add("Modular", GetType(Integer))
+            program.Form.activeSelection.TechComponent.Tables("emax").Rows.Add(0)
+            program.Form.TesterMatch = True
+            program.Form.activeSelection.hardWare.SerialID = "1234"
+            program.Form.activeSelection.hardWare.ZNumber = "5678"
+            ' The log-in's step that hands the data layer the signed-in agent (InitializeLocalPdo), as the save needs it.
+            ProgramBehindTheCheck.Invoke(program.Form, "InitializeLocalPdo", AppMode.NetworkDesktop, Nothing)
+            program.Pdl.inititializePDO(AppMode.NetworkDesktop, Nothing, Nothing, ProgramFixture.ProgramFolder, StandInToken(CType(ProgramBehindTheCheck.GetField(program, "_server"), SqlServerStandIn.StandInFixture), ProgramBehindTheCheck.DatabaseName))
+            Dim asset_uuid = program.NewAsset("Motor 5", program.NewFolder("Line 2"))
+            ' The motor's measurement locations of its power test, its probe, power set-up (60 Hz, CT and PT 1, phase to ground, clockwise, 120 degrees, no missing current) and test location.
+            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) " &
+                         "select distinct newid(), m.belmemex_mloc_id, @site, @asset, 1, m.ml_db_site, m.ml_db_id, m.ml_type_code, @site, 1 from ref_belmemex_test_mloc t join ref_belmemex_meas_loc m on t.belmemex_mloc_id = m.belmemex_mloc_id where t.test_type_id = 13",
+                         "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset)", "@asset", New Guid(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            For Each item In {({9, 60}), ({10, 1}), ({11, 1}), ({12, 0}), ({13, 0}), ({14, 0}), ({15, 0})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(asset_uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 13, 1, 2, 1, 1)", "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            program.Form.getComponentRef("2").loadConfigEmaxXml()
+            Dim measured, reopened As String() ' Current 1 to 3 and Voltage 1-2 of the power window
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    ' Test Selection on the EMAX tests, the Power test chosen, Test.
+                    program.AssetManager.methodInterface("testSelection", 2)
+                    Dim phasor = ProgramBehindTheCheck.OpenForm("FormPowerPhasor")
+                    measured = PhasorValues(phasor)
+                    CType(CType(phasor, Object).SaveTestDataMenu, ToolStripMenuItem).PerformClick()
+                    phasor.Close()
+                    ' The motor's test history, its EMAX Power tab; the test's column header double-clicked.
+                    program.Form.executeMethod("showTestHistory", "AssetManager")
+                    Dim history = ProgramBehindTheCheck.OpenForm("FormTestHistory")
+                    ProgramBehindTheCheck.Click(history, "btnEMAX")
+                    ClickTab(history, "Power")
+                    Dim spread As Control = PowerSheet(history)
+                    Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+                    reopened = PhasorValues(ProgramBehindTheCheck.OpenForm("FormPowerPhasor"))
+                End Sub, Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK),
+                Sub(window)
+                    If window.GetType.Name <> "FormTestSelection" Then Return
+                    Dim list = CType(ProgramBehindTheCheck.Member(window, "ListTestType"), ListBox)
+                    list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) CStr(CallByName(i, "Text", CallType.Get)).Trim = "Power")
+                    Application.DoEvents()
+                    CType(ProgramBehindTheCheck.Member(window, "ButtonTest"), Button).PerformClick()
+                End Sub)
+
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, shown)
+            ' The board's balanced motor: 20 A on each phase, 460 V line to line (was 0 on phases 2 and 3 and 'Voltage Imbalance is > 30%' once the set-up check had turned phase to ground into 1).
+            Assert.Equal({"20.02", "20.02", "20.02", "460.00"}, measured)
+            Assert.Equal(measured, reopened)
+        End Using
+    End Sub
+
+    Private Shared Function PhasorValues(phasor As Form) As String()
+        Dim sheet As Object = CType(phasor.Controls.Find("gridPhasor", True).Single, Object).ActiveSheet
+        Return {1, 2, 3, 7}.Select(Function(row) CStr(sheet.Cells(row, 1).Text)).ToArray()
+    End Function
 
     Private Shared Sub TestMenu(history As Form, item As String)
         Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()

@@ -303,8 +303,8 @@ Public Class AssetInterface
 
                     Dim asset_summary_dataset As DataSet
                     asset_summary_dataset = _pdo.getAssetDataSet(node_uuid, as_db_site, as_db_id, as_type_code)
-                    segment_site_parent = asset_summary_dataset.Tables("q_belmemex_asset_on_segment").Rows(0).Item("segment_site")
-                    segment_uuid_parent = asset_summary_dataset.Tables("q_belmemex_asset_on_segment").Rows(0).Item("segment_uuid").ToString
+                    segment_site_parent = asset_summary_dataset.Tables("asset_on_segment").Rows(0).Item("segment_site")
+                    segment_uuid_parent = asset_summary_dataset.Tables("asset_on_segment").Rows(0).Item("segment_uuid").ToString
 
 
                     ' Loop through all of the form controls.
@@ -550,9 +550,10 @@ Public Class AssetInterface
             Return Nothing
         End If
 
-        ' Relies on _simpleHistoryForm having been created by
-        ' GetSimpleTestHistoryByTestTypeAndSection. Otherwise it is Nothing here.
+        ' A new history of the selected asset, on its first technology.
+        _simpleHistoryForm = New TestHistoryForm(_refs, container_form, selection_identifier, activeAsset.as_db_site, activeAsset.as_db_id, activeAsset.as_type_code, activeAsset.name)
         _simpleHistoryForm.FormInitialize()
+        _simpleHistoryForm.start()
         Return _simpleHistoryForm
     End Function
 
