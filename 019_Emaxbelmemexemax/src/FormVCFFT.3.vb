@@ -96,7 +96,7 @@ Partial Public Class FormVCFFT
             cboTol.SelectedIndex = 3
 
 
-            lblValProbeSetting.Text = GetProbeIdDisplay(atd.power.ProbeSetting, UI.activeSelection.dsServerProbes)
+            lblValProbeSetting.Text = GetProbeIdDisplay(Me, atd.power.ProbeSetting, UI.activeSelection.dsServerProbes)
 
             SetReportTitle(assemblyLocation, atd.power.vc_FFT, atd)
             ' A new data set replaces any earlier one each time the form is initialized.

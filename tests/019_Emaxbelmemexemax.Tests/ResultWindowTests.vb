@@ -58,6 +58,8 @@ Public Class ResultWindowTests
     Public Sub PowerTest_ItsVCFftAndHarmonicsWindows_ShowTheBoardsSignal()
         Using program As New ProgramBehindTheCheck
             Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
+            ' The probe list the main program reads after the login.
+            program.Form.activeSelection.dsServerProbes = program.Pdl.getTestProbeDataset()
             Dim atd As Object = PowerTestTests.CapturedPowerTest()
             atd.power.RawData = Nothing
             atd.setUiRef(program.Form)
