@@ -101,8 +101,8 @@ Public Class DemodTimeDomainForm
     End Property
 
     Protected Overrides Sub OnGotFocus(e As EventArgs)
-        ' The form is registered as selected under its hash code.
-        UI.openFormData.selectedForm(GetHashCode) = True
+        ' The selected form is this one, by its hash code (the colour change marks the active form).
+        UI.openFormData.selectedForm = GetHashCode
         UI.activeFormSelectionGroup = Emax.name
     End Sub
 

@@ -98,8 +98,8 @@ Public Class FormInRush
     End Property
 
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
-        ' Marks this form as selected in the shared open-form table, keyed by its hash code.
-        UI.openFormData.selectedForm(Me.GetHashCode()) = True
+        ' The selected form is this one, by its hash code (the colour change marks the active form).
+        UI.openFormData.selectedForm = Me.GetHashCode()
         UI.activeFormSelectionGroup = belmemex.emax.name
     End Sub
 

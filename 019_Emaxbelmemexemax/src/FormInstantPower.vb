@@ -95,7 +95,7 @@ Partial Public Class FormInstantPower
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         ' Registers this form under its hash code as the selected form, and sets its selection
         ' group, every time the form gets focus.
-        UI.openFormData.selectedForm(Me.GetHashCode) = Me
+        UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = belmemex.emax.name
     End Sub
     Private Sub initMenu()

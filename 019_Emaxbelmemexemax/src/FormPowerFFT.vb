@@ -125,7 +125,7 @@ Partial Public Class FormPowerFFT
     End Property
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
 
-        UI.openFormData.selectedForm(Me.GetHashCode) = True
+        UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Emax.name
 
     End Sub

@@ -62,8 +62,8 @@ Partial Public Class FormVCFFT
 #End Region
 #Region "Form"
     Protected Overrides Sub OnGotFocus(e As System.EventArgs)
-        ' Marks this form as selected in the shared table, keyed by its hash code.
-        UI.openFormData.selectedForm(Me.GetHashCode) = True
+        ' The selected form is this one, by its hash code (the colour change marks the active form).
+        UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Emax.name
     End Sub
 #End Region

@@ -93,9 +93,8 @@ Partial Public Class InstantPowerForm
     End Property
 
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
-        ' Registers this form in the open-form table under its hash code, so the latest focused
-        ' form replaces any earlier entry with that key.
-        UI.openFormData.selectedForm(Me.GetHashCode()) = Me
+        ' The selected form is this one, by its hash code (the colour change marks the active form).
+        UI.openFormData.selectedForm = Me.GetHashCode()
         UI.activeFormSelectionGroup = belmemexFormSelectionGroup.name
     End Sub
 

@@ -133,8 +133,8 @@ Public Class PowerFFTForm
     End Property
     'add me to the opened forms collection
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
-        ' Registers the form, keyed by its hash code, as the selected one each time it gets focus.
-        UI.openFormData.selectedForm(GetHashCode) = Me
+        ' The selected form is this one, by its hash code (the colour change marks the active form).
+        UI.openFormData.selectedForm = GetHashCode
         UI.activeFormSelectionGroup = Emax.name
     End Sub
 

@@ -38,8 +38,8 @@ Partial Public Class PowerResultsForm
         End Get
     End Property
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
-        ' Marks this form as selected, keyed by its hash code.
-        UI.openFormData.selectedForm(Me.GetHashCode) = True
+        ' The selected form is this one, by its hash code (the colour change marks the active form).
+        UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Emax.name
     End Sub
     Private Sub showInClipBoardMenu_Click(sender As Object, e As EventArgs)

@@ -377,8 +377,8 @@ Public Class PowerTimeDomainForm
   End Property
 
   Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
-    ' Registers this form as selected in the shared open-form data, keyed by its hash code.
-    UI.openFormData.selectedForm(Me.GetHashCode()) = True
+    ' The selected form is this one, by its hash code (the colour change marks the active form).
+    UI.openFormData.selectedForm = Me.GetHashCode()
     UI.activeFormSelectionGroup = Emax.name
   End Sub
 

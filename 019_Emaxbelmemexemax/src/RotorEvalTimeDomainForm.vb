@@ -97,7 +97,7 @@ Public Class RotorEvalTimeDomainForm
 	''' </summary>
 	Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
 		'***** Set selected form TAG for selection group
-		UI.openFormData.selectedForm(Me.GetHashCode) = True
+		UI.openFormData.selectedForm = Me.GetHashCode
 
 		'***** Set selection group for forms
 		UI.activeFormSelectionGroup = Emax.name

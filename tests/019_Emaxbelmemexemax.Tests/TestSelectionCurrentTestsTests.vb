@@ -46,6 +46,9 @@ Public Class TestSelectionCurrentTestsTests
                                                    End Sub, Function(caption, text) DialogResult.OK)
                 Assert.Empty(boxes)
                 Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
+                ' A click on it makes it the main window's selected window (its focus handler; the border colour reads it).
+                ProgramBehindTheCheck.Invoke(window, "OnGotFocus", EventArgs.Empty)
+                Assert.Equal(window.GetHashCode, ProgramBehindTheCheck.GetField(program.Form.OpenFormData, "selectedFormVal"))
                 ' The rotor evaluation's speed estimated from the nameplate (1770 rpm at full load); the DC power's two currents.
                 Dim grid = Function(name As String) CType(window.Controls.Find(name, True).Single, Object).ActiveSheet
                 If t(0) = "14" Then Assert.Equal("1769.98", grid("gridTestData").Cells(10, 1).Text)
@@ -114,6 +117,10 @@ Public Class TestSelectionCurrentTestsTests
             Dim windows = Application.OpenForms.Cast(Of Form).ToList
             Assert.Equal({"formAutoTestManager", "FormPowerPhasor", "FormPowerTimeDomain", "FormPowerResults", "FormInstantPower", "FormPowerHarmonics", "FormPowerFFT"}, windows.Select(Function(f) f.GetType.Name))
             Assert.True(windows.All(Function(f) container.Contains(f)))
+            For Each window In windows.Skip(1)
+                ProgramBehindTheCheck.Invoke(window, "OnGotFocus", EventArgs.Empty)
+                Assert.Equal(window.GetHashCode, ProgramBehindTheCheck.GetField(program.Form.OpenFormData, "selectedFormVal"))
+            Next
             Assert.Equal("460.00", CType(windows(1).Controls.Find("gridPhasor", True).Single, Object).ActiveSheet.Cells(7, 1).Text)
             Assert.Equal(4, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
