@@ -1035,11 +1035,11 @@ Public Class FormTestSelectController
 
     ''' <summary>
     ''' Copies the chosen probe's id and name into the shared setup row (Tag(0)) before any check
-    ''' runs, then marks the test valid. Choosing the Tag-less placeholder marks it invalid instead.
+    ''' runs, then marks the test valid. Choosing the Tag-less placeholder, or none, marks it invalid instead.
     ''' </summary>
     Private Sub cboProbeSetting_SelectedIndexChanged(sender As Object, e As EventArgs)
         If _isLoaded Then
-            If _formTestSelect.cboProbeSetting.SelectedItem.Tag IsNot Nothing Then
+            If _formTestSelect.cboProbeSetting.SelectedItem?.Tag IsNot Nothing Then
 
                 _formTestSelect.cboProbeSetting.SelectedItem.Tag(0)("probe_id") = _formTestSelect.cboProbeSetting.SelectedItem.Tag(1)("probe_id")
                 _formTestSelect.cboProbeSetting.SelectedItem.Tag(0)("probe_name") = _formTestSelect.cboProbeSetting.SelectedItem.Tag(1)("probe_name")

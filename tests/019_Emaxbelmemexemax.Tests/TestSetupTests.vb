@@ -50,6 +50,26 @@ Public Class TestSetupTests
         End Using
     End Sub
 
+    ''' <summary>The panel's probe cleared: the test selection's Test (IsTestValid) asks for a probe and runs nothing.</summary>
+    <Fact>
+    Public Sub ProbeCleared_TheTestAsksForAProbe()
+        Using program As New ProgramBehindTheCheck
+            PowerRetestTests.NewPowerTestAsset(program, "Motor 8", 2)
+            program.Form.activeSelection.test.test_type_id = "16"
+            Dim panel As Object = Nothing
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() panel = OpenSetupPanel(program, Nothing), Function(caption, text) DialogResult.OK))
+            Dim probe = CType(panel.PanelMain.Controls.Find("cboProbeSetting", True)(0), ComboBox)
+            Assert.True(probe.SelectedIndex >= 0)
+            Dim valid As Boolean = True
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   probe.SelectedIndex = -1
+                                                   valid = panel.IsTestValid()
+                                               End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Equal({"Missing Input Value|Please select a probe from the list."}, boxes)
+            Assert.False(valid)
+        End Using
+    End Sub
+
     ''' <summary>The set-up panel as the test selection opens it for the selected asset and test; setup: the set-up it edits.</summary>
     Private Shared Function OpenSetupPanel(program As ProgramBehindTheCheck, ByRef setup As DataSet) As Object
         Dim selection = program.Form.activeSelection
