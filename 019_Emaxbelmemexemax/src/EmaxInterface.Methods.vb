@@ -8,8 +8,8 @@
 ''' "setmodelts" (their test set-up), "displaywaterfallgraph" (the history (waterfall) window of the
 ''' test history's selected dates, handed as its DataGraphArgs) and "testeccen" (the test selection's Test button on
 ''' an eccentricity test: run on the set-up panel the selection shows; "testrotor", "testinrush", "testdcpower" and
-''' "testdccurrent" the same for a rotor evaluation, in-rush, DC power and DC current test; "testauto" the AC auto test,
-''' its results shown in the auto test's windows), "dataeccen" (the test history's data viewer of a
+''' "testdccurrent" the same for a rotor evaluation, in-rush, DC power and DC current test, "testdcinrush" the DC in-rush; "testauto" the AC auto test,
+''' its results shown in the auto test's windows, "testdcauto" the DC auto test the same), "dataeccen" (the test history's data viewer of a
 ''' saved eccentricity test: the selected test opened on its spectrum window), "datademod" (the same for a saved
 ''' demodulation test; "datarotor", "datainrush", "datadcpower", "datadccurrent" and "datapower" the same for the other five) and "getchartforreport" (a saved test's chart
 ''' for a report, as 021 asks it of each technology component) and "findemaxtest" (the start-up on a tester that its interface
@@ -50,6 +50,10 @@ Partial Public Class EmaxInterface
                 RunDCCurrentTest(_testSelectController)
             Case "testauto"
                 RunAutoTest(_testSelectController, "AutoShowGraphs")
+            Case "testdcinrush"
+                RunDCInRushTest(_testSelectController)
+            Case "testdcauto"
+                RunDCAutoTest(_testSelectController, "DCAutoShowGraphs")
             Case "dataeccen"
                 ShowSavedTest("EccenSpectrum", "eccentricity")
             Case "datademod"

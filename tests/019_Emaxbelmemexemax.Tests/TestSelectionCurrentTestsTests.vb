@@ -87,6 +87,43 @@ Public Class TestSelectionCurrentTestsTests
         End Using
     End Sub
 
+    ''' <summary>The DC in-rush (type 22, Test command testdcinrush) on its set-up (a 60 Hz line, CT 1, 15 s: items 50, 34, 38): the
+    ''' in-rush window on the board's capture.</summary>
+    <Fact>
+    Public Sub DCInRush_FromTheTestSelection_OpensItsWindow()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = program.NewAsset("Motor 22")
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 22, 1, 2, 1, @asset);" &
+                         "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 50, @asset, 60, @site, 1), (newid(), 34, @asset, 1, @site, 1), (newid(), 38, @asset, 15, @site, 1)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.belmemex_as_type_id = "1"
+                .asset.as_type_code = "1"
+                .test.belmemex_as_sect_id = "1"
+                .test.test_type_id = "22"
+                .test.test_name = "DC In-Rush"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+            End With
+            program.Emax.loadConfigEmaxXml()
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   Dim panel As Object = program.Emax.testSelection()
+                                                   Dim host As New Form
+                                                   host.Controls.Add(panel.PanelMain)
+                                                   panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                                   program.Emax.methodInterface(program.Emax.getMethodName("Test", "22"), New Object)
+                                               End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim window As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormInRush")
+            Dim grid As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
+            ' The board's start: its in-rush peak, as the AC in-rush shows it.
+            Assert.Equal("120.59", grid.Cells(2, 1).Text)
+            window.Close()
+        End Using
+    End Sub
+
     ''' <summary>The AC auto test (type 16, Test command testauto) on the motor's auto-test set-up: one capture of every
     ''' channel, its demodulation, power, eccentricity and rotor evaluation tests calculated and saved, each on its own second.</summary>
     <Fact>
