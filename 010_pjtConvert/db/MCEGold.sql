@@ -1716,7 +1716,8 @@ GO
 
 CREATE TABLE [dbo].[ref_belmemex_probes] (
     [probe_id] int NULL,
-    [name] nvarchar(255) NULL
+    [name] nvarchar(255) NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 

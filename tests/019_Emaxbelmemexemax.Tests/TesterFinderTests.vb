@@ -10,7 +10,13 @@ Public Class TesterFinderTests
     <Fact>
     Public Sub TesterStartup_FindsTheEmaxBoard()
         Using program As New ProgramBehindTheCheck
-            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterNetwork)
+            ' The licence's enterprise and serial number, which the site records of a tester are made from.
+            Dim licence As New DataSet
+            licence.Tables.Add("enterprise_info").Columns.Add("id")
+            licence.Tables(0).Rows.Add("1008")
+            licence.Tables.Add("serial").Columns.Add("number")
+            licence.Tables(1).Rows.Add("1234")
+            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterNetwork, licence)
             program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "ComponentName", "2", "access_right", 1, "Modular", 0)
             Dim splash As New Global.UI.SplashScreen
             BehindTheCheck.SetField(program.Form, "_frmSplash", splash)
@@ -18,7 +24,9 @@ Public Class TesterFinderTests
             Dim folder As String = Environment.CurrentDirectory
             Environment.CurrentDirectory = ProgramFixture.ProgramFolder
             Try
-                Dim boxes = MessageBoxAnswerer.Run(Sub() TesterInitializerFactory.Create(New UiWrapper(program.Form)).RunModeSpecificTesterInitialization(BehindTheCheck.RegistryStream(program.Form)),
+                ' The tester's start-up after the login (InitializeTester): the tester found, the site records, then the
+                ' calibration file's probes handed to the data layer (DataSync's updateserverprobes).
+                Dim boxes = MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(program.Form, "InitializeTester", BehindTheCheck.RegistryStream(program.Form)),
                                                    Function(caption, text) DialogResult.OK)
                 Assert.Empty(boxes)
             Finally
@@ -27,6 +35,8 @@ Public Class TesterFinderTests
             Assert.True(program.Form.TesterFound)
             Assert.True(program.Form.TesterMatch)
             Assert.Equal("A matching tester has been found.", CStr(ProgramFixture.Member(splash, "LabelStatus").Text))
+            ' The calibration file's probe (EmaxCal.xml: probe 1) is among the probes the main program lists.
+            Assert.Equal("Probe 1", CStr(program.Scalar("select name from ref_belmemex_probes where probe_id = 1")))
             splash.Dispose()
         End Using
     End Sub
