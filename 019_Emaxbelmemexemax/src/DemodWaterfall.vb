@@ -321,6 +321,8 @@ Partial Public Class DemodWaterfall : Inherits BelmemexForm
                 listChartData.CheckBoxes = True
 
                 Dim item As ListViewItem = listChartData.Items.Add(atd.com.m_GMTDisplayTestDateTime)
+                ' Tagged before it is checked: the check handler switches the tag's series on.
+                item.Tag = tag
                 item.Checked = True
                 ' A helper is built for each row because each test has its own data set.
                 Dim Helper = New WaterfallFormHelper(atd.com.m_TestDataDataSet, References.GetComponentRef("Alert Alarm"))
@@ -329,7 +331,6 @@ Partial Public Class DemodWaterfall : Inherits BelmemexForm
                 item.SubItems.Add(Helper.GetFormattedScalarValueForDataPoint(atd.com.m_GMTTestDateTime, ScalarMeasurements.rs1x))
                 item.SubItems.Add(Helper.GetFormattedScalarValueForDataPoint(atd.com.m_GMTTestDateTime, ScalarMeasurements.rs2x))
                 item.SubItems.Add(Helper.GetFormattedScalarValueForDataPoint(atd.com.m_GMTTestDateTime, ScalarMeasurements.rs1xp))
-                item.Tag = tag
             Next
 
         Catch ex As Exception

@@ -125,6 +125,26 @@ Public Class DemodTestTests
             ' The saved speed's status (0, a verified number), which the window's speed cell shows it by.
             Assert.Equal(0, CInt(saved.demod.Speed_lc_status))
             reopened.Close()
+
+            ' A second test saved a second later; the motor's demodulation history (the waterfall the test history opens
+            ' with the dates it selected) lists both, each checked.
+            Threading.Thread.Sleep(1000)
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() emax.methodInterface(command, New Object), Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name <> "FormDemodAutoSpeedWarning" Then Return
+                    ProgramBehindTheCheck.Invoke(dialog, "chkSpeedFromFP_Click", Nothing, EventArgs.Empty)
+                    CType(dialog.Controls.Find("cmdAccept", True).Single, Button).PerformClick()
+                End Sub))
+            Dim second As Object = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum")
+            MessageBoxAnswerer.Run(Sub() CType(second.SaveTestDataMenu, ToolStripMenuItem).PerformClick(), Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Dim args As New WaterfallTests.GraphArguments With {.SelectedDates = New List(Of String) From {CStr(atd.com.m_GMTTestDateTime), CStr(second.GetActiveTestData().com.m_GMTTestDateTime)},
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid, .AssetSectionId = 1, .TestTypeId = 15}
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() emax.methodInterface("displaywaterfallgraph", args), Function(caption, text) DialogResult.OK))
+            Dim history As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "DemodWaterfall")
+            Dim rows = CType(history.Controls.Find("listChartData", True).Single, ListView).Items.Cast(Of ListViewItem)
+            Assert.Equal(2, rows.Count)
+            Assert.All(rows, Sub(r) Assert.True(r.Checked))
+            history.Close()
             window.Dispose()
         End Using
     End Sub
