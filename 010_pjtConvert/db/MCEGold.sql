@@ -1718,7 +1718,8 @@ GO
 
 CREATE TABLE [dbo].[ref_belmemex_probes] (
     [probe_id] int NULL,
-    [name] nvarchar(255) NULL
+    [name] nvarchar(255) NULL,
+    [lc_IsPending] int NULL
 ) ON [PRIMARY]
 GO
 
@@ -2713,6 +2714,8 @@ INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES 
 INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (2, 22, 1, 9, 1, 1)
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (2, 'Trigger Type', 'Trigger Type', 'TT', 1), (3, 'Trigger Factor', 'Trigger Factor', 'TF', 1), (23, 'DC Trigger Channel', 'DC Trigger Channel', 'TC', 1), (6, 'Pre-Trigger Length', 'Pre-Trigger Length', 'PL', 1)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (24, 22, 33, 1, 'BELMEMEX', 1, 1, 24, 1, 1, 0, 50, 60), (1, 22, 34, 1, 'BELMEMEX', 1, 1, 1, 2, 1, 0, 1, 10000), (2, 22, 35, 1, 'BELMEMEX', 1, 1, 2, 3, 1, 0, 0, 1), (3, 22, 36, 1, 'BELMEMEX', 1, 1, 3, 4, 1, 0, 1, 10), (23, 22, 37, 1, 'BELMEMEX', 1, 1, 23, 5, 1, 0, 0, 1), (5, 22, 38, 1, 'BELMEMEX', 1, 1, 5, 6, 1, 0, 1, 15), (6, 22, 39, 1, 'BELMEMEX', 1, 1, 6, 7, 1, 0, 1, 10)
+-- The DC in-rush's line frequency as the classic set-up panel reads it on the induction motor (set-up item 19, ts 50), as the DC power has it (ts 24) beside its DC line frequency.
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (19, 22, 50, 1, 'BELMEMEX', 1, 1, 19, 8, 1, 0, 50, 60)
 INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (2, '0', 1, 20, 'Manual'), (3, '1', 1, 21, '1'), (23, '0', 1, 22, 'I1'), (6, '1', 1, 23, '1')
 INSERT INTO [dbo].[belmemex_test_location] ([test_loc_id], [belmemex_as_type_id], [belmemex_tech_class_id], [belmemex_as_sect_id], [has_drive], [excite_type]) VALUES (1, 1, 1, 1, 0, 0), (2, 1, 2, 1, 0, 0)
 INSERT INTO [dbo].[belmemex_test_loc_items] ([Test_Loc_ID], [Test_Loc_Item_ID], [Test_Loc_Type_ID], [ordering_seq], [name], [display]) VALUES (1, 1, 0, -1, 'Motor Control Center', 1), (2, 2, 0, -1, 'Motor Control Center', 1)
