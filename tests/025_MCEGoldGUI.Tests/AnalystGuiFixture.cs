@@ -32,13 +32,15 @@ namespace MCEGoldGUI.Tests
         public const string AssetSite = "S1";
         readonly StandInFixture _server = new StandInFixture();
         public readonly MainWindow Window = new MainWindow();
+        /// <summary>The connection the data layer was handed (the login's token, which it keeps).</summary>
+        public readonly ConnectionToken Token;
 
         public AnalystGuiFixture()
         {
             _server.CreateDatabaseWithSchema(DatabaseName);
-            var token = new ConnectionToken(ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
+            Token = new ConnectionToken(ConnectionToken.connectionType.SQL_Authentication, "sa", StandInFixture.Password, "127.0.0.1", DatabaseName,
                 false, _server.Port.ToString(), "", ConnectionToken.security_mode.None, null, null, 0, 15);
-            LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(_server.Root, "install", "UI"), token);
+            LantaNor.ReferenceHolder.InitializePdo(AppMode.NetworkDesktop, null, null, Path.Combine(_server.Root, "install", "UI"), Token);
         }
 
         public SimpleContainerController NewController()

@@ -91,8 +91,16 @@ namespace MCEGoldGUI.Tests
                 Find(form, "subjectTB").Text = "Loose terminal";
                 Find(form, "messageRTB").Text = "Terminal box lid found open.";
 
+                Action save = () => typeof(FormCompose).GetMethod("saveBT_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { form, EventArgs.Empty });
+                // Saved while the database cannot be reached: no "Message Saved Successfully", nothing written, the form stays open.
+                _f.Token.Database = "unreachable";
+                try { Assert.Equal(0, AnsweringMessageBoxes(save)); }
+                finally { _f.Token.Database = AnalystGuiFixture.DatabaseName; }
+                Assert.Null(_f.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset));
+                Assert.True(form.Visible);
+
                 // "Message Saved Successfully" alone.
-                Assert.Equal(1, AnsweringMessageBoxes(() => typeof(FormCompose).GetMethod("saveBT_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(form, new object[] { form, EventArgs.Empty })));
+                Assert.Equal(1, AnsweringMessageBoxes(save));
 
                 object msg = _f.Scalar("SELECT msg_UUID FROM asset_msgs WHERE asset_UUID = @p0", asset);
                 Assert.NotNull(msg);

@@ -217,7 +217,7 @@ namespace MCEGoldGUI.Simplified.Messaging
                 }
                 catch (Exception)
                 {
-                    return hasSaveSucceeded;
+                    return false;
                 }
             }
             else
