@@ -204,9 +204,12 @@ Public Class MessagingTests
     Public Sub EventMessages_AreListedWithTheNameOfTheirEventType()
         Using w As New MainWindow
             Dim asset_uuid = w.SelectNewAsset("Pump 6")
-            ' An alarm the controller reported an hour ago on the asset's segment (event type "Asset alarm" of the schema).
-            w.Exec("INSERT INTO event_message (uuid, gmt_event, event_type_UUID, asset_uuid, segment_uuid) VALUES (@p0, @p1, 'E7E00000-0000-4000-8000-000000000003', @p2, @p3)",
-                   Guid.NewGuid.ToString, DateTime.UtcNow.AddHours(-1), asset_uuid, w.Form.activeSelection.asset.asset_segment_uuid)
+            ' An alarm the controller reported an hour ago on the asset's segment (event type "Asset alarm" of the schema), and one
+            ' of another motor on that segment, which the asset's list leaves out.
+            Dim other_uuid = Guid.NewGuid.ToString.ToUpper
+            w.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Pump 7', 1)", other_uuid, MainWindow.Site)
+            w.Exec("INSERT INTO event_message (uuid, gmt_event, event_type_UUID, asset_uuid, segment_uuid) VALUES (@p0, @p1, 'E7E00000-0000-4000-8000-000000000003', @p2, @p4), (@p3, @p1, 'E7E00000-0000-4000-8000-000000000003', @p5, @p4)",
+                   Guid.NewGuid.ToString, DateTime.UtcNow.AddHours(-1), asset_uuid, Guid.NewGuid.ToString, w.Form.activeSelection.asset.asset_segment_uuid, other_uuid)
             Dim listed As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()

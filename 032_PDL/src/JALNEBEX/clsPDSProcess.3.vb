@@ -223,7 +223,7 @@ Partial Public Class clsPDSProcess
                     End If
                 End If
             Next
-            Dim new_params() As String = {"UUID", "eac_uuid", "uuid_list", "site_UUID", "segment_uuid", "eam_uuid", "event_type_UUID", "event_object_id", "event_message_type_id", "min_gmt_created", "max_gmt_created", "lc_ispending", "max_return_results", "structure_only", "count_only"}
+            Dim new_params() As String = {"UUID", "eac_uuid", "uuid_list", "site_UUID", "asset_UUID", "segment_uuid", "eam_uuid", "event_type_UUID", "event_object_id", "event_message_type_id", "min_gmt_created", "max_gmt_created", "lc_ispending", "max_return_results", "structure_only", "count_only"}
             ' The message query receives the parameters built by changeParams for these names, not
             ' incoming_params as given.
             Dim qry_params(,) As String = changeParams(incoming_params, new_params)
