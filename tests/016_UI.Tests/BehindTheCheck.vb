@@ -149,22 +149,6 @@ Friend Module BehindTheCheck
         Return keys.Tables("keys").Rows(0)("value").ToString
     End Function
 
-    ''' <summary>
-    ''' The asset's measurement locations (meas_location): one for each location of the tests on its type's sections, their
-    ''' results and readings (ref_belmemex_test_mloc) and set-up values (ref_belmemex_test_event_num_prop, which the reports
-    ''' read through them), as asset creation is to make them; those the asset has are kept.
-    ''' </summary>
-    Friend Sub AddMeasurementLocations(server As StandInFixture, database As String, asset_uuid As String)
-        StandInScalar(server, database,
-            "insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) " &
-            "select newid(), l.belmemex_mloc_id, a.asset_org_site, a.UUID, l.belmemex_as_sect_id, l.ml_db_site, l.ml_db_id, l.ml_type_code, a.asset_org_site, 1 from asset a " &
-            "join ref_belmemex_asset_type t on t.as_db_site = a.as_db_site and t.as_db_id = a.as_db_id and t.as_type_code = a.as_type_code " &
-            "join ref_belmemex_as_sect_type s on s.belmemex_as_type_id = t.belmemex_as_type_id join ref_belmemex_meas_loc l on l.belmemex_as_sect_id = s.belmemex_as_sect_id " &
-            "where a.UUID = @asset and (exists (select 1 from ref_belmemex_test_mloc m where m.belmemex_mloc_id = l.belmemex_mloc_id) " &
-            "or exists (select 1 from ref_belmemex_test_event_num_prop p where p.belmemex_mloc_id = l.belmemex_mloc_id)) " &
-            "and not exists (select 1 from meas_location x where x.asset_UUID = a.UUID and x.lc_belmemex_mloc_id = l.belmemex_mloc_id)", "@asset", New Guid(asset_uuid))
-    End Sub
-
     ''' <summary>The program's windows closed as the user closes them (a component forgets a window when it closes), then the main window.</summary>
     Friend Sub CloseProgram(form As MainForm)
         MessageBoxAnswerer.CloseLeftWindows()

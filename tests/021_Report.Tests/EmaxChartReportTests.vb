@@ -90,9 +90,8 @@ Public Class EmaxChartReportTests
             form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
             form.ReloadPreferences()
 
-            ' The motor in the site folder, with its measurement locations.
+            ' The motor in the site folder.
             Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 1", Site, Guid.NewGuid.ToString.ToUpper)
-            AddMeasurementLocations(server, "report_emax_chart", uuid)
             Dim selection = form.activeSelection
             selection.nodeType = "asset"
             selection.setSingleSelectMode()

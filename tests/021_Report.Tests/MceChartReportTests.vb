@@ -52,10 +52,9 @@ Public Class MceChartReportTests
             form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
             form.ReloadPreferences()
 
-            ' A motor (its warning template that of its type, as the add-asset window sets it, and its measurement locations)
-            ' whose stator (section 1) has the PI test (type 2).
+            ' A motor (its warning template that of its type, as the add-asset window sets it) whose stator (section 1) has the
+            ' PI test (type 2).
             Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 1", Site, Guid.NewGuid.ToString.ToUpper)
-            AddMeasurementLocations(server, "report_mce_chart", uuid)
             exec("update asset set lc_aa_tmp_id = 1 where UUID = @asset", {"@asset", uuid})
             exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 2, 1, 1, 1, 1)",
                  {"@asset", uuid, "@site", Site})

@@ -22,7 +22,6 @@ Public NotInheritable Class ReportDatabase
         Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", SiteCode)
         Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", AgentUuid, "@site", SiteCode)
         AssetUuid = NewAsset(DataLayer(New MainWindow()), "Motor 1")
-        AddMeasurementLocations(_server, DatabaseName, AssetUuid)
     End Sub
 
     ''' <summary>The motor's measurement location of a location id.</summary>

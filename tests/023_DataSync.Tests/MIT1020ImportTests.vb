@@ -17,8 +17,7 @@ Public Class MIT1020ImportTests
                 program.Form.activeSelection.agent.agent_name = "Administrator"
                 Dim asset = program.NewAsset("Motor 2")
                 Dim db = ProgramBehindTheCheck.NetworkDatabase
-                ' The motor's measurement locations and its stator (section 1) set up for the PI test (type 2).
-                program.AddMeasurementLocations(asset)
+                ' The motor's stator (section 1) set up for the PI test (type 2).
                 program.Exec(db, "insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 2, 1, 1, 1, 1)",
                              "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode)
                 ' The asset selected in the site navigator.

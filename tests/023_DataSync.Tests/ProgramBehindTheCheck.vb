@@ -79,11 +79,6 @@ Public NotInheritable Class ProgramBehindTheCheck
         Return NewAssetThroughPdl(Pdl, name, SiteCode, VirtualSegment.ToString, Nothing, nameplate)
     End Function
 
-    ''' <summary>The asset's measurement locations on the network database, as asset creation is to make them.</summary>
-    Public Sub AddMeasurementLocations(asset As String)
-        BehindTheCheck.AddMeasurementLocations(_server, NetworkDatabase, asset)
-    End Sub
-
     Public Function Scalar(database As String, sql As String, ParamArray name_values() As Object) As Object
         Return StandInScalar(_server, database, sql, name_values)
     End Function

@@ -46,8 +46,8 @@ Public Class AssetTests
         ' The new asset key was carried into its place on the segment.
         Assert.Equal(1, CInt(_f.Scalar("SELECT COUNT(*) FROM asset_on_segment WHERE asset_UUID = '" & asset_uuid & "' AND segment_uuid = '" & segment_uuid & "'")))
         ' Its measurement locations, one for each location the tests of the induction motor's stator store values under
-        ' (the EMAX power test's line-to-line voltage 87 among them), on the asset's site.
-        Assert.Equal(CInt(_f.Scalar("SELECT COUNT(DISTINCT t.belmemex_mloc_id) FROM ref_belmemex_test_mloc t JOIN ref_belmemex_meas_loc l ON l.belmemex_mloc_id = t.belmemex_mloc_id WHERE t.belmemex_as_sect_id = 1")),
+        ' (the EMAX power test's line-to-line voltage 87 among them) and their set-up values, on the asset's site.
+        Assert.Equal(CInt(_f.Scalar("SELECT COUNT(*) FROM ref_belmemex_meas_loc l WHERE l.belmemex_as_sect_id = 1 AND (l.belmemex_mloc_id IN (SELECT belmemex_mloc_id FROM ref_belmemex_test_mloc WHERE belmemex_as_sect_id = 1) OR l.belmemex_mloc_id IN (SELECT belmemex_mloc_id FROM ref_belmemex_test_event_num_prop WHERE belmemex_as_sect_id = 1))")),
                      CInt(_f.Scalar("SELECT COUNT(*) FROM meas_location WHERE asset_UUID = '" & asset_uuid & "'")))
         Assert.Equal("S300", _f.Scalar("SELECT meas_loc_site FROM meas_location WHERE asset_UUID = '" & asset_uuid & "' AND lc_belmemex_mloc_id = 87"))
         Dim where As String = "where UUID = '" & asset_uuid & "'"

@@ -45,9 +45,8 @@ Public Class StepVoltageDataTests
             form.activeSelection.belmemexLogonSiteList = pdl.getSitesList()
             form.ReloadPreferences()
 
-            ' A motor's stator (section 1) with the step voltage test (type 9) and its measurement locations.
+            ' A motor's stator (section 1) with the step voltage test (type 9).
             Dim uuid As String = NewAssetThroughPdl(pdl, "Motor 9", Site, Guid.NewGuid.ToString.ToUpper)
-            AddMeasurementLocations(server, "mce_step_data", uuid)
             exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 9, 1, 1, 1, 1)",
                  {"@asset", uuid, "@site", Site})
             Dim selection = form.activeSelection
