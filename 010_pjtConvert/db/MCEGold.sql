@@ -2801,6 +2801,11 @@ INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id
 -- type 3), which the agent list joins (032 q_belmemex_agent_list: the schedule message's agents, the account lists).
 INSERT INTO [dbo].[agent_type] ([agent_db_site], [agent_db_id], [agent_type_code]) VALUES ('0000000000000000', 1, 3)
 GO
+-- The database's version row (the db_version setup.isn names), which the main program's database check at its start, DataSync's
+-- version comparison and the Utility's and the account manager's server settings read; those settings (data_value, encoded)
+-- are the administrator's, written by the Utility's server key.
+INSERT INTO [dbo].[db_info] ([version_id], [db_version]) VALUES (1040, '1040.0.0')
+GO
 -- The group rights set-up lists (032 getGroupRightsSetUp, 048 FormGroupRights): the rights categories, numbered 1 on
 -- in list order (the window takes a category's place in its list as its right_group_id; 7 holds the user interfaces),
 -- and the rights by the numbers the program checks them by (belmemex.util.agentRightsEnum; 22 the window's default).

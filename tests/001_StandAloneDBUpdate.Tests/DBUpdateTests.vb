@@ -24,7 +24,7 @@ Public Class DBUpdateTests
         _server.CreateDatabaseWithSchema(name)
         Dim document As Byte() = Nothing
         General.WriteEncodedXMLFile("<db_info><seats><licensed>1</licensed></seats></db_info>", document)
-        Using c As New SqlConnection(_server.ConnectionString(name)), insert As New SqlCommand("insert into db_info (version_id, db_version, data_value) values (1039, @v, @d)", c)
+        Using c As New SqlConnection(_server.ConnectionString(name)), insert As New SqlCommand("update db_info set version_id = 1039, db_version = @v, data_value = @d", c)
             c.Open()
             insert.Parameters.AddWithValue("@v", db_version)
             insert.Parameters.Add("@d", SqlDbType.Image).Value = document

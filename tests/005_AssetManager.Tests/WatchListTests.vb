@@ -228,11 +228,9 @@ Public Class WatchListTests
         Return Nothing
     End Function
 
-    ''' <summary>The database's version row and the signed-in agent as the database holds it: its account, its logon and the site it may use.</summary>
+    ''' <summary>The signed-in agent as the database holds it (an account as the account manager makes it): its account, its logon and the site it may use.</summary>
     Private Shared Sub SignInOnTheSite(program As ProgramBehindTheCheck)
-        program.Exec("insert into db_info (version_id, db_version) values (1040, '1040.0.0')")
-        program.Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", ProgramBehindTheCheck.SiteCode)
-        program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+        program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', '0000000000000000', 1, 3, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
         program.Exec("insert into belmemex_agent (agent_uuid, logon, rstat_type_code) values (@agent, 'jdoe', 1)", "@agent", program.AgentUuid)
         program.Exec("insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@agent, @site, @site, 1, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
     End Sub

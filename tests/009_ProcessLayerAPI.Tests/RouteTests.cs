@@ -130,11 +130,8 @@ namespace ProcessLayerAPI.Tests
         public void WatchlistFill_GivesTheListAndItsAssetsInOrder()
         {
             Guid motor = NewMotor("W600", 406), pump = Guid.NewGuid(), agent = Guid.NewGuid();
-            // The database's version row, which the agent list reads (as in every database the program makes).
-            _site.Exec("INSERT INTO db_info (version_id, db_version) SELECT 1, '1040.0.0' WHERE NOT EXISTS (SELECT 1 FROM db_info WHERE version_id = 1)");
             _site.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code) VALUES (@p0, 1, 'BELMEMEX', 1, 'W600', 'Feed pump', 3, 1)", pump);
-            _site.Exec("INSERT INTO agent_type (agent_db_site, agent_db_id, agent_type_code) SELECT 'R', 0, 1 WHERE NOT EXISTS (SELECT 1 FROM agent_type WHERE agent_type_code = 1)");
-            _site.Exec("INSERT INTO agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, rstat_type_code) VALUES (@p0, 'Wendy Lister', 'R', 0, 1, 1)", agent);
+            _site.Exec("INSERT INTO agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, rstat_type_code) VALUES (@p0, 'Wendy Lister', '0000000000000000', 1, 3, 1)", agent);
             _site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code) VALUES (@p0, 'wl', 1)", agent);
             string items = "<NewDataSet>" +
                 "<item><asset_org_site>W600</asset_org_site><asset_UUID>" + motor + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>2</ordering_seq></item>" +

@@ -53,10 +53,10 @@ Public Class ConnectionPageTests
     Public Sub SubmitSavesTheTestedConnectionInTheConnectionFile()
         Dim database = "utilityconn" & Guid.NewGuid.ToString("N").Substring(0, 8)
         _server.CreateDatabaseWithSchema(database)
-        ' The server's db_info row: its version and its licence document (SQL log-in, authentication mode 0).
+        ' The server's licence document in its db_info row (SQL log-in, authentication mode 0).
         Dim document As Byte() = Nothing
         belmemex.util.General.WriteEncodedXMLFile("<db_info><login_method><authentication_mode>0</authentication_mode></login_method></db_info>", document)
-        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("insert into db_info (version_id, db_version, data_value) values (1039, '1040.0.0', @d)", c)
+        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("update db_info set data_value = @d", c)
             c.Open()
             insert.Parameters.Add("@d", SqlDbType.Image).Value = document
             insert.ExecuteNonQuery()

@@ -60,7 +60,7 @@ Public Class DatabasePageTests
         _server.CreateDatabaseWithSchema(database)
         Dim document As Byte() = Nothing
         belmemex.util.General.WriteEncodedXMLFile("<db_info><seats><licensed>1</licensed></seats></db_info>", document)
-        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("insert into db_info (version_id, db_version, data_value) values (1039, '1039.0.0', @d)", c)
+        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("update db_info set version_id = 1039, db_version = '1039.0.0', data_value = @d", c)
             c.Open()
             insert.Parameters.Add("@d", SqlDbType.Image).Value = document
             insert.ExecuteNonQuery()

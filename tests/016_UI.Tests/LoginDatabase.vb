@@ -30,14 +30,12 @@ Public NotInheritable Class LoginDatabase
         Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, Path.Combine(DbcFolder, "mcegold.dbc"))
 
         Using c As New SqlConnection(_server.ConnectionString(_database)), cmd As New SqlCommand(
-            "insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, @version, @info, '');" &
-            "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1);" &
-            "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @logon, @site, 0, 1, @site, 1, 1);" &
+            "update db_info set data_value = @info, acm_data_value = '' where version_id = 1040;" &
+            "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @logon, '0000000000000000', 1, 3, @site, 1, 1);" &
             "insert into belmemex_agent (agent_uuid, logon, rstat_type_code, password, agent_creation_orig, status) values (@uuid, @logon, 1, @password, '1', 1);" &
             "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (1, @uuid, @site, 0, @site);" &
             "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code) values (@site, 'Plant', 'Plant', @site, 1, 2, 1);" &
             "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)", c)
-            cmd.Parameters.AddWithValue("@version", DBVersion)
             ' The server's settings: its enterprise, seats, and the subscription the login checks (built here, as the check would find it).
             cmd.Parameters.AddWithValue("@info", Encoded($"<db_info><enterprise><id>{EnterpriseId}</id></enterprise><seats><licensed>5</licensed></seats>" &
                 $"<on_prem_subscription_date_range><end_date>{Date.Today.AddDays(100):dd/MM/yyyy}</end_date></on_prem_subscription_date_range></db_info>"))

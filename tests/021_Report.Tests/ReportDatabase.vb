@@ -16,11 +16,9 @@ Public NotInheritable Class ReportDatabase
 
     Public Sub New()
         _server.CreateDatabaseWithSchema(DatabaseName)
-        Exec("insert into db_info (version_id, db_version) values (1040, '1040.0.0')")
         Exec("insert into site (site_code, user_tag_ident, rstat_type_code) values (@site, 'Plant', 1)", "@site", SiteCode)
         Exec("insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code) values (@agent, 'jdoe', 'Jane', 'Doe', 1)", "@agent", AgentUuid)
-        Exec("insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 1)", "@site", SiteCode)
-        Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", AgentUuid, "@site", SiteCode)
+        Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', '0000000000000000', 1, 3, @site, 1)", "@agent", AgentUuid, "@site", SiteCode)
         AssetUuid = NewAsset(DataLayer(New MainWindow()), "Motor 1")
     End Sub
 

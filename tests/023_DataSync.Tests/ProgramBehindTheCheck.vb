@@ -25,22 +25,18 @@ Public NotInheritable Class ProgramBehindTheCheck
         MyBase.New()
         _server.CreateDatabaseWithSchema(NetworkDatabase)
         _server.CreateDatabaseWithSchema(LocalDatabase)
-        ' The network database: its version, the site and the logged-in administrator.
+        ' The network database: its server settings, the site and the logged-in administrator.
         Dim virtual_segment = VirtualSegment
-        Exec(NetworkDatabase, "insert into db_info (version_id, db_version, data_value) values (1040, '1040.0.0', @info);" &
+        Exec(NetworkDatabase, "update db_info set data_value = @info;" &
              "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
              "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
              "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg);" &
-             "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 3);" &
-             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', @site, 0, 3, @site, 1, 1);" &
+             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', '0000000000000000', 1, 3, @site, 1, 1);" &
              "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'Administrator', 'Ada', 'Admin', 1, '', '1', 1);" &
              "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (0, @uuid, @role_site, 0, @site);" &
              "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)",
              "@info", "<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise></db_info>",
              "@site", SiteCode, "@sg", virtual_segment, "@uuid", AgentUuid, "@role_site", RoleSite)
-        ' The local database: the same version.
-        Exec(LocalDatabase, "insert into db_info (version_id, db_version, data_value) values (1040, '1040.0.0', '')")
-
         ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests).
         SetField(Form, "_frmSplash", New Global.UI.SplashScreen)
         LoadComponents(Form)

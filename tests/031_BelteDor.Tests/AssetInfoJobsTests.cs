@@ -21,14 +21,14 @@ namespace BelteDor.Tests
         {
             var assetInfo = new AssetInfoBL(new LantaNor.AssetManager.AssetInfoDal());
             string uuid = _f.AddAsset("S5", "Feed Pump");
-            _f.Exec("INSERT INTO manufacturer (lc_manu_id, manuf_trade_name, rstat_type_code) VALUES (12, 'Acme Motors', 1)");
-            _f.Exec("UPDATE asset SET lc_manu_id = 12, lc_user_as_tag = 'FP-1' WHERE UUID = @p0", uuid);
+            // Its manufacturer the first of the schema's list (the one the add-asset window selects).
+            _f.Exec("UPDATE asset SET lc_manu_id = 0, lc_user_as_tag = 'FP-1' WHERE UUID = @p0", uuid);
 
             var asset = assetInfo.GetAssetInfo(new SelectionIdentifier("S5", belmemex.util.BelmemexAssetType.ASSET_TYPE_INDUCTION_MOTOR, uuid));
 
             Assert.Equal("Feed Pump", asset.UserTagIdent);
             Assert.Equal("Induction Motor", asset.AssetTypeName);
-            Assert.Equal("Acme Motors", asset.ManufacturerName);
+            Assert.Equal("Unknown", asset.ManufacturerName);
             Assert.Equal("FP-1", asset.LcUserAsTag);
         }
     }

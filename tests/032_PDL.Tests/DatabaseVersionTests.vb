@@ -14,7 +14,7 @@ Public Class DatabaseVersionTests
     <Fact>
     Public Sub NewDatabaseVersionIsStoredAfterAnUpdate()
         Dim pdl As Object = _f.Pdl
-        _f.Exec("INSERT INTO db_info (version_id, db_version, data_name) VALUES (1040, '1039.0.0', 'DBVERSION')")
+        _f.Exec("UPDATE db_info SET db_version = '1039.0.0', data_name = 'DBVERSION' WHERE version_id = 1040")
 
         Dim version_set As DataSet = pdl.getdbVersion()
         Assert.Equal("1039.0.0", version_set.Tables(0).Rows(0)("db_version"))

@@ -26,9 +26,6 @@ Public NotInheritable Class MainWindow
 
         ' What the login hands the data layer: the mode and the SQL connection.
         Pdl.inititializePDO(app_mode, Nothing, Nothing, ProgramFolder, StandInToken(_server, Database))
-        ' The database's version, which the program's database check at its start requires.
-        Exec("INSERT INTO db_info (version_id, db_version) VALUES (1040, '1040.0.0')")
-
         ' The signed-in agent (an account as the account manager makes it) and the site, as rows of the database and in the active selection.
         Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES (@p0, 7, 400, 'Plant 4', 'Plant 4', 1)", Site)
         Exec("INSERT INTO agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) VALUES (@p0, 'Ann', '0000000000000000', 1, 3, @p1, 1)", AgentUuid, Site)

@@ -27,12 +27,11 @@ Public NotInheritable Class ProgramBehindTheCheck
         ' The server's settings as the data layer keeps them (encoded).
         Dim info As Byte() = Nothing
         Global.belmemex.util.General.WriteEncodedXMLFile("<db_info><enterprise><id>1008</id><name>Plant Co</name></enterprise><seats><licensed>5</licensed></seats><sites><licensed>5</licensed></sites></db_info>", info)
-        Exec("insert into db_info (version_id, db_version, data_value, acm_data_value) values (1040, '1040.0.0', @info, @acm);" &
+        Exec("update db_info set data_value = @info, acm_data_value = @acm;" &
              "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@site, 'Plant', 'Plant', @site, 1, 2, 1, 1008, @sg);" &
              "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg, 'Plant', 1, 1);" &
              "insert into segment_on_site (site_code, segment_UUID) values (@site, @sg);" &
-             "insert into agent_type (agent_db_site, agent_db_id, agent_type_code) values (@site, 0, 3);" &
-             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', @site, 0, 3, @site, 1, 1);" &
+             "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', '0000000000000000', 1, 3, @site, 1, 1);" &
              "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'Administrator', 'Ada', 'Admin', 1, '', '1', 1);" &
              "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (0, @uuid, @role_site, 0, @site);" &
              "insert into agent_role_type (ag_role_type_code, ag_role_db_site, ag_role_db_id, name) values (0, @role_site, 0, 'Global Administrator'), (1, @role_site, 0, 'Administrator'), (2, @role_site, 0, 'User');" &
