@@ -2803,6 +2803,9 @@ INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id
 -- The type of the accounts the account manager creates (048 frmCreateAgentWizard: agent_db_site 0000000000000000, db id 1,
 -- type 3), which the agent list joins (032 q_belmemex_agent_list: the schedule message's agents, the account lists).
 INSERT INTO [dbo].[agent_type] ([agent_db_site], [agent_db_id], [agent_type_code]) VALUES ('0000000000000000', 1, 3)
+-- The account roles the create-account wizard offers (q_belmemex_agent_role_type_list), on the role site the data layer
+-- reads an account's role from (PDL getAgentAccountSettingsList: 000003F0066FD34F, 0); 0 is the global administrator.
+INSERT INTO [dbo].[agent_role_type] ([ag_role_type_code], [ag_role_db_site], [ag_role_db_id], [name]) VALUES (0, '000003F0066FD34F', 0, 'Global Administrator'), (1, '000003F0066FD34F', 0, 'Administrator'), (2, '000003F0066FD34F', 0, 'User')
 GO
 -- The database's version row (the db_version setup.isn names), which the main program's database check at its start, DataSync's
 -- version comparison and the Utility's and the account manager's server settings read; those settings (data_value, encoded)

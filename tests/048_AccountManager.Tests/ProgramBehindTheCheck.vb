@@ -34,7 +34,6 @@ Public NotInheritable Class ProgramBehindTheCheck
              "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'Administrator', '0000000000000000', 1, 3, @site, 1, 1);" &
              "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'Administrator', 'Ada', 'Admin', 1, '', '1', 1);" &
              "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (0, @uuid, @role_site, 0, @site);" &
-             "insert into agent_role_type (ag_role_type_code, ag_role_db_site, ag_role_db_id, name) values (0, @role_site, 0, 'Global Administrator'), (1, @role_site, 0, 'Administrator'), (2, @role_site, 0, 'User');" &
              "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)",
              "@info", info,
              "@acm", password_policy, "@site", SiteCode, "@sg", virtual_segment, "@uuid", AgentUuid, "@role_site", RoleSite)
