@@ -247,7 +247,7 @@ Public Class CommChecker
     Public Function GetTesterManifest(ByRef Message As String) As Boolean
         ' The trailing separator matters because the folder and test name are passed separately
         ' and the file is expected at FilePath plus TestName.xml.
-        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & "\"
+        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "TesterManifest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml") 'the file wher the xml will be written
         'Get the Tester Serial Number, and replace the beginning of contents 
@@ -295,7 +295,7 @@ Public Class CommChecker
 #Region "Test Functions"
     'These are the Tests that are available to be run on the tester
     Public Function RunResistanceToGroundSelfTest(ByRef message As String) As Boolean
-        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & "\"
+        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "RtgSelfTest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
         _offline.RtgSelfTest(FilePath, TestName, message)
@@ -305,7 +305,7 @@ Public Class CommChecker
     End Function
 
     Public Function RunSwitchMoveTest(ByRef message As String) As Boolean
-        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & "\"
+        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "SwitchMoveTest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
         _offline.SwitchMoveTest(FilePath, TestName, message)
@@ -315,7 +315,7 @@ Public Class CommChecker
     End Function
 
     Public Function RunMceLeadCheckTest(ByRef message As String) As Boolean
-        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & "\"
+        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "MCELeadCheck"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
         _offline.MCELeadCheck(FilePath, TestName, message)
@@ -324,7 +324,7 @@ Public Class CommChecker
     End Function
 
     Public Function RunEmaxSelfTest(ByRef message As String) As Boolean
-        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & "\"
+        Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "EMaxSelfTest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
         Dim Voltage As Long = 1000 'NOTE: adjust range when adjusting voltage

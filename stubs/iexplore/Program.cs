@@ -16,6 +16,9 @@ namespace iexplore
                 if (File.Exists(file))
                 {
                     Console.WriteLine("---- " + file);
+                    // IEXPLORE_SHOWN, when set, names a file that keeps the list of the files shown.
+                    string shown = Environment.GetEnvironmentVariable("IEXPLORE_SHOWN");
+                    if (shown != null) File.AppendAllText(shown, file + Environment.NewLine);
                     Console.WriteLine(File.ReadAllText(file));
                 }
                 else

@@ -56,16 +56,28 @@ Public Class CommCheckTests
     <InlineData("btnSwitchMove", "SwitchMoveTest")>
     <InlineData("btnMceLeadCheck", "MCELeadCheck")>
     <InlineData("btnEmaxSelfTest", "EMaxSelfTest")>
-    Public Sub DiagnosticWritesItsPassingResult(button As String, result As String)
+    Public Sub DiagnosticWritesItsPassingResult_AndTheViewerShowsIt(button As String, result As String)
         Dim file As String = Path.Combine(ProgramBin, "Req", result & ".xml")
         If IO.File.Exists(file) Then IO.File.Delete(file)
+        Dim viewed As String = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("IEXPLORE_SHOWN", viewed)
+        Try
+            Dim shown = WithForm(Sub(form) ClickOnDiagnosticsTab(form, button), DialogResult.OK)
 
-        Dim shown = WithForm(Sub(form) ClickOnDiagnosticsTab(form, button), DialogResult.OK)
-
-        Assert.Empty(shown)
-        Dim xml = XDocument.Load(file)
-        Assert.Equal(result, xml.Root.Name.LocalName)
-        Assert.DoesNotContain(xml.Descendants(), Function(e) CStr(e.Attribute("Result")) = "Fail" OrElse e.Value = "Fail")
+            Assert.Empty(shown)
+            Dim xml = XDocument.Load(file)
+            Assert.Equal(result, xml.Root.Name.LocalName)
+            Assert.DoesNotContain(xml.Descendants(), Function(e) CStr(e.Attribute("Result")) = "Fail" OrElse e.Value = "Fail")
+            ' The viewer, started on the file, shows the file written.
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do While IO.File.ReadAllText(viewed) = "" AndAlso DateTime.Now < until
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.Equal(file, IO.File.ReadAllText(viewed).Trim())
+        Finally
+            Environment.SetEnvironmentVariable("IEXPLORE_SHOWN", Nothing)
+            IO.File.Delete(viewed)
+        End Try
     End Sub
 
     <Fact>
