@@ -303,7 +303,7 @@ Public Class PSeriesMCERunImpl
 
     ReadOnly Property PSeriesUnitID() As Short Implements IMCERun.PSeriesUnitID
         Get
-            Return 0
+            Return ModLowLevel.PoweredOnUnitID
 
         End Get
     End Property

@@ -12,6 +12,8 @@ Module ModLowLevel
     Public Const ConformedCurrent As Short = 2
     Public Const ExternalError As Short = 3
     Private Const BadData As Short = 4
+    ''' <summary>The unit id the tester answered to its last power-on (PSeriesUnitID); 0 before one.</summary>
+    Public PoweredOnUnitID As Short
 
     ''' <summary>
     ''' Sends one command and reads the answer line for up to TimeOut seconds. True when it begins with OK; the values
@@ -64,6 +66,7 @@ Module ModLowLevel
             Dim values As String = ""
             If Not ModExchange("POWER ON " & UnitID, values, FilePath) Then Return ExternalError
             UnitID = CShort(Number(values))
+            PoweredOnUnitID = UnitID
             Return NoError
         Catch ex As Exception
             Debug.DisplayError(ex, "ModMCEPowerOn")

@@ -11,6 +11,8 @@ Friend NotInheritable Class MceProgram
 
     Public Const DatabaseName As String = "mce_tests"
     Public Const SiteCode As String = "000003F000000001"
+    ''' <summary>The unit id (Z number) of the P-series tester stand-in (its PSeriesTester.xml).</summary>
+    Public Const PSeriesTesterUnitID As String = "27431"
     Public ReadOnly Part As New McePart(Global.belmemex.util.AppMode.NetworkDesktop)
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "mce-program-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _server As New StandInFixture
@@ -56,6 +58,24 @@ Friend NotInheritable Class MceProgram
         Part.Component.testSelection.test_setup = Nothing
         Dim commands As Object = Part.TypeOf_("Mce.belmemex.mce.MceInterface").GetMethod("GetInstance", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
         commands.setTestSelectionRef = Part.Component.testSelection
+        ' The tester's calibration (the shipped default values) as its calibration entered it in the database, and the
+        ' component's calibration file brought up to date from there, as a station tester's start does (DataSync).
+        Dim calibration As New DataSet("MCECal")
+        calibration.ReadXml(Path.Combine(ProgramFolder, "Req", "MCECal.xml"))
+        Dim values As DataRow = calibration.Tables(0).Select("TesterID = '0'")(0)
+        Array.ForEach(calibration.Tables(0).Select("TesterID <> '0'"), Sub(r) r.Delete())
+        values("TesterID") = PSeriesTesterUnitID
+        Dim calibrated As DataSet = Pdl.getCalibrationValuesTemplate()
+        calibrated.Tables(0).Rows.Add(calibrated.Tables(0).NewRow)
+        calibrated.Tables(0).Rows(0)("tester_id") = PSeriesTesterUnitID
+        calibrated.Tables(0).Rows(0)("date_calibrated") = values("DATE_TIME")
+        calibrated.Tables(0).Rows(0)("data_value") = calibration.GetXml()
+        Pdl.createCalibrationValues(calibrated, New DataSet)
+        ' (The test windows read the file beside the main program and beside the component's assembly, here two folders.)
+        For Each location As String In {ProgramFolder, Path.GetDirectoryName(Part.Component.GetType().Assembly.Location)}
+            form.getComponentRef("DataSync").methodInterface("SynchMceCalFileWithDatabase",
+                Activator.CreateInstance(Part.TypeOf_("Mce.belmemex.mce.calibraton.MceLocalCalibrationFile"), Path.Combine(location, "Req")))
+        Next
         ' The technology's start-up on a tester (TesterStartup): the method its interface file names (the tester's Z number).
         Dim startup As String = form.getStartUpMethodName(Path.Combine(ProgramFolder, "Req", "Mce.xml"))
         Part.Component.methodInterface(startup, Nothing)

@@ -60,6 +60,16 @@ Public Class TesterTests
         mceRun.CloseCommport(False)
     End Sub
 
+    <Fact>
+    Public Sub StartUp_FindsThePSeriesTester_ByTheUnitIdItAnswersToItsPowerOn()
+        ' The technology's start-up in stand-alone mode, as the program's start runs it (TesterStartup), the tester on its port.
+        Tester(Path.Combine(_folder, "COM{0}"))
+        _mce.Component.methodInterface(_mce.Form.getStartUpMethodName(Path.Combine(ProgramFolder, "Req", "Mce.xml")), Nothing)
+
+        Assert.True(_mce.Form.TesterFound)
+        Assert.Equal("27431", CStr(_mce.Form.activeSelection.hardWare.ZNumber))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not _tester.HasExited Then _tester.Kill()
         _tester.WaitForExit(5000)

@@ -136,12 +136,13 @@ Partial Public Class MceInterface
         ui.getComponentRef("AssetManager").methodInterface("setTestHistoryActiveSelection", selection)
     End Sub
 
-    ''' <summary>The P-series tester's number (Z number) from the tester; 0 and not found when it does not answer.</summary>
+    ''' <summary>The P-series tester's number (Z number), which it answers to its power-on; 0 and not found when it does not answer.</summary>
     Friend Sub setZNumber()
         Dim mcerun As Object = ui.getComponentRef("MCERunNet")
         Dim unitId As Short = 0
         Try
-            unitId = mcerun.PSeriesUnitID
+            If mcerun.MCEPowerOn(1, unitId, assemblyLocation, ui.ActiveSelection.isPractice) = 1 Then unitId = mcerun.PSeriesUnitID
+            mcerun.CloseCommport(ui.ActiveSelection.isPractice)
         Catch ex As Exception
             Debug.WriteLine("setZNumber: " & ex.Message)
         End Try
