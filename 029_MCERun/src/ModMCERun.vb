@@ -23,6 +23,10 @@ Module ModMCERun
         Try
             If IsPractice Then GoTo SkipCommStuff
 
+            ' A port this program still holds (the tester powered on before) is closed first, as ModOpenHVCommPort does:
+            ' its own raised RTS would read below as the tester already on.
+            If dbc.PortOpen Then ModCloseCommPort(IsPractice)
+
             If objComServ Is Nothing Then
                 objComServ = CreateObject("MceComService.ClscomService")
             End If

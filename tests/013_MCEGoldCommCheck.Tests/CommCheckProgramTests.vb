@@ -89,7 +89,7 @@ Public Class CommCheckProgramTests
     End Function
 
     <Fact>
-    Public Sub BehindTheCheckTheCheckButtonPowersThePSeriesTesterOn()
+    Public Sub BehindTheCheckTheCheckButtonPowersThePSeriesTesterOn_AgainAndAgain()
         Dim z8 = "", message = ""
         Dim shown = MessageBoxAnswerer.Run(
             Sub()
@@ -98,6 +98,10 @@ Public Class CommCheckProgramTests
                     Application.DoEvents()
                     CType(Control(form, "ButtonCheck"), Button).PerformClick()
                     z8 = Control(form, "lblZ8Number").Text
+                    ' Checked again, the tester still on from the first check.
+                    Control(form, "lblZ8Number").Text = ""
+                    CType(Control(form, "ButtonCheck"), Button).PerformClick()
+                    z8 &= "|" & Control(form, "lblZ8Number").Text
                     message = Control(form, "lblMessage").Text
                     CObj(form).GetType().GetField("MCERun", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form).CloseCommport(False)
                 End Using
@@ -106,7 +110,7 @@ Public Class CommCheckProgramTests
 
         Assert.Empty(shown)
         Assert.Equal("Communication Check Complete.", message)
-        Assert.Equal("27431", z8)
+        Assert.Equal("27431|27431", z8)
     End Sub
 
     <Fact>
