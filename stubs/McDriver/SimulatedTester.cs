@@ -272,10 +272,10 @@ public static class c_MciCmd_MCE
         return true;
     }
 
-    /// <summary>Impedance of test lead 1..3 through the winding to the other leads.</summary>
+    /// <summary>Impedance of test lead 1..3 through the winding to the other leads, and of the ground lead 4.</summary>
     public static bool LeadImpedance(uint handle, short lead, ref float ohms)
     {
-        if (!SimulatedTester.Ready(handle) || !SimulatedTester.McePowered || lead < 1 || lead > 3) return false;
+        if (!SimulatedTester.Ready(handle) || !SimulatedTester.McePowered || lead < 1 || lead > 4) return false;
         ohms = SimulatedTester.WindingResistance / 2f + 0.05f * lead;
         return true;
     }

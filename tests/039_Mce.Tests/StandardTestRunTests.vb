@@ -187,6 +187,32 @@ Public Class StandardTestRunTests
     End Sub
 
     <Fact>
+    Public Sub ACStandardTest_OnAnMSeriesTester_DischargesBetweenReadings_AndRunsToItsEnd()
+        Using program As New MceProgram
+            ' What the licence check gives an M-series tester (isMSeries); MCERunNet set up on it, as at the program's start.
+            ProgramFixture.SetField(program.Part.Form, "_isMSeries", True)
+            program.Part.Form.getComponentRef("MCERunNet").methodinterface("setup", Nothing)
+            program.SelectNewAsset("Motor 5", 1, 5)
+            Dim log As New List(Of String)
+            Dim ended As Boolean
+            MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    program.Part.Component.methodInterface("showacstandardtest", Nothing)
+                    Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
+                    CType(Control(test, "ButtonTest"), Button).PerformClick()
+                    ended = WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 60)
+                    log.AddRange(CType(Control(test, "TestText"), ListBox).Items.Cast(Of String))
+                    test.Close()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+            ' The shipped settings (Req\mcecfg.xml): a 2 s magnetic discharge after each resistance reading.
+            Assert.True(ended, "the test did not end: " & String.Join(" / ", log))
+            Assert.Equal(2, log.Where(Function(line) line = "Magnetic Field Discharge - 2 Seconds").Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StandardTest_WithTheTesterOff_TellsTheUser_AndShowsNoReading()
         Using program As New MceProgram
             program.SelectNewAsset("Motor 2", 1, 5)
