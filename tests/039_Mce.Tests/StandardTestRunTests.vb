@@ -213,6 +213,33 @@ Public Class StandardTestRunTests
     End Sub
 
     <Fact>
+    Public Sub SimplifiedDCStandardTest_RunsOnTheTester_AndShowsItsReadings()
+        Using program As New MceProgram
+            ' A DC motor's armature (section 4), the DC standard test (type 7): component "1"'s data capture for the asset's
+            ' set-up, as the simplified test selection hands it on.
+            Dim uuid = program.SelectNewAsset("DC Motor 3", 4, 7, 4)
+            Dim setupData As DataSet = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
+            Dim setup As New ZenroLin.Mce.Test.DCStandardTestSetup(setupData, ZenroLin.BelmemexSectionType.Armature, 4, 1)
+            Dim readings As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
+                    window.Show()
+                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    readings.AddRange(Enumerable.Range(3, 3).Select(Function(r) sheet.Cells(r, 1).Text))
+                    CObj(window).CloseFormStackable()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            ' Capacitance A1 to ground, resistance and inductance A1 to A2 (as the classic DC test reads them).
+            Assert.Equal({"24.500", "1.305", "17.323"}, readings.ToArray)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StandardTest_WithTheTesterOff_TellsTheUser_AndShowsNoReading()
         Using program As New MceProgram
             program.SelectNewAsset("Motor 2", 1, 5)

@@ -57,7 +57,7 @@ Partial Public Class StandardTestForm
 
         ' The row number passed here matches the highlighted grid row, 3 for capacitance through 9
         ' for the final resistance calculation.
-        CheckValue(_CapDataStatus, _belmemexMlocOverID_Cap, _belmemexMlocTypeID_Cap, _Cap, 3)
+        CheckValue(_CapDataStatus, _belmemexMlocOverID_Cap, _belmemexMlocTypeID_Cap, _Cap, 3, True)
 
         If UserRequestedStopTest() Then
             Return (False)
@@ -87,7 +87,7 @@ Partial Public Class StandardTestForm
 
         DisplayOffsetCheck()
 
-        CheckValue(_ResValsDataStatus(0), _belmemexMlocOverID_ResPHtoPH(0), _belmemexMlocTypeID_ResPHtoPH(0), _ResisVals(0), 4)
+        CheckValue(_ResValsDataStatus(0), _belmemexMlocOverID_ResPHtoPH(0), _belmemexMlocTypeID_ResPHtoPH(0), _ResisVals(0), 4, True)
 
 
         ' The device's status text is echoed only when CheckValue flags the resistance.

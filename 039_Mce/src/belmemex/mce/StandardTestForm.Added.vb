@@ -61,6 +61,7 @@ Partial Public Class StandardTestForm
                     ClsCalc.CalcScalingFactor(_scaleFactor, CSng(rv(0)("data_value")), CSng(rc(0)("data_value")), CSng(rf(0)("data_value")))
                 End If
             End If
+            _testDataTemplateDS = pdo.getBelmeMexTestTemplate(CStr(_testTypeId), CStr(_belmemexAssetSectionId), _assetUUID, _assetOrgSite)
             _belmemexMlocTypeID_DA = 24
             _belmemexMlocTypeID_PI = 56
 
