@@ -2,8 +2,9 @@
 ''' The simplified bar-to-bar test as the simplified program runs it on an M-series tester: component "1"'s data capture
 ''' for a bar-to-bar set-up (ShowDataCapture) gives the stackable test form; Test checks leads 1 and 2 and reads one bar
 ''' after another on its background worker (through MCERunNet, MCIRunM and the simulated M-series tester) until Pause;
-''' closing it saves the test through the data layer over the SQL stand-in. It runs on the thread that made the main
-''' window, where the worker's progress is posted (Mono's forms post to the first thread that made a window).
+''' closing it saves the test through the data layer over the SQL stand-in; the simplified viewer shows the saved bars.
+''' It runs on the thread that made the main window, where the worker's progress is posted (Mono's forms post to the first
+''' thread that made a window).
 ''' </summary>
 Public Class BarToBarTestFormRunTests
 
@@ -13,22 +14,17 @@ Public Class BarToBarTestFormRunTests
             ' What the licence check gives an M-series tester (isMSeries); MCERunNet set up on it, as at the program's start.
             ProgramFixture.SetField(program.Part.Form, "_isMSeries", True)
             program.Part.Form.getComponentRef("MCERunNet").methodinterface("setup", Nothing)
-            ' A DC motor's armature (section 4), the bar-to-bar test (type 1); the set-up the test selection hands on:
-            ' span 12 and the test location.
+            ' A DC motor's armature (section 4), the bar-to-bar test (type 1), the asset's span 12 bars (set-up item 20); the
+            ' set-up the test selection hands on, from the data layer.
             Dim uuid = program.SelectNewAsset("Motor 10", 4, 1, 4)
-            Dim setupData As New DataSet
-            With setupData.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
-                .Add("asset_org_site") : .Add("asset_UUID") : .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
-            End With
-            setupData.Tables(0).Rows.Add(MceProgram.SiteCode, uuid, "4", "1", "20", "12")
-            With setupData.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
-                .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
-            End With
-            setupData.Tables(1).Rows.Add("4", "1", "1")
+            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id, @asset, 12, @site, 1 from ref_belmemex_ts_setup where test_type_id = 1 and ts_nc_id = 20",
+                         "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
+            Dim setupData As DataSet = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim setup As New ZenroLin.Mce.Test.BarToBarTestSetup(setupData, ZenroLin.BelmemexSectionType.Armature, 4, 1)
 
             ' Message boxes answered on this thread: save, then OK.
             Dim shown As New List(Of String)
+            Dim bars As Integer
             Using answer As New Timer With {.Interval = 100}
                 AddHandler answer.Tick,
                     Sub()
@@ -58,7 +54,7 @@ Public Class BarToBarTestFormRunTests
                 CObj(window).CloseFormStackable()
                 Assert.True(window.IsDisposed, "the window did not close")
                 ' The simulated tester's bar-to-bar resistance (1.305 ohm) on each bar read, span 12; the bars after stay empty.
-                Dim bars As Integer = readings.TakeWhile(Function(r) Not r.EndsWith("|")).Count
+                bars = readings.TakeWhile(Function(r) Not r.EndsWith("|")).Count
                 Assert.InRange(bars, 3, 4)
                 Assert.Equal(Enumerable.Range(1, 5).Select(Function(b) b & " to " & (b + 12) & "|" & If(b <= bars, "1.305", "")).ToArray, readings.ToArray)
             End Using
@@ -67,6 +63,15 @@ Public Class BarToBarTestFormRunTests
             Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 4063")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
+            ' Reopened in the simplified viewer (component "1"'s data display of the test, as the simplified test history asks).
+            Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, uuid),
+                .SectionType = ZenroLin.BelmemexSectionType.Armature, .TestType = ZenroLin.BelmemexTestTypes.BAR_TO_BAR,
+                .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}
+            Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
+            Dim viewed = CType(ProgramFixture.Member(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+            Assert.Equal(Enumerable.Range(1, bars).Select(Function(b) b & " - " & (b + 12) & "|1.305").ToArray,
+                         Enumerable.Range(1, viewed.RowCount - 1).Select(Function(r) viewed.Cells(r, 0).Text & "|" & viewed.Cells(r, 1).Text).ToArray)
+            viewer.Dispose()
         End Using
     End Sub
 

@@ -10,26 +10,16 @@ Public Class BarToBarTestRunTests
         Return form.GetType.GetField("_" & name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form)
     End Function
 
-    ''' <summary>What the test selection window hands the bar-to-bar test: the span (set-up 20) and the test location.</summary>
-    Private Shared Function TestSetup(span As Integer) As DataSet
-        Dim setup As New DataSet
-        With setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
-            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
-        End With
-        setup.Tables(0).Rows.Add("4", "1", "20", CStr(span))
-        With setup.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
-            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
-        End With
-        setup.Tables(1).Rows.Add("4", "1", "1")
-        Return setup
-    End Function
-
     <Fact>
     Public Sub BarToBarTest_FromComponent1_ReadsBarsUntilPaused_ContinuesAndSaves()
         Using program As New MceProgram
             ' A DC motor's armature (section 4), the bar-to-bar test (type 1).
             Dim uuid = program.SelectNewAsset("Motor 9", 4, 1, 4)
-            program.Part.Component.testSelection.test_setup = TestSetup(12)
+            ' The asset's span (the schema's set-up item 20 of the test), 12 bars as the user set it; the set-up the test
+            ' selection hands on, from the data layer.
+            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id, @asset, 12, @site, 1 from ref_belmemex_ts_setup where test_type_id = 1 and ts_nc_id = 20",
+                         "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
+            program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim paused As Integer = 0
             Dim readings As New List(Of String)
             Dim viewed As New List(Of String)

@@ -263,6 +263,10 @@ Partial Public Class BarToBarDataForm
             Dim testData As DataSet = MceTestDataLoader.Load(references.Pdo, selectedTest)
             Dim bars As Single() = MceTestDataLoader.RawValues(testData, 106)
             Dim resistances As Single() = MceTestDataLoader.RawValues(testData, 107)
+            ' The chart laid out before the bars are added to it, as the classic viewer does.
+            charting = references.UI.getComponentRef("Charting")
+            charting.GraphBarToBar_InitTest(Chart, ChGroup_Prm)
+            If bars.Length > 0 Then charting.GraphBarToBar_BeginTest(Chart, ChGroup_Prm, CInt(bars(bars.Length - 1)), bars(0))
             FillOutDataGrid(MceTestDataLoader.Span(testData), Math.Min(bars.Length, resistances.Length), bars, resistances)
         Catch ex As Exception
             Debug.DisplayError(ex, "BarToBarDataForm.FormInitialize")
