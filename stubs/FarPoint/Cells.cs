@@ -152,7 +152,18 @@ namespace FarPoint.Win.Spread
         }
         public bool Visible { get { return Info.Visible; } set { Each(r => r.Visible = value); } }
         public bool Resizable { get { return Info.Resizable; } set { Each(r => r.Resizable = value); } }
-        public string Label { get { return Info.Label; } set { Each(r => r.Label = value); } }
+        /// <summary>The row's label as its header shows it: the text typed in the header's last column, else the row's label or number.</summary>
+        public string Label
+        {
+            get
+            {
+                if (fixedInfo != null) return fixedInfo.Label;
+                int c = area.Sheet.rowHeaderColumns.Count - 1;
+                var typed = area.Sheet.RowHeaderArea.Cell(i1, c, false);
+                return typed != null && typed.Value != null ? area.Sheet.RowHeaderArea.TextAt(i1, c) : area.Sheet.RowLabel(i1);
+            }
+            set { Each(r => r.Label = value); }
+        }
         public object Tag { get { return Info.Tag; } set { Each(r => r.Tag = value); } }
         public Color BackColor { get { return Info.BackColor; } set { Each(r => r.BackColor = value); } }
         public Color ForeColor { get { return Info.ForeColor; } set { Each(r => r.ForeColor = value); } }

@@ -98,6 +98,44 @@ Public Class TestHistoryTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' View > Graph on the motor's line-to-line voltage across its two tests opens the history graph (the voltage's line);
+    ''' its File > Print Preview opens the history graph report.
+    ''' </summary>
+    <Fact>
+    Public Sub Graph_TheSelectedValuesOfTwoTests_OpensTheHistoryGraph_AndItsPrintPreview()
+        Using program As New ProgramBehindTheCheck()
+            NewMotorWithTwoPowerTests(program)
+            Dim graphed As String = Nothing
+            Dim labels As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim history = OpenPowerHistory(program)
+                    Dim sheet = CType(PowerSheet(history), Object).ActiveSheet
+                    Dim row As Integer = Enumerable.Range(0, sheet.RowCount).Single(Function(r) CStr(sheet.RowHeader.Cells(r, 0).Text) = "VoltLtLFundRMS1_0")
+                    sheet.AddSelection(row, 0, 1, 2)
+                    Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
+                    Dim view_menu = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "View")
+                    view_menu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Graph").PerformClick()
+                    Dim graph = ProgramBehindTheCheck.OpenForm("FormHistoryGraph")
+                    Dim series = ProgramBehindTheCheck.Member(graph, "c1Chart1").ChartGroups(0).ChartData.SeriesList(0)
+                    graphed = series.Label & " " & String.Join(" ", CType(series.Y.CopyDataOut(), Double()))
+                    Dim file_menu = AllControls(graph).OfType(Of MenuStrip)().First().Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text.Replace("&", "") = "File")
+                    file_menu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Print Preview").PerformClick()
+                    Dim preview = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType.Name = "FormReportPreview")
+                    Dim report = ProgramBehindTheCheck.Member(preview, "Report")
+                    labels = report.GetType.GetFields().Where(Function(f) f.FieldType.Name = "Label").Select(Function(f) CStr(CallByName(f.GetValue(report), "Text", CallType.Get))).ToArray()
+                    preview.Close()
+                    graph.Close()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal("VoltLtLFundRMS1_0 41.5 43.25", graphed)
+            Assert.Contains("Motor 7", labels)
+            Assert.Contains("Number of test: 2", labels)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TestHistory_FromTheAnalystGuisButton_ListsTheSavedTests()
         Using program As New ProgramBehindTheCheck()

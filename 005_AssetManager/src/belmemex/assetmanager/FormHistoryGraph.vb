@@ -61,7 +61,7 @@ Public Class FormHistoryGraph
     Dim _listOfBelmemexMlocTypeID As List(Of String)
 
     Sub setUiRef(ByRef UI As Form)
-        ui = UI
+        Me.ui = UI
     End Sub
 
     Sub setpdoRef(ByRef pdo)

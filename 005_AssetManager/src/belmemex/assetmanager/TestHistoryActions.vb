@@ -101,6 +101,8 @@ Friend Module TestHistoryActions
         history.setAARef(refs.GetComponentRef("Alert Alarm"))
         Dim package As Object = history.getTestHistoryTestEvents_local(asset_org_site, asset_uuid, CStr(right_tab_attribs.belmemex_as_sect_id), CStr(right_tab_attribs.test_type_id), "1", "", "", "")
         right_tab_attribs.numberOfTests = package.testEventEntries.Count
+        ' The tests' values as the history graph and the in-rush check read them (q_belmemex_test_event_num_data), of the same tests.
+        right_tab_attribs.ScalarDataset = refs.Pdo.getBelmeMexTestScalarDataDataSetWithoutTableRelations(asset_org_site, asset_uuid, CStr(right_tab_attribs.belmemex_as_sect_id), CStr(right_tab_attribs.test_type_id), "", "", "", 1, "1")
         Return package
     End Function
 End Module
