@@ -115,6 +115,7 @@ Public Class AddAssetTests
             modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
             Dim folder = program.NewFolder("Line 11")
             Dim listed As String() = Nothing
+            Dim location As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim manager = ModelManagerTests.OpenManageModels(program)
@@ -126,21 +127,25 @@ Public Class AddAssetTests
                     assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Add Asset From Model...").PerformClick()
                     Application.DoEvents()
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
-                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox).SelectedIndex = 0
+                    Dim types = CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox)
+                    types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
                     Application.DoEvents()
                     CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
                     CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Fan 11"
+                    location = CType(ProgramBehindTheCheck.Member(window, "AssetLocationTextbox"), TextBox).Text
                     ProgramBehindTheCheck.Click(window, "ButtonOk")
                     assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Models...").PerformClick()
                     Application.DoEvents()
                     manager = ProgramBehindTheCheck.OpenForm("FormManageModels")
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
-                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    tree.SelectedNode = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor").Nodes(0)
                     Application.DoEvents()
                     listed = CType(ProgramBehindTheCheck.Member(manager, "lvAssetList"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal({"Asset Created|Asset created successfully!"}, shown)
+            ' The window's location: the folder's path from the top folder down (was "Virtual Segment\Line 11\Line 11").
+            Assert.Equal("Line 11", location)
             Dim asset_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Fan 11'")
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
             ' Manage Models loads the model's tabs through to its asset list (it stopped at the first, empty, technology's warning tab).

@@ -31,7 +31,7 @@ Public Class SearchAndMoveTests
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A", "Virtual Segment\Hall 2\Line 20"}, listed)
+            Assert.Equal({"Folder Motor 20 bay", "Motor Motor 20A", "Hall 2\Line 20"}, listed)
             Assert.Equal("asset", program.Form.activeSelection.nodeType)
             Assert.Equal(motor, program.Form.activeSelection.asset.asset_UUID, StringComparer.OrdinalIgnoreCase)
         End Using

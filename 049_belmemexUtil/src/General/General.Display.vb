@@ -5,17 +5,17 @@ Namespace belmemex.util
     Partial Public Class General
 
         ''' <summary>
-        ''' A segment's place in the plant for display: the names of the segment and its parents from the top
-        ''' down (the data layer's getBelmeMexSegmentParentsList, segment_level 0 at the site's top), "\"-separated, then
-        ''' display_name when one is given.
+        ''' A segment's place in the plant for display: the names of its folders from the top folder down to the segment
+        ''' itself (the data layer's getBelmeMexSegmentParentsList, segment_level 0 at the site's top; the site's virtual
+        ''' segment left out), "\"-separated. display_name is given back the segment's own name.
         ''' </summary>
-        Public Shared Function GetDisplayPathIncludingSegment(ByRef pdl As Object, ByVal segment_site As String, ByVal segment_uuid As String, Optional ByVal display_name As String = "") As String
+        Public Shared Function GetDisplayPathIncludingSegment(ByRef pdl As Object, ByVal segment_site As String, ByVal segment_uuid As String, Optional ByRef display_name As String = "") As String
             Dim names As New List(Of String)
             Try
                 If Not String.IsNullOrEmpty(segment_uuid) Then
                     Dim parents As DataSet = pdl.getBelmeMexSegmentParentsList(segment_site, segment_uuid)
                     If isValidDataset(parents) Then
-                        Dim rows = parents.Tables(0).Select("", If(parents.Tables(0).Columns.Contains("segment_level"), "segment_level ASC", ""))
+                        Dim rows = parents.Tables(0).Select("is_virtual <> '1'", If(parents.Tables(0).Columns.Contains("segment_level"), "segment_level ASC", ""))
                         For Each row In rows
                             Dim name = row("user_tag_ident").ToString
                             If name <> "" Then names.Add(name)
@@ -25,7 +25,7 @@ Namespace belmemex.util
             Catch ex As Exception
                 Debug.DisplayError(ex, "GetDisplayPathIncludingSegment")
             End Try
-            If Not String.IsNullOrEmpty(display_name) Then names.Add(display_name)
+            If names.Count > 0 Then display_name = names.Last
             Return String.Join("\", names)
         End Function
 
