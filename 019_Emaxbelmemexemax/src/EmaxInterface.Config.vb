@@ -18,6 +18,11 @@ Partial Public Class EmaxInterface
         End Try
     End Sub
 
+    ''' <summary>The charts and tables of EMAX tests a report template can show (Req\EmaxAvailableObjectsDef.xml, as component "1" reads its AvailableObjectsDef.XML); Nothing when it cannot be read.</summary>
+    Public Function getAvailableObjectsDef() As DataSet
+        Return General.getDatasetFromXMLFile(System.IO.Path.Combine(assemblyLocation, "Req"), "EmaxAvailableObjectsDef.xml")
+    End Function
+
     Public Function isTestEnabled(ByVal test_id As String) As Boolean
         Return IsEnabled("Test", test_id)
     End Function

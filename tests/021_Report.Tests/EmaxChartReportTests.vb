@@ -54,6 +54,96 @@ Public Class EmaxChartReportTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A template made in the designer with a chart: Report Selection, "Detailed", Create New, Design; an area clicked, Data/Picture,
+    ''' the motor's Stator, Power, Graph, Power Graph, Last Test Taken, Insert (the picture drawn); File > Save Layout As. From
+    ''' the saved reports' list, Preview shows the area's chart, and Print, at its print dialog, has the page it sends drawn
+    ''' with the chart too (the dialog then cancelled: no printer here).
+    ''' </summary>
+    <Fact>
+    Public Sub DesignedTemplatesChart_IsInItsPreview_AndInThePageItsPrintSends()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim name As String = "Charted " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim inserted, printed As Boolean
+        Dim previewed As String = Nothing
+        Try
+            InProgramWithSavedTest(AddressOf SavePowerTest,
+                Sub(form)
+                    form.activeSelection.asset.as_type_code = "1"
+                    form.activeSelection.asset.as_db_site = "BELMEMEX"
+                    form.activeSelection.asset.as_db_id = "1"
+                    Dim shown = MessageBoxAnswerer.Run(
+                        Sub()
+                            form.Show()
+                            form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
+                            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
+                            Try
+                                CType(window.Controls.Find("reportLB", True).Single(), ListBox).SelectedItem = "Detailed"
+                                CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+                                CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
+                                Dim designer As Form = TemplateDesignerTests.Design(window, "ButtonDesign")
+                                Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+                                TemplateDesignerTests.ClickArea(page, "ShapeBorder_Slot1")
+                                CType(designer.Controls.Find("RadioButtonType2", True).Single(), RadioButton).Checked = True
+                                For Each pick In {({"ComboBoxSection", "Stator"}), ({"ComboBoxTest", "Power"}), ({"ComboBoxType", "Graph"}), ({"ComboBoxAvailable", "Power Graph"}), ({"ComboBoxDate", "Last Test Taken"})}
+                                    Dim box = CType(designer.Controls.Find(pick(0), True).Single(), ComboBox)
+                                    box.SelectedIndex = box.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(CallByName(i, "Text", CallType.Get)) = pick(1))
+                                Next
+                                Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertObject", True).Single(), LinkLabel)
+                                GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+                                inserted = page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
+                                TemplateDesignerTests.SaveDialogAnswer(name)
+                                TemplateDesignerTests.MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                                designer.Close()
+
+                                CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
+                                Dim listed As FarPoint.Win.Spread.SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                                listed.ActiveRowIndex = Enumerable.Range(0, listed.RowCount).Single(Function(r) listed.Cells(r, 1).Text = name)
+                                CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                                previewed = TemplateDesignerTests.PreviewText()
+
+                                ' Print: the print thread builds the report's pages, then asks for the printer.
+                                Dim dialog_seen As Boolean
+                                Dim answer As New Timer With {.Interval = 200}
+                                AddHandler answer.Tick,
+                                    Sub()
+                                        Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Print" AndAlso f.Visible)
+                                        If dialog Is Nothing Then Exit Sub
+                                        answer.Stop()
+                                        Dim forms As Object() = CType(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, "Report.dll")).GetType("Report.belmemex.report.clsFormRef", True).GetField("DesignerForms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Object())
+                                        Dim print_page As Object = forms.Last(Function(f) f IsNot Nothing).GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(forms.Last(Function(f) f IsNot Nothing))
+                                        printed = print_page.Report.Document.Pages.Count > 0 AndAlso print_page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
+                                        dialog_seen = True
+                                        dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Cancel)
+                                    End Sub
+                                answer.Start()
+                                CType(window.Controls.Find("ButtonPrintOnly", True).Single(), Button).PerformClick()
+                                Dim until = DateTime.Now.AddSeconds(30)
+                                Do Until dialog_seen OrElse DateTime.Now > until
+                                    Application.DoEvents()
+                                    Threading.Thread.Sleep(50)
+                                Loop
+                            Finally
+                                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
+                                    f.Close()
+                                Next
+                                window.Close()
+                            End Try
+                        End Sub,
+                        Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
+                    Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
+                End Sub)
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+        End Try
+        Assert.True(inserted, "Insert drew no chart in the area")
+        ' The preview of the saved template: its area's chart (the page's one picture).
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
+        Assert.True(printed, "the page the print sends has no chart")
+    End Sub
+
     Private Shared Function Pixels(picture As Drawing.Bitmap, counted As Func(Of Drawing.Color, Boolean)) As Integer
         For x = 0 To picture.Width - 1
             For y = 0 To picture.Height - 1
@@ -72,6 +162,46 @@ Public Class EmaxChartReportTests
         End Using
         Dim saved As String = Path.Combine(Path.GetTempPath(), "021_word_report_" & test & ".docx")
         If File.Exists(saved) Then File.Delete(saved)
+        InProgramWithSavedTest(save,
+            Sub(form)
+                Try
+                    ' The Word template report of the motor, from the main program's menu command.
+                    Dim shown = MessageBoxAnswerer.Run(
+                        Sub()
+                            form.Show()
+                            form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
+                            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
+                            Try
+                                Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                                list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
+                                Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
+                                templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
+                                WordTemplateTests.SaveDialogAnswer(saved)
+                                CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
+                            Finally
+                                window.Close()
+                            End Try
+                        End Sub,
+                        Function(caption, text) DialogResult.No)
+                    Assert.Equal({"Report Saved|View Report?"}, shown)
+                Finally
+                    File.Delete(template)
+                End Try
+            End Sub)
+
+        Using package As ZipArchive = ZipFile.OpenRead(saved), stream As New MemoryStream()
+            package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
+            Assert.NotEqual(placeholder, stream.ToArray())
+            Return New Drawing.Bitmap(New MemoryStream(stream.ToArray()))
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The main program behind its licence check (every registry component loaded, stand-alone mode; the data layer logged
+    ''' in to the SQL Server stand-in) with a motor in a site folder and the test save stores, selected; then run, the
+    ''' program closed after it.
+    ''' </summary>
+    Private Shared Sub InProgramWithSavedTest(save As Action(Of MainForm, String, Action(Of String, Object())), run As Action(Of MainForm))
         Using server As New StandInFixture
             server.CreateDatabaseWithSchema("report_emax_chart")
             Dim exec As Action(Of String, Object()) = Sub(sql As String, args As Object()) StandInScalar(server, "report_emax_chart", sql, args)
@@ -105,39 +235,13 @@ Public Class EmaxChartReportTests
             selection.hardware.ZNumber = "5678"
 
             save(form, uuid, exec)
-
             Try
-                ' The Word template report of the motor, from the main program's menu command.
-                Dim shown = MessageBoxAnswerer.Run(
-                    Sub()
-                        form.Show()
-                        form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
-                        Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
-                        Try
-                            Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                            list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
-                            Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
-                            templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
-                            WordTemplateTests.SaveDialogAnswer(saved)
-                            CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
-                        Finally
-                            window.Close()
-                        End Try
-                    End Sub,
-                    Function(caption, text) DialogResult.No)
-                Assert.Equal({"Report Saved|View Report?"}, shown)
+                run(form)
             Finally
-                File.Delete(template)
                 CloseProgram(form)
             End Try
         End Using
-
-        Using package As ZipArchive = ZipFile.OpenRead(saved), stream As New MemoryStream()
-            package.Entries.Single(Function(e) e.FullName.EndsWith(".png")).Open().CopyTo(stream)
-            Assert.NotEqual(placeholder, stream.ToArray())
-            Return New Drawing.Bitmap(New MemoryStream(stream.ToArray()))
-        End Using
-    End Function
+    End Sub
 
     Private Shared Sub SavePowerTest(form As MainForm, uuid As String, exec As Action(Of String, Object()))
         ' A power test captured at 120 V and 10 A lagging 30 degrees a phase (counts of 0.1 V and 0.01 A), calculated and saved.

@@ -323,7 +323,7 @@ Public Class TemplateDesignerTests
     End Sub
 
     ''' <summary>The text of the detail preview just opened (its document written as HTML), the preview then closed.</summary>
-    Private Shared Function PreviewText() As String
+    Friend Shared Function PreviewText() As String
         Dim preview As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType().Name = "FormDetailReportPreview")
         Dim html As String = Path.Combine(Path.GetTempPath(), "021_detail_preview.html")
         Try
@@ -344,7 +344,7 @@ Public Class TemplateDesignerTests
     End Function
 
     ''' <summary>A click of the mouse in the middle of a data area of the designer's page (pointer moved there, then clicked).</summary>
-    Private Shared Sub ClickArea(page As Object, shape_name As String)
+    Friend Shared Sub ClickArea(page As Object, shape_name As String)
         Dim detail As Object = page.Report.Sections("Detail")
         Dim shape As Object = detail.Controls(shape_name)
         Dim origin As Drawing.Point = page.PointToSection(detail, New Drawing.Point(0, 0))
@@ -363,14 +363,14 @@ Public Class TemplateDesignerTests
     End Function
 
     ''' <summary>Presses Design (a new template) or Edit (a saved one) in Report Selection and returns the designer window it opens.</summary>
-    Private Shared Function Design(window As Form, button As String) As Form
+    Friend Shared Function Design(window As Form, button As String) As Form
         Dim before = Application.OpenForms.Cast(Of Form).ToList()
         CType(window.Controls.Find(button, True).Single(), Button).PerformClick()
         Return Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "DesignerForm" AndAlso Not before.Contains(f))
     End Function
 
     ''' <summary>Answers the save dialog that shows next on this thread: types the name and presses OK.</summary>
-    Private Shared Sub SaveDialogAnswer(name As String)
+    Friend Shared Sub SaveDialogAnswer(name As String)
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick,
             Sub()
@@ -384,7 +384,7 @@ Public Class TemplateDesignerTests
     End Sub
 
     ''' <summary>The menu items of a window's menu bars and tool strips, with their drop-down items.</summary>
-    Private Shared Function MenuItems(window As Form) As List(Of ToolStripItem)
+    Friend Shared Function MenuItems(window As Form) As List(Of ToolStripItem)
         Dim found As New List(Of ToolStripItem)
         Dim addItems As Action(Of ToolStripItemCollection) = Nothing
         addItems = Sub(items)

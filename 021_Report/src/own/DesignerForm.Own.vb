@@ -3,11 +3,13 @@ Namespace belmemex.report
 
         ''' <summary>
         ''' The section lists of the insert combos: the sections of the asset's type (section_by_asset_type) and
-        ''' the distinct sections the asset has tests in ("Table1", by ref_belmemex_as_sect_id).
+        ''' the distinct sections the asset has tests in ("Table1", by ref_belmemex_as_sect_id); and the test types of
+        ''' every section (q_belmemex_test_type_by_asset_section), which the test combo and the pages read.
         ''' </summary>
         Private Sub buildComboSectionTypes()
             _dsDistinctSectionTypeIDs = Nothing
             If _uiRef Is Nothing OrElse _pdo Is Nothing Then Exit Sub
+            _dsTestTypes = _pdo.getBelmeMexTestTypesBySectionList("")
             If Not CBool(_uiRef.activeselection.isSingleSelectMode) Then Exit Sub
             Dim asset As Object = _uiRef.activeselection.asset
             _dsSectionTypes = _pdo.getBelmeMexSectionsByAsTypeList(asset.as_db_site, asset.as_db_id, asset.as_type_code)
