@@ -157,6 +157,14 @@ Public Class TestSelectionCurrentTestsTests
             Next
             Assert.Equal("460.00", CType(windows(1).Controls.Find("gridPhasor", True).Single, Object).ActiveSheet.Cells(7, 1).Text)
             Assert.Equal(4, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
+            ' The manager's tree: the first closed window (the eccentricity spectrum) opened from its menu's Open Full Size joins
+            ' the others in the container, with the board's 20.02 A.
+            Dim tree As TreeView = windows(0).Controls.Find("treAvailableTestView", True).Single
+            tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.ImageIndex = 0)
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() CType(windows(0), Object).ctxtMenuShowFullSize.PerformClick(), Function(caption, text) DialogResult.OK))
+            Dim spectrum As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormEccenSpectrum")
+            Assert.True(container.Contains(spectrum))
+            Assert.Equal("20.02", CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next
