@@ -133,7 +133,7 @@ Public Class DemodTestTests
                     ProgramBehindTheCheck.Invoke(dialog, "chkSpeedFromFP_Click", Nothing, EventArgs.Empty)
                     CType(dialog.Controls.Find("cmdAccept", True).Single, Button).PerformClick()
                 End Sub))
-            Dim second As Object = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum")
+            Dim second As Object = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum" AndAlso f IsNot spectrum AndAlso f IsNot reopened)
             MessageBoxAnswerer.Run(Sub() CType(second.SaveTestDataMenu, ToolStripMenuItem).PerformClick(), Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
             Dim args As New WaterfallTests.GraphArguments With {.SelectedDates = New List(Of String) From {CStr(atd.com.m_GMTTestDateTime), CStr(second.GetActiveTestData().com.m_GMTTestDateTime)},
                 .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid, .AssetSectionId = 1, .TestTypeId = 15}

@@ -11,6 +11,7 @@ Public Class EccentricityTestTests
     Public Sub EccentricityTest_FromTheTestSelection_IsCalculatedShownSavedAndReopened()
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 11")
+            DemodTestTests.AddNameplate(program, uuid)
             ' The asset's eccentricity set-up (test type 11): probe 1, a 60 Hz line, a CT of 1 (set-up items 16, 17).
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 11, 1, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
@@ -53,6 +54,8 @@ Public Class EccentricityTestTests
             For row = 2 To 4
                 Assert.InRange(Double.Parse(CStr(grid.ActiveSheet.Cells(row, 1).Text), Globalization.CultureInfo.InvariantCulture), 19.9, 20.1)
             Next
+            ' Its speed, estimated from the nameplate (1770 rpm at full load), shown as a number.
+            Assert.Equal("1769.97", CStr(grid.ActiveSheet.Cells(10, 1).Text))
             ' A click on the chart (the window's own MouseDown handler) puts the cursor on the spectrum's line under the point
             ' clicked, a third of the way along the axis shown, halfway up; the cursor column of the spectrum grid shows its frequency.
             Dim chart As Object = CType(spectrum, Form).Controls.Find("chart", True).Single
@@ -98,7 +101,7 @@ Public Class EccentricityTestTests
             Assert.NotSame(spectrum, reopened)
             Assert.Equal(CDbl(atd.eccen.CurrentTotRMSImbal), CDbl(reopened.ActiveTestData.eccen.CurrentTotRMSImbal), 3)
             Dim reopened_grid As Object = CType(reopened, Form).Controls.Find("gridTestData", True).Single
-            For row = 2 To 4
+            For Each row In {2, 3, 4, 10}
                 Assert.Equal(CStr(grid.ActiveSheet.Cells(row, 1).Text), CStr(reopened_grid.ActiveSheet.Cells(row, 1).Text))
             Next
 

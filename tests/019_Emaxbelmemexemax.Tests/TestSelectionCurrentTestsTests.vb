@@ -165,6 +165,8 @@ Public Class TestSelectionCurrentTestsTests
             Dim spectrum As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormEccenSpectrum")
             Assert.True(container.Contains(spectrum))
             Assert.Equal("20.02", CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
+            ' Its speed, the demodulation's, shown as a number (the demodulation found it).
+            Assert.InRange(Double.Parse(CStr(CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(10, 1).Text), Globalization.CultureInfo.InvariantCulture), 1760, 1775)
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next

@@ -20,11 +20,13 @@ Public Enum LCStatus
     Entered = 13
     Edit = 14
     [Default] = 15
-    Complete = 16
+    ' A valid speed (the status the calculations set, 0), which the eccentricity window shows and the save stores as a number.
+    Complete = DataValid
     Limited = 17
     Absent = 18
-    Other = 19
-    None = 20
+    Other = DataValid
+    ' The demodulation speed found (AutoTest): the eccentricity and rotor evaluation take it when it is 0.
+    None = DataValid
 
 End Enum
 
