@@ -290,6 +290,7 @@ Public Class ATDRetriever
             ' table read as "asset" above.
             .com.m_AssetName = assetsList.Tables("Asset").Rows(0).Item("user_tag_ident")
             .com.m_AssetTypeID = assetsList.Tables("Asset").Rows(0).Item("belmemex_as_type_id")
+            .com.m_as_type_code = assetsList.Tables("Asset").Rows(0).Item("as_type_code").ToString
 
             Dim possible_updates As DataSet = references.Pdo.getBelmeMexTechSummaryByAssetList(.com.m_AssetUUID)
             testSummaryByAsset = possible_updates

@@ -123,6 +123,21 @@ Public Class DemodTestTests
             ' The saved speed's status (0, a verified number), which the window's speed cell shows it by.
             Assert.Equal(0, CInt(saved.demod.Speed_lc_status))
             reopened.Close()
+            ' The same test from the Analyst GUI's test history (its Data button's request, TestHistoryController): its
+            ' simplified spectrum window with the saved load variation, the board's ripple (2/pi %).
+            BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+            Dim analyst_history As New MCEGoldGUI.AssetManager.Simplified.TestHistoryController(program.Form.SimpleContainer, program.Form.SimpleContainer.References)
+            Dim data_args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid),
+                .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.DEMOD, .TechClass = ZenroLin.BelmemexTechClass.EMax,
+                .TestDate = Date.Parse(CStr(atd.com.m_GMTTestDateTime).Substring(0, 19), Globalization.CultureInfo.InvariantCulture)}
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() analyst_history.RequestToViewTestData(data_args), Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name <> "FormDemodAutoSpeedWarning" Then Return
+                    ProgramBehindTheCheck.Invoke(dialog, "chkSpeedFromFP_Click", Nothing, EventArgs.Empty)
+                    CType(dialog.Controls.Find("cmdAccept", True).Single, Button).PerformClick()
+                End Sub))
+            Dim simple As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "DemodSpectrumForm")
+            Assert.Equal(".64", CStr(CType(simple.Controls.Find("GridCursor", True).Single, Object).ActiveSheet.Cells(3, 1).Text))
 
             ' A second test saved a second later; the motor's demodulation history (the waterfall the test history opens
             ' with the dates it selected) lists both, each checked.

@@ -24,7 +24,8 @@ Public Enum Mode
     Raw_Data = 16
     Remote = 17
     Report = 18
-    ResultsMode = 19
+    ' A stored test shown by the simplified GUI's test history from its chart info (025 TestHistoryController): the report's load.
+    ResultsMode = Report
     TestHistory = 20
     ThreeChannel = 21
     analysze = 22
