@@ -356,8 +356,9 @@ static void harmonic(const double *x, int n, double f, int h, double *amp, doubl
 /* The power calculations of a capture (six interleaved channels, NumSamples samples at SampFreq).
  * Chart type 14 fills the power results (the ClsVariableType slots; for a DC test, PowerType 2, the levels
  * are kept and there is no fundamental); chart type 1 gives the
- * instantaneous power of each phase and their sum (4 values a sample, in kW); chart type 15 the
- * per-phase power alone (3 values a sample: the Instantaneous Power window); chart type 2 the spectrum (peak amplitudes) of the nine V/C channels (nine values a line, in
+ * time domain of the nine V/C channels (vc_channel's order, nine values a sample for the first 2048 samples: the
+ * power and DC power time-domain windows and the report's power chart read 512 * 36 values); chart type 15 the
+ * per-phase instantaneous power (kW, 3 values a sample: the Instantaneous Power window); chart type 2 the spectrum (peak amplitudes) of the nine V/C channels (nine values a line, in
  * vc_channel's order, lines 0..NumSamples/2-1: the V/C FFT window and its waterfalls); chart type 3 their
  * harmonics (RMS, nine values an order, orders 0..50: the V/C Harmonics window); chart type 5 each phase's
  * power at the harmonic orders 0..24 (kW, three values an order: the Power Harmonics window); chart type 4 the spectrum of each phase's instantaneous power (kW, three values a line:
@@ -373,15 +374,14 @@ int CalcPowerItems(double *arr, double *arr2, int ChartType, short PhaseSeq, sho
     case 14:
         return power_results(arr, arr2, PhaseSeq, PhaseConfig, missingCurrent, n, SampFreq, Windowf, PowerType == 2);
     case 1:
+        for (int i = 0; i < n && i < 2048; i++)
+            for (int c = 0; c < 9; c++)
+                arr2[i * 9 + c] = c < 6 ? arr[i * 6 + c] : arr[i * 6 + 2 * (c - 6)] - arr[i * 6 + 2 * ((c - 5) % 3)];
+        return 1;
     case 15:
-        for (int i = 0; i < n; i++) {
-            double total = 0;
-            for (int p = 0; p < 3; p++) {
-                double pw = arr[i * 6 + 2 * p] * arr[i * 6 + 2 * p + 1] / 1000.0;
-                arr2[i * (ChartType == 15 ? 3 : 4) + p] = pw; total += pw;
-            }
-            if (ChartType == 1) arr2[i * 4 + 3] = total;
-        }
+        for (int i = 0; i < n; i++)
+            for (int p = 0; p < 3; p++)
+                arr2[i * 3 + p] = arr[i * 6 + 2 * p] * arr[i * 6 + 2 * p + 1] / 1000.0;
         return 1;
     case 4: {
         double *x = (double *)malloc(sizeof(double) * (size_t)n), *spec = (double *)malloc(sizeof(double) * (size_t)(n / 2));

@@ -59,6 +59,9 @@ Public Class ReportChartTests
                 series += group.ChartData.SeriesList.Count
             Next
             Assert.True(series >= 3, "series: " & series)
+            ' Its axes span the signal: the currents' 10 A (14.14 A peak), the line-to-line voltages' 294 V peak.
+            Assert.Equal(14.14, CDbl(chart.ChartArea.AxisY.Max), 1)
+            Assert.Equal(294.0, CDbl(chart.ChartArea.AxisY2.Max), 0)
             Using picture As New Drawing.Bitmap(CType(chart.GetImage(New Drawing.Size(400, 300)), Drawing.Image))
                 Dim colours As New HashSet(Of Integer)
                 For x = 0 To picture.Width - 1 Step 3
