@@ -484,7 +484,7 @@ Public Class ATDRetriever
                 Case BelmemexTestTypes.motor_restart ' inrush
                     Dim ock As New calculations.InRush(references, active_test_data)
                     ock.InitInRushData(calculations.InRush.Type.Restart)
-                Case BelmemexTestTypes.motor_startup ' inrush
+                Case BelmemexTestTypes.motor_startup, BelmemexTestTypes.DCInRush ' inrush
                     Dim ock As New calculations.InRush(references, active_test_data)
                     ock.InitInRushData(calculations.InRush.Type.Startup)
                 Case BelmemexTestTypes.comp_start

@@ -86,7 +86,7 @@ Public Class TestSelectionCurrentTestsTests
     End Sub
 
     ''' <summary>The DC in-rush (type 22, Test command testdcinrush) on its set-up (a 60 Hz line, CT 1, 15 s: items 50, 34, 38): the
-    ''' in-rush window on the board's capture.</summary>
+    ''' in-rush window on the board's capture, saved from its File menu and reopened from the test history.</summary>
     <Fact>
     Public Sub DCInRush_FromTheTestSelection_OpensItsWindow()
         Using program As New ProgramBehindTheCheck
@@ -118,6 +118,26 @@ Public Class TestSelectionCurrentTestsTests
             Dim grid As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
             ' The board's start: its in-rush peak, as the AC in-rush shows it.
             Assert.Equal("120.59", grid.Cells(2, 1).Text)
+            boxes = MessageBoxAnswerer.Run(Sub() CType(window, Object).SaveTestDataMenu.PerformClick(),
+                                           Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            ' File > Save Test Data stores it on the in-rush's measurement locations.
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
+            Dim saved_at As String = CStr(CType(window, Object).ActiveTestData.com.m_GMTTestDateTime)
+            window.Close()
+            ' Reopened from the motor's test history (its Data command): the saved capture's peak.
+            With program.Form.activeSelection.testHistory
+                .asset_UUID = uuid
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .belmemex_as_type_id = "1"
+                .belmemex_as_sect_id = "1"
+                .test_type_id = 22
+                .test_name = "DC In-Rush"
+                .gmt_date_time = saved_at
+            End With
+            boxes = MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface(program.Emax.getMethodName("Data", "22"), 0), Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            window = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormInRush")
+            Assert.Equal("120.59", CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
             window.Close()
         End Using
     End Sub
