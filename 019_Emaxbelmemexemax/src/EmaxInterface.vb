@@ -772,8 +772,8 @@ Partial Public Class EmaxInterface
             TestStatusForm.BringToFront()
             Application.DoEvents()
             UI.Refresh()
-            ' One timestamp is shared by both drive tests, so their stored test times match
-            ' exactly.
+            ' The power test is saved a second after the current test: they share measurement
+            ' locations, whose events are keyed by location and time.
             Dim date_time = Now.ToUniversalTime()
             Dim emaxDS As DataSet = _pdoObj.getBelmeMexTechSummaryByAssetList(UI.activeSelection.Test.asset_UUID)
 
@@ -877,7 +877,7 @@ Partial Public Class EmaxInterface
             driveOneAtd.power.SampFreq = samplingFrequency
             driveOneAtd.power.SampFreqFactor = samplingFrequencyFactor
             driveOneAtd.power.RawData = belmemexPowerArray
-            driveOneAtd.com.m_GMTTestDateTime = General.convertTestDateTime(date_time, liveDataPowerTestID)
+            driveOneAtd.com.m_GMTTestDateTime = General.convertTestDateTime(date_time.AddSeconds(1), liveDataPowerTestID)
             driveOneAtd.com.m_GMTDisplayTestDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(date_time)
             driveOneAtd.com.m_TestTypeId = CType(liveDataPowerTestID, BelmemexTestTypes)
             driveOneAtd.com.m_TestName = derivedEmaxDriveOneTestName

@@ -192,4 +192,46 @@ Public Class TestSelectionCurrentTestsTests
             Next
         End Using
     End Sub
+
+    ''' <summary>The DC auto test (type 18, Test command testdcauto), its start screens cleared (the motor's six are the AC power
+    ''' windows): its DC current and DC power tests saved, each on its own second, and the DC power opened from the manager.</summary>
+    <Fact>
+    Public Sub DCAutoTest_FromTheTestSelection_SavesItsTests()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 18", 2)
+            With program.Form.activeSelection
+                .asset.as_type_code = "1"
+                .test.test_type_id = "18"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+                .nodeType = "asset"
+            End With
+            program.Emax.loadConfigEmaxXml()
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                       Dim panel As Object = program.Emax.testSelection()
+                                       Dim host As New Form
+                                       host.Controls.Add(panel.PanelMain)
+                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                       For Each box As ComboBox In Enumerable.Range(0, 6).Select(Function(n) host.Controls.Find("cboAuto_" & n, True).Single)
+                                           box.SelectedIndex = 0
+                                           ProgramBehindTheCheck.Invoke(box, "OnLostFocus", EventArgs.Empty)
+                                       Next
+                                       program.Emax.methodInterface(program.Emax.getMethodName("Test", "18"), New Object)
+                                   End Sub, Function(caption, text) DialogResult.OK)
+            ' Both saved (the DC power, on the DC current's second, was not: 'The following test did not save: DC Power').
+            Assert.Empty(boxes)
+            Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
+            Dim manager As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "formAutoTestManager")
+            Dim tree As TreeView = manager.Controls.Find("treAvailableTestView", True).Single
+            ' Its tree's DC Power > Time Domain, opened full size.
+            tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text.Contains("Time Domain") AndAlso n.Parent.Text.Contains("Power"))
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() CType(manager, Object).ctxtMenuShowFullSize.PerformClick(), Function(caption, text) DialogResult.OK))
+            Dim sheet As Object = CType(Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormDCPowerTimeDomain").Controls.Find("gridRMSData", True).Single, Object).ActiveSheet
+            ' The board's Current 1.
+            Assert.Equal("20.00", sheet.Cells(1, 1).Text)
+            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
+                form.Close()
+            Next
+        End Using
+    End Sub
 End Class
