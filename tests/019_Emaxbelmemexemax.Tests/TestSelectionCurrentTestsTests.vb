@@ -86,7 +86,7 @@ Public Class TestSelectionCurrentTestsTests
     End Sub
 
     ''' <summary>The DC in-rush (type 22, Test command testdcinrush) on its set-up (a 60 Hz line, CT 1, 15 s: items 50, 34, 38): the
-    ''' in-rush window on the board's capture.</summary>
+    ''' in-rush window on the board's capture, saved from its File menu and reopened from the test history.</summary>
     <Fact>
     Public Sub DCInRush_FromTheTestSelection_OpensItsWindow()
         Using program As New ProgramBehindTheCheck
@@ -118,6 +118,26 @@ Public Class TestSelectionCurrentTestsTests
             Dim grid As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
             ' The board's start: its in-rush peak, as the AC in-rush shows it.
             Assert.Equal("120.59", grid.Cells(2, 1).Text)
+            boxes = MessageBoxAnswerer.Run(Sub() CType(window, Object).SaveTestDataMenu.PerformClick(),
+                                           Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            ' File > Save Test Data stores it on the in-rush's measurement locations.
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
+            Dim saved_at As String = CStr(CType(window, Object).ActiveTestData.com.m_GMTTestDateTime)
+            window.Close()
+            ' Reopened from the motor's test history (its Data command): the saved capture's peak.
+            With program.Form.activeSelection.testHistory
+                .asset_UUID = uuid
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .belmemex_as_type_id = "1"
+                .belmemex_as_sect_id = "1"
+                .test_type_id = 22
+                .test_name = "DC In-Rush"
+                .gmt_date_time = saved_at
+            End With
+            boxes = MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface(program.Emax.getMethodName("Data", "22"), 0), Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            window = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormInRush")
+            Assert.Equal("120.59", CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
             window.Close()
         End Using
     End Sub
@@ -167,6 +187,48 @@ Public Class TestSelectionCurrentTestsTests
             Assert.Equal("20.02", CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
             ' Its speed, the demodulation's, shown as a number (the demodulation found it).
             Assert.InRange(Double.Parse(CStr(CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(10, 1).Text), Globalization.CultureInfo.InvariantCulture), 1760, 1775)
+            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
+                form.Close()
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>The DC auto test (type 18, Test command testdcauto), its start screens cleared (the motor's six are the AC power
+    ''' windows): its DC current and DC power tests saved, each on its own second, and the DC power opened from the manager.</summary>
+    <Fact>
+    Public Sub DCAutoTest_FromTheTestSelection_SavesItsTests()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 18", 2)
+            With program.Form.activeSelection
+                .asset.as_type_code = "1"
+                .test.test_type_id = "18"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+                .nodeType = "asset"
+            End With
+            program.Emax.loadConfigEmaxXml()
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                       Dim panel As Object = program.Emax.testSelection()
+                                       Dim host As New Form
+                                       host.Controls.Add(panel.PanelMain)
+                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                       For Each box As ComboBox In Enumerable.Range(0, 6).Select(Function(n) host.Controls.Find("cboAuto_" & n, True).Single)
+                                           box.SelectedIndex = 0
+                                           ProgramBehindTheCheck.Invoke(box, "OnLostFocus", EventArgs.Empty)
+                                       Next
+                                       program.Emax.methodInterface(program.Emax.getMethodName("Test", "18"), New Object)
+                                   End Sub, Function(caption, text) DialogResult.OK)
+            ' Both saved (the DC power, on the DC current's second, was not: 'The following test did not save: DC Power').
+            Assert.Empty(boxes)
+            Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
+            Dim manager As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "formAutoTestManager")
+            Dim tree As TreeView = manager.Controls.Find("treAvailableTestView", True).Single
+            ' Its tree's DC Power > Time Domain, opened full size.
+            tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text.Contains("Time Domain") AndAlso n.Parent.Text.Contains("Power"))
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() CType(manager, Object).ctxtMenuShowFullSize.PerformClick(), Function(caption, text) DialogResult.OK))
+            Dim sheet As Object = CType(Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormDCPowerTimeDomain").Controls.Find("gridRMSData", True).Single, Object).ActiveSheet
+            ' The board's Current 1.
+            Assert.Equal("20.00", sheet.Cells(1, 1).Text)
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next
