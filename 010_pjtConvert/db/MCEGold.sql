@@ -857,7 +857,9 @@ CREATE TABLE [dbo].[eac_task_queue] (
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,
     [last_upd_db_id] int NULL,
-    [rstat_type_code] int NULL
+    [rstat_type_code] int NULL,
+    [requires_internet] int NULL,
+    [segment_uuid] uniqueidentifier NULL
 ) ON [PRIMARY]
 GO
 
@@ -2405,7 +2407,8 @@ GO
 CREATE TABLE [dbo].[ts_belmemex_global_num_data] (
     [ts_id] int NULL,
     [asset_UUID] uniqueidentifier NULL,
-    [belmemex_g_ts_id] int NULL
+    [belmemex_g_ts_id] int NULL,
+    [data_value] float NULL
 ) ON [PRIMARY]
 GO
 
@@ -2689,7 +2692,7 @@ INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test
 INSERT INTO [dbo].[ref_belmemex_asset_type] ([as_type_code], [as_db_site], [as_db_id], [belmemex_as_type_id], [belmemex_as_class_id], [belmemex_as_type_name]) VALUES (3, 'BELMEMEX', 1, 3, 1, 'Wound Rotor Motor')
 INSERT INTO [dbo].[asset_type] ([as_db_site], [as_db_id], [as_type_code]) VALUES ('BELMEMEX', 1, 3)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (19, 13, 31, 6, 'BELMEMEX', 1, 1, 19, 1, 3, 0, 50, 60)
-INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code]) VALUES ('BELMEMEX', 1, 1, 1)
+INSERT INTO [dbo].[eng_unit_type] ([eu_db_site], [eu_type_code], [eu_db_id], [ru_type_code], [name]) VALUES ('BELMEMEX', 1, 1, 1, '')
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (15, 'Voltage', 'Voltage', 'V', 1)
 INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 2, 1, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000)
 INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (15, '500', 1, 1, '500'), (15, '1000', 2, 2, '1000')
@@ -2900,9 +2903,11 @@ GO
 INSERT INTO [dbo].[ref_belmemex_test_type] ([test_type_id], [test_name]) VALUES (1, 'Bar to Bar'), (7, 'DC Standard'), (17, 'MCE Auto')
 INSERT INTO [dbo].[ref_belmemex_sect_test_type] ([belmemex_tech_class_id], [test_type_id], [belmemex_as_sect_Id], [test_ordering_seq], [section_ordering_seq], [belmemex_as_type_id]) VALUES (1, 17, 1, 5, 1, 1), (1, 7, 4, 1, 1, 4), (1, 1, 4, 2, 1, 4), (1, 7, 5, 1, 2, 4)
 -- Their test set-up (039 StandardTest and FormComboTest read the voltage 15, ambient temperature 16 and charge time 17 of
--- the test on the section, BarToBarTest the span 20), each as the asset's value of the item (ts_asset_num_data).
+-- the test on the section, BarToBarTest the span 20), each as the asset's value of the item (ts_asset_num_data); 039's
+-- set-up panel (FormTestSelect) reads each item's list id, and offers the charge times of list 17 (60 s).
 INSERT INTO [dbo].[ref_belmemex_ts_nc_type] ([ts_nc_id], [wv_ts_name], [ts_point_name], [ts_point_name_abbr], [rstat_type_code]) VALUES (16, 'Ambient Temperature', 'Ambient Temperature', 'C', 1), (17, 'Charge Time', 'Charge Time', 's', 1), (20, 'Span', 'Span', 'Bars', 1)
-INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 5, 701, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000), (16, 5, 702, 1, 'BELMEMEX', 1, 41, NULL, 2, 1, 0, -40, 200), (17, 5, 703, 1, 'BELMEMEX', 1, 1, NULL, 3, 1, 0, 1, 600), (15, 17, 704, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000), (16, 17, 705, 1, 'BELMEMEX', 1, 41, NULL, 2, 1, 0, -40, 200), (17, 17, 706, 1, 'BELMEMEX', 1, 1, NULL, 3, 1, 0, 1, 600), (15, 9, 707, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000), (15, 7, 708, 4, 'BELMEMEX', 1, 1, 15, 1, 4, 0, 500, 1000), (16, 7, 709, 4, 'BELMEMEX', 1, 41, NULL, 2, 4, 0, -40, 200), (17, 7, 710, 4, 'BELMEMEX', 1, 1, NULL, 3, 4, 0, 1, 600), (15, 7, 711, 5, 'BELMEMEX', 1, 1, 15, 1, 4, 0, 500, 1000), (16, 7, 712, 5, 'BELMEMEX', 1, 41, NULL, 2, 4, 0, -40, 200), (17, 7, 713, 5, 'BELMEMEX', 1, 1, NULL, 3, 4, 0, 1, 600), (20, 1, 714, 4, 'BELMEMEX', 1, 1, NULL, 1, 4, 0, 1, 100)
+INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], [belmemex_as_sect_id], [eu_db_site], [eu_db_id], [eu_type_code], [ts_list_id], [ordering_seq], [belmemex_as_type_id], [decimal_point], [min_value], [max_value]) VALUES (15, 5, 701, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000), (16, 5, 702, 1, 'BELMEMEX', 1, 41, 16, 2, 1, 0, -40, 200), (17, 5, 703, 1, 'BELMEMEX', 1, 1, 17, 3, 1, 0, 1, 600), (15, 17, 704, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000), (16, 17, 705, 1, 'BELMEMEX', 1, 41, 16, 2, 1, 0, -40, 200), (17, 17, 706, 1, 'BELMEMEX', 1, 1, 17, 3, 1, 0, 1, 600), (15, 9, 707, 1, 'BELMEMEX', 1, 1, 15, 1, 1, 0, 500, 1000), (15, 7, 708, 4, 'BELMEMEX', 1, 1, 15, 1, 4, 0, 500, 1000), (16, 7, 709, 4, 'BELMEMEX', 1, 41, 16, 2, 4, 0, -40, 200), (17, 7, 710, 4, 'BELMEMEX', 1, 1, 17, 3, 4, 0, 1, 600), (15, 7, 711, 5, 'BELMEMEX', 1, 1, 15, 1, 4, 0, 500, 1000), (16, 7, 712, 5, 'BELMEMEX', 1, 41, 16, 2, 4, 0, -40, 200), (17, 7, 713, 5, 'BELMEMEX', 1, 1, 17, 3, 4, 0, 1, 600), (20, 1, 714, 4, 'BELMEMEX', 1, 1, 20, 1, 4, 0, 1, 100)
+INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (17, '60', 1, 28, '60')
 GO
 -- The measurement locations of the MCE tests, by the measurement types ClsSaveMCEData fills (belmemex_mloc_type_id) and the
 -- viewers, reports and fault zones read (039 MCEGraphing, RICData, PIData; 021 MCESummaryReport, PIDASummaryReport; 037
@@ -2934,4 +2939,13 @@ GO
 INSERT INTO [dbo].[ref_belmemex_aa_meas_loc] ([belmemex_as_sect_id], [belmemex_mloc_id], [belmemex_mloc_type_id], [min_value], [max_value], [decimal_point]) VALUES (1, 29, 29, 0, 100000, 2), (1, 56, 56, 0, 100000, 2)
 INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_mloc_type_id], [ordering_seq]) VALUES (1, 29, 4), (1, 56, 5)
 INSERT INTO [dbo].[aa_belmemex_global_mloc] ([belmemex_mloc_id], [severity_rank_id], [calc_type_id], [belmemex_as_sect_id], [belmemex_g_aa_id], [value], [lc_color_code], [rstat_type_code]) VALUES (29, 10, 5, 1, 1, NULL, '255,0,0', 1), (29, 5, 3, 1, 1, '5', '255,255,0', 1), (29, 10, 7, 1, 1, '10', '255,0,0', 1), (4, 5, 1, 1, 1, '3', '255,255,0', 1), (4, 10, 5, 1, 1, '5', '255,0,0', 1), (4, 5, 3, 1, 1, '20', '255,255,0', 1), (4, 10, 7, 1, 1, '50', '255,0,0', 1), (56, 5, 2, 1, 1, '2', '255,255,0', 1), (56, 10, 6, 1, 1, '1', '255,0,0', 1)
+GO
+-- The global test set-up of each asset type (ts_belmemex_global, its id the type's: 005 FormAddAsset and FormAddModel,
+-- 023's import read getTestSetupBelmeMexGlobal by the type's id), whose values a new asset or model takes as its own
+-- (ts_asset_num_data): each set-up item above at its list's first value or its plainest (line and DC line frequency 60 Hz,
+-- CT and PT 1, the lists' 0 choices, trigger factor and pre-trigger 1, capture length 15 s, test voltage 500 V), the ambient
+-- temperature 40 C and charge time 60 s 039's test windows take where the asset has none, the bar-to-bar span 12 bars (as
+-- BarToBarTest's grid counts it).
+INSERT INTO [dbo].[ts_belmemex_global] ([belmemex_g_ts_id], [belmemex_as_type_id], [by_agent_uuid]) VALUES (3, 3, '00000000-0000-0000-0000-000000000001'), (4, 4, '00000000-0000-0000-0000-000000000001')
+INSERT INTO [dbo].[ts_belmemex_global_num_data] ([belmemex_g_ts_id], [ts_id], [data_value]) VALUES (1, 1, 500), (1, 2, 60), (1, 3, 1), (1, 4, 1), (1, 5, 0), (1, 6, 0), (1, 7, 0), (1, 8, 0), (1, 9, 60), (1, 10, 1), (1, 11, 1), (1, 12, 0), (1, 13, 0), (1, 14, 0), (1, 15, 0), (1, 16, 60), (1, 17, 1), (1, 18, 60), (1, 19, 1), (1, 20, 60), (1, 21, 1), (1, 22, 60), (1, 23, 1), (1, 24, 60), (1, 25, 1), (1, 26, 60), (1, 27, 1), (1, 28, 1), (1, 29, 15), (1, 30, 60), (1, 32, 60), (1, 33, 60), (1, 34, 1), (1, 35, 0), (1, 36, 1), (1, 37, 0), (1, 38, 15), (1, 39, 1), (1, 40, 1), (1, 41, 0), (1, 42, 0), (1, 43, 1), (1, 44, 0), (1, 45, 1), (1, 50, 60), (1, 701, 500), (1, 702, 40), (1, 703, 60), (1, 704, 500), (1, 705, 40), (1, 706, 60), (1, 707, 500), (3, 31, 60), (4, 708, 500), (4, 709, 40), (4, 710, 60), (4, 711, 500), (4, 712, 40), (4, 713, 60), (4, 714, 12)
 GO

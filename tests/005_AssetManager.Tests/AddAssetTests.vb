@@ -39,6 +39,52 @@ Public Class AddAssetTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A motor added through the window takes its type's global test set-up (ts_belmemex_global_num_data) as its own, so the
+    ''' test selection's EMAX power panel opens filled (its boxes were empty: the schema held no global values).
+    ''' </summary>
+    <Fact>
+    Public Sub AddAsset_TakesItsTypesTestSetup_ThePowerTestPanelOpensFilled()
+        Using program As New ProgramBehindTheCheck()
+            program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
+            program.Form.activeSelection.isPractice = 1
+            ' What the check gives for a P-series EMAX (its component not modular).
+            program.Form.activeSelection.TechComponent = New DataSet
+            program.Form.activeSelection.TechComponent.Tables.Add("emax").Columns.Add("Modular", GetType(Integer))
+            program.Form.activeSelection.TechComponent.Tables("emax").Rows.Add(0)
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset, CType(1, agentRightsEnum))
+            program.NewFolder("Line 12")
+            Dim filled As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 12")
+                    ProgramBehindTheCheck.FolderMenu(navigator, "Line 12", "Add Asset")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
+                    ProgramBehindTheCheck.ChooseInductionMotor(window)
+                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 12")
+                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, program.HorsepowerCode), "250")
+                    ProgramBehindTheCheck.Click(window, "btnOk")
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+                        .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = program.Scalar("select UUID from asset where user_tag_ident = 'Motor 12'").ToString})
+                    program.Form.executeMethod("testSelection", "AssetManager")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(selection)
+                    If selection.GetType.Name <> "FormTestSelection" Then Return
+                    Dim tabs = CType(ProgramBehindTheCheck.Member(selection, "TabTechClass"), TabControl)
+                    tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage)().Single(Function(t) t.Text = "EMAX")
+                    Dim tests = CType(ProgramBehindTheCheck.Member(selection, "ListTestType"), ListBox)
+                    tests.SelectedIndex = tests.Items.Cast(Of Object)().ToList().FindIndex(Function(t) CStr(t.Text).Trim = "Power")
+                    Dim panel = CType(ProgramBehindTheCheck.Member(selection, "PanelForms"), Panel)
+                    filled = String.Join("|", {"txtCurrentTrans", "txtPotentialTrans"}.Select(Function(n) panel.Controls.Find(n, True)(0).Text))
+                    selection.Close()
+                End Sub)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal("1|1", filled)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CopyAsset_FromTheAssetListsMenu_IsSavedOnTheSameFolderWithTheCopiedHorsepower()
         Using program As New ProgramBehindTheCheck()
@@ -126,7 +172,8 @@ Public Class AddAssetTests
                     assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Add Asset From Model...").PerformClick()
                     Application.DoEvents()
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
-                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox).SelectedIndex = 0
+                    Dim types = CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox)
+                    types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
                     Application.DoEvents()
                     CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
                     CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Fan 11"
@@ -135,7 +182,7 @@ Public Class AddAssetTests
                     Application.DoEvents()
                     manager = ProgramBehindTheCheck.OpenForm("FormManageModels")
                     Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
-                    tree.SelectedNode = tree.Nodes(0).Nodes(0)
+                    tree.SelectedNode = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor").Nodes(0)
                     Application.DoEvents()
                     listed = CType(ProgramBehindTheCheck.Member(manager, "lvAssetList"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
                 End Sub, Function(caption, text) DialogResult.OK)

@@ -115,11 +115,23 @@ Friend Module BehindTheCheck
     ''' A new asset on the site, made through the data layer as the add-asset window makes it (asset template, asset and,
     ''' given a folder, its place on the folder); its UUID. manufacturer: the one the window's list selects, if any.
     ''' nameplate: the values typed in the window's Nameplate tab, by the type code of their field (an_type_code).
-    ''' as_type_code: the asset type picked (1 the induction motor, 4 the DC motor).
+    ''' as_type_code: the asset type picked (1 the induction motor, 4 the DC motor). setup: with the test set-up the window
+    ''' gives it, its type's global values (FormAddAsset.FillOutTSNumData).
     ''' </summary>
     Friend Function NewAssetThroughPdl(pdl As Object, name As String, site_code As String, Optional segment_uuid As String = Nothing, Optional manufacturer As Object = Nothing,
-                                       Optional nameplate As Dictionary(Of Integer, Double) = Nothing, Optional as_type_code As Integer = 1) As String
+                                       Optional nameplate As Dictionary(Of Integer, Double) = Nothing, Optional as_type_code As Integer = 1, Optional setup As Boolean = False) As String
         Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", CStr(as_type_code), "")
+        If setup Then
+            Dim values As DataTable = template.Tables("q_belmemex_ts_num_data_by_asset")
+            For Each item As DataRow In pdl.getTestSetupBelmeMexGlobal(CStr(as_type_code)).Tables("q_belmemex_ts_data_by_belmemex_global").Rows
+                Dim value As DataRow = values.NewRow
+                value("ts_id") = item("ts_id")
+                value("data_value") = item("data_value")
+                value("rstat_type_code") = 1
+                value("lc_IsPending") = 0
+                values.Rows.Add(value)
+            Next
+        End If
         For Each field As DataRow In template.Tables("asset_num_tmp").Rows
             If nameplate Is Nothing OrElse Not nameplate.ContainsKey(CInt(field("an_type_code"))) Then Continue For
             field("data_value") = nameplate(CInt(field("an_type_code")))

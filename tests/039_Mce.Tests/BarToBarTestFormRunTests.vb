@@ -14,11 +14,9 @@ Public Class BarToBarTestFormRunTests
             ' What the licence check gives an M-series tester (isMSeries); MCERunNet set up on it, as at the program's start.
             ProgramFixture.SetField(program.Part.Form, "_isMSeries", True)
             program.Part.Form.getComponentRef("MCERunNet").methodinterface("setup", Nothing)
-            ' A DC motor's armature (section 4), the bar-to-bar test (type 1), the asset's span 12 bars (set-up item 20); the
-            ' set-up the test selection hands on, from the data layer.
+            ' A DC motor's armature (section 4), the bar-to-bar test (type 1), the span the new asset took, 12 bars (set-up
+            ' item 20); the set-up the test selection hands on, from the data layer.
             Dim uuid = program.SelectNewAsset("Motor 10", 4, 1, 4)
-            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id, @asset, 12, @site, 1 from ref_belmemex_ts_setup where test_type_id = 1 and ts_nc_id = 20",
-                         "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
             Dim setupData As DataSet = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim setup As New ZenroLin.Mce.Test.BarToBarTestSetup(setupData, ZenroLin.BelmemexSectionType.Armature, 4, 1)
 

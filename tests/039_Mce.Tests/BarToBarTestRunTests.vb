@@ -15,10 +15,7 @@ Public Class BarToBarTestRunTests
         Using program As New MceProgram
             ' A DC motor's armature (section 4), the bar-to-bar test (type 1).
             Dim uuid = program.SelectNewAsset("Motor 9", 4, 1, 4)
-            ' The asset's span (the schema's set-up item 20 of the test), 12 bars as the user set it; the set-up the test
-            ' selection hands on, from the data layer.
-            program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id, @asset, 12, @site, 1 from ref_belmemex_ts_setup where test_type_id = 1 and ts_nc_id = 20",
-                         "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
+            ' The set-up the test selection hands on, from the data layer: the span (set-up item 20) the new asset took, 12 bars.
             program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim paused As Integer = 0
             Dim readings As New List(Of String)

@@ -14,7 +14,7 @@ Public Class ComboTestRunTests
             ' (type 7); the asset's test set-up: each section's charge time of the resistance to ground, 5 s.
             Dim uuid = program.SelectNewAsset("DC Motor 2", 4, 7, 4)
             program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 7, 5, 1, 1, 1);" &
-                         "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id, @asset, 5, @site, 1 from ref_belmemex_ts_setup where test_type_id = 7 and ts_nc_id = 17",
+                         "update ts_asset_num_data set data_value = 5 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id = 7 and ts_nc_id = 17)",
                          "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
             Dim grid As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
