@@ -207,8 +207,9 @@ Public Class EmaxDataCapture
         .PreTriggerLengthIndex = testSetup.PreTriggerLength
         .ProbeSetting = testSetup.Probe.Id
       End With
-      ' Any capture type other than NewCapture reads an existing capture from the sensor.
-      If testSetup.CaptureType = InRushCaptureTypes.NewCapture Then atd.inrush.CaptureType = eInRushCaptureType.SetupOnSensor Else atd.inrush.CaptureType = eInRushCaptureType.ReadFromSensor
+      ' The set-up's six channels (6) are calculated as the six-channel capture, any other value as the single channel,
+      ' as the test selection's CaptureType gives them.
+      If testSetup.CaptureType = InRushCaptureTypes.SixChannels Then atd.inrush.CaptureType = eInRushCaptureType.ENHANCED Else atd.inrush.CaptureType = eInRushCaptureType.OVERSAMPLING
       ' The log is set up before capture, unlike Power and Demod.
       calcLog.SetupCalculationLog(atd)
       SetupMtapInfo(atd, testSetup.UseMtap2Voltage)

@@ -85,6 +85,19 @@ Public Class SimplifiedAutoPowerTests
         End Using
     End Sub
 
+    ''' <summary>The simplified GUI's AC in-rush test (test type 12) on a single channel (its capture type 1), run the same way: its in-rush window shows the board's peak current.</summary>
+    <Fact>
+    Public Sub SimplifiedInRushTest_ShowsTheBoardsPeakCurrentInItsWindow()
+        Using program As New ProgramBehindTheCheck
+            ' Its line frequency 60 Hz, the other set-up items (CT, capture length, PT, phase configuration, channel,
+            ' pre-trigger, trigger type and factor, capture type, phase angle, missing currents) 1.
+            Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.InRush, {22, 23, 29, 40, 41, 42, 43, 44, 45, 46, 47, 48}, "gridSpectrum")
+            ' The board's start current on I2 (its set-up window failed on the missing items; then the capture, taken as a
+            ' sensor read, was not calculated and the six-channel window failed).
+            Assert.Equal("120.35", sheet.Cells(2, 1).Text)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A new motor with the DC test's probe and set-up items (the first 60, the others 1), its set-up window as the test
     ''' selection builds it, whose Start runs it; gives the first sheet of the result window's grid.

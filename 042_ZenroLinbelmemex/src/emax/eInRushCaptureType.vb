@@ -6,7 +6,8 @@ Public Enum eInRushCaptureType
     SingleChannel
     AllChannels
     ' Other names the capture code uses: the six-channel capture is AllChannels; the single-channel current capture
-    ' (stored as 1: the test selection's IInRush, calculated as OVERSAMPLING, saved as point) is SingleChannel.
+    ' (stored as 1: the test selection's IInRush, calculated as OVERSAMPLING, saved as point; a loaded capture of the
+    ' currents alone, C1C2C3, and the simplified GUI's plain in-rush window, Iabc) is SingleChannel.
     SixChannel = AllChannels
     SixChannelInRush = AllChannels
     SixChannelWaveform = AllChannels
@@ -16,7 +17,7 @@ Public Enum eInRushCaptureType
     FileLoadRms = 5
     Gate = 6
     IInRush = SingleChannel
-    Iabc = 8
+    Iabc = SingleChannel
     Locked_Rotor = 9
     Normal = 10
     OVERSAMPLING = SingleChannel
