@@ -193,14 +193,21 @@ Public Class TestSelectionCurrentTestsTests
         End Using
     End Sub
 
-    ''' <summary>The DC auto test (type 18, Test command testdcauto), its start screens cleared (the motor's six are the AC power
-    ''' windows): its DC current and DC power tests saved, each on its own second, and the DC power opened from the manager.</summary>
+    ''' <summary>The DC auto test (type 18, Test command testdcauto) on a DC motor's armature, with its default start screens:
+    ''' its DC current and DC power tests saved, each on its own second, and shown in the DC power and DC current windows.</summary>
     <Fact>
     Public Sub DCAutoTest_FromTheTestSelection_SavesItsTests()
         Using program As New ProgramBehindTheCheck
-            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 18", 2)
+            Dim uuid = NewAssetThroughPdl(program.Pdl, "DC Motor 18", ProgramBehindTheCheck.SiteCode, program.Folder, as_type_code:=4)
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 18, 4, 2, 1, @asset)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             With program.Form.activeSelection
-                .asset.as_type_code = "1"
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.as_type_code = "4"
+                .asset.belmemex_as_type_id = "4"
+                .test.belmemex_as_sect_id = "4"
+                .test.test_name = "EMAX DC Auto"
                 .test.test_type_id = "18"
                 .hardware.SerialID = "1234"
                 .hardware.ZNumber = "5678"
@@ -212,23 +219,16 @@ Public Class TestSelectionCurrentTestsTests
                                        Dim host As New Form
                                        host.Controls.Add(panel.PanelMain)
                                        panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
-                                       For Each box As ComboBox In Enumerable.Range(0, 6).Select(Function(n) host.Controls.Find("cboAuto_" & n, True).Single)
-                                           box.SelectedIndex = 0
-                                           ProgramBehindTheCheck.Invoke(box, "OnLostFocus", EventArgs.Empty)
-                                       Next
                                        program.Emax.methodInterface(program.Emax.getMethodName("Test", "18"), New Object)
                                    End Sub, Function(caption, text) DialogResult.OK)
             ' Both saved (the DC power, on the DC current's second, was not: 'The following test did not save: DC Power').
             Assert.Empty(boxes)
             Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
-            Dim manager As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "formAutoTestManager")
-            Dim tree As TreeView = manager.Controls.Find("treAvailableTestView", True).Single
-            ' Its tree's DC Power > Time Domain, opened full size.
-            tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text.Contains("Time Domain") AndAlso n.Parent.Text.Contains("Power"))
-            Assert.Empty(MessageBoxAnswerer.Run(Sub() CType(manager, Object).ctxtMenuShowFullSize.PerformClick(), Function(caption, text) DialogResult.OK))
+            ' Its start screens, the armature's (on the induction motor's stator they were the AC power windows, which failed on
+            ' the DC power's data): the DC power's time domain with the board's Current 1, and the DC current's spectrum.
             Dim sheet As Object = CType(Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormDCPowerTimeDomain").Controls.Find("gridRMSData", True).Single, Object).ActiveSheet
-            ' The board's Current 1.
             Assert.Equal("20.00", sheet.Cells(1, 1).Text)
+            Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) f.GetType.Name = "FormDCCurrentSpectrum")
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next

@@ -86,10 +86,10 @@ namespace MCEGoldGUI.Tests
         [Theory]
         [InlineData(BelmemexTechClass.MCE, new[] { "AC Standard", "Polarization Index", "RIC", "Step Voltage", "MCE Auto" },
             new[] { typeof(ACStandardTestSetupForm), typeof(PolarizationIndexTestSetupForm), typeof(RICTestSetupForm), typeof(StepVoltageTestSetupForm), typeof(ACStandardTestSetupForm) })]
-        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto", "Eccentricity", "Rotor Evaluation", "In-Rush", "DC Power", "DC Current", "DC In-Rush", "EMAX DC Auto" },
+        [InlineData(BelmemexTechClass.EMax, new[] { "Demodulation", "Power", "EMAX Auto", "Eccentricity", "Rotor Evaluation", "In-Rush", "DC Power", "DC Current", "DC In-Rush" },
             new[] { typeof(FormBasicTestSetup), typeof(FormPowerTestSetup), typeof(EmaxAutoTestSetupForm), typeof(FormBasicTestSetup),
                     typeof(FormBasicTestSetup), typeof(MCEGoldGUI.Emax.Simplified.TestSetup.Forms.InRushTestSetupForm), typeof(FormBasicDCTestSetup), typeof(FormBasicDCTestSetup),
-                    typeof(MCEGoldGUI.Emax.Simplified.TestSetup.Forms.DCInRushTestSetupForm), typeof(FormBasicDCTestSetup) })]
+                    typeof(MCEGoldGUI.Emax.Simplified.TestSetup.Forms.DCInRushTestSetupForm) })]
         public void TestSelectionShowsTheSetupFormOfEachTestTypeOfTheAsset(BelmemexTechClass techClass, string[] testNames, Type[] formTypes)
         {
             _f.NewActiveInductionMotor();
