@@ -186,8 +186,8 @@ Public Class DCAutoTestCapture
                 frmTestStatus.BringToFront()
                 Application.DoEvents()
 
-                ' Both tests are stamped from this one UTC instant. convertTestDateTime also
-                ' takes each test's own type id.
+                ' The power test is saved a second after the current test: they share measurement
+                ' locations, whose events are keyed by location and time.
                 Dim dt = Now.ToUniversalTime
 
                 Dim dsAssetTechSummary As DataSet = _refs.Pdo.getBelmeMexTechSummaryByAssetList(testSetup.SelectionIdentification.AssetUUID)
@@ -273,7 +273,7 @@ Public Class DCAutoTestCapture
                 powerTestATD.power.SampFreq = powSampFreq
                 powerTestATD.power.SampFreqFactor = powSampFreqFactor
                 powerTestATD.power.RawData = powRawData
-                powerTestATD.com.m_GMTTestDateTime = Global.belmemex.util.General.convertTestDateTime(dt, demodTypeId)
+                powerTestATD.com.m_GMTTestDateTime = Global.belmemex.util.General.convertTestDateTime(dt.AddSeconds(1), demodTypeId)
                 powerTestATD.com.m_GMTDisplayTestDateTime = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(dt)
                 powerTestATD.com.m_TestTypeId = demodTypeId
                 powerTestATD.com.m_TestName = demodTstName

@@ -98,6 +98,40 @@ Public Class SimplifiedAutoPowerTests
         End Using
     End Sub
 
+    ''' <summary>The simplified GUI's DC auto test (test type 18) on a DC motor's armature, run as its set-up window's Start runs it: its DC current and DC power tests saved.</summary>
+    <Fact>
+    Public Sub SimplifiedDCAutoTest_SavesItsTests()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = NewAssetThroughPdl(program.Pdl, "DC Motor 19", ProgramBehindTheCheck.SiteCode, program.Folder, as_type_code:=4)
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 18, 4, 2, 1, @asset)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            ' Its DC line frequency 60 Hz, CT and PT 1 (set-up items 58-60).
+            For Each ts_id In {58, 59, 60}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", ts_id, "@asset", New Guid(uuid), "@value", If(ts_id = 58, 60, 1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.belmemex_as_type_id = "4"
+                .test.belmemex_as_sect_id = "4"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+            End With
+            BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+            Dim view = MCEGoldGUI.Simplified.TestSetup.TestSetupFormRepository.GetTestSetupForm(ZenroLin.BelmemexTestTypes.DcEmaxAuto, ZenroLin.BelmemexSectionType.Armature,
+                program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid), Nothing)
+            view.TestSetup.SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "4", uuid)
+            AddHandler view.RunTestRequested, AddressOf program.Form.SimpleContainer.RunEmaxTest
+            CType(view, Form).Show()
+            Dim boxes = MessageBoxAnswerer.Run(Sub() CType(CType(view, Form).Controls.Find("btnStart", True).Single, Button).PerformClick(), Function(caption, text) DialogResult.OK)
+            ' Its tests took the selected motor's data (they were given a mode of their own, which loaded nothing: 'Invalid
+            ' EMAX Probes Information' twice, then a save without the asset's keys), the DC power a second after the DC current.
+            Assert.Empty(boxes)
+            Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A new motor with the DC test's probe and set-up items (the first 60, the others 1), its set-up window as the test
     ''' selection builds it, whose Start runs it; gives the first sheet of the result window's grid.

@@ -56,7 +56,8 @@ Public Enum Mode
     Running = 45
     Screen = 46
     Setup = 47
-    Standard = 48
+    ' The simplified GUI's DC auto test (DCAutoTestCapture) takes its tests of the selected asset, as the test on demand.
+    Standard = ActiveSelection
     TestResults = 49
     TrendAnalysis = 50
     Undefined = 51
