@@ -79,23 +79,7 @@ Public Class EmaxChartReportTests
                             form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
                             Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
                             Try
-                                CType(window.Controls.Find("reportLB", True).Single(), ListBox).SelectedItem = "Detailed"
-                                CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-                                CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
-                                Dim designer As Form = TemplateDesignerTests.Design(window, "ButtonDesign")
-                                Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
-                                TemplateDesignerTests.ClickArea(page, "ShapeBorder_Slot1")
-                                CType(designer.Controls.Find("RadioButtonType2", True).Single(), RadioButton).Checked = True
-                                For Each pick In {({"ComboBoxSection", "Stator"}), ({"ComboBoxTest", "Power"}), ({"ComboBoxType", "Graph"}), ({"ComboBoxAvailable", "Power Graph"}), ({"ComboBoxDate", "Last Test Taken"})}
-                                    Dim box = CType(designer.Controls.Find(pick(0), True).Single(), ComboBox)
-                                    box.SelectedIndex = box.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(CallByName(i, "Text", CallType.Get)) = pick(1))
-                                Next
-                                Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertObject", True).Single(), LinkLabel)
-                                GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
-                                inserted = page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
-                                TemplateDesignerTests.SaveDialogAnswer(name)
-                                TemplateDesignerTests.MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
-                                designer.Close()
+                                inserted = SaveChartTemplate(window, name)
 
                                 CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
                                 Dim listed As FarPoint.Win.Spread.SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread).ActiveSheet
@@ -143,6 +127,85 @@ Public Class EmaxChartReportTests
         Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
         Assert.True(printed, "the page the print sends has no chart")
     End Sub
+
+    ''' <summary>
+    ''' A batch report from a saved batch: the chart template saved as above (a batch template of the motor's type), then
+    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's, and Preview
+    ''' shows its chart.
+    ''' </summary>
+    <Fact>
+    Public Sub SavedBatch_TheTypesTemplateChosen_PreviewsItsChart()
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim name As String = "Batch " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim previewed As String = Nothing
+        Try
+            InProgramWithSavedTest(AddressOf SavePowerTest,
+                Sub(form)
+                    form.activeSelection.asset.as_type_code = "1"
+                    form.activeSelection.asset.as_db_site = "BELMEMEX"
+                    form.activeSelection.asset.as_db_id = "1"
+                    ' The motor as the site navigator selects it, with its row of the assets list.
+                    form.activeSelection.assetsList = form.getComponentRef("PDL").getAssetsList(Site, form.activeSelection.asset.asset_UUID)
+                    Dim shown = MessageBoxAnswerer.Run(
+                        Sub()
+                            form.Show()
+                            form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
+                            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
+                            Try
+                                SaveChartTemplate(window, name)
+                                CType(window.Controls.Find("RadioButtonBatchList", True).Single(), RadioButton).Checked = True
+                                ClickCell(CType(window.Controls.Find("fps2TemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread), 0, 3)
+                                Dim listed = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread)
+                                ClickCell(listed, Enumerable.Range(0, listed.ActiveSheet.RowCount).Single(Function(r) listed.ActiveSheet.Cells(r, 1).Text = name), 1)
+                                CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                                previewed = TemplateDesignerTests.PreviewText()
+                            Finally
+                                window.Close()
+                            End Try
+                        End Sub,
+                        Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
+                    Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
+                End Sub)
+        Finally
+            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+        End Try
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
+    End Sub
+
+    ''' <summary>A left click on the grid's cell, as the mouse gives it.</summary>
+    Private Shared Sub ClickCell(spread As FarPoint.Win.Spread.FpSpread, row As Integer, column As Integer)
+        Assert.True(spread.Visible AndAlso spread.Enabled, spread.Name & " is not shown")
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim cell = CType(GetType(FarPoint.Win.Spread.FpSpread).GetMethod("CellRect", flags).Invoke(spread, {row, column}), Drawing.Rectangle)
+        GetType(FarPoint.Win.Spread.FpSpread).GetMethod("OnMouseDown", flags).Invoke(spread, {New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' In Report Selection's "Detailed": Create New (one area), Design; the area clicked, Data/Picture, the motor's Stator,
+    ''' Power, Graph, Power Graph, Last Test Taken, Insert; File > Save Layout As under the name. True when Insert drew the chart.
+    ''' </summary>
+    Private Shared Function SaveChartTemplate(window As Form, name As String) As Boolean
+        CType(window.Controls.Find("reportLB", True).Single(), ListBox).SelectedItem = "Detailed"
+        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+        CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
+        Dim designer As Form = TemplateDesignerTests.Design(window, "ButtonDesign")
+        Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+        TemplateDesignerTests.ClickArea(page, "ShapeBorder_Slot1")
+        CType(designer.Controls.Find("RadioButtonType2", True).Single(), RadioButton).Checked = True
+        For Each pick In {({"ComboBoxSection", "Stator"}), ({"ComboBoxTest", "Power"}), ({"ComboBoxType", "Graph"}), ({"ComboBoxAvailable", "Power Graph"}), ({"ComboBoxDate", "Last Test Taken"})}
+            Dim box = CType(designer.Controls.Find(pick(0), True).Single(), ComboBox)
+            box.SelectedIndex = box.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(CallByName(i, "Text", CallType.Get)) = pick(1))
+        Next
+        Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertObject", True).Single(), LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+        Dim drawn As Boolean = page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
+        TemplateDesignerTests.SaveDialogAnswer(name)
+        TemplateDesignerTests.MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+        designer.Close()
+        Return drawn
+    End Function
 
     Private Shared Function Pixels(picture As Drawing.Bitmap, counted As Func(Of Drawing.Color, Boolean)) As Integer
         For x = 0 To picture.Width - 1

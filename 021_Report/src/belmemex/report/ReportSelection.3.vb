@@ -135,7 +135,7 @@ Partial Public Class ReportSelection
                 CheckBoxShowSelectedAsset.Checked = False
             End If
 
-            ' Only the reports list goes on to fill the grid. Create-new shows the templates
+            ' Only the reports and batch lists go on to fill the grid. Create-new shows the templates
             ' panel, and the other modes hide both panels and return.
             If RadioButtonCreateNew.Checked Then
                 PanelTemplateSpread.Visible = False
@@ -145,11 +145,11 @@ Partial Public Class ReportSelection
                 PanelTemplateSpread.Visible = False
                 PanelTemplates.Visible = False
                 Exit Sub
-            ElseIf (RadioButtonReportsList.Checked = False) Then
+            ElseIf (RadioButtonReportsList.Checked = False) And Not RadioButtonBatchList.Checked Then
                 PanelTemplateSpread.Visible = False
                 PanelTemplates.Visible = False
                 Exit Sub
-            ElseIf RadioButtonReportsList.Checked Then
+            Else
                 PanelTemplateSpread.Visible = True
                 PanelTemplates.Visible = False
             End If

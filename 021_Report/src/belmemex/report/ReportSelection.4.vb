@@ -445,7 +445,7 @@ Partial Public Class ReportSelection
 
 
                                 'NAME
-                                .Cells(tempCtr, 1).Text = assetRows(assetRowCtr)("name").ToString
+                                .Cells(tempCtr, 1).Text = assetRows(assetRowCtr)(If(_ui.activeselection.isMultiSelectMode, "name", "user_tag_ident")).ToString
 
                                 If _initialLoad Then
                                     If tempRow("default") = "1" Then
@@ -521,6 +521,7 @@ Partial Public Class ReportSelection
                             assetRowCtr = assetRowCtr + 1
                         Next
                         'CHECK IF IT DOESNT MATCH.
+                        If _ssTemplateSelection2.ActiveRow Is Nothing Then _ssTemplateSelection2.ActiveRowIndex = 0
                         _ssTemplateSelection2.ActiveRow.BackColor = Color.LightSteelBlue
 
                     Else
