@@ -203,10 +203,7 @@ Public Class TestHistoryTests
             ProgramBehindTheCheck.Invoke(program.Form, "InitializeLocalPdo", AppMode.NetworkDesktop, Nothing)
             program.Pdl.inititializePDO(AppMode.NetworkDesktop, Nothing, Nothing, ProgramFixture.ProgramFolder, StandInToken(CType(ProgramBehindTheCheck.GetField(program, "_server"), SqlServerStandIn.StandInFixture), ProgramBehindTheCheck.DatabaseName))
             Dim asset_uuid = program.NewAsset("Motor 5", program.NewFolder("Line 2"))
-            ' The motor's measurement locations of its power test, its probe, power set-up (60 Hz, CT and PT 1, phase to ground, clockwise, 120 degrees, no missing current) and test location.
-            program.Exec("insert into meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_site, ml_db_id, ml_type_code, asset_org_site, rstat_type_code) " &
-                         "select distinct newid(), m.belmemex_mloc_id, @site, @asset, 1, m.ml_db_site, m.ml_db_id, m.ml_type_code, @site, 1 from ref_belmemex_test_mloc t join ref_belmemex_meas_loc m on t.belmemex_mloc_id = m.belmemex_mloc_id where t.test_type_id = 13",
-                         "@site", ProgramBehindTheCheck.SiteCode, "@asset", New Guid(asset_uuid))
+            ' The motor's probe, power set-up (60 Hz, CT and PT 1, phase to ground, clockwise, 120 degrees, no missing current) and test location (its measurement locations come with the asset).
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset)", "@asset", New Guid(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode)
             For Each item In {({9, 60}), ({10, 1}), ({11, 1}), ({12, 0}), ({13, 0}), ({14, 0}), ({15, 0})}
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
