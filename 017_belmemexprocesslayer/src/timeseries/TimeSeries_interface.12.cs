@@ -59,7 +59,7 @@ namespace belmemex.processlayer.timeseries
                 {
                     int reqType = 1;
                     string uri = "api/timeseries/previousseriesbyweeks/asset/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString() + "/13/" + weeks.ToString() + "/1/"
-                        + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                        + urlEventDate(lastevent) + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
 
                     webAPIInterfaces webAPICall = new webAPIInterfaces();
                     string ret = webAPICall.runAPICall(ref apiContext, reqType, uri);
@@ -134,7 +134,7 @@ namespace belmemex.processlayer.timeseries
                 {
                     int reqType = 1;
                     string uri = "api/timeseries/previousseriesbyweeks/segment/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString() + "/13/" + weeks.ToString() + "/1/"
-                        + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                        + urlEventDate(lastevent) + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
 
                     webAPIInterfaces webAPICall = new webAPIInterfaces();
                     string ret = webAPICall.runAPICall(ref apiContext, reqType, uri);

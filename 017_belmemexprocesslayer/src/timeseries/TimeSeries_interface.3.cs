@@ -57,9 +57,8 @@ namespace belmemex.processlayer.timeseries
                 if (apiContext.connectToken.isWebServices)
                 {
                     int method = 1;
-                    // lastevent loses its '-' and ':' (yyyyMMddTHHmmss) to fit one path segment.
                     string url = "api/timeseries/previousseriesbyminutes/asset/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString()
-                        + "/" + testTypeID.ToString() + "/" + hours.ToString() + "/" + minutes.ToString() + "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                        + "/" + testTypeID.ToString() + "/" + hours.ToString() + "/" + minutes.ToString() + "/" + urlEventDate(lastevent) + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
                     belmemex.util.webAPIInterfaces wai = new util.webAPIInterfaces();
                     string result = wai.runAPICall(ref apiContext, method, url);
 
@@ -154,7 +153,7 @@ namespace belmemex.processlayer.timeseries
                 {
                     int method = 1;
                     string url = "api/timeseries/previousseriesbyminutes/segment/" + UUID + "/" + belmemexMlocTypeId.ToString() + "/" + belmemexAsSectId.ToString()
-                        + "/13/" + hours.ToString() + "/" + minutes.ToString() + "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
+                        + "/13/" + hours.ToString() + "/" + minutes.ToString() + "/" + urlEventDate(lastevent) + "/" + timeZoneOffset.ToString() + "/" + aggregateFunction.ToString();
                     belmemex.util.webAPIInterfaces wai = new util.webAPIInterfaces();
                     string result = wai.runAPICall(ref apiContext, method, url);
 

@@ -107,13 +107,12 @@ namespace belmemex.processlayer.timeseries
                 {
                     int actionType = 1; // get action
 
-                    // lastevent loses its '-' and ':' (yyyyMMddTHHmmss) to fit one path segment.
                     String URL = "api/timeseries/previousseriesbyhours/asset/" + UUID +
                                                             "/" + belmemexMlocTypeId.ToString() +
                                                             "/" + belmemexAsSectId.ToString() + "/13" +
                                                             "/" + days.ToString() +
                                                             "/" + hours.ToString() +
-                                                            "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") +
+                                                            "/" + urlEventDate(lastevent) +
                                                             "/" + timeZoneOffset.ToString() +
                                                             "/" + aggregateFunction.ToString();
 
@@ -278,7 +277,7 @@ namespace belmemex.processlayer.timeseries
                                                             "/" + belmemexAsSectId.ToString() + "/13" +
                                                             "/" + days.ToString() +
                                                             "/" + hours.ToString() +
-                                                            "/" + (lastevent?.Replace("-", "").Replace(":", "") ?? "NA") +
+                                                            "/" + urlEventDate(lastevent) +
                                                             "/" + timeZoneOffset.ToString() +
                                                             "/" + aggregateFunction.ToString();
 

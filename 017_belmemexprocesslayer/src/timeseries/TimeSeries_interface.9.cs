@@ -85,7 +85,7 @@ namespace belmemex.processlayer.timeseries
                 if (apiContext.connectToken.isWebServices)
                 {
                     int p_count = 1;
-                    string p1 = $"api/timeseries/previousseriesbydays/asset/{UUID}/{belmemexMlocTypeId}/{belmemexAsSectId}/13/{days}/1/{(lastEvent?.Replace("-", "").Replace(":", "") ?? "NA")}/{timeZoneOffset}/{aggregateFunction}";
+                    string p1 = $"api/timeseries/previousseriesbydays/asset/{UUID}/{belmemexMlocTypeId}/{belmemexAsSectId}/13/{days}/1/{urlEventDate(lastEvent)}/{timeZoneOffset}/{aggregateFunction}";
                     webAPIInterfaces wapi = new webAPIInterfaces();
                     String jsonData = wapi.runAPICall(ref apiContext, p_count, p1);
                     rtnData = JsonConvert.DeserializeObject<TimeSeries>(jsonData);
@@ -206,7 +206,7 @@ namespace belmemex.processlayer.timeseries
                 if (apiContext.connectToken.isWebServices)
                 {
                     int p_count = 1;
-                    string p1 = $"api/timeseries/previousseriesbydays/segment/{UUID}/{belmemexMlocTypeId}/{belmemexAsSectId}/13/{days}/1/{(lastEvent?.Replace("-", "").Replace(":", "") ?? "NA")}/{timeZoneOffset}/{aggregateFunction}";
+                    string p1 = $"api/timeseries/previousseriesbydays/segment/{UUID}/{belmemexMlocTypeId}/{belmemexAsSectId}/13/{days}/1/{urlEventDate(lastEvent)}/{timeZoneOffset}/{aggregateFunction}";
                     webAPIInterfaces wapi = new webAPIInterfaces();
                     String jsonData = wapi.runAPICall(ref apiContext, p_count, p1);
                     rtnData = JsonConvert.DeserializeObject<TimeSeries>(jsonData);

@@ -34,6 +34,12 @@ namespace belmemex.processlayer.timeseries
             return System.Text.Encoding.UTF8.GetString(base64EncodedBytes);
         }
 
+        // A previous-series route's last event: without its '-' and ':' (yyyyMMddTHHmmss) it fits one path segment; "NA" when none.
+        private static string urlEventDate(string lastevent)
+        {
+            return lastevent?.Replace("-", "").Replace(":", "") ?? "NA";
+        }
+
         private DataSet DeserailizeByteArrayToDataSet(byte[] byteArrayData)
         {
             DataSet tempDs = new DataSet();
