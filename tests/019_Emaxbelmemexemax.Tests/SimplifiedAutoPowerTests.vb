@@ -1,7 +1,7 @@
 ''' <summary>
-''' The simplified GUI's EMAX auto test (SimpleContainerController.RunEmaxAutoTest, in the container the main program
-''' starts), behind the licence check on the P-series board's stand-in: its power test runs first through component
-''' "2" (RunPreEmaxPowerTest on the auto test's set-up) and shows the capture in its verification window.
+''' The simplified GUI's EMAX auto test (its home screen's button, SimpleContainerController.RunEmaxTest, in the container
+''' the main program starts), behind the licence check on the P-series board's stand-in: its power test runs first through
+''' component "2" (RunPreEmaxPowerTest on the auto test's set-up) and shows the capture in its verification window.
 ''' </summary>
 Public Class SimplifiedAutoPowerTests
 
@@ -14,7 +14,7 @@ Public Class SimplifiedAutoPowerTests
             Dim setup As New ZenroLin.Emax.Test.EmaxAutoTestSetup(program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)) With {
                 .SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid), .IsStandAloneAutoTest = True}
             Dim cells As New List(Of String)
-            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Form.SimpleContainer.RunEmaxAutoTest(Nothing, setup), Function(caption, text) DialogResult.OK,
+            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Form.SimpleContainer.RunEmaxTest(Nothing, setup), Function(caption, text) DialogResult.OK,
                 Sub(window)
                     If window.GetType.Name <> "FormQuickPower" Then Return
                     Dim sheet As Object = CType(window.Controls.Find("GridPhasor", True).Single, Object).Sheets(0)

@@ -74,6 +74,7 @@ Public Enum BelmemexTestTypes
     DcEmaxAuto = AC_DC_AUTO
     torqueanalysis = AC_DC_AUTO
     EmaxAuto = AC_AUTO
+    MotorStartingEmax = AC_AUTO ' 025's RunEmaxTest takes the EMAX auto test's set-up (EmaxAutoTestSetup) to its auto-test path by it.
     EMax_Auto = AC_AUTO
     powerquality = AC_AUTO
     DriveInput = PA_WAV_DRIVE_IN
@@ -112,7 +113,6 @@ Public Enum BelmemexTestTypes
     FAULTZONES = 31
     MCEFAULTZONES = 32
     CollectorMode = 33
-    MotorStartingEmax = 36
     DCMceAuto = 40
     OnlineCapture = 41
     breakaway_eccentricity = 52
