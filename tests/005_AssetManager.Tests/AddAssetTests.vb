@@ -8,6 +8,30 @@ Public Class AddAssetTests
         Return window.Controls.Find(type_code, True).OfType(Of TextBox)().Single()
     End Function
 
+    ''' <summary>
+    ''' In the navigator at the site, the folder clicked and its menu's Add Asset: an induction motor of the name with 250 hp in
+    ''' the add window, saved with OK. Returns the navigator.
+    ''' </summary>
+    Private Shared Function AddMotorThroughWindow(program As ProgramBehindTheCheck, folder As String, name As String) As Form
+        Dim navigator = program.OpenNavigatorAtSite()
+        ProgramBehindTheCheck.ClickFolder(navigator, folder)
+        ProgramBehindTheCheck.FolderMenu(navigator, folder, "Add Asset")
+        Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
+        ProgramBehindTheCheck.ChooseInductionMotor(window)
+        ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), name)
+        ProgramBehindTheCheck.TypeInto(NameplateBox(window, program.HorsepowerCode), "250")
+        ProgramBehindTheCheck.Click(window, "btnOk")
+        Return navigator
+    End Function
+
+    ''' <summary>In the Add Asset From Model window: the induction motor picked by its name in the types' list (sorted by name), then its first model.</summary>
+    Private Shared Sub ChooseInductionMotorsModel(window As Form)
+        Dim types = CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox)
+        types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
+        Application.DoEvents()
+        CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
+    End Sub
+
     <Fact>
     Public Sub AddAsset_FromTheFoldersMenu_WithItsHorsepower_IsSavedOnThatFolder()
         Using program As New ProgramBehindTheCheck()
@@ -16,14 +40,7 @@ Public Class AddAssetTests
             Dim location As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim navigator = program.OpenNavigatorAtSite()
-                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 9")
-                    ProgramBehindTheCheck.FolderMenu(navigator, "Line 9", "Add Asset")
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
-                    ProgramBehindTheCheck.ChooseInductionMotor(window)
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 7")
-                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, program.HorsepowerCode), "250")
-                    ProgramBehindTheCheck.Click(window, "btnOk")
+                    Dim navigator = AddMotorThroughWindow(program, "Line 9", "Motor 7")
                     location = CType(ProgramBehindTheCheck.Member(navigator, "TextLocationBar"), TextBox).Text
                 End Sub, Function(caption, text) DialogResult.OK)
 
@@ -57,14 +74,7 @@ Public Class AddAssetTests
             Dim filled As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim navigator = program.OpenNavigatorAtSite()
-                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 12")
-                    ProgramBehindTheCheck.FolderMenu(navigator, "Line 12", "Add Asset")
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
-                    ProgramBehindTheCheck.ChooseInductionMotor(window)
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Motor 12")
-                    ProgramBehindTheCheck.TypeInto(NameplateBox(window, program.HorsepowerCode), "250")
-                    ProgramBehindTheCheck.Click(window, "btnOk")
+                    AddMotorThroughWindow(program, "Line 12", "Motor 12")
                     ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
                         .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = program.Scalar("select UUID from asset where user_tag_ident = 'Motor 12'").ToString})
                     program.Form.executeMethod("testSelection", "AssetManager")
@@ -132,10 +142,7 @@ Public Class AddAssetTests
                     ProgramBehindTheCheck.ClickFolder(navigator, "Line 11")
                     ProgramBehindTheCheck.FolderMenu(navigator, "Line 11", "Add Asset From Model")
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
-                    Dim types = CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox)
-                    types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
-                    Application.DoEvents()
-                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
+                    ChooseInductionMotorsModel(window)
                     ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox), "Fan 12")
                     ProgramBehindTheCheck.Click(window, "ButtonOk")
                 End Sub, Function(caption, text) DialogResult.OK)
@@ -173,10 +180,7 @@ Public Class AddAssetTests
                     assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Add Asset From Model...").PerformClick()
                     Application.DoEvents()
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAssetFromModel")
-                    Dim types = CType(ProgramBehindTheCheck.Member(window, "ComboBoxAssetType"), ComboBox)
-                    types.SelectedIndex = types.Items.Cast(Of Object)().ToList().FindIndex(Function(t) t.ToString = "Induction Motor")
-                    Application.DoEvents()
-                    CType(ProgramBehindTheCheck.Member(window, "ComboBoxModel"), ComboBox).SelectedIndex = 0
+                    ChooseInductionMotorsModel(window)
                     CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Fan 11"
                     location = CType(ProgramBehindTheCheck.Member(window, "AssetLocationTextbox"), TextBox).Text
                     ProgramBehindTheCheck.Click(window, "ButtonOk")
