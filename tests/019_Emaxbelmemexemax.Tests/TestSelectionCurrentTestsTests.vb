@@ -31,17 +31,8 @@ Public Class TestSelectionCurrentTestsTests
                     .test.belmemex_as_sect_id = "1"
                     .test.test_type_id = t(0)
                     .test.test_name = t(1)
-                    .hardware.SerialID = "1234"
-                    .hardware.ZNumber = "5678"
                 End With
-                Dim command As String = program.Emax.getMethodName("Test", t(0))
-                Dim boxes = MessageBoxAnswerer.Run(Sub()
-                                                       Dim panel As Object = program.Emax.testSelection()
-                                                       Dim host As New Form
-                                                       host.Controls.Add(panel.PanelMain)
-                                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
-                                                       program.Emax.methodInterface(command, New Object)
-                                                   End Sub, Function(caption, text) DialogResult.OK)
+                Dim boxes = RunFromTheTestSelection(program, uuid, t(0))
                 Assert.Empty(boxes)
                 Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
                 ' A click on it makes it the main window's selected window (its focus handler; the border colour reads it).
@@ -102,17 +93,9 @@ Public Class TestSelectionCurrentTestsTests
                 .test.belmemex_as_sect_id = "1"
                 .test.test_type_id = "22"
                 .test.test_name = "DC In-Rush"
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             program.Emax.loadConfigEmaxXml()
-            Dim boxes = MessageBoxAnswerer.Run(Sub()
-                                                   Dim panel As Object = program.Emax.testSelection()
-                                                   Dim host As New Form
-                                                   host.Controls.Add(panel.PanelMain)
-                                                   panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
-                                                   program.Emax.methodInterface(program.Emax.getMethodName("Test", "22"), New Object)
-                                               End Sub, Function(caption, text) DialogResult.OK)
+            Dim boxes = RunFromTheTestSelection(program, uuid, "22")
             Assert.Empty(boxes)
             Dim window As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormInRush")
             Dim grid As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
@@ -152,18 +135,10 @@ Public Class TestSelectionCurrentTestsTests
             With program.Form.activeSelection
                 .asset.as_type_code = "1"
                 .test.test_type_id = "16"
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
                 .nodeType = "asset"
             End With
             program.Emax.loadConfigEmaxXml()
-            Dim boxes = MessageBoxAnswerer.Run(Sub()
-                                       Dim panel As Object = program.Emax.testSelection()
-                                       Dim host As New Form
-                                       host.Controls.Add(panel.PanelMain)
-                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
-                                       program.Emax.methodInterface(program.Emax.getMethodName("Test", "16"), New Object)
-                                   End Sub, Function(caption, text) DialogResult.OK)
+            Dim boxes = RunFromTheTestSelection(program, uuid, "16")
             Assert.Empty(boxes)
             ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
             ' window; the phasor's V12, 460 V on the board.
@@ -209,18 +184,10 @@ Public Class TestSelectionCurrentTestsTests
                 .test.belmemex_as_sect_id = "4"
                 .test.test_name = "EMAX DC Auto"
                 .test.test_type_id = "18"
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
                 .nodeType = "asset"
             End With
             program.Emax.loadConfigEmaxXml()
-            Dim boxes = MessageBoxAnswerer.Run(Sub()
-                                       Dim panel As Object = program.Emax.testSelection()
-                                       Dim host As New Form
-                                       host.Controls.Add(panel.PanelMain)
-                                       panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
-                                       program.Emax.methodInterface(program.Emax.getMethodName("Test", "18"), New Object)
-                                   End Sub, Function(caption, text) DialogResult.OK)
+            Dim boxes = RunFromTheTestSelection(program, uuid, "18")
             ' Both saved (the DC power, on the DC current's second, was not: 'The following test did not save: DC Power').
             Assert.Empty(boxes)
             Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
@@ -234,4 +201,20 @@ Public Class TestSelectionCurrentTestsTests
             Next
         End Using
     End Sub
+
+    ''' <summary>
+    ''' With the tester the tester finder found (its serial and Z number), the test type's Test command (Req\emaxComp.xml) run on
+    ''' component "2"'s set-up panel opened on the asset's set-up, as the test selection runs it; the message boxes shown (answered OK).
+    ''' </summary>
+    Private Shared Function RunFromTheTestSelection(program As ProgramBehindTheCheck, uuid As String, test_type As String) As List(Of String)
+        program.Form.activeSelection.hardware.SerialID = "1234"
+        program.Form.activeSelection.hardware.ZNumber = "5678"
+        Return MessageBoxAnswerer.Run(Sub()
+                                          Dim panel As Object = program.Emax.testSelection()
+                                          Dim host As New Form
+                                          host.Controls.Add(panel.PanelMain)
+                                          panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                          program.Emax.methodInterface(program.Emax.getMethodName("Test", test_type), New Object)
+                                      End Sub, Function(caption, text) DialogResult.OK)
+    End Function
 End Class
