@@ -62,27 +62,12 @@ Public Class EmaxChartReportTests
     ''' </summary>
     <Fact>
     Public Sub DesignedTemplatesChart_IsInItsPreview_AndInThePageItsPrintSends()
-        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
         Dim name As String = "Charted " & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Dim inserted, printed As Boolean
+        Dim printed As Boolean
         Dim previewed As String = Nothing
-        Try
-            InProgramWithSavedTest(AddressOf SavePowerTest,
-                Sub(form)
-                    form.activeSelection.asset.as_type_code = "1"
-                    form.activeSelection.asset.as_db_site = "BELMEMEX"
-                    form.activeSelection.asset.as_db_id = "1"
-                    Dim shown = MessageBoxAnswerer.Run(
-                        Sub()
-                            form.Show()
-                            form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
-                            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
-                            Try
-                                inserted = SaveChartTemplate(window, name)
-
-                                CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
-                                Dim listed As FarPoint.Win.Spread.SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread).ActiveSheet
+        Dim inserted As Boolean = WithChartTemplateSaved(name,
+                            Sub(window)
+                                Dim listed As FarPoint.Win.Spread.SheetView = TemplateDesignerTests.SavedReports(window)
                                 listed.ActiveRowIndex = Enumerable.Range(0, listed.RowCount).Single(Function(r) listed.Cells(r, 1).Text = name)
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
@@ -96,7 +81,7 @@ Public Class EmaxChartReportTests
                                         If dialog Is Nothing Then Exit Sub
                                         answer.Stop()
                                         Dim forms As Object() = CType(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, "Report.dll")).GetType("Report.belmemex.report.clsFormRef", True).GetField("DesignerForms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Object())
-                                        Dim print_page As Object = forms.Last(Function(f) f IsNot Nothing).GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(forms.Last(Function(f) f IsNot Nothing))
+                                        Dim print_page As Object = TemplateDesignerTests.DesignPage(forms.Last(Function(f) f IsNot Nothing))
                                         printed = print_page.Report.Document.Pages.Count > 0 AndAlso print_page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
                                         dialog_seen = True
                                         dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Cancel)
@@ -108,20 +93,7 @@ Public Class EmaxChartReportTests
                                     Application.DoEvents()
                                     Threading.Thread.Sleep(50)
                                 Loop
-                            Finally
-                                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
-                                    f.Close()
-                                Next
-                                window.Close()
-                            End Try
-                        End Sub,
-                        Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
-                    Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
-                End Sub)
-        Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
-            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
-        End Try
+                            End Sub)
         Assert.True(inserted, "Insert drew no chart in the area")
         ' The preview of the saved template: its area's chart (the page's one picture).
         Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
@@ -135,44 +107,61 @@ Public Class EmaxChartReportTests
     ''' </summary>
     <Fact>
     Public Sub SavedBatch_TheTypesTemplateChosen_PreviewsItsChart()
-        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
         Dim name As String = "Batch " & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim previewed As String = Nothing
-        Try
-            InProgramWithSavedTest(AddressOf SavePowerTest,
-                Sub(form)
-                    form.activeSelection.asset.as_type_code = "1"
-                    form.activeSelection.asset.as_db_site = "BELMEMEX"
-                    form.activeSelection.asset.as_db_id = "1"
-                    ' The motor as the site navigator selects it, with its row of the assets list.
-                    form.activeSelection.assetsList = form.getComponentRef("PDL").getAssetsList(Site, form.activeSelection.asset.asset_UUID)
-                    Dim shown = MessageBoxAnswerer.Run(
-                        Sub()
-                            form.Show()
-                            form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
-                            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
-                            Try
-                                SaveChartTemplate(window, name)
+        WithChartTemplateSaved(name,
+                            Sub(window)
                                 CType(window.Controls.Find("RadioButtonBatchList", True).Single(), RadioButton).Checked = True
                                 ClickCell(CType(window.Controls.Find("fps2TemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread), 0, 3)
                                 Dim listed = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread)
                                 ClickCell(listed, Enumerable.Range(0, listed.ActiveSheet.RowCount).Single(Function(r) listed.ActiveSheet.Cells(r, 1).Text = name), 1)
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
+                            End Sub)
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
+    End Sub
+
+    ''' <summary>
+    ''' In the main program with the motor's saved power test (the motor as the site navigator selects it: its type's keys and
+    ''' its row of the assets list), Reports > Report Selection...: the chart template saved under the name (SaveChartTemplate),
+    ''' then the steps on the window; the window and its designers closed after, the templates' list put back and the saved
+    ''' template deleted. True when Insert drew the chart.
+    ''' </summary>
+    Private Shared Function WithChartTemplateSaved(name As String, steps As Action(Of Form)) As Boolean
+        Dim definitions As String = TemplateDesignerTests.TemplatesList()
+        Dim inserted As Boolean
+        Try
+            InProgramWithSavedTest(AddressOf SavePowerTest,
+                Sub(form)
+                    form.activeSelection.asset.as_type_code = "1"
+                    form.activeSelection.asset.as_db_site = "BELMEMEX"
+                    form.activeSelection.asset.as_db_id = "1"
+                    form.activeSelection.assetsList = form.getComponentRef("PDL").getAssetsList(Site, form.activeSelection.asset.asset_UUID)
+                    Dim shown = MessageBoxAnswerer.Run(
+                        Sub()
+                            Dim window As Form = ReportSelection(form)
+                            Try
+                                inserted = SaveChartTemplate(window, name)
+                                steps(window)
                             Finally
-                                window.Close()
+                                TemplateDesignerTests.CloseWithItsDesigners(window)
                             End Try
                         End Sub,
                         Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
                     Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
                 End Sub)
         Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
-            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+            TemplateDesignerTests.PutBackTemplatesList(definitions, name)
         End Try
-        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
-    End Sub
+        Return inserted
+    End Function
+
+    ''' <summary>The main program shown, its Reports > Report Selection...: the window it opens.</summary>
+    Friend Shared Function ReportSelection(form As MainForm) As Form
+        form.Show()
+        form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
+        Return Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
+    End Function
 
     ''' <summary>A left click on the grid's cell, as the mouse gives it.</summary>
     Private Shared Sub ClickCell(spread As FarPoint.Win.Spread.FpSpread, row As Integer, column As Integer)
@@ -187,11 +176,8 @@ Public Class EmaxChartReportTests
     ''' Power, Graph, Power Graph, Last Test Taken, Insert; File > Save Layout As under the name. True when Insert drew the chart.
     ''' </summary>
     Private Shared Function SaveChartTemplate(window As Form, name As String) As Boolean
-        CType(window.Controls.Find("reportLB", True).Single(), ListBox).SelectedItem = "Detailed"
-        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-        CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
-        Dim designer As Form = TemplateDesignerTests.Design(window, "ButtonDesign")
-        Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+        Dim designer As Form = TemplateDesignerTests.DesignNew(window, "10")
+        Dim page As Object = TemplateDesignerTests.DesignPage(designer)
         TemplateDesignerTests.ClickArea(page, "ShapeBorder_Slot1")
         CType(designer.Controls.Find("RadioButtonType2", True).Single(), RadioButton).Checked = True
         For Each pick In {({"ComboBoxSection", "Stator"}), ({"ComboBoxTest", "Power"}), ({"ComboBoxType", "Graph"}), ({"ComboBoxAvailable", "Power Graph"}), ({"ComboBoxDate", "Last Test Taken"})}
@@ -201,8 +187,7 @@ Public Class EmaxChartReportTests
         Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertObject", True).Single(), LinkLabel)
         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
         Dim drawn As Boolean = page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
-        TemplateDesignerTests.SaveDialogAnswer(name)
-        TemplateDesignerTests.MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+        TemplateDesignerTests.SaveLayoutAs(designer, name)
         designer.Close()
         Return drawn
     End Function
@@ -229,23 +214,7 @@ Public Class EmaxChartReportTests
             Sub(form)
                 Try
                     ' The Word template report of the motor, from the main program's menu command.
-                    Dim shown = MessageBoxAnswerer.Run(
-                        Sub()
-                            form.Show()
-                            form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
-                            Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
-                            Try
-                                Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                                list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
-                                Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
-                                templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
-                                WordTemplateTests.SaveDialogAnswer(saved)
-                                CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
-                            Finally
-                                window.Close()
-                            End Try
-                        End Sub,
-                        Function(caption, text) DialogResult.No)
+                    Dim shown = MessageBoxAnswerer.Run(Sub() WordTemplateTests.CreateReportIn(ReportSelection(form), template, saved, Sub() Return), Function(caption, text) DialogResult.No)
                     Assert.Equal({"Report Saved|View Report?"}, shown)
                 Finally
                     File.Delete(template)

@@ -119,22 +119,7 @@ Public Class MceChartReportTests
                 pi = CStr(StandInScalar(server, "report_mce_chart", "select d.data_value from mevent_num_data d inner join meas_location l on d.meas_loc_UUID = l.UUID where l.asset_UUID = @a and l.lc_belmemex_mloc_id = 56", "@a", New Guid(uuid)))
 
                 ' The Word template report of the motor, from the main program's menu command.
-                Dim shown = MessageBoxAnswerer.Run(
-                    Sub()
-                        form.getComponentRef("Report").methodInterface("showreportselection", Nothing)
-                        Dim window As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "ReportSelection")
-                        Try
-                            Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                            list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
-                            Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
-                            templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
-                            WordTemplateTests.SaveDialogAnswer(saved)
-                            CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
-                        Finally
-                            window.Close()
-                        End Try
-                    End Sub,
-                    Function(caption, text) DialogResult.No)
+                Dim shown = MessageBoxAnswerer.Run(Sub() WordTemplateTests.CreateReportIn(EmaxChartReportTests.ReportSelection(form), template, saved, Sub() Return), Function(caption, text) DialogResult.No)
                 Assert.Equal({"Report Saved|View Report?"}, shown)
             Finally
                 File.Delete(template)

@@ -16,9 +16,8 @@ Public Class TemplateDesignerTests
     ''' </summary>
     <Fact>
     Public Sub TemplateSavedInTheDesignerIsListedAndOpensAgain()
-        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
         ' The templates' list as it was (made from its seed when Report Selection first opens), put back afterwards.
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim definitions As String = TemplatesList()
         Dim name As String = "Layout " & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim captions As New List(Of String)
         Dim listed As New List(Of String)
@@ -28,22 +27,15 @@ Public Class TemplateDesignerTests
         Try
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim report As ReportComponent = _db.Component()
-                    report.Ref.methodInterface("showreportselection", Nothing)
-                    Dim window As Form = report.MainWindow.Children.Single()
+                    Dim window As Form = OpenReportSelection()
                     Try
-                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                        list.SelectedIndex = list.Items.IndexOf("Detailed")
-                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-                        Dim designer As Form = Design(window, "ButtonDesign")
+                        Dim designer As Form = DesignNew(window)
                         captions.Add(designer.Text)
-                        SaveDialogAnswer(name)
-                        MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                        SaveLayoutAs(designer, name)
                         captions.Add(designer.Text)
                         designer.Close()
 
-                        CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
-                        Dim saved As SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+                        Dim saved As SheetView = SavedReports(window)
                         For row = 0 To saved.RowCount - 1
                             listed.Add(saved.Cells(row, 1).Text & "|" & saved.Cells(row, 3).Text)
                             If saved.Cells(row, 1).Text = name Then saved.ActiveRowIndex = row
@@ -69,17 +61,13 @@ Public Class TemplateDesignerTests
                         designer_size = reopened.ClientSize
                         pages = DesignPages(reopened)
                     Finally
-                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
-                            f.Close()
-                        Next
-                        window.Close()
+                        CloseWithItsDesigners(window)
                     End Try
                 End Sub,
                 Function(caption, text) DialogResult.OK)
             Assert.Empty(shown)
         Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
-            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+            PutBackTemplatesList(definitions, name)
         End Try
         Assert.Equal({"Report Template(Report Not Saved)", "Report Template(" & name & ")", "Report Template(" & name & ")"}, captions)
         Assert.Contains(name & "|Induction Motor", listed)
@@ -98,7 +86,7 @@ Public Class TemplateDesignerTests
     <Fact>
     Public Sub SaveAsInALaterStartAfterTheDesignerWroteTheList()
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim definitions As String = TemplatesList()
         Dim name As String = "Later " & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim captions As New List(Of String)
         Dim listed As New List(Of String)
@@ -108,20 +96,13 @@ Public Class TemplateDesignerTests
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     For Each start As Integer In {1, 2}
-                        Dim report As ReportComponent = _db.Component()
-                        report.Ref.methodInterface("showreportselection", Nothing)
-                        Dim window As Form = report.MainWindow.Children.Single()
+                        Dim window As Form = OpenReportSelection()
                         Try
-                            Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                            list.SelectedIndex = list.Items.IndexOf("Detailed")
-                            CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-                            Dim designer As Form = Design(window, "ButtonDesign")
+                            Dim designer As Form = DesignNew(window)
                             If start = 2 Then
-                                SaveDialogAnswer(name)
-                                MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                                SaveLayoutAs(designer, name)
                                 captions.Add(designer.Text)
-                                CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
-                                Dim saved As SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+                                Dim saved As SheetView = SavedReports(window)
                                 For row = 0 To saved.RowCount - 1
                                     listed.Add(saved.Cells(row, 1).Text)
                                 Next
@@ -135,8 +116,7 @@ Public Class TemplateDesignerTests
                 Function(caption, text) DialogResult.OK)
             Assert.Empty(shown)
         Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
-            File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
+            PutBackTemplatesList(definitions, name)
         End Try
         Assert.Equal({"Report Template(" & name & ")"}, captions)
         Assert.Contains(name, listed)
@@ -149,22 +129,16 @@ Public Class TemplateDesignerTests
     <Fact>
     Public Sub CreateNewOpensEachLayout()
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim definitions As String = TemplatesList()
         Dim layouts As New Dictionary(Of String, String)
         Try
             File.Delete(Path.Combine(templates, "TemplateDef.xml"))
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim report As ReportComponent = _db.Component()
-                    report.Ref.methodInterface("showreportselection", Nothing)
-                    Dim window As Form = report.MainWindow.Children.Single()
+                    Dim window As Form = OpenReportSelection()
                     Try
-                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                        list.SelectedIndex = list.Items.IndexOf("Detailed")
-                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
                         For Each layout As String In {"10", "11", "12", "21", "22"}
-                            CType(window.Controls.Find("ButtonTemplate" & layout, True).Single(), Button).PerformClick()
-                            Dim designer As Form = Design(window, "ButtonDesign")
+                            Dim designer As Form = DesignNew(window, layout)
                             layouts(layout) = AreasByRow(designer)
                             designer.Close()
                         Next
@@ -175,7 +149,7 @@ Public Class TemplateDesignerTests
                 Function(caption, text) DialogResult.OK)
             Assert.Empty(shown)
         Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            PutBackTemplatesList(definitions)
         End Try
         Assert.Equal({"10:1", "11:1+1", "12:1+2", "21:2+1", "22:2+2"}, layouts.Select(Function(l) l.Key & ":" & l.Value).ToArray())
     End Sub
@@ -188,22 +162,16 @@ Public Class TemplateDesignerTests
     <Fact>
     Public Sub CreateNewFromAnOlderInstallationsList()
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim definitions As String = TemplatesList()
         Dim layout As String = Nothing
         Try
             Dim older As String = Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(templates, "TemplateDef.def")), "<filename>T\d\d\.xml</filename>", "<filename>Blank.xml</filename>")
             File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), older.Replace("</TemplateDef>", "<UserDefinedTemplates><asset_type>1</asset_type><name>Older layout</name><filename>Older layout.xml</filename></UserDefinedTemplates></TemplateDef>"))
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim report As ReportComponent = _db.Component()
-                    report.Ref.methodInterface("showreportselection", Nothing)
-                    Dim window As Form = report.MainWindow.Children.Single()
+                    Dim window As Form = OpenReportSelection()
                     Try
-                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                        list.SelectedIndex = list.Items.IndexOf("Detailed")
-                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-                        CType(window.Controls.Find("ButtonTemplate12", True).Single(), Button).PerformClick()
-                        Dim designer As Form = Design(window, "ButtonDesign")
+                        Dim designer As Form = DesignNew(window, "12")
                         layout = AreasByRow(designer)
                         designer.Close()
                     Finally
@@ -214,14 +182,14 @@ Public Class TemplateDesignerTests
             Assert.Empty(shown)
             Assert.Contains("<name>Older layout</name>", File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")))
         Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+            PutBackTemplatesList(definitions)
         End Try
         Assert.Equal("1+2", layout)
     End Sub
 
     ''' <summary>The data areas (ShapeBorder_ shapes) of the designer's page, counted by row, top to bottom ("1+2").</summary>
     Private Shared Function AreasByRow(designer As Form) As String
-        Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+        Dim page As Object = DesignPage(designer)
         Dim areas As New List(Of Single)
         For Each section As Object In page.Report.Sections
             For Each control As Object In section.Controls
@@ -239,7 +207,7 @@ Public Class TemplateDesignerTests
     <Fact>
     Public Sub AreaLinkSavedInTheDesignerFillsTheAreaWhenReopened()
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
-        Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
+        Dim definitions As String = TemplatesList()
         Dim name As String = "Linked " & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim saved_file As String = Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml")
         Dim notes As New List(Of Guid)
@@ -253,16 +221,10 @@ Public Class TemplateDesignerTests
         Try
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim report As ReportComponent = _db.Component()
-                    report.Ref.methodInterface("showreportselection", Nothing)
-                    Dim window As Form = report.MainWindow.Children.Single()
+                    Dim window As Form = OpenReportSelection()
                     Try
-                        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                        list.SelectedIndex = list.Items.IndexOf("Detailed")
-                        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
-                        CType(window.Controls.Find("ButtonTemplate10", True).Single(), Button).PerformClick()
-                        Dim designer As Form = Design(window, "ButtonDesign")
-                        Dim page As Object = designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+                        Dim designer As Form = DesignNew(window, "10")
+                        Dim page As Object = DesignPage(designer)
                         Dim area As Object = page.Report.Sections("Detail").Controls("RichTextBox_Slot1")
                         before = CStr(area.Text)
                         ClickArea(page, "ShapeBorder_Slot1")
@@ -273,36 +235,30 @@ Public Class TemplateDesignerTests
                         ' File > Print Preview: the detail preview of the page.
                         MenuItems(designer).First(Function(i) i.Text = "Print Preview").PerformClick()
                         previewed = PreviewText()
-                        SaveDialogAnswer(name)
-                        MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+                        SaveLayoutAs(designer, name)
                         designer.Close()
                         Dim layout As New Xml.XmlDocument
                         layout.Load(saved_file)
                         saved_content = layout.GetElementsByTagName("content").Item(0).InnerXml
 
                         notes.Add(AddNote(New DateTime(2030, 4, 5, 11, 0, 0), "Vibration check", "Vibration within limits"))
-                        CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
-                        Dim listed As SheetView = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+                        Dim listed As SheetView = SavedReports(window)
                         For row = 0 To listed.RowCount - 1
                             If listed.Cells(row, 1).Text = name Then listed.ActiveRowIndex = row
                         Next
                         CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                         listed_preview = PreviewText()
                         Dim reopened As Form = Design(window, "ButtonEdit")
-                        Dim reopened_page As Object = reopened.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(reopened)
+                        Dim reopened_page As Object = DesignPage(reopened)
                         reopened_text = CStr(reopened_page.Report.Sections("Detail").Controls("RichTextBox_Slot1").Text)
                     Finally
-                        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
-                            f.Close()
-                        Next
-                        window.Close()
+                        CloseWithItsDesigners(window)
                     End Try
                 End Sub,
                 Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
             Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
         Finally
-            If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
-            File.Delete(saved_file)
+            PutBackTemplatesList(definitions, name)
             For Each note As Guid In notes
                 _db.Exec("delete from asset_msgs where msg_UUID = @uuid", "@uuid", note)
                 _db.Exec("delete from messages where UUID = @uuid", "@uuid", note)
@@ -361,6 +317,60 @@ Public Class TemplateDesignerTests
         Dim tabs As Object = designer.GetType().GetProperty("TabControlDesignerPages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
         Return CInt(tabs.TabPages.Count)
     End Function
+
+    ''' <summary>Reports > Report Selection... of the report component (a new one on the test motor); returns its window.</summary>
+    Private Function OpenReportSelection() As Form
+        Dim report As ReportComponent = _db.Component()
+        report.Ref.methodInterface("showreportselection", Nothing)
+        Return report.MainWindow.Children.Single()
+    End Function
+
+    ''' <summary>The templates' list (Templates\TemplateDef.xml) as it is now; Nothing where there is none.</summary>
+    Friend Shared Function TemplatesList() As String
+        Dim list As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "TemplateDef.xml")
+        Return If(File.Exists(list), File.ReadAllText(list), Nothing)
+    End Function
+
+    ''' <summary>Puts the templates' list back as TemplatesList read it (none: deleted) and deletes the template saved under the name.</summary>
+    Friend Shared Sub PutBackTemplatesList(definitions As String, Optional saved_name As String = Nothing)
+        Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
+        If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
+        If saved_name IsNot Nothing Then File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", saved_name & ".xml"))
+    End Sub
+
+    ''' <summary>In Report Selection: "Detailed", Create New, the layout's button (none: the layout already chosen), then Design; returns the designer window.</summary>
+    Friend Shared Function DesignNew(window As Form, Optional layout As String = Nothing) As Form
+        Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+        list.SelectedIndex = list.Items.IndexOf("Detailed")
+        CType(window.Controls.Find("RadioButtonCreateNew", True).Single(), RadioButton).Checked = True
+        If layout IsNot Nothing Then CType(window.Controls.Find("ButtonTemplate" & layout, True).Single(), Button).PerformClick()
+        Return Design(window, "ButtonDesign")
+    End Function
+
+    ''' <summary>The designer's File > Save Layout As, its save dialog answered with the name.</summary>
+    Friend Shared Sub SaveLayoutAs(designer As Form, name As String)
+        SaveDialogAnswer(name)
+        MenuItems(designer).First(Function(i) i.Text = "Save Layout As").PerformClick()
+    End Sub
+
+    ''' <summary>Report Selection's saved reports' list (Reports List chosen): its grid's sheet.</summary>
+    Friend Shared Function SavedReports(window As Form) As SheetView
+        CType(window.Controls.Find("RadioButtonReportsList", True).Single(), RadioButton).Checked = True
+        Return CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FpSpread).ActiveSheet
+    End Function
+
+    ''' <summary>The page (design surface) a designer window shows.</summary>
+    Friend Shared Function DesignPage(designer As Object) As Object
+        Return designer.GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
+    End Function
+
+    ''' <summary>Closes the designer windows still open, then Report Selection's window.</summary>
+    Friend Shared Sub CloseWithItsDesigners(window As Form)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
+            f.Close()
+        Next
+        window.Close()
+    End Sub
 
     ''' <summary>Presses Design (a new template) or Edit (a saved one) in Report Selection and returns the designer window it opens.</summary>
     Friend Shared Function Design(window As Form, button As String) As Form

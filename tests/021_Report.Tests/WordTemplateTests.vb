@@ -98,30 +98,34 @@ Public Class WordTemplateTests
         Return template
     End Function
 
-    ''' <summary>
-    ''' Report Selection, "Word Report Templates": picks the template in the list, runs what is given, presses Create Report,
-    ''' answers the save dialog with the path, and returns the message boxes shown (answered No).
-    ''' </summary>
+    ''' <summary>Report Selection opened from the report component, CreateReportIn; the message boxes shown (answered No).</summary>
     Private Function CreateReport(template As String, saved As String, beforeCreate As Action) As List(Of String)
         Return MessageBoxAnswerer.Run(
             Sub()
                 Dim report As ReportComponent = _db.Component()
                 report.Ref.methodInterface("showreportselection", Nothing)
-                Dim window As Form = report.MainWindow.Children.Single()
-                Try
-                    Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
-                    list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
-                    Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
-                    templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
-                    beforeCreate()
-                    SaveDialogAnswer(saved)
-                    CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
-                Finally
-                    window.Close()
-                End Try
+                CreateReportIn(report.MainWindow.Children.Single(), template, saved, beforeCreate)
             End Sub,
             Function(caption, text) DialogResult.No)
     End Function
+
+    ''' <summary>
+    ''' In Report Selection's window, "Word Report Templates": picks the template in the list, runs what is given, presses
+    ''' Create Report and answers the save dialog with the path; the window then closed.
+    ''' </summary>
+    Friend Shared Sub CreateReportIn(window As Form, template As String, saved As String, beforeCreate As Action)
+        Try
+            Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+            list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
+            Dim templateList As ListView = CType(window.Controls.Find("activeTestTypeLV", True).Single(), ListView)
+            templateList.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = Path.GetFileName(template)).Selected = True
+            beforeCreate()
+            SaveDialogAnswer(saved)
+            CType(window.Controls.Find("createReportBT", True).Single(), Button).PerformClick()
+        Finally
+            window.Close()
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Answers the next file dialog on this thread (Mono draws it as a managed form): types the path into its file name box
