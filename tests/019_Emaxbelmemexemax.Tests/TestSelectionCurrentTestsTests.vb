@@ -23,16 +23,7 @@ Public Class TestSelectionCurrentTestsTests
                 program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, @type, 1, 2, 1, @asset);" &
                              "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, 60, @site, 1), (newid(), @ts + 1, @asset, 1, @site, 1)",
                              "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@type", CInt(t(0)), "@ts", CInt(t(2)))
-                With program.Form.activeSelection
-                    .asset.asset_UUID = uuid
-                    .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
-                    .asset.belmemex_as_type_id = "1"
-                    .asset.as_type_code = "1"
-                    .test.belmemex_as_sect_id = "1"
-                    .test.test_type_id = t(0)
-                    .test.test_name = t(1)
-                End With
-                Dim boxes = RunFromTheTestSelection(program, uuid, t(0))
+                Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", t(0), t(1))
                 Assert.Empty(boxes)
                 Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = t(3))
                 ' A click on it makes it the main window's selected window (its focus handler; the border colour reads it).
@@ -85,17 +76,8 @@ Public Class TestSelectionCurrentTestsTests
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 22, 1, 2, 1, @asset);" &
                          "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), 50, @asset, 60, @site, 1), (newid(), 34, @asset, 1, @site, 1), (newid(), 38, @asset, 15, @site, 1)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-            With program.Form.activeSelection
-                .asset.asset_UUID = uuid
-                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
-                .asset.belmemex_as_type_id = "1"
-                .asset.as_type_code = "1"
-                .test.belmemex_as_sect_id = "1"
-                .test.test_type_id = "22"
-                .test.test_name = "DC In-Rush"
-            End With
             program.Emax.loadConfigEmaxXml()
-            Dim boxes = RunFromTheTestSelection(program, uuid, "22")
+            Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", "22", "DC In-Rush")
             Assert.Empty(boxes)
             Dim window As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormInRush")
             Dim grid As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
@@ -132,13 +114,9 @@ Public Class TestSelectionCurrentTestsTests
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 16", 2)
             DemodTestTests.AddNameplate(program, uuid)
-            With program.Form.activeSelection
-                .asset.as_type_code = "1"
-                .test.test_type_id = "16"
-                .nodeType = "asset"
-            End With
+            program.Form.activeSelection.nodeType = "asset"
             program.Emax.loadConfigEmaxXml()
-            Dim boxes = RunFromTheTestSelection(program, uuid, "16")
+            Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", "16", "Power")
             Assert.Empty(boxes)
             ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
             ' window; the phasor's V12, 460 V on the board.
@@ -176,18 +154,9 @@ Public Class TestSelectionCurrentTestsTests
             Dim uuid = NewAssetThroughPdl(program.Pdl, "DC Motor 18", ProgramBehindTheCheck.SiteCode, program.Folder, as_type_code:=4)
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 18, 4, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
-            With program.Form.activeSelection
-                .asset.asset_UUID = uuid
-                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
-                .asset.as_type_code = "4"
-                .asset.belmemex_as_type_id = "4"
-                .test.belmemex_as_sect_id = "4"
-                .test.test_name = "EMAX DC Auto"
-                .test.test_type_id = "18"
-                .nodeType = "asset"
-            End With
+            program.Form.activeSelection.nodeType = "asset"
             program.Emax.loadConfigEmaxXml()
-            Dim boxes = RunFromTheTestSelection(program, uuid, "18")
+            Dim boxes = RunFromTheTestSelection(program, uuid, "4", "4", "18", "EMAX DC Auto")
             ' Both saved (the DC power, on the DC current's second, was not: 'The following test did not save: DC Power').
             Assert.Empty(boxes)
             Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
@@ -203,12 +172,22 @@ Public Class TestSelectionCurrentTestsTests
     End Sub
 
     ''' <summary>
-    ''' With the tester the tester finder found (its serial and Z number), the test type's Test command (Req\emaxComp.xml) run on
-    ''' component "2"'s set-up panel opened on the asset's set-up, as the test selection runs it; the message boxes shown (answered OK).
+    ''' The asset (of the type) and its section's test picked in the test selection, with the tester the tester finder found (its
+    ''' serial and Z number): the test type's Test command (Req\emaxComp.xml) run on component "2"'s set-up panel opened on the
+    ''' asset's set-up, as the test selection runs it; the message boxes shown (answered OK).
     ''' </summary>
-    Private Shared Function RunFromTheTestSelection(program As ProgramBehindTheCheck, uuid As String, test_type As String) As List(Of String)
-        program.Form.activeSelection.hardware.SerialID = "1234"
-        program.Form.activeSelection.hardware.ZNumber = "5678"
+    Private Shared Function RunFromTheTestSelection(program As ProgramBehindTheCheck, uuid As String, asset_type As String, section As String, test_type As String, test_name As String) As List(Of String)
+        With program.Form.activeSelection
+            .asset.asset_UUID = uuid
+            .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+            .asset.belmemex_as_type_id = asset_type
+            .asset.as_type_code = asset_type
+            .test.belmemex_as_sect_id = section
+            .test.test_type_id = test_type
+            .test.test_name = test_name
+            .hardware.SerialID = "1234"
+            .hardware.ZNumber = "5678"
+        End With
         Return MessageBoxAnswerer.Run(Sub()
                                           Dim panel As Object = program.Emax.testSelection()
                                           Dim host As New Form
