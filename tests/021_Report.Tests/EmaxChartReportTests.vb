@@ -184,8 +184,7 @@ Public Class EmaxChartReportTests
             Dim box = CType(designer.Controls.Find(pick(0), True).Single(), ComboBox)
             box.SelectedIndex = box.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(CallByName(i, "Text", CallType.Get)) = pick(1))
         Next
-        Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertObject", True).Single(), LinkLabel)
-        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+        TemplateDesignerTests.ClickLink(designer, "LinkLabelInsertObject")
         Dim drawn As Boolean = page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
         TemplateDesignerTests.SaveLayoutAs(designer, name)
         designer.Close()

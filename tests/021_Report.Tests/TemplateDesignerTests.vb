@@ -25,46 +25,40 @@ Public Class TemplateDesignerTests
         Dim designer_size, preview_size As Drawing.Size
         Dim remark_buttons As String() = Nothing
         Try
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim window As Form = OpenReportSelection()
-                    Try
-                        Dim designer As Form = DesignNew(window)
-                        captions.Add(designer.Text)
-                        SaveLayoutAs(designer, name)
-                        captions.Add(designer.Text)
-                        designer.Close()
+            Dim shown = InReportSelection(
+                Sub(window)
+                    Dim designer As Form = DesignNew(window)
+                    captions.Add(designer.Text)
+                    SaveLayoutAs(designer, name)
+                    captions.Add(designer.Text)
+                    designer.Close()
 
-                        Dim saved As SheetView = SavedReports(window)
-                        For row = 0 To saved.RowCount - 1
-                            listed.Add(saved.Cells(row, 1).Text & "|" & saved.Cells(row, 3).Text)
-                            If saved.Cells(row, 1).Text = name Then saved.ActiveRowIndex = row
-                        Next
-                        ' Preview of the saved template: the detail preview, whose File > Add Comments opens the remarks dialog.
-                        CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
-                        Dim preview As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "FormDetailReportPreview")
-                        preview_size = preview.ClientSize
-                        Dim ask As New Timer With {.Interval = 200}
-                        AddHandler ask.Tick,
-                            Sub()
-                                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "RemarksDialog" AndAlso f.Visible)
-                                If dialog Is Nothing Then Exit Sub
-                                ask.Stop()
-                                remark_buttons = {"Button1", "Button2", "Button3"}.Select(Function(n) dialog.Controls.Find(n, True).Single().Text).ToArray()
-                                dialog.Close()
-                            End Sub
-                        ask.Start()
-                        CType(preview.GetType().GetProperty("remarks", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(preview), MenuItem).PerformClick()
-                        preview.Close()
-                        Dim reopened As Form = Design(window, "ButtonEdit")
-                        captions.Add(reopened.Text)
-                        designer_size = reopened.ClientSize
-                        pages = DesignPages(reopened)
-                    Finally
-                        CloseWithItsDesigners(window)
-                    End Try
-                End Sub,
-                Function(caption, text) DialogResult.OK)
+                    Dim saved As SheetView = SavedReports(window)
+                    For row = 0 To saved.RowCount - 1
+                        listed.Add(saved.Cells(row, 1).Text & "|" & saved.Cells(row, 3).Text)
+                        If saved.Cells(row, 1).Text = name Then saved.ActiveRowIndex = row
+                    Next
+                    ' Preview of the saved template: the detail preview, whose File > Add Comments opens the remarks dialog.
+                    CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                    Dim preview As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "FormDetailReportPreview")
+                    preview_size = preview.ClientSize
+                    Dim ask As New Timer With {.Interval = 200}
+                    AddHandler ask.Tick,
+                        Sub()
+                            Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "RemarksDialog" AndAlso f.Visible)
+                            If dialog Is Nothing Then Exit Sub
+                            ask.Stop()
+                            remark_buttons = {"Button1", "Button2", "Button3"}.Select(Function(n) dialog.Controls.Find(n, True).Single().Text).ToArray()
+                            dialog.Close()
+                        End Sub
+                    ask.Start()
+                    CType(preview.GetType().GetProperty("remarks", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(preview), MenuItem).PerformClick()
+                    preview.Close()
+                    Dim reopened As Form = Design(window, "ButtonEdit")
+                    captions.Add(reopened.Text)
+                    designer_size = reopened.ClientSize
+                    pages = DesignPages(reopened)
+                End Sub)
             Assert.Empty(shown)
         Finally
             PutBackTemplatesList(definitions, name)
@@ -93,28 +87,22 @@ Public Class TemplateDesignerTests
         Try
             ' A new installation: Report Selection makes the list from its seed.
             File.Delete(Path.Combine(templates, "TemplateDef.xml"))
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    For Each start As Integer In {1, 2}
-                        Dim window As Form = OpenReportSelection()
-                        Try
-                            Dim designer As Form = DesignNew(window)
-                            If start = 2 Then
-                                SaveLayoutAs(designer, name)
-                                captions.Add(designer.Text)
-                                Dim saved As SheetView = SavedReports(window)
-                                For row = 0 To saved.RowCount - 1
-                                    listed.Add(saved.Cells(row, 1).Text)
-                                Next
-                            End If
-                            designer.Close()
-                        Finally
-                            window.Close()
-                        End Try
-                    Next
-                End Sub,
-                Function(caption, text) DialogResult.OK)
-            Assert.Empty(shown)
+            For Each start As Integer In {1, 2}
+                Dim shown = InReportSelection(
+                    Sub(window)
+                        Dim designer As Form = DesignNew(window)
+                        If start = 2 Then
+                            SaveLayoutAs(designer, name)
+                            captions.Add(designer.Text)
+                            Dim saved As SheetView = SavedReports(window)
+                            For row = 0 To saved.RowCount - 1
+                                listed.Add(saved.Cells(row, 1).Text)
+                            Next
+                        End If
+                        designer.Close()
+                    End Sub)
+                Assert.Empty(shown)
+            Next
         Finally
             PutBackTemplatesList(definitions, name)
         End Try
@@ -133,20 +121,14 @@ Public Class TemplateDesignerTests
         Dim layouts As New Dictionary(Of String, String)
         Try
             File.Delete(Path.Combine(templates, "TemplateDef.xml"))
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim window As Form = OpenReportSelection()
-                    Try
-                        For Each layout As String In {"10", "11", "12", "21", "22"}
-                            Dim designer As Form = DesignNew(window, layout)
-                            layouts(layout) = AreasByRow(designer)
-                            designer.Close()
-                        Next
-                    Finally
-                        window.Close()
-                    End Try
-                End Sub,
-                Function(caption, text) DialogResult.OK)
+            Dim shown = InReportSelection(
+                Sub(window)
+                    For Each layout As String In {"10", "11", "12", "21", "22"}
+                        Dim designer As Form = DesignNew(window, layout)
+                        layouts(layout) = AreasByRow(designer)
+                        designer.Close()
+                    Next
+                End Sub)
             Assert.Empty(shown)
         Finally
             PutBackTemplatesList(definitions)
@@ -167,18 +149,12 @@ Public Class TemplateDesignerTests
         Try
             Dim older As String = Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(templates, "TemplateDef.def")), "<filename>T\d\d\.xml</filename>", "<filename>Blank.xml</filename>")
             File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), older.Replace("</TemplateDef>", "<UserDefinedTemplates><asset_type>1</asset_type><name>Older layout</name><filename>Older layout.xml</filename></UserDefinedTemplates></TemplateDef>"))
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim window As Form = OpenReportSelection()
-                    Try
-                        Dim designer As Form = DesignNew(window, "12")
-                        layout = AreasByRow(designer)
-                        designer.Close()
-                    Finally
-                        window.Close()
-                    End Try
-                End Sub,
-                Function(caption, text) DialogResult.OK)
+            Dim shown = InReportSelection(
+                Sub(window)
+                    Dim designer As Form = DesignNew(window, "12")
+                    layout = AreasByRow(designer)
+                    designer.Close()
+                End Sub)
             Assert.Empty(shown)
             Assert.Contains("<name>Older layout</name>", File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")))
         Finally
@@ -219,43 +195,36 @@ Public Class TemplateDesignerTests
         Dim listed_preview As String = Nothing
         notes.Add(AddNote(New DateTime(2030, 3, 1, 9, 0, 0), "Alignment", "Shaft aligned"))
         Try
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim window As Form = OpenReportSelection()
-                    Try
-                        Dim designer As Form = DesignNew(window, "10")
-                        Dim page As Object = DesignPage(designer)
-                        Dim area As Object = page.Report.Sections("Detail").Controls("RichTextBox_Slot1")
-                        before = CStr(area.Text)
-                        ClickArea(page, "ShapeBorder_Slot1")
-                        CType(designer.Controls.Find("RadioButtonType5", True).Single(), RadioButton).Checked = True
-                        Dim link As LinkLabel = CType(designer.Controls.Find("LinkLabelInsertLastMessage", True).Single(), LinkLabel)
-                        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
-                        inserted = CStr(area.Text)
-                        ' File > Print Preview: the detail preview of the page.
-                        MenuItems(designer).First(Function(i) i.Text = "Print Preview").PerformClick()
-                        previewed = PreviewText()
-                        SaveLayoutAs(designer, name)
-                        designer.Close()
-                        Dim layout As New Xml.XmlDocument
-                        layout.Load(saved_file)
-                        saved_content = layout.GetElementsByTagName("content").Item(0).InnerXml
+            Dim shown = InReportSelection(
+                Sub(window)
+                    Dim designer As Form = DesignNew(window, "10")
+                    Dim page As Object = DesignPage(designer)
+                    Dim area As Object = page.Report.Sections("Detail").Controls("RichTextBox_Slot1")
+                    before = CStr(area.Text)
+                    ClickArea(page, "ShapeBorder_Slot1")
+                    CType(designer.Controls.Find("RadioButtonType5", True).Single(), RadioButton).Checked = True
+                    ClickLink(designer, "LinkLabelInsertLastMessage")
+                    inserted = CStr(area.Text)
+                    ' File > Print Preview: the detail preview of the page.
+                    MenuItems(designer).First(Function(i) i.Text = "Print Preview").PerformClick()
+                    previewed = PreviewText()
+                    SaveLayoutAs(designer, name)
+                    designer.Close()
+                    Dim layout As New Xml.XmlDocument
+                    layout.Load(saved_file)
+                    saved_content = layout.GetElementsByTagName("content").Item(0).InnerXml
 
-                        notes.Add(AddNote(New DateTime(2030, 4, 5, 11, 0, 0), "Vibration check", "Vibration within limits"))
-                        Dim listed As SheetView = SavedReports(window)
-                        For row = 0 To listed.RowCount - 1
-                            If listed.Cells(row, 1).Text = name Then listed.ActiveRowIndex = row
-                        Next
-                        CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
-                        listed_preview = PreviewText()
-                        Dim reopened As Form = Design(window, "ButtonEdit")
-                        Dim reopened_page As Object = DesignPage(reopened)
-                        reopened_text = CStr(reopened_page.Report.Sections("Detail").Controls("RichTextBox_Slot1").Text)
-                    Finally
-                        CloseWithItsDesigners(window)
-                    End Try
-                End Sub,
-                Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
+                    notes.Add(AddNote(New DateTime(2030, 4, 5, 11, 0, 0), "Vibration check", "Vibration within limits"))
+                    Dim listed As SheetView = SavedReports(window)
+                    For row = 0 To listed.RowCount - 1
+                        If listed.Cells(row, 1).Text = name Then listed.ActiveRowIndex = row
+                    Next
+                    CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                    listed_preview = PreviewText()
+                    Dim reopened As Form = Design(window, "ButtonEdit")
+                    Dim reopened_page As Object = DesignPage(reopened)
+                    reopened_text = CStr(reopened_page.Report.Sections("Detail").Controls("RichTextBox_Slot1").Text)
+                End Sub)
             Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
         Finally
             PutBackTemplatesList(definitions, name)
@@ -312,17 +281,35 @@ Public Class TemplateDesignerTests
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(page, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>A click of the designer's link (an Insert link of its data area panel).</summary>
+    Friend Shared Sub ClickLink(designer As Form, link_name As String)
+        Dim link As LinkLabel = CType(designer.Controls.Find(link_name, True).Single(), LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+    End Sub
+
     ''' <summary>The design pages (tabs) of a designer window.</summary>
     Private Shared Function DesignPages(designer As Form) As Integer
         Dim tabs As Object = designer.GetType().GetProperty("TabControlDesignerPages", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)
         Return CInt(tabs.TabPages.Count)
     End Function
 
-    ''' <summary>Reports > Report Selection... of the report component (a new one on the test motor); returns its window.</summary>
-    Private Function OpenReportSelection() As Form
-        Dim report As ReportComponent = _db.Component()
-        report.Ref.methodInterface("showreportselection", Nothing)
-        Return report.MainWindow.Children.Single()
+    ''' <summary>
+    ''' Reports > Report Selection... of the report component (a new one on the test motor), the steps on its window, then
+    ''' the window and its designers closed; the message boxes shown (Save Report answered No, the others OK).
+    ''' </summary>
+    Private Function InReportSelection(steps As Action(Of Form)) As List(Of String)
+        Return MessageBoxAnswerer.Run(
+            Sub()
+                Dim report As ReportComponent = _db.Component()
+                report.Ref.methodInterface("showreportselection", Nothing)
+                Dim window As Form = report.MainWindow.Children.Single()
+                Try
+                    steps(window)
+                Finally
+                    CloseWithItsDesigners(window)
+                End Try
+            End Sub,
+            Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
     End Function
 
     ''' <summary>The templates' list (Templates\TemplateDef.xml) as it is now; Nothing where there is none.</summary>
