@@ -42,16 +42,11 @@ Public Class TemplateDesignerTests
                     CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                     Dim preview As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "FormDetailReportPreview")
                     preview_size = preview.ClientSize
-                    Dim ask As New Timer With {.Interval = 200}
-                    AddHandler ask.Tick,
-                        Sub()
-                            Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "RemarksDialog" AndAlso f.Visible)
-                            If dialog Is Nothing Then Exit Sub
-                            ask.Stop()
+                    WhenShown("RemarksDialog",
+                        Sub(dialog)
                             remark_buttons = {"Button1", "Button2", "Button3"}.Select(Function(n) dialog.Controls.Find(n, True).Single().Text).ToArray()
                             dialog.Close()
-                        End Sub
-                    ask.Start()
+                        End Sub)
                     CType(preview.GetType().GetProperty("remarks", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(preview), MenuItem).PerformClick()
                     preview.Close()
                     Dim reopened As Form = Design(window, "ButtonEdit")
@@ -368,14 +363,22 @@ Public Class TemplateDesignerTests
 
     ''' <summary>Answers the save dialog that shows next on this thread: types the name and presses OK.</summary>
     Friend Shared Sub SaveDialogAnswer(name As String)
+        WhenShown("FormSaveTemplate",
+            Sub(dialog)
+                CType(dialog.Controls.Find("nameBox", True).Single(), TextBox).Text = name
+                CType(dialog.Controls.Find("okB", True).Single(), Button).PerformClick()
+            End Sub)
+    End Sub
+
+    ''' <summary>Hands the window of the type to the answer once it shows on this thread (looked for every 200 ms).</summary>
+    Private Shared Sub WhenShown(type_name As String, answer As Action(Of Form))
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick,
             Sub()
-                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "FormSaveTemplate" AndAlso f.Visible)
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = type_name AndAlso f.Visible)
                 If dialog Is Nothing Then Exit Sub
                 timer.Stop()
-                CType(dialog.Controls.Find("nameBox", True).Single(), TextBox).Text = name
-                CType(dialog.Controls.Find("okB", True).Single(), Button).PerformClick()
+                answer(dialog)
             End Sub
         timer.Start()
     End Sub
