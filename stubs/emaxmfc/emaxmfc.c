@@ -254,7 +254,8 @@ static int power_results(const double *raw, double *r, int seq, int config, int 
         int k = missing - 1;
         for (int i = 0; i < n; i++) cur[k][i] = -(cur[(k + 1) % 3][i] + cur[(k + 2) % 3][i]);
     }
-    if (config != 0) {                                  /* single phase: only phase 1 is wired */
+    if (config != 0 && !dc) {                           /* single phase: only phase 1 is wired; a DC test (the DC
+                                                           auto's, 019 RunDCAutoTest) keeps its I2, read by its window */
         for (int i = 0; i < n; i++) { v[1][i] = v[2][i] = 0; cur[1][i] = cur[2][i] = 0; }
     }
     double f = dc ? 0 : crossing_frequency(v[0], n);

@@ -225,9 +225,10 @@ Public Class TestSelectionCurrentTestsTests
             Assert.Empty(boxes)
             Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
             ' Its start screens, the armature's (on the induction motor's stator they were the AC power windows, which failed on
-            ' the DC power's data): the DC power's time domain with the board's Current 1, and the DC current's spectrum.
+            ' the DC power's data): the DC power's time domain with the board's Current 1 and Current 2 (its phase configuration 1,
+            ' single phase, gave Current 2 .00 and a differential current of 100 %), and the DC current's spectrum.
             Dim sheet As Object = CType(Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormDCPowerTimeDomain").Controls.Find("gridRMSData", True).Single, Object).ActiveSheet
-            Assert.Equal("20.00", sheet.Cells(1, 1).Text)
+            Assert.Equal({"20.00", "20.00", ".00"}, {sheet.Cells(1, 1).Text, sheet.Cells(2, 1).Text, sheet.Cells(4, 1).Text})
             Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) f.GetType.Name = "FormDCCurrentSpectrum")
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
