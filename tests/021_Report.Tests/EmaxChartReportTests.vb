@@ -87,27 +87,7 @@ Public Class EmaxChartReportTests
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
 
-                                ' Print: the print thread builds the report's pages, then asks for the printer.
-                                Dim dialog_seen As Boolean
-                                Dim answer As New Timer With {.Interval = 200}
-                                AddHandler answer.Tick,
-                                    Sub()
-                                        Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Print" AndAlso f.Visible)
-                                        If dialog Is Nothing Then Exit Sub
-                                        answer.Stop()
-                                        Dim forms As Object() = CType(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, "Report.dll")).GetType("Report.belmemex.report.clsFormRef", True).GetField("DesignerForms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Object())
-                                        Dim print_page As Object = forms.Last(Function(f) f IsNot Nothing).GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(forms.Last(Function(f) f IsNot Nothing))
-                                        printed = print_page.Report.Document.Pages.Count > 0 AndAlso print_page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
-                                        dialog_seen = True
-                                        dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Cancel)
-                                    End Sub
-                                answer.Start()
-                                CType(window.Controls.Find("ButtonPrintOnly", True).Single(), Button).PerformClick()
-                                Dim until = DateTime.Now.AddSeconds(30)
-                                Do Until dialog_seen OrElse DateTime.Now > until
-                                    Application.DoEvents()
-                                    Threading.Thread.Sleep(50)
-                                Loop
+                                printed = PrintedPageHasChart(window)
                             Finally
                                 For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
                                     f.Close()
@@ -130,15 +110,16 @@ Public Class EmaxChartReportTests
 
     ''' <summary>
     ''' A batch report from a saved batch: the chart template saved as above (a batch template of the motor's type), then
-    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's, and Preview
-    ''' shows its chart.
+    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's, Preview
+    ''' shows its chart, and Print, at its print dialog, has the page it sends drawn with the chart.
     ''' </summary>
     <Fact>
-    Public Sub SavedBatch_TheTypesTemplateChosen_PreviewsItsChart()
+    Public Sub SavedBatch_TheTypesTemplateChosen_IsInItsPreview_AndInThePageItsPrintSends()
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
         Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
         Dim name As String = "Batch " & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim previewed As String = Nothing
+        Dim printed As Boolean
         Try
             InProgramWithSavedTest(AddressOf SavePowerTest,
                 Sub(form)
@@ -160,7 +141,11 @@ Public Class EmaxChartReportTests
                                 ClickCell(listed, Enumerable.Range(0, listed.ActiveSheet.RowCount).Single(Function(r) listed.ActiveSheet.Cells(r, 1).Text = name), 1)
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
+                                printed = PrintedPageHasChart(window)
                             Finally
+                                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "DesignerForm").ToArray()
+                                    f.Close()
+                                Next
                                 window.Close()
                             End Try
                         End Sub,
@@ -172,7 +157,36 @@ Public Class EmaxChartReportTests
             File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
         End Try
         Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
+        Assert.True(printed, "the page the print sends has no chart")
     End Sub
+
+    ''' <summary>
+    ''' Print: the print thread builds the report's pages, then asks for the printer; at its print dialog, True when the
+    ''' page it sends is drawn with the area's chart (the dialog then cancelled: no printer here).
+    ''' </summary>
+    Private Shared Function PrintedPageHasChart(window As Form) As Boolean
+        Dim dialog_seen, printed As Boolean
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick,
+            Sub()
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Print" AndAlso f.Visible)
+                If dialog Is Nothing Then Exit Sub
+                answer.Stop()
+                Dim forms As Object() = CType(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, "Report.dll")).GetType("Report.belmemex.report.clsFormRef", True).GetField("DesignerForms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Object())
+                Dim print_page As Object = forms.Last(Function(f) f IsNot Nothing).GetType().GetProperty("CurrentDesigner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(forms.Last(Function(f) f IsNot Nothing))
+                printed = print_page.Report.Document.Pages.Count > 0 AndAlso print_page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
+                dialog_seen = True
+                dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Cancel)
+            End Sub
+        answer.Start()
+        CType(window.Controls.Find("ButtonPrintOnly", True).Single(), Button).PerformClick()
+        Dim until = DateTime.Now.AddSeconds(30)
+        Do Until dialog_seen OrElse DateTime.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Return printed
+    End Function
 
     ''' <summary>A left click on the grid's cell, as the mouse gives it.</summary>
     Private Shared Sub ClickCell(spread As FarPoint.Win.Spread.FpSpread, row As Integer, column As Integer)
