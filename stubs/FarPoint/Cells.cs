@@ -247,7 +247,17 @@ namespace FarPoint.Win.Spread
         public string Label
         {
             get { return fixedInfo != null ? fixedInfo.Label : area.Sheet.ColumnLabel(i1); }
-            set { Each(c => c.Label = value); }
+            set
+            {
+                Each(c => c.Label = value);
+                // The label is the text of the header's last row: a text set there before (the designer's) gives way to it.
+                if (area.Kind == AreaKind.Data)
+                    for (int i = i1; i >= 0 && i <= i2; i++)
+                    {
+                        var header = area.Sheet.ColumnHeaderArea.Cell(area.Sheet.headerRows.Count - 1, i, false);
+                        if (header != null && header.Value != null) header.Value = value;
+                    }
+            }
         }
         public string DataField { get { return Info.DataField; } set { Each(c => c.DataField = value); area.Sheet.RefillBoundRows(); } }
         public object Tag { get { return Info.Tag; } set { Each(c => c.Tag = value); } }

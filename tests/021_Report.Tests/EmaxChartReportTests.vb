@@ -110,15 +110,15 @@ Public Class EmaxChartReportTests
 
     ''' <summary>
     ''' A batch report from a saved batch: the chart template saved as above (a batch template of the motor's type), then
-    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's, Preview
-    ''' shows its chart, and Print, at its print dialog, has the page it sends drawn with the chart.
+    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's (its name in
+    ''' the type's row), Preview shows its chart, and Print, at its print dialog, has the page it sends drawn with the chart.
     ''' </summary>
     <Fact>
     Public Sub SavedBatch_TheTypesTemplateChosen_IsInItsPreview_AndInThePageItsPrintSends()
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates")
         Dim definitions As String = If(File.Exists(Path.Combine(templates, "TemplateDef.xml")), File.ReadAllText(Path.Combine(templates, "TemplateDef.xml")), Nothing)
         Dim name As String = "Batch " & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Dim previewed As String = Nothing
+        Dim previewed As String = Nothing, chosen As String = Nothing
         Dim printed As Boolean
         Try
             InProgramWithSavedTest(AddressOf SavePowerTest,
@@ -139,6 +139,8 @@ Public Class EmaxChartReportTests
                                 ClickCell(CType(window.Controls.Find("fps2TemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread), 0, 3)
                                 Dim listed = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread)
                                 ClickCell(listed, Enumerable.Range(0, listed.ActiveSheet.RowCount).Single(Function(r) listed.ActiveSheet.Cells(r, 1).Text = name), 1)
+                                Dim types = CType(window.Controls.Find("fps2TemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                                chosen = types.Columns(4).Label & "|" & types.ColumnHeader.Cells(0, 4).Text & "|" & types.Cells(0, 4).Text
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
                                 printed = PrintedPageHasChart(window)
@@ -156,6 +158,8 @@ Public Class EmaxChartReportTests
             If definitions Is Nothing Then File.Delete(Path.Combine(templates, "TemplateDef.xml")) Else File.WriteAllText(Path.Combine(templates, "TemplateDef.xml"), definitions)
             File.Delete(Path.Combine(templates, "UserDefinedTemplates", "Batch", name & ".xml"))
         End Try
+        ' The type's row shows the chosen template's name under its header.
+        Assert.Equal("Currently Selected Template|Currently Selected Template|" & name, chosen)
         Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
         Assert.True(printed, "the page the print sends has no chart")
     End Sub
