@@ -72,27 +72,7 @@ Public Class EmaxChartReportTests
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
 
-                                ' Print: the print thread builds the report's pages, then asks for the printer.
-                                Dim dialog_seen As Boolean
-                                Dim answer As New Timer With {.Interval = 200}
-                                AddHandler answer.Tick,
-                                    Sub()
-                                        Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Print" AndAlso f.Visible)
-                                        If dialog Is Nothing Then Exit Sub
-                                        answer.Stop()
-                                        Dim forms As Object() = CType(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, "Report.dll")).GetType("Report.belmemex.report.clsFormRef", True).GetField("DesignerForms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Object())
-                                        Dim print_page As Object = TemplateDesignerTests.DesignPage(forms.Last(Function(f) f IsNot Nothing))
-                                        printed = print_page.Report.Document.Pages.Count > 0 AndAlso print_page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
-                                        dialog_seen = True
-                                        dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Cancel)
-                                    End Sub
-                                answer.Start()
-                                CType(window.Controls.Find("ButtonPrintOnly", True).Single(), Button).PerformClick()
-                                Dim until = DateTime.Now.AddSeconds(30)
-                                Do Until dialog_seen OrElse DateTime.Now > until
-                                    Application.DoEvents()
-                                    Threading.Thread.Sleep(50)
-                                Loop
+                                printed = PrintedPageHasChart(window)
                             End Sub)
         Assert.True(inserted, "Insert drew no chart in the area")
         ' The preview of the saved template: its area's chart (the page's one picture).
@@ -102,24 +82,59 @@ Public Class EmaxChartReportTests
 
     ''' <summary>
     ''' A batch report from a saved batch: the chart template saved as above (a batch template of the motor's type), then
-    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's, and Preview
-    ''' shows its chart.
+    ''' "Batch": the type's row clicked lists the type's templates below it, the template clicked is the type's (its name in
+    ''' the type's row), Preview shows its chart, and Print, at its print dialog, has the page it sends drawn with the chart.
     ''' </summary>
     <Fact>
-    Public Sub SavedBatch_TheTypesTemplateChosen_PreviewsItsChart()
+    Public Sub SavedBatch_TheTypesTemplateChosen_IsInItsPreview_AndInThePageItsPrintSends()
         Dim name As String = "Batch " & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Dim previewed As String = Nothing
+        Dim previewed As String = Nothing, chosen As String = Nothing
+        Dim printed As Boolean
         WithChartTemplateSaved(name,
                             Sub(window)
                                 CType(window.Controls.Find("RadioButtonBatchList", True).Single(), RadioButton).Checked = True
                                 ClickCell(CType(window.Controls.Find("fps2TemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread), 0, 3)
                                 Dim listed = CType(window.Controls.Find("fpsTemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread)
                                 ClickCell(listed, Enumerable.Range(0, listed.ActiveSheet.RowCount).Single(Function(r) listed.ActiveSheet.Cells(r, 1).Text = name), 1)
+                                Dim types = CType(window.Controls.Find("fps2TemplateSelection", True).Single(), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                                chosen = types.Columns(4).Label & "|" & types.ColumnHeader.Cells(0, 4).Text & "|" & types.Cells(0, 4).Text
                                 CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
                                 previewed = TemplateDesignerTests.PreviewText()
+                                printed = PrintedPageHasChart(window)
                             End Sub)
+        ' The type's row shows the chosen template's name under its header.
+        Assert.Equal("Currently Selected Template|Currently Selected Template|" & name, chosen)
         Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
+        Assert.True(printed, "the page the print sends has no chart")
     End Sub
+
+    ''' <summary>
+    ''' Print: the print thread builds the report's pages, then asks for the printer; at its print dialog, True when the
+    ''' page it sends is drawn with the area's chart (the dialog then cancelled: no printer here).
+    ''' </summary>
+    Private Shared Function PrintedPageHasChart(window As Form) As Boolean
+        Dim dialog_seen, printed As Boolean
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick,
+            Sub()
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Print" AndAlso f.Visible)
+                If dialog Is Nothing Then Exit Sub
+                answer.Stop()
+                Dim forms As Object() = CType(Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.ProgramBin, "Report.dll")).GetType("Report.belmemex.report.clsFormRef", True).GetField("DesignerForms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Object())
+                Dim print_page As Object = TemplateDesignerTests.DesignPage(forms.Last(Function(f) f IsNot Nothing))
+                printed = print_page.Report.Document.Pages.Count > 0 AndAlso print_page.Report.Sections("Detail").Controls("Slot1").Image IsNot Nothing
+                dialog_seen = True
+                dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Cancel)
+            End Sub
+        answer.Start()
+        CType(window.Controls.Find("ButtonPrintOnly", True).Single(), Button).PerformClick()
+        Dim until = DateTime.Now.AddSeconds(30)
+        Do Until dialog_seen OrElse DateTime.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Return printed
+    End Function
 
     ''' <summary>
     ''' In the main program with the motor's saved power test (the motor as the site navigator selects it: its type's keys and
