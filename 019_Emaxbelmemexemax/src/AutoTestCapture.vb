@@ -26,6 +26,111 @@ Public Class AutoTestCapture
         _calculationLog = New CalculationLog(_refs.UI)
     End Sub
 
+    ''' <summary>
+    ''' One online capture, then demodulation (its speed serves the others), rotor evaluation,
+    ''' eccentricity and power calculated and saved for the selected asset. Returns the capture
+    ''' (OnlineCapture), also when the definitions or the capture fail.
+    ''' </summary>
+    Public Function RunTest() As ActiveTestData
+        Try
+            If ATD Is Nothing Then ATD = New ActiveTestData
+            ATD.setpdoRef(_refs.Pdo)
+            ATD.setUiRef(_refs.UI)
+            ATD.assemblyLocation = _refs.Location
+            ATD.com.m_TestTypeId = BelmemexTestTypes.OnlineCapture
+            ATD.com.m_AssetUUID = testSetup.SelectionIdentification.AssetUUID
+            ATD.com.m_AssetOrgSite = testSetup.SelectionIdentification.AssetOrgSite
+            Dim dsTestSetup As DataSet = testSetup.TestSetupDS
+            SetWyeConnectionSwitch(dsTestSetup)
+            Dim usingMtapPT As Boolean = testSetup.UseMtap2Voltage
+            ATD.com.m_UsingMtapPT = usingMtapPT
+            Mtap.SetMtapInfoOnATD(ATD)
+
+            DemodATD.com.m_TestTypeId = BelmemexTestTypes.OnlineBroken
+            RotEvalATD.com.m_TestTypeId = BelmemexTestTypes.OnlineRotorR
+            EccenATD.com.m_TestTypeId = BelmemexTestTypes.OnlineAirGapEccen
+            PowerATD.com.m_TestTypeId = BelmemexTestTypes.OnlinePowerQuality
+            Dim testATDs As New List(Of ActiveTestData) From {DemodATD, RotEvalATD, EccenATD, PowerATD}
+
+            Dim testDefs(,) As String = Nothing
+            Dim emaxDef As New EmaxDefinition(ATD.assemblyLocation)
+            If Not emaxDef.GetTestDefArray(testDefs, New String() {"11", "13", "14", "15"}) Then Return ATD
+            Dim revSpaceIndex As Long
+            Dim rotEvalFactor As Single
+            emaxDef.GetTestDef(BelmemexTestTypes.OnlineBroken, DemodATD.demod.SampNum, DemodATD.demod.SampFreqFactor)
+            emaxDef.GetTestDef(BelmemexTestTypes.OnlineRotorR, revSpaceIndex, rotEvalFactor)
+            emaxDef.GetTestDef(BelmemexTestTypes.OnlineAirGapEccen, EccenATD.eccen.SampNum, EccenATD.eccen.SampFreqFactor)
+            emaxDef.GetTestDef(BelmemexTestTypes.OnlinePowerQuality, PowerATD.power.SampNum, PowerATD.power.SampFreqFactor)
+
+            ' The capture fills all four raw buffers in one pass, the rotor evaluation's taken from the demodulation's at
+            ' its definition's count and rate (a rate of 0 overflowed).
+            Dim powerRaw(), eccenRaw(), demodRaw(), rotEvalRaw() As Integer
+            Dim powerFreq, eccenFreq, demodFreq, rotEvalFreq As Single
+            Dim noError As Boolean = New ClsTest(_refs).AutoCapture(testDefs, testSetup.LineFrequency, powerRaw, powerFreq, eccenRaw, eccenFreq,
+                                                                    demodRaw, demodFreq, rotEvalRaw, rotEvalFreq, revSpaceIndex, rotEvalFactor, ATD)
+            PowerATD.power.RawData = powerRaw
+            PowerATD.power.SampFreq = powerFreq
+            EccenATD.eccen.rawData = eccenRaw
+            EccenATD.eccen.SampFreq = eccenFreq
+            DemodATD.demod.rawData = demodRaw
+            DemodATD.demod.SampFreq = demodFreq
+            RotEvalATD.RotEval.rawData = rotEvalRaw
+            RotEvalATD.RotEval.SampFreq = rotEvalFreq
+            RotEvalATD.RotEval.SampNum = revSpaceIndex
+            RotEvalATD.RotEval.SampFreqFactor = rotEvalFactor
+            If Not noError Then Return ATD
+
+            Dim testTime As DateTime = Now.ToUniversalTime
+            Dim dsAssetTechSummary As DataSet = _refs.Pdo.getBelmeMexTechSummaryByAssetList(_refs.ActiveSelection.test.asset_UUID)
+            Dim testLocId As Integer = GetSelectedTestLocation(dsTestSetup)
+            For Each testATD As ActiveTestData In testATDs
+                testATD.setUiRef(_refs.UI)
+                testATD.assemblyLocation = _refs.Location
+                testATD.setpdoRef(_refs.Pdo)
+                testATD.com.m_IsTestSaved = False
+                testATD.com.isAutoTest = True
+                testATD.com.FormSizeIsCompact = True
+                testATD.com.m_UsingMtapPT = usingMtapPT
+                testATD.com.m_testLocItemID = testLocId
+                testATD.com.m_TestName = dsAssetTechSummary.Tables("q_belmemex_tech_summary_by_asset_id").Select("test_type_id = " & testATD.com.m_TestTypeId)(0).Item("test_name")
+                ' The tests a second apart: they share measurement locations, whose events are keyed by location and time.
+                testATD.com.m_GMTTestDateTime = Global.belmemex.util.General.convertTestDateTime(testTime.AddSeconds(testATDs.IndexOf(testATD)), testATD.com.m_TestTypeId)
+                testATD.com.m_GMTDisplayTestDateTime = Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(testTime)
+                testATD.com.m_Mode = Mode.CaptureAndLoad
+                testATD.com.dsTestSetup = dsTestSetup
+                testATD.com.m_TestDataQuality = ATD.com.m_TestDataQuality
+                Dim retriever As New ATDRetriever(_refs)
+                retriever.GetCommonActiveData(testATD, Nothing, False)
+                ' The test's own set-up values come after the common data and take precedence over it.
+                SetAutoTestPropertiesOnAtd(testATD, testATD.com.m_TestTypeId, dsTestSetup)
+                testATD.com.m_TestDataTemplate = _refs.Pdo.getBelmeMexTestTemplate(testATD.com.m_TestTypeId, CInt(testSetup.AssetSectionType), testSetup.SelectionIdentification.AssetUUID, testSetup.SelectionIdentification.AssetOrgSite)
+            Next
+
+            SetActiveselectionPropertiesToCurrentTest(dsAssetTechSummary, BelmemexTestTypes.OnlineBroken)
+            CalculateAndSaveDemodTest(DemodATD, dsTestSetup, testTime, "")
+            SetActiveselectionPropertiesToCurrentTest(dsAssetTechSummary, BelmemexTestTypes.OnlineRotorR)
+            CalculateAndSaveRotorEvalTest(RotEvalATD, DemodATD.demod)
+            SetActiveselectionPropertiesToCurrentTest(dsAssetTechSummary, BelmemexTestTypes.OnlineAirGapEccen)
+            CalculateAndSaveEccentricityTest(EccenATD, DemodATD.demod)
+            PowerATD.power.BelmemexTechTypeId = GetCorrectTechTypeId()
+            SetActiveselectionPropertiesToCurrentTest(dsAssetTechSummary, BelmemexTestTypes.OnlinePowerQuality)
+            CalculateAndSavePowerTest(PowerATD)
+            DisplayFailedTestSaves(testATDs)
+
+            ' Only when all four saved are they loaded from the saved data.
+            If DemodATD.com.m_IsTestSaved And RotEvalATD.com.m_IsTestSaved And EccenATD.com.m_IsTestSaved And PowerATD.com.m_IsTestSaved Then
+                For Each testATD As ActiveTestData In testATDs
+                    testATD.com.m_Mode = Mode.LoadFromFile
+                Next
+            End If
+            _refs.ActiveSelection.actualLogFileTime = PowerATD.com.m_GMTTestDateTime
+            Return ATD
+        Catch ex As Exception
+            Debug.DisplayError(ex)
+            Throw
+        End Try
+    End Function
+
     Private Function IsTestSelectionTest(selection As String) As Boolean
         ' Case-insensitive: every selection except fault zones and XML results counts as a test.
         If selection.ToLower <> "AutoFaultZones".ToLower And selection.ToLower <> "AutoTestXMLResults".ToLower Then Return True

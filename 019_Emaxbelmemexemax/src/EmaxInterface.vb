@@ -155,7 +155,7 @@ Partial Public Class EmaxInterface
         Return Mtap.IsConnected(_refs.GetComponentRef("MCIRunM"))
     End Function
 
-    'Capture and calculate the simplified GUI's test by its set-up type. The AC auto test has no capture here (AutoTestCapture has no run step), so it gives Nothing
+    'Capture and calculate the simplified GUI's test by its set-up type; the AC auto test gives its capture (AutoTestCapture.RunTest), its four tests saved
     Public Function RunDataCapture(test_setup As ITestSetup, verify_pre_test_mtap_linking As Boolean) As ActiveTestData
         SetHardwareCapabilities() 'the simplified GUI opens no test selection panel (testSelection), and the in-rush calculation reads them
         Dim capture As New EmaxDataCapture(_refs)
@@ -170,6 +170,7 @@ Partial Public Class EmaxInterface
             Case TypeOf test_setup Is ZenroLin.Emax.Test.DriveInputTestSetup : Return capture.DriveInput(test_setup)
             Case TypeOf test_setup Is ZenroLin.Emax.Test.DCInRushTestSetup : Return capture.DCInRush(test_setup)
             Case TypeOf test_setup Is ZenroLin.Emax.Test.DCEmaxAutoTestSetup : Return New DCAutoTestCapture(test_setup, _refs).RunDCAutoTest(test_setup.TestName)
+            Case TypeOf test_setup Is ZenroLin.Emax.Test.EmaxAutoTestSetup : Return New AutoTestCapture(test_setup, _refs).RunTest()
         End Select
         Return Nothing
     End Function

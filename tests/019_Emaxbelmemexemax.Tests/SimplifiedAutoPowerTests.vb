@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The simplified GUI's EMAX auto test (its home screen's button, SimpleContainerController.RunEmaxTest, in the container
 ''' the main program starts), behind the licence check on the P-series board's stand-in: its power test runs first through
-''' component "2" (RunPreEmaxPowerTest on the auto test's set-up) and shows the capture in its verification window.
+''' component "2" (RunPreEmaxPowerTest on the auto test's set-up) and shows the capture in its verification window; on
+''' Continue the auto test (RunDataCapture: AutoTestCapture.RunTest) saves its tests and the motor's fault zones are shown.
 ''' </summary>
 Public Class SimplifiedAutoPowerTests
 
@@ -9,6 +10,13 @@ Public Class SimplifiedAutoPowerTests
     Public Sub EmaxAutoTest_ShowsItsPowerCaptureForVerification()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 11", 2)
+            ' Its nameplate, the motor's node selected and the tester's numbers (the saves' test events take them).
+            DemodTestTests.AddNameplate(program, uuid)
+            With program.Form.activeSelection
+                .nodeType = "asset"
+                .hardware.SerialID = "1234"
+                .hardware.ZNumber = "5678"
+            End With
             BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
             ' The set-up the home screen's EMAX Auto Test button hands on for the selected motor.
             Dim setup As New ZenroLin.Emax.Test.EmaxAutoTestSetup(program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)) With {
@@ -19,11 +27,17 @@ Public Class SimplifiedAutoPowerTests
                     If window.GetType.Name <> "FormQuickPower" Then Return
                     Dim sheet As Object = CType(window.Controls.Find("GridPhasor", True).Single, Object).Sheets(0)
                     cells.AddRange({sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text})
-                    CType(window.Controls.Find("btnCancel", True).Single, Button).PerformClick()
+                    CType(window.Controls.Find("btnContinue", True).Single, Button).PerformClick()
                 End Sub)
             Assert.Empty(boxes)
             ' The board's motor: 460 V line to line, 20 A with its 5th harmonic and ripple.
             Assert.Equal({"20.02", "460.00"}, cells)
+            ' On Continue its four tests (eccentricity, power, rotor evaluation, demodulation) were taken in one capture and
+            ' saved, and the motor's fault zones shown: its power quality normal (no window before: the capture had no run step).
+            Assert.Equal(4, CInt(program.Scalar("select count(distinct test_type_id) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
+            Dim zones As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
+            Dim chart = CType(zones.Controls.Find("Chart1", True).Single, System.Windows.Forms.DataVisualization.Charting.Chart)
+            Assert.Equal(Drawing.Color.Lime.ToArgb, chart.Series("INNER_SERIES").Points.Single(Function(p) p.AxisLabel = "Power Quality").Color.ToArgb)
         End Using
     End Sub
 

@@ -114,7 +114,7 @@ Public Enum BelmemexTestTypes
     MCEFAULTZONES = 32
     CollectorMode = 33
     DCMceAuto = 40
-    OnlineCapture = 41
+    OnlineCapture = FAULTZONES ' The AC auto test's capture (019 AutoTestCapture.RunTest): 025's RunEmaxAutoTest shows it as the asset's fault zones.
     breakaway_eccentricity = 52
     motor_restart = 53
     motor_startup = INRUSH_INV ' A saved in-rush is set up from the history under this name (ATDRetriever).

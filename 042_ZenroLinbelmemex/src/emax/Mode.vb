@@ -33,7 +33,8 @@ Public Enum Mode
     ANALYSIS = 24
     AUTO = 25
     AcquiringData = 26
-    CaptureAndLoad = 27
+    ' The simplified GUI's AC auto test (AutoTestCapture.RunTest) takes its tests of the selected asset, as the test on demand.
+    CaptureAndLoad = ActiveSelection
     Curr = 28
     Demod = 29
     Eccen = 30
