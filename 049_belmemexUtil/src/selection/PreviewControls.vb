@@ -16,7 +16,7 @@ Namespace belmemex.util.selection
             Controls.Add(_caption)
         End Sub
 
-        ''' <summary>Keeps the asset; the date is shown when the test events report it (ShowLastTestDate).</summary>
+        ''' <summary>Keeps the asset; the date is shown when the last-test events report it (each control handles its event with ShowLastTestDate).</summary>
         Public Sub Initialize(ByVal refs As ReferenceObjects, ByVal selected_asset As Asset, ByVal show_caption As Boolean, ByVal test_history_controller As Object, ByVal allow_navigation As Boolean)
             References = refs
             SelectedAsset = selected_asset
@@ -32,6 +32,13 @@ Namespace belmemex.util.selection
 
     Public Class LastMceTestControl
         Inherits LastTestControl
+        Public Sub New()
+            AddHandler Global.belmemex.util.events.UpdateLastMceTestDate.LastMceTestDatePreviewPane, AddressOf ShowLastTestDate
+        End Sub
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            RemoveHandler Global.belmemex.util.events.UpdateLastMceTestDate.LastMceTestDatePreviewPane, AddressOf ShowLastTestDate
+            MyBase.Dispose(disposing)
+        End Sub
         Protected Overrides ReadOnly Property Caption As String
             Get
                 Return MultiLang.Translate("Last MCE Test")
@@ -41,6 +48,13 @@ Namespace belmemex.util.selection
 
     Public Class LastEmaxTestControl
         Inherits LastTestControl
+        Public Sub New()
+            AddHandler Global.belmemex.util.events.UpdateLastEmaxTestDate.LastEmaxTestDatePreviewPane, AddressOf ShowLastTestDate
+        End Sub
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            RemoveHandler Global.belmemex.util.events.UpdateLastEmaxTestDate.LastEmaxTestDatePreviewPane, AddressOf ShowLastTestDate
+            MyBase.Dispose(disposing)
+        End Sub
         Protected Overrides ReadOnly Property Caption As String
             Get
                 Return MultiLang.Translate("Last EMAX Test")
