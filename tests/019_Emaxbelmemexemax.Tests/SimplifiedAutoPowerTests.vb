@@ -38,8 +38,9 @@ Public Class SimplifiedAutoPowerTests
             Dim zones As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
             Dim chart = CType(zones.Controls.Find("Chart1", True).Single, System.Windows.Forms.DataVisualization.Charting.Chart)
             Assert.Equal(Drawing.Color.Lime.ToArgb, chart.Series("INNER_SERIES").Points.Single(Function(p) p.AxisLabel = "Power Quality").Color.ToArgb)
-            ' Its preview pane shows the date of the EMAX tests just saved (nothing showed the last-test events: "Last EMAX Test:").
+            ' Its preview panes show the date of the EMAX tests just saved (nothing showed the last-test events: "Last EMAX Test:"), none of MCE.
             Assert.Matches("Last EMAX Test: \d", zones.Controls.Find("LastEmaxTestControl1", True).Single.Controls(0).Text)
+            Assert.Equal("Last MCE Test:", zones.Controls.Find("LastMceTestControl1", True).Single.Controls(0).Text)
         End Using
     End Sub
 

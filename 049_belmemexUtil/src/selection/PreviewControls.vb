@@ -26,7 +26,8 @@ Namespace belmemex.util.selection
         Protected MustOverride ReadOnly Property Caption As String
 
         Public Sub ShowLastTestDate(ByVal last_test As Date)
-            _caption.Text = Caption & ": " & BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(last_test)
+            ' An asset without a test of this technology is reported with no date (Date.MinValue).
+            _caption.Text = Caption & ":" & If(last_test = Date.MinValue, "", " " & BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(last_test))
         End Sub
     End Class
 
