@@ -115,9 +115,12 @@ Public Class SimplifiedAutoPowerTests
         End Using
     End Sub
 
-    ''' <summary>The simplified GUI's DC auto test (test type 18) on a DC motor's armature, run as its set-up window's Start runs it: its DC current and DC power tests saved.</summary>
+    ''' <summary>
+    ''' The simplified GUI's DC auto test (test type 18) on a DC motor's armature, run as its set-up window's Start runs it: its
+    ''' DC current and DC power tests saved, then the motor's fault zones asked for.
+    ''' </summary>
     <Fact>
-    Public Sub SimplifiedDCAutoTest_SavesItsTests()
+    Public Sub SimplifiedDCAutoTest_SavesItsTests_AndGoesToTheMotorsFaultZones()
         Using program As New ProgramBehindTheCheck
             Dim uuid = NewAssetThroughPdl(program.Pdl, "DC Motor 19", ProgramBehindTheCheck.SiteCode, program.Folder, as_type_code:=4)
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 18, 4, 2, 1, @asset)",
@@ -144,7 +147,9 @@ Public Class SimplifiedAutoPowerTests
             Dim boxes = MessageBoxAnswerer.Run(Sub() CType(CType(view, Form).Controls.Find("btnStart", True).Single, Button).PerformClick(), Function(caption, text) DialogResult.OK)
             ' Its tests took the selected motor's data (they were given a mode of their own, which loaded nothing: 'Invalid
             ' EMAX Probes Information' twice, then a save without the asset's keys), the DC power a second after the DC current.
-            Assert.Empty(boxes)
+            ' Its capture (typed Auto) goes to the fault-zone display, which finds no fault-zone template for a DC motor in the
+            ' schema (no window before, nor a word: 'Found nothing for the desired test type').
+            Assert.Equal({"No Data|No FaultZone information exists for this asset."}, boxes)
             Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
         End Using
     End Sub

@@ -111,10 +111,10 @@ Public Enum BelmemexTestTypes
     ' Invented: the code gives no id for the names below; each keeps a number no test type uses.
     STEPSURGE = 29
     FAULTZONES = 31
-    MCEFAULTZONES = 32
     CollectorMode = 33
     DCMceAuto = 40
     OnlineCapture = FAULTZONES ' The AC auto test's capture (019 AutoTestCapture.RunTest): 025's RunEmaxAutoTest shows it as the asset's fault zones.
+    MCEFAULTZONES = AUTO ' The DC auto test's capture (019 DCAutoTestCapture.RunDCAutoTest, typed Auto): 025's RunEmaxTest shows it as the asset's fault zones.
     breakaway_eccentricity = 52
     motor_restart = 53
     motor_startup = INRUSH_INV ' A saved in-rush is set up from the history under this name (ATDRetriever).
