@@ -2816,6 +2816,10 @@ INSERT INTO [dbo].[ref_belmemex_grp_as_nc_type] ([belmemex_as_nc_type_id], [grou
 INSERT INTO [dbo].[ref_belmemex_faultzone] ([faultzone_id], [faultzone_name], [zone_ordering_seq]) VALUES (1, 'Stator', 1), (2, 'Insulation', 2), (3, 'Power Circuit', 3), (5, 'Air Gap', 5), (6, 'Power Quality', 6)
 INSERT INTO [dbo].[ref_faultzone_template] ([faultzone_id], [belmemex_mloc_type_id], [test_type_id], [belmemex_as_type_id], [belmemex_as_sect_id], [belmemex_mloc_base_type_id], [test_ordering_seq]) VALUES (1, 29, 5, 1, 1, 29, 1), (2, 56, 2, 1, 1, 56, 1), (3, 4, 5, 1, 1, 4, 1), (5, 48, 11, 1, 1, 48, 1), (5, 133, 11, 1, 1, 133, 2), (5, 134, 11, 1, 1, 134, 3), (5, 166, 11, 1, 1, 166, 4), (6, 82, 13, 1, 1, 82, 1)
 INSERT INTO [dbo].[ref_faultzone_mloc_label] ([belmemex_mloc_type_id], [display_label]) VALUES (29, 'Resistance Ph-Ph'), (56, 'PI'), (4, 'Resistive Imbalance'), (48, 'Peak 1'), (133, 'Peak 2'), (134, 'Peak 3'), (166, 'Peak 4'), (82, 'Voltage Imbalance')
+-- The DC motor's (type 4): its insulation zone alone, which the calculator rates for a DC asset on the armature by the RTG
+-- of the DC standard test (7) and the differential current of the DC power test (19, the EMAX DC auto test's).
+INSERT INTO [dbo].[ref_faultzone_template] ([faultzone_id], [belmemex_mloc_type_id], [test_type_id], [belmemex_as_type_id], [belmemex_as_sect_id], [belmemex_mloc_base_type_id], [test_ordering_seq]) VALUES (2, 15, 7, 4, 4, 15, 1), (2, 171, 19, 4, 4, 171, 2)
+INSERT INTO [dbo].[ref_faultzone_mloc_label] ([belmemex_mloc_type_id], [display_label]) VALUES (15, 'RTG'), (171, 'Differential Current')
 GO
 -- The agent group types (048 create-group wizard, fillAgentGroupTemplate): 1 enterprise, 0 local.
 INSERT INTO [dbo].[ref_belmemex_agent_group_type] ([belmemex_agent_group_type_id], [agent_group_type_name]) VALUES (1, 'Enterprise'), (0, 'Local')
@@ -2895,6 +2899,10 @@ INSERT INTO [dbo].[ref_belmemex_event_type] ([UUID], [event_type_name]) VALUES (
 INSERT INTO [dbo].[ref_belmemex_asset_faultzone_type] ([faultzone_id], [belmemex_as_type_id]) VALUES (1, 1), (2, 1), (3, 1), (5, 1), (6, 1)
 INSERT INTO [dbo].[ref_belmemex_faultzone_desc] ([faultzone_id], [belmemex_as_type_id], [description]) VALUES (1, 1, 'Stator windings and their turn-to-turn insulation.'), (2, 1, 'Insulation of the windings to ground.'), (3, 1, 'Connections and cables from the motor control center to the motor.'), (5, 1, 'Air gap between rotor and stator.'), (6, 1, 'Quality of the supply voltage.')
 INSERT INTO [dbo].[ref_belmemex_faultzone_rec] ([faultzone_id], [belmemex_as_type_id], [severity_rank], [recommendation]) VALUES (1, 1, '10', 'Test the stator windings and plan a rewind.'), (2, 1, '10', 'Dry or clean the windings and test the insulation again.'), (3, 1, '10', 'Check and tighten the connections.'), (5, 1, '10', 'Check the bearings and the rotor alignment.'), (6, 1, '10', 'Check the supply voltages and their balance.')
+-- The DC motor's insulation zone, its description and alarm recommendation.
+INSERT INTO [dbo].[ref_belmemex_asset_faultzone_type] ([faultzone_id], [belmemex_as_type_id]) VALUES (2, 4)
+INSERT INTO [dbo].[ref_belmemex_faultzone_desc] ([faultzone_id], [belmemex_as_type_id], [description]) VALUES (2, 4, 'Insulation of the armature to ground.')
+INSERT INTO [dbo].[ref_belmemex_faultzone_rec] ([faultzone_id], [belmemex_as_type_id], [severity_rank], [recommendation]) VALUES (2, 4, '10', 'Dry or clean the armature and test the insulation again.')
 INSERT INTO [dbo].[ref_belmemex_mloc_base_type_desc] ([belmemex_mloc_base_type_id], [belmemex_as_type_id], [description]) VALUES (82, 1, 'Voltage imbalance between the phases.'), (19, 1, 'Current imbalance between the phases.')
 -- The induction motor's MCE warning point (005 Manage Models shows the first technology's points first and selects its
 -- first, FormManageModels.4): the resistive imbalance (4) of the standard test on the stator, settable from 0 to 100 %.

@@ -117,7 +117,7 @@ Public Class SimplifiedAutoPowerTests
 
     ''' <summary>
     ''' The simplified GUI's DC auto test (test type 18) on a DC motor's armature, run as its set-up window's Start runs it: its
-    ''' DC current and DC power tests saved, then the motor's fault zones asked for.
+    ''' DC current and DC power tests saved, then the motor's fault zones shown.
     ''' </summary>
     <Fact>
     Public Sub SimplifiedDCAutoTest_SavesItsTests_AndGoesToTheMotorsFaultZones()
@@ -147,10 +147,15 @@ Public Class SimplifiedAutoPowerTests
             Dim boxes = MessageBoxAnswerer.Run(Sub() CType(CType(view, Form).Controls.Find("btnStart", True).Single, Button).PerformClick(), Function(caption, text) DialogResult.OK)
             ' Its tests took the selected motor's data (they were given a mode of their own, which loaded nothing: 'Invalid
             ' EMAX Probes Information' twice, then a save without the asset's keys), the DC power a second after the DC current.
-            ' Its capture (typed Auto) goes to the fault-zone display, which finds no fault-zone template for a DC motor in the
-            ' schema (no window before, nor a word: 'Found nothing for the desired test type').
-            Assert.Equal({"No Data|No FaultZone information exists for this asset."}, boxes)
+            ' Its capture (typed Auto) goes to the motor's fault zones, its insulation zone rated by the DC power's differential
+            ' current, 0.00 for the board's equal currents, its RTG not tested (no window before: 'Found nothing for the desired
+            ' test type', then 'No FaultZone information exists for this asset.', the schema having no template for a DC motor).
+            Assert.Empty(boxes)
             Assert.Equal(2, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (19, 20)", "@asset", New Guid(uuid))))
+            Dim zones As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
+            Dim chart = CType(zones.Controls.Find("Chart1", True).Single, System.Windows.Forms.DataVisualization.Charting.Chart)
+            Assert.Equal(Drawing.Color.Lime.ToArgb, chart.Series("INNER_SERIES").Points.Single(Function(p) p.AxisLabel = "Insulation").Color.ToArgb)
+            Assert.Contains("Differential Current" & Environment.NewLine & "0.00", chart.Series("OUTER_SERIES").Points.Select(Function(p) p.AxisLabel))
         End Using
     End Sub
 
