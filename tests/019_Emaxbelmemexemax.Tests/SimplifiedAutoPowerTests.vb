@@ -12,12 +12,15 @@ Public Class SimplifiedAutoPowerTests
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 11", 2)
             ' Its nameplate, the motor's node selected and the tester's numbers (the saves' test events take them).
             DemodTestTests.AddNameplate(program, uuid)
+            ' The test location chosen in the auto test's set-up (the Motor Control Center), which its tests are saved at.
+            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 16, 1, 2, 2, 1)", "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             With program.Form.activeSelection
                 .nodeType = "asset"
                 .hardware.SerialID = "1234"
                 .hardware.ZNumber = "5678"
             End With
             BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+            program.Form.isSimplifiedMode = True ' as SetupDisplayMode sets it after StartAnalystGUI
             ' The set-up the home screen's EMAX Auto Test button hands on for the selected motor.
             Dim setup As New ZenroLin.Emax.Test.EmaxAutoTestSetup(program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)) With {
                 .SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid), .IsStandAloneAutoTest = True}
@@ -41,6 +44,24 @@ Public Class SimplifiedAutoPowerTests
             ' Its preview panes show the date of the EMAX tests just saved (nothing showed the last-test events: "Last EMAX Test:"), none of MCE.
             Assert.Matches("Last EMAX Test: \d", zones.Controls.Find("LastEmaxTestControl1", True).Single.Controls(0).Text)
             Assert.Equal("Last MCE Test:", zones.Controls.Find("LastMceTestControl1", True).Single.Controls(0).Text)
+            ' Its View Raw Data and View Test History buttons lie inside the container's panel, below the last-test panes (were below the panel: the test-set-up summary took 308 of its 700 points).
+            Dim raw = zones.Controls.Find("viewRawDataBT", True).Single
+            Assert.InRange(raw.Top, zones.Controls.Find("LastEmaxTestControl1", True).Single.Bottom, zones.ClientSize.Height - raw.Parent.Top - raw.Height)
+            ' A click on Power Quality shows its reading; View Raw Data then shows the saved power test in the container: its phasor window with the board's values, in the panel's size (was 100 x 12).
+            Dim hit = (From y In Enumerable.Range(0, chart.Height \ 3) From x In Enumerable.Range(0, chart.Width \ 3) Let r = chart.HitTest(3 * x, 3 * y)
+                       Where r.Series IsNot Nothing AndAlso r.Series.Name = "INNER_SERIES" AndAlso r.Series.Points(r.PointIndex).AxisLabel = "Power Quality" Select New Drawing.Point(3 * x, 3 * y)).First
+            Dim panel = zones.Parent
+            Assert.Empty(MessageBoxAnswerer.Run(Sub()
+                                                    BehindTheCheck.Invoke(chart, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, hit.X, hit.Y, 0))
+                                                    BehindTheCheck.Invoke(raw, "OnClick", EventArgs.Empty)
+                                                End Sub, Function(caption, text) DialogResult.OK))
+            Dim phasor = panel.Controls(0).Controls.Find("gridPhasor", True).Single
+            Dim grid As Object = phasor
+            Assert.Equal({"20.02", "460.00"}, {grid.Sheets(0).Cells(1, 1).Text, grid.Sheets(0).Cells(7, 1).Text})
+            Assert.True(phasor.FindForm.Height > panel.Height / 2, phasor.FindForm.Bounds.ToString)
+            ' View Test History shows the history of the power tests on its Power tab, with the test just saved.
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(zones.Controls.Find("viewTestHistoryBT", True).Single, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK))
+            Assert.Equal("1/1", panel.Controls(0).Controls.Find("numberOfTestsNumLabel", True).Single.Text)
         End Using
     End Sub
 
