@@ -59,6 +59,8 @@ Public Class SimplifiedAutoPowerTests
             Dim grid As Object = phasor
             Assert.Equal({"20.02", "460.00"}, {grid.Sheets(0).Cells(1, 1).Text, grid.Sheets(0).Cells(7, 1).Text})
             Assert.True(phasor.FindForm.Height > panel.Height / 2, phasor.FindForm.Bounds.ToString)
+            ' Its last window button within the panel too (was at 904 to 1024).
+            Assert.InRange(panel.Controls(0).Controls.Find("btnTimeDomain", True).Single.Right, 0, panel.Width)
             ' View Test History shows the history of the power tests on its Power tab, with the test just saved.
             Assert.Empty(MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(zones.Controls.Find("viewTestHistoryBT", True).Single, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK))
             Assert.Equal("1/1", panel.Controls(0).Controls.Find("numberOfTestsNumLabel", True).Single.Text)
