@@ -64,6 +64,8 @@ Public Class SimplifiedAutoPowerTests
             ' View Test History shows the history of the power tests on its Power tab, with the test just saved.
             Assert.Empty(MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(zones.Controls.Find("viewTestHistoryBT", True).Single, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK))
             Assert.Equal("1/1", panel.Controls(0).Controls.Find("numberOfTestsNumLabel", True).Single.Text)
+            ' Its buttons below its menu (File, Edit and Test lay under them).
+            Assert.InRange(panel.Controls(0).Controls.Find("btnMCE", True).Single.Top, panel.Controls(0).Controls.OfType(Of MenuStrip).Single.Bottom, panel.Height)
         End Using
     End Sub
 
