@@ -199,7 +199,8 @@ Partial Public Class Charting
     ''' <summary>
     ''' The RMS view of an all-channel start-up capture, beside GraphStartUpSixChannelRawData: the three RMS
     ''' currents in group 0 and the three RMS voltages in group 1, tagged "data-I1" ... "data-V3" as the raw view
-    ''' is, over the time axis of the RMS points (SampFreqFactor / SampFreq apart, from UserSelectedData_Offset).
+    ''' is, over the time axis of the RMS points (SampFreqFactor / SampFreq apart, from UserSelectedData_Offset), and
+    ''' each current's peak.
     ''' </summary>
     Public Function GraphStartUpSixChannelRMS(ByRef Chart As C1.Win.C1Chart.C1Chart, ByRef atd As Object, Optional ByVal resolution As Integer = 1) As Boolean
         Try
@@ -261,6 +262,20 @@ Partial Public Class Charting
                     .LineStyle.Color = colors(phase + 3)
                     .SymbolStyle.Shape = SymbolShapeEnum.None
                     .Tag = String.Format("data-{0}", labels(phase + 3))
+                End With
+            Next
+
+            ' Each current's largest RMS point, which the six-channel window's cursor and peak grid take ("current-peak-1" ...).
+            For phase As Integer = 0 To If(dataCount > 0, 2, -1)
+                Dim peak As Integer = Array.IndexOf(currentArrays(phase), currentArrays(phase).Max)
+                With currentSeries.AddNewSeries()
+                    .X.CopyDataIn(New Single() {timeArray(peak)})
+                    .Y.CopyDataIn(New Single() {currentArrays(phase)(peak)})
+                    .Label = String.Format("ABSOLUTE_PEAKS-current-peak-{0}", phase + 1)
+                    .Tag = String.Format("current-peak-{0}", phase + 1)
+                    .LineStyle.Pattern = LinePatternEnum.None
+                    .SymbolStyle.Shape = SymbolShapeEnum.Dot
+                    .SymbolStyle.Color = colors(phase)
                 End With
             Next
 

@@ -240,7 +240,7 @@ Public Class PreModularCalValues
                 Case 0
                     caldata.ReadXml(Path.Combine(assemblyLocation, "EmaxCal.xml"))
                 Case 1
-                    caldata.ReadXml(Path.Combine(assemblyLocation, "Emaxprb.xml"))
+                    caldata.ReadXml(Path.Combine(assemblyLocation, "emaxprb.xml"))
             End Select
             Dim dr As DataRow()
             Dim probeId As Integer

@@ -17,7 +17,7 @@ Public Class InRushCalculations
 			Dim j As Long
 			Dim sample_dexcur As Boolean = True
 			Dim sample_offSet As Integer
-			ReDim inrush_data_array(samp_num)
+			ReDim inrush_data_array(samp_num - 1)
 			Dim current_period_array(samp_freq_factor - 1) As Double
 			Dim raw_data_array_index_for_offset As Integer
 			' check for user selection offset

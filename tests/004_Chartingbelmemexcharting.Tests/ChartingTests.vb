@@ -249,9 +249,12 @@ Public Class ChartingTests
 
         Dim currents = _chart.ChartGroups(0).ChartData.SeriesList
         Dim voltages = _chart.ChartGroups(1).ChartData.SeriesList
-        Assert.Equal(3, currents.Count)
+        ' The three currents, then each current's peak (the six-channel window's cursor and grid take them by label).
+        Assert.Equal(6, currents.Count)
         Assert.Equal(3, voltages.Count)
         For phase = 0 To 2
+            Assert.Equal("ABSOLUTE_PEAKS-current-peak-" & (phase + 1), currents(phase + 3).Label)
+            Assert.Equal(CType(atd.inrush.SixChannelRmsData(phase * 2 + 1), Single()).Max, CSng(Values(currents(phase + 3).Y).Single))
             Assert.Equal({0.5, 0.51, 0.52, 0.53}, Values(currents(phase).X).Select(Function(v) Math.Round(v, 4)).ToArray)
             Assert.Equal(CType(atd.inrush.SixChannelRmsData(phase * 2 + 1), Single()).Select(Function(v) CDbl(v)).ToArray, Values(currents(phase).Y))
             Assert.Equal(CType(atd.inrush.SixChannelRmsData(phase * 2), Single()).Select(Function(v) CDbl(v)).ToArray, Values(voltages(phase).Y))
@@ -275,7 +278,7 @@ Public Class ChartingTests
 
         currents.AddNewSeries()
         _charting.InitializeCursors(_chart, CByte(0), True, False, CByte(0), currents.Count - 1, -1)
-        Assert.Equal(4, currents.Count)
+        Assert.Equal(7, currents.Count)
     End Sub
 
 #End Region

@@ -115,6 +115,24 @@ Public Class SimplifiedAutoPowerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The same on an M-series tester (the licence's modular EMAX, no hybrid) with Six Channels chosen (capture type 6): its
+    ''' six-channel window shows the tester's peaks.
+    ''' </summary>
+    <Fact>
+    Public Sub SimplifiedInRushTest_SixChannels_ShowsTheTestersPeaksInItsSixChannelWindow()
+        Using program As New ProgramBehindTheCheck
+            Dim licence = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
+            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, licence)
+            program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
+            BehindTheCheck.SetField(program.Form, "_isMSeries", program.Form.Licensing.isMSeries)
+            Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.InRush, {22, 23, 29, 40, 41, 42, 43, 44, 45, 46, 47, 48}, "gridSpectrum", capture_type:=6)
+            ' The tester's motor, 22 A and 480 V line to line: peaks of I1-I3 and V1 (failed before: the tester had no in-rush
+            ' capture; then 'Specified cast is not valid' in the missing current, and the RMS charting; no window).
+            Assert.Equal({"30.85", "30.85", "31.13", "V1", "392.00"}, {sheet.Cells(2, 2).Text, sheet.Cells(3, 2).Text, sheet.Cells(4, 2).Text, sheet.Cells(5, 1).Text, sheet.Cells(5, 2).Text})
+        End Using
+    End Sub
+
     ''' <summary>The simplified GUI's DC auto test (test type 18) on a DC motor's armature, run as its set-up window's Start runs it: its DC current and DC power tests saved.</summary>
     <Fact>
     Public Sub SimplifiedDCAutoTest_SavesItsTests()
@@ -150,16 +168,17 @@ Public Class SimplifiedAutoPowerTests
     End Sub
 
     ''' <summary>
-    ''' A new motor with the DC test's probe and set-up items (the first 60, the others 1), its set-up window as the test
-    ''' selection builds it, whose Start runs it; gives the first sheet of the result window's grid.
+    ''' A new motor with the DC test's probe and set-up items (the first 60, the in-rush capture type (46) capture_type, the
+    ''' others 1), its set-up window as the test selection builds it, whose Start runs it; gives the first sheet of the result
+    ''' window's grid.
     ''' </summary>
-    Private Shared Function RunDCSetupWindow(program As ProgramBehindTheCheck, test_type As ZenroLin.BelmemexTestTypes, ts_ids As Integer(), grid As String) As Object
+    Private Shared Function RunDCSetupWindow(program As ProgramBehindTheCheck, test_type As ZenroLin.BelmemexTestTypes, ts_ids As Integer(), grid As String, Optional capture_type As Integer = 1) As Object
         Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 13", 2)
         program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, @type, 1, 2, 1, @asset)",
                      "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode, "@type", CInt(test_type))
         For Each ts_id In ts_ids
             program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
-                         "@ts", ts_id, "@asset", New Guid(uuid), "@value", If(ts_id = ts_ids(0), 60, 1), "@site", ProgramBehindTheCheck.SiteCode)
+                         "@ts", ts_id, "@asset", New Guid(uuid), "@value", If(ts_id = ts_ids(0), 60, If(ts_id = 46, capture_type, 1)), "@site", ProgramBehindTheCheck.SiteCode)
         Next
         BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
         Dim view = MCEGoldGUI.Simplified.TestSetup.TestSetupFormRepository.GetTestSetupForm(test_type, ZenroLin.BelmemexSectionType.Stator,

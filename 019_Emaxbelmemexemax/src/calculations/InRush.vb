@@ -551,9 +551,9 @@ Public Class InRush
          Dim countofdata As Long = incoming_atd.inrush.SixChannelRawData(0).Length - 1
          For j As Integer = 0 To CType(incoming_atd.inrush.AdjustedRawDataSixChannel, Object()).Length - 1
             ' Each adjusted channel is reallocated to channel 0's length, so every raw channel
-            ' must be at least that long. A channel whose scale factor is 0 keeps these unset
-            ' elements.
-            CType(incoming_atd.inrush.AdjustedRawDataSixChannel, Object())(j) = New Object(CInt(countofdata)) {}
+            ' must be at least that long. A channel whose scale factor is 0 keeps these zeros. They
+            ' are Double arrays, as CalculateMissingCurrent takes them.
+            CType(incoming_atd.inrush.AdjustedRawDataSixChannel, Object())(j) = New Double(CInt(countofdata)) {}
          Next
 
          With incoming_atd.inrush

@@ -403,7 +403,7 @@ Partial Public Class ModularHardwareCapture
     End Function
     ''' <summary>
     ''' The in-rush capture on the modular tester (Online.CaptureInRush, with the arguments the P-series
-    ''' board takes: channel area, trigger, calibration, CT and pre-trigger), tried up to three times as
+    ''' board takes: channel area, trigger, calibration, CT and pre-trigger, and the capture type: one channel or all six), tried up to three times as
     ''' the other captures are; powerType is 1 for AC and 2 for DC. A success turns the 16-bit samples
     ''' into 32-bit ones, as CaptureDemod does.
     ''' </summary>
@@ -416,7 +416,7 @@ Partial Public Class ModularHardwareCapture
             statusValue = _onlineObj.CaptureInRush(inrushAtd.SampNum, inrushAtd.CarrierFreq, inrushAtd.SampFreqFactor, inrushAtd.RawData,
                                                    inrushAtd.SampFreq, commonATD.m_TestDataQuality, area, inrushAtd.TriggerType,
                                                    inrushAtd.TriggerCurrent, CalValue, inrushAtd.CurrentTransformer, inrushAtd.PreTriggerLengthIndex,
-                                                   message, _refs.location, _refs.ActiveSelection.isPractice, powerType)
+                                                   message, _refs.location, _refs.ActiveSelection.isPractice, powerType, inrushAtd.CaptureType)
             If statusValue = BelmemexHardwareCaptureStatus.CaptureSuccess Or statusValue = BelmemexHardwareCaptureStatus.CancleCapture Then
                 If statusValue = BelmemexHardwareCaptureStatus.CancleCapture Then Return statusValue
                 If TypeOf inrushAtd.RawData Is Short() Then

@@ -169,6 +169,27 @@ namespace CalreLin
                            FilePath, IsPractice, PowerType, TestName);
         }
 
+        /// <summary>
+        /// In-rush: SampNum line cycles of SampFreqFactor samples each; all channels (V1, C1, V2, C2, V3, C3 per sample)
+        /// for AllChannels, otherwise the current of channel Area (1 to 3).
+        /// </summary>
+        public short CaptureInRush(int SampNum, int LineFreq, float SampFreqFactor, ref short[] RawData, ref ValueType SampFreq,
+                    ref ValueType DataQuality, short Area, int TriggerType, object TriggerCurrent, float CalValue, float CurrentTransformer,
+                    int PreTriggerLengthIndex, ref string MessageText, string FilePath, [MarshalAs(UnmanagedType.U1)] bool IsPractice,
+                    short PowerType, eInRushCaptureType CaptureType)
+        {
+            bool all = CaptureType == eInRushCaptureType.AllChannels;
+            short status = Capture(SampNum * (int)SampFreqFactor, LineFreq, SampFreqFactor, all, ref RawData, ref SampFreq, ref DataQuality,
+                                   ref MessageText, FilePath, IsPractice, PowerType, "InRush");
+            if (status == (short)eCaptureStatus.Complete && !all)
+            {
+                short[] current = new short[RawData.Length / 3];
+                for (int n = 0; n < current.Length; n++) current[n] = RawData[n * 3 + Area - 1];
+                RawData = current;
+            }
+            return status;
+        }
+
         public short CaptureDemod(int NumSamples, int LineFreq, float SampFreqFactor,
                     ref short[] RawData, ref System.ValueType ActualSampFreq, ref System.ValueType DataQuality, ref string MessageText,
                     string FilePath, [MarshalAs(UnmanagedType.U1)] bool IsPractice, short PowerType, string TestName, IWin32Window OwnerWindow)

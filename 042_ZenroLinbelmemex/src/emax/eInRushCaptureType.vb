@@ -5,14 +5,15 @@ Namespace emax
 Public Enum eInRushCaptureType
     SingleChannel
     AllChannels
-    ' Other names the capture code uses: the six-channel capture is AllChannels; the single-channel current capture
+    ' Other names the capture code uses: the six-channel capture (the test selection's VInRush, calculated as ENHANCED,
+    ' stored as 6) is AllChannels; the single-channel current capture
     ' (stored as 1: the test selection's IInRush, calculated as OVERSAMPLING, saved as point; a loaded capture of the
     ' currents alone, C1C2C3, and the simplified GUI's plain in-rush window, Iabc) is SingleChannel.
     SixChannel = AllChannels
     SixChannelInRush = AllChannels
     SixChannelWaveform = AllChannels
     ThreeChannel = 2
-    ENHANCED = 3
+    ENHANCED = AllChannels
     FileLoadRaw = 4
     FileLoadRms = 5
     Gate = 6
@@ -32,7 +33,7 @@ Public Enum eInRushCaptureType
     SetupOnSensor = 20
     StartUp = 21
     UserSelected = 22
-    VInRush = 23
+    VInRush = AllChannels
     mcm = 24
     point = SingleChannel
 End Enum

@@ -57,14 +57,14 @@ Namespace ui
             Dim CalFileLocation = ""
             Dim locationOfSegmentFiles As String = ui.GetComponentAssemblyLocation("2")
             ' Only the first row of the "emax" table is read, and an empty table throws
-            ' IndexOutOfRangeException. Modular 0 selects EmaxCal.xml, 1 selects Emaxprb.xml, and
+            ' IndexOutOfRangeException. Modular 0 selects EmaxCal.xml, 1 selects emaxprb.xml, and
             ' any other value throws.
             Dim hardwareType As Integer = ui.GetTechComponentDS.Tables("emax").Rows(0).Item("Modular")
             Select Case hardwareType
                 Case 0 'BMC
                     CalFileLocation = IO.Path.Combine(locationOfSegmentFiles, "EmaxCal.xml")
                 Case 1 'Modular
-                    CalFileLocation = IO.Path.Combine(locationOfSegmentFiles, "Emaxprb.xml")
+                    CalFileLocation = IO.Path.Combine(locationOfSegmentFiles, "emaxprb.xml")
                 Case Else
                     Throw New NotSupportedException(Global.belmemex.util.MultiLang.Translate("That hardware type is not supported: ") & CStr(hardwareType))
             End Select
