@@ -126,10 +126,16 @@ Public Class SimplifiedAutoPowerTests
             BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, licence)
             program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
             BehindTheCheck.SetField(program.Form, "_isMSeries", program.Form.Licensing.isMSeries)
+            program.Form.activeSelection.hardware.SerialID = "1234"
+            program.Form.activeSelection.hardware.ZNumber = "5678"
             Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.InRush, {22, 23, 29, 40, 41, 42, 43, 44, 45, 46, 47, 48}, "gridSpectrum", capture_type:=6)
             ' The tester's motor, 22 A and 480 V line to line: peaks of I1-I3 and V1 (failed before: the tester had no in-rush
             ' capture; then 'Specified cast is not valid' in the missing current, and the RMS charting; no window).
             Assert.Equal({"30.85", "30.85", "31.13", "V1", "392.00"}, {sheet.Cells(2, 2).Text, sheet.Cells(3, 2).Text, sheet.Cells(4, 2).Text, sheet.Cells(5, 1).Text, sheet.Cells(5, 2).Text})
+            ' Its save (ISaveTestData) stores the six-channel capture, as all channels.
+            Dim window As Object = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "SixChannelInRushForm")
+            Dim boxes = MessageBoxAnswerer.Run(Sub() window.SaveTestData(), Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Assert.Equal("Data Saved|Save Complete!", boxes(0))
         End Using
     End Sub
 
