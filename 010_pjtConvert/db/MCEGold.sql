@@ -2738,6 +2738,10 @@ INSERT INTO [dbo].[ref_belmemex_ts_setup] ([ts_nc_id], [test_type_id], [ts_id], 
 INSERT INTO [dbo].[ref_belmemex_ts_list_values] ([ts_list_id], [ts_list_value], [ordering_seq], [ts_list_item_id], [ts_caption]) VALUES (2, '0', 1, 20, 'Manual'), (3, '1', 1, 21, '1'), (23, '0', 1, 22, 'I1'), (6, '1', 1, 23, '1')
 INSERT INTO [dbo].[belmemex_test_location] ([test_loc_id], [belmemex_as_type_id], [belmemex_tech_class_id], [belmemex_as_sect_id], [has_drive], [excite_type]) VALUES (1, 1, 1, 1, 0, 0), (2, 1, 2, 1, 0, 0)
 INSERT INTO [dbo].[belmemex_test_loc_items] ([Test_Loc_ID], [Test_Loc_Item_ID], [Test_Loc_Type_ID], [ordering_seq], [name], [display]) VALUES (1, 1, 0, -1, 'Motor Control Center', 1), (2, 2, 0, -1, 'Motor Control Center', 1)
+-- Location 0: the EMAX tests save their events at it when their set-up has no test location (019 AutoTestCapture and AutoTest
+-- GetSelectedTestLocation, EmaxInterface's tests), and the test history reads every event's location type (017 TestHistory
+-- getTestHistoryTestEvents_local); hidden from the test-location selection (display 0).
+INSERT INTO [dbo].[belmemex_test_loc_items] ([Test_Loc_ID], [Test_Loc_Item_ID], [Test_Loc_Type_ID], [ordering_seq], [name], [display]) VALUES (0, 0, 0, -1, 'Not Selected', 0)
 -- The measurement locations of the EMAX power test (test type 13, motor section 1): the ids SavePowerData stores each
 -- value under (belmemex_mloc_type_id, here also the location's id), its scalar results (mim_tech_id 8), raw channels (1)
 -- and set-up values (test event number data).

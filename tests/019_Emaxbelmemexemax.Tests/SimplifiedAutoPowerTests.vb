@@ -12,8 +12,8 @@ Public Class SimplifiedAutoPowerTests
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 11", 2)
             ' Its nameplate, the motor's node selected and the tester's numbers (the saves' test events take them).
             DemodTestTests.AddNameplate(program, uuid)
-            ' The test location chosen in the auto test's set-up (the Motor Control Center), which its tests are saved at.
-            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 16, 1, 2, 2, 1)", "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            ' No test location in its set-up (its tests are saved at location 0); the signed-in tester's account.
+            program.Exec("insert into belmemex_agent (agent_uuid, logon, rstat_type_code) values (@agent, 'jtester', 1)", "@agent", New Guid(program.Form.activeSelection.agent.agent_uuid))
             With program.Form.activeSelection
                 .nodeType = "asset"
                 .hardware.SerialID = "1234"
@@ -64,6 +64,9 @@ Public Class SimplifiedAutoPowerTests
             ' View Test History shows the history of the power tests on its Power tab, with the test just saved.
             Assert.Empty(MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(zones.Controls.Find("viewTestHistoryBT", True).Single, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK))
             Assert.Equal("1/1", panel.Controls(0).Controls.Find("numberOfTestsNumLabel", True).Single.Text)
+            ' Its location, user and tester serial (were "0/0": location 0 had no row; then blank: the save's insert dropped the serial).
+            Dim power As Object = panel.Controls(0).Controls.Find("FpSpread1", True).Cast(Of Object).First(Function(sp) sp.Sheets(0).RowHeader.Cells(3, 0).Text = "User")
+            Assert.Equal({"Not Selected", "jtester", "1234"}, {power.Sheets(0).Cells(2, 0).Text, power.Sheets(0).Cells(3, 0).Text, power.Sheets(0).Cells(4, 0).Text})
             ' Its buttons below its menu (File, Edit and Test lay under them).
             Assert.InRange(panel.Controls(0).Controls.Find("btnMCE", True).Single.Top, panel.Controls(0).Controls.OfType(Of MenuStrip).Single.Bottom, panel.Height)
         End Using
