@@ -347,7 +347,7 @@ namespace belmemex.processlayer
                         te.tester_id = dr_test_event["tester_id"].ToString();
                         te.rstat_type_code = int.Parse(dr_test_event["rstat_type_code"].ToString());
                         te.belmemex_class_name = dr_test_event["belmemex_class_name"].ToString();
-                        te.test_loc_type_id = int.Parse(dr_test_event["test_loc_type_id"].ToString());
+                        int.TryParse(dr_test_event["test_loc_type_id"].ToString(), out te.test_loc_type_id); // none for a test saved without a test location (0)
                         te.test_loc_type_name = dr_test_event["test_loc_type_name"].ToString();
                         te.test_loc_name = dr_test_event["test_loc_name"].ToString();
                         te.test_name = dr_test_event["test_name"].ToString();

@@ -154,11 +154,9 @@ Public Class TestSelectionCurrentTestsTests
             BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterNetwork)
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 17", 2)
             DemodTestTests.AddNameplate(program, uuid)
-            ' Its test location, the motor control center, as the auto test's set-up saves it.
-            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 16, 1, 2, 1, 1)",
-                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
             program.Form.activeSelection.nodeType = "asset"
             program.Emax.loadConfigEmaxXml()
+            ' Its tests saved without a test location (none chosen in its set-up), which the history listed none of.
             Assert.Empty(RunFromTheTestSelection(program, uuid, "1", "1", "16", "Power"))
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
