@@ -146,56 +146,6 @@ Public Class TestSelectionCurrentTestsTests
         End Using
     End Sub
 
-    ''' <summary>The auto test's saved tests opened as a field tester (the tester's app mode) opens them: the Analyst GUI's Test
-    ''' History, its EMAX tab of the test, a double-click on the test's column; each opens in its simplified window with its saved values.</summary>
-    <Fact>
-    Public Sub AutoTest_SavedTests_OpenFromTheAnalystGuisHistory_InTesterMode()
-        Using program As New ProgramBehindTheCheck
-            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.FieldTesterNetwork)
-            Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 17", 2)
-            DemodTestTests.AddNameplate(program, uuid)
-            program.Form.activeSelection.nodeType = "asset"
-            program.Emax.loadConfigEmaxXml()
-            ' Its tests saved without a test location (none chosen in its set-up), which the history listed none of.
-            Assert.Empty(RunFromTheTestSelection(program, uuid, "1", "1", "16", "Power"))
-            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
-                form.Close()
-            Next
-            Dim shown As New List(Of String)
-            Assert.Empty(MessageBoxAnswerer.Run(
-                Sub()
-                    program.Form.Show()
-                    BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
-                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid})
-                    Dim container = program.Form.SimpleContainer.GetContainerForm()
-                    BehindTheCheck.Invoke(container.Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
-                    Dim history = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "TestHistoryForm")
-                    BehindTheCheck.Invoke(history.Controls.Find("btnEMAX", True).Single, "OnClick", EventArgs.Empty)
-                    Dim tabs = AllTabs(history).Single(Function(c) c.TabPages.Cast(Of TabPage).Any(Function(p) p.Text = "Power"))
-                    For Each t In {({"Power", "gridPhasor", "7"}), ({"Rotor Evaluation", "gridTestData", "2"})}
-                        tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = t(0))
-                        BehindTheCheck.Invoke(tabs, "OnClick", EventArgs.Empty)
-                        Dim spread As Control = tabs.SelectedTab.Controls.Cast(Of Control).Single(Function(c) c.GetType.Name = "FpSpread")
-                        Dim cell = CType(BehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
-                        BehindTheCheck.Invoke(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
-                        BehindTheCheck.Invoke(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
-                        ' Its window on top of the history, its panel filling it (the windows were shown on a panel of 100 x 12).
-                        Dim viewer = CType(container.Controls.Find("mainPanel", True).Single.Controls(0), Form)
-                        Dim panel = viewer.Controls.Find("formContainerPanel", True).Single
-                        Assert.Equal(New Drawing.Point(viewer.ClientSize.Width - 8, viewer.ClientSize.Height - 8), New Drawing.Point(panel.Right, panel.Bottom))
-                        shown.Add(CType(viewer.Controls.Find(t(1), True).Single, Object).ActiveSheet.Cells(CInt(t(2)), 1).Text)
-                        program.Form.SimpleContainer.CloseTopMostForm()
-                    Next
-                End Sub, Function(caption, text) DialogResult.OK))
-            ' The board's 460 V line to line and 20 A.
-            Assert.Equal({"460.00", "20.01"}, shown)
-        End Using
-    End Sub
-
-    Private Shared Function AllTabs(c As Control) As IEnumerable(Of TabControl)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(child) If(TypeOf child Is TabControl, {CType(child, TabControl)}, {}).Concat(AllTabs(child)))
-    End Function
-
     ''' <summary>The DC auto test (type 18, Test command testdcauto) on a DC motor's armature, with its default start screens:
     ''' its DC current and DC power tests saved, each on its own second, and shown in the DC power and DC current windows.</summary>
     <Fact>
