@@ -492,7 +492,7 @@ CREATE TABLE [dbo].[belmemex_agent] (
     [rstat_type_code] int NULL,
     [first_name] nvarchar(255) NULL,
     [last_name] nvarchar(255) NULL,
-    [wv_id] int NULL,
+    [wv_id] nvarchar(255) NULL,
     [alias] nvarchar(255) NULL,
     [gmt_last_updated] datetime NULL,
     [last_upd_db_site] varchar(32) NULL,

@@ -3,9 +3,9 @@ Imports SqlServerStandIn
 
 ''' <summary>
 ''' A database on the SQL Server stand-in (schema 010_pjtConvert/db/MCEGold.sql) under the name the shipped
-''' mcegold.dbc names, with one agent the test puts in as the program keeps agents (agent, belmemex_agent with
-''' its password encoded as the data layer stores it, role, site), and the server's db_info (enterprise,
-''' seats). The shipped mcegold.dbc (install/UI/Req/) is copied to a folder of its own with the stand-in's port.
+''' mcegold.dbc names, with its site, the administrator that pjtConvert's Newdb writes (its own step, from
+''' install/Utility/pjtConvert.exe) and his password, encoded as the data layer stores it, and the server's db_info
+''' (enterprise, seats). The shipped mcegold.dbc (install/UI/Req/) is copied to a folder of its own with the stand-in's port.
 ''' </summary>
 Public NotInheritable Class LoginDatabase
     Implements IDisposable
@@ -16,7 +16,7 @@ Public NotInheritable Class LoginDatabase
     ''' <summary>The database version the program's utility\setup.isn names (016_UI/utility/setup.isn.xml).</summary>
     Public Const DBVersion As String = "1040.0.0"
     Public Const SiteCode As String = "000003F000000001"
-    Public ReadOnly AgentUuid As Guid = Guid.NewGuid
+    Public ReadOnly AgentUuid As Guid
     Public ReadOnly DbcFolder As String = Path.Combine(Path.GetTempPath(), "mcegold-login-" & Guid.NewGuid.ToString("N"))
     Private ReadOnly _server As New StandInFixture
     Private ReadOnly _database As String
@@ -31,21 +31,19 @@ Public NotInheritable Class LoginDatabase
 
         Using c As New SqlConnection(_server.ConnectionString(_database)), cmd As New SqlCommand(
             "update db_info set data_value = @info, acm_data_value = '' where version_id = 1040;" &
-            "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @logon, '0000000000000000', 1, 3, @site, 1, 1);" &
-            "insert into belmemex_agent (agent_uuid, logon, rstat_type_code, password, agent_creation_orig, status) values (@uuid, @logon, 1, @password, '1', 1);" &
-            "insert into agent_role (ag_role_type_code, agent_uuid, ag_role_db_site, ag_role_db_id, org_agent_site) values (1, @uuid, @site, 0, @site);" &
-            "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code) values (@site, 'Plant', 'Plant', @site, 1, 2, 1);" &
-            "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @site, @site, 1, 1)", c)
+            "insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code) values (@site, 'Plant', 'Plant', @site, 1, 2, 1)", c)
             ' The server's settings: its enterprise, seats, and the subscription the login checks (built here, as the check would find it).
             cmd.Parameters.AddWithValue("@info", Encoded($"<db_info><enterprise><id>{EnterpriseId}</id></enterprise><seats><licensed>5</licensed></seats>" &
                 $"<on_prem_subscription_date_range><end_date>{Date.Today.AddDays(100):dd/MM/yyyy}</end_date></on_prem_subscription_date_range></db_info>"))
             cmd.Parameters.AddWithValue("@site", SiteCode)
-            cmd.Parameters.AddWithValue("@uuid", AgentUuid)
-            cmd.Parameters.AddWithValue("@logon", AgentLogon)
-            cmd.Parameters.AddWithValue("@password", Encoded(AgentPassword))
             c.Open()
             cmd.ExecuteNonQuery()
+            Dim args As Object() = {c, SiteCode, "1", CShort(0), ""}
+            Dim newdb = Assembly.LoadFrom(Path.Combine(ProgramFolder, "..", "Utility", "pjtConvert.exe")).GetType("pjtConvert.clsconvert")
+            Assert.True(CBool(newdb.GetMethod("InsertAdminUser").Invoke(Nothing, args)), CStr(args(4)))
         End Using
+        AgentUuid = CType(Scalar("select agent_uuid from belmemex_agent where logon = @logon", "@logon", AgentLogon), Guid)
+        Scalar("update belmemex_agent set password = @password where agent_uuid = @uuid", "@password", Encoded(AgentPassword), "@uuid", AgentUuid)
     End Sub
 
     ''' <summary>A value as the data layer keeps its encoded image columns (password, data_value): the encoded bytes.</summary>
