@@ -1530,6 +1530,8 @@ Public Class LoginDialog
         ' The session ID goes to both the dbc file and the active selection.
         _dbcfile.SessionId = sessionID
         UI.ActiveSelection.sessionID = sessionID
+        ' The main window releases the seat at its closing only when this is set.
+        UI.m_isWebTokenValid = True
 
         Return True
     End Function

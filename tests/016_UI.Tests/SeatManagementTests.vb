@@ -1,3 +1,5 @@
+Imports UI.belmemex.ui
+
 ''' <summary>
 ''' The seat check of a network login (SeatManagement.GetSeatConnectionToken). The data layer is a
 ''' double answering the calls the check makes: the server's db_info (table seats, licensed) and
@@ -84,21 +86,26 @@ Public Class SeatManagementTests
     End Sub
 
     <Fact>
-    Public Sub ASeatReleased_IsRemoved_SoTheAgentLogsInAgain()
+    Public Sub FileExit_ReleasesTheSeat_SoTheAgentLogsInAgain()
         Dim form = NewMainForm()
         Using db As New LoginDatabase
-            Dim released, again As Boolean
+            Dim seats_held As Integer
+            Dim again As Boolean
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim login = LoginTests.OpenLoginDialog(form, db)
                     Assert.True(LoginTests.SignIn(login, LoginDatabase.AgentPassword))
-                    ' As the main window releases it on closing: the agent and its session.
-                    Dim seats = CType(GetField(form, "_seatManagement"), SeatManagement)
-                    released = seats.ReleaseSeat(form.activeSelection.agent.agent_org_site, form.activeSelection.agent.agent_uuid, form.activeSelection.sessionID)
+                    seats_held = CInt(db.Scalar("select count(*) from agent_info"))
+                    ' File > Exit: the main window releases the seat as it closes (its closing handler, joined as its constructor joins it).
+                    AddHandler form.Closing, CType([Delegate].CreateDelegate(GetType(ComponentModel.CancelEventHandler), form, "MainForm_Closing"), ComponentModel.CancelEventHandler)
+                    form.ConstructUIMenus()
+                    form.Show()
+                    CType(form.Menu.MenuItems(0).MenuItems(0), BelmemexMenuItem).PerformClick()
                     again = LoginTests.SignIn(login, LoginDatabase.AgentPassword)
                 End Sub, Function(caption, text) DialogResult.OK)
 
-            Assert.True(released, String.Join(" / ", shown))
+            Assert.Equal(1, seats_held)
+            Assert.False(form.Visible)
             Assert.True(again, String.Join(" / ", shown))
             Assert.Equal(1, CInt(db.Scalar("select count(*) from agent_info")))
         End Using
