@@ -68,7 +68,7 @@ Public Class DatabasePageTests
         ' The tool reads Setup.isn from the folder it starts from: here the test host's.
         Dim setup_isn = Path.Combine(Application.StartupPath, "Setup.isn")
         File.Copy(Path.Combine(ProgramFolder, "Setup.isn"), setup_isn, True)
-        Dim title As String = ""
+        Dim title As String = "", atDetach As String = "", updateShown As Boolean
         Try
             MessageBoxAnswerer.Run(
                 Sub()
@@ -80,6 +80,10 @@ Public Class DatabasePageTests
                         CObj(page).formInitialize(New belmemex.util.ConnectionToken(belmemex.util.ConnectionToken.connectionType.sql, "sa", StandInFixture.Password,
                                                                    "127.0.0.1," & _server.Port, database, True, "1433", "", belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15))
                         page.Show()
+                        ' The older database's page offers Update database and leaves Detach free to press.
+                        Dim detach = page.Controls.Find("detachDBBtn", True)(0)
+                        atDetach = detach.Parent.GetChildAtPoint(New Drawing.Point(detach.Left + detach.Width \ 2, detach.Top + detach.Height \ 2), GetChildAtPointSkip.Invisible).Name
+                        updateShown = page.Controls.Find("updateDBBtn", True)(0).Visible
                         page.GetType.GetMethod("updateDBBtn_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
                     End Using
                 End Sub,
@@ -92,6 +96,8 @@ Public Class DatabasePageTests
         Finally
             File.Delete(setup_isn)
         End Try
+        Assert.True(updateShown)
+        Assert.Equal("detachDBBtn", atDetach)
         Assert.Equal("Database Update - 1040.0.0", title)
         Using c As New SqlConnection(_server.ConnectionString(database)), query As New SqlCommand("select db_version from db_info where version_id = 1039", c)
             c.Open()
