@@ -358,8 +358,11 @@ Public Class Main
 	End Sub
 
 	Private Sub PopulateFieldsWithConnectionToken(ByVal sConnectToken As ConnectionToken)
-		' The imported server fills both the port-test host and the server field.
-		portHostTB.Text = sConnectToken.Server
+		' The imported server fills the server field, and its host and port the port test's.
+		Dim host As String = Nothing, port As Integer
+		ConnectionManager.SplitServer(sConnectToken.Server, host, port)
+		portHostTB.Text = host
+		portTB.Text = port.ToString
 		serverTB.Text = sConnectToken.Server
 		databaseTB.Text = sConnectToken.Database
 

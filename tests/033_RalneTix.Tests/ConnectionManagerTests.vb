@@ -46,7 +46,7 @@ Public Class ConnectionManagerTests
 
         Dim token = _manager.ImportDssFile(path)
 
-        Assert.Equal("127.0.0.1", token.Server)
+        Assert.Equal("127.0.0.1,14330", token.Server)
         Assert.Equal("mcegold_ft", token.Database)
         Assert.Equal("sa", token.Login)
         Assert.True(token.IsSqlAuth)
@@ -101,6 +101,28 @@ Public Class TestConnectionTests
         Assert.Equal(DatabaseAccessStatus.LoginSuccessful, _manager.TestDatabase(Token("master", SqlServerStandIn.StandInFixture.Password)))
         Assert.Equal(DatabaseAccessStatus.LoginFailed, _manager.TestDatabase(Token("master", "wrong")))
         Assert.Equal(DatabaseAccessStatus.InvalidDatabase, _manager.TestDatabase(Token("no_such_db", SqlServerStandIn.StandInFixture.Password)))
+    End Sub
+
+    ''' <summary>
+    ''' File > Import of a connection file that keeps the server's port apart (usePort 1 and port, as the Utility writes it):
+    ''' the window's fields, Test Connection and Run Diagnostic's port rows reach the server at its host and port.
+    ''' </summary>
+    <Fact>
+    Public Sub AnImportedConnectionReachesTheServerAtItsPort()
+        Dim dbc = IO.Path.GetTempFileName()
+        General.WriteUnicodeEncodedXmlFile("<NewDataSet><connectionstring><isSQL>1</isSQL><userid>sa</userid><password>" & SqlServerStandIn.StandInFixture.Password &
+                                           "</password><server>127.0.0.1</server><database>master</database><usePort>1</usePort><port>" & _server.Port & "</port></connectionstring></NewDataSet>", dbc)
+        Dim window As New RalneTix.Main
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim field = Function(name As String) CType(GetType(RalneTix.Main).GetField("_" & name, flags).GetValue(window), Windows.Forms.TextBox).Text
+        GetType(RalneTix.Main).GetMethod("PopulateFieldsWithConnectionToken", flags).Invoke(window, New Object() {_manager.ImportDssFile(dbc)})
+        Dim token = CType(GetType(RalneTix.Main).GetMethod("CreateConnectionToken", flags).Invoke(window, Nothing), ConnectionToken)
+
+        Assert.Equal("127.0.0.1|" & _server.Port, field("portHostTB") & "|" & field("portTB"))
+        Assert.Equal(ServerAccessStatus.ServerLocated, _manager.TestServer(token))
+        Assert.Equal(DatabaseAccessStatus.LoginSuccessful, _manager.TestDatabase(token))
+        Dim sqlPort = _manager.GetDiagnosticResults(token).Tables("Ports").Rows(0)
+        Assert.Equal("127.0.0.1|" & _server.Port & "|True", sqlPort("host") & "|" & sqlPort("port") & "|" & sqlPort("is_open"))
     End Sub
 
 End Class

@@ -33,18 +33,8 @@ Namespace BelmeMex.Diagnostic.Connection
         ''' </summary>
         Public Function TestServer(ByVal sConnectToken As ConnectionToken) As ServerAccessStatus
             Try
-                Dim host As String = sConnectToken.Server.Trim
-                Dim port As Integer = DefaultSqlPort
-                If host.Contains(",") Then
-                    port = CInt(host.Substring(host.IndexOf(",") + 1).Trim)
-                    host = host.Substring(0, host.IndexOf(",")).Trim
-                End If
-                If host.Contains("\") Then
-                    host = host.Substring(0, host.IndexOf("\"))
-                End If
-                If host.StartsWith("tcp:", StringComparison.OrdinalIgnoreCase) Then
-                    host = host.Substring(4)
-                End If
+                Dim host As String = Nothing, port As Integer
+                SplitServer(sConnectToken.Server, host, port)
 
                 Try
                     Dns.GetHostAddresses(host)
@@ -61,6 +51,23 @@ Namespace BelmeMex.Diagnostic.Connection
                 Return ServerAccessStatus.UnresolvedError
             End Try
         End Function
+
+        ''' <summary>The host and SQL port of a server name: the port after a comma in "host,port", else 1433; a named
+        ''' instance ("host\instance") and "tcp:host" give their host.</summary>
+        Public Shared Sub SplitServer(ByVal server As String, ByRef host As String, ByRef port As Integer)
+            host = server.Trim
+            port = DefaultSqlPort
+            If host.Contains(",") Then
+                port = CInt(host.Substring(host.IndexOf(",") + 1).Trim)
+                host = host.Substring(0, host.IndexOf(",")).Trim
+            End If
+            If host.Contains("\") Then
+                host = host.Substring(0, host.IndexOf("\"))
+            End If
+            If host.StartsWith("tcp:", StringComparison.OrdinalIgnoreCase) Then
+                host = host.Substring(4)
+            End If
+        End Sub
 
         Public Function TestDatabase(ByVal sConnectToken As ConnectionToken) As DatabaseAccessStatus
             Return _dbTester.ValidateConnection(sConnectToken)

@@ -15,6 +15,10 @@ Public Class ConnectionToken
         If Not dssDataset Is Nothing Then
             Dim dRow As DataRow = dssDataset.Tables("connectionstring").Select()(0)
             Dim srv As String = CType(dRow("server"), String)
+            ' usePort 1: the server is reached on the file's port (server,port), as the suite's login reads it.
+            If dRow.Table.Columns.Contains("usePort") AndAlso dRow.Table.Columns.Contains("port") AndAlso dRow("usePort").ToString = "1" Then
+                If dRow("port").ToString.Trim <> "" Then srv = srv.Trim & "," & dRow("port").ToString.Trim
+            End If
             Dim db As String = CType(dRow("database"), String)
             Dim usr As String = CType(dRow("userid"), String)
             Dim pwd As String = CType(dRow("password"), String)

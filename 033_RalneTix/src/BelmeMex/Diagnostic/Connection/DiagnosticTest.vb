@@ -47,7 +47,9 @@ Public Class DiagnosticTest
         dSet.Tables.Add(_dbTester.GatherDatabaseInformation(sConnectToken))
 
         _display.IncrementProgressDisplay("Running Port Diagnostic...")
-        dSet.Tables.Add(_portTester.RunDiagnostic(sConnectToken.Server))
+        Dim host As String = Nothing, port As Integer
+        ConnectionManager.SplitServer(sConnectToken.Server, host, port)
+        dSet.Tables.Add(_portTester.RunDiagnostic(host, port))
 
         _display.IncrementProgressDisplay("Testing Connection to BelmeMex Data Center...")
         Dim belmemexSocket As New ConnectionToken("sql.datacenter.example", "DATABASE_NAME", "DATABASE_LOGIN", "DATABASE_PASSWORD", True)

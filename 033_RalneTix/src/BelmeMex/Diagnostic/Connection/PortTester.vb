@@ -63,7 +63,7 @@ Namespace BelmeMex.Diagnostic.Connection
             End Try
         End Function
 
-        Public Function RunDiagnostic(ByVal host As String) As DataTable
+        Public Function RunDiagnostic(ByVal host As String, Optional ByVal sqlPort As Integer = 1433) As DataTable
 
             Dim dT As New DataTable("Ports")
 
@@ -72,7 +72,7 @@ Namespace BelmeMex.Diagnostic.Connection
             dT.Columns.Add(New DataColumn("is_open"))
             dT.Columns.Add(New DataColumn("message"))
 
-            RunPingDiagnosticOnSingleHost(dT, host, 1433)
+            RunPingDiagnosticOnSingleHost(dT, host, sqlPort)
             RunPingDiagnosticOnSingleHost(dT, host, 80)
             RunPingDiagnosticOnSingleHost(dT, host, 8000)
             RunPingDiagnosticOnSingleHost(dT, host, 8001)
