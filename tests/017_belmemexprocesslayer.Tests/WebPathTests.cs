@@ -101,8 +101,9 @@ namespace ProcessLayer.Tests
         /// <summary>
         /// The calls that answered 500 or never reached their route in web-services mode, on one motor: the previous
         /// days of a series before an event, the test history between bounds as the program's callers give them (a
-        /// date in the culture's form, no source filter), the test set-up with the probe row the Add Asset window
-        /// writes, and the fault-zone texts of the motor's warning template.
+        /// date in the culture's form, no source filter), the test set-up with the set-up values and probe row the Add
+        /// Asset window writes (its points with their units and list captions), and the fault-zone texts of the motor's
+        /// warning template.
         /// </summary>
         [Fact]
         public void PreviousSeries_TestHistory_TestSetup_AndFaultZoneTexts_ComeFromTheWebApi()
@@ -112,6 +113,9 @@ namespace ProcessLayer.Tests
             _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, lc_aa_tmp_id, lc_aa_local_as) VALUES (@p0, 1, 'BELMEMEX', 1, 'WEB2', 'Web motor', 3, 1, 78, '0')", motor);
             _p.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, rstat_type_code, asset_org_site) VALUES (@p0, @p1, '2024-01-01', 1, 'WEB2')", motor, line);
             _p.Exec("INSERT INTO ts_probe (UUID, probe_id, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, lc_IsPending) VALUES (@p0, 0, @p1, 'WEB2', 16, 1, 2, 1, 0)", Guid.NewGuid(), motor);
+            // The set-up values the window gives it: its type's global set-up (FillOutTSNumData).
+            foreach (DataRow row in ((DataSet)_p.Pdl.getTestSetupBelmeMexGlobal("1")).Tables["q_belmemex_ts_data_by_belmemex_global"].Rows)
+                _p.Exec("INSERT INTO ts_asset_num_data (UUID, ts_id, asset_UUID, asset_org_site, data_value, rstat_type_code, lc_IsPending) VALUES (@p0, @p1, @p2, 'WEB2', @p3, 1, 0)", Guid.NewGuid(), row["ts_id"], motor, row["data_value"]);
             foreach (var (at, value) in new[] { ("2024-06-01 08:00:00", 10.0), ("2024-06-02 08:00:00", 11.0), ("2024-06-02 16:00:00", 13.0), ("2024-06-04 09:00:00", 20.0) })
                 _p.Exec("INSERT INTO time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) VALUES (@p0, @p1, 5, 1, 13, @p2)", at, motor, value);
             foreach (string at in new[] { "2024-03-01 10:00:00", "2024-05-01 10:00:00" })
@@ -130,6 +134,10 @@ namespace ProcessLayer.Tests
             var setup = web.TestSetup.getAssetTSSSummary("WEB2", motor.ToString());
             Assert.Equal(1, (int)setup.Message.Success);
             Assert.Equal("16", (string)((System.Collections.IEnumerable)setup.TSProbes).Cast<dynamic>().Single().TSTestType.TestTypeID);
+            var points = ((System.Collections.IEnumerable)setup.TS.oTestSetupAttribute).Cast<dynamic>().ToDictionary(a => (string)a.Tag,
+                a => (string)a.TSValueContent.value + "|" + (string)a.TSValueContent.TSUnitType.Tag + "|" + (string)a.TSValueContent.TSUnitType.BELMEMEXTag);
+            Assert.Equal("0||Phase to Ground", points["Phase Configuration"]);
+            Assert.Equal("40|Degrees C|", points["Ambient Temperature"]);
 
             var texts = web.FaultZoneMessage.getFaultZoneMessage("WEB2", motor.ToString(), "1");
             Assert.Equal(1, (int)texts.Success);
