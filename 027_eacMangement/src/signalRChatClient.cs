@@ -7,7 +7,9 @@ namespace eacMangement
     /// The console's connection to the EAC's SignalR hub ("EACHub" on the hub process SignalRSelfHost). Each command goes
     /// out as a BOD (eacDefinitions.bodInterface) through the hub's methods Send (every client), SendToOthers (every
     /// client but this one) and SendToClient (one client by its connection id); the hub hands it on through the
-    /// clients' method addMessage, whose text is given to the callback.
+    /// clients' method addMessage, whose text is given to the callback. A send does not wait for the hub's answer: the
+    /// client hands the messages that come before it to the callback on its own thread, where the console marshals them to
+    /// its window's thread (Invoke), the thread the send is made from.
     /// </summary>
     public class signalRChatClient
     {
@@ -47,17 +49,17 @@ namespace eacMangement
 
         public void sendToAllClient(string interfaceName, string noun)
         {
-            _hub.Invoke("Send", buildMessage(interfaceName, noun)).Wait();
+            _hub.Invoke("Send", buildMessage(interfaceName, noun));
         }
 
         public void SendToOtherClients(string interfaceName, string noun)
         {
-            _hub.Invoke("SendToOthers", buildMessage(interfaceName, noun)).Wait();
+            _hub.Invoke("SendToOthers", buildMessage(interfaceName, noun));
         }
 
         public void SendToSpecificClient(string clientId, string interfaceName, string noun)
         {
-            _hub.Invoke("SendToClient", clientId, buildMessage(interfaceName, noun)).Wait();
+            _hub.Invoke("SendToClient", clientId, buildMessage(interfaceName, noun));
         }
 
         /// <summary>A noun that is already a whole BOD of this interface goes as it is; any other is wrapped.</summary>

@@ -82,6 +82,33 @@ namespace eacMangement.Tests
             }
         }
 
+        /// <summary>
+        /// Get EAM Status and Get Task Status on an EAM's context menu go to every client of the hub, the console itself
+        /// among them: the console stays responsive and shows each answer in its log.
+        /// </summary>
+        [Fact]
+        public void EamMenusStatusCommandsShowTheirAnswerInTheLog()
+        {
+            string log = "";
+            FormsTestSupport.MessageBoxAnswerer.Run(() =>
+            {
+                using (var form = _eac.NewConsole())
+                {
+                    form.Show();
+                    var tree = Field<TreeView>(form, "mainTV");
+                    var eam = tree.Nodes[0].Nodes[0];
+                    Call(form, "eamTreeNode_NodeMouseClick", tree, new TreeNodeMouseClickEventArgs(eam, MouseButtons.Right, 1, eam.Bounds.X + 2, eam.Bounds.Y + 2));
+                    Field<ToolStripMenuItem>(form, "getEAMStatusToolStripMenuItem").PerformClick();
+                    Field<ToolStripMenuItem>(form, "getTaskStatusToolStripMenuItem").PerformClick();
+                    var rtb = Field<RichTextBox>(form, "mainRTB");
+                    for (int i = 0; i < 50 && !(rtb.Text.Contains(EacConsoleFixture.Eam1) && rtb.Text.Contains("77548106")); i++) { Thread.Sleep(100); Application.DoEvents(); }
+                    log = rtb.Text;
+                }
+            }, (caption, text) => DialogResult.OK, null, 30000);
+            Assert.Contains(EacConsoleFixture.Eam1, log);
+            Assert.Contains("77548106-2831-49D7-9B78-057C10291EB3", log);
+        }
+
         /// <summary>The console's tree, read from the EAC's local database at its start: the EAC (its alias and site) over the
         /// EAMs linked to it.</summary>
         [Fact]
