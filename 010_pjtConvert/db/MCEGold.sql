@@ -2982,3 +2982,10 @@ GO
 INSERT INTO [dbo].[ts_belmemex_global] ([belmemex_g_ts_id], [belmemex_as_type_id], [by_agent_uuid]) VALUES (3, 3, '00000000-0000-0000-0000-000000000001'), (4, 4, '00000000-0000-0000-0000-000000000001')
 INSERT INTO [dbo].[ts_belmemex_global_num_data] ([belmemex_g_ts_id], [ts_id], [data_value]) VALUES (1, 1, 500), (1, 2, 60), (1, 3, 1), (1, 4, 1), (1, 5, 0), (1, 6, 0), (1, 7, 0), (1, 8, 0), (1, 9, 60), (1, 10, 1), (1, 11, 1), (1, 12, 0), (1, 13, 0), (1, 14, 0), (1, 15, 0), (1, 16, 60), (1, 17, 1), (1, 18, 60), (1, 19, 1), (1, 20, 60), (1, 21, 1), (1, 22, 60), (1, 23, 1), (1, 24, 60), (1, 25, 1), (1, 26, 60), (1, 27, 1), (1, 28, 1), (1, 29, 15), (1, 30, 60), (1, 32, 60), (1, 33, 60), (1, 34, 1), (1, 35, 0), (1, 36, 1), (1, 37, 0), (1, 38, 15), (1, 39, 1), (1, 40, 1), (1, 41, 0), (1, 42, 0), (1, 43, 1), (1, 44, 0), (1, 45, 1), (1, 50, 60), (1, 701, 500), (1, 702, 40), (1, 703, 60), (1, 704, 500), (1, 705, 40), (1, 706, 60), (1, 707, 500), (3, 31, 60), (4, 708, 500), (4, 709, 40), (4, 710, 60), (4, 711, 500), (4, 712, 40), (4, 713, 60), (4, 714, 12)
 GO
+-- The named values of the message characteristics (q_belmemex_msg_value_list: msg_value_id the ordering_seq, msg_value the
+-- data_value), by which the Message Center shows a diagnostic note's section and test (043 FormNotes.GetDynamicDisplay, 025
+-- MessageCenter): 1 the sections by belmemex_as_sect_id and 2 the test types by test_type_id, named as the compose window
+-- offers them (FormCompose: q_belmemex_section_by_asset_id, q_belmemex_test_type_by_asset_section).
+INSERT INTO [dbo].[ref_belmemex_msg_values] ([belmemex_msg_nc_type_id], [data_value], [ordering_seq]) SELECT 1, [ref_belmemex_section].[belmemex_as_sect_name], [ref_belmemex_as_sect_type].[belmemex_as_sect_id] FROM [dbo].[ref_belmemex_as_sect_type] INNER JOIN [dbo].[ref_belmemex_section] ON [ref_belmemex_as_sect_type].[ref_belmemex_as_sect_id] = [ref_belmemex_section].[ref_belmemex_as_sect_id]
+INSERT INTO [dbo].[ref_belmemex_msg_values] ([belmemex_msg_nc_type_id], [data_value], [ordering_seq]) SELECT 2, [test_name], [test_type_id] FROM [dbo].[ref_belmemex_test_type]
+GO

@@ -94,8 +94,8 @@ Public Class MessagingTests
             Assert.Empty(shown)
             Assert.Equal({"Bearing noise"}, listed)
             Assert.Equal("Noise at 3 kHz on the drive end.", body)
-            ' The section (1, the stator) and the test (13, the power test) saved with the note, as its characteristics 1 and 2.
-            Assert.Equal("1 13", section_and_test)
+            ' The section and the test saved with the note (its characteristics 1 and 2, by their ids), shown by the names offered.
+            Assert.Equal("Stator Power", section_and_test)
             Assert.Equal({Path.GetFileName(attachment)}, attachments)
             Assert.Equal("spectrum at 3 kHz", temp_copy)
             Assert.Equal(Path.GetFileName(attachment), question_asked)
