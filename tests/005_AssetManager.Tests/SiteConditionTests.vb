@@ -65,7 +65,7 @@ Public Class SiteConditionTests
 
             Assert.Empty(shown)
             ' Motor 1 once, with its folder and its last MCE and EMAX tests; not Motor 2 (Good).
-            Assert.Equal({"Motor 1|Severe|Line 5|03/02/2024 10:00:00|03/01/2024 10:00:00"}, listed)
+            Assert.Equal({"Motor 1|Severe|Line 5|2024-03-02 10:00:00.000|2024-03-01 10:00:00.000"}, listed)
         End Using
     End Sub
 
@@ -106,7 +106,7 @@ Public Class SiteConditionTests
 
             Assert.Empty(shown)
             Assert.Equal({"Motor 1|Good|Line 5|"}, not_tested)
-            Assert.Equal({"Motor 2|Not Assigned|Line 5|03/01/2024 10:00:00"}, no_condition)
+            Assert.Equal({"Motor 2|Not Assigned|Line 5|2024-03-01 10:00:00.000"}, no_condition)
         End Using
     End Sub
 

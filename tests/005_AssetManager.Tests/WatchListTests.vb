@@ -29,6 +29,9 @@ Public Class WatchListTests
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.createWatchlist)
             Dim folder = program.NewFolder("Line 5")
             Dim asset_uuid = program.NewAsset("Motor 3", folder)
+            ' The motor has a saved EMAX test.
+            program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, lc_test_status, UUID, rstat_type_code) values (@asset, '2024-03-01 10:00:00', 13, 1, @site, 2, 1, @uuid, 1)",
+                         "@asset", Guid.Parse(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid)
             GiveWarningReference(program)
             SignInOnTheSite(program)
             Dim after_add As String() = Nothing, read_back As String() = Nothing, after_remove As String() = Nothing, saved_items As String = Nothing
@@ -93,6 +96,9 @@ Public Class WatchListTests
             Assert.Single(read_back)
             Assert.Contains("|Motor 3|", read_back(0))
             Assert.Contains("Motor 3", printed)
+            ' Its last EMAX test, in the list and in the report.
+            Assert.Contains("|03/01/2024 10:00:00|No MCE|", read_back(0))
+            Assert.Contains("03/01/2024 10:00:00", printed)
             Assert.Contains("Line 5 motors", printed)
             Assert.Contains("Checked on the round", printed)
             Assert.Empty(after_remove)

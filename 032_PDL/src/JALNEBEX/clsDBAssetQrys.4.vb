@@ -272,7 +272,7 @@ Partial Public Class clsDBAssetQrys
         End If
 
         ' FINAL QUERY AND EXECUTION
-        q_string = "SELECT MAX(BelmeMex_test_event.gmt_event) AS 'Latest_Test_Date', " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM health_level_type " & _
+        q_string = "SELECT CONVERT(varchar(30), MAX(BelmeMex_test_event.gmt_event), 121) AS 'Latest_Test_Date', " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM health_level_type " & _
         " INNER JOIN asset ON health_level_type.health_lev_type_code=asset.lc_health_level_id " & _
         " INNER JOIN BelmeMex_test_event ON asset.UUID = BelmeMex_test_event.asset_UUID " & _
         " INNER JOIN ref_BelmeMex_tech_class ON BelmeMex_test_event.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id " & _
