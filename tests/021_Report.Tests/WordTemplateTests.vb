@@ -88,10 +88,28 @@ Public Class WordTemplateTests
         Assert.False(File.Exists(saved))
     End Sub
 
+    ''' <summary>"Word Report Templates" on the installed layout lists the user-defined templates' folder without an error.</summary>
+    <Fact>
+    Public Sub WordReportTemplates_ListTheInstalledUserDefinedFolder()
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim report As ReportComponent = _db.Component()
+                report.Ref.methodInterface("showreportselection", Nothing)
+                Dim window As Form = report.MainWindow.Children.Single()
+                Try
+                    Dim list As ListBox = CType(window.Controls.Find("reportLB", True).Single(), ListBox)
+                    list.SelectedIndex = list.Items.IndexOf("Word Report Templates")
+                Finally
+                    window.Close()
+                End Try
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        Assert.Empty(shown)
+    End Sub
+
     ''' <summary>The template the Word add-in's example writes (Word's part), in the user-defined templates folder.</summary>
     Friend Shared Function TemplateWrittenByTheAddIn() As String
         Dim templates As String = Path.Combine(ReportComponent.ProgramBin, "Templates", "WordTemplates", "UserDefined")
-        Directory.CreateDirectory(templates)
         Dim template As String = Path.Combine(templates, "020_template.docx")
         Dim example As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(ReportComponent.RepoRoot, "install", "WordAddIn", "MCEGoldAddInExample.exe"))
         Assert.Equal(0, CInt(example.EntryPoint.Invoke(Nothing, New Object() {New String() {template}})))
