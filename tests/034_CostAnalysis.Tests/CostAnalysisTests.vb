@@ -166,13 +166,27 @@ Public Class CostAnalysisTests
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
             Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
+            ' At 0.08 per kWh, with a demand charge of 10 per kW in each of 12 months.
+            Dim existing = MainWindow.GetField(form, "CAO").ExistingAsset
+            existing.EnergyProfile.EnergyPrice = 0.08
+            existing.EnergyProfile.MonthlyDemand = 10
+            existing.EnergyProfile.PeakDemandMonths = 12
             Dim tabs As TabControl = MainWindow.Member(form, "tc_MotorReplacementTabControl")
             tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).First(Function(p) p.Name = "tp_costanalysis")
             Dim shown = MessageBoxAnswerer.Run(Sub() CType(MainWindow.Member(form, "btnPrintReport"), Button).PerformClick(), Function(c, t) DialogResult.OK)
             Assert.Empty(shown)
             Dim preview = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormReportPreview")
             Assert.Equal("Cost Analysis", preview.Text)
+            Dim html = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".html")
+            MainWindow.Member(preview, "Viewer1").Report.exportHTML(html)
             preview.Close()
+            Dim printed = Net.WebUtility.HtmlDecode(File.ReadAllText(html))
+            File.Delete(html)
+            ' The motor and its energy figures as the Cost Analysis tab shows them (price, demand, months, kWh, charges, cost).
+            Assert.Contains("Pump motor 50 HP", printed)
+            Dim figures = CType(MainWindow.Member(form, "pnlExistingCostAnalysis"), Control).Controls.Cast(Of Control).Select(Function(c) c.Text).ToList()
+            Assert.Contains(figures, Function(figure) figure.EndsWith("32,709.23"))
+            Assert.All(figures, Sub(figure) Assert.Contains(figure, printed))
         End Using
     End Sub
 
