@@ -2,7 +2,7 @@ Imports belmemex.util
 
 ''' <summary>
 ''' The caller sets pdo, AssetUUID and AssetOrgSite before FormIntialize, then reads IsOK,
-''' SectionID, LocationID and TechClassID once the dialog is hidden.
+''' SectionID, LocationID and TechClassID once the dialog has closed.
 ''' </summary>
 Public Class FormDataImportSettings
     Private _sectionID As Integer
@@ -199,8 +199,8 @@ Public Class FormDataImportSettings
     End Sub
 
     Private Sub ButtonCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonCancel.Click
-        ' IsOK stays False; hiding keeps the properties readable.
-        Me.Hide()
+        ' IsOK stays False; closing ends the dialog and keeps the properties readable (the caller disposes the form).
+        Me.Close()
 
     End Sub
 
@@ -225,6 +225,6 @@ Public Class FormDataImportSettings
 
     Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles ButtonOK.Click
         Me._isOK = True
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class

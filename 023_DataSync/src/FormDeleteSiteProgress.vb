@@ -134,8 +134,8 @@ Public Class FormDeleteSiteProgress
 
     End Try
 
-    ' The form is only hidden here, not closed or disposed.
-    Me.Hide()
+    ' Closing ends the dialog; the caller disposes the form.
+    Me.Close()
 
   End Sub
 

@@ -112,19 +112,19 @@ Partial Public Class FormImportExportProgress
         Next
         ' Opens the export folder only after every row has been handed to the export.
         System.Diagnostics.Process.Start("explorer.exe", SavePath)
-        ' Each run mode disposes the form itself once its work returns.
-        MyBase.Dispose()
+        ' Each run mode ends the dialog (closes the form) once its work returns.
+        Me.Close()
     End Sub
 
     Sub getSingleAssetMergeData()
         Dim ie As Object = New clsImportExport(_ui, assemblyLocation, _pdo)
         ie.belmemexSingleAssetMerge(dsAssetMerge, Me, refreshWindows)
-        MyBase.Dispose()
+        Me.Close()
     End Sub
     Sub getSingleAssetImportDataFromXML()
         Dim ie As Object = New clsImportExport(_ui, assemblyLocation, _pdo)
         ie.importAsssetFromXML(SavePath, Me)
-        MyBase.Dispose()
+        Me.Close()
     End Sub
 
 
@@ -167,7 +167,7 @@ Partial Public Class FormImportExportProgress
     End Sub
 
     Private Sub closeBtn_Click(sender As Object, e As EventArgs) Handles closeBtn.Click
-        MyBase.Dispose()
+        Me.Close()
     End Sub
 
     Private Sub cancelBtn_Click(sender As Object, e As EventArgs) Handles cancelBtn.Click

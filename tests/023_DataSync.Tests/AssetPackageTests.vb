@@ -32,7 +32,7 @@ Public Class AssetPackageTests
                 Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
                 Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Export Asset...")
 
-                Dim boxes = WithFileDialog(package, Sub() item.PerformClick())
+                Dim boxes = WithFileDialog(program, package, Sub() item.PerformClick())
 
                 Assert.Equal({"Single Asset Export|Single Asset Export has completed successfully!"}, boxes)
                 ' The package as the import reads it: each table's schema (.pdd) and data (.pdx), the version header.
@@ -97,7 +97,7 @@ Public Class AssetPackageTests
                     .asset_segment_uuid = program.VirtualSegment.ToString
                     .belmemex_as_type_id = "1"
                 End With
-                Assert.Equal({"Single Asset Export|Single Asset Export has completed successfully!"}, WithFileDialog(package, Sub() DataSyncMenu(program, "Export Asset...").PerformClick()))
+                Assert.Equal({"Single Asset Export|Single Asset Export has completed successfully!"}, WithFileDialog(program, package, Sub() DataSyncMenu(program, "Export Asset...").PerformClick()))
 
                 ' Off the network the tester works on its local database (its site's folder down-synced before).
                 Dim folder = Guid.NewGuid
@@ -115,7 +115,7 @@ Public Class AssetPackageTests
                     .segment_uuid = folder.ToString
                     .name = "Plant"
                 End With
-                Dim boxes = WithFileDialog(package, Sub() DataSyncMenu(program, "Import Asset...").PerformClick())
+                Dim boxes = WithFileDialog(program, package, Sub() DataSyncMenu(program, "Import Asset...").PerformClick())
 
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
                 Assert.Equal("Pump A", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", asset))
@@ -155,7 +155,7 @@ Public Class AssetPackageTests
                     .name = "Plant"
                 End With
 
-                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+                Dim boxes = WithFileDialog(program, xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
 
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Single Asset Import|Single Asset Import has completed successfully!"}, boxes)
                 Dim asset = program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select a.UUID from asset a join asset_on_segment s on s.asset_UUID = a.UUID where a.user_tag_ident = 'Fan B' and s.segment_uuid = @sg", "@sg", program.VirtualSegment)
@@ -188,7 +188,7 @@ Public Class AssetPackageTests
                     .name = "Plant"
                 End With
 
-                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+                Dim boxes = WithFileDialog(program, xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
 
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|Please check your XML entries."}, boxes)
                 Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where user_tag_ident = 'Fan C'")))
@@ -215,7 +215,7 @@ Public Class AssetPackageTests
                 End With
                 Dim assets_before = CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset"))
 
-                Dim boxes = WithFileDialog(xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
+                Dim boxes = WithFileDialog(program, xml_file, Sub() DataSyncMenu(program, "Import XML Asset...").PerformClick())
 
                 Assert.Equal({"Single Asset Import|Do you want to Import Asset into this Location - Plant", "Missing XML Entry|Please check your XML entries."}, boxes)
                 Assert.Equal(assets_before, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset")))
@@ -231,13 +231,13 @@ Public Class AssetPackageTests
     End Function
 
     ''' <summary>
-    ''' Runs the action on a UI thread that answers the file dialog with file_name and every message box with Yes/OK;
-    ''' gives the message boxes shown; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has
+    ''' Runs the action on a UI thread, over the program's main window shown, that answers the file dialog with file_name and every message box with Yes/OK;
+    ''' gives the message boxes shown, once the main window is usable again; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has
     ''' been open a second. It opens in an empty folder of the tests' own.
     ''' </summary>
-    Friend Shared Function WithFileDialog(file_name As String, action As Action, Optional window As String = Nothing, Optional ok_button As String = Nothing) As List(Of String)
+    Friend Shared Function WithFileDialog(program As ProgramBehindTheCheck, file_name As String, action As Action, Optional window As String = Nothing, Optional ok_button As String = Nothing) As List(Of String)
         MessageBoxAnswerer.OpenFileDialogsIn(Path.Combine(Path.GetDirectoryName(file_name), "023_file_dialog"))
-        Return MessageBoxAnswerer.Run(
+        Dim boxes = MessageBoxAnswerer.Run(
             Sub()
                 Dim ticks As New Dictionary(Of Form, Integer)
                 Dim timer As New Timer With {.Interval = 100}
@@ -260,12 +260,15 @@ Public Class AssetPackageTests
                     End Sub
                 timer.Start()
                 Try
+                    program.Form.Show()
                     action()
                 Finally
                     timer.Dispose()
                 End Try
             End Sub,
             Function(caption, text) If(text.StartsWith("Do you want"), DialogResult.Yes, DialogResult.OK))
+        Assert.True(program.Form.Enabled, "the main window stayed disabled")
+        Return boxes
     End Function
 
 End Class

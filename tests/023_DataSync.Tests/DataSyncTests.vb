@@ -36,9 +36,13 @@ Public Class DataSyncTests
             program.Form.activeSelection.site.site_code = ProgramBehindTheCheck.SiteCode
             program.Form.activeSelection.site.site_name = "Plant"
 
-            Dim boxes = MessageBoxAnswerer.Run(Sub() item.PerformClick(), Function(caption, text) DialogResult.Yes)
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   program.Form.Show()
+                                                   item.PerformClick()
+                                               End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"Delete Site|You are about to delete Site Plant. THIS WILL DELETE ALL THE DATA TIED TO THAT SITE. Do you wish to continue?"}, boxes)
+            Assert.True(program.Form.Enabled, "the main window stayed disabled")
             Assert.Equal(3L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select rstat_type_code from site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from agent_on_site where site_code = @site", "@site", ProgramBehindTheCheck.SiteCode)))
         End Using
@@ -59,10 +63,13 @@ Public Class DataSyncTests
             table.Rows.Add(ProgramBehindTheCheck.SiteCode, target, 1, "BELMEMEX", 1, ProgramBehindTheCheck.SiteCode, program.VirtualSegment.ToString,
                            ProgramBehindTheCheck.SiteCode, source, 1, "BELMEMEX", 1)
 
-            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Form.getComponentRef("DataSync").methodInterface("pdmasingleassetmerge", merge),
-                                               Function(caption, text) DialogResult.Yes)
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   program.Form.Show()
+                                                   program.Form.getComponentRef("DataSync").methodInterface("pdmasingleassetmerge", merge)
+                                               End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"Single Asset Merge|Complete."}, boxes)
+            Assert.True(program.Form.Enabled, "the main window stayed disabled")
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select count(*) from asset where UUID = @a", "@a", source)))
             Assert.Equal("Pump B", program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select user_tag_ident from asset where UUID = @a", "@a", target))
         End Using

@@ -37,7 +37,7 @@ Public Class MIT1020ImportTests
                 Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
                 Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Import MIT1020 PI/DA...")
 
-                Dim boxes = AssetPackageTests.WithFileDialog(csv_file, Sub() item.PerformClick(), "FormDataImportSettings", "ButtonOK")
+                Dim boxes = AssetPackageTests.WithFileDialog(program, csv_file, Sub() item.PerformClick(), "FormDataImportSettings", "ButtonOK")
 
                 Assert.Equal({"Megger MIT1020 Import|Do you want to Import MIT1020 Data into this Asset - Motor 2", "PI Data Import|PI data import completed"}, boxes)
                 ' The PI test of the stator: its set-up voltage, its length (three readings, one each 5 s) and the readings.
