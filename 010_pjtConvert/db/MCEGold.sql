@@ -516,6 +516,7 @@ CREATE TABLE [dbo].[belmemex_calibration_values] (
     [tester_id] varchar(32) NOT NULL,
     [date_calibrated] datetime NOT NULL,
     [data_value] image NULL,
+    [gmt_uploaded] datetime NULL DEFAULT (getutcdate()),
     CONSTRAINT [PK_belmemex_calibration_values] PRIMARY KEY CLUSTERED ([tester_id], [date_calibrated])
 ) ON [PRIMARY]
 GO

@@ -37,4 +37,43 @@ Public Class CalibrationSyncTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ACalibrationFileUploadedInTheCalibrationFilesWindowShowsItsTestersUploadAndHistory()
+        Dim cal_file = Path.Combine(Path.GetTempPath(), "mcecal-" & Guid.NewGuid.ToString("N") & ".xml")
+        Dim file As New DataSet("MCECal")
+        Dim values = file.Tables.Add("Cal_Values")
+        For Each column In {"TesterID", "DATE_TIME", "Cal_Val_1"}
+            values.Columns.Add(column)
+        Next
+        values.Rows.Add("Z300", "2024-05-06 07:08:09", "1.02")
+        file.WriteXml(cal_file)
+        Try
+            Using program As New ProgramBehindTheCheck()
+                program.Form.ConstructUIMenus()
+                Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+                Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Calibration Files...")
+                Dim uploaded As String = Nothing, history As String() = Nothing
+                ' The window from the menu; Upload Cal File with the file; the tester chosen in the list.
+                Dim boxes = AssetPackageTests.WithFileDialog(program, cal_file,
+                    Sub()
+                        item.PerformClick()
+                        Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FormCalFileManager")
+                        CType(ProgramBehindTheCheck.Member(window, "btnUploadCalFile"), Button).PerformClick()
+                        CType(ProgramBehindTheCheck.Member(window, "lvTesterIds"), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "Z300").Selected = True
+                        uploaded = CType(ProgramBehindTheCheck.Member(window, "lblLastUploaded"), Label).Text
+                        history = CType(ProgramBehindTheCheck.Member(window, "lvHistory"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+                    End Sub)
+
+                Assert.Empty(boxes)
+                Dim stored = CDate(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select gmt_uploaded from belmemex_calibration_values where tester_id = 'Z300'"))
+                Assert.InRange(stored, DateTime.UtcNow.AddMinutes(-5), DateTime.UtcNow.AddMinutes(1))
+                Dim shown = Global.belmemex.util.BelmemexTimeZoneInformation.FormatDisplayDateTime(Global.belmemex.util.BelmemexTimeZoneInformation.convertDateTime(True, Global.belmemex.util.BelmemexTimeZoneInformation.CurrentTimeZone, stored))
+                Assert.Equal("Last Updated: " & shown, uploaded)
+                Assert.Equal({shown}, history)
+            End Using
+        Finally
+            IO.File.Delete(cal_file)
+        End Try
+    End Sub
+
 End Class
