@@ -235,6 +235,28 @@ Public Class AccountJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ASiteIsCreatedFromTheMainProgramsAccountsMenuInTheNetworkDesktop()
+        ' The server's licence (db_info) holds its licensed sites, as its server key writes them: the wizard's site count reads them.
+        Using program As New ProgramBehindTheCheck(mode:=Global.belmemex.util.AppMode.NetworkDesktop)
+            program.Form.ConstructUIMenus()
+            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Accounts")
+            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Create Site...")
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    item.PerformClick()
+                    Dim wizard = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmCreateSiteWizard")
+                    Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Depot"
+                    Click(wizard, "btnCreate")
+                    Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible, "last page not shown")
+                    Click(wizard, "btnCancel")
+                End Sub, Function(caption, text) DialogResult.OK)
+            Assert.Empty(boxes)
+            Dim site = CStr(program.Scalar("select site_code from site where user_tag_ident = 'Depot' and rstat_type_code = 1 and enterprise_id = 1008"))
+            Assert.NotNull(site)
+        End Using
+    End Sub
+
     Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
         For Each c As Control In parent.Controls
             Yield c

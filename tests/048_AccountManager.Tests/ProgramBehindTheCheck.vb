@@ -18,9 +18,9 @@ Public NotInheritable Class ProgramBehindTheCheck
     Public ReadOnly AgentUuid As Guid = Guid.NewGuid
     Private ReadOnly _registryStream As MemoryStream
 
-    ''' <summary>password_policy: the server's password requirements (db_info.acm_data_value), "" for none.</summary>
-    Public Sub New(Optional password_policy As String = "")
-        MyBase.New(UIMode.AccountManager)
+    ''' <summary>password_policy: the server's password requirements (db_info.acm_data_value), "" for none; mode: the application mode (NetworkDesktop: the main program started without -am, registry Req\mcegold.reg).</summary>
+    Public Sub New(Optional password_policy As String = "", Optional mode As Global.belmemex.util.AppMode = Global.belmemex.util.AppMode.AccountManager)
+        MyBase.New(If(mode = Global.belmemex.util.AppMode.AccountManager, UIMode.AccountManager, UIMode.MCEGold))
         _server.CreateDatabaseWithSchema(DatabaseName)
         ' The logged-in administrator, the site, the account roles and the server's settings.
         Dim virtual_segment = Guid.NewGuid
@@ -41,7 +41,7 @@ Public NotInheritable Class ProgramBehindTheCheck
         ' The program's steps before and after the check (BehindTheCheck, linked from the main program's tests), from the
         ' command line -am (ParseCommandLineArgs).
         SetField(Form, "_frmSplash", New Global.UI.SplashScreen)
-        LoadComponents(Form, UIMode.AccountManager)
+        LoadComponents(Form, If(mode = Global.belmemex.util.AppMode.AccountManager, UIMode.AccountManager, UIMode.MCEGold))
         _registryStream = RegistryStream(Form)
         ' The component keeps its open windows and its selection in shared fields, one account manager a process: a
         ' further main window in this test process starts them afresh, as a new process would.
@@ -57,14 +57,14 @@ Public NotInheritable Class ProgramBehindTheCheck
         dss.Tables("serial").Rows.Add("1001")
         dss.Tables.Add("enterprise_info").Columns.Add("id")
         dss.Tables("enterprise_info").Rows.Add("1008")
-        PassCheck(Form, Global.belmemex.util.AppMode.AccountManager, dss)
+        PassCheck(Form, mode, dss)
 
         ' What the login gives: the agent and the data layer's connection to the database.
         Form.activeSelection.agent.agent_uuid = AgentUuid.ToString
         Form.activeSelection.agent.agent_org_site = SiteCode
         Form.activeSelection.site.site_code = SiteCode
-        Pdl.inititializePDO(Global.belmemex.util.AppMode.AccountManager, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
-        Invoke(Form, "InitializeLocalPdo", Global.belmemex.util.AppMode.AccountManager, Nothing)
+        Pdl.inititializePDO(mode, Nothing, Nothing, ProgramFolder, StandInToken(_server, DatabaseName))
+        Invoke(Form, "InitializeLocalPdo", mode, Nothing)
     End Sub
 
     ''' <summary>The start-up components of the registry file, as the constructor starts them after the log-in.</summary>
