@@ -158,7 +158,8 @@ Public Class AddAssetTests
 
     ''' <summary>
     ''' Add Asset From Model from the Assets menu, a folder chosen in the navigator: the new asset goes into that folder (was
-    ''' refused with "You must first select an asset!"), and Manage Models, its model chosen, lists it on its Assets tab.
+    ''' refused with "You must first select an asset!") with its model's nameplate, test setup and warning limits (Edit Asset
+    ''' opens on them), and Manage Models, its model chosen, lists it on its Assets tab.
     ''' </summary>
     <Fact>
     Public Sub AddAssetFromModel_FromTheAssetsMenuOnAFolder_IsSavedThereAndListedUnderItsModel()
@@ -169,6 +170,7 @@ Public Class AddAssetTests
             Dim folder = program.NewFolder("Line 11")
             Dim listed As String() = Nothing
             Dim location As String = Nothing
+            Dim nameplate_hp As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim manager = ModelManagerTests.OpenManageModels(program)
@@ -184,6 +186,9 @@ Public Class AddAssetTests
                     CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = "Fan 11"
                     location = CType(ProgramBehindTheCheck.Member(window, "AssetLocationTextbox"), TextBox).Text
                     ProgramBehindTheCheck.Click(window, "ButtonOk")
+                    ' Edit Asset on the new asset opens its nameplate with the model's horsepower.
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Fan 11", "Edit Asset")
+                    nameplate_hp = ProgramBehindTheCheck.OpenForm("FormNamePlateChild")?.Controls.Find(program.HorsepowerCode, True).Single().Text
                     assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Models...").PerformClick()
                     Application.DoEvents()
                     manager = ProgramBehindTheCheck.OpenForm("FormManageModels")
@@ -200,6 +205,14 @@ Public Class AddAssetTests
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
             ' Manage Models loads the model's tabs through to its asset list (it stopped at the first, empty, technology's warning tab).
             Assert.Equal({"Fan 11"}, listed)
+            ' The asset has the model's nameplate, test setup and warning limits (it had none of them, and Edit Asset opened nothing).
+            Assert.Equal("75", nameplate_hp)
+            Assert.Equal(75.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)))
+            For Each pair In {"ts_asset_num_data|ts_user_global_num_data", "ts_test_location|ts_user_test_location"}
+                Dim tables = pair.Split("|"c)
+                Assert.Equal(CLng(program.Scalar("select count(*) from " & tables(1) & " u join model m on m.lc_ts_tmp_id = u.user_g_ts_id")), CLng(program.Scalar("select count(*) from " & tables(0) & " where asset_UUID = @uuid", "@uuid", asset_uuid)))
+            Next
+            Assert.Equal(CType(program.Scalar("select g.data_value from aa_user_global g join model m on m.lc_aa_tmp_id = g.user_g_aa_id"), Byte()), CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", asset_uuid), Byte()))
         End Using
     End Sub
 

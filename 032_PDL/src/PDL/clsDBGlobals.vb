@@ -347,8 +347,35 @@ Public Class clsDBGlobals
         Return keys
     End Function
 
+    ''' <summary>
+    ''' InsertAsset, then each new asset takes what its model (the asset_model link) holds: its manufacturer, model and
+    ''' revision numbers, nameplate values, test setup (numeric values, probes, test locations) and warning limits.
+    ''' </summary>
     Public Function InsertAssetByModel(ByVal sql_connection As SqlConnection, ByVal data_dataset As DataSet, ByVal def_dataset As DataSet, ByVal table_and_keys(,) As String, ByVal foreign_keys(,) As String, ByVal meas_loc_site As String, ByVal use_transaction As Boolean) As Object
-        Return InsertAsset(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, meas_loc_site, use_transaction)
+        Dim keys As Object = InsertAsset(sql_connection, data_dataset, def_dataset, table_and_keys, foreign_keys, meas_loc_site, use_transaction)
+        Const model_of_asset As String = " INNER JOIN asset_model am ON am.asset_UUID = @asset_uuid INNER JOIN model m ON m.model_id = am.model_id AND m.model_db_site = am.model_db_site AND m.model_db_id = am.model_db_id "
+        Const asset_stamp As String = "a.asset_org_site, a.gmt_last_updated, a.last_upd_db_site, a.last_upd_db_id, 1, a.lc_IsPending FROM asset a"
+        Dim copies() As String = {
+            "UPDATE asset SET lc_manu_id = m.lc_manu_id, model_number = m.lc_model_number, revision_number = m.lc_revision_number FROM asset" & model_of_asset & "WHERE asset.UUID = @asset_uuid",
+            "UPDATE asset_num_data SET data_value = d.data_value FROM asset_num_data" & model_of_asset & "INNER JOIN model_num_data d ON d.model_id = m.model_id AND d.model_db_site = m.model_db_site AND d.model_db_id = m.model_db_id AND d.an_db_site = asset_num_data.an_db_site AND d.an_db_id = asset_num_data.an_db_id AND d.an_type_code = asset_num_data.an_type_code WHERE asset_num_data.asset_UUID = @asset_uuid",
+            "UPDATE asset_chr_data SET data_value = d.data_value FROM asset_chr_data" & model_of_asset & "INNER JOIN model_chr_data d ON d.model_id = m.model_id AND d.model_db_site = m.model_db_site AND d.model_db_id = m.model_db_id AND d.ac_db_site = asset_chr_data.ac_db_site AND d.ac_db_id = asset_chr_data.ac_db_id AND d.ac_type_code = asset_chr_data.ac_type_code WHERE asset_chr_data.asset_UUID = @asset_uuid",
+            "INSERT INTO ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, lc_IsPending) SELECT NEWID(), d.ts_id, a.UUID, d.data_value, " & asset_stamp & model_of_asset & "INNER JOIN ts_user_global_num_data d ON d.user_g_ts_id = m.lc_ts_tmp_id WHERE a.UUID = @asset_uuid",
+            "UPDATE ts_probe SET probe_id = u.probe_id FROM ts_probe" & model_of_asset & "INNER JOIN ts_user_probe u ON u.user_g_ts_id = m.lc_ts_tmp_id AND u.test_type_id = ts_probe.test_type_id AND u.belmemex_as_sect_id = ts_probe.belmemex_as_sect_id WHERE ts_probe.asset_UUID = @asset_uuid",
+            "INSERT INTO ts_test_location (UUID, asset_UUID, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, asset_org_site, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, lc_IsPending) SELECT NEWID(), a.UUID, u.test_type_id, u.belmemex_as_sect_id, u.belmemex_tech_class_id, u.test_loc_item_id, " & asset_stamp & model_of_asset & "INNER JOIN ts_user_test_location u ON u.user_g_ts_id = m.lc_ts_tmp_id WHERE a.UUID = @asset_uuid",
+            "UPDATE aa_asset SET data_value = g.data_value FROM aa_asset" & model_of_asset & "INNER JOIN aa_user_global g ON g.user_g_aa_id = m.lc_aa_tmp_id WHERE aa_asset.asset_UUID = @asset_uuid"}
+        RunInTransaction(sql_connection, use_transaction,
+            Sub(sql_transaction As SqlTransaction)
+                For Each asset_row As DataRow In data_dataset.Tables("asset").Rows
+                    If asset_row.RowState = DataRowState.Deleted OrElse IsEmpty(asset_row("UUID")) Then Continue For
+                    For Each copy_sql As String In copies
+                        Using sql_command As New SqlCommand(copy_sql, sql_connection, sql_transaction)
+                            sql_command.Parameters.AddWithValue("@asset_uuid", New Guid(asset_row("UUID").ToString))
+                            sql_command.ExecuteNonQuery()
+                        End Using
+                    Next
+                Next
+            End Sub)
+        Return keys
     End Function
 
     ''' <summary>
