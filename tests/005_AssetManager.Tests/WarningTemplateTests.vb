@@ -115,6 +115,62 @@ Public Class WarningTemplateTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Manage Warning Templates' Add for the DC motor and the wound-rotor motor (each ended in "Error in adding template.": the schema
+    ''' had no global warning set of theirs): each template is saved and shows its type's points; Edit Template opens on the DC
+    ''' motor's, then on the wound-rotor motor's when the user picks that type (it threw on an empty list of points).
+    ''' </summary>
+    <Fact>
+    Public Sub ManageTemplates_TemplatesOfTheDCAndWoundRotorMotors_ShowTheirPoints_AndOpenInEditTemplate()
+        Using program As New ProgramBehindTheCheck()
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            Dim types As New Queue(Of String)({"DC Motor", "Wound Rotor Motor"})
+            Dim seen As New List(Of String)
+            Dim points = Function(window As Form) String.Join(",", ProgramBehindTheCheck.AllListViews(window).Where(Function(l) TypeOf l.Parent Is TabPage AndAlso l.Parent.Text <> "").SelectMany(Function(l) l.Items.Cast(Of ListViewItem)().Select(Function(i) l.Parent.Text & "/" & i.Text)))
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageTemplates(program)
+                    ClickToolBar(manager, "Add")
+                    ClickToolBar(manager, "Add")
+                    ' Each new template chosen in the tree shows its points on its technologies' tabs.
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    For Each type_name In {"DC Motor", "Wound Rotor Motor"}
+                        tree.SelectedNode = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = type_name).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = type_name & " drives")
+                        Application.DoEvents()
+                        seen.Add(points(manager))
+                    Next
+                    manager.Close()
+                    ' Edit Template opens on the first type (the DC motor); the user picks the wound-rotor motor.
+                    program.Form.executeMethod("editTempWarningSettingsAsset", "AssetManager")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormEditTempWarningSettings")
+                    seen.Add(points(window))
+                    ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxAssetType", "Wound Rotor Motor")
+                    seen.Add(points(window))
+                    window.Close()
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType.Name <> "FormAddTemplate" Then Return
+                    Dim type_name = types.Dequeue()
+                    ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxAssetType", type_name)
+                    CType(ProgramBehindTheCheck.Member(window, "TextBoxTemplateName"), TextBox).Text = type_name & " drives"
+                    ProgramBehindTheCheck.Click(window, "ButtonOk")
+                    If window.Visible Then window.Close()
+                End Sub)
+
+            Assert.Empty(shown)
+            ' The induction motor's points that the type's tests have: the standard test's resistive imbalance and phase
+            ' resistance (the DC motor's on its armature and field), the DC power test's voltage and current imbalance.
+            Assert.Equal({"MCE/ResistanceImbalance,MCE/Res12,EMAX/VoltLtLFundRMSImbal_13,EMAX/CurrentFundRMSImbal_47,MCE/ResistanceImbalance,MCE/Res12",
+                          "MCE/ResistanceImbalance,MCE/Res12",
+                          "Armature/VoltLtLFundRMSImbal_13,Armature/CurrentFundRMSImbal_47,Armature/ResistanceImbalance,Armature/Res12,Field/ResistanceImbalance,Field/Res12",
+                          "Stator/ResistanceImbalance,Stator/Res12"}, seen)
+        End Using
+    End Sub
+
     Private Shared Function OpenManageTemplates(program As ProgramBehindTheCheck) As Form
         program.Form.ConstructUIMenus()
         Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")

@@ -222,10 +222,10 @@ Partial Public Class FormEditTempWarningSettings
     End Sub
 
     Private Sub loadMotorSelectionTabs()
-        TabControlMotorSection.Controls.Clear()
         ' The tab control stays hidden while its pages are rebuilt, and is shown again once every
         ' page is added.
         TabControlMotorSection.Visible = False
+        TabControlMotorSection.Controls.Clear()
         ' Builds one tab per motor section. Each tab's list view is filtered by that section's id.
         For Each row As DataRow In originalDataSet.Tables("section_by_asset_id").Rows
             Dim tabPageNew As New TabPage(row("belmemex_as_sect_name"))
