@@ -85,4 +85,60 @@ Public Class BarToBarTestRunTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The same on an M-series tester: the command opens the M-series bar-to-bar window; with "test and continue" Test
+    ''' reads bar after bar on its background worker (through MCERunNet, MCIRunM and the simulated M-series tester) until
+    ''' Pause, each on the chart too; Exit saves the test. It runs on the thread that made the main window, where the
+    ''' worker's progress is posted.
+    ''' </summary>
+    <Fact>
+    Public Sub BarToBarTest_OnAnMSeriesTester_ReadsBarsUntilPaused_AndSaves()
+        Using program As New MceProgram
+            ' What the licence check gives an M-series tester (isMSeries); MCERunNet set up on it, as at the program's start.
+            ProgramFixture.SetField(program.Part.Form, "_isMSeries", True)
+            program.Part.Form.getComponentRef("MCERunNet").methodinterface("setup", Nothing)
+            Dim uuid = program.SelectNewAsset("Motor 11", 4, 1, 4)
+            program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
+            Dim shown As New List(Of String)
+            Using answer As New Timer With {.Interval = 100}
+                AddHandler answer.Tick,
+                    Sub()
+                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
+                            Dim text = CStr(box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                            shown.Add(box.Text & "|" & text)
+                            box.DialogResult = If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK)
+                        Next
+                    End Sub
+                answer.Start()
+                program.Part.Form.Show()
+                program.Part.Component.methodInterface("showbartobartest", Nothing)
+                Dim window As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "BarToBarTestMSeries")
+                Assert.True(window.Visible AndAlso Not window.IsDisposed, "the window did not open")
+                Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                CType(ProgramFixture.Member(window, "chkTestAndContinue"), CheckBox).Checked = True
+                CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                Dim until As DateTime = DateTime.Now.AddSeconds(60)
+                Do While sheet.Cells(3, 1).Text = "" AndAlso DateTime.Now < until
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                CType(ProgramFixture.Member(window, "ButtonPause"), Button).PerformClick()
+                Dim readings As New List(Of String)
+                For r As Integer = 1 To 5
+                    readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
+                Next
+                Dim plotted = CType(ProgramFixture.Member(window, "Chart"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList(0).Y
+                CType(ProgramFixture.Member(window, "ButtonExit"), Button).PerformClick()
+                Assert.True(window.IsDisposed, "the window did not close")
+                ' The simulated tester's bar-to-bar resistance (1.305 ohm) on each bar read, span 12, and on the chart.
+                Dim bars = readings.TakeWhile(Function(r) Not r.EndsWith("|")).Count
+                Assert.InRange(bars, 3, 4)
+                Assert.Equal(Enumerable.Range(1, 5).Select(Function(b) b & " to " & (b + 12) & "|" & If(b <= bars, "1.305", "")).ToArray, readings.ToArray)
+                Assert.Equal(Enumerable.Repeat(1.305, bars).ToArray, Enumerable.Range(0, bars).Select(Function(i) Math.Round(CDbl(plotted(i)), 3)).ToArray)
+            End Using
+            Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
+            Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+        End Using
+    End Sub
+
 End Class

@@ -125,9 +125,9 @@ Partial Class BarToBarTestMSeries
         References = refs
     End Sub
 
+    ''' <summary>Starts the chart's bar series (one point a bar, the first at 0) and its X axis, as the classic test does.</summary>
     Private Sub StartUpCharts()
-        Chart.ChartArea.AxisX.Min = 0
-        Chart.ChartArea.AxisX.Max = _barCount
+        _charting.GraphBarToBar_BeginTest(Chart, _chGroup_Prm, _barCount, _testRow)
     End Sub
 
     Private Sub MoveVerticleLine()

@@ -275,6 +275,7 @@ Public Class MceInterface
 
 
         btbtest.setReferences(refObjects)
+        btbtest.setOpenFormData(OpenFormData.GetInstance())
         btbtest.setTestSelectionRef = TestSelection
         Dim mytestsetup As DataSet = TestSelection.test_setup
         btbtest.FormInitialize(2, mytestsetup)
