@@ -157,10 +157,10 @@ Public Class StandardTestRunTests
     End Sub
 
     <Fact>
-    Public Sub DCStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
+    Public Sub DCStandardTest_FromComponent1_RunsOnTheTester_ShowsItsReadings_AndSaves()
         Using program As New MceProgram
             ' A DC motor's armature (section 4), the DC standard test (type 7).
-            program.SelectNewAsset("DC Motor 1", 4, 7, 4)
+            Dim uuid = program.SelectNewAsset("DC Motor 1", 4, 7, 4)
             Dim grid As New Dictionary(Of Integer, String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -173,10 +173,16 @@ Public Class StandardTestRunTests
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
                     Next
+                    CType(Control(test, "btnSave"), Button).PerformClick()
+                    WaitFor(Function() False, 1)
                     test.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
             Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            ' Saved with the Save button: the test event and its readings, the resistance A1 to A2 on its location (29 of the armature).
+            Assert.Contains("Save Completed|Save Completed!", shown)
+            Assert.Equal(7, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+            Assert.Equal(1.305, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 4029")), 3)
             ' The armature's two leads and ground, one winding: leads, capacitance, resistance and inductance of A1 to A2.
             Assert.Equal("Lead Res. A2|PASSED|", grid(1))
             Assert.Equal("Lead Res. Gnd|PASSED|", grid(2))

@@ -320,6 +320,7 @@ Partial Public Class StandardTest
             If _userStopTest Then
                 GetUntestedResCorrected(_resCorrLoc)
             End If
+            Return True
         Catch ex As Exception
             ' Exceptions are only displayed, and ResistorBank carries on to its final steps.
             Debug.DisplayError(ex, "")
