@@ -1,9 +1,9 @@
 ''' <summary>
 ''' The DC combo test as a user runs it: the command of component "1" (as its menu and the test selection send it)
 ''' opens the combo test window (a dialog) on a DC motor with an armature and a field; Test checks the leads and reads
-''' the resistance to ground of the armature, then switches the combo switch box (its stand-in, ComboBox.dll) to the
-''' field and tests it, over MCERunNet and the P-series tester stand-in; Save stores both sections' tests through the
-''' data layer over the SQL stand-in.
+''' the capacitance to ground, the resistance and inductance between the leads and the resistance to ground of the
+''' armature, then switches the combo switch box (its stand-in, ComboBox.dll) to the field and tests it, over MCERunNet
+''' and the P-series tester stand-in; Save stores both sections' tests through the data layer over the SQL stand-in.
 ''' </summary>
 Public Class ComboTestRunTests
 
@@ -39,12 +39,17 @@ Public Class ComboTestRunTests
             ' from the database, each section's reading on its own location.
             Assert.Contains("Res. Lead 1 to Gnd|2200.00|Mohm", grid)
             Assert.Contains("Res. Lead 4 to Gnd|2200.00|Mohm", grid)
+            ' Each winding's capacitance to ground, and its resistance and inductance between its leads (the armature on
+            ' the tester's leads 1 and 2, the field on 1 and 3: the stand-in's 1.305 and 1.310 ohm, 17.323 and 17.420 mH).
+            Assert.Equal({"Cap. Lead 1 to Gnd|24.500|pF", "Res. Lead 1 to Lead 2|1.305|ohms", "Ind. Lead 1 to Lead 2|17.323|mH"}, grid.Skip(4).Take(3).ToArray)
+            Assert.Equal({"Cap. Lead 4 to Gnd|24.500|pF", "Res. Lead 4 to Lead 3|1.310|ohms", "Ind. Lead 4 to Lead 3|17.420|mH"}, grid.Skip(15).Take(3).ToArray)
             For Each section In {4, 5}
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 7 and belmemex_as_sect_id = @section", "@asset", New Guid(uuid), "@section", section)))
             Next
             Dim saved As Func(Of Integer, Double) = Function(mloc) CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = @mloc", "@mloc", mloc))
             Assert.Equal(2200.0, saved(4050))
             Assert.Equal(2200.0, saved(5050))
+            Assert.Equal({24.5, 1.305, 17.323, 24.5, 1.31, 17.42}, {4088, 4029, 4038, 5088, 5029, 5038}.Select(Function(mloc) Math.Round(saved(mloc), 3)).ToArray)
         End Using
     End Sub
 

@@ -44,7 +44,7 @@ Public Class CheckValues
         ' For row readings, the display text is copied onto the result.
         If IsRow Then
             If testResult IsNot Nothing Then
-                testResult.n() = DisplayText
+                testResult.n = DisplayText
             End If
         End If
     End Sub

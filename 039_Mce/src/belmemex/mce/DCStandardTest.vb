@@ -37,8 +37,9 @@ Public Class DCStandardTest
 
     ''' <summary>
     ''' The DC standard test of one section: the lead checks (field sections use leads 1, 3 and 4,
-    ''' the armature 1, 2 and 4), then the resistance to ground (with PI when the charge time asks
-    ''' for it). The result is the last step's; it fails at the first lead that fails.
+    ''' the armature 1, 2 and 4), the capacitance to ground and the resistance and inductance
+    ''' between the winding's two leads, then the resistance to ground (with PI when the charge time
+    ''' asks for it). The result is the last step's; it fails at the first step that fails.
     ''' </summary>
     Public Overrides Function RunTest(ByRef data As MceTestDataStore, ByRef mceRun As Object) As TestResult
         _data = data
@@ -52,11 +53,67 @@ Public Class DCStandardTest
             failed.TestSuccess = False
             Return failed
         End If
+        Dim secondLead As Integer = If(isComboFieldTest, 3, 2)
+        Dim measured As TestResult = TestCapToGnd(1)
+        If measured.TestSuccess AndAlso Not UserHasStoppedTest(data, mceRun) Then measured = TestResisLeadToLead(1, secondLead)
+        If measured.TestSuccess AndAlso Not UserHasStoppedTest(data, mceRun) Then measured = TestIndLeadToLead(1, secondLead)
+        If Not measured.TestSuccess OrElse UserHasStoppedTest(data, mceRun) Then Return measured
         _teststatus.UpdateTestProgressChanged(50)
         Dim calculator As New ResistanceCalculator(data, _refs, mceRun, _teststatus)
         Dim resistanceOk As Boolean = calculator.TestResisToGnd(1)
         Dim result As New TestResult(Me, MultiLang.Translate("Resistance to Ground"), "ResToGnd", 1, 4, data.CorrRes, MultiLang.Translate("Mohm"), data.StatusMessage, data.BelmemexAssetSectionId)
         result.TestSuccess = resistanceOk AndAlso Not data.UserStopTest
+        Return result
+    End Function
+
+    ''' <summary>The capacitance of the winding (tester lead lead_one) to ground.</summary>
+    Public Function TestCapToGnd(ByVal lead_one As Integer) As TestResult
+        Dim value As Single
+        Dim quality As Short
+        Dim message As String = ""
+        Dim done As Boolean = _mceRun.CaptureCapToGND(_data.CalValue, CShort(lead_one), value, quality, _data.Location, message, _data.isPractice) = 1
+        _data.Cap = value
+        Dim result As New TestResult(Me, MultiLang.Translate(If(_data.BelmemexAssetSectionId = 4, "Cap. Lead 1 to Gnd", "Cap. Lead 4 to Gnd")), "CapToGnd", lead_one, 4, value, MultiLang.Translate("pF"), message, _data.BelmemexAssetSectionId)
+        Return ReportReading(result, done, _data.CapDataStatus, _data.belmemex_mloc_over_id_Cap, _data.belmemex_mloc_type_id_Cap, value)
+    End Function
+
+    ''' <summary>
+    ''' The resistance between the winding's leads (tester leads lead_one and lead_two: 12 on the
+    ''' armature, 13 on the field), kept as the section's lead 1 to 2 reading, and corrected to the
+    ''' winding's reference temperature.
+    ''' </summary>
+    Public Function TestResisLeadToLead(ByVal lead_one As Integer, ByVal lead_two As Integer) As TestResult
+        Dim value As Single
+        Dim quality As Short
+        Dim message As String = ""
+        Dim done As Boolean = _mceRun.CaptureResPhToPh(_data.CalValue, 0S, CShort(lead_one * 10 + lead_two), _data.ScaleFactor, _data.InitialScale, _data.ActualScale, value, quality, _data.Location, message, _data.isPractice) = 1
+        _data.ResisVals(0) = value
+        ResistanceCalculations.CalculateResPhToPhCorrected(_data.ResisVals(0), _data.CorrRes12, _data.AmbTemp, _data.BelmemexAssetSectionId)
+        If done Then _valueChecker.CheckValue(_data.CorrRes12DataStatus, _data.belmemex_mloc_over_id_CorrRes12, _data.belmemex_mloc_type_id_CorrRes12, _data.CorrRes12)
+        Dim result As New TestResult(Me, MultiLang.Translate(If(_data.BelmemexAssetSectionId = 4, "Res. Lead 1 to Lead 2", "Res. Lead 4 to Lead 3")), "ResPhToPh", lead_one, lead_two, value, MultiLang.Translate("ohms"), message, _data.BelmemexAssetSectionId)
+        Return ReportReading(result, done, _data.ResValsDataStatus(0), _data.belmemex_mloc_over_id_ResPHtoPH(0), _data.belmemex_mloc_type_id_ResPHtoPH(0), value)
+    End Function
+
+    ''' <summary>The inductance between the winding's leads at the test frequency, from their resistance read before it.</summary>
+    Public Function TestIndLeadToLead(ByVal lead_one As Integer, ByVal lead_two As Integer) As TestResult
+        Dim value As Single
+        Dim quality As Short
+        Dim message As String = ""
+        Dim frequency As Short = CShort(_data.TestFreq)
+        Dim done As Boolean = _mceRun.CaptureIndPhToPh(_data.CalValue, _data.ResisVals(0), CShort(lead_one * 10 + lead_two), frequency, value, quality, _data.Location, message, _data.isPractice) = 1
+        _data.IndVals(0) = value
+        Dim result As New TestResult(Me, MultiLang.Translate(If(_data.BelmemexAssetSectionId = 4, "Ind. Lead 1 to Lead 2", "Ind. Lead 4 to Lead 3")), "IndPhToPh", lead_one, lead_two, value, MultiLang.Translate("mH"), message, _data.BelmemexAssetSectionId)
+        Return ReportReading(result, done, _data.IndValsDataStatus(0), _data.belmemex_mloc_over_id_IndPHtoPH(0), _data.belmemex_mloc_type_id_IndPHtoPH(0), value, _data.TestFreq, True)
+    End Function
+
+    ''' <summary>
+    ''' A reading taken (done) is checked against its over-range limits and alarms (its data status,
+    ''' its text and colour on the result); the result goes to the window either way.
+    ''' </summary>
+    Private Function ReportReading(ByVal result As TestResult, ByVal done As Boolean, ByRef data_status As Integer, ByRef over_id As Integer, ByVal mloc_type_id As Integer, ByVal value As Single, Optional ByVal ref_value As Single = 0, Optional ByVal is_ref As Boolean = False) As TestResult
+        result.TestSuccess = done
+        If done Then _valueChecker.CheckValue(data_status, over_id, mloc_type_id, value, 0, True, ref_value, is_ref, "", 0, 1, result)
+        _teststatus.ReportTestResult(result)
         Return result
     End Function
 

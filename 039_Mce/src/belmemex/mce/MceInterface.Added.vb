@@ -50,8 +50,12 @@ Partial Public Class MceInterface
         data.TestFreq = CInt(SetupValue(testSetup, data.BelmemexAssetSectionId, 18, 1200))
         data.AmbTemp = SetupValue(testSetup, data.BelmemexAssetSectionId, 16, 40)
         data.ChargeTime = StandardTest.ChargeTimeFromTestSetup(testSetup, data.BelmemexAssetSectionId, data.TestTypeId)
-        ' The readings' over-range values and the set-up, as the standard test takes them.
+        ' The readings' over-range values, measurement types and the set-up, as the standard test takes them.
         data.OverRangeDataSet = pdo.getMlocOverRangeList()
+        data.belmemex_mloc_type_id_Cap = 88
+        data.belmemex_mloc_type_id_ResPHtoPH(0) = 29
+        data.belmemex_mloc_type_id_IndPHtoPH(0) = 38
+        data.belmemex_mloc_type_id_CorrRes12 = 46
         data.TestSetupDS = testSetup
         Return data
     End Function
