@@ -21,46 +21,16 @@ Public Class AutoTestRunTests
         Return done()
     End Function
 
-    ''' <summary>
-    ''' What the test selection window hands the auto test: the auto test's (type 17) and the AC standard test's (type 5)
-    ''' set-up on the stator, a charge time (set-up 17) of 300 s (a PI), the voltage 500 V (15), and the test location.
-    ''' </summary>
-    Private Shared Function TestSetup() As DataSet
-        Dim setup As New DataSet
-        With setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
-            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("eu_type_code") : .Add("data_value")
-        End With
-        setup.Tables(0).Rows.Add("1", "17", "17", "", "300")
-        setup.Tables(0).Rows.Add("1", "17", "16", "41", "25")
-        setup.Tables(0).Rows.Add("1", "5", "17", "", "300")
-        setup.Tables(0).Rows.Add("1", "5", "15", "", "500")
-        With setup.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
-            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
-        End With
-        setup.Tables(1).Rows.Add("1", "17", "1")
-        setup.Tables(1).Rows.Add("1", "5", "1")
-        With setup.Tables.Add("q_belmemex_ts_list_values").Columns
-            .Add("ts_list_id") : .Add("ts_list_value")
-        End With
-        setup.Tables(2).Rows.Add("15", "500")
-        ' The places the leads can be put on (the motor's terminals), offered in the location question.
-        With setup.Tables.Add("q_belmemex_test_locations_by_asset_id").Columns
-            .Add("belmemex_as_sect_id", GetType(Integer)) : .Add("belmemex_tech_class_id", GetType(Integer)) : .Add("has_drive", GetType(Integer)) : .Add("test_loc_id", GetType(Integer))
-        End With
-        setup.Tables(3).Rows.Add(1, 1, 0, 1)
-        With setup.Tables.Add("q_belmemex_test_loc_items_by_location").Columns
-            .Add("test_loc_id", GetType(Integer)) : .Add("display", GetType(Integer)) : .Add("ordering_seq", GetType(Integer)) : .Add("name") : .Add("test_loc_item_id", GetType(Integer))
-        End With
-        setup.Tables(4).Rows.Add(1, 1, 1, "Motor terminals", 1)
-        Return setup
-    End Function
-
     <Fact>
     Public Sub MceAutoTest_FromComponent1_RunsTheStandardTestAndPI_AndSavesBoth()
         Using program As New MceProgram
             ' A motor's stator (section 1) with the auto test (type 17) selected.
             Dim uuid = program.SelectNewAsset("Motor 11", 1, 17)
-            program.Part.Component.testSelection.test_setup = TestSetup()
+            ' The asset's test set-up as the data layer gives it (the test selection hands on none): the auto test's and the
+            ' AC standard test's charge time (set-up 17) entered as 300 s, a PI, and the standard test's test location.
+            program.Exec("update ts_asset_num_data set data_value = 300 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id in (5, 17) and ts_nc_id = 17 and belmemex_as_sect_id = 1);" &
+                         "insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 5, 1, 1, 1, 1)",
+                         "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
             Dim asked As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
