@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The polarization index test as a user runs it: the command of component "1" opens the PI test window as a dialog
 ''' on its own thread, with the voltage the test selection hands it; Test raises the supply over MCERunNet and the
-''' P-series tester stand-in and reads the insulation every 5 s into the grid; Test again stops the run; closing the
-''' window saves the test through the data layer over the SQL stand-in.
+''' P-series tester stand-in and reads the insulation every 5 s into the grid and onto the chart; Test again stops the
+''' run; closing the window saves the test through the data layer over the SQL stand-in.
 ''' </summary>
 Public Class PITestRunTests
 
@@ -43,6 +43,7 @@ Public Class PITestRunTests
             Dim uuid = program.SelectNewAsset("Motor 7", 1, 2)
             program.Part.Component.testSelection.test_setup = TestSetup(500)
             Dim readings As New List(Of String)
+            Dim plotted As New List(Of String)
             Dim ratios As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -66,6 +67,13 @@ Public Class PITestRunTests
                     For r As Integer = 1 To 2
                         readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
                     Next
+                    ' The chart's raw and averaged series: their points read (the rest of the run's length empty, -1).
+                    Dim series = CType(Control(test, "Chart"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+                    For Each line As Integer In {0, 1}
+                        For i As Integer = 0 To series(line).X.Length - 1
+                            If CDbl(series(line).Y(i)) > 0 Then plotted.Add(line & "|" & CDbl(series(line).X(i)) & "|" & CDbl(series(line).Y(i)))
+                        Next
+                    Next
                     test.BeginInvoke(Sub() test.Close())
                     Assert.True(WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Contains(test), 15), "the window did not close")
                     ' The saved test picked in the asset's test history, its PI data window opened.
@@ -85,6 +93,7 @@ Public Class PITestRunTests
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
             ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s; stopped at 10 s.
             Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
+            Assert.Equal({"0|5|2200", "0|10|2200", "1|5|2200", "1|10|2200"}, plotted.ToArray)
             Assert.Equal({"User Stopped|User stopped test at 10 seconds", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
             ' The test event, its voltage and its readings.
             Assert.Equal(2, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))

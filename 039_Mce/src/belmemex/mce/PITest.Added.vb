@@ -11,6 +11,7 @@ Partial Class PITest
         GetBelmemexTechTypeId.UiRef = UI
         _mceRunObj = UI.getComponentRef("MCERunNet")
         _chartingObj = UI.getComponentRef("Charting")
+        _chartingObj.GraphPIDAInitTest(Chart, _chGroupParams)
         _aaObject = UI.getComponentRef("Alert Alarm")
         With UI.activeSelection
             _assetOrgSite = .asset.asset_org_site
@@ -82,6 +83,8 @@ Partial Class PITest
                 Exit Sub
             End If
         End If
+        ' The chart's raw and averaged series over the run's length (a point every 5 s).
+        _chartingObj.GraphPIDABeginTest(Chart, _chGroupParams, _testTime)
         ProgressBar1.Maximum = _maxTests
         ProgressBar1.Value = 0
         SetTestButtonText(1)
@@ -89,7 +92,10 @@ Partial Class PITest
         tmrTestTime.Start()
     End Sub
 
-    ''' <summary>One reading: raw (row 0) and smoothed (row 1), shown in its grid row; the run ends after the last one.</summary>
+    ''' <summary>
+    ''' One reading: raw (row 0) and smoothed (row 1), shown in its grid row and on the chart at its
+    ''' time (5 s a reading); the run ends after the last one.
+    ''' </summary>
     Private Sub ReadResistance()
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         Dim reading As Single
@@ -109,6 +115,7 @@ Partial Class PITest
         _testResults(0, _testsCompleted) = reading
         PiDaAveraging()
         DataGrid.ActiveSheet.Cells(_testsCompleted + 1, 1).Text = ResolutionFormatter.FormatValueForResolution(_testResults(1, _testsCompleted), 50, 3)
+        _chartingObj.GraphPIDAAddTestPoint(Chart, _chGroupParams, _testsCompleted + 1, _testResults(0, _testsCompleted), _testResults(1, _testsCompleted), AveragedData.Checked)
         _testsCompleted += 1
         ProgressBar1.Value = Math.Min(_testsCompleted, ProgressBar1.Maximum)
         If _testsCompleted >= _maxTests Then
