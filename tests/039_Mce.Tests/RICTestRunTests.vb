@@ -55,9 +55,11 @@ Public Class RICTestRunTests
                     For Each name In {"lblValIncr", "lblValFreq", "lblValStd", "lblValRes12", "lblValRes13", "lblValRes23"}
                         viewed.Add(CType(Control(viewer, name), Label).Text)
                     Next
+                    ' Each curve with its label, and the legend's label of that curve (the legend beside the charts).
                     Dim curves = CType(Control(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+                    Dim keys = CType(Control(viewer, "ChartLegend"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     For p As Integer = 0 To 2
-                        viewed.Add(String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
+                        viewed.Add(keys(p).Label & "|" & curves(p).Label & "|" & String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
                     viewer.Close()
                 End Sub,
@@ -73,8 +75,8 @@ Public Class RICTestRunTests
             Assert.Equal({"1.305", "1.310", "1.360"}, resistances.ToArray)
             ' Reopened from the test history: the increment and frequency saved, the deviation of the six readings saved
             ' (mean 17.7127; population deviation 0.484), the resistances 1-2, 1-3, 2-3 saved (two decimals) and the
-            ' curves of the phases 1-2, 1-3, 2-3 at the two positions.
-            Assert.Equal({"5.00", "1200", "0.48", "1.31", "1.31", "1.36", "17.323,17.323", "17.420,17.420", "18.395,18.395"}, viewed.ToArray)
+            ' curves of the phases 1-2, 1-3, 2-3 at the two positions, each under its own label in the legend.
+            Assert.Equal({"5.00", "1200", "0.48", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395"}, viewed.ToArray)
         End Using
     End Sub
 

@@ -951,10 +951,10 @@ Partial Public Class RICData
         ' this code would all change if the names 
         ' were changed in the ChartStart UI form.
         _cLinelegendInd_12 = seriesCollectionLegend(0)
-        ' Legend index 2 is held as 1-3 and index 1 as 2-3. Indexes 3 and 4 are the two deviation
+        ' Legend index 1 is held as 1-3 and index 2 as 2-3. Indexes 3 and 4 are the two deviation
         ' lines. These handles depend on this exact order.
-        _cLineLegendInd_13 = seriesCollectionLegend(2)
-        _cLineLegendInd_23 = seriesCollectionLegend(1)
+        _cLineLegendInd_13 = seriesCollectionLegend(1)
+        _cLineLegendInd_23 = seriesCollectionLegend(2)
         _cLineLegend3StdDev = seriesCollectionLegend(3)
         _cLineLegend4StdDev = seriesCollectionLegend(4)
 
