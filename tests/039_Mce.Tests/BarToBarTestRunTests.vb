@@ -59,10 +59,12 @@ Public Class BarToBarTestRunTests
                     history.asset_org_site = MceProgram.SiteCode
                     history.asset_UUID = uuid
                     history.belmemex_as_sect_id = "4"
+                    history.belmemex_as_sect_name = "Armature"
                     history.test_type_id = 1
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 1)
                     program.Part.Component.methodInterface("showbartobardata", Nothing)
                     Dim viewer As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "BarToBarData")
+                    viewed.Add(CType(Control(viewer, "lblValMotSect"), Label).Text & "|" & CType(Control(viewer, "lblValSpan"), Label).Text)
                     Dim bars = CType(Control(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 1 To bars.RowCount - 1
                         viewed.Add(bars.Cells(r, 0).Text & "|" & bars.Cells(r, 1).Text)
@@ -80,8 +82,8 @@ Public Class BarToBarTestRunTests
             Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 4063")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
-            ' Reopened from the test history: the bars read, with their span and resistances.
-            Assert.Equal(readings.Take(paused + 1).ToArray, viewed.ToArray)
+            ' Reopened from the test history: the section and span tested, the bars read, with their span and resistances.
+            Assert.Equal({"Armature|12"}.Concat(readings.Take(paused + 1)).ToArray, viewed.ToArray)
         End Using
     End Sub
 

@@ -239,7 +239,11 @@ Partial Class BarToBarData
             ' The chart laid out from the first to the last bar read, as the history graph does (MCEGraphing.GraphBarToBarHistory).
             charting.GraphBarToBar_InitTest(Chart, ChGroup_Prm)
             If bars.Length > 0 Then charting.GraphBarToBar_BeginTest(Chart, ChGroup_Prm, CInt(bars(bars.Length - 1)), bars(0))
-            FillOutDataGrid(MceTestDataLoader.Span(_testData), Math.Min(bars.Length, resistances.Length), bars, resistances)
+            ' The test's span and the section tested (as the test history names it) beside the chart.
+            Dim span As Integer = MceTestDataLoader.Span(_testData)
+            lblValSpan.Text = CStr(span)
+            lblValMotSect.Text = CStr(UI.activeSelection.testhistory.belmemex_as_sect_name)
+            FillOutDataGrid(span, Math.Min(bars.Length, resistances.Length), bars, resistances)
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
             Return True
         Catch ex As Exception
