@@ -22,8 +22,9 @@ Namespace belmemex.util
         End Sub
 
         ''' <summary>
-        ''' A panel with the asset's nameplate grid: one line per column of the first row of the asset summary
-        ''' (the data set the test carries as m_AssetSummary). The given panel is filled when there is one.
+        ''' A panel with the asset's nameplate grid: one line per item of the asset summary (getBelmeMexAssetSummaryList's
+        ''' q_belmemex_as_sum, the data set the test carries as m_AssetSummary), the item's name and its value with its unit.
+        ''' The given panel is filled when there is one.
         ''' </summary>
         Public Shared Function CreateNamePlatePanel(ByVal ui As Object, ByVal asset_summary As DataSet,
                                                     Optional ByVal show_name As Boolean = True, Optional ByVal show_location As Boolean = True,
@@ -33,7 +34,10 @@ Namespace belmemex.util
             If result Is Nothing Then result = New Panel()
             result.Controls.Clear()
             ' The callers take Controls(0) as the nameplate's grid (FpSpread).
-            result.Controls.Add(CreateFieldSpread(asset_summary, False, read_only))
+            Dim spread = CreateFieldSpread(Nothing, False, read_only)
+            spread.Sheets(0).RowCount = 0
+            If asset_summary IsNot Nothing AndAlso asset_summary.Tables.Contains("q_belmemex_as_sum") Then ListNamePlateItems(spread.Sheets(0), asset_summary.Tables("q_belmemex_as_sum"))
+            result.Controls.Add(spread)
             Return result
         End Function
 
@@ -117,14 +121,7 @@ Namespace belmemex.util
             sheet.RowCount = 0
             If ds IsNot Nothing Then
                 For Each table As DataTable In ds.Tables
-                    If Not table.Columns.Contains("belmemex_point_name") OrElse Not table.Columns.Contains("data_value") Then Continue For
-                    For Each row As DataRow In table.Rows
-                        Dim line = sheet.RowCount
-                        sheet.RowCount = line + 1
-                        sheet.Cells(line, 0).Value = row("belmemex_point_name").ToString
-                        Dim unit = If(table.Columns.Contains("belmemex_eu_name_abbr"), row("belmemex_eu_name_abbr").ToString, "")
-                        sheet.Cells(line, 1).Value = (row("data_value").ToString & " " & unit).Trim
-                    Next
+                    ListNamePlateItems(sheet, table)
                 Next
             End If
             If TypeOf font Is System.Drawing.Font Then spread.Font = CType(font, System.Drawing.Font)
@@ -132,6 +129,18 @@ Namespace belmemex.util
             If auto_size Then SetPreferredRowWidthAndColumnHeight(spread)
             Return panel
         End Function
+
+        ''' <summary>One line an item of the summary table: its name, its value with its unit.</summary>
+        Private Shared Sub ListNamePlateItems(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal table As DataTable)
+            If Not table.Columns.Contains("belmemex_point_name") OrElse Not table.Columns.Contains("data_value") Then Exit Sub
+            For Each row As DataRow In table.Rows
+                Dim line = sheet.RowCount
+                sheet.RowCount = line + 1
+                sheet.Cells(line, 0).Value = row("belmemex_point_name").ToString
+                Dim unit = If(table.Columns.Contains("belmemex_eu_name_abbr"), row("belmemex_eu_name_abbr").ToString, "")
+                If Not row.IsNull("data_value") Then sheet.Cells(line, 1).Value = (row("data_value").ToString & " " & unit).Trim
+            Next
+        End Sub
 
         Public Shared Function CreateTestSetupPanel(ByRef ui As Object, ByVal ds As DataSet, ByVal read_only As Boolean, Optional ByVal font As Object = Nothing) As FarPoint.Win.Spread.FpSpread
             Dim spread = CreateFieldSpread(ds, True, read_only)

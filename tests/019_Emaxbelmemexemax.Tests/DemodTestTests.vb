@@ -60,6 +60,10 @@ Public Class DemodTestTests
             Assert.Empty(boxes)
             Dim spectrum As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormDemodSpectrum")
             Dim atd As Object = CType(spectrum, Object).GetActiveTestData()
+            ' Its nameplate panel: the motor's items, each by its name with its value and unit.
+            Dim plate As Object = CType(CType(spectrum.Controls.Find("PanelNamePlate", True).Single, Panel).Controls(0).Controls(0), Object).ActiveSheet
+            Dim lines = Enumerable.Range(0, CInt(plate.RowCount)).Select(Function(r) CStr(plate.Cells(r, 0).Text) & "=" & CStr(plate.Cells(r, 1).Text)).ToArray
+            Assert.Equal({"Horsepower=", "Voltage=", "Full Load Amps=20 A", "Speed=1770 RPM", "Line Frequency=60 Hz", "Kilowatts=", "Efficiency=", "Power Factor=", "Service Factor="}, lines)
             ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 262144 samples, 64 a line cycle).
             Assert.Equal(262144, CInt(atd.demod.SampNum))
             Assert.Equal(3840.0F, CSng(atd.demod.SampFreq))
