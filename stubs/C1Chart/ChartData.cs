@@ -224,8 +224,7 @@ namespace C1.Win.C1Chart
         public double MinY => Stat(Y, Math.Min);
         public double MaxY => Stat(Y, Math.Max);
 
-        internal bool IsDrawn => _display == SeriesDisplayEnum.Show || _display == SeriesDisplayEnum.Showing || _display == SeriesDisplayEnum.Shown
-                                 || _display == SeriesDisplayEnum.Visible || _display == SeriesDisplayEnum.Normal || _display == SeriesDisplayEnum.ClipData;
+        internal bool IsDrawn => _display == SeriesDisplayEnum.Show || _display == SeriesDisplayEnum.ClipData;
         internal bool IsIncluded => _display != SeriesDisplayEnum.Exclude && _display != SeriesDisplayEnum.ExcludeFromLegend;
         internal bool InLegend => IsIncluded && _legendEntry && _label.Length > 0;
 

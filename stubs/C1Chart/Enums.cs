@@ -1,7 +1,8 @@
 // Stand-in for ComponentOne C1.Win.C1Chart: the enumerations the parts name.
 namespace C1.Win.C1Chart
 {
-    public enum SeriesDisplayEnum { Show, Hide, Exclude, ExcludeFromLegend, Hidden, Hiding, Showing, Shown, Visible, Normal, ClipData }
+    // The parts name one state by several names (Show/Showing/Shown/Visible/Normal, Hide/Hidden/Hiding): each pair is one value.
+    public enum SeriesDisplayEnum { Show, Hide, Exclude, ExcludeFromLegend, ClipData, Showing = Show, Shown = Show, Visible = Show, Normal = Show, Hidden = Hide, Hiding = Hide }
     public enum Chart2DTypeEnum { XYPlot, XY, Bar, Polar }
     public enum Chart2DLayoutEnum { Normal, ClusterOverlay }
     public enum SymbolShapeEnum { None, Dot, Box, Square, Tri, InvertedTri, Cross, VerticalLine }

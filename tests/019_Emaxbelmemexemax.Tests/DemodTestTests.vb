@@ -64,6 +64,12 @@ Public Class DemodTestTests
             Dim plate As Object = CType(CType(spectrum.Controls.Find("PanelNamePlate", True).Single, Panel).Controls(0).Controls(0), Object).ActiveSheet
             Dim lines = Enumerable.Range(0, CInt(plate.RowCount)).Select(Function(r) CStr(plate.Cells(r, 0).Text) & "=" & CStr(plate.Cells(r, 1).Text)).ToArray
             Assert.Equal({"Horsepower=", "Voltage=", "Full Load Amps=20 A", "Speed=1770 RPM", "Line Frequency=60 Hz", "Kilowatts=", "Efficiency=", "Power Factor=", "Service Factor="}, lines)
+            ' A click on the spectrum puts its cursor there: the cursor's values are shown.
+            Dim chart As Control = spectrum.Controls.Find("chart", True).Single
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.Left, 1, chart.Width \ 2, chart.Height \ 2, 0)})
+            Dim cursor As Object = CType(spectrum.Controls.Find("GridCursor", True).Single, Object).ActiveSheet
+            Dim shown = {"V Cursor Hz", "V Cursor RPM", "V Cursor Amp", "Pole Pass", "Mechanical", "Reflected"}.Select(Function(name) Enumerable.Range(0, CInt(cursor.RowCount)).Single(Function(r) CStr(cursor.Cells(r, 0).Text) = name))
+            Assert.All(shown, Sub(r) Assert.NotEqual("", CStr(cursor.Cells(r, 1).Text)))
             ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 262144 samples, 64 a line cycle).
             Assert.Equal(262144, CInt(atd.demod.SampNum))
             Assert.Equal(3840.0F, CSng(atd.demod.SampFreq))
