@@ -340,11 +340,14 @@ namespace C1.Win.C1Chart
                 g.DrawString(text, font, b, r, sf);
         }
 
+        // An axis without a finite range (an empty chart's may end at infinity) has no ticks; any other at most 501,
+        // counted, so that the loop ends also where a step is too small to move the value along.
         private static System.Collections.Generic.IEnumerable<double> Ticks(double min, double max, double step)
         {
+            if (double.IsNaN(max - min) || double.IsInfinity(max - min)) yield break;
             if (step <= 0 || (max - min) / step > 500) step = Axis.NiceStep((max - min) / 6);
             double first = Math.Ceiling(min / step - 1e-9) * step;
-            for (double v = first; v <= max + step * 1e-9; v += step) yield return v;
+            for (int i = 0; i <= 500 && first + i * step <= max + step * 1e-9; i++) yield return first + i * step;
         }
 
         private void DrawAxes(Graphics g, Layout m, Font f)

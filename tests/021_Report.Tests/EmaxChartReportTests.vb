@@ -109,6 +109,30 @@ Public Class EmaxChartReportTests
     End Sub
 
     ''' <summary>
+    ''' The chart template saved as above, then a motor without tests selected as the site navigator selects it: Preview tells
+    ''' that there is no test and shows the template's page, its area's chart empty.
+    ''' </summary>
+    <Fact>
+    Public Sub DesignedTemplatesChart_OfAnUntestedMotor_IsPreviewed()
+        Dim name As String = "Untested " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim previewed As String = Nothing
+        WithChartTemplateSaved(name,
+                            Sub(window)
+                                Dim form As MainForm = Application.OpenForms.OfType(Of MainForm).Single()
+                                Dim pdl As Object = form.getComponentRef("PDL")
+                                form.activeSelection.asset.asset_UUID = NewAssetThroughPdl(pdl, "Motor 2", Site, Guid.NewGuid.ToString.ToUpper)
+                                form.activeSelection.asset.name = "Motor 2"
+                                form.activeSelection.assetsList = pdl.getAssetsList(Site, form.activeSelection.asset.asset_UUID)
+                                Dim listed As FarPoint.Win.Spread.SheetView = TemplateDesignerTests.SavedReports(window)
+                                listed.ActiveRowIndex = Enumerable.Range(0, listed.RowCount).Single(Function(r) listed.Cells(r, 1).Text = name)
+                                CType(window.Controls.Find("ButtonPreview", True).Single(), Button).PerformClick()
+                                previewed = TemplateDesignerTests.PreviewText()
+                            End Sub, {"Data Error|No Test Available"})
+        ' The preview of the template's page: its area's picture, the chart without data.
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(previewed, "<img").Count)
+    End Sub
+
+    ''' <summary>
     ''' Print: the print thread builds the report's pages, then asks for the printer; at its print dialog, True when the
     ''' page it sends is drawn with the area's chart (the dialog then cancelled: no printer here).
     ''' </summary>
@@ -140,9 +164,9 @@ Public Class EmaxChartReportTests
     ''' In the main program with the motor's saved power test (the motor as the site navigator selects it: its type's keys and
     ''' its row of the assets list), Reports > Report Selection...: the chart template saved under the name (SaveChartTemplate),
     ''' then the steps on the window; the window and its designers closed after, the templates' list put back and the saved
-    ''' template deleted. True when Insert drew the chart.
+    ''' template deleted. True when Insert drew the chart. The messages shown on the way, but Save Report's: boxes (none when not given).
     ''' </summary>
-    Private Shared Function WithChartTemplateSaved(name As String, steps As Action(Of Form)) As Boolean
+    Private Shared Function WithChartTemplateSaved(name As String, steps As Action(Of Form), Optional boxes As String() = Nothing) As Boolean
         Dim definitions As String = TemplateDesignerTests.TemplatesList()
         Dim inserted As Boolean
         Try
@@ -163,7 +187,7 @@ Public Class EmaxChartReportTests
                             End Try
                         End Sub,
                         Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
-                    Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
+                    Assert.Equal(If(boxes, {}), shown.Where(Function(m) Not m.StartsWith("Save Report|")).ToArray())
                 End Sub)
         Finally
             TemplateDesignerTests.PutBackTemplatesList(definitions, name)
