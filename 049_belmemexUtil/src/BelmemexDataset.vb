@@ -96,6 +96,8 @@ Namespace belmemex.util
             ' White until rated, as in DatasetAlertAlarm: the exception lookup hands these on as Strings.
             table.Columns("display_color").DefaultValue = "255,255,255"
             table.Columns("baseline_display_color").DefaultValue = "255,255,255"
+            ' Two decimals where a caller sets none, as in DatasetAlertAlarm (the result grids read it for every value).
+            table.Columns("Precision").DefaultValue = "2"
             Return ds
         End Function
 
