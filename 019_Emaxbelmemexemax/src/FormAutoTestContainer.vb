@@ -42,9 +42,6 @@ Public Class FormAutoTestContainer
     Public Sub AddFormToWorkspace(ByRef form As Form)
         ' A form must stop being top-level before it can be added to another control's Controls
         ' collection.
-        ' A window the manager opens full size comes as a child of the main window (InitForms.SetChildAttributes); Mono
-        ' refuses a form with an MDI parent in the panel.
-        form.MdiParent = Nothing
         form.TopLevel = False
         splitContainer.Panel2.Controls.Add(form)
     End Sub

@@ -60,6 +60,9 @@ Partial Public Class FormPowerResults
         Me.PanelRight.Controls.Add(Me.SplitContainer1)
         Me.PanelMain.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PanelMain.AutoScroll = True
+        ' The grids' width at the form's own size (900 less the nameplate panel): a narrower window (a tile of the auto
+        ' test's container) scrolls them; without a width the panel, squeezed narrower than a scroll bar, breaks Mono's.
+        Me.PanelMain.AutoScrollMinSize = New System.Drawing.Size(640, 0)
         Me.PanelMain.Name = "PanelMain"
         Me.gridEfficiency.Name = "gridEfficiency"
         Me.gridEfficiency.Dock = System.Windows.Forms.DockStyle.Top

@@ -412,9 +412,10 @@ Public Class formAutoTestManager
                 ' Every entry whose current test name matches the node's TestName is acted on,
                 ' not just the first.
                 If AtdList(ix).com.CurrentTestName = treAvailableTestView.SelectedNode.Tag.TestName Then
-                    ' The compact flag holds only while InitForm runs. It is reset to True
-                    ' right after, so the next open defaults to compact.
-                    AtdList(ix).com.FormSizeIsCompact = isCompact
+                    ' Made compact, shown whole below when asked full size: a window made full size is the main window's
+                    ' child (InitForms.SetChildAttributes), which Mono cannot move into the container (its MDI handlers
+                    ' stay on the window and fail on its first move).
+                    AtdList(ix).com.FormSizeIsCompact = True
 
                     newFormName = FormControlSharedMethods.GetNameFromXML(treAvailableTestView.SelectedNode.Tag.buttonName, AtdList(ix))
                     Dim f As Object = FormInitializer.InitForm(AtdList(ix), newFormName)
@@ -426,7 +427,7 @@ Public Class formAutoTestManager
                         f.formmanager = Me
                     End If
 
-                    AtdList(ix).com.FormSizeIsCompact = True
+                    If Not isCompact Then f.MenuShowAll()
 
                     _formController.AddFormToWorkspace(f.name, f)
                 End If

@@ -116,12 +116,15 @@ Public Class TestSelectionCurrentTestsTests
             DemodTestTests.AddNameplate(program, uuid)
             program.Form.activeSelection.nodeType = "asset"
             program.Emax.loadConfigEmaxXml()
+            ' The main window shown, as the user has it: its tiled windows are laid out (the results window's grids, squeezed
+            ' out of its tile, broke Mono's scroll bars, whose error closed every window: 'FormPowerResults' was not present).
+            program.Form.Show()
             Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", "16", "Power")
             Assert.Empty(boxes)
             ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
             ' window; the phasor's V12, 460 V on the board.
             Dim container = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormAutoTestContainer")
-            Dim windows = Application.OpenForms.Cast(Of Form).ToList
+            Dim windows = Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot program.Form AndAlso f IsNot container).ToList
             Assert.Equal({"formAutoTestManager", "FormPowerPhasor", "FormPowerTimeDomain", "FormPowerResults", "FormInstantPower", "FormPowerHarmonics", "FormPowerFFT"}, windows.Select(Function(f) f.GetType.Name))
             Assert.True(windows.All(Function(f) container.Contains(f)))
             For Each window In windows.Skip(1)
@@ -143,7 +146,7 @@ Public Class TestSelectionCurrentTestsTests
             Assert.Equal("20.02", CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
             ' Its speed, the demodulation's, shown as a number (the demodulation found it).
             Assert.InRange(Double.Parse(CStr(CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(10, 1).Text), Globalization.CultureInfo.InvariantCulture), 1760, 1775)
-            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
+            For Each form As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot program.Form).ToList
                 form.Close()
             Next
         End Using
