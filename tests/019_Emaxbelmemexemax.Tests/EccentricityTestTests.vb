@@ -12,6 +12,8 @@ Public Class EccentricityTestTests
         Using program As New ProgramBehindTheCheck
             Dim uuid = program.NewAsset("Motor 11")
             DemodTestTests.AddNameplate(program, uuid)
+            ' Its rotor bars, typed in its Nameplate tab (item 4, kept under type code 34).
+            program.AddNameplateValue(uuid, 34, 46)
             ' The asset's eccentricity set-up (test type 11): probe 1, a 60 Hz line, a CT of 1 (set-up items 16, 17).
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 11, 1, 2, 1, @asset)",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
@@ -56,6 +58,8 @@ Public Class EccentricityTestTests
             Next
             ' Its speed, estimated from the nameplate (1770 rpm at full load), shown as a number.
             Assert.Equal("1769.97", CStr(grid.ActiveSheet.Cells(10, 1).Text))
+            ' Its eccentricity frequency, the bars times the shaft's turns a second (was 0: 'The number of rotor bars is unknown').
+            Assert.Equal("1356.97", CStr(grid.ActiveSheet.Cells(11, 1).Text))
             ' A click on the chart (the window's own MouseDown handler) puts the cursor on the spectrum's line under the point
             ' clicked, a third of the way along the axis shown, halfway up; the cursor column of the spectrum grid shows its frequency.
             Dim chart As Object = CType(spectrum, Form).Controls.Find("chart", True).Single
