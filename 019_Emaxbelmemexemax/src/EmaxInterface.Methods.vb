@@ -91,6 +91,8 @@ Partial Public Class EmaxInterface
         saved.com.m_Mode = Mode.TestHistory
         saved.com.m_IsTestSaved = True
         saved.com.controlDefTestName = control_def_test_name
+        ' Charted when it was taken: a demodulation keeps the speed verified and saved then (the speed band's peak is a new capture's first guess).
+        saved.demod.Spec.LoadedOnceBefore = True
         Call New ATDRetriever(_refs).GetCommonActiveData(saved)
         EmaxCalculations.SetDefaultValues(saved)
         FormInitializer.InitForm(saved, interface_name).Show()

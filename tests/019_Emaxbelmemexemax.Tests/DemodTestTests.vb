@@ -120,6 +120,8 @@ Public Class DemodTestTests
             Dim saved As Object = CType(reopened, Object).GetActiveTestData()
             Assert.Equal(CDbl(atd.demod.LoadVar), CDbl(saved.demod.LoadVar), 4)
             Assert.Equal(1770.0, CDbl(saved.demod.NPOperatingSpeed))
+            ' Its speed as accepted and saved, the pole pass's (was the speed band's peak, 1763.52).
+            Assert.Equal(CSng(atd.demod.Speed).ToString("#.##"), CStr(CType(reopened.Controls.Find("GridCursor", True).Single, Object).ActiveSheet.Cells(6, 1).Text))
             ' The saved speed's status (0, a verified number), which the window's speed cell shows it by.
             Assert.Equal(0, CInt(saved.demod.Speed_lc_status))
             reopened.Close()
