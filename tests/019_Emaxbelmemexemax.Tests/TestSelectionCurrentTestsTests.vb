@@ -116,12 +116,15 @@ Public Class TestSelectionCurrentTestsTests
             DemodTestTests.AddNameplate(program, uuid)
             program.Form.activeSelection.nodeType = "asset"
             program.Emax.loadConfigEmaxXml()
+            ' The main window shown, as the user has it: its tiled windows are laid out (the results window's grids, squeezed
+            ' out of its tile, broke Mono's scroll bars, whose error closed every window: 'FormPowerResults' was not present).
+            program.Form.Show()
             Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", "16", "Power")
             Assert.Empty(boxes)
             ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
             ' window; the phasor's V12, 460 V on the board.
             Dim container = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormAutoTestContainer")
-            Dim windows = Application.OpenForms.Cast(Of Form).ToList
+            Dim windows = Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot program.Form AndAlso f IsNot container).ToList
             Assert.Equal({"formAutoTestManager", "FormPowerPhasor", "FormPowerTimeDomain", "FormPowerResults", "FormInstantPower", "FormPowerHarmonics", "FormPowerFFT"}, windows.Select(Function(f) f.GetType.Name))
             Assert.True(windows.All(Function(f) container.Contains(f)))
             For Each window In windows.Skip(1)
@@ -129,6 +132,9 @@ Public Class TestSelectionCurrentTestsTests
                 Assert.Equal(window.GetHashCode, ProgramBehindTheCheck.GetField(program.Form.OpenFormData, "selectedFormVal"))
             Next
             Assert.Equal("460.00", CType(windows(1).Controls.Find("gridPhasor", True).Single, Object).ActiveSheet.Cells(7, 1).Text)
+            ' The results window's grids: V12 and I1 (were empty: the grid's fill stopped at the alarm batch's Precision).
+            Dim results = Function(name As String) CType(windows(3).Controls.Find(name, True).Single, Object).ActiveSheet
+            Assert.Equal({"460.00", "20.02"}, {results("gridVoltage").Cells(3, 2).Text, results("gridCurrent").Cells(3, 2).Text})
             Assert.Equal(4, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
             ' The manager's tree: the first closed window (the eccentricity spectrum) opened from its menu's Open Full Size joins
             ' the others in the container, with the board's 20.02 A.
@@ -140,7 +146,7 @@ Public Class TestSelectionCurrentTestsTests
             Assert.Equal("20.02", CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(2, 1).Text)
             ' Its speed, the demodulation's, shown as a number (the demodulation found it).
             Assert.InRange(Double.Parse(CStr(CType(spectrum.Controls.Find("gridTestData", True).Single, Object).ActiveSheet.Cells(10, 1).Text), Globalization.CultureInfo.InvariantCulture), 1760, 1775)
-            For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
+            For Each form As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot program.Form).ToList
                 form.Close()
             Next
         End Using
