@@ -70,6 +70,7 @@ Partial Public Class PowerResultsForm
         Me.gridVoltage_Sheet1.SheetName = "Sheet1"
         Me.gridVoltage.Sheets.Add(Me.gridVoltage_Sheet1)
         Me.PanelMain.Controls.Add(Me.gridVoltage)
+        FormPowerResults.LabelResultGrids(Me.gridVoltage_Sheet1, Me.gridCurrent_Sheet1, Me.gridPower_Sheet1, Me.gridImpedence_Sheet1, Me.gridSequence_Sheet1)
         Me.ClientSize = New System.Drawing.Size(900, 700)
         Me.Controls.Add(Me.PanelMain)
         Me.Controls.Add(Me.PanelTop)

@@ -94,6 +94,7 @@ Public Class SimplifiedAutoPowerTests
             MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(btn, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK)
             Dim results As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridCurrent", True).Single, Object).Sheets(0)
             Assert.StartsWith("20.02", results.Cells(6, 2).Text)
+            Assert.Equal("Average", results.Cells(6, 0).Text)
         End Using
     End Sub
 

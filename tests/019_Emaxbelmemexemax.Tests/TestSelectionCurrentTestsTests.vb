@@ -132,9 +132,11 @@ Public Class TestSelectionCurrentTestsTests
                 Assert.Equal(window.GetHashCode, ProgramBehindTheCheck.GetField(program.Form.OpenFormData, "selectedFormVal"))
             Next
             Assert.Equal("460.00", CType(windows(1).Controls.Find("gridPhasor", True).Single, Object).ActiveSheet.Cells(7, 1).Text)
-            ' The results window's grids: V12 and I1 (were empty: the grid's fill stopped at the alarm batch's Precision).
+            ' The results window's grids: V12 and I1 (were empty: the grid's fill stopped at the alarm batch's Precision), beside
+            ' their labels (were blank: the layout had none).
             Dim results = Function(name As String) CType(windows(3).Controls.Find(name, True).Single, Object).ActiveSheet
             Assert.Equal({"460.00", "20.02"}, {results("gridVoltage").Cells(3, 2).Text, results("gridCurrent").Cells(3, 2).Text})
+            Assert.Equal({"Voltage 1-2", "Tot RMS", "Current 1", "Phase 1"}, {results("gridVoltage").Cells(3, 0).Text, results("gridVoltage").Cells(1, 2).Text, results("gridCurrent").Cells(3, 0).Text, results("gridPower").Cells(3, 0).Text})
             Assert.Equal(4, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
             ' The manager's tree: the first closed window (the eccentricity spectrum) opened from its menu's Open Full Size joins
             ' the others in the container, with the board's 20.02 A.
