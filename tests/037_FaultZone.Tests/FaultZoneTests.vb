@@ -21,7 +21,8 @@ Public Class FaultZoneTests
     ''' A motor (the induction motor, asset type 1, section 1) rated from its alert/alarm template 7: a standard test (type 5)
     ''' on 1 June 2024 with a baseline standard test on 10 January 2024, and a PI test (type 2) on 1 June 2024. Zone 1 reads a
     ''' phase resistance (29) over its alarm limit, zone 3 an imbalance (4) 50% above its baseline (alert at 20%), zone 2 the
-    ''' PI (56) with no limit, and zones 5 and 6 ask for an eccentricity and a power test (types 11, 13) that the motor never
+    ''' PI (56) with no limit, zone 5 the four peaks of an eccentricity test (type 11, 48, 133, 134, 166 on its measurement
+    ''' event) against its noise level (104, on its test event), and zone 6 asks for a power test (type 13) that the motor never
     ''' had. Asset types, sections, tests, their measurement locations and the fault-zone template are the schema's.
     ''' </summary>
     Private Sub PutMotorIntoDatabase()
@@ -44,15 +45,18 @@ Public Class FaultZoneTests
         Next
 
         ' The motor's measurement locations of the readings (the schema's locations 29, 4 and 56 of its stator).
-        For Each m In {"29", "4", "56"}
+        For Each m In {"29", "4", "56", "48", "133", "134", "166"}
             _program.Exec("INSERT INTO meas_location (UUID, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_id, ml_db_site, ml_type_code, asset_org_site) VALUES ('" & MlocUuid(m) & "', " & m & ", 'S300', '" & ASSET & "', 1, 1, 'BELMEMEX', " & m & ", 'S300')")
         Next
 
         ' Tests and their readings.
-        For Each t In {({"2024-01-10 08:00:00", "5", "1"}), ({"2024-06-01 08:00:00", "5", "0"}), ({"2024-06-01 08:00:00", "2", "0"})}
+        For Each t In {({"2024-01-10 08:00:00", "5", "1"}), ({"2024-06-01 08:00:00", "5", "0"}), ({"2024-06-01 08:00:00", "2", "0"}), ({"2024-06-01 08:00:00", "11", "0"})}
             _program.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) VALUES ('" & ASSET & "', '" & t(0) & "', " & t(1) & ", 1, 'S300', 1, " & t(2) & ", 1)")
         Next
-        For Each r In {({"4", "2024-01-10 08:00:00", "2"}), ({"29", "2024-06-01 08:00:00", "12"}), ({"4", "2024-06-01 08:00:00", "3"}), ({"56", "2024-06-01 08:00:00", "4"})}
+        ' The eccentricity's peaks in dB, its noise level at -80 dB.
+        _program.Exec("INSERT INTO belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) VALUES ('2024-06-01 08:00:00', 1, 104, 11, '" & ASSET & "', 'BELMEMEX', 1, 1, -80)")
+        For Each r In {({"4", "2024-01-10 08:00:00", "2"}), ({"29", "2024-06-01 08:00:00", "12"}), ({"4", "2024-06-01 08:00:00", "3"}), ({"56", "2024-06-01 08:00:00", "4"}),
+                       ({"48", "2024-06-01 08:00:00", "-50"}), ({"133", "2024-06-01 08:00:00", "-55"}), ({"134", "2024-06-01 08:00:00", "-58"}), ({"166", "2024-06-01 08:00:00", "-75"})}
             _program.Exec("INSERT INTO mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) VALUES ('S300', '" & MlocUuid(r(0)) & "', '" & r(1) & "', 0, " & r(2) & ", 'BELMEMEX', 1, 1)")
         Next
     End Sub
@@ -82,13 +86,16 @@ Public Class FaultZoneTests
         Assert.Equal("Insulation|Normal|" & Win32(0, 255, 0) & "|" & Win32(0, 0, 0) & "|False", zones("2"))
         Assert.Equal("Power Circuit|Caution|" & Win32(255, 255, 0) & "|" & Win32(0, 0, 0) & "|False", zones("3"))
         Assert.Equal("Power Quality|Not Tested|" & Win32(255, 255, 255) & "|" & Win32(0, 0, 0) & "|False", zones("6"))
-        Assert.StartsWith("Air Gap|Not Tested|", zones("5"))
+        ' Three peaks 20 dB or more above the noise (red): Caution (was Insufficient Data, every peak white at a negative
+        ' distance: the noise level was not in the data).
+        Assert.Equal("Air Gap|Caution|" & Win32(255, 255, 0) & "|" & Win32(0, 0, 0) & "|False", zones("5"))
         Assert.Equal(5, zones.Count)
 
         ' The readings behind them (the first of each zone), with the date of the latest test.
         Dim details = fault_zones.Tables("Details").Rows.Cast(Of DataRow).GroupBy(Function(r) r("FaultZone_ID").ToString).ToDictionary(Function(g) g.Key, Function(g) g.First)
         Assert.Equal({"12", Win32(255, 0, 0)}, {details("1")("Value"), details("1")("backColor")})
         Assert.Equal({"3", Win32(255, 255, 0)}, {details("3")("Value"), details("3")("backColor")})
+        Assert.Equal({"30", "25", "22", "5"}, fault_zones.Tables("Details").Select("FaultZone_ID = '5'").Select(Function(r) r("Value").ToString))
         Assert.Equal({"Not Tested", ""}, {details("6")("Value"), details("6")("TestDate")})
         Assert.Equal(New DateTime(2024, 6, 1, 8, 0, 0), CDate(details("1")("TestDate")))
         Assert.Equal({"Motor 7", "Pump House"}, {fault_zones.Tables("AssetInfo").Rows(0)("AssetName"), fault_zones.Tables("AssetInfo").Rows(0)("AssetLocation")})

@@ -59,6 +59,10 @@ Partial Public Class CalcFaultZone
                 Dim latest_test_scalar_dataset As DataSet = _PDL.getBelmeMexTestScalarData(asset_org_site, asset_uuid, criteria_dataset)
 
                 For Each current_test_row As DataRow In _assetLastTestDatesDS.Tables(0).Rows
+                    ' With the test's event values (q_belmemex_test_event_num_data), which the scalar criteria do not reach:
+                    ' the eccentricity's noise level (104), against which the air gap rates its peaks.
+                    latest_test_scalar_dataset.Merge(_PDL.getBelmeMexTestNumData(asset_org_site, asset_uuid, "", current_test_row("belmemex_as_sect_id"),
+                        current_test_row("test_type_id"), current_test_row("MaxOfgmt_event"), current_test_row("MaxOfgmt_event")))
                     setGlobalAATemplateViaTestType(current_test_row, latest_test_scalar_dataset)
                 Next
 
