@@ -114,6 +114,10 @@ Public Class TestSelectionCurrentTestsTests
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 16", 2)
             DemodTestTests.AddNameplate(program, uuid)
+            ' Its 25 hp at 460 V, 93.6 % efficient, typed as its Nameplate tab takes the efficiency (a fraction, 0 to 1).
+            program.AddNameplateValue(uuid, 96, 25)
+            program.AddNameplateValue(uuid, 98, 460)
+            program.AddNameplateValue(uuid, 118, 0.936)
             program.Form.activeSelection.nodeType = "asset"
             program.Emax.loadConfigEmaxXml()
             ' The main window shown, as the user has it: its tiled windows are laid out (the results window's grids, squeezed
@@ -136,6 +140,12 @@ Public Class TestSelectionCurrentTestsTests
             ' their labels (were blank: the layout had none).
             Dim results = Function(name As String) CType(windows(3).Controls.Find(name, True).Single, Object).ActiveSheet
             Assert.Equal({"460.00", "20.02"}, {results("gridVoltage").Cells(3, 2).Text, results("gridCurrent").Cells(3, 2).Text})
+            ' Its efficiency and output from the nameplate's 0.936 (were 8668.94 % and 1680.23 hp from a nameplate in percent, which
+            ' the schema's item asked for: the EMAX calculation takes a fraction, as the cost analysis's formula does), and the
+            ' nameplate beside them shows it without a percent sign.
+            Assert.Equal({"96.19", "18.64"}, {results("gridEfficiency").Cells(3, 1).Text, results("gridEfficiency").Cells(4, 1).Text})
+            Dim nameplate As Object = CType(windows(3).Controls.Find("PanelNP", True).Single.Controls(0).Controls(0), Object).ActiveSheet
+            Assert.Equal({"Efficiency", "0.936"}, {nameplate.Cells(6, 0).Text, nameplate.Cells(6, 1).Text})
             Assert.Equal({"Voltage 1-2", "Tot RMS", "Current 1", "Phase 1"}, {results("gridVoltage").Cells(3, 0).Text, results("gridVoltage").Cells(1, 2).Text, results("gridCurrent").Cells(3, 0).Text, results("gridPower").Cells(3, 0).Text})
             Assert.Equal(4, CInt(program.Scalar("select count(distinct gmt_event) from belmemex_test_event where asset_UUID = @asset and test_type_id in (11, 13, 14, 15)", "@asset", New Guid(uuid))))
             ' The manager's tree: the first closed window (the eccentricity spectrum) opened from its menu's Open Full Size joins

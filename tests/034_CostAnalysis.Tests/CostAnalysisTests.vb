@@ -52,7 +52,7 @@ Public Class CostAnalysisTests
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
             ' 460 V, 50 HP, 60 A, 1750 rpm, 93.6 % efficient, service factor 1.15, power factor 0.85, 60 Hz.
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 0.936}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim existing As Object = Nothing
             Dim voltage, efficiency, input_kw As Double
             Dim captions As New List(Of String)
@@ -137,7 +137,7 @@ Public Class CostAnalysisTests
             ' The motor to replace is the one selected last. Every listed motor has its kW and FLA: the results window stops
             ' filling at the first row without them, and the search gives its rows in no set order.
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {7, 37.3}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {7, 37.3}, {10, 60}, {13, 1750}, {11, 0.936}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             ' 50 HP plus or minus 15 HP.
             MainWindow.Member(form, "tbox_RepMtr_horsePower").Text = "50"
@@ -164,7 +164,7 @@ Public Class CostAnalysisTests
     Public Sub PrintReport_ShowsTheCostAnalysisReportsPreview()
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 0.936}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             ' At 0.08 per kWh, with a demand charge of 10 per kW in each of 12 months.
             Dim existing = MainWindow.GetField(form, "CAO").ExistingAsset
@@ -194,7 +194,7 @@ Public Class CostAnalysisTests
     Public Sub InterestRate_IsTakenAsAPercent_AndKeptWhenItsBoxIsLeft()
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")
-            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 93.6}, {12, 1.15}, {6, 0.85}, {31, 60}})
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 0.936}, {12, 1.15}, {6, 0.85}, {31, 60}})
             Dim form = OpenCostAnalysis(w, New FormsOnScreen)
             Dim rate As TextBox = MainWindow.Member(form, "tbox_interestRate")
             rate.Text = "6"
