@@ -101,8 +101,8 @@ Public Class WatchListTests
     End Sub
 
     ''' <summary>
-    ''' A second list made in the window after a first one: each list is saved under its own id with its own asset (the
-    ''' second starts empty, not with the first one's items) and shows that asset once saved.
+    ''' A second list made in the window after a first one, its name typed with a trailing blank: each list is saved under
+    ''' its own id with its own asset (the second starts empty, not with the first one's items) and shows that asset once saved.
     ''' </summary>
     <Fact>
     Public Sub ASecondWatchList_MadeAfterTheFirst_IsSavedAndReadBackWithItsOwnAsset()
@@ -113,7 +113,7 @@ Public Class WatchListTests
             Dim second_asset = program.NewAsset("Motor 4", folder)
             GiveWarningReference(program)
             SignInOnTheSite(program)
-            Dim names As New Queue(Of String)({"Line 5 motors", "Line 5 spares"})
+            Dim names As New Queue(Of String)({"Line 5 motors", "Line 5 spares "})
             Dim shown_rows As New List(Of String())
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -142,9 +142,9 @@ Public Class WatchListTests
                 End Sub)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal(2L, CLng(program.Scalar("select count(distinct watch_list_id) from belmemex_watch_list where name in ('Line 5 motors', 'Line 5 spares')")))
+            Assert.Equal(2L, CLng(program.Scalar("select count(distinct watch_list_id) from belmemex_watch_list where rtrim(name) in ('Line 5 motors', 'Line 5 spares')")))
             Dim saved_first = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 motors'"))
-            Dim saved_second = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where name = 'Line 5 spares'"))
+            Dim saved_second = CStr(program.Scalar("select cast(data_value as varchar(4000)) from belmemex_watch_list where rtrim(name) = 'Line 5 spares'"))
             Assert.Contains(first_asset, saved_first, StringComparison.OrdinalIgnoreCase)
             Assert.DoesNotContain(second_asset, saved_first, StringComparison.OrdinalIgnoreCase)
             Assert.Contains(second_asset, saved_second, StringComparison.OrdinalIgnoreCase)

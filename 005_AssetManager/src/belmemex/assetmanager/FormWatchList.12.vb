@@ -87,7 +87,7 @@ Partial Public Class FormWatchList
             _watchListTemplateDS.Tables("q_belmemex_watch_list").Rows.Add(newrow)
 
             If PdO.PostWatchListChanges(_watchListTemplateDS, UI.activeSelection.site.site_code) = True Then
-                _newWatchListName = _tmpName
+                _newWatchListName = _tmpName.Trim
                 _watchListTemplateDS.AcceptChanges()
                 _selectedWatchListDS = temp_ds.Copy
                 _selectedWatchListDS.AcceptChanges()
