@@ -10,6 +10,7 @@ Partial Class PITestForm
         GetBelmemexTechTypeId.UiRef = UI
         mcerun = CType(UI.getComponentRef("MCERunNet"), IMCERun)
         charting = UI.getComponentRef("Charting")
+        charting.GraphPIDAInitTest(Chart, ChGroup_Prm)
         AssetManager = UI.getComponentRef("AssetManager")
         AA = UI.getComponentRef("Alert Alarm")
         AssetSiteId = UI.activeSelection.asset.asset_org_site
@@ -59,6 +60,8 @@ Partial Class PITestForm
                 Exit Sub
             End If
         End If
+        ' The chart's raw and averaged series over the run's length (a point every 5 s).
+        charting.GraphPIDABeginTest(Chart, ChGroup_Prm, TestTime)
         ProgressBar1.Maximum = MaxTests
         ProgressBar1.Value = 0
         SetTestButtonText(1)
@@ -85,6 +88,7 @@ Partial Class PITestForm
         TestResults(0, TestsCompleted) = reading
         PiDaAveraging()
         DataGrid.ActiveSheet.Cells(TestsCompleted + 1, 1).Text = ResolutionFormatter.FormatValueForResolution(TestResults(1, TestsCompleted), 50, 3)
+        charting.GraphPIDAAddTestPoint(Chart, ChGroup_Prm, TestsCompleted + 1, TestResults(0, TestsCompleted), TestResults(1, TestsCompleted), AveragedData.Checked)
         TestsCompleted += 1
         ProgressBar1.Value = Math.Min(TestsCompleted, ProgressBar1.Maximum)
         If TestsCompleted >= MaxTests Then
