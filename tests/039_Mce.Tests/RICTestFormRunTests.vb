@@ -2,7 +2,8 @@
 ''' The simplified RIC test as the simplified program runs it: component "1"'s data capture for a RIC set-up
 ''' (ShowDataCapture) gives the stackable test form; the first press of Test powers the P-series tester stand-in on
 ''' (through MCERunNet) and reads the three phase-to-phase resistances, each press the inductances of one rotor
-''' position; closing saves the test, the resistances among its results, through the data layer over the SQL stand-in.
+''' position; closing saves the test, the resistances among its results, through the data layer over the SQL stand-in;
+''' the simplified viewer (component "1"'s data display of the test, as the simplified test history asks) shows its curves.
 ''' </summary>
 Public Class RICTestFormRunTests
 
@@ -21,6 +22,7 @@ Public Class RICTestFormRunTests
             setupData.Tables(1).Rows.Add("1", "4", "1")
             Dim setup As New ZenroLin.Mce.Test.RICTestSetup(setupData, ZenroLin.BelmemexSectionType.Stator, 1, 1)
             Dim seen As New List(Of String)
+            Dim viewed As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -36,6 +38,19 @@ Public Class RICTestFormRunTests
                         seen.Add(String.Join("|", Enumerable.Range(0, 5).Select(Function(c) sheet.Cells(r, c).Text)))
                     Next
                     window.Close()
+                    ' Reopened in the simplified viewer: the resistances saved and each curve's readings.
+                    Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, program.Part.Form.activeSelection.asset.asset_UUID),
+                        .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.RIC,
+                        .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}
+                    Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
+                    Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+                    For Each name In {"lblValRes12", "lblValRes13", "lblValRes23"}
+                        viewed.Add(CType(ProgramFixture.Member(viewer, name), Label).Text)
+                    Next
+                    For p As Integer = 0 To 2
+                        viewed.Add(String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
+                    Next
+                    viewer.Dispose()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' The stand-in's winding: 1.25 ohm x (1 + 0.004 x (pair - 1)) for the pairs 12, 13, 23; the inductances 1-2,
@@ -45,6 +60,8 @@ Public Class RICTestFormRunTests
             ' The resistances saved as the test's results.
             Dim saved = {29, 117, 118}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
             Assert.Equal({"1.305", "1.310", "1.360"}, saved)
+            ' The viewer: the resistances saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the two positions.
+            Assert.Equal({"1.31", "1.31", "1.36", "17.323,17.323", "17.420,17.420", "18.395,18.395"}, viewed.ToArray)
         End Using
     End Sub
 

@@ -127,6 +127,10 @@ Partial Class RICDataForm
         _formatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(selectedTest.TestDate)
         _charting = UI.getComponentRef("Charting")
         _AA = UI.getComponentRef("Alert Alarm")
+        _overRangeDataSet = references.Pdo.getMlocOverRangeList()
+        _belmemexMlocTypeIDResPhas12 = 29
+        _belmemexMlocTypeIDResPhas13 = 117
+        _belmemexMlocTypeIDResPhas23 = 118
         _testDataDS = MceTestDataLoader.Load(references.Pdo, selectedTest)
     End Sub
 
