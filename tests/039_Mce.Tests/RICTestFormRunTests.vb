@@ -38,17 +38,19 @@ Public Class RICTestFormRunTests
                         seen.Add(String.Join("|", Enumerable.Range(0, 5).Select(Function(c) sheet.Cells(r, c).Text)))
                     Next
                     window.Close()
-                    ' Reopened in the simplified viewer: the resistances saved and each curve's readings.
+                    ' Reopened in the simplified viewer: the resistances saved and each curve with its chart label and the legend's
+                    ' label of that curve.
                     Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, program.Part.Form.activeSelection.asset.asset_UUID),
                         .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.RIC,
                         .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}
                     Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
                     Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+                    Dim keys = CType(ProgramFixture.Member(viewer, "ChartLegend"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     For Each name In {"lblValRes12", "lblValRes13", "lblValRes23"}
                         viewed.Add(CType(ProgramFixture.Member(viewer, name), Label).Text)
                     Next
                     For p As Integer = 0 To 2
-                        viewed.Add(String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
+                        viewed.Add(keys(p).Label & "|" & curves(p).Label & "|" & String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
                     viewer.Dispose()
                 End Sub,
@@ -60,8 +62,9 @@ Public Class RICTestFormRunTests
             ' The resistances saved as the test's results.
             Dim saved = {29, 117, 118}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
             Assert.Equal({"1.305", "1.310", "1.360"}, saved)
-            ' The viewer: the resistances saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the two positions.
-            Assert.Equal({"1.31", "1.31", "1.36", "17.323,17.323", "17.420,17.420", "18.395,18.395"}, viewed.ToArray)
+            ' The viewer: the resistances saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the two positions,
+            ' each under its own label in the legend.
+            Assert.Equal({"1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395"}, viewed.ToArray)
         End Using
     End Sub
 

@@ -598,11 +598,11 @@ Public Class RICDataForm
             chartSeriesLegend(i).LegendEntry = chartSeriesXY(i).LegendEntry
         Next i
 
-        ' The legend slots are not in name order: slot 1 is 2-3 and slot 2 is 1-3. Keep these
+        ' The legend slots are in name order: slot 1 is 1-3 and slot 2 is 2-3. Keep these
         ' assignments in step with the series order in ChartXY.
         _cLinelegendInd_12 = chartSeriesLegend(0)
-        _cLineLegendInd_13 = chartSeriesLegend(2)
-        _cLineLegendInd_23 = chartSeriesLegend(1)
+        _cLineLegendInd_13 = chartSeriesLegend(1)
+        _cLineLegendInd_23 = chartSeriesLegend(2)
         _cLineLegend3StdDev = chartSeriesLegend(3)
         _cLineLegend4StdDev = chartSeriesLegend(4)
 
