@@ -61,12 +61,15 @@ Public Class BarToBarTestFormRunTests
             Assert.Equal(1, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 4063")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
-            ' Reopened in the simplified viewer (component "1"'s data display of the test, as the simplified test history asks).
+            ' Reopened in the simplified viewer (component "1"'s data display of the test, as the simplified test history asks,
+            ' with the section picked there): the section and span tested, the bars read.
+            program.Part.Form.activeSelection.testhistory.belmemex_as_sect_name = "Armature"
             Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, uuid),
                 .SectionType = ZenroLin.BelmemexSectionType.Armature, .TestType = ZenroLin.BelmemexTestTypes.BAR_TO_BAR,
                 .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}
             Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
             Dim viewed = CType(ProgramFixture.Member(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+            Assert.Equal("Armature|12", CType(ProgramFixture.Member(viewer, "lblValMotSect"), Label).Text & "|" & CType(ProgramFixture.Member(viewer, "lblValSpan"), Label).Text)
             Assert.Equal(Enumerable.Range(1, bars).Select(Function(b) b & " - " & (b + 12) & "|1.305").ToArray,
                          Enumerable.Range(1, viewed.RowCount - 1).Select(Function(r) viewed.Cells(r, 0).Text & "|" & viewed.Cells(r, 1).Text).ToArray)
             viewer.Dispose()

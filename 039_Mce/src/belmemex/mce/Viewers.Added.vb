@@ -271,7 +271,11 @@ Partial Public Class BarToBarDataForm
             charting = references.UI.getComponentRef("Charting")
             charting.GraphBarToBar_InitTest(Chart, ChGroup_Prm)
             If bars.Length > 0 Then charting.GraphBarToBar_BeginTest(Chart, ChGroup_Prm, CInt(bars(bars.Length - 1)), bars(0))
-            FillOutDataGrid(MceTestDataLoader.Span(testData), Math.Min(bars.Length, resistances.Length), bars, resistances)
+            ' The test's span and the section tested (as the test history names it) beside the chart.
+            Dim span As Integer = MceTestDataLoader.Span(testData)
+            lblValSpan.Text = CStr(span)
+            lblValMotSect.Text = CStr(references.UI.activeSelection.testhistory.belmemex_as_sect_name)
+            FillOutDataGrid(span, Math.Min(bars.Length, resistances.Length), bars, resistances)
         Catch ex As Exception
             Debug.DisplayError(ex, "BarToBarDataForm.FormInitialize")
         End Try
