@@ -24,6 +24,7 @@ Public Class RICTestRunTests
             Dim rows As New List(Of String)
             Dim viewed As New List(Of String)
             Dim resistances As New List(Of String)
+            Dim toggled As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -61,6 +62,15 @@ Public Class RICTestRunTests
                     For p As Integer = 0 To 2
                         viewed.Add(keys(p).Label & "|" & curves(p).Label & "|" & String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
+                    ' The phases' check boxes as opened, then 1-3 unchecked: its curve hidden on both charts, out of the legend.
+                    Dim polar = CType(Control(viewer, "ChartPolar"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+                    Dim boxes = {"chk12", "chk13", "chk23"}.Select(Function(name) CType(Control(viewer, name), CheckBox)).ToArray
+                    toggled.Add(String.Join(",", boxes.Select(Function(box) box.Checked)))
+                    boxes(1).Checked = False
+                    Dim display = Function(series As C1.Win.C1Chart.ChartDataSeries) {"Show", "Hide", "Exclude"}(CInt(series.Display))
+                    For p As Integer = 0 To 2
+                        toggled.Add(display(curves(p)) & "|" & display(polar(p)) & "|" & display(keys(p)))
+                    Next
                     viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
@@ -77,6 +87,8 @@ Public Class RICTestRunTests
             ' (mean 17.7127; population deviation 0.484), the resistances 1-2, 1-3, 2-3 saved (two decimals) and the
             ' curves of the phases 1-2, 1-3, 2-3 at the two positions, each under its own label in the legend.
             Assert.Equal({"5.00", "1200", "0.48", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395"}, viewed.ToArray)
+            ' Each phase shown and checked as opened; 1-3 unchecked hides its curve (the axes kept) and takes it off the legend.
+            Assert.Equal({"True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, toggled.ToArray)
         End Using
     End Sub
 

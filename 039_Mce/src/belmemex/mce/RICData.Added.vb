@@ -69,6 +69,7 @@ Partial Class RICData
         _testDataDS = MceTestDataLoader.Load(PdO, args)
     End Sub
 
+    ''' <summary>Draws both charts and keeps the handles of their curves and of the legend's entries, which the phases' check boxes and the deviation menu show and hide.</summary>
     Private Sub initializeChartData(ByVal increment As Single, ByVal mean As Double, ByVal std As Double)
         Dim lines() As C1.Win.C1Chart.ChartDataSeries = RICChartLines.Draw(ChartXY, _rawData2, increment, mean, std)
         _cLineXY3StdDev = lines(0)
@@ -76,6 +77,11 @@ Partial Class RICData
         lines = RICChartLines.Draw(ChartPolar, _rawData2, increment, mean, std)
         _cLinePolar3StdDev = lines(0)
         _cLinePolar4StdDev = lines(1)
+        Dim xy As C1.Win.C1Chart.ChartDataSeriesCollection = ChartXY.ChartGroups(0).ChartData.SeriesList
+        Dim polar As C1.Win.C1Chart.ChartDataSeriesCollection = ChartPolar.ChartGroups(0).ChartData.SeriesList
+        _cLineXYInd_12 = xy(0) : _cLineXYInd_13 = xy(1) : _cLineXYInd_23 = xy(2)
+        _cLinePolarInd_12 = polar(0) : _cLinePolarInd_13 = polar(1) : _cLinePolarInd_23 = polar(2)
+        InitiateChartLegend()
     End Sub
 
     ''' <summary>A saved value's text and colour: its data status's exception text when it has one.</summary>
