@@ -52,6 +52,15 @@ Public Class RICTestFormRunTests
                     For p As Integer = 0 To 2
                         viewed.Add(keys(p).Label & "|" & curves(p).Label & "|" & String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
+                    ' The phases' check boxes as opened, then 1-3 unchecked: its curve hidden on both charts, out of the legend.
+                    Dim polar = CType(ProgramFixture.Member(viewer, "ChartPolar"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+                    Dim boxes = {"chk12", "chk13", "chk23"}.Select(Function(name) CType(ProgramFixture.Member(viewer, name), CheckBox)).ToArray
+                    viewed.Add(String.Join(",", boxes.Select(Function(box) box.Checked)))
+                    boxes(1).Checked = False
+                    Dim display = Function(series As C1.Win.C1Chart.ChartDataSeries) {"Show", "Hide", "Exclude"}(CInt(series.Display))
+                    For p As Integer = 0 To 2
+                        viewed.Add(display(curves(p)) & "|" & display(polar(p)) & "|" & display(keys(p)))
+                    Next
                     viewer.Dispose()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
@@ -63,8 +72,10 @@ Public Class RICTestFormRunTests
             Dim saved = {29, 117, 118}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
             Assert.Equal({"1.305", "1.310", "1.360"}, saved)
             ' The viewer: the resistances saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the two positions,
-            ' each under its own label in the legend.
-            Assert.Equal({"1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395"}, viewed.ToArray)
+            ' each under its own label in the legend; each phase checked as opened, 1-3 unchecked hides its curve and takes it
+            ' off the legend.
+            Assert.Equal({"1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395",
+                          "True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, viewed.ToArray)
         End Using
     End Sub
 

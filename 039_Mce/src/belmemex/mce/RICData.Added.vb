@@ -147,6 +147,11 @@ Partial Class RICDataForm
         lines = RICChartLines.Draw(ChartPolar, _rawData2, increment, mean, std)
         _cLinePolar3StdDev = lines(0)
         _cLinePolar4StdDev = lines(1)
+        Dim xy As C1.Win.C1Chart.ChartDataSeriesCollection = ChartXY.ChartGroups(0).ChartData.SeriesList
+        Dim polar As C1.Win.C1Chart.ChartDataSeriesCollection = ChartPolar.ChartGroups(0).ChartData.SeriesList
+        _cLineXYInd_12 = xy(0) : _cLineXYInd_13 = xy(1) : _cLineXYInd_23 = xy(2)
+        _cLinePolarInd_12 = polar(0) : _cLinePolarInd_13 = polar(1) : _cLinePolarInd_23 = polar(2)
+        InitiateChartLegend()
     End Sub
 
     Private Sub AddAlertAlarm(ByVal value As Single, ByRef text As String, ByRef display_color As Integer, ByVal reference_value As Single,
