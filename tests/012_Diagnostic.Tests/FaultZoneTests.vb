@@ -158,7 +158,10 @@ Public Class FaultZoneTests
             Dim motor = w.SelectNewAsset("Fan motor 3")
             GiveFaultZones(w, motor)
             w.GrantRights(Global.belmemex.util.agentRightsEnum.agentAssetUpdate)
-            ' Diagnostics > Fault Zones, its list view, then Options > Set Asset Health > Severe.
+            ' Its full load amps typed in its nameplate.
+            w.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, data_value, eu_db_site, eu_db_id, eu_type_code, rstat_type_code) VALUES (newid(), @p0, 115, '0000000000000000', 1, @p1, 20, '0000000000000000', 0, 245, 1)", motor, MainWindow.Site)
+            Dim plate As String() = Nothing
+            ' Diagnostics > Fault Zones, its list view (its nameplate), then Options > Set Asset Health > Severe.
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     w.Form.ConstructUIMenus()
@@ -169,12 +172,15 @@ Public Class FaultZoneTests
                     Dim chart As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "stackedDoughnutForm")
                     CType(MainWindow.Member(chart, "FaultZoneListViewToolStripMenuItem"), ToolStripMenuItem).PerformClick()
                     Dim list As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormFaultZones")
+                    Dim sheet As Object = CType(MainWindow.Member(list, "gridNamePlate"), Object).ActiveSheet
+                    plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).ToArray
                     Dim health As ToolStripMenuItem = MainWindow.Member(list, "HealthLevelMenu")
                     health.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Severe").PerformClick()
                     list.Close()
                     chart.Close()
                 End Sub, Function(c, t) DialogResult.OK)
             Assert.Empty(shown)
+            Assert.Equal({"Full Load Amps=20 A"}, plate)
             ' The level's change as the data layer records it: by the signed-in agent, to Severe.
             Assert.Equal("Severe", w.Scalar("SELECT t.name FROM asset_health h JOIN health_level_type t ON t.UUID = h.health_level_UUID WHERE h.asset_UUID = @p0 AND h.by_agent_uuid = @p1", motor, w.AgentUuid))
         End Using

@@ -1123,7 +1123,7 @@ Public Class FormFaultZones
     End Sub
 
     ''' <summary>
-    ''' Rebuilds the nameplate panel from the current dataset and stores the grid inside it in
+    ''' Rebuilds the nameplate panel from the asset's summary and stores the grid inside it in
     ''' gridNamePlate. Errors are rethrown.
     ''' </summary>
     Private Sub InitializeNamePlateData()
@@ -1131,7 +1131,7 @@ Public Class FormFaultZones
 
         Try
             PanelNP.Controls.Clear()
-            np_panel = Spreads.CreateNamePlatePanel(MyBase.UI, _dsFaultZones, True, True, True, Nothing, False, Nothing)
+            np_panel = Spreads.CreateNamePlatePanel(MyBase.UI, PdO.getBelmeMexAssetSummaryList(_AssetOrgSite, _AssetUUID), True, True, True, Nothing, False, Nothing)
             gridNamePlate = np_panel.Controls(0)
             PanelNP.Controls.Add(np_panel)
             np_panel.Dock = DockStyle.Fill
