@@ -11,8 +11,10 @@ Public Class AssetSummaryTests
                          "@asset", asset_uuid, "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString)
             program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, '2026-12-01 10:00:00', 0, 1.5, 'BELMEMEX', 1, 1)",
                          "@site", ProgramBehindTheCheck.SiteCode, "@location", location)
+            ' Its horsepower typed in its nameplate.
+            program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)
             ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
-            Dim tests As String() = Nothing, zones As String() = Nothing
+            Dim tests As String() = Nothing, zones As String() = Nothing, plate As String() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Form.Show()
@@ -21,11 +23,15 @@ Public Class AssetSummaryTests
                     Dim summary = ProgramBehindTheCheck.OpenForm("FormAssetSummary")
                     tests = CType(ProgramBehindTheCheck.Member(summary, "GroupBoxLeft"), Control).Controls.OfType(Of LinkLabel)().Select(Function(l) l.Text.Trim).ToArray()
                     zones = CType(ProgramBehindTheCheck.Member(summary, "GroupFaultZone"), Control).Controls.OfType(Of LinkLabel)().Select(Function(l) l.Text).ToArray()
+                    ' The nameplate beside them: the motor's items by name, with value and unit.
+                    Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(summary, "GroupBoxRight"), Control).Controls(0).Controls(0), Object).ActiveSheet
+                    plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).ToArray()
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Empty(shown)
             Assert.Contains("Power", tests)
             Assert.Equal({"Stator", "Insulation", "Power Circuit", "Air Gap", "Power Quality", "Not Tested", "Not Tested", "Not Tested", "Not Tested", "Normal"}, zones)
+            Assert.Equal({"Horsepower=40 HP", "Voltage=", "Full Load Amps=", "Speed=", "Line Frequency=", "Kilowatts=", "Efficiency=", "Power Factor=", "Service Factor=", "Rotor Bars="}, plate)
         End Using
     End Sub
 

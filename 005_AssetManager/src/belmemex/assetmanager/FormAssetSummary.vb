@@ -145,8 +145,8 @@ Public Class FormAssetSummary
         GroupBoxLeft.Controls.Clear()
         Try
             ' Fault zones must be fetched before the nameplate is drawn, because
-            ' loadStatusListView builds its panel from the _dsFaultZones that GetFaultZones
-            ' stores.
+            ' loadStatusListView draws it only when GetFaultZones has stored the fault zones
+            ' (_dsFaultZones).
             getLatestTestsDisplay()
             ' get fault zones and draw them
             GetFaultZones()
@@ -205,8 +205,8 @@ Public Class FormAssetSummary
         ' draws the faultzones label
         'Added as part of Fault Zone restriction
         Me._Diagnostic = Me.UI().getComponentRef("Diagnostic")
-        ' The result feeds both the fault zone labels and the nameplate panel. Nothing leaves both
-        ' empty and shows "No Test Data".
+        ' The result feeds the fault zone labels, and the nameplate panel is drawn only with it. Nothing
+        ' leaves both empty and shows "No Test Data".
         Me._dsFaultZones = Me._Diagnostic.methodInterface("FaultZonesByAsset", _faultZonesbyAsset) ' this method interface returns the fault zones dataset
         Me.AddToLabel(_dsFaultZones)
 
@@ -473,7 +473,7 @@ Public Class FormAssetSummary
             'Loading the diagraminformation and displaying it
             If Not _dsFaultZones Is Nothing Then
                 ' This is the only place _isPassed is set True.
-                Dim statusListview As Panel = Spreads.CreateNamePlatePanel(UI(), _dsFaultZones, false, true, false,,true)
+                Dim statusListview As Panel = Spreads.CreateNamePlatePanel(UI(), PdO.getBelmeMexAssetSummaryList(_asset_org_siteVal, _asset_UUIDVal), false, true, false,,true)
                 statusListview.DockPadding.Left = 10
                 GroupBoxRight.Controls.Add(statusListview)
                 statusListview.Dock = DockStyle.Fill
