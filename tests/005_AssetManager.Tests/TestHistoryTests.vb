@@ -6,14 +6,19 @@ Public Class TestHistoryTests
     <Fact>
     Public Sub TestHistory_FromTheAssetMenu_ListsTheSavedTestsWithTheirDatesAndValues()
         Using program As New ProgramBehindTheCheck()
-            NewMotorWithTwoPowerTests(program)
-            Dim listed As String() = Nothing
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program)
+            ' Its horsepower typed in its nameplate.
+            program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)
+            Dim listed As String() = Nothing, plate As String() = Nothing
             Dim sheet_share As Double
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     Dim history = OpenPowerHistory(program)
                     Dim spread As Control = PowerSheet(history)
                     listed = Columns(spread)
+                    ' The nameplate column: the motor's items by name, with value and unit.
+                    Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(history, "PanelNamePlate"), Control).Controls(0).Controls(0), Object).ActiveSheet
+                    plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).Take(2).ToArray()
                     ' The sheet's share of the window the user sees it in.
                     sheet_share = spread.Width * spread.Height / (history.ClientSize.Width * history.ClientSize.Height)
                     ' Back returns to the navigator: the history closes.
@@ -21,6 +26,7 @@ Public Class TestHistoryTests
                 End Sub, Function(caption, text) DialogResult.Yes)
 
             Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
+            Assert.Equal({"Horsepower=40 HP", "Voltage="}, plate)
             ' The tabs and their sheet fill most of the window, beside the nameplate column and under the button bar.
             Assert.InRange(sheet_share, 0.5, 1.0)
             Assert.Empty(shown)

@@ -294,7 +294,7 @@ Partial Public Class FormTestHistory
 
         Dim math As Integer
         Dim labAsPanel As System.Windows.Forms.Panel
-        Dim labAsData As New DataSet
+        Dim labAsData As DataSet = _pdo.getBelmeMexAssetSummaryList(_assetOrgSiteVal, _assetUUIDVal)
         PanelNamePlate.Controls.Clear()
 
         math = General.convertRGBStringToInteger(_lcColorCodeLocalCopy)
