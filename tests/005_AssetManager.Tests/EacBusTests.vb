@@ -122,6 +122,8 @@ Public Class EacBusTests
         Using program As New ProgramBehindTheCheck(), eac As New EacOnTheBus(eac_uuid, {"Motor 7 EAM|EM-1007"}, ProgramBehindTheCheck.GetField(program, "_server").ConnectionString(ProgramBehindTheCheck.DatabaseName) & ";Encrypt=False")
             Dim folder = program.NewFolder("Compressor house")
             Dim motor = program.NewAsset("Motor 7", folder)
+            ' Its horsepower typed in its nameplate.
+            program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid and an_type_code = @code", "@uuid", motor, "@code", program.HorsepowerCode)
             Dim now = DateTime.UtcNow
             For Each reading In {(now.AddDays(-3), 10.0), (now.AddDays(-2), 12.5), (now.AddDays(-1), 14.0)}
                 program.Exec("insert into time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) values (@at, @asset, 69, 1, 13, @value)",
@@ -142,6 +144,7 @@ Public Class EacBusTests
             Dim bus = StartBus(program)
             Try
                 Dim history As Form = Nothing
+                Dim plate As String() = Nothing
                 Dim boxes = MessageBoxAnswerer.Run(
                     Sub()
                         Dim navigator = program.OpenNavigatorAtSite()
@@ -159,7 +162,12 @@ Public Class EacBusTests
                         ProgramBehindTheCheck.SetField(historian, "selectedDateIndexFromCursor", dates.Count - 30)
                         ProgramBehindTheCheck.Invoke(historian, "GetTests_Click", Nothing, EventArgs.Empty)
                         history = ProgramBehindTheCheck.OpenForm("FormEACTestHistory")
-                        If history IsNot Nothing Then history.Close()
+                        If history IsNot Nothing Then
+                            ' Its nameplate column: the motor's items by name, with value and unit.
+                            Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(history, "PanelNamePlate"), Control).Controls(0).Controls(0), Object).ActiveSheet
+                            plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).Take(2).ToArray()
+                            history.Close()
+                        End If
                         historian.Close()
                         navigator.Close()
                         Application.DoEvents()
@@ -168,6 +176,7 @@ Public Class EacBusTests
                 Assert.True(boxes.Count = 0, String.Join(" / ", boxes))
                 Assert.NotNull(history)
                 Assert.Contains("Motor 7", history.Text)
+                Assert.Equal({"Horsepower=40 HP", "Voltage="}, plate)
             Finally
                 ProgramBehindTheCheck.SetField(program.Form, "_uiAssemblyLocation", ProgramBehindTheCheck.ProgramFolder)
                 Directory.Delete(ui_folder, True)

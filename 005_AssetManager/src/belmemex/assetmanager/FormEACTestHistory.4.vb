@@ -160,7 +160,7 @@ Partial Public Class FormEACTestHistory
 		PanelNamePlate.Controls.Clear()
 		Dim ds As DataSet
 		Dim lcItemColor As Integer = Global.belmemex.util.General.convertRGBStringToInteger(_lcColorCodeLocalCopy)
-		ds = New DataSet
+		ds = _pdo.getBelmeMexAssetSummaryList(_assetOrgSiteVal, _assetUUIDVal)
 		Dim lvAssetSummaryPanel As Panel = Global.belmemex.util.Spreads.CreateNamePlatePanel(_ui, ds, True, True, True, Nothing, True, assetSummaryPanel)
 
 		lvAssetSummaryPanel.DockPadding.Left = 10
