@@ -61,6 +61,9 @@ Public Class RICTestRunTests
                     For p As Integer = 0 To 2
                         viewed.Add(keys(p).Label & "|" & curves(p).Label & "|" & String.Join(",", curves(p).Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
+                    ' Its nameplate: the motor's items by name, with value and unit.
+                    Dim plate = CType(Control(viewer, "gridNamePlate"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    viewed.AddRange(Enumerable.Range(0, Math.Min(3, plate.RowCount)).Select(Function(r) plate.Cells(r, 0).Text & "=" & plate.Cells(r, 1).Text))
                     viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
@@ -75,8 +78,9 @@ Public Class RICTestRunTests
             Assert.Equal({"1.305", "1.310", "1.360"}, resistances.ToArray)
             ' Reopened from the test history: the increment and frequency saved, the deviation of the six readings saved
             ' (mean 17.7127; population deviation 0.484), the resistances 1-2, 1-3, 2-3 saved (two decimals) and the
-            ' curves of the phases 1-2, 1-3, 2-3 at the two positions, each under its own label in the legend.
-            Assert.Equal({"5.00", "1200", "0.48", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395"}, viewed.ToArray)
+            ' curves of the phases 1-2, 1-3, 2-3 at the two positions, each under its own label in the legend, and the motor's nameplate.
+            Assert.Equal({"5.00", "1200", "0.48", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395",
+                      "Horsepower=50 HP", "Voltage=460 V", "Full Load Amps=60 A"}, viewed.ToArray)
         End Using
     End Sub
 

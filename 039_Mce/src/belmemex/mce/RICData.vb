@@ -109,7 +109,7 @@ Partial Public Class RICData
             Else
                 Me.Text = MultiLang.TranslateFormat("Test Results | {0} ({1} - {2})", _testName, _assetName, _formatedDisDT)
             End If
-            Dim ric_ds As New DataSet
+            Dim ric_ds As DataSet = MyBase.PdO.getBelmeMexAssetSummaryList(_assetSiteId, _assetUUID)
             ''setup graph info
             initMenu()
             ''set motor/section frequency info
