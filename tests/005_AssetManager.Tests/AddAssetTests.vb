@@ -102,7 +102,7 @@ Public Class AddAssetTests
             Dim folder = program.NewFolder("Line 10")
             Dim source_uuid = program.NewAsset("Pump 8", folder)
             program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = @code", "@uuid", source_uuid, "@code", program.HorsepowerCode)
-            Dim shown_value As String = Nothing
+            Dim shown_value As String = Nothing, plate As String = Nothing
             Dim previews As Integer
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -111,6 +111,8 @@ Public Class AddAssetTests
                     ProgramBehindTheCheck.AssetMenu(navigator, "Pump 8", "Copy Asset")
                     ' The navigator's preview shows the chosen asset's nameplate (the grid took no transparent background).
                     previews = CType(ProgramBehindTheCheck.Member(navigator, "pnlNameplate"), Panel).Controls.Count
+                    Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(navigator, "pnlNameplate"), Panel).Controls(0).Controls(0), Object).ActiveSheet
+                    If sheet.RowCount > 0 Then plate = CStr(sheet.Cells(0, 0).Text) & "=" & CStr(sheet.Cells(0, 1).Text)
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
                     shown_value = NameplateBox(window, program.HorsepowerCode).Text
                     ProgramBehindTheCheck.Click(window, "btnOk")
@@ -119,6 +121,7 @@ Public Class AddAssetTests
             Assert.Equal("", String.Join(" / ", shown))
             Assert.Equal("75", shown_value)
             Assert.Equal(1, previews)
+            Assert.Equal("Horsepower=75 HP", plate)
             Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
             Assert.NotNull(copy_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)

@@ -359,7 +359,7 @@ Partial Public Class FormSiteNavigator
         End Try
     End Sub
     Private Sub LoadSelectionInfoPanelForAsset(site_code As String, selection_id As String)
-        Dim ds_AssetsPlot As New DataSet
+        Dim ds_AssetsPlot As DataSet = PdO.getBelmeMexAssetSummaryList(site_code, selection_id)
         LoadSelectionInfoPanelForAsset(ds_AssetsPlot, selection_id)
 
     End Sub
