@@ -63,7 +63,7 @@ Public Class DemodTestTests
             ' Its nameplate panel: the motor's items, each by its name with its value and unit.
             Dim plate As Object = CType(CType(spectrum.Controls.Find("PanelNamePlate", True).Single, Panel).Controls(0).Controls(0), Object).ActiveSheet
             Dim lines = Enumerable.Range(0, CInt(plate.RowCount)).Select(Function(r) CStr(plate.Cells(r, 0).Text) & "=" & CStr(plate.Cells(r, 1).Text)).ToArray
-            Assert.Equal({"Horsepower=", "Voltage=", "Full Load Amps=20 A", "Speed=1770 RPM", "Line Frequency=60 Hz", "Kilowatts=", "Efficiency=", "Power Factor=", "Service Factor="}, lines)
+            Assert.Equal({"Horsepower=", "Voltage=", "Full Load Amps=20 A", "Speed=1770 RPM", "Line Frequency=60 Hz", "Kilowatts=", "Efficiency=", "Power Factor=", "Service Factor=", "Rotor Bars="}, lines)
             ' A click on the spectrum puts its cursor there: the cursor's values are shown.
             Dim chart As Control = spectrum.Controls.Find("chart", True).Single
             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(chart, {New MouseEventArgs(MouseButtons.Left, 1, chart.Width \ 2, chart.Height \ 2, 0)})
