@@ -34,8 +34,7 @@ Namespace belmemex.util
             If result Is Nothing Then result = New Panel()
             result.Controls.Clear()
             ' The callers take Controls(0) as the nameplate's grid (FpSpread).
-            Dim spread = CreateFieldSpread(Nothing, False, read_only)
-            spread.Sheets(0).RowCount = 0
+            Dim spread = CreateFieldSpread(False, read_only)
             If asset_summary IsNot Nothing AndAlso asset_summary.Tables.Contains("q_belmemex_as_sum") Then ListNamePlateItems(spread.Sheets(0), asset_summary.Tables("q_belmemex_as_sum"))
             result.Controls.Add(spread)
             Return result
@@ -116,9 +115,8 @@ Namespace belmemex.util
         Public Shared Function CreateModelNamePlatePanel(ByRef ui As Object, ByVal ds As DataSet, ByVal show_header As Boolean, ByVal read_only As Boolean, ByVal auto_size As Boolean,
                                                          Optional ByVal font As Object = Nothing) As Panel
             Dim panel As New Panel With {.Dock = DockStyle.Fill}
-            Dim spread = CreateFieldSpread(Nothing, show_header, read_only)
+            Dim spread = CreateFieldSpread(show_header, read_only)
             Dim sheet = spread.Sheets(0)
-            sheet.RowCount = 0
             If ds IsNot Nothing Then
                 For Each table As DataTable In ds.Tables
                     ListNamePlateItems(sheet, table)
@@ -134,16 +132,33 @@ Namespace belmemex.util
         Private Shared Sub ListNamePlateItems(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal table As DataTable)
             If Not table.Columns.Contains("belmemex_point_name") OrElse Not table.Columns.Contains("data_value") Then Exit Sub
             For Each row As DataRow In table.Rows
-                Dim line = sheet.RowCount
-                sheet.RowCount = line + 1
-                sheet.Cells(line, 0).Value = row("belmemex_point_name").ToString
-                Dim unit = If(table.Columns.Contains("belmemex_eu_name_abbr"), row("belmemex_eu_name_abbr").ToString, "")
-                If Not row.IsNull("data_value") Then sheet.Cells(line, 1).Value = (row("data_value").ToString & " " & unit).Trim
+                ListItem(sheet, row("belmemex_point_name"), row("data_value"), If(table.Columns.Contains("belmemex_eu_name_abbr"), row("belmemex_eu_name_abbr").ToString, ""))
             Next
         End Sub
 
+        ''' <summary>One line of an item: its name, its value with its unit (blank for an item without a value).</summary>
+        Private Shared Sub ListItem(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal name As Object, ByVal value As Object, ByVal unit As String)
+            Dim line = sheet.RowCount
+            sheet.RowCount = line + 1
+            sheet.Cells(line, 0).Value = name.ToString
+            If Not IsDBNull(value) Then sheet.Cells(line, 1).Value = (value.ToString & " " & unit).Trim
+        End Sub
+
+        ''' <summary>
+        ''' The test set-up grid of the asset of the given asset summary (q_belmemex_as_sum): one line per set-up item of its auto
+        ''' tests (EMAX Auto, MCE Auto, EMAX DC Auto, as the set-up summaries of the process layer and the simplified window take
+        ''' them), read from the data layer (getTestSetupDatasetByAsset), its name and its value (a list's caption) with its unit.
+        ''' </summary>
         Public Shared Function CreateTestSetupPanel(ByRef ui As Object, ByVal ds As DataSet, ByVal read_only As Boolean, Optional ByVal font As Object = Nothing) As FarPoint.Win.Spread.FpSpread
-            Dim spread = CreateFieldSpread(ds, True, read_only)
+            Dim spread = CreateFieldSpread(True, read_only)
+            If ds IsNot Nothing AndAlso ds.Tables.Contains("q_belmemex_as_sum") AndAlso ds.Tables("q_belmemex_as_sum").Rows.Count > 0 Then
+                Dim asset = ds.Tables("q_belmemex_as_sum").Rows(0)
+                Dim setup As DataSet = ui.getComponentRef("pdl").getTestSetupDatasetByAsset(asset("asset_org_site").ToString, asset("asset_UUID").ToString)
+                For Each item In setup.Tables("q_belmemex_ts_num_data_by_asset").Select("test_type_id in (16, 17, 18)", "test_type_id, ordering_seq")
+                    Dim caption = setup.Tables("q_belmemex_ts_list_values").AsEnumerable.FirstOrDefault(Function(v) v("ts_list_id").ToString = item("ts_list_id").ToString AndAlso v("ts_list_value").ToString = item("data_value").ToString)
+                    ListItem(spread.Sheets(0), item("ts_point_name"), If(caption Is Nothing, item("data_value"), caption("ts_caption")), item("eu_name").ToString)
+                Next
+            End If
             If TypeOf font Is System.Drawing.Font Then spread.Font = CType(font, System.Drawing.Font)
             Return spread
         End Function
@@ -157,7 +172,7 @@ Namespace belmemex.util
             Next
         End Sub
 
-        Private Shared Function CreateFieldSpread(ByVal ds As DataSet, ByVal show_header As Boolean, ByVal read_only As Boolean) As FarPoint.Win.Spread.FpSpread
+        Private Shared Function CreateFieldSpread(ByVal show_header As Boolean, ByVal read_only As Boolean) As FarPoint.Win.Spread.FpSpread
             Dim spread As New FarPoint.Win.Spread.FpSpread With {.Dock = DockStyle.Fill}
             Dim sheet As New FarPoint.Win.Spread.SheetView
             spread.Sheets.Add(sheet)
@@ -167,16 +182,7 @@ Namespace belmemex.util
             sheet.ColumnHeader.Cells(0, 0).Value = MultiLang.Translate("Field")
             sheet.ColumnHeader.Cells(0, 1).Value = MultiLang.Translate("Value")
             If read_only Then sheet.OperationMode = FarPoint.Win.Spread.OperationMode.ReadOnly
-            If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0).Rows.Count > 0 Then
-                Dim table = ds.Tables(0)
-                Dim row = table.Rows(0)
-                sheet.RowCount = table.Columns.Count
-                For i = 0 To table.Columns.Count - 1
-                    sheet.Cells(i, 0).Value = MultiLang.Translate(table.Columns(i).ColumnName)
-                    sheet.Cells(i, 1).Value = If(row.IsNull(i), "", row(i).ToString)
-                    sheet.Cells(i, 1).Tag = table.Columns(i).ColumnName
-                Next
-            End If
+            sheet.RowCount = 0
             Return spread
         End Function
     End Class

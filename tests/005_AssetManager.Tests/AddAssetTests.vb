@@ -100,9 +100,11 @@ Public Class AddAssetTests
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
             Dim folder = program.NewFolder("Line 10")
-            Dim source_uuid = program.NewAsset("Pump 8", folder)
+            Dim source_uuid = NewAssetThroughPdl(program.Pdl, "Pump 8", ProgramBehindTheCheck.SiteCode, folder, 0, setup:=True)
             program.Exec("update asset_num_data set data_value = 75 where asset_UUID = @uuid and an_type_code = @code", "@uuid", source_uuid, "@code", program.HorsepowerCode)
-            Dim shown_value As String = Nothing, plate As String = Nothing
+            ' Its EMAX Auto current transformer (set-up item 3).
+            program.Exec("update ts_asset_num_data set data_value = 200 where asset_UUID = @uuid and ts_id = 3", "@uuid", source_uuid)
+            Dim shown_value As String = Nothing, plate As String = Nothing, setup As String = Nothing
             Dim previews As Integer
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -113,6 +115,9 @@ Public Class AddAssetTests
                     previews = CType(ProgramBehindTheCheck.Member(navigator, "pnlNameplate"), Panel).Controls.Count
                     Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(navigator, "pnlNameplate"), Panel).Controls(0).Controls(0), Object).ActiveSheet
                     If sheet.RowCount > 0 Then plate = CStr(sheet.Cells(0, 0).Text) & "=" & CStr(sheet.Cells(0, 1).Text)
+                    ' Its test set-up: the items of its auto tests (EMAX Auto, MCE Auto) with their values, a list's by its caption.
+                    Dim setup_sheet As Object = CType(CType(ProgramBehindTheCheck.Member(navigator, "pnlTestSetup"), Panel).Controls(0), Object).ActiveSheet
+                    setup = String.Join("|", Enumerable.Range(0, CInt(setup_sheet.RowCount)).Select(Function(r) CStr(setup_sheet.Cells(r, 0).Text) & "=" & CStr(setup_sheet.Cells(r, 1).Text)))
                     Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
                     shown_value = NameplateBox(window, program.HorsepowerCode).Text
                     ProgramBehindTheCheck.Click(window, "btnOk")
@@ -122,6 +127,7 @@ Public Class AddAssetTests
             Assert.Equal("75", shown_value)
             Assert.Equal(1, previews)
             Assert.Equal("Horsepower=75 HP", plate)
+            Assert.Equal("Carrier Frequency=60|Current Transformer=200|Potential Transformer=1|Phase Configuration=Phase to Ground|Phase Rotation=Clockwise|Phase Angle=120 Degrees|Missing Currents=None|Voltage=500|Ambient Temperature=40 Degrees C|Charge Time=60", setup)
             Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
             Assert.NotNull(copy_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)
