@@ -207,23 +207,11 @@ Public Class AccountJobTests
         Using program As New ProgramBehindTheCheck()
             SelectNode(Navigator(program), "Sites", "Plant")
             ' The wizard opens beside the navigator (not as a dialog).
-            Dim boxes = MessageBoxAnswerer.Run(
-                Sub()
-                    program.AccountManager.methodInterface("createsitewizard", Nothing)
-                    Dim wizard = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmCreateSiteWizard")
-                    Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Depot"
-                    Click(wizard, "btnCreate")
-                    ' The last page (groups and accounts of the new site) follows the creation.
-                    Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible, "last page not shown")
-                    Click(wizard, "btnCancel")
-                End Sub, Function(caption, text) DialogResult.OK)
-            Assert.Empty(boxes)
-            Dim site = CStr(program.Scalar("select site_code from site where user_tag_ident = 'Depot' and rstat_type_code = 1 and enterprise_id = 1008"))
-            Assert.NotNull(site)
+            Dim site = CreateDepotInTheWizard(program, Sub() program.AccountManager.methodInterface("createsitewizard", Nothing))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from site_database where db_site = @site", "@site", site)))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from segment_on_site where site_code = @site", "@site", site)))
             ' Its edit window (as the navigator's "edit site" link sends it) renames it.
-            boxes = MessageBoxAnswerer.Run(
+            Dim boxes = MessageBoxAnswerer.Run(
                 Sub()
                     program.AccountManager.internalMethodInterface("editsite", New Global.belmemex.util.accountInterfaceObject With {.siteCode = site})
                     Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "formEditSite")
@@ -242,20 +230,27 @@ Public Class AccountJobTests
             program.Form.ConstructUIMenus()
             Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Accounts")
             Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Create Site...")
-            Dim boxes = MessageBoxAnswerer.Run(
-                Sub()
-                    item.PerformClick()
-                    Dim wizard = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmCreateSiteWizard")
-                    Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Depot"
-                    Click(wizard, "btnCreate")
-                    Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible, "last page not shown")
-                    Click(wizard, "btnCancel")
-                End Sub, Function(caption, text) DialogResult.OK)
-            Assert.Empty(boxes)
-            Dim site = CStr(program.Scalar("select site_code from site where user_tag_ident = 'Depot' and rstat_type_code = 1 and enterprise_id = 1008"))
-            Assert.NotNull(site)
+            CreateDepotInTheWizard(program, AddressOf item.PerformClick)
         End Using
     End Sub
+
+    ''' <summary>Opens the create-site wizard as open does, creates the site "Depot" on its first page and cancels its last
+    ''' page (groups and accounts of the new site, which follows the creation); returns the saved site's code.</summary>
+    Private Shared Function CreateDepotInTheWizard(program As ProgramBehindTheCheck, open As Action) As String
+        Dim boxes = MessageBoxAnswerer.Run(
+            Sub()
+                open()
+                Dim wizard = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "frmCreateSiteWizard")
+                Find(Of TextBox)(wizard, "txtBoxDisplayName").Text = "Depot"
+                Click(wizard, "btnCreate")
+                Assert.True(Find(Of Control)(wizard, "PanelAssignSites").Visible, "last page not shown")
+                Click(wizard, "btnCancel")
+            End Sub, Function(caption, text) DialogResult.OK)
+        Assert.Empty(boxes)
+        Dim site = CStr(program.Scalar("select site_code from site where user_tag_ident = 'Depot' and rstat_type_code = 1 and enterprise_id = 1008"))
+        Assert.NotNull(site)
+        Return site
+    End Function
 
     Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
         For Each c As Control In parent.Controls
