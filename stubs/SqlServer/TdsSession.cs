@@ -138,7 +138,8 @@ namespace SqlServerStandIn
                 return LoginFailed(4060, $"Cannot open database \"{database}\" requested by the login. The login failed.");
 
             _session = new Session(_server, user, database);
-            _session.OnKill = () => { try { _client.Close(); } catch { } };
+            // A killed session's connection is reset, as SQL Server's is: the client's pool check finds it dead then.
+            _session.OnKill = () => { try { _client.LingerState = new LingerOption(true, 0); _client.Close(); } catch { } };
             _currentDb = _session.CurrentDatabase;
             _w.EnvChange(1, _currentDb, "master");
             _w.Message(false, 5701, 2, 0, $"Changed database context to '{_currentDb}'.", _server.Name, "", 1);

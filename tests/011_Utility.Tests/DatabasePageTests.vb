@@ -3,7 +3,7 @@ Imports SqlServerStandIn
 
 ''' <summary>
 ''' The configuration tool's local database diagnostics (FormDiagnostics, opened from the database page for the local
-''' database) on a database of the SQL Server stand-in: the scan goes through the database's sites and assets and finds nothing to repair in a clean one.
+''' database) on a database of the SQL Server stand-in: the scan goes through the database's sites and assets and finds nothing to repair in a clean one, and again on a second scan in the same window.
 ''' The database page's update button brings a database of the previous version to the program's (Setup.isn beside the tool)
 ''' with the delta list and rights list beside the installed connection file (UI\Req).
 ''' </summary>
@@ -19,9 +19,9 @@ Public Class DatabasePageTests
         _server = server
     End Sub
 
-    ''' <summary>Runs the diagnostics page's scan on the database as the database page opens it (local database mode).</summary>
-    Private Function Scan(ByVal database As String) As String
-        Dim status As String = ""
+    ''' <summary>Runs the diagnostics page's scan twice in the same window on the database as the database page opens it (local database mode).</summary>
+    Private Function Scan(ByVal database As String) As String()
+        Dim status As New List(Of String)
         MessageBoxAnswerer.Run(
             Sub()
                 Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
@@ -33,25 +33,42 @@ Public Class DatabasePageTests
                                                                    belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15)
                     CObj(page).formInitialize(belmemex.util.AppMode.doubleLocalDBEE, token)
                     page.Show()
-                    page.GetType.GetMethod("runScanPB_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
-                    status = page.Controls.Find("statusLabel", True)(0).Text
+                    For run = 1 To 2
+                        page.GetType.GetMethod("runScanPB_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                        status.Add(page.Controls.Find("statusLabel", True)(0).Text)
+                    Next
                 End Using
             End Sub,
             Function(caption, text) DialogResult.OK)
-        Return status
+        Return status.ToArray
     End Function
 
     <Fact>
-    Public Sub AScanOfACleanDatabaseFindsNoFaultyData()
+    Public Sub AScanOfACleanDatabaseFindsNoFaultyData_AndSoDoesTheNextScan()
         Dim database = "utilitydiag" & Guid.NewGuid.ToString("N").Substring(0, 8)
         _server.CreateDatabaseWithSchema(database)
-        Using c As New SqlConnection(_server.ConnectionString(database)), insert As New SqlCommand("insert into site (site_code, user_tag_ident) values (@code, @name)", c)
+        ' A motor on the site's segment with two saved standard tests, a phase resistance each.
+        Dim asset = Guid.NewGuid, segment = Guid.NewGuid, location = Guid.NewGuid
+        Using c As New SqlConnection(_server.ConnectionString(database))
             c.Open()
-            insert.Parameters.AddWithValue("@code", "0000004D000004D2")
-            insert.Parameters.AddWithValue("@name", "North Plant")
-            insert.ExecuteNonQuery()
+            For Each statement In {"insert into site (site_code, user_tag_ident) values (@site, 'North Plant')",
+                                   "insert into segment (segment_UUID, user_tag_ident, rstat_type_code) values (@segment, 'Pump House', 1)",
+                                   "insert into segment_on_site (site_code, segment_UUID, rstat_type_code) values (@site, @segment, 1)",
+                                   "insert into asset (UUID, asset_uuid, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) values (@asset, @asset, 1, 'BELMEMEX', 1, @site, 'Motor 1', 1)",
+                                   "insert into asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code) values (@asset, @segment, '2024-01-01', @site, @site, 1)",
+                                   "insert into meas_location (UUID, meas_loc_id, lc_belmemex_mloc_id, meas_loc_site, asset_UUID, lc_belmemex_as_sect_id, ml_db_id, ml_db_site, ml_type_code, asset_org_site) values (@location, 29, 29, @site, @asset, 1, 1, 'BELMEMEX', 29, @site)",
+                                   "insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, baseline, lc_test_status) values (@asset, '2024-06-01 08:00:00', 5, 1, @site, 1, 0, 1), (@asset, '2024-07-01 08:00:00', 5, 1, @site, 1, 0, 1)",
+                                   "insert into mevent_num_data (meas_loc_site, meas_loc_UUID, meas_loc_id, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, 29, '2024-06-01 08:00:00', 0, 1.31, 'BELMEMEX', 1, 1), (@site, @location, 29, '2024-07-01 08:00:00', 0, 1.33, 'BELMEMEX', 1, 1)"}
+                Using insert As New SqlCommand(statement, c)
+                    insert.Parameters.AddWithValue("@site", "0000004D000004D2")
+                    insert.Parameters.AddWithValue("@segment", segment)
+                    insert.Parameters.AddWithValue("@asset", asset)
+                    insert.Parameters.AddWithValue("@location", location)
+                    insert.ExecuteNonQuery()
+                End Using
+            Next
         End Using
-        Assert.Equal("No faulty data was found.", Scan(database))
+        Assert.Equal({"No faulty data was found.", "No faulty data was found."}, Scan(database))
     End Sub
 
     <Fact>
