@@ -4,7 +4,7 @@ Imports belmemex.util
 Public Class NameplateTests
 
     <Fact>
-    Public Sub EditAsset_FromTheAssetListsMenu_ChangedSerialNumber_IsSavedToTheAsset()
+    Public Sub EditAsset_FromTheAssetListsMenu_ChangedSerialNumberAndNameplateValues_AreSavedToTheAsset()
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CanSave)
             Dim folder = program.NewFolder("Line 2")
@@ -26,18 +26,24 @@ Public Class NameplateTests
                     ' The nameplate's tabs fill the window's middle panel (a tab control left at its 200 x 100 cut the fields off).
                     tabs_fill = CType(ProgramBehindTheCheck.Member(nameplate, "_tabControl"), Control).Bounds = CType(ProgramBehindTheCheck.Member(nameplate, "PanelMiddle"), Panel).ClientRectangle
                     ProgramBehindTheCheck.TypeInto(box, "SN-200")
+                    ' The motor's rotor bars and efficiency, by their type codes (Enter, then leaving the box).
+                    ProgramBehindTheCheck.TypeInto(nameplate.Controls.Find("34", True).OfType(Of TextBox)().Single(), "28")
+                    ProgramBehindTheCheck.TypeInto(nameplate.Controls.Find("118", True).OfType(Of TextBox)().Single(), "0.93")
                     ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(nameplate, "user_tag_ident"), "Fan 5")
                     ProgramBehindTheCheck.Click(nameplate, "buttonOk")
                     Dim sheet = ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets").ActiveSheet
                     listed = Enumerable.Range(0, sheet.RowCount * sheet.ColumnCount).Any(Function(i) sheet.Cells(i \ sheet.ColumnCount, i Mod sheet.ColumnCount).Text = "Fan 5")
-                End Sub, Function(caption, text) DialogResult.OK)
+                End Sub, Function(caption, text) DialogResult.No)
 
-            Assert.Empty(shown)
+            ' No error box: only OK's question after a changed nameplate value, answered No.
+            Assert.Equal("Change Warning Settings", shown.Single().Split("|"c)(0))
             Assert.Equal("SN-100", shown_value)
             Assert.True(tabs_fill)
             ' The renamed asset shows its new name in the list.
             Assert.True(listed)
             Assert.Equal("SN-200", program.Scalar("select serial_number from asset where UUID = @uuid", "@uuid", asset_uuid))
+            Assert.Equal(28.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 34", "@uuid", asset_uuid)))
+            Assert.Equal(0.93, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 118", "@uuid", asset_uuid)))
         End Using
     End Sub
 
