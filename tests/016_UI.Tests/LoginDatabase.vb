@@ -21,7 +21,8 @@ Public NotInheritable Class LoginDatabase
     Private ReadOnly _server As New StandInFixture
     Private ReadOnly _database As String
 
-    Public Sub New()
+    ''' <summary>as_newdb_left_it: the administrator's password left as Newdb wrote it (none).</summary>
+    Public Sub New(Optional as_newdb_left_it As Boolean = False)
         Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(Path.Combine(ProgramFolder, "Req", "mcegold.dbc"))
         _database = dbc.Tables("connectionstring").Rows(0)("database").ToString
         _server.CreateDatabaseWithSchema(_database)
@@ -43,7 +44,7 @@ Public NotInheritable Class LoginDatabase
             Assert.True(CBool(newdb.GetMethod("InsertAdminUser").Invoke(Nothing, args)), CStr(args(4)))
         End Using
         AgentUuid = CType(Scalar("select agent_uuid from belmemex_agent where logon = @logon", "@logon", AgentLogon), Guid)
-        Scalar("update belmemex_agent set password = @password where agent_uuid = @uuid", "@password", Encoded(AgentPassword), "@uuid", AgentUuid)
+        If Not as_newdb_left_it Then Scalar("update belmemex_agent set password = @password where agent_uuid = @uuid", "@password", Encoded(AgentPassword), "@uuid", AgentUuid)
     End Sub
 
     ''' <summary>A value as the data layer keeps its encoded image columns (password, data_value): the encoded bytes.</summary>

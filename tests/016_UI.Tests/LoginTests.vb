@@ -131,4 +131,46 @@ Public Class LoginTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OnADatabaseNewdbMade_TheAdministratorLogsInWithTheDefaultPassword_AndSetsHisOwnInEditAccount()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase(as_newdb_left_it:=True)
+            Dim default_again, with_own As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = OpenLoginDialog(form, db)
+                    Assert.True(SignIn(login, "12345"), "no log-in with the default password")
+                    ' Accounts > Account Navigator, the Administrator's account, its link Edit Account, there the password's link.
+                    form.ConstructUIMenus()
+                    form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Accounts").MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Account Navigator").PerformClick()
+                    Dim navigator = form.MdiChildren.Single(Function(f) f.GetType().Name = "frmListManager")
+                    Dim tree = CType(navigator.Controls.Find("TreeViewManager", True).Single(), TreeView)
+                    tree.SelectedNode = tree.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Administrator")
+                    tree.SelectedNode = tree.SelectedNode.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Administrator, Administrator")
+                    ' A link is clicked as its user clicks it (its Click handlers).
+                    Dim click = GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+                    click.Invoke(navigator.Controls.Find("PanelRight_BottomLinks", True).Single().Controls.Cast(Of Control)().Single(Function(l) l.Text = "Edit Account"), {EventArgs.Empty})
+                    Dim edit = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "formEditBelmeMexAgent")
+                    click.Invoke(edit.Controls.Find("LinklabelPassword", True).Single(), {EventArgs.Empty})
+                    ' The account's own change saved with it (its OK) keeps the new password.
+                    edit.Controls.Find("txtBoxFirstName", True).Single().Text = "Ada"
+                    CType(edit.Controls.Find("btnOK", True).Single(), Button).PerformClick()
+                    ' Its seat released, as the program's closing releases it, the Administrator logs in again.
+                    CType(GetField(form, "_seatManagement"), SeatManagement).ReleaseSeat(form.activeSelection.agent.agent_org_site, form.activeSelection.agent.agent_uuid, form.activeSelection.sessionID)
+                    default_again = SignIn(login, "12345")
+                    with_own = SignIn(login, "Own-Pass7")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType().Name <> "frmSetPassword" Then Return
+                    window.Controls.Find("txtNewPassWord", True).Single().Text = "Own-Pass7"
+                    window.Controls.Find("txtConfPassword", True).Single().Text = "Own-Pass7"
+                    CType(window.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
+                End Sub)
+
+            Assert.False(default_again)
+            Assert.Equal({"Login - Site Login Information Missing|Login Failed! Incorrect user name or password." & Environment.NewLine & "Please try again."}, shown)
+            Assert.True(with_own)
+        End Using
+    End Sub
+
 End Class

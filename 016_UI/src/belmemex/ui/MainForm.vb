@@ -1735,9 +1735,11 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
             Dim str_plain_password As String = "12345"
             General.WriteEncodedXMLFile(str_plain_password, temp_byte_array)
-            tempPassword = System.Convert.ToBase64String(temp_byte_array)
+            ' The column holds the encoded bytes (image), as the data layer writes them and the log-in reads them.
+            tempPassword = "0x" & BitConverter.ToString(temp_byte_array).Replace("-", "")
 
-            Dim sql_script_string As String = "update belmemex_agent set password='" & tempPassword & "' where logon='Administrator' "
+            ' Only an Administrator without a password (as pjtConvert's Newdb writes him) gets it: one set is kept.
+            Dim sql_script_string As String = "update belmemex_agent set password=" & tempPassword & " where logon='Administrator' and isnull(datalength(password), 0) = 0"
 
             smo_interface.initialize(conn_token, True, error_string)
             succesful_update = smo_interface.SMOScriptExecute(conn_token.Database, sql_script_string, False, True)

@@ -50,6 +50,9 @@ Public Class NetworkDesktopModeLogin
         can_login = login_form.CanConnectToNetwork()
         If can_login Then
             login_form.SetConnectionToNetwork()
+            ' The log-in's first meeting with the database: an Administrator without a password (a database made by
+            ' pjtConvert's Newdb), whom this log-in refuses, gets the default one.
+            login_form.UI.updateAdminPasswordToDefault(login_form.getLoginToken())
             can_go_to_server = True
         Else
             ' print message out already handled in initializeTable( in the loginClass just look
