@@ -82,7 +82,7 @@ Public Class FormCalFileManager
 
     Private Sub LoadInfoForSelectedID()
         Try
-            If _currentSelection IsNot String.Empty Then
+            If Not String.IsNullOrEmpty(_currentSelection) Then
                 _controller.RefreshForTesterId(_currentSelection)
             End If
         Catch ex As Exception

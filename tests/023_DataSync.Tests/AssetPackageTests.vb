@@ -256,6 +256,8 @@ Public Class AssetPackageTests
                             Dim fields = GetType(FileDialog)
                             CType(fields.GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), ComboBox).Text = file_name
                             CType(fields.GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), Button).PerformClick()
+                            ' A file dialog shown again is the same form: its count starts over.
+                            ticks.Remove(f)
                         Next
                     End Sub
                 timer.Start()

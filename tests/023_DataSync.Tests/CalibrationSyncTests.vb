@@ -46,25 +46,27 @@ Public Class CalibrationSyncTests
             values.Columns.Add(column)
         Next
         values.Rows.Add("Z300", "2024-05-06 07:08:09", "1.02")
-        file.WriteXml(cal_file)
+        IO.File.WriteAllText(cal_file, "not a calibration file")
         Try
             Using program As New ProgramBehindTheCheck()
                 program.Form.ConstructUIMenus()
                 Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
                 Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Calibration Files...")
                 Dim uploaded As String = Nothing, history As String() = Nothing
-                ' The window from the menu; Upload Cal File with the file; the tester chosen in the list.
+                ' The window from the menu on a new database; Upload Cal File with a file that is none, then with the file; the tester chosen in the list.
                 Dim boxes = AssetPackageTests.WithFileDialog(program, cal_file,
                     Sub()
                         item.PerformClick()
                         Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FormCalFileManager")
+                        CType(ProgramBehindTheCheck.Member(window, "btnUploadCalFile"), Button).PerformClick()
+                        file.WriteXml(cal_file)
                         CType(ProgramBehindTheCheck.Member(window, "btnUploadCalFile"), Button).PerformClick()
                         CType(ProgramBehindTheCheck.Member(window, "lvTesterIds"), ListView).Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "Z300").Selected = True
                         uploaded = CType(ProgramBehindTheCheck.Member(window, "lblLastUploaded"), Label).Text
                         history = CType(ProgramBehindTheCheck.Member(window, "lvHistory"), ListView).Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
                     End Sub)
 
-                Assert.Empty(boxes)
+                Assert.Equal({"Error|The file selected was not a valid calibration file."}, boxes)
                 Dim stored = CDate(program.Scalar(ProgramBehindTheCheck.NetworkDatabase, "select gmt_uploaded from belmemex_calibration_values where tester_id = 'Z300'"))
                 Assert.InRange(stored, DateTime.UtcNow.AddMinutes(-5), DateTime.UtcNow.AddMinutes(1))
                 Dim shown = Global.belmemex.util.BelmemexTimeZoneInformation.FormatDisplayDateTime(Global.belmemex.util.BelmemexTimeZoneInformation.convertDateTime(True, Global.belmemex.util.BelmemexTimeZoneInformation.CurrentTimeZone, stored))
