@@ -24,20 +24,22 @@ Public Class AutoTestRunTests
     <Fact>
     Public Sub MceAutoTest_FromComponent1_RunsTheStandardTestAndPI_AndSavesBoth()
         Using program As New MceProgram
-            ' A motor's stator (section 1) with the auto test (type 17) selected.
+            ' A motor's stator (section 1) with the auto test (type 17) selected and its test location (the AC standard test
+            ' has none).
             Dim uuid = program.SelectNewAsset("Motor 11", 1, 17)
-            ' The asset's test set-up as the data layer gives it (the test selection hands on none): the auto test's and the
-            ' AC standard test's charge time (set-up 17) entered as 300 s, a PI, and the standard test's test location.
-            program.Exec("update ts_asset_num_data set data_value = 300 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id in (5, 17) and ts_nc_id = 17 and belmemex_as_sect_id = 1);" &
-                         "insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 5, 1, 1, 1, 1)",
-                         "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
+            ' The asset's test set-up as the data layer gives it (the test selection hands on none): the auto test's charge
+            ' time (set-up 17) entered as 300 s, a PI.
+            program.Exec("update ts_asset_num_data set data_value = 300 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id = 17 and ts_nc_id = 17 and belmemex_as_sect_id = 1)",
+                         "@asset", New Guid(uuid))
             Dim asked As String = Nothing
+            Dim temperature As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
                     program.Part.Component.methodInterface("showmceautotest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     Assert.StartsWith("MCE Auto Test", test.Text)
+                    temperature = CType(Control(test, "tboxTemp"), TextBox).Text
                     CType(Control(test, "ButtonTest"), Button).PerformClick()
                     ' The PI's first reading (5 s), then Stop.
                     Assert.True(WaitFor(Function() CInt(Control(test, "testsCompleted")) >= 1, 60), "the PI did not start")
@@ -49,11 +51,15 @@ Public Class AutoTestRunTests
                 Sub(window)
                     If window.GetType.Name <> "FormVerifyTestSettings" Then Return
                     asked = window.GetType.Name
+                    ' 35 °C typed for the auto test.
+                    CType(ProgramFixture.Member(window, "tboxTemp"), TextBox).Text = "35"
                     CType(ProgramFixture.Member(window, "btnOk"), Button).PerformClick()
                 End Sub)
             ' Asked for the test location and temperature, then the voltage; stopped in the PI's first minute; saved without
             ' a question (then the program's fault zones and the question of a message on the test).
             Assert.Equal("FormVerifyTestSettings", asked)
+            ' The standard test window takes the auto test's location and the temperature typed for it.
+            Assert.Equal("35", temperature)
             Assert.Equal({"Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?",
                           "User Stopped|User stopped test at 5 seconds"}, shown.Take(2).ToArray)
             Assert.DoesNotContain(shown, Function(box) box.Contains("Save Failed") OrElse box.StartsWith("Save Test Data"))

@@ -32,7 +32,7 @@ Public Class ComboTestRunTests
                     Next
                     CType(ProgramFixture.Member(window, "btnSave"), Button).PerformClick()
                     window.Close()
-                End Sub, 150000)
+                End Sub)
             Console.WriteLine(String.Join(Environment.NewLine, shown))
             Console.WriteLine(String.Join(Environment.NewLine, grid))
             ' Each section's resistance to ground (the stand-in's insulation, 2200 MOhm) shown, and both tests read back
@@ -43,6 +43,14 @@ Public Class ComboTestRunTests
             ' the tester's leads 1 and 2, the field on 1 and 3: the stand-in's 1.305 and 1.310 ohm, 17.323 and 17.420 mH).
             Assert.Equal({"Cap. Lead 1 to Gnd|24.500|pF", "Res. Lead 1 to Lead 2|1.305|ohms", "Ind. Lead 1 to Lead 2|17.323|mH"}, grid.Skip(4).Take(3).ToArray)
             Assert.Equal({"Cap. Lead 4 to Gnd|24.500|pF", "Res. Lead 4 to Lead 3|1.310|ohms", "Ind. Lead 4 to Lead 3|17.420|mH"}, grid.Skip(15).Take(3).ToArray)
+            ' After the inductance each winding's leads are checked again (the second lead rows), and between its resistance
+            ' and its inductance the tester shorts its supply twice, a magnetic discharge of 10 s each.
+            Assert.Equal({"Res. Lead 1|0.630|ohms", "Res. Lead 2|0.640|ohms", "Lead Res. Gnd|0.660|ohms"}, grid.Skip(7).Take(3).ToArray)
+            Assert.Equal({"Res. Lead 4|0.630|ohms", "Res. Lead 3|0.650|ohms", "Lead Res. Gnd|0.660|ohms"}, grid.Skip(18).Take(3).ToArray)
+            Dim commands = program.TesterCommands.Select(Function(line) line.Split({"  <"}, StringSplitOptions.None)(0)).ToList
+            For Each pair In {"12", "13"}
+                Assert.Equal({"RES " & pair, "SHORT", "SHORT", "IND " & pair & ",1200", "LEAD 1"}, commands.Skip(commands.IndexOf("RES " & pair)).Take(5).ToArray)
+            Next
             For Each section In {4, 5}
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 7 and belmemex_as_sect_id = @section", "@asset", New Guid(uuid), "@section", section)))
             Next

@@ -17,6 +17,8 @@ Friend NotInheritable Class MceProgram
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "mce-program-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _server As New StandInFixture
     Private ReadOnly _tester As Process
+    ''' <summary>The commands the tester stand-in received, in order, as it prints them ("> SHORT  < OK").</summary>
+    Public ReadOnly TesterCommands As New List(Of String)
 
     Public Sub New()
         _server.CreateDatabaseWithSchema(DatabaseName)
@@ -43,6 +45,7 @@ Friend NotInheritable Class MceProgram
         start.UseShellExecute = False
         start.RedirectStandardOutput = True
         _tester = Process.Start(start)
+        AddHandler _tester.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing AndAlso e.Data.StartsWith("> ") Then SyncLock TesterCommands : TesterCommands.Add(e.Data.Substring(2)) : End SyncLock
         _tester.BeginOutputReadLine()
         Dim until As DateTime = DateTime.Now.AddSeconds(20)
         Do Until File.Exists(link) OrElse DateTime.Now > until OrElse _tester.HasExited

@@ -10,6 +10,7 @@ Public Class DCStandardTest
     Private _refs As ReferenceObjects
     Private _mceRun As Object
     Private _valueChecker As CheckValues
+    Private _leadCheckPass As Integer
 
     Public Sub New(ByRef references As ReferenceObjects)
         _refs = references
@@ -38,8 +39,9 @@ Public Class DCStandardTest
     ''' <summary>
     ''' The DC standard test of one section: the lead checks (field sections use leads 1, 3 and 4,
     ''' the armature 1, 2 and 4), the capacitance to ground and the resistance and inductance
-    ''' between the winding's two leads, then the resistance to ground (with PI when the charge time
-    ''' asks for it). The result is the last step's; it fails at the first step that fails.
+    ''' between the winding's two leads with a magnetic discharge between them, the lead checks
+    ''' again (the window's second lead rows), then the resistance to ground (with PI when the
+    ''' charge time asks for it). The result is the last step's; it fails at the first step that fails.
     ''' </summary>
     Public Overrides Function RunTest(ByRef data As MceTestDataStore, ByRef mceRun As Object) As TestResult
         _data = data
@@ -48,16 +50,17 @@ Public Class DCStandardTest
         Dim isComboFieldTest As Boolean = Not (data.BelmemexAssetSectionId = 4 OrElse data.BelmemexAssetSectionId = 20)
         Dim leadChecker As New LeadChecker(mceRun, data)
         _teststatus.TestStatusUpdate(MultiLang.Translate("Checking Leads"))
-        If Not TestAllLeads(mceRun, leadChecker, isComboFieldTest) OrElse UserHasStoppedTest(data, mceRun) Then
-            Dim failed As New TestResult(Me, MultiLang.Translate("Lead Check"), "LeadCheck", 1, 4, Nothing, "", MultiLang.Translate("Lead check failed"), data.BelmemexAssetSectionId)
-            failed.TestSuccess = False
-            Return failed
-        End If
+        Dim failed As New TestResult(Me, MultiLang.Translate("Lead Check"), "LeadCheck", 1, 4, Nothing, "", MultiLang.Translate("Lead check failed"), data.BelmemexAssetSectionId)
+        failed.TestSuccess = False
+        _leadCheckPass = 0
+        If Not TestAllLeads(mceRun, leadChecker, isComboFieldTest) OrElse UserHasStoppedTest(data, mceRun) Then Return failed
         Dim secondLead As Integer = If(isComboFieldTest, 3, 2)
         Dim measured As TestResult = TestCapToGnd(1)
         If measured.TestSuccess AndAlso Not UserHasStoppedTest(data, mceRun) Then measured = TestResisLeadToLead(1, secondLead)
-        If measured.TestSuccess AndAlso Not UserHasStoppedTest(data, mceRun) Then measured = TestIndLeadToLead(1, secondLead)
+        If measured.TestSuccess AndAlso Not UserHasStoppedTest(data, mceRun) AndAlso MagneticDischarge() Then measured = TestIndLeadToLead(1, secondLead)
         If Not measured.TestSuccess OrElse UserHasStoppedTest(data, mceRun) Then Return measured
+        _leadCheckPass = 1
+        If Not TestAllLeads(mceRun, leadChecker, isComboFieldTest) OrElse UserHasStoppedTest(data, mceRun) Then Return failed
         _teststatus.UpdateTestProgressChanged(50)
         Dim calculator As New ResistanceCalculator(data, _refs, mceRun, _teststatus)
         Dim resistanceOk As Boolean = calculator.TestResisToGnd(1)
@@ -104,6 +107,22 @@ Public Class DCStandardTest
         _data.IndVals(0) = value
         Dim result As New TestResult(Me, MultiLang.Translate(If(_data.BelmemexAssetSectionId = 4, "Ind. Lead 1 to Lead 2", "Ind. Lead 4 to Lead 3")), "IndPhToPh", lead_one, lead_two, value, MultiLang.Translate("mH"), message, _data.BelmemexAssetSectionId)
         Return ReportReading(result, done, _data.IndValsDataStatus(0), _data.belmemex_mloc_over_id_IndPHtoPH(0), _data.belmemex_mloc_type_id_IndPHtoPH(0), value, _data.TestFreq, True)
+    End Function
+
+    ''' <summary>
+    ''' The magnetic field discharge between the resistance and the inductance, as the classic DC
+    ''' standard test runs it: the tester's supply short held 10 s, twice. False when the user stops.
+    ''' </summary>
+    Private Function MagneticDischarge() As Boolean
+        For discharge As Integer = 1 To 2
+            _teststatus.TestStatusUpdate(MultiLang.Translate("Magnetic Field Discharge - 10 Seconds"))
+            _mceRun.SupplyShort(_data.Location, _data.isPractice)
+            For i As Integer = 1 To 20
+                ClsUtil.pause(500)
+                If _data.UserStopTest Then Return False
+            Next
+        Next
+        Return True
     End Function
 
     ''' <summary>
@@ -197,7 +216,7 @@ Public Class DCStandardTest
             result.TestSuccess = False
             Return result
         Else
-            result = leadChecker.TestLead(currentLead, 0)
+            result = leadChecker.TestLead(currentLead, _leadCheckPass)
             result.AssetSectionId = _data.BelmemexAssetSectionId
             ' Each lead's result is reported before its success is checked, so failed leads also
             ' reach the status display.

@@ -30,10 +30,11 @@ Partial Class StandardTest
             If _doAutoTest AndAlso Not AutoTestConfiguration() Then Return False
 
             GetMotorSectionType(_belmemexAssetSectionId)
-            If _doAutoTest Then SetTestTypeId(_motorSectionType)
-            SetGlobalDateTimeVariables(Now.ToUniversalTime)
+            ' The auto test reads its own set-up (type 17: the location and temperature the Verify window saved) before it runs as the section's standard test.
             GetValuesFromTestSetup(test_setup, _testTypeId, _belmemexAssetSectionId, 0)
             _chargeTime = ChargeTimeFromTestSetup(test_setup, _belmemexAssetSectionId, _testTypeId)
+            If _doAutoTest Then SetTestTypeId(_motorSectionType)
+            SetGlobalDateTimeVariables(Now.ToUniversalTime)
 
             Dim assetSummary As DataSet = PdO.getBelmeMexAssetSummaryList(_assetSiteId, _assetUUID)
             AddNamePlateToPanel(assetSummary)
