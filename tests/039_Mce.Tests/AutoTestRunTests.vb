@@ -65,7 +65,8 @@ Public Class AutoTestRunTests
             Assert.DoesNotContain(shown, Function(box) box.Contains("Save Failed") OrElse box.StartsWith("Save Test Data"))
             ' Two tests of the asset in the one run: the AC standard test (type 5) with its readings (resistance 1-2 as the
             ' stand-in's winding gives it) and the PI (type 2) with its voltage and its reading.
-            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 5", "@asset", New Guid(uuid))))
+            ' Saved at the location picked for the auto test (item 1).
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 5 and test_loc_item_id = 1", "@asset", New Guid(uuid))))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 2", "@asset", New Guid(uuid))))
             Assert.Equal(1.305, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 29")), 3)
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71 and test_type_id = 2")))

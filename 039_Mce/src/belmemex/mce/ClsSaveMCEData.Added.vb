@@ -20,7 +20,7 @@ Partial Public Class ClsSaveMCEData
         _unitID = CStr(FormValue(prefix & "UnitID", 0))
         _isBaseline = CBool(FormValue(prefix & "IsBaseline", False))
         _agentName = CStr(FormValue(prefix & "AgentName", UI.activeSelection.agent.agent_name))
-        _testLocItemID = CInt(FormValue(prefix & "TestLocItemID", FormValue("TestLocItemID", 0)))
+        _testLocItemID = CInt(FormValue(prefix & "TestLocItemID", FormValue("GetTestLocID", 0)))
         If _GMTTestDateTime = "" Then _GMTTestDateTime = Global.belmemex.util.General.convertTestDateTime(Now.ToUniversalTime, _TestTypeId)
     End Sub
 
