@@ -277,7 +277,9 @@ namespace FarPoint.Win.Spread
         protected override void OnResize(EventArgs e) { base.OnResize(e); UpdateScrollBars(); }
 
         // ---- drawing ----
-        protected override void OnPaint(PaintEventArgs e)
+        protected override void OnPaint(PaintEventArgs e) { lock (Area.Sync) PaintSheet(e); }
+
+        private void PaintSheet(PaintEventArgs e)
         {
             var g = e.Graphics;
             var s = ActiveSheet;

@@ -119,39 +119,51 @@ namespace FarPoint.Win.Spread
             return Kind == AreaKind.Data ? 60 : 40;
         }
 
+        /// <summary>Guards the cell store: callers fill a sheet from several threads while it paints.</summary>
+        internal static readonly object Sync = new object();
+
         public RowInfo Row(int r, bool grow)
         {
-            var rows = Rows;
-            if (r < 0) return null;
-            if (r >= rows.Count)
+            lock (Sync)
             {
-                if (!grow) return null;
-                if (Kind == AreaKind.Data || Kind == AreaKind.RowHeader) Sheet.RowCount = r + 1;
-                else while (rows.Count <= r) rows.Add(new RowInfo());
+                var rows = Rows;
+                if (r < 0) return null;
+                if (r >= rows.Count)
+                {
+                    if (!grow) return null;
+                    if (Kind == AreaKind.Data || Kind == AreaKind.RowHeader) Sheet.RowCount = r + 1;
+                    else while (rows.Count <= r) rows.Add(new RowInfo());
+                }
+                return rows[r];
             }
-            return rows[r];
         }
 
         public ColumnInfo Column(int c, bool grow)
         {
-            var cols = Columns;
-            if (c < 0) return null;
-            if (c >= cols.Count)
+            lock (Sync)
             {
-                if (!grow) return null;
-                if (Kind == AreaKind.RowHeader || Kind == AreaKind.Corner) while (cols.Count <= c) cols.Add(new ColumnInfo { Width = 40 });
-                else Sheet.ColumnCount = c + 1;
+                var cols = Columns;
+                if (c < 0) return null;
+                if (c >= cols.Count)
+                {
+                    if (!grow) return null;
+                    if (Kind == AreaKind.RowHeader || Kind == AreaKind.Corner) while (cols.Count <= c) cols.Add(new ColumnInfo { Width = 40 });
+                    else Sheet.ColumnCount = c + 1;
+                }
+                return cols[c];
             }
-            return cols[c];
         }
 
         public CellInfo Cell(int r, int c, bool create)
         {
-            var ri = Row(r, create); var ci = Column(c, create);
-            if (ri == null || ci == null) return null;
-            CellInfo info;
-            if (!ri.Cells.TryGetValue(ci, out info) && create) { info = new CellInfo(); ri.Cells[ci] = info; }
-            return info;
+            lock (Sync)
+            {
+                var ri = Row(r, create); var ci = Column(c, create);
+                if (ri == null || ci == null) return null;
+                CellInfo info;
+                if (!ri.Cells.TryGetValue(ci, out info) && create) { info = new CellInfo(); ri.Cells[ci] = info; }
+                return info;
+            }
         }
 
         /// <summary>The effective style value: cell, then row, then column, then the area's default style.</summary>

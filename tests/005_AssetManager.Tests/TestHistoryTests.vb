@@ -6,26 +6,33 @@ Public Class TestHistoryTests
     <Fact>
     Public Sub TestHistory_FromTheAssetMenu_ListsTheSavedTestsWithTheirDatesAndValues()
         Using program As New ProgramBehindTheCheck()
-            Dim asset_uuid = NewMotorWithTwoPowerTests(program)
+            ' Eight more tests, 12/11 to 12/18 at 44 to 72 V: a page of ten, whose columns the history fills from several threads at once.
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program, Enumerable.Range(11, 8).Select(Function(d) {"2026-12-" & d & " 10:00:00", CStr(d * 4)}).ToArray())
             ' Its horsepower typed in its nameplate.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)
-            Dim listed As String() = Nothing, plate As String() = Nothing
+            Dim listed As New List(Of String()), plate As String() = Nothing
             Dim sheet_share As Double
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim history = OpenPowerHistory(program)
-                    Dim spread As Control = PowerSheet(history)
-                    listed = Columns(spread)
-                    ' The nameplate column: the motor's items by name, with value and unit.
-                    Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(history, "PanelNamePlate"), Control).Controls(0).Controls(0), Object).ActiveSheet
-                    plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).Take(2).ToArray()
-                    ' The sheet's share of the window the user sees it in.
-                    sheet_share = spread.Width * spread.Height / (history.ClientSize.Width * history.ClientSize.Height)
-                    ' Back returns to the navigator: the history closes.
-                    ProgramBehindTheCheck.Click(history, "btnBack")
+                    ' Opened ten times over.
+                    For open = 1 To 10
+                        Dim history = OpenPowerHistory(program)
+                        Dim spread As Control = PowerSheet(history)
+                        listed.Add(Columns(spread))
+                        ' The nameplate column: the motor's items by name, with value and unit.
+                        Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(history, "PanelNamePlate"), Control).Controls(0).Controls(0), Object).ActiveSheet
+                        plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).Take(2).ToArray()
+                        ' The sheet's share of the window the user sees it in.
+                        sheet_share = spread.Width * spread.Height / (history.ClientSize.Width * history.ClientSize.Height)
+                        ' Back returns to the navigator: the history closes.
+                        ProgramBehindTheCheck.Click(history, "btnBack")
+                    Next
                 End Sub, Function(caption, text) DialogResult.Yes)
 
-            Assert.Equal({"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}, listed)
+            ' Each time, every test in its own column, with its date, time and value.
+            Dim tests = {"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}.Concat(Enumerable.Range(11, 8).Select(Function(d) "12/" & d & "/2026 10:00:00 " & d * 4 & ".00"))
+            Assert.Equal(10, listed.Count)
+            Assert.All(listed, Sub(columns) Assert.Equal(tests, columns))
             Assert.Equal({"Horsepower=40 HP", "Voltage="}, plate)
             ' The tabs and their sheet fill most of the window, beside the nameplate column and under the button bar.
             Assert.InRange(sheet_share, 0.5, 1.0)
@@ -265,8 +272,8 @@ Public Class TestHistoryTests
         test_menu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = item).PerformClick()
     End Sub
 
-    ''' <summary>Motor 7 in folder Line 2 with two saved power tests (12/01 41.5 V, 12/10 43.25 V); its asset UUID.</summary>
-    Private Shared Function NewMotorWithTwoPowerTests(program As ProgramBehindTheCheck) As String
+    ''' <summary>Motor 7 in folder Line 2 with two saved power tests (12/01 41.5 V, 12/10 43.25 V) and any more given (date, voltage); its asset UUID.</summary>
+    Private Shared Function NewMotorWithTwoPowerTests(program As ProgramBehindTheCheck, ParamArray more_tests As String()()) As String
         ' The window's rights by their numbers (2 baseline, 6 delete test) and by name (its menu items enabled).
         program.GrantRights(agentRightsEnum.procstruct_layout, CType(2, agentRightsEnum), CType(6, agentRightsEnum), agentRightsEnum.delete, agentRightsEnum.baseline)
         Dim folder = program.NewFolder("Line 2")
@@ -274,7 +281,7 @@ Public Class TestHistoryTests
         ' The asset's measurement location of the power test's first result (line-to-line voltage, mloc 87).
         Dim location = program.Location(asset_uuid, 87)
         ' Two power tests (type 13, section 1, EMAX, at the motor control center) with their voltage, as a saved test leaves them.
-        For Each test In {({"2026-12-01 10:00:00", "41.5"}), ({"2026-12-10 10:00:00", "43.25"})}
+        For Each test In {({"2026-12-01 10:00:00", "41.5"}), ({"2026-12-10 10:00:00", "43.25"})}.Concat(more_tests)
             program.Exec("insert into belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id, asset_org_site, belmemex_tech_class_id, measurement_source, baseline, lc_test_status, UUID, agent_uuid, org_agent_site, test_loc_item_id, rstat_type_code) values (@asset, @gmt, 13, 1, @site, 2, 1, 0, 1, @uuid, @agent, @site, 1, 1)",
                          "@asset", asset_uuid, "@gmt", test(0), "@site", ProgramBehindTheCheck.SiteCode, "@uuid", Guid.NewGuid.ToString, "@agent", program.AgentUuid.ToString)
             program.Exec("insert into mevent_num_data (meas_loc_site, meas_loc_UUID, gmt_event, lc_status, data_value, eu_db_site, eu_db_id, eu_type_code) values (@site, @location, @gmt, 0, @value, 'BELMEMEX', 1, 1)",
