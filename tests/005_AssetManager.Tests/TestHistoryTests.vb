@@ -6,11 +6,11 @@ Public Class TestHistoryTests
     <Fact>
     Public Sub TestHistory_FromTheAssetMenu_ListsTheSavedTestsWithTheirDatesAndValues()
         Using program As New ProgramBehindTheCheck()
-            ' Eight more tests, 12/11 to 12/18 at 44 to 72 V: a page of ten, whose columns the history fills from several threads at once.
-            Dim asset_uuid = NewMotorWithTwoPowerTests(program, Enumerable.Range(11, 8).Select(Function(d) {"2026-12-" & d & " 10:00:00", CStr(d * 4)}).ToArray())
+            ' Ten more tests, 12/11 to 12/20 at 44 to 80 V: more than a page of ten, whose columns the history fills from several threads at once.
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program, Enumerable.Range(11, 10).Select(Function(d) {"2026-12-" & d & " 10:00:00", CStr(d * 4)}).ToArray())
             ' Its horsepower typed in its nameplate.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)
-            Dim listed As New List(Of String()), plate As String() = Nothing
+            Dim listed As New List(Of String()), counts As New List(Of String), plate As String() = Nothing
             Dim sheet_share As Double
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
@@ -19,6 +19,7 @@ Public Class TestHistoryTests
                         Dim history = OpenPowerHistory(program)
                         Dim spread As Control = PowerSheet(history)
                         listed.Add(Columns(spread))
+                        counts.Add(CType(ProgramBehindTheCheck.Member(history, "numberOfTestsNumLabel"), Label).Text)
                         ' The nameplate column: the motor's items by name, with value and unit.
                         Dim sheet As Object = CType(CType(ProgramBehindTheCheck.Member(history, "PanelNamePlate"), Control).Controls(0).Controls(0), Object).ActiveSheet
                         plate = Enumerable.Range(0, CInt(sheet.RowCount)).Select(Function(r) CStr(sheet.Cells(r, 0).Text) & "=" & CStr(sheet.Cells(r, 1).Text)).Take(2).ToArray()
@@ -30,13 +31,15 @@ Public Class TestHistoryTests
                 End Sub, Function(caption, text) DialogResult.Yes)
 
             ' Each time, every test in its own column, with its date, time and value.
-            Dim tests = {"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}.Concat(Enumerable.Range(11, 8).Select(Function(d) "12/" & d & "/2026 10:00:00 " & d * 4 & ".00"))
+            Dim tests = {"12/01/2026 10:00:00 41.50", "12/10/2026 10:00:00 43.25"}.Concat(Enumerable.Range(11, 10).Select(Function(d) "12/" & d & "/2026 10:00:00 " & d * 4 & ".00"))
             Assert.Equal(10, listed.Count)
             Assert.All(listed, Sub(columns) Assert.Equal(tests, columns))
             Assert.Equal({"Horsepower=40 HP", "Voltage="}, plate)
             ' The tabs and their sheet fill most of the window, beside the nameplate column and under the button bar.
             Assert.InRange(sheet_share, 0.5, 1.0)
             Assert.Empty(shown)
+            ' The count of tests shown, first-last/total.
+            Assert.All(counts, Sub(count) Assert.Equal("1-12/12", count))
             Assert.Null(ProgramBehindTheCheck.OpenForm("FormTestHistory"))
         End Using
     End Sub

@@ -55,13 +55,20 @@ Partial Public Class FormTestHistory
 
     ''' <summary>
     ''' Fills the tab's sheet with the asset's tests of the tab's test type and section from the
-    ''' process layer; update_test_loc also refills the test-location list.
+    ''' process layer; update_test_loc also refills the test-location list. The package and its tests'
+    ''' dates (_dateList, which the count of tests reads) go into the cache of the tab's test type and section.
     ''' </summary>
     Private Sub addDataToWorkBook(ByRef fp_spread As FpSpread, ByVal asset_org_site As String, ByVal asset_UUID As String,
                                   ByRef right_tab_attribs As belmemexTechSummaryAttribs, ByVal update_test_loc As Boolean, ByVal refresh_from_database As Boolean)
         If _firstNumTestsRunOnce Then _firstNumTestsRunOnce = False
         Try
             Dim package = TestHistoryActions.LoadHistoryPackage(_references, asset_org_site, asset_UUID, right_tab_attribs)
+            _plTestPACKAGE = package
+            _dateList = New List(Of String)
+            For Each entry In package.testEventEntries
+                _dateList.Add(CStr(entry.testEventDataVal.gmt_event))
+            Next
+            UpdateCacheForTest(CInt(right_tab_attribs.test_type_id), CInt(right_tab_attribs.belmemex_as_sect_id))
             Dim generator As New HistorySpreadGenerationObj(_references)
             generator.addDataToWorkBook(fp_spread, package, right_tab_attribs, update_test_loc, ComboBoxTestLocation)
         Catch ex As Exception
