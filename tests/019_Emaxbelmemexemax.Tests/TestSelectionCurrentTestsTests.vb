@@ -107,6 +107,42 @@ Public Class TestSelectionCurrentTestsTests
         End Using
     End Sub
 
+    ''' <summary>The in-rush (type 12, Test command testinrush) on an M-series tester (the licence's modular EMAX, no hybrid) and a
+    ''' motor with the set-up the Add Asset window gives it (its type's global values): its capture type offered, Six Channels
+    ''' picked, the six-channel window on the tester's capture, saved from its File menu.</summary>
+    <Fact>
+    Public Sub InRush_OnAnMSeriesTester_OffersANewMotorsCaptureType_AndSavesItsSixChannels()
+        Using program As New ProgramBehindTheCheck
+            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0))
+            program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
+            BehindTheCheck.SetField(program.Form, "_isMSeries", program.Form.Licensing.isMSeries)
+            Dim uuid = NewAssetThroughPdl(program.Pdl, "Motor 12", ProgramBehindTheCheck.SiteCode, program.Folder, setup:=True)
+            program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 12, 1, 2, 1, @asset)",
+                         "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            program.Emax.loadConfigEmaxXml()
+            Dim offered As New List(Of String)
+            Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", "12", "In-Rush",
+                                                Sub(panel)
+                                                    Dim combo As ComboBox = panel.Controls.Find("cboxCaptureType", True).Single
+                                                    offered.Add(panel.Controls.Find("lblCaptureType", True).Single.Text)
+                                                    offered.AddRange(combo.Items.Cast(Of Object).Select(Function(i) CStr(i.Text)))
+                                                    If combo.Items.Count > 1 Then combo.SelectedIndex = 1
+                                                End Sub)
+            ' The capture type of the new motor (none before: its set-up had no item 26, and the panel stayed hidden).
+            Assert.Equal({"Capture Type", "Single Channel", "Six Channels"}, offered)
+            Assert.Empty(boxes)
+            Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormInRushSixChannel")
+            ' The tester's motor, 22 A and 480 V line to line: peaks of I1-I3 and V1.
+            Dim sheet As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
+            Assert.Equal({"30.85", "30.85", "31.13", "V1", "392.00"}, {sheet.Cells(2, 2).Text, sheet.Cells(3, 2).Text, sheet.Cells(4, 2).Text, sheet.Cells(5, 1).Text, sheet.Cells(5, 2).Text})
+            boxes = MessageBoxAnswerer.Run(Sub() CType(window, Object).SaveTestDataMenu.PerformClick(),
+                                           Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
+            Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 12", "@asset", New Guid(uuid))))
+            window.Close()
+        End Using
+    End Sub
+
     ''' <summary>The AC auto test (type 16, Test command testauto) on the motor's auto-test set-up: one capture of every
     ''' channel, its demodulation, power, eccentricity and rotor evaluation tests calculated and saved, each on its own second.</summary>
     <Fact>
@@ -193,9 +229,9 @@ Public Class TestSelectionCurrentTestsTests
     ''' <summary>
     ''' The asset (of the type) and its section's test picked in the test selection, with the tester the tester finder found (its
     ''' serial and Z number): the test type's Test command (Req\emaxComp.xml) run on component "2"'s set-up panel opened on the
-    ''' asset's set-up, as the test selection runs it; the message boxes shown (answered OK).
+    ''' asset's set-up (pick: what the user chooses on the panel first), as the test selection runs it; the message boxes shown (answered OK).
     ''' </summary>
-    Private Shared Function RunFromTheTestSelection(program As ProgramBehindTheCheck, uuid As String, asset_type As String, section As String, test_type As String, test_name As String) As List(Of String)
+    Private Shared Function RunFromTheTestSelection(program As ProgramBehindTheCheck, uuid As String, asset_type As String, section As String, test_type As String, test_name As String, Optional pick As Action(Of Panel) = Nothing) As List(Of String)
         With program.Form.activeSelection
             .asset.asset_UUID = uuid
             .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
@@ -212,6 +248,7 @@ Public Class TestSelectionCurrentTestsTests
                                           Dim host As New Form
                                           host.Controls.Add(panel.PanelMain)
                                           panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                          If pick IsNot Nothing Then pick(panel.PanelMain)
                                           program.Emax.methodInterface(program.Emax.getMethodName("Test", test_type), New Object)
                                       End Sub, Function(caption, text) DialogResult.OK)
     End Function
