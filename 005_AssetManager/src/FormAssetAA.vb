@@ -50,7 +50,7 @@ Partial Public Class FormAssetAA
         End Get
     End Property
     Public Sub setpdoRef(ByRef pdo As Object)
-        PdO = pdo
+        Me.PdO = pdo
     End Sub
     Public Sub setUiRef(ByRef UI As System.Windows.Forms.Form)
         Me.UI = UI

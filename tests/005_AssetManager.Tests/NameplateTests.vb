@@ -47,4 +47,55 @@ Public Class NameplateTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' OK after a changed nameplate value, "Change Warning Settings?" answered Yes: the asset's warning settings window opens
+    ''' with its limits listed, and a limit changed there is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub EditAsset_ChangedNameplateValue_YesToChangeWarningSettings_OpensTheAssetsLimits_AndSavesAChangedOne()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CanSave, agentRightsEnum.cLO)
+            Dim folder = program.NewFolder("Line 3")
+            Dim asset_uuid = program.NewAsset("Fan 6", folder)
+            ' Its required horsepower, as the add window saves it.
+            program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid", "@uuid", asset_uuid)
+            ' The asset's own limits, as the add-asset window gives them (voltage imbalance: alert above 2, alarm above 3).
+            program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)
+            Dim limits = BelmemexDataset.GetAssetInnerAADataset()
+            limits.Tables(0).Rows.Add(82, 5, 1, 1, "2", Nothing, Nothing, 1)
+            limits.Tables(0).Rows.Add(82, 10, 5, 1, "3", Nothing, Nothing, 1)
+            program.Exec("insert into aa_asset (asset_UUID, asset_org_site, data_value, rstat_type_code, lc_IsPending) values (@uuid, @site, @data, 1, 0)",
+                         "@uuid", Guid.Parse(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            Dim points As String() = Nothing
+            Dim shown_alarm As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 3")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Fan 6", "Edit Asset")
+                    Dim nameplate = ProgramBehindTheCheck.OpenForm("FormNamePlateChild")
+                    ' The rotor bars typed, then OK clicked (the box is left).
+                    Dim rotor_bars = nameplate.Controls.Find("34", True).OfType(Of TextBox)().Single()
+                    rotor_bars.Text = "28"
+                    ProgramBehindTheCheck.RaiseOn(rotor_bars, "OnLostFocus", EventArgs.Empty)
+                    ProgramBehindTheCheck.Click(nameplate, "buttonOk")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAssetAA")
+                    points = ProgramBehindTheCheck.AllListViews(window).SelectMany(Function(l) l.Items.Cast(Of ListViewItem)()).Select(Function(i) i.Text).ToArray()
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
+                    Dim alarm = CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox)
+                    shown_alarm = alarm.Text
+                    ProgramBehindTheCheck.TypeInto(alarm, "4")
+                    ProgramBehindTheCheck.Click(window, "ButtonOK")
+                End Sub, Function(caption, text) If(caption = "Change Warning Settings", DialogResult.Yes, DialogResult.OK))
+
+            Assert.Equal({"Change Warning Settings", "Alert Alarm|Alert Alarm Settings have been Updated"}, shown.Select(Function(s, i) If(i = 0, s.Split("|"c)(0), s)))
+            Assert.Contains("VoltLtLFundRMSImbal_13", points)
+            Assert.Equal("3", shown_alarm)
+            Assert.Equal(28.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = 34", "@uuid", asset_uuid)))
+            Dim saved As New DataSet
+            saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", Guid.Parse(asset_uuid)), Byte())))
+            Assert.Equal("4", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
+        End Using
+    End Sub
+
 End Class
