@@ -205,7 +205,8 @@ Public Class TestHistoryTests
     Public Sub SavedPowerTest_IsListedInTheHistory_AndOpensInItsWindowOnDoubleClick()
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(agentRightsEnum.procstruct_layout, CType(1, agentRightsEnum))
-            ' What the check gives for a P-series EMAX (emax.BoardType 214, Modular 0) and the tester start-up finds (the board, matching).
+            ' What the check gives for a P-series EMAX (emax.BoardType 214, Modular 0) and the tester start-up finds (the board, matching;
+            ' its EMAX finder gives no serial or Z number, so the tester's stay as the program starts them).
             program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset
             program.Form.activeSelection.AppSecurity.Tables.Add("emax").Columns.Add("BoardType", GetType(Integer))
             program.Form.activeSelection.AppSecurity.Tables("emax").Rows.Add(214)
@@ -213,8 +214,6 @@ Public Class TestHistoryTests
             program.Form.activeSelection.TechComponent.Tables.Add("emax").Columns.Add("Modular", GetType(Integer))
             program.Form.activeSelection.TechComponent.Tables("emax").Rows.Add(0)
             program.Form.TesterMatch = True
-            program.Form.activeSelection.hardWare.SerialID = "1234"
-            program.Form.activeSelection.hardWare.ZNumber = "5678"
             ' The log-in's step that hands the data layer the signed-in agent (InitializeLocalPdo), as the save needs it.
             ProgramBehindTheCheck.Invoke(program.Form, "InitializeLocalPdo", AppMode.NetworkDesktop, Nothing)
             program.Pdl.inititializePDO(AppMode.NetworkDesktop, Nothing, Nothing, ProgramFixture.ProgramFolder, StandInToken(CType(ProgramBehindTheCheck.GetField(program, "_server"), SqlServerStandIn.StandInFixture), ProgramBehindTheCheck.DatabaseName))
@@ -257,7 +256,10 @@ Public Class TestHistoryTests
                     CType(ProgramBehindTheCheck.Member(window, "ButtonTest"), Button).PerformClick()
                 End Sub)
 
+            ' Saved: one test event on the motor (failed before with no serial or Z number set from outside: 'Saving Data Failed', none,
+            ' the save's TestDataFiller comparing the tester's Z number "" with 0).
             Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, shown)
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(asset_uuid))))
             ' The board's balanced motor: 20 A on each phase, 460 V line to line (was 0 on phases 2 and 3 and 'Voltage Imbalance is > 30%' once the set-up check had turned phase to ground into 1).
             Assert.Equal({"20.02", "20.02", "20.02", "460.00"}, measured)
             Assert.Equal(measured, reopened)

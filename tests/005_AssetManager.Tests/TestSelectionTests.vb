@@ -59,11 +59,10 @@ Public Class TestSelectionTests
     Public Sub TestSelection_Test_HandsTheTestToComponent1()
         Using program As New ProgramBehindTheCheck()
             Dim asset_uuid = SeedAssetWithPreTestNote(program)
-            ' The licence's MCE voltage limit, the login's preferences, and the tester number the MCE's start-up leaves with no tester.
+            ' The licence's MCE voltage limit and the login's preferences.
             program.Form.activeSelection.AppSecurity.Tables.Add("mce").Columns.Add("Voltage", GetType(Integer))
             program.Form.activeSelection.AppSecurity.Tables("mce").Rows.Add(5000)
             program.Form.ReloadPreferences()
-            program.Form.activeSelection.hardWare.ZNumber = "0"
             program.Form.getComponentRef("MCERunNet").Setup()
             ' Its nameplate as typed in the Nameplate tab and saved (460 V, 50 HP, 60 A full load: items 9, 8 and 10, which the MCE
             ' scales its readings by, stored under codes 98, 96 and 115), and its test location of the AC Standard test.

@@ -17,8 +17,6 @@ Public Class ContinuousPowerTests
                 program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
                              "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
             Next
-            program.Form.activeSelection.hardware.SerialID = "1234"
-            program.Form.activeSelection.hardware.ZNumber = "5678"
             program.Emax.loadConfigEmaxXml()
             Dim window As Form = Nothing
             Dim boxes = MessageBoxAnswerer.Run(Sub()

@@ -16,8 +16,6 @@ Public Class CorrectionTests
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
                 .asset.name = "Motor 3"
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             ' The asset's power-test set-up (test type 13, items 9 to 15: 60 Hz, CT and PT of 1, phase to ground,
             ' clockwise, the first angle, no missing current), which the corrections dialog offers.

@@ -29,9 +29,6 @@ Public Class DemodTestTests
                 .test.belmemex_as_sect_id = "1"
                 .test.test_type_id = "15"
                 .test.test_name = "Demodulation"
-                ' The tester the tester finder found (its serial and Z number).
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             Dim emax As Object = program.Emax
             ' The test list's row of the demodulation test (QueryTestTech.get_test_name_List).

@@ -29,9 +29,6 @@ Public Class EccentricityTestTests
                 .test.belmemex_as_sect_id = "1"
                 .test.test_type_id = "11"
                 .test.test_name = "Eccentricity"
-                ' The tester the tester finder found (its serial and Z number).
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             program.Emax.loadConfigEmaxXml()
             Dim command As String = program.Emax.getMethodName("Test", "11")

@@ -20,8 +20,6 @@ Public Class PowerRetestTests
                              "@ts", item(0), "@asset", New Guid(uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
             Next
             program.Form.activeSelection.test.test_type_id = "13"
-            program.Form.activeSelection.hardware.SerialID = "1234"
-            program.Form.activeSelection.hardware.ZNumber = "5678"
             program.Emax.loadConfigEmaxXml()
             Dim boxes = MessageBoxAnswerer.Run(Sub()
                                                    Dim panel As Object = program.Emax.testSelection()

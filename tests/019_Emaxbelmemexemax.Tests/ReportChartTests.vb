@@ -16,8 +16,6 @@ Public Class ReportChartTests
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
             ' A power test (120 V and 10 A a phase) calculated and saved as the power windows' Save does.

@@ -17,9 +17,6 @@ Public Class SavedPowerTestTests
             With program.Form.activeSelection
                 .asset.asset_UUID = uuid
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
-                ' The tester the tester finder found (its serial and Z number).
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
 

@@ -10,15 +10,12 @@ Public Class SimplifiedAutoPowerTests
     Public Sub EmaxAutoTest_ShowsItsPowerCaptureForVerification()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 11", 2)
-            ' Its nameplate, the motor's node selected and the tester's numbers (the saves' test events take them).
+            ' Its nameplate and the motor's node selected (the tester's serial and Z number as the program starts them: the
+            ' P-series board's finder gives none).
             DemodTestTests.AddNameplate(program, uuid)
             ' No test location in its set-up (its tests are saved at location 0); the signed-in tester's account.
             program.Exec("insert into belmemex_agent (agent_uuid, logon, rstat_type_code) values (@agent, 'jtester', 1)", "@agent", New Guid(program.Form.activeSelection.agent.agent_uuid))
-            With program.Form.activeSelection
-                .nodeType = "asset"
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
-            End With
+            program.Form.activeSelection.nodeType = "asset"
             BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
             program.Form.isSimplifiedMode = True ' as SetupDisplayMode sets it after StartAnalystGUI
             ' The set-up the home screen's EMAX Auto Test button hands on for the selected motor.
@@ -64,39 +61,82 @@ Public Class SimplifiedAutoPowerTests
             ' View Test History shows the history of the power tests on its Power tab, with the test just saved.
             Assert.Empty(MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(zones.Controls.Find("viewTestHistoryBT", True).Single, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK))
             Assert.Equal("1/1", panel.Controls(0).Controls.Find("numberOfTestsNumLabel", True).Single.Text)
-            ' Its location, user and tester serial (were "0/0": location 0 had no row; then blank: the save's insert dropped the serial).
+            ' Its location, user and tester serial, none from a P-series board (the location was "0/0": location 0 had no row).
             Dim power As Object = panel.Controls(0).Controls.Find("FpSpread1", True).Cast(Of Object).First(Function(sp) sp.Sheets(0).RowHeader.Cells(3, 0).Text = "User")
-            Assert.Equal({"Not Selected", "jtester", "1234"}, {power.Sheets(0).Cells(2, 0).Text, power.Sheets(0).Cells(3, 0).Text, power.Sheets(0).Cells(4, 0).Text})
+            Assert.Equal({"Not Selected", "jtester", ""}, {power.Sheets(0).Cells(2, 0).Text, power.Sheets(0).Cells(3, 0).Text, power.Sheets(0).Cells(4, 0).Text})
             ' Its buttons below its menu (File, Edit and Test lay under them).
             Assert.InRange(panel.Controls(0).Controls.Find("btnMCE", True).Single.Top, panel.Controls(0).Controls.OfType(Of MenuStrip).Single.Bottom, panel.Height)
         End Using
     End Sub
 
-    ''' <summary>The simplified GUI's power test (its set-up from the test selection), run as its Run button runs it: captured by component "2" and shown in its power window.</summary>
+    ''' <summary>
+    ''' The simplified GUI's power test (its set-up from the test selection), run as its Run button runs it: captured by component
+    ''' "2" and shown in its power window; leaving it with Back saves it on Yes to the save question, and the GUI's Test History
+    ''' reopens it in its power window. No tester serial or Z number is set: the P-series board's finder gives none.
+    ''' </summary>
     <Fact>
-    Public Sub SimplifiedPowerTest_ShowsTheBoardsValuesInItsPowerWindow()
+    Public Sub SimplifiedPowerTest_ShowsTheBoardsValuesInItsPowerWindow_IsSavedOnLeaving_AndReopensFromTheTestHistory()
         Using program As New ProgramBehindTheCheck
             Dim uuid = PowerRetestTests.NewPowerTestAsset(program, "Motor 12", 2)
             ' The power test's own set-up (test type 13, items 9 to 15) as the auto test's.
             program.Exec("insert into ts_probe (UUID, probe_id, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, rstat_type_code, asset_UUID) values (newid(), 1, @site, 13, 1, 2, 1, @asset);" &
                          "insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) select newid(), ts_id + 7, asset_UUID, data_value, asset_org_site, 1 from ts_asset_num_data where asset_UUID = @asset",
                          "@asset", New Guid(uuid), "@site", ProgramBehindTheCheck.SiteCode)
+            ' The main window shown, the GUI in it.
+            program.Form.Show()
             BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
+            ' The motor chosen in the GUI (its Test History lists the motor's tests).
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = uuid})
             Dim setup As New ZenroLin.Emax.Test.PowerTestSetup(program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)) With {
                 .SelectionIdentification = New ZenroLin.SelectionIdentifier(ProgramBehindTheCheck.SiteCode, "1", uuid)}
-            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Form.SimpleContainer.RunEmaxTest(Nothing, setup), Function(caption, text) DialogResult.OK)
-            Assert.Empty(boxes)
-            Dim sheet As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
-            ' The board's motor: 20 A, 460 V line to line.
-            Assert.Equal({"20.02", "460.00"}, {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text})
-            ' Its Results button (a motor with no alert/alarm settings) opens the Results view: the average current.
-            Dim btn = program.Form.SimpleContainer.GetContainerForm().Controls.Find("btnResults", True).Single
-            MessageBoxAnswerer.Run(Sub() BehindTheCheck.Invoke(btn, "OnClick", EventArgs.Empty), Function(caption, text) DialogResult.OK)
-            Dim results As Object = CType(program.Form.SimpleContainer.GetContainerForm().Controls.Find("gridCurrent", True).Single, Object).Sheets(0)
-            Assert.StartsWith("20.02", results.Cells(6, 2).Text)
-            Assert.Equal("Average", results.Cells(6, 0).Text)
+            Dim container = program.Form.SimpleContainer.GetContainerForm()
+            Dim phasor, results, reopened As String()
+            Dim saved As Integer
+            ' Its save question answered Yes, no message composed.
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.SimpleContainer.RunEmaxTest(Nothing, setup)
+                    Dim sheet As Object = CType(container.Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
+                    phasor = {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text}
+                    ' Its Results button (a motor with no alert/alarm settings) opens the Results view: the average current.
+                    BehindTheCheck.Invoke(container.Controls.Find("btnResults", True).Single, "OnClick", EventArgs.Empty)
+                    sheet = CType(container.Controls.Find("gridCurrent", True).Single, Object).Sheets(0)
+                    results = {sheet.Cells(6, 0).Text, sheet.Cells(6, 2).Text}
+                    ' Back leaves the test: its windows close (as the message loop goes on) and ask to save it.
+                    BehindTheCheck.Invoke(container.Controls.Find("btnBack", True).Single, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    saved = CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 13", "@asset", New Guid(uuid)))
+                    ' The GUI's Test History, EMAX, its Power tab: a double-click on the test's column reopens it in the power window.
+                    BehindTheCheck.Invoke(container.Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    Dim history = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "TestHistoryForm")
+                    CType(history.Controls.Find("btnEMAX", True).Single, Button).PerformClick()
+                    Dim tabs = AllControls(history).OfType(Of TabControl).Single(Function(t) t.TabPages.Cast(Of TabPage).Any(Function(p) p.Text = "Power"))
+                    tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "Power")
+                    BehindTheCheck.Invoke(tabs, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    Dim spread As Control = AllControls(tabs.SelectedTab).Single(Function(c) c.GetType.Name = "FpSpread")
+                    Dim cell = CType(BehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+                    BehindTheCheck.Invoke(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+                    BehindTheCheck.Invoke(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+                    sheet = CType(container.Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
+                    reopened = {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text}
+                End Sub, Function(caption, text) If(caption = "Save Test Data", DialogResult.Yes, If(caption = "Compose Message", DialogResult.No, DialogResult.OK)))
+            ' The board's motor: 20 A, 460 V line to line; its average current in the Results view.
+            Assert.Equal({"20.02", "460.00"}, phasor)
+            Assert.Equal("Average", results(0))
+            Assert.StartsWith("20.02", results(1))
+            ' Saved on leaving: the motor's one power test (failed before: 'Saving Data Failed' and none, the save's TestDataFiller
+            ' comparing the tester's Z number "" with 0).
+            Assert.Equal({"Save Test Data|Do you want to save the test data?", "Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
+            Assert.Equal(1, saved)
+            Assert.Equal(phasor, reopened)
         End Using
     End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(child) {child}.Concat(AllControls(child)))
+    End Function
 
     ''' <summary>The simplified GUI's DC power test (test type 19), run the same way: shown in its DC power window.</summary>
     <Fact>
@@ -155,8 +195,6 @@ Public Class SimplifiedAutoPowerTests
             BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, licence)
             program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
             BehindTheCheck.SetField(program.Form, "_isMSeries", program.Form.Licensing.isMSeries)
-            program.Form.activeSelection.hardware.SerialID = "1234"
-            program.Form.activeSelection.hardware.ZNumber = "5678"
             Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.InRush, {22, 23, 29, 40, 41, 42, 43, 44, 45, 46, 47, 48}, "gridSpectrum", capture_type:=6)
             ' The tester's motor, 22 A and 480 V line to line: peaks of I1-I3 and V1 (failed before: the tester had no in-rush
             ' capture; then 'Specified cast is not valid' in the missing current, and the RMS charting; no window).
@@ -188,8 +226,6 @@ Public Class SimplifiedAutoPowerTests
                 .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
                 .asset.belmemex_as_type_id = "4"
                 .test.belmemex_as_sect_id = "4"
-                .hardware.SerialID = "1234"
-                .hardware.ZNumber = "5678"
             End With
             BehindTheCheck.Invoke(program.Form, "StartAnalystGUI")
             Dim view = MCEGoldGUI.Simplified.TestSetup.TestSetupFormRepository.GetTestSetupForm(ZenroLin.BelmemexTestTypes.DcEmaxAuto, ZenroLin.BelmemexSectionType.Armature,

@@ -227,9 +227,9 @@ Public Class TestSelectionCurrentTestsTests
     End Sub
 
     ''' <summary>
-    ''' The asset (of the type) and its section's test picked in the test selection, with the tester the tester finder found (its
-    ''' serial and Z number): the test type's Test command (Req\emaxComp.xml) run on component "2"'s set-up panel opened on the
-    ''' asset's set-up (pick: what the user chooses on the panel first), as the test selection runs it; the message boxes shown (answered OK).
+    ''' The asset (of the type) and its section's test picked in the test selection: the test type's Test command
+    ''' (Req\emaxComp.xml) run on component "2"'s set-up panel opened on the asset's set-up (pick: what the user chooses on the
+    ''' panel first), as the test selection runs it; the message boxes shown (answered OK).
     ''' </summary>
     Private Shared Function RunFromTheTestSelection(program As ProgramBehindTheCheck, uuid As String, asset_type As String, section As String, test_type As String, test_name As String, Optional pick As Action(Of Panel) = Nothing) As List(Of String)
         With program.Form.activeSelection
@@ -240,8 +240,6 @@ Public Class TestSelectionCurrentTestsTests
             .test.belmemex_as_sect_id = section
             .test.test_type_id = test_type
             .test.test_name = test_name
-            .hardware.SerialID = "1234"
-            .hardware.ZNumber = "5678"
         End With
         Return MessageBoxAnswerer.Run(Sub()
                                           Dim panel As Object = program.Emax.testSelection()

@@ -46,8 +46,6 @@ Public Class WaterfallTests
             program.Form.activeSelection.asset.asset_UUID = uuid
             program.Form.activeSelection.asset.asset_org_site = ProgramBehindTheCheck.SiteCode
             program.Form.activeSelection.asset.name = "Motor 1"
-            program.Form.activeSelection.hardware.SerialID = "1234"
-            program.Form.activeSelection.hardware.ZNumber = "5678"
             Dim refs As Object = ProgramComponents.LibraryType("belmemex.util", "ReferenceObjects").GetMethod("CreateReferenceObject").Invoke(Nothing, {program.Form})
             SavePowerTest(program, refs, uuid, "2026-12-14 20:00:00")
             SavePowerTest(program, refs, uuid, "2026-12-14 21:00:00")

@@ -300,8 +300,6 @@ Public Class EmaxChartReportTests
             selection.asset.name = "Motor 1"
             selection.asset.belmemex_as_type_id = 1
             selection.asset.belmemex_as_type_name = "Induction Motor"
-            selection.hardware.SerialID = "1234"
-            selection.hardware.ZNumber = "5678"
 
             save(form, uuid, exec)
             Try
