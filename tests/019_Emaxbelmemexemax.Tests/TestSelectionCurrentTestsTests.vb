@@ -109,9 +109,9 @@ Public Class TestSelectionCurrentTestsTests
 
     ''' <summary>The in-rush (type 12, Test command testinrush) on an M-series tester (the licence's modular EMAX, no hybrid) and a
     ''' motor with the set-up the Add Asset window gives it (its type's global values): its capture type offered, Six Channels
-    ''' picked, the six-channel window on the tester's capture, saved from its File menu.</summary>
+    ''' picked, the six-channel window on the tester's capture, saved from its File menu and reopened from the test history.</summary>
     <Fact>
-    Public Sub InRush_OnAnMSeriesTester_OffersANewMotorsCaptureType_AndSavesItsSixChannels()
+    Public Sub InRush_OnAnMSeriesTester_OffersANewMotorsCaptureType_SavesItsSixChannels_AndReopensThem()
         Using program As New ProgramBehindTheCheck
             BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0))
             program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
@@ -132,13 +132,42 @@ Public Class TestSelectionCurrentTestsTests
             Assert.Equal({"Capture Type", "Single Channel", "Six Channels"}, offered)
             Assert.Empty(boxes)
             Dim window As Form = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormInRushSixChannel")
-            ' The tester's motor, 22 A and 480 V line to line: peaks of I1-I3 and V1.
-            Dim sheet As Object = CType(window.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
-            Assert.Equal({"30.85", "30.85", "31.13", "V1", "392.00"}, {sheet.Cells(2, 2).Text, sheet.Cells(3, 2).Text, sheet.Cells(4, 2).Text, sheet.Cells(5, 1).Text, sheet.Cells(5, 2).Text})
+            ' The tester's motor, 22 A and 480 V line to line: peaks of I1-I3 and V1-V3 (the peak grid's rows 2 to 7).
+            Dim peaks = Function(w As Form)
+                            Dim sheet As Object = CType(w.Controls.Find("gridSpectrum", True).Single, Object).ActiveSheet
+                            Return Enumerable.Range(2, 6).SelectMany(Function(r) {CStr(sheet.Cells(r, 1).Text), CStr(sheet.Cells(r, 2).Text)}).ToArray
+                        End Function
+            Assert.Equal({"I1", "30.85", "I2", "30.85", "I3", "31.13", "V1", "392.00", "V2", "388.50", "V3", "388.50"}, peaks(window))
             boxes = MessageBoxAnswerer.Run(Sub() CType(window, Object).SaveTestDataMenu.PerformClick(),
                                            Function(caption, text) If(caption = "Compose Message", DialogResult.No, DialogResult.OK))
             Assert.Equal({"Data Saved|Save Complete!", "Compose Message|Do you want to compose a message for this test?"}, boxes)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 12", "@asset", New Guid(uuid))))
+            Dim saved_at As String = CStr(CType(window, Object).ActiveTestData.com.m_GMTTestDateTime)
+            window.Close()
+            ' Reopened from the motor's test history (its Data command, datainrush): the six-channel window with the same peaks
+            ' (was the single-channel window at 22.00 A, after 'Specified cast is not valid' in InRush.CalculateRMSData), and no
+            ' error reported on the way (Debug.DisplayError writes to the console).
+            With program.Form.activeSelection.testHistory
+                .asset_UUID = uuid
+                .asset_org_site = ProgramBehindTheCheck.SiteCode
+                .belmemex_as_type_id = "1"
+                .belmemex_as_sect_id = "1"
+                .test_type_id = 12
+                .test_name = "In-Rush"
+                .gmt_date_time = saved_at
+            End With
+            Dim reported As New IO.StringWriter, console_out = Console.Out
+            Console.SetOut(reported)
+            Try
+                boxes = MessageBoxAnswerer.Run(Sub() program.Emax.methodInterface(program.Emax.getMethodName("Data", "12"), 0), Function(caption, text) DialogResult.OK)
+            Finally
+                Console.SetOut(console_out)
+            End Try
+            Assert.Empty(boxes)
+            window = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).Single(Function(f) f.GetType.Name.StartsWith("FormInRush"))
+            Assert.Equal("FormInRushSixChannel", window.GetType.Name)
+            Assert.Equal({"I1", "30.85", "I2", "30.85", "I3", "31.13", "V1", "392.00", "V2", "388.50", "V3", "388.50"}, peaks(window))
+            Assert.DoesNotContain("--- Error ---", reported.ToString)
             window.Close()
         End Using
     End Sub

@@ -47,7 +47,8 @@ Public Enum Mode
     Modular = 36
     Monitor = 37
     None = 38
-    Normal = 39
+    ' A stored test loaded to be shown (the in-rush takes its saved channels and RMS as they are) is the test history's.
+    Normal = TestHistory
     OFFLINE = 40
     Online1 = 41
     ' A new capture, calculated as it is taken (Demod.CalcSpectrum computes its spectra), is the live test taken on demand.

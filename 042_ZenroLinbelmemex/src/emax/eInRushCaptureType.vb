@@ -6,7 +6,7 @@ Public Enum eInRushCaptureType
     SingleChannel
     AllChannels
     ' Other names the capture code uses: the six-channel capture (the test selection's VInRush, calculated as ENHANCED,
-    ' stored as 6) is AllChannels; the single-channel current capture
+    ' stored as 6: saved as mcm) is AllChannels; the single-channel current capture
     ' (stored as 1: the test selection's IInRush, calculated as OVERSAMPLING, saved as point; a loaded capture of the
     ' currents alone, C1C2C3, and the simplified GUI's plain in-rush window, Iabc) is SingleChannel.
     SixChannel = AllChannels
@@ -34,7 +34,7 @@ Public Enum eInRushCaptureType
     StartUp = 21
     UserSelected = 22
     VInRush = AllChannels
-    mcm = 24
+    mcm = AllChannels
     point = SingleChannel
 End Enum
 End Namespace
