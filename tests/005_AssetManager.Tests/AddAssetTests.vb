@@ -127,7 +127,7 @@ Public Class AddAssetTests
             Assert.Equal("75", shown_value)
             Assert.Equal(1, previews)
             Assert.Equal("Horsepower=75 HP", plate)
-            Assert.Equal("Carrier Frequency=60|Current Transformer=200|Potential Transformer=1|Phase Configuration=Phase to Ground|Phase Rotation=Clockwise|Phase Angle=120 Degrees|Missing Currents=None|Voltage=500|Ambient Temperature=40 Degrees C|Charge Time=60", setup)
+            Assert.Equal("Carrier Frequency=60|Current Transformer=200|Potential Transformer=1|Phase Configuration=Phase to Ground|Phase Rotation=Clockwise|Phase Angle=120 Degrees|Missing Currents=None|Voltage=500|Ambient Temperature=40 Degrees C|Charge Time=300", setup)
             Dim copy_uuid = program.Scalar("select UUID from asset where user_tag_ident = 'Copy of Pump 8'")
             Assert.NotNull(copy_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", copy_uuid).ToString, StringComparer.OrdinalIgnoreCase)

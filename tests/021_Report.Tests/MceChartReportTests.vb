@@ -73,12 +73,15 @@ Public Class MceChartReportTests
             selection.test.belmemex_as_sect_id = 1
             selection.test.test_type_id = 2
             selection.test.belmemex_class_name = "MCE"
-            ' What the test selection window hands the PI test: the voltages offered (list 15) and the asset's PI voltage.
+            ' What the test selection window hands the PI test: the voltages offered (list 15), the asset's PI voltage and
+            ' its test location.
             Dim testSetup As New DataSet
             testSetup.Tables.Add("q_belmemex_ts_list_values").Columns.AddRange({New DataColumn("ts_list_id"), New DataColumn("ts_list_value")})
             testSetup.Tables(0).Rows.Add("15", "500")
             testSetup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns.AddRange({New DataColumn("belmemex_as_sect_id"), New DataColumn("test_type_id"), New DataColumn("ts_nc_id"), New DataColumn("data_value")})
             testSetup.Tables(1).Rows.Add("1", "2", "15", "500")
+            testSetup.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns.AddRange({New DataColumn("belmemex_as_sect_id"), New DataColumn("test_type_id"), New DataColumn("test_loc_item_id")})
+            testSetup.Tables(2).Rows.Add("1", "2", "1")
             Dim mce As Object = form.getComponentRef("1")
             mce.testSelection.test_setup = testSetup
             form.getComponentRef("MCERunNet").Setup()

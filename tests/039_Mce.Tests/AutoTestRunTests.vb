@@ -27,10 +27,8 @@ Public Class AutoTestRunTests
             ' A motor's stator (section 1) with the auto test (type 17) selected and its test location (the AC standard test
             ' has none).
             Dim uuid = program.SelectNewAsset("Motor 11", 1, 17)
-            ' The asset's test set-up as the data layer gives it (the test selection hands on none): the auto test's charge
-            ' time (set-up 17) entered as 300 s, a PI.
-            program.Exec("update ts_asset_num_data set data_value = 300 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id = 17 and ts_nc_id = 17 and belmemex_as_sect_id = 1)",
-                         "@asset", New Guid(uuid))
+            ' The asset's test set-up as the data layer gives it (the test selection hands on none): the motor's shipped
+            ' set-up, the global values the Add Asset window gives it, with the auto test's charge time (set-up 17), a PI's.
             Dim asked As String = Nothing
             Dim temperature As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -65,9 +63,9 @@ Public Class AutoTestRunTests
             Assert.DoesNotContain(shown, Function(box) box.Contains("Save Failed") OrElse box.StartsWith("Save Test Data"))
             ' Two tests of the asset in the one run: the AC standard test (type 5) with its readings (resistance 1-2 as the
             ' stand-in's winding gives it) and the PI (type 2) with its voltage and its reading.
-            ' Saved at the location picked for the auto test (item 1).
+            ' Both saved at the location picked for the auto test (item 1).
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 5 and test_loc_item_id = 1", "@asset", New Guid(uuid))))
-            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 2", "@asset", New Guid(uuid))))
+            Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 2 and test_loc_item_id = 1", "@asset", New Guid(uuid))))
             Assert.Equal(1.305, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 29")), 3)
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71 and test_type_id = 2")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 1050 and r.raw_data is not null")))

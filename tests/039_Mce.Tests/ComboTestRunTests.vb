@@ -11,9 +11,11 @@ Public Class ComboTestRunTests
     Public Sub DCComboTest_FromComponent1_TestsArmatureThenField_AndSavesBoth()
         Using program As New MceProgram
             ' A DC motor (asset type 4) with its armature (section 4) and field (section 5), each with the DC standard test
-            ' (type 7); the asset's test set-up: each section's charge time of the resistance to ground, 5 s.
+            ' (type 7); the asset's test set-up: each section's test location, the armature's (item 3) and the field's (4)
+            ' picked, and each section's charge time of the resistance to ground, 5 s.
             Dim uuid = program.SelectNewAsset("DC Motor 2", 4, 7, 4)
-            program.Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 7, 5, 1, 1, 1);" &
+            program.Exec("update ts_test_location set test_loc_item_id = 3 where asset_UUID = @asset;" &
+                         "insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 7, 5, 1, 4, 1);" &
                          "update ts_asset_num_data set data_value = 5 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id = 7 and ts_nc_id = 17)",
                          "@asset", New Guid(uuid), "@site", MceProgram.SiteCode)
             Dim grid As New List(Of String)
@@ -51,8 +53,10 @@ Public Class ComboTestRunTests
             For Each pair In {"12", "13"}
                 Assert.Equal({"RES " & pair, "SHORT", "SHORT", "IND " & pair & ",1200", "LEAD 1"}, commands.Skip(commands.IndexOf("RES " & pair)).Take(5).ToArray)
             Next
+            ' Each section's test saved once, at the location picked for it: the armature's 3, the field's 4.
             For Each section In {4, 5}
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 7 and belmemex_as_sect_id = @section", "@asset", New Guid(uuid), "@section", section)))
+                Assert.Equal(section - 1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event where asset_UUID = @asset and test_type_id = 7 and belmemex_as_sect_id = @section", "@asset", New Guid(uuid), "@section", section)))
             Next
             Dim saved As Func(Of Integer, Double) = Function(mloc) CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = @mloc", "@mloc", mloc))
             Assert.Equal(2200.0, saved(4050))

@@ -20,28 +20,15 @@ Public Class PITestRunTests
         Return done()
     End Function
 
-    ''' <summary>What the test selection window hands the PI test: the voltages offered (list 15) and the asset's PI voltage.</summary>
-    Private Shared Function TestSetup(voltage As Integer) As DataSet
-        Dim setup As New DataSet
-        With setup.Tables.Add("q_belmemex_ts_list_values").Columns
-            .Add("ts_list_id") : .Add("ts_list_value")
-        End With
-        setup.Tables(0).Rows.Add("15", "500")
-        setup.Tables(0).Rows.Add("15", "1000")
-        With setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns
-            .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
-        End With
-        setup.Tables(1).Rows.Add("1", "2", "15", CStr(voltage))
-        Return setup
-    End Function
-
     <Fact>
     Public Sub PITest_FromComponent1_ReadsTheInsulationEvery5s_StoppedAndSaved()
         Using program As New MceProgram
             ' A motor's stator (section 1), the PI test (type 2): set-up voltage 71 and duration 89, results DA 24 and
             ' PI 56, the readings (type 50).
             Dim uuid = program.SelectNewAsset("Motor 7", 1, 2)
-            program.Part.Component.testSelection.test_setup = TestSetup(500)
+            ' What the test selection window hands the PI test, from the data layer: the voltages offered (list 15), the
+            ' asset's PI voltage (the Add Asset window's global value, 500 V) and the test location picked (item 1).
+            program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim readings As New List(Of String)
             Dim plotted As New List(Of String)
             Dim ratios As New List(Of String)
@@ -95,8 +82,9 @@ Public Class PITestRunTests
             Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
             Assert.Equal({"0|5|2200", "0|10|2200", "1|5|2200", "1|10|2200"}, plotted.ToArray)
             Assert.Equal({"User Stopped|User stopped test at 10 seconds", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
-            ' The test event, its voltage and its readings.
+            ' The test event at the location picked, its voltage and its readings.
             Assert.Equal(2, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
+            Assert.Equal(1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
             ' Reopened from the test history: stopped before 30 s, the test has no DA ratio or PI, saved as cancelled (status 1)

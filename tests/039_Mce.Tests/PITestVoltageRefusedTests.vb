@@ -22,7 +22,7 @@ Public Class PITestVoltageRefusedTests
     Public Sub PITest_VoltageRefusedByTheTester_CancelledClosedAndNotSaved()
         Using program As New MceProgram
             Dim uuid = program.SelectNewAsset("Motor 8", 1, 2)
-            ' The voltages offered (list 15) and the asset's PI voltage, 6000 V.
+            ' The voltages offered (list 15), the asset's PI voltage, 6000 V, and its test location.
             Dim setup As New DataSet
             With setup.Tables.Add("q_belmemex_ts_list_values").Columns
                 .Add("ts_list_id") : .Add("ts_list_value")
@@ -33,6 +33,10 @@ Public Class PITestVoltageRefusedTests
                 .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
             End With
             setup.Tables(1).Rows.Add("1", "2", "15", "6000")
+            With setup.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns
+                .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("test_loc_item_id")
+            End With
+            setup.Tables(2).Rows.Add("1", "2", "1")
             program.Part.Component.testSelection.test_setup = setup
             Dim voltage As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(

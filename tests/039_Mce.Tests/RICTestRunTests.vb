@@ -20,6 +20,8 @@ Public Class RICTestRunTests
         Using program As New MceProgram
             ' A motor's stator (section 1), the RIC test (type 4).
             Dim uuid = program.SelectNewAsset("Motor 6", 1, 4)
+            ' The set-up the test selection hands on, from the data layer: the test location picked (item 1).
+            program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim legend As String = ""
             Dim rows As New List(Of String)
             Dim viewed As New List(Of String)
@@ -79,6 +81,8 @@ Public Class RICTestRunTests
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             Assert.Equal("Ind. 1-2,Ind. 1-3,Ind. 2-3/% Imbal.", legend)
             Assert.Equal(New String() {"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
+            ' Saved at the location picked for the RIC test.
+            Assert.Equal(1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             ' Two presses: the rotor positions 0° and 5° read (the stand-in's winding: 1-2 17.323 mH, 2-3 18.395, 3-1
             ' 17.420); imbalance of the readings kept to two decimals (17.32, 18.40, 17.42; mean 17.7133):
             ' 0.6867 / 17.7133 = 3.88 %. The next position (10°) waits for its press.

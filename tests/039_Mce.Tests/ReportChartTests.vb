@@ -18,12 +18,8 @@ Public Class ReportChartTests
     Public Sub SavedPITest_ChartForReport_HoldsItsReadings()
         Using program As New MceProgram
             Dim uuid = program.SelectNewAsset("Motor 5", 1, 2)
-            Dim setup As New DataSet
-            setup.Tables.Add("q_belmemex_ts_list_values").Columns.AddRange({New DataColumn("ts_list_id"), New DataColumn("ts_list_value")})
-            setup.Tables(0).Rows.Add("15", "500")
-            setup.Tables.Add("q_belmemex_ts_num_data_by_asset").Columns.AddRange({New DataColumn("belmemex_as_sect_id"), New DataColumn("test_type_id"), New DataColumn("ts_nc_id"), New DataColumn("data_value")})
-            setup.Tables(1).Rows.Add("1", "2", "15", "500")
-            program.Part.Component.testSelection.test_setup = setup
+            ' The set-up the test selection hands on, from the data layer (PI voltage 500 V, the test location).
+            program.Part.Component.testSelection.test_setup = program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid)
             Dim result As Object = Nothing
             MessageBoxAnswerer.Run(
                 Sub()
