@@ -59,13 +59,7 @@ Public Class NameplateTests
             Dim asset_uuid = program.NewAsset("Fan 6", folder)
             ' Its required horsepower, as the add window saves it.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid", "@uuid", asset_uuid)
-            ' The asset's own limits, as the add-asset window gives them (voltage imbalance: alert above 2, alarm above 3).
-            program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)
-            Dim limits = BelmemexDataset.GetAssetInnerAADataset()
-            limits.Tables(0).Rows.Add(82, 5, 1, 1, "2", Nothing, Nothing, 1)
-            limits.Tables(0).Rows.Add(82, 10, 5, 1, "3", Nothing, Nothing, 1)
-            program.Exec("insert into aa_asset (asset_UUID, asset_org_site, data_value, rstat_type_code, lc_IsPending) values (@uuid, @site, @data, 1, 0)",
-                         "@uuid", Guid.Parse(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            WarningSettingsTests.GiveOwnLimits(program, asset_uuid)
             Dim points As String() = Nothing
             Dim shown_alarm As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(

@@ -9,13 +9,7 @@ Public Class WarningSettingsTests
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.cLO)
             Dim folder = program.NewFolder("Line 5")
             Dim asset_uuid = program.NewAsset("Motor 9", folder)
-            ' The asset's own limits, as the add-asset window gives them from the type's global template (voltage imbalance: alert above 2, alarm above 3).
-            program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)
-            Dim limits = BelmemexDataset.GetAssetInnerAADataset()
-            limits.Tables(0).Rows.Add(82, 5, 1, 1, "2", Nothing, Nothing, 1)
-            limits.Tables(0).Rows.Add(82, 10, 5, 1, "3", Nothing, Nothing, 1)
-            program.Exec("insert into aa_asset (asset_UUID, asset_org_site, data_value, rstat_type_code, lc_IsPending) values (@uuid, @site, @data, 1, 0)",
-                         "@uuid", Guid.Parse(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            GiveOwnLimits(program, asset_uuid)
             Dim points As String() = Nothing
             Dim shown_alarm As String = Nothing
             Dim shown = MessageBoxAnswerer.Run(
@@ -41,6 +35,16 @@ Public Class WarningSettingsTests
             saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", Guid.Parse(asset_uuid)), Byte())))
             Assert.Equal("4", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
         End Using
+    End Sub
+
+    ''' <summary>The asset's own limits, as the add-asset window gives them from the type's global template (voltage imbalance: alert above 2, alarm above 3).</summary>
+    Friend Shared Sub GiveOwnLimits(program As ProgramBehindTheCheck, asset_uuid As String)
+        program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)
+        Dim limits = BelmemexDataset.GetAssetInnerAADataset()
+        limits.Tables(0).Rows.Add(82, 5, 1, 1, "2", Nothing, Nothing, 1)
+        limits.Tables(0).Rows.Add(82, 10, 5, 1, "3", Nothing, Nothing, 1)
+        program.Exec("insert into aa_asset (asset_UUID, asset_org_site, data_value, rstat_type_code, lc_IsPending) values (@uuid, @site, @data, 1, 0)",
+                     "@uuid", Guid.Parse(asset_uuid), "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
     End Sub
 
     Private Shared Iterator Function ListedItems(parent As Control) As IEnumerable(Of String)
