@@ -494,6 +494,8 @@ Partial Public Class FormCostAnalysis
     ''' </summary>
     Private Sub FormCostAnalysis_FormClosing(ByVal sender As Object,
                                              ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' The window leaves the open-forms register it was added to under its hash code (CostAnalysisInterface).
+        openFormData.removeForm(Me.GetHashCode)
         Try
             _refSearchResult.dispose()
             _refSearchResult = Nothing
