@@ -4,10 +4,14 @@ Imports belmemex.util
 Public Class WarningSettingsTests
 
     <Fact>
-    Public Sub ShowWarningSettings_ChangedAlarmLimit_IsSavedToTheAsset()
+    Public Sub ShowWarningSettings_ChangedAlarmLimit_IsSavedToTheAsset_AndQueuedForTheFoldersEam()
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.cLO)
             Dim folder = program.NewFolder("Line 5")
+            ' The folder's EAM, of an EAC, as the EAM link window keeps them.
+            Dim eam_uuid = Guid.NewGuid.ToString
+            program.Exec("insert into eam_on_segment (segment_UUID, eam_uuid, segment_site, rstat_type_code) values (@folder, @eam, @site, 1)", "@folder", folder, "@eam", eam_uuid, "@site", ProgramBehindTheCheck.SiteCode)
+            program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@eam, @eac)", "@eam", eam_uuid, "@eac", Guid.NewGuid.ToString)
             Dim asset_uuid = program.NewAsset("Motor 9", folder)
             GiveOwnLimits(program, asset_uuid)
             Dim points As String() = Nothing
@@ -34,6 +38,9 @@ Public Class WarningSettingsTests
             Dim saved As New DataSet
             saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", Guid.Parse(asset_uuid)), Byte())))
             Assert.Equal("4", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
+            ' The EAM's task to take the asset's new limits (its request time a GMT date the queue takes).
+            Dim task = CType(program.Scalar("select data_value from eac_task_queue where eam_uuid = @eam", "@eam", eam_uuid), Byte())
+            Assert.Contains("""updateAssetAlertAlarm""", Text.Encoding.Unicode.GetString(task))
         End Using
     End Sub
 

@@ -9,8 +9,8 @@ Namespace belmemex.util
         Public Enum BELMEMEX_GlobalDateTimeFormatEnum
             ''' <summary>yyyy-MM-dd HH:mm:ss</summary>
             GlobalStandard = 0
-            ''' <summary>yyyyMMdd HH:mm:ss</summary>
-            GlobalNoSlashes = 1
+            ''' <summary>yyyyMMdd HH:mm:ss (not 1, the value of BelmemexDateTimeFormatEnum.GMT: a GMT time in the standard form)</summary>
+            GlobalNoSlashes = 2
         End Enum
 
         Private Shared ReadOnly _random As New Random

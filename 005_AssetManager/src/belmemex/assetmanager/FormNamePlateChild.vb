@@ -84,7 +84,8 @@ Partial Public Class FormNamePlateChild
         _tabControl.numDataChanged = False
         Dim aa = New FormAssetAA With {
             .asset_org_site = _assetOrgSite,
-            .asset_UUID = _assetUUID
+            .asset_UUID = _assetUUID,
+            .References = References
           }
         aa.setUiRef(UI)
         aa.setpdoRef(PdO)
