@@ -70,11 +70,12 @@ Namespace belmemex.util
             Return translations
         End Function
 
-        ''' <summary>Makes culture the language of the texts and of the user interface thread.</summary>
+        ''' <summary>Makes culture the language of the texts and the culture (numbers, as SetThreadsCulture gives new threads) of the user interface thread.</summary>
         Public Shared Function initApplicationLanguage(ByVal culture As CultureInfo) As CultureInfo
             If culture Is Nothing Then culture = _defaultCulture
             _selected = culture
             Try
+                Threading.Thread.CurrentThread.CurrentCulture = culture
                 Threading.Thread.CurrentThread.CurrentUICulture = culture
             Catch ex As Exception
                 Debug.DisplayError(ex, "initApplicationLanguage")
@@ -227,7 +228,7 @@ Namespace belmemex.util
         End Sub
 
         ''' <summary>
-        ''' A number written in the current culture or invariantly ("1,5" or "1.5") as a Double.
+        ''' A number written in the selected culture, else invariantly, as a Double ("1,770" is 1770 in en-US, "1,5" 1.5 in de-DE).
         ''' Empty or unreadable values give 0.
         ''' </summary>
         ''' <summary>The culture choices of the program (MultiLang.CultureSelections.SelectedCulture).</summary>
@@ -251,7 +252,7 @@ Namespace belmemex.util
             Dim text = value.ToString.Trim
             If text = "" Then Return 0
             Dim result As Double
-            If text.Contains(",") AndAlso Not text.Contains(".") Then text = text.Replace(",", ".")
+            If Double.TryParse(text, NumberStyles.Float Or NumberStyles.AllowThousands, SelectedCulture, result) Then Return result
             If Double.TryParse(text, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, result) Then Return result
             If Double.TryParse(value.ToString, NumberStyles.Any, CultureInfo.CurrentCulture, result) Then Return result
             Return 0

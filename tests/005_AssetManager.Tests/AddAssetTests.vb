@@ -20,6 +20,10 @@ Public Class AddAssetTests
         ProgramBehindTheCheck.ChooseInductionMotor(window)
         ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), name)
         ProgramBehindTheCheck.TypeInto(NameplateBox(window, program.HorsepowerCode), "250")
+        ' Speed (123, no decimals: shown "1,770") typed, Enter and left, then left again; efficiency (118) 0.93.
+        ProgramBehindTheCheck.TypeInto(NameplateBox(window, "123"), "1770")
+        GetType(Control).GetMethod("OnLostFocus", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(NameplateBox(window, "123"), {EventArgs.Empty})
+        ProgramBehindTheCheck.TypeInto(NameplateBox(window, "118"), "0.93")
         ProgramBehindTheCheck.Click(window, "btnOk")
         Return navigator
     End Function
@@ -51,6 +55,8 @@ Public Class AddAssetTests
             Assert.NotNull(asset_uuid)
             Assert.Equal(folder, program.Scalar("select segment_uuid from asset_on_segment where asset_UUID = @uuid", "@uuid", asset_uuid).ToString, StringComparer.OrdinalIgnoreCase)
             Assert.Equal(250.0, CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)))
+            ' Speed read back from its box's "1,770" in the selected culture (en-US) stays 1770 (was 1.77).
+            Assert.Equal("1770|0.93", String.Join("|", {123, 118}.Select(Function(c) CDbl(program.Scalar("select data_value from asset_num_data where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", c)))))
             ' Its measurement locations, those its tests save their values under (the power test's line-to-line voltage, 87, among them).
             Assert.Equal(1, CInt(program.Scalar("select count(*) from meas_location where asset_UUID = @uuid and lc_belmemex_mloc_id = 87", "@uuid", asset_uuid)))
         End Using

@@ -39,10 +39,20 @@ Public Class MultiLangTests
     End Sub
 
     <Fact>
-    Public Sub ParsesNumbersWrittenInAnyCulture()
-        Assert.Equal(1.5, MultiLang.ParseNumberToInvariantCulture("1,5"))
+    Public Sub ParsesNumbersWrittenInTheSelectedCulture()
+        ' en-US: a comma groups thousands (1770 shown with no decimals), a dot is the decimal point.
+        Assert.Equal(1770.0, MultiLang.ParseNumberToInvariantCulture("1,770"))
         Assert.Equal(1.5, MultiLang.ParseNumberToInvariantCulture("1.5"))
         Assert.Equal(0.0, MultiLang.ParseNumberToInvariantCulture(""))
+        MultiLang.initApplicationLanguage(New CultureInfo("de-DE"))
+        Try
+            Assert.Equal(1.5, MultiLang.ParseNumberToInvariantCulture("1,5"))
+            Assert.Equal(1770.0, MultiLang.ParseNumberToInvariantCulture("1.770,00"))
+            ' The program writes its numbers (FormatNumber) in the selected culture too, so it reads back what it shows.
+            Assert.Equal(1770.0, MultiLang.ParseNumberToInvariantCulture(FormatNumber(1770, 0)))
+        Finally
+            MultiLang.initApplicationLanguage(New CultureInfo("en-US"))
+        End Try
     End Sub
 
 End Class
