@@ -120,6 +120,14 @@ Friend NotInheritable Class MceProgram
         Return uuid
     End Function
 
+    ''' <summary>The test locations of the motor's tests of the type on its stator as its test history lists them (the process layer's package the history sheets show).</summary>
+    Public Function HistoryLocations(uuid As String, test_type_id As Integer) As String()
+        Dim history As Object = Part.Form.getComponentRef("ProcessLayer").TestHistory
+        history.setAARef(Part.Form.getComponentRef("Alert Alarm"))
+        Dim package As Object = history.getTestHistoryTestEvents_local(SiteCode, uuid, "1", CStr(test_type_id), "1", "", "", "")
+        Return CType(package.testEventEntries, Collections.IEnumerable).Cast(Of Object).Select(Function(e) CStr(e.testEventDataVal.test_loc_name)).ToArray
+    End Function
+
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The simplified PI test as the simplified program runs it: component "1"'s data capture for a PI set-up
 ''' (ShowDataCapture) gives the stackable test form; Test raises the supply over MCERunNet and the P-series tester
-''' stand-in and reads the insulation every 5 s into the grid and onto the chart; Test again stops the run.
+''' stand-in and reads the insulation every 5 s into the grid and onto the chart; Test again stops the run; closed, it is
+''' saved at the test location picked in its set-up and listed in the test history.
 ''' </summary>
 Public Class PITestFormRunTests
 
@@ -9,8 +10,8 @@ Public Class PITestFormRunTests
     Public Sub SimplifiedPITest_ReadsTheInsulationEvery5s_IntoItsGridAndChart()
         Using program As New MceProgram
             ' A motor's stator (section 1), the PI test (type 2). The set-up the test selection hands on: the voltages
-            ' offered (list 15) and the asset's PI voltage.
-            program.SelectNewAsset("Motor 7", 1, 2)
+            ' offered (list 15), the asset's PI voltage and the test location picked (item 1).
+            Dim uuid = program.SelectNewAsset("Motor 7", 1, 2)
             Dim setupData As New DataSet
             With setupData.Tables.Add("q_belmemex_ts_list_values").Columns
                 .Add("ts_list_id") : .Add("ts_list_value")
@@ -20,6 +21,8 @@ Public Class PITestFormRunTests
                 .Add("asset_org_site") : .Add("asset_UUID") : .Add("belmemex_as_sect_id") : .Add("test_type_id") : .Add("ts_nc_id") : .Add("data_value")
             End With
             setupData.Tables(1).Rows.Add(Nothing, Nothing, "1", "2", "15", "500")
+            setupData.Tables.Add("q_belmemex_ts_test_locations_by_asset_id").Columns.AddRange({New DataColumn("belmemex_as_sect_id"), New DataColumn("test_type_id"), New DataColumn("test_loc_item_id")})
+            setupData.Tables(2).Rows.Add("1", "2", "1")
             Dim setup As New ZenroLin.Mce.Test.PITestSetup(setupData, ZenroLin.BelmemexSectionType.Stator, 1, 1)
             Dim readings As New List(Of String)
             Dim plotted As New List(Of String)
@@ -47,12 +50,15 @@ Public Class PITestFormRunTests
                             If CDbl(series(line).Y(i)) > 0 Then plotted.Add(line & "|" & CDbl(series(line).X(i)) & "|" & CDbl(series(line).Y(i)))
                         Next
                     Next
-                    window.Dispose()
+                    window.Close()
                 End Sub,
-                Function(caption, text) DialogResult.OK)
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s, in the grid and on the chart.
             Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
             Assert.Equal({"0|5|2200", "0|10|2200", "1|5|2200", "1|10|2200"}, plotted.ToArray)
+            ' Saved at location 1 and listed there in the history (was saved at 0, and not listed: its PI and DA ratios were
+            ' saved empty, which the history's alarm check could not read).
+            Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 2))
         End Using
     End Sub
 

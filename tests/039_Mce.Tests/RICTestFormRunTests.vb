@@ -34,7 +34,7 @@ Public Class RICTestFormRunTests
                         seen.Add(CType(ProgramFixture.Member(window, name), Label).Text)
                     Next
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    For r As Integer = 1 To 3
+                    For r As Integer = 0 To 2
                         seen.Add(String.Join("|", Enumerable.Range(0, 5).Select(Function(c) sheet.Cells(r, c).Text)))
                     Next
                     window.Close()
@@ -65,12 +65,15 @@ Public Class RICTestFormRunTests
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' The stand-in's winding: 1.25 ohm x (1 + 0.004 x (pair - 1)) for the pairs 12, 13, 23; the inductances 1-2,
-            ' 1-3, 2-3 of the positions 0° and 5° and their imbalance (as in RICTestRunTests); 10° waits for its press.
-            Assert.Equal({"1.305", "1.310", "1.360", "5.0|17.323|17.420|18.395|3.88", "10.0|17.323|17.420|18.395|3.88", "15.0||||"}, seen.ToArray)
+            ' 1-3, 2-3 of the positions 0° and 5° and their imbalance (as in RICTestRunTests), each in its row (were a row
+            ' below); 10° waits for its press.
+            Assert.Equal({"1.305", "1.310", "1.360", "0.0|17.323|17.420|18.395|3.88", "5.0|17.323|17.420|18.395|3.88", "10.0||||"}, seen.ToArray)
             Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
             ' The resistances saved as the test's results.
             Dim saved = {29, 117, 118}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
             Assert.Equal({"1.305", "1.310", "1.360"}, saved)
+            ' Saved at the location picked (item 1; was 0) and listed there in the history.
+            Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 4))
             ' The viewer: the resistances saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the two positions,
             ' each under its own label in the legend; each phase checked as opened, 1-3 unchecked hides its curve and takes it
             ' off the legend.

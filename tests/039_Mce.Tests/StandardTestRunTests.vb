@@ -246,6 +246,28 @@ Public Class StandardTestRunTests
     End Sub
 
     <Fact>
+    Public Sub SimplifiedACStandardTest_IsSavedAtItsTestLocation_AndListedInTheHistory()
+        Using program As New MceProgram
+            ' A motor's stator (section 1), the AC standard test (type 5) at the test location picked (item 1): component "1"'s
+            ' data capture for the asset's set-up, as the simplified test selection hands it on; closed, it is saved.
+            Dim uuid = program.SelectNewAsset("Motor 3", 1, 5)
+            Dim setup As New ZenroLin.Mce.Test.ACStandardTestSetup(program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid), ZenroLin.BelmemexSectionType.Stator, 1, 1)
+            MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
+                    window.Show()
+                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
+                    CObj(window).CloseFormStackable()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
+            ' Saved at location 1 (was 0, "Not Selected") and listed there in the history.
+            Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 5))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StandardTest_WithTheTesterOff_TellsTheUser_AndShowsNoReading()
         Using program As New MceProgram
             program.SelectNewAsset("Motor 2", 1, 5)

@@ -21,6 +21,8 @@ Partial Class PITestForm
         TestTypeId = ZenroLin.BelmemexTestTypes.PI
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
         SetVoltageSelections(CurrentTestSetup.TestSetupDS)
+        ' The test location picked for the PI test on the section (its set-up's location control), as BarToBarTestForm reads its own.
+        TestLocID = CInt(CurrentTestSetup.TestSetupDS.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & TestTypeId & "' and belmemex_as_sect_id = '" & BelmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
         If cboTestLength.Items.Count = 0 Then cboTestLength.Items.AddRange(New Object() {"60", "600"})
         If cboTestLength.SelectedIndex < 0 Then cboTestLength.SelectedIndex = cboTestLength.Items.Count - 1
         FillOutDataGrid()
@@ -100,12 +102,14 @@ Partial Class PITestForm
     Private Sub AddDAAlertAlarm()
         Dim lc As Integer = DALCStatus
         Dim alarm As AlarmDisplay = New AlarmDetection(refs).RatioAlarm(Nothing, GetCorrectDaRatio().ToString, DADataStatus, 24, lc)
+        FinalDARatio = alarm.DisplayValue
         If alarm.DisplayColor <> 0 Then lblRatio.BackColor = ColorTranslator.FromWin32(alarm.DisplayColor)
     End Sub
 
     Private Sub AddPIAlertAlarm()
         Dim lc As Integer = PILCStatus
         Dim alarm As AlarmDisplay = New AlarmDetection(refs).RatioAlarm(Nothing, GetCorrectPiIndex().ToString, PIDataStatus, 56, lc)
+        FinalPolarIndex = alarm.DisplayValue
         If alarm.DisplayColor <> 0 Then lblIndex.BackColor = ColorTranslator.FromWin32(alarm.DisplayColor)
     End Sub
 

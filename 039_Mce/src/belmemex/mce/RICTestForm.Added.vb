@@ -14,6 +14,8 @@ Partial Class RICTestForm
         TestTypeId = ZenroLin.BelmemexTestTypes.RIC
         DisplayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
+        ' The test location picked for the RIC test on the section (its set-up's location control), as BarToBarTestForm reads its own.
+        TestLocID = CInt(testSetup.TestSetupDS.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & TestTypeId & "' and belmemex_as_sect_id = '" & BelmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
         ClsUtil.GetCalValues(ASsemblyLocation, CalValue, UI.ActiveSelection.hardWare.ZNumber)
         OverRangeDataSet = pdo.getMlocOverRangeList()
         If RIC <= 0 Then RIC = 90
@@ -65,10 +67,10 @@ Partial Class RICTestForm
                     Exit Sub
                 End If
                 TestValues(p, TestRow) = value
-                DataGrid.ActiveSheet.Cells(TestRow + 1, p + 1).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
+                DataGrid.ActiveSheet.Cells(TestRow, p + 1).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
             Next
             TestValues(3, TestRow) = ClsCalc.calc_imbalance(TestValues(0, TestRow), TestValues(1, TestRow), TestValues(2, TestRow))
-            DataGrid.ActiveSheet.Cells(TestRow + 1, 4).Text = TestValues(3, TestRow).ToString("F2")
+            DataGrid.ActiveSheet.Cells(TestRow, 4).Text = TestValues(3, TestRow).ToString("F2")
             Tested(TestRow) = True
             TestsCompleted += 1
             If TestRow >= MaxRow - 1 Then
