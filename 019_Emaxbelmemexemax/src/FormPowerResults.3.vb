@@ -622,13 +622,14 @@ Partial Public Class FormPowerResults
     ''' <summary>
     ''' The alert/alarm data of the shown results: the "Alert Alarm" component's empty batch (_dsAATemplateData),
     ''' one row a measurement (AddAlertAlarmToAATemplateData), rated against the asset's alert/alarm
-    ''' settings (calcAABatch), so each cell can take its colour; an asset with no settings leaves them white.
+    ''' settings by its type's global rules (calcAABatch, as 037 rates them), so each cell can take its colour; an asset
+    ''' with no settings leaves them white.
     ''' </summary>
     Private Sub getAATemplateDataSet()
         Dim alert_alarm As Object = _refs.GetComponentRef("Alert Alarm")
         _dsAATemplateData = alert_alarm.getCalcAATemplate()
         AddAlertAlarmToAATemplateData()
         Dim settings As DataSet = General.GetAASettingsDataSet(_refs.Pdo, atd.com.m_AssetOrgSite, atd.com.m_AssetUUID, "")
-        If settings.Tables.Count > 0 Then alert_alarm.calcAABatch(_dsAATemplateData, settings)
+        If settings.Tables.Count > 0 Then alert_alarm.calcAABatch(_dsAATemplateData, settings, _refs.Pdo.getAAMlocsByBelmemexList(atd.com.m_AssetTypeID))
     End Sub
 End Class

@@ -182,13 +182,13 @@ Partial Public Class PowerResultsForm
     ''' <summary>
     ''' The alert/alarm data of the shown results: the "Alert Alarm" component's empty batch (dsAATemplateData),
     ''' one row a measurement (AddAlertAlarmToAATemplateData), rated against the asset's alert/alarm
-    ''' settings (calcAABatch), so each cell can take its colour.
+    ''' settings by its type's global rules (calcAABatch, as 037 rates them), so each cell can take its colour.
     ''' </summary>
     Private Sub getAATemplateDataSet()
         Dim alert_alarm As Object = AA
         dsAATemplateData = alert_alarm.getCalcAATemplate()
         AddAlertAlarmToAATemplateData()
         Dim settings As DataSet = General.GetAASettingsDataSet(_refs.Pdo, atd.com.m_AssetOrgSite, atd.com.m_AssetUUID, "")
-        alert_alarm.calcAABatch(dsAATemplateData, settings)
+        alert_alarm.calcAABatch(dsAATemplateData, settings, _refs.Pdo.getAAMlocsByBelmemexList(atd.com.m_AssetTypeID))
     End Sub
 End Class

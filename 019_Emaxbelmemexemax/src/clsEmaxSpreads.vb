@@ -971,13 +971,13 @@ Public Class clsEmaxSpreads
     ''' <summary>
     ''' The alert/alarm data of the shown results: the "Alert Alarm" component's empty batch (dsAATemplateData),
     ''' one row a measurement (AddAlertAlarmToAATemplateData), rated against the asset's alert/alarm
-    ''' settings (calcAABatch), so each cell can take its colour.
+    ''' settings by its type's global rules (calcAABatch, as 037 rates them), so each cell can take its colour.
     ''' </summary>
     Private Sub getAATemplateDataSet()
         Dim alert_alarm As Object = UI.getComponentRef("Alert Alarm")
         dsAATemplateData = alert_alarm.getCalcAATemplate()
         AddAlertAlarmToAATemplateData()
         Dim settings As DataSet = General.GetAASettingsDataSet(PDO, atd.com.m_AssetOrgSite, atd.com.m_AssetUUID, "")
-        alert_alarm.calcAABatch(dsAATemplateData, settings)
+        alert_alarm.calcAABatch(dsAATemplateData, settings, PDO.getAAMlocsByBelmemexList(atd.com.m_AssetTypeID))
     End Sub
 End Class

@@ -112,14 +112,36 @@ Friend Module BehindTheCheck
     End Sub
 
     ''' <summary>
+    ''' Assets > Warning Settings on the selected asset (component AssetManager's menu command): the point clicked in its
+    ''' list, the value typed in one of its boxes (TextBoxAlertAbove1, ...), OK.
+    ''' </summary>
+    Friend Sub SetWarningLimit(form As MainForm, point As String, box As String, value As String)
+        form.getComponentRef("AssetManager").methodInterface("showWarningSettings", Nothing)
+        Dim window = form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).First(Function(f) f.GetType.Name = "FormAssetAA")
+        Dim item As ListViewItem = Nothing
+        For Each list As ListView In GetField(window, "_listViewPtrList")
+            If item Is Nothing Then item = list.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = point)
+        Next
+        CType(item.ListView.Parent.Parent, TabControl).SelectedTab = CType(item.ListView.Parent, TabPage)
+        item.Selected = True
+        Invoke(item.ListView, "OnClick", EventArgs.Empty)
+        Dim text = CType(window.Controls.Find(box, True)(0), TextBox)
+        text.Text = value
+        Invoke(text, "OnKeyUp", New KeyEventArgs(Keys.Enter))
+        Invoke(text, "OnLostFocus", EventArgs.Empty)
+        Invoke(window.Controls.Find("ButtonOK", True)(0), "OnClick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
     ''' A new asset on the site, made through the data layer as the add-asset window makes it (asset template, asset and,
     ''' given a folder, its place on the folder); its UUID. manufacturer: the one the window's list selects, if any.
     ''' nameplate: the values typed in the window's Nameplate tab, by the type code of their field (an_type_code).
     ''' as_type_code: the asset type picked (1 the induction motor, 4 the DC motor). setup: with the test set-up the window
-    ''' gives it, its type's global values (FormAddAsset.FillOutTSNumData).
+    ''' gives it, its type's global values (FormAddAsset.FillOutTSNumData). limits: with the alert/alarm limits the window
+    ''' gives it as its own, its type's global rules that have a value (FormAddAsset.SetDefaultAAFromGlobal).
     ''' </summary>
     Friend Function NewAssetThroughPdl(pdl As Object, name As String, site_code As String, Optional segment_uuid As String = Nothing, Optional manufacturer As Object = Nothing,
-                                       Optional nameplate As Dictionary(Of Integer, Double) = Nothing, Optional as_type_code As Integer = 1, Optional setup As Boolean = False) As String
+                                       Optional nameplate As Dictionary(Of Integer, Double) = Nothing, Optional as_type_code As Integer = 1, Optional setup As Boolean = False, Optional limits As Boolean = False) As String
         Dim template As DataSet = pdl.getAssetTemplate("BELMEMEX", "1", CStr(as_type_code), "")
         If setup Then
             Dim values As DataTable = template.Tables("q_belmemex_ts_num_data_by_asset")
@@ -145,6 +167,19 @@ Friend Module BehindTheCheck
         asset_row("lc_health_level_id") = 5
         asset_row("asset_org_site") = site_code
         If manufacturer IsNot Nothing Then asset_row("lc_manu_id") = manufacturer
+        If limits Then
+            Dim own As DataSet = Global.belmemex.util.BelmemexDataset.GetAssetInnerAADataset()
+            For Each rule As DataRow In pdl.getGlobalAATemplate(CStr(as_type_code)).Tables("q_belmemex_aa_mlocs_by_belmemex_global").Select("value is not null")
+                own.Tables(0).Rows.Add(rule("belmemex_mloc_id"), rule("severity_rank"), rule("calc_type"), rule("belmemex_as_sect_id"), rule("value"), Nothing, Nothing, 1)
+            Next
+            Dim aa As DataRow = template.Tables("q_belmemex_aa_asset_tmp").NewRow
+            aa("asset_org_site") = site_code
+            aa("rstat_type_code") = 1
+            aa("lc_ispending") = 0
+            aa("data_value") = Global.belmemex.util.General.DataSetToByteArray(own)
+            template.Tables("q_belmemex_aa_asset_tmp").Rows.Add(aa)
+            asset_row("lc_aa_local_as") = 1
+        End If
         template.Tables("asset").Rows.Add(asset_row)
         If segment_uuid IsNot Nothing Then
             Dim place As DataRow = template.Tables("asset_on_segment").NewRow

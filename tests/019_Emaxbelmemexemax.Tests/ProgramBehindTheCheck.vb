@@ -51,9 +51,9 @@ Public NotInheritable Class ProgramBehindTheCheck
         End Get
     End Property
 
-    ''' <summary>A new asset on the site's folder, made through the data layer as the add-asset window makes it; its UUID.</summary>
+    ''' <summary>A new asset on the site's folder, made through the data layer as the add-asset window makes it (with its own alert/alarm limits); its UUID.</summary>
     Public Function NewAsset(name As String) As String
-        Return NewAssetThroughPdl(Pdl, name, SiteCode, Folder)
+        Return NewAssetThroughPdl(Pdl, name, SiteCode, Folder, limits:=True)
     End Function
 
     ''' <summary>

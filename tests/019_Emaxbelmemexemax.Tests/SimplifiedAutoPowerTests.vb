@@ -98,7 +98,7 @@ Public Class SimplifiedAutoPowerTests
                     program.Form.SimpleContainer.RunEmaxTest(Nothing, setup)
                     Dim sheet As Object = CType(container.Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
                     phasor = {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text}
-                    ' Its Results button (a motor with no alert/alarm settings) opens the Results view: the average current.
+                    ' Its Results button (a motor with its own alert/alarm limits) opens the Results view: the average current.
                     BehindTheCheck.Invoke(container.Controls.Find("btnResults", True).Single, "OnClick", EventArgs.Empty)
                     sheet = CType(container.Controls.Find("gridCurrent", True).Single, Object).Sheets(0)
                     results = {sheet.Cells(6, 0).Text, sheet.Cells(6, 2).Text}

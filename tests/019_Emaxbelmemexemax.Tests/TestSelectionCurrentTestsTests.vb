@@ -60,8 +60,15 @@ Public Class TestSelectionCurrentTestsTests
                 Assert.Empty(boxes)
                 window = program.Form.MdiChildren.Concat(Application.OpenForms.Cast(Of Form)).Single(Function(f) f.GetType.Name = t(3))
                 Assert.Equal(shown, grid(t(4)).Cells(CInt(t(5)), 1).Text)
-                ' The power test's V12, 460 V on the board.
-                If t(0) = "13" Then Assert.Equal("460.00", grid("gridPhasor").Cells(7, 1).Text)
+                ' The power test's V12, 460 V on the board, also in its View > Results window.
+                If t(0) = "13" Then
+                    Assert.Equal("460.00", grid("gridPhasor").Cells(7, 1).Text)
+                    Dim view As ToolStripMenuItem = CType(window, Object).viewMenu
+                    Assert.Empty(MessageBoxAnswerer.Run(Sub() view.DropDownItems.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Results").PerformClick(), Function(caption, text) DialogResult.OK))
+                    Dim results As Form = program.Form.MdiChildren.Single(Function(f) f.GetType.Name = "FormPowerResults")
+                    Assert.Equal("460.00", CType(results.Controls.Find("gridVoltage", True).Single, Object).ActiveSheet.Cells(3, 2).Text)
+                    results.Close()
+                End If
                 window.Close()
             Next
         End Using
@@ -188,6 +195,8 @@ Public Class TestSelectionCurrentTestsTests
             ' The main window shown, as the user has it: its tiled windows are laid out (the results window's grids, squeezed
             ' out of its tile, broke Mono's scroll bars, whose error closed every window: 'FormPowerResults' was not present).
             program.Form.Show()
+            ' Its current imbalance alert set below the board's reading (0.0004 %) through Assets > Warning Settings.
+            Assert.Equal({"Alert Alarm|Alert Alarm Settings have been Updated"}, MessageBoxAnswerer.Run(Sub() SetWarningLimit(program.Form, "CurrentFundRMSImbal_47", "TextBoxAlertAbove1", "0"), Function(caption, text) DialogResult.OK))
             Dim boxes = RunFromTheTestSelection(program, uuid, "1", "1", "16", "Power")
             Assert.Empty(boxes)
             ' Its result windows: the manager and the six start screens (Req\FormControlDef.xml) in the container in the main
@@ -205,6 +214,8 @@ Public Class TestSelectionCurrentTestsTests
             ' their labels (were blank: the layout had none).
             Dim results = Function(name As String) CType(windows(3).Controls.Find(name, True).Single, Object).ActiveSheet
             Assert.Equal({"460.00", "20.02"}, {results("gridVoltage").Cells(3, 2).Text, results("gridCurrent").Cells(3, 2).Text})
+            ' The current imbalance in the alert's colour (yellow); the voltage imbalance, under its alert (2 %), white.
+            Assert.Equal({Drawing.Color.White.ToArgb, Drawing.Color.Yellow.ToArgb}, {results("gridVoltage").Cells(7, 1).BackColor.ToArgb, results("gridCurrent").Cells(7, 1).BackColor.ToArgb})
             ' Its efficiency and output from the nameplate's 0.936 (were 8668.94 % and 1680.23 hp from a nameplate in percent, which
             ' the schema's item asked for: the EMAX calculation takes a fraction, as the cost analysis's formula does), and the
             ' nameplate beside them shows it without a percent sign.

@@ -92,13 +92,13 @@ Friend NotInheritable Class MceProgram
 
     ''' <summary>
     ''' A new motor on a folder of the site, made through the data layer as the add-asset window makes it with its
-    ''' nameplate (voltage 460 V, 50 HP, 60 A full load) and the test location of the test
+    ''' nameplate (voltage 460 V, 50 HP, 60 A full load), its own alert/alarm limits and the test location of the test
     ''' type on the section (its test setup), and selected with its section and test type. as_type: 1 the induction
     ''' motor (stator 1), 4 the DC motor (armature 4, field 5).
     ''' </summary>
     Public Function SelectNewAsset(name As String, section_id As Integer, test_type_id As Integer, Optional as_type As Integer = 1) As String
         Dim uuid As String = NewAssetThroughPdl(Pdl, name, SiteCode, Guid.NewGuid.ToString.ToUpper, Nothing,
-                                                New Dictionary(Of Integer, Double) From {{98, 460.0}, {96, 50.0}, {115, 60.0}}, as_type, True)
+                                                New Dictionary(Of Integer, Double) From {{98, 460.0}, {96, 50.0}, {115, 60.0}}, as_type, True, True)
         Exec("insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, @type, @section, 1, 1, 1)",
              "@asset", uuid, "@site", SiteCode, "@type", test_type_id, "@section", section_id)
         Dim selection = Part.Form.activeSelection

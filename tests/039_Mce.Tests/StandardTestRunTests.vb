@@ -35,9 +35,12 @@ Public Class StandardTestRunTests
         Using program As New MceProgram
             program.SelectNewAsset("Motor 1", 1, 5)
             Dim grid As New Dictionary(Of Integer, String)
+            Dim colours As Drawing.Color() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' The motor's resistance imbalance alert set below its reading (2.642 %) through Assets > Warning Settings.
+                    SetWarningLimit(program.Part.Form, "ResistanceImbalance", "TextBoxAlertAbove1", "2")
                     program.Part.Component.methodInterface("showacstandardtest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     Assert.True(test.Visible)
@@ -47,6 +50,7 @@ Public Class StandardTestRunTests
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
                     Next
+                    colours = {sheet.Rows(8).BackColor, sheet.Rows(12).BackColor}
                     ' The grid in sight with its header and every reading's row, Save and the log beside it.
                     Dim readings = InWindow(CType(Control(test, "DataGrid"), Control))
                     Dim rows = sheet.ColumnHeader.Rows(0).Height + Enumerable.Range(0, sheet.RowCount).Where(Function(r) sheet.Rows(r).Visible).Sum(Function(r) sheet.Rows(r).Height)
@@ -60,7 +64,7 @@ Public Class StandardTestRunTests
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
 
-            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            Assert.Equal({"Alert Alarm|Alert Alarm Settings have been Updated", "Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?"}, shown.Take(2))
             ' The winding on the stand-in: 24.5 nF to ground (shown as the code labels it), 1.25 Ω a phase
             ' plus the leads the tester reads with it (1.305, 1.360, 1.310 Ω), 18.4 mH a phase.
             Assert.Equal("Cap. Ph 1 to Gnd|24.500|pF", grid(4))
@@ -69,6 +73,8 @@ Public Class StandardTestRunTests
             Assert.Equal("Res. Ph 3 to 1|1.310|ohms", grid(7))
             ' Imbalance: the largest deviation from the mean (1.325): 0.035 / 1.325 = 2.642 %.
             Assert.Equal("Res. Imbalance|2.642|%", grid(8))
+            ' In the alert's colour (yellow), under its alarm (5 %, red); the inductance imbalance, with no limit, stays white.
+            Assert.Equal({Drawing.Color.Yellow.ToArgb, Drawing.Color.White.ToArgb}, colours.Select(Function(c) c.ToArgb))
             Assert.Equal("Ind. Ph 1 to 2|17.323|mH", grid(9))
             Assert.Equal("Ind. Ph 2 to 3|18.395|mH", grid(10))
             Assert.Equal("Ind. Ph 3 to 1|17.420|mH", grid(11))

@@ -14,7 +14,8 @@ Namespace belmemex.mce
 		''' The text and colour a reading is shown with, and whether it raises an alert or alarm. A
 		''' reading with a data status (not 0) shows the Alert Alarm component's text and colour for
 		''' that status. A good reading shows its value at its resolution; the asset's alert/alarm
-		''' settings (data layer getAssetAA) give its colour when one of them trips, and LCStatus
+		''' settings (data layer getAssetAA: its limits by calc_type_id), rated by its type's global rules
+		''' (their rank and colour, as 037 rates them), give its colour when one of them trips, and LCStatus
 		''' becomes 1 (alert/alarm).
 		''' </summary>
 		Public Function AddAlertAlarm(ByVal data As Object, ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String,
@@ -32,9 +33,11 @@ Namespace belmemex.mce
 				Dim settings As DataSet = AssetAlertAlarmSettings(data)
 				If settings IsNot Nothing AndAlso settings.Tables.Count > 0 Then
 					Try
-						Dim severity As Integer = _alertAlarm.CalcAAByMloc(BelmeMexMlocTypeID, settings, color, RawData)
-						If severity > 0 Then
-							DisplayColor = Global.belmemex.util.General.convertRGBStringToInteger(color)
+						Dim reading As DataRow = _alertAlarm.getCalcAATemplate().Tables("AABatchData").NewRow()
+						reading("data_value") = RawData
+						_alertAlarm.CalaTestHistoryAAByMloc(reading, settings, BelmeMexMlocTypeID, _refs.Pdo.getAAMlocsByBelmemexList(_refs.ActiveAsset.belmemex_as_type_id))
+						If Not IsDBNull(reading("severity_rank")) Then
+							DisplayColor = Global.belmemex.util.General.convertRGBStringToInteger(reading("display_color"))
 							LCStatus = ConstantsEntities.LIMITS_STATUS.AlertAlarm
 						End If
 					Catch ex As Exception
