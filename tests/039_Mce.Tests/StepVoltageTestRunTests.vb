@@ -38,10 +38,10 @@ Public Class StepVoltageTestRunTests
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     Dim button = CType(Control(test, "ButtonTest"), Button)
                     button.PerformClick()
-                    Assert.True(WaitFor(Function() sheet.Cells(2, 1).Text <> "", 20), "no second reading")
+                    Assert.True(WaitFor(Function() sheet.Cells(2, 2).Text <> "", 20), "no second reading")
                     button.PerformClick()
                     For r As Integer = 1 To 2
-                        readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
+                        readings.Add(sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text)
                     Next
                     window.Close()
                     Assert.True(window.IsDisposed, "the window did not close")

@@ -19,6 +19,8 @@ Partial Class StepVoltageTestForm
         _assetLocation = UI.activeSelection.asset.asset_location
         _belmemexAssetSectionId = UI.activeSelection.test.belmemex_as_sect_id
         _testTypeId = ZenroLin.BelmemexTestTypes.AC_SV
+        ' The test location picked for the step voltage test on the section, read from the set-up as BarToBarTestForm reads its own.
+        _testLocItemId = CInt(testSetup.TestSetupDS.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & _testTypeId & "' and belmemex_as_sect_id = '" & _belmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
         _displayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         _gmtDateTime = General.convertTestDateTime(Now.ToUniversalTime, _testTypeId)
         Dim voltages As Object() = CalculateDefaultVoltageSettings(_nameplateVoltage, 0)
@@ -27,6 +29,12 @@ Partial Class StepVoltageTestForm
         VoltageIncr = Math.Max(CInt(voltages(2)), 1)
         DefVolt1 = StartVoltage
         If _testTime <= 0 Then _testTime = 60
+        ' The section, the run's voltages and length in their boxes; the charts (Charting's step voltage plots) ready for its readings.
+        lblValMotSect.Text = UI.activeSelection.test.belmemex_as_sect_name
+        cboValStart.Text = CStr(StartVoltage) : cboValFinal.Text = CStr(FinalVoltage) : cboValIncr.Text = CStr(VoltageIncr)
+        lblValTime.Text = CStr(((FinalVoltage - StartVoltage) \ VoltageIncr + 1) * _testTime)
+        _charting.GraphStepVoltageInitTest(ChartVoltage, _chartGroupPrmIndex, "StepVoltageTest")
+        _charting.GraphStepVoltageInitTest(ChartTime, _chartGroupPrmIndex, "StepVoltageTime")
         FillOutDataGrid()
         InitiateChartLegend()
         If UI.runningInSimplified Then AddInitialSimplifiedControls()
@@ -59,6 +67,8 @@ Partial Class StepVoltageTestForm
         _testsCompleted = 0
         _userStopTest = False
         CurrentVoltage = StartVoltage
+        _charting.GraphStepVoltageBeginTest(ChartVoltage, _chartGroupPrmIndex, "StepVoltageTest", FinalVoltage, VoltageIncr, StartVoltage)
+        _charting.GraphStepVoltageBeginTest(ChartTime, _chartGroupPrmIndex, "StepVoltageTime", _maxTests * 5, 5)
         If Not isPractice Then
             Dim quality As Short = 0
             Dim status As Short = _MCERun.OpenHVCommport(1, AssemblyLocation, isPractice)
@@ -94,8 +104,11 @@ Partial Class StepVoltageTestForm
         End If
         _testResults(0, _testsCompleted) = CurrentVoltage
         _testResults(1, _testsCompleted) = current
-        DataGrid.ActiveSheet.Cells(_testsCompleted + 1, 0).Text = CurrentVoltage.ToString
-        DataGrid.ActiveSheet.Cells(_testsCompleted + 1, 1).Text = current.ToString("G4")
+        DataGrid.ActiveSheet.Cells(_testsCompleted + 1, 1).Text = CurrentVoltage.ToString
+        DataGrid.ActiveSheet.Cells(_testsCompleted + 1, 2).Text = current.ToString("G4")
+        ' On the charts: against the reading's time (5 s a row, as the grid) and against its step's voltage.
+        _charting.GraphStepVoltageAddTestPoint(ChartTime, _chartGroupPrmIndex, _testsCompleted + 1, current)
+        _charting.GraphStepVoltageAddTestPoint(ChartVoltage, _chartGroupPrmIndex, (CurrentVoltage - StartVoltage) \ VoltageIncr, current)
         _testsCompleted += 1
         If _testsCompleted >= _maxTests Then
             tmrTestTime.Stop()

@@ -205,6 +205,17 @@ Partial Public Class StepVoltageDataForm
             AssetUUID = selectedTest.Selection.AssetUUID
             FormatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(selectedTest.TestDate)
             m_TestData = MceTestDataLoader.Load(references.Pdo, selectedTest)
+            ' The saved steps on the charts and the run's voltages and length in their boxes, as StepVoltageData shows them.
+            charting = UI.getComponentRef("Charting")
+            TestTypeId = CInt(selectedTest.TestType)
+            Dim graphing As New MCEGraphing With {.ui = UI, .pdo = pdo, .charting = charting}
+            Dim sectionName As String = CStr(UI.activeSelection.testhistory.belmemex_as_sect_name)
+            graphing.GraphStepVoltageHistory(ChartVoltage, ChartTime, New C1.Win.C1Chart.C1Chart, MceTestDataLoader.WithSingleRawData(m_TestData), TestTypeId, sectionName)
+            lblValMotSect.Text = sectionName
+            lblValStart.Text = MceTestDataLoader.SetupValue(m_TestData, 71)
+            lblValFinal.Text = MceTestDataLoader.SetupValue(m_TestData, 72)
+            lblValIncr.Text = MceTestDataLoader.SetupValue(m_TestData, 83)
+            lblValTime.Text = CStr(MceTestDataLoader.RawValues(m_TestData, 12).Length * 5)
             InitiateChartLegend()
         Catch ex As Exception
             Debug.DisplayError(ex, "StepVoltageDataForm.FormInitialize")
