@@ -258,16 +258,24 @@ Public Class StandardTestRunTests
             ' data capture for the asset's set-up, as the simplified test selection hands it on; closed, it is saved.
             Dim uuid = program.SelectNewAsset("Motor 3", 1, 5)
             Dim setup As New ZenroLin.Mce.Test.ACStandardTestSetup(program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid), ZenroLin.BelmemexSectionType.Stator, 1, 1)
+            Dim rows As New List(Of String)
             MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' The motor's resistance imbalance alert set below its reading (2.642 %) through Assets > Warning Settings.
+                    SetWarningLimit(program.Part.Form, "ResistanceImbalance", "TextBoxAlertAbove1", "2")
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
                     Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    rows.AddRange(Enumerable.Range(4, 9).Select(Function(r) sheet.Cells(r, 1).Text & " " & {"White", "Yellow", "Black"}.FirstOrDefault(Function(c) Drawing.Color.FromName(c).ToArgb = sheet.Rows(r).BackColor.ToArgb)))
                     CObj(window).CloseFormStackable()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
+            ' The readings on white, as the classic window shows them; the imbalances worked out (2.642 %, in the alert's
+            ' yellow, and 3.850 %), where they showed "Over Range" and the other readings black on black.
+            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White"}, rows)
             ' Saved at location 1 (was 0, "Not Selected") and listed there in the history.
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 5))
         End Using

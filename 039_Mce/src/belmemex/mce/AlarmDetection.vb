@@ -15,7 +15,7 @@ Namespace belmemex.mce
 		''' reading with a data status (not 0) shows the Alert Alarm component's text and colour for
 		''' that status. A good reading shows its value at its resolution; the asset's alert/alarm
 		''' settings (data layer getAssetAA: its limits by calc_type_id), rated by its type's global rules
-		''' (their rank and colour, as 037 rates them), give its colour when one of them trips, and LCStatus
+		''' (their rank and colour, as 037 rates them), give its colour when one of them trips (else white), and LCStatus
 		''' becomes 1 (alert/alarm).
 		''' </summary>
 		Public Function AddAlertAlarm(ByVal data As Object, ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String,
@@ -30,6 +30,8 @@ Namespace belmemex.mce
 				End Try
 			Else
 				If String.IsNullOrEmpty(DisplayText) Then DisplayText = ResolutionFormatter.FormatValueForResolution(RawData, BelmeMexMlocTypeID, 3)
+				' White unless a limit trips, as the Alert Alarm component colours a reading no rule trips (CalcAAByMloc).
+				DisplayColor = Global.belmemex.util.General.convertRGBStringToInteger("255,255,255")
 				Dim settings As DataSet = AssetAlertAlarmSettings(data)
 				If settings IsNot Nothing AndAlso settings.Tables.Count > 0 Then
 					Try

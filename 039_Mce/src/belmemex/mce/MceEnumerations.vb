@@ -88,10 +88,11 @@ Public Enum LeadCheckStatus As Integer
     Pass = DataLCStatus.Complete
 End Enum
 
-''' <summary>The tester's quality and lead-check names of the older MCE console.</summary>
+''' <summary>The tester's quality and lead-check names of the older MCE console. eQualGood is a reading's good data
+''' status (0, as CheckValue leaves it when no over-range limit is met), which UpdateLCStatus compares the readings' statuses with.</summary>
 Public Class LCMCE
     Public Enum eDataQuality As Short
-        eQualGood = Global.Mce.belmemex.mce.eDataQuality.Good
+        eQualGood = Global.Mce.belmemex.mce.DataStatus.CompletedTest
     End Enum
     Public Enum eLCStatus As Integer
         eLCOK = DataLCStatus.Complete

@@ -66,6 +66,11 @@ Partial Public Class StandardTestForm
             _testDataTemplateDS = pdo.getBelmeMexTestTemplate(CStr(_testTypeId), CStr(_belmemexAssetSectionId), _assetUUID, _assetOrgSite)
             _belmemexMlocTypeID_DA = 24
             _belmemexMlocTypeID_PI = 56
+            ' The readings' measurement types, as StandardTest.SetGlobalBelmemexMlocTypeIds sets them: CheckValue looks up
+            ' their over-range limits, resolution and alert/alarm limits by them.
+            _belmemexMlocTypeID_Res = 50 : _belmemexMlocTypeID_CorrRes = 15 : _belmemexMlocTypeID_Cap = 88 : _belmemexMlocTypeID_CorrRes12 = 46
+            _belmemexMlocTypeID_ResPHtoPH = {29, 117, 118} : _belmemexMlocTypeID_IndPHtoPH = {38, 119, 120}
+            _belmemexMlocTypeID_AveInd = 7 : _belmemexMlocTypeID_ResImbl = 4 : _belmemexMlocTypeID_IndImbl = 3
 
             FillOutDataGrid()
             PopulateVoltageBox()
