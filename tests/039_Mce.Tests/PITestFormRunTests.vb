@@ -2,7 +2,7 @@
 ''' The simplified PI test as the simplified program runs it: component "1"'s data capture for a PI set-up
 ''' (ShowDataCapture) gives the stackable test form; Test raises the supply over MCERunNet and the P-series tester
 ''' stand-in and reads the insulation every 5 s into the grid and onto the chart; Test again stops the run; closed, it is
-''' saved at the test location picked in its set-up and listed in the test history.
+''' saved at the test location picked in its set-up, listed in the test history and reopened from there in the PI viewer.
 ''' </summary>
 Public Class PITestFormRunTests
 
@@ -26,6 +26,7 @@ Public Class PITestFormRunTests
             Dim setup As New ZenroLin.Mce.Test.PITestSetup(setupData, ZenroLin.BelmemexSectionType.Stator, 1, 1)
             Dim readings As New List(Of String)
             Dim plotted As New List(Of String)
+            Dim viewed As New List(Of String)
             MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -51,6 +52,21 @@ Public Class PITestFormRunTests
                         Next
                     Next
                     window.Close()
+                    ' Reopened from the history as the Analyst GUI's opens it (component "1"'s data display): the readings in its
+                    ' grid, the voltage and section, the chart's points.
+                    Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, uuid),
+                        .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.PI,
+                        .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}
+                    Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
+                    Dim grid = CType(ProgramFixture.Member(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    For r As Integer = 0 To grid.RowCount - 1
+                        viewed.Add(grid.Cells(r, 0).Text & "|" & grid.Cells(r, 1).Text)
+                    Next
+                    For Each name In {"lblValVoltage", "lblValMotSect"}
+                        viewed.Add(CType(ProgramFixture.Member(viewer, name), Label).Text)
+                    Next
+                    viewed.Add(String.Join(",", CType(ProgramFixture.Member(viewer, "Chart"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList(0).Y.Cast(Of Object)))
+                    viewer.Dispose()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s, in the grid and on the chart.
@@ -59,6 +75,8 @@ Public Class PITestFormRunTests
             ' Saved at location 1 and listed there in the history (was saved at 0, and not listed: its PI and DA ratios were
             ' saved empty, which the history's alarm check could not read).
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 2))
+            ' Reopened there with its readings, voltage, section and points (was empty: the viewer filled none of them).
+            Assert.Equal({"5|2200.000", "10|2200.000", "500", "Stator", "2200,2200"}, viewed.ToArray)
         End Using
     End Sub
 

@@ -243,7 +243,31 @@ Public Class PIDataForm
         End Try
     End Function
 
+    ''' <summary>
+    ''' The saved DA ratio (type 24) and polarization index (type 56) with their status, as the
+    ''' alert/alarm batch holds them, and the readings (type 50) raw and averaged, as PIData reads them.
+    ''' </summary>
     Private Sub CalculateDaRatioAndPiIndex()
+        _alertAlarmObj = UI.getComponentRef("Alert Alarm")
+        _calcAATemplateDataSet = _alertAlarmObj.getCalcAATemplate()
+        For Each scalarRow As DataRow In _testDataDS.Tables("q_belmemex_test_scalar_data").Select("belmemex_mloc_type_id = 24 Or belmemex_mloc_type_id = 56")
+            Dim aaRow As DataRow = _calcAATemplateDataSet.Tables("AABatchData").NewRow
+            aaRow("asset_org_site") = AssetSiteId
+            aaRow("asset_uuid") = AssetUUID
+            aaRow("belmemex_mloc_id") = scalarRow("belmemex_mloc_id")
+            aaRow("belmemex_mloc_type_id") = scalarRow("belmemex_mloc_type_id")
+            aaRow("belmemex_as_sect_id") = _belmemexAssetSectionId
+            aaRow("data_value") = scalarRow("data_value")
+            aaRow("data_status") = scalarRow("lc_status")
+            _calcAATemplateDataSet.Tables("AABatchData").Rows.Add(aaRow)
+        Next
+        _rawData = MceTestDataLoader.RawValues(_testDataDS, 50)
+        ReDim _averagedData(_rawData.Length - 1)
+        _avgCount = 0
+        _avgStarted = False
+        For i As Integer = 0 To _rawData.Length - 1
+            _averagedData(i) = PiDaAveraging(i, _rawData)
+        Next
     End Sub
 
     ''' <summary>

@@ -92,6 +92,8 @@ Partial Class PITestForm
         DataGrid.ActiveSheet.Cells(TestsCompleted + 1, 1).Text = ResolutionFormatter.FormatValueForResolution(TestResults(1, TestsCompleted), 50, 3)
         charting.GraphPIDAAddTestPoint(Chart, ChGroup_Prm, TestsCompleted + 1, TestResults(0, TestsCompleted), TestResults(1, TestsCompleted), AveragedData.Checked)
         TestsCompleted += 1
+        ' The DA ratio at the 12th reading (60 s), which EndTest keeps for a run that got there (as a loop run's save reads it).
+        If TestsCompleted = 12 Then CalcDARatio()
         ProgressBar1.Value = Math.Min(TestsCompleted, ProgressBar1.Maximum)
         If TestsCompleted >= MaxTests Then
             tmrTestTime.Stop()

@@ -131,6 +131,15 @@ Partial Public Class PIDataForm
             _belmemexAssetSectionId = CInt(_testDataArgs.SectionType)
             _testTypeId = CInt(_testDataArgs.TestType)
             _formatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(_testDataArgs.TestDate)
+            ' As PIData: the saved readings (type 50) in the grid, over-range at the test's set-up voltage (71), and on the
+            ' chart, with that voltage and the section; then the DA ratio and PI (the PI reads the 120th reading).
+            lblValVoltage.Text = MceTestDataLoader.SetupValue(_testDataDS, 71)
+            _belmemexAssetSectionName = CStr(pdo.getBelmeMexSectionsByAssetList(AssetSiteId, AssetUUID).Tables(0).Select("belmemex_as_sect_id = " & _belmemexAssetSectionId)(0)("belmemex_as_sect_name"))
+            lblValMotSect.Text = _belmemexAssetSectionName
+            Dim readings As DataRow = _testDataDS.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = 50")(0)
+            DataGrid.DataSource = GetAlertAlarms(Nothing, MceTestDataLoader.RawValues(_testDataDS, 50), CInt(lblValVoltage.Text), readings("max_units"), readings("number_of_samples"))
+            Dim graphing As New MCEGraphing With {.ui = UI, .pdo = pdo, .charting = _chartingObj}
+            graphing.GraphPIDAHistory(Chart, MceTestDataLoader.WithSingleRawData(_testDataDS), _testTypeId, _belmemexAssetSectionName)
             SetPIDATextBoxes()
         Catch ex As Exception
             Debug.DisplayError(ex, "PIDataForm.FormInitialize")
