@@ -46,6 +46,14 @@ namespace SqlServerStandIn
             }
         }
 
-        public void Dispose() => StandInProcess.Stop(_process, _data);
+        /// <summary>
+        /// Stops the stand-in and empties the process's SqlClient pools: the program's connections (pooled) to this port would
+        /// otherwise be handed to a later test whose stand-in gets the same free port, and fail on their dead socket (Snix_Read).
+        /// </summary>
+        public void Dispose()
+        {
+            StandInProcess.Stop(_process, _data);
+            SqlConnection.ClearAllPools();
+        }
     }
 }
