@@ -128,6 +128,14 @@ Friend NotInheritable Class MceProgram
         Return CType(package.testEventEntries, Collections.IEnumerable).Cast(Of Object).Select(Function(e) CStr(e.testEventDataVal.test_loc_name)).ToArray
     End Function
 
+    ''' <summary>The values shown in the asset's test history for its tests of that type, test by test.</summary>
+    Public Function HistoryValues(uuid As String, test_type_id As Integer) As String()
+        Dim history As Object = Part.Form.getComponentRef("ProcessLayer").TestHistory
+        history.setAARef(Part.Form.getComponentRef("Alert Alarm"))
+        Dim package As Object = history.getTestHistoryTestEvents_local(SiteCode, uuid, "1", CStr(test_type_id), "1", "", "", "")
+        Return CType(package.testEventEntries, Collections.IEnumerable).Cast(Of Object).SelectMany(Function(e) CType(e.testEventScalarDataVal, Collections.IEnumerable).Cast(Of Object).Select(Function(d) CStr(d.displayText))).ToArray
+    End Function
+
     Public Function Scalar(sql As String, ParamArray name_values() As Object) As Object
         Return StandInScalar(_server, DatabaseName, sql, name_values)
     End Function

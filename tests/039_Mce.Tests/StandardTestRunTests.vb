@@ -271,13 +271,30 @@ Public Class StandardTestRunTests
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     rows.AddRange(Enumerable.Range(4, 9).Select(Function(r) sheet.Cells(r, 1).Text & " " & {"White", "Yellow", "Black"}.FirstOrDefault(Function(c) Drawing.Color.FromName(c).ToArgb = sheet.Rows(r).BackColor.ToArgb)))
                     CObj(window).CloseFormStackable()
+                    ' Reopened from the history as the Analyst GUI's opens it (component "1"'s data display): its standard data
+                    ' window, the temperature it was saved with.
+                    MainWindow.GrantRights(program.Part.Form, Global.belmemex.util.agentRightsEnum.CreateStandardData)
+                    Dim timer As New Timer With {.Interval = 200}
+                    AddHandler timer.Tick, Sub()
+                                               For Each f In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType.Name = "StandardTestData").ToArray
+                                                   rows.Add(f.Controls(1).Text)
+                                                   f.Close()
+                                               Next
+                                           End Sub
+                    timer.Start()
+                    program.Part.Component.DisplayDataInterface(New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, uuid),
+                        .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.ACStandard,
+                        .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE})
+                    timer.Dispose()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' The readings on white, as the classic window shows them; the imbalances worked out (2.642 %, in the alert's
             ' yellow, and 3.850 %), where they showed "Over Range" and the other readings black on black.
-            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White"}, rows)
-            ' Saved at location 1 (was 0, "Not Selected") and listed there in the history.
+            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White", "40"}, rows)
+            ' Saved at location 1 (was 0, "Not Selected") and listed there in the history with its values: the imbalance
+            ' in its alert is saved as read (was saved as a questionable reading: 0, shown "Exception").
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 5))
+            Assert.Equal({"24.50", "1.31", "1.31", "1.36", "17.32", "17.42", "18.40", "17.71", "2.64", "3.85"}, program.HistoryValues(uuid, 5).Skip(2).Take(10))
         End Using
     End Sub
 

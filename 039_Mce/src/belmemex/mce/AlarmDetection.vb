@@ -15,8 +15,8 @@ Namespace belmemex.mce
 		''' reading with a data status (not 0) shows the Alert Alarm component's text and colour for
 		''' that status. A good reading shows its value at its resolution; the asset's alert/alarm
 		''' settings (data layer getAssetAA: its limits by calc_type_id), rated by its type's global rules
-		''' (their rank and colour, as 037 rates them), give its colour when one of them trips (else white), and LCStatus
-		''' becomes 1 (alert/alarm).
+		''' (their rank and colour, as 037 rates them), give its colour when one of them trips (else white). LCStatus is
+		''' left as it is: the saves (ClsSaveMCEData) read its 1 as a questionable reading and store its data status instead.
 		''' </summary>
 		Public Function AddAlertAlarm(ByVal data As Object, ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String,
 									  ByRef DisplayColor As Integer, ByRef DataStatus As Integer, ByVal BelmeMexMlocTypeID As Integer, Optional ByRef LCStatus As Integer = 0) As AlarmDisplay
@@ -40,7 +40,6 @@ Namespace belmemex.mce
 						_alertAlarm.CalaTestHistoryAAByMloc(reading, settings, BelmeMexMlocTypeID, _refs.Pdo.getAAMlocsByBelmemexList(_refs.ActiveAsset.belmemex_as_type_id))
 						If Not IsDBNull(reading("severity_rank")) Then
 							DisplayColor = Global.belmemex.util.General.convertRGBStringToInteger(reading("display_color"))
-							LCStatus = ConstantsEntities.LIMITS_STATUS.AlertAlarm
 						End If
 					Catch ex As Exception
 						Debug.DisplayError(ex, "AddAlertAlarm")
