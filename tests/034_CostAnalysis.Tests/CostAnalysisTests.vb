@@ -128,6 +128,38 @@ Public Class CostAnalysisTests
     End Sub
 
     <Fact>
+    Public Sub MissingNameplateData_NamesItsInputs_AndWhatIsGivenIsComputedWith()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Old motor")
+            ' No efficiency, service factor or power factor on the nameplate: rows without a value, as the Add Asset window saves them.
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {13, 1750}, {31, 60}})
+            For Each id In {11, 12, 6}
+                w.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, rstat_type_code) VALUES (@p0, @p1, @p2, '0000000000000000', 1, @p3, 1)",
+                       Guid.NewGuid.ToString, motor, NameplateCodes(id), MainWindow.Site)
+            Next
+            ' A service factor picked from the list, the power factor and efficiency typed in, OK (no box shown).
+            Dim captions As String = Nothing, choices As String = Nothing
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormInsufficientData", Sub(ask)
+                                                          captions = String.Join("|", {"Label1", "Label2", "Label3", "Label4"}.Select(Function(n) MainWindow.Member(ask, n).Text))
+                                                          Dim list As ComboBox = MainWindow.Member(ask, "serviceFactorCBox")
+                                                          choices = String.Join(" ", list.Items.Cast(Of Object))
+                                                          list.SelectedItem = "1.15"
+                                                          MainWindow.Member(ask, "tbPowerFactor").Text = "0.85"
+                                                          MainWindow.Member(ask, "tbEfficiency").Text = "0.936"
+                                                          MainWindow.Member(ask, "btnOK").PerformClick()
+                                                      End Sub)
+            Dim plate = MainWindow.GetField(OpenCostAnalysis(w, screen), "CAO").ExistingAsset.Asset.NameplateValues
+            Assert.Equal("Power Factor|Service Factor|Efficiency|", captions)
+            Assert.Equal("1.00 1.05 1.10 1.15 1.20 1.25 1.30 1.35 1.40 1.45 1.50", choices)
+            Assert.Equal(1.15, CDbl(plate.ServiceFactor), 5)
+            Assert.Equal(0.85, CDbl(plate.PowerFactor), 5)
+            ' 50 HP x 0.746 = 37.3 kW at the shaft, / 0.936 = 39.850 kW input.
+            Assert.Equal(39.8504, CDbl(plate.TotalInputKW), 3)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReplacementSearch_FindsTheMotorsWithinTheGivenRanges()
         Using w As New MainWindow
             Dim spare = w.SelectNewAsset("Spare motor 60 HP")
