@@ -39,8 +39,7 @@ Public Class StepVoltageTestFormRunTests
                     seen.Add(Points(ProgramFixture.Member(window, "ChartVoltage"), 0))
                     seen.Add(Points(ProgramFixture.Member(window, "ChartTime"), 0))
                     window.Close()
-                    ' Reopened in the simplified viewer from the simplified test history (its section in the history's selection).
-                    program.Part.Form.activeSelection.testhistory.belmemex_as_sect_name = "Stator"
+                    ' Reopened in the simplified viewer as the simplified test history asks (by section id): the section the viewer names.
                     Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, uuid),
                         .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.StepVoltage,
                         .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}

@@ -51,7 +51,7 @@ Partial Public Class MceInterface
         data.AmbTemp = SetupValue(testSetup, data.BelmemexAssetSectionId, 16, 40)
         data.ChargeTime = StandardTest.ChargeTimeFromTestSetup(testSetup, data.BelmemexAssetSectionId, data.TestTypeId)
         ' The test location picked for the DC standard test on the section, which DCStandardTest.SaveTest saves the test at.
-        data.TestLocID = CInt(testSetup.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & data.TestTypeId & "' and belmemex_as_sect_id = '" & data.BelmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+        data.TestLocID = StandardTest.TestLocationFromTestSetup(testSetup, data.BelmemexAssetSectionId, data.TestTypeId)
         ' The readings' over-range values, measurement types and the set-up, as the standard test takes them.
         data.OverRangeDataSet = pdo.getMlocOverRangeList()
         data.belmemex_mloc_type_id_Cap = 88

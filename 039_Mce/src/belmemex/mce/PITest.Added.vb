@@ -33,7 +33,7 @@ Partial Class PITest
         lblValMotSect.Text = UI.activeSelection.test.belmemex_as_sect_name
         If test_setup IsNot Nothing Then SetVoltageSelections(test_setup)
         ' The test location picked for the PI test on the section, read as StandardTest reads its own.
-        If test_setup IsNot Nothing Then _testLocItemID = CInt(test_setup.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & _testTypeId & "' and belmemex_as_sect_id = '" & _belmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+        If test_setup IsNot Nothing Then _testLocItemID = StandardTest.TestLocationFromTestSetup(test_setup, _belmemexAssetSectionId, _testTypeId)
         If cboTestLength.Items.Count = 0 Then cboTestLength.Items.AddRange(New Object() {"60", "600"})
         If cboTestLength.SelectedIndex < 0 Then cboTestLength.SelectedIndex = cboTestLength.Items.Count - 1
         FillOutDataGrid()

@@ -22,7 +22,7 @@ Partial Class PITestForm
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
         SetVoltageSelections(CurrentTestSetup.TestSetupDS)
         ' The test location picked for the PI test on the section (its set-up's location control), as BarToBarTestForm reads its own.
-        TestLocID = CInt(CurrentTestSetup.TestSetupDS.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & TestTypeId & "' and belmemex_as_sect_id = '" & BelmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+        TestLocID = StandardTest.TestLocationFromTestSetup(CurrentTestSetup.TestSetupDS, BelmemexAssetSectionId, TestTypeId)
         If cboTestLength.Items.Count = 0 Then cboTestLength.Items.AddRange(New Object() {"60", "600"})
         If cboTestLength.SelectedIndex < 0 Then cboTestLength.SelectedIndex = cboTestLength.Items.Count - 1
         FillOutDataGrid()

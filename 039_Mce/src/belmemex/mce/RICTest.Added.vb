@@ -25,7 +25,7 @@ Partial Class RICTest
         _displayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         _GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, _testTypeId)
         ' The test location picked for the RIC test on the section, read as StandardTest reads its own.
-        If test_setup IsNot Nothing Then _testLocItemID = CInt(test_setup.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & _testTypeId & "' and belmemex_as_sect_id = '" & _belmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+        If test_setup IsNot Nothing Then _testLocItemID = StandardTest.TestLocationFromTestSetup(test_setup, _belmemexAssetSectionId, _testTypeId)
         ClsUtil.GetCalValues(AssemblyLocation, _calValue, UI.ActiveSelection.hardWare.ZNumber)
         _overRangeDataSet = PdO.getMlocOverRangeList()
         If _RIC <= 0 Then _RIC = 90

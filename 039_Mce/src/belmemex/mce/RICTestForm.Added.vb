@@ -15,7 +15,7 @@ Partial Class RICTestForm
         DisplayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
         ' The test location picked for the RIC test on the section (its set-up's location control), as BarToBarTestForm reads its own.
-        TestLocID = CInt(testSetup.TestSetupDS.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & TestTypeId & "' and belmemex_as_sect_id = '" & BelmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+        TestLocID = StandardTest.TestLocationFromTestSetup(testSetup.TestSetupDS, BelmemexAssetSectionId, TestTypeId)
         ClsUtil.GetCalValues(ASsemblyLocation, CalValue, UI.ActiveSelection.hardWare.ZNumber)
         OverRangeDataSet = pdo.getMlocOverRangeList()
         If RIC <= 0 Then RIC = 90

@@ -64,6 +64,11 @@ Partial Class StandardTest
         Return CInt(rows(0)("data_value"))
     End Function
 
+    ''' <summary>The test location picked for the test type on the section (its set-up's location control), as BarToBarTestForm reads its own.</summary>
+    Friend Shared Function TestLocationFromTestSetup(ByVal test_setup As DataSet, ByVal section_id As Integer, ByVal test_type_id As Integer) As Integer
+        Return CInt(test_setup.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & test_type_id & "' and belmemex_as_sect_id = '" & section_id & "'")(0).Item("test_loc_item_id"))
+    End Function
+
     ''' <summary>
     ''' Starts the PI run: the high-voltage supply at the selected voltage (as for the resistance to
     ''' ground), then one reading every 5 s (tmrTestTime) for the charge time: 600 s gives 120.

@@ -48,7 +48,7 @@ Partial Public Class StandardTestForm
             _ambTemp = SetupValue(setup, 16, 40)
             _chargeTime = StandardTest.ChargeTimeFromTestSetup(setup, _belmemexAssetSectionId, _testTypeId)
             ' The test location picked for the test on the section (its set-up's location control), as BarToBarTestForm reads its own.
-            _testLocID = CInt(setup.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & _testTypeId & "' and belmemex_as_sect_id = '" & _belmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+            _testLocID = StandardTest.TestLocationFromTestSetup(setup, _belmemexAssetSectionId, _testTypeId)
             _lowLimitEnabled = (SetupValue(setup, 11, 2) = 1)
             _defLowLimResis = If(_lowLimitEnabled, SetupValue(setup, 14, 1.5F), -1.0F)
             tboxTemp.Text = _ambTemp.ToString

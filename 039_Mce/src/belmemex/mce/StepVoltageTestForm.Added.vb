@@ -20,7 +20,7 @@ Partial Class StepVoltageTestForm
         _belmemexAssetSectionId = UI.activeSelection.test.belmemex_as_sect_id
         _testTypeId = ZenroLin.BelmemexTestTypes.AC_SV
         ' The test location picked for the step voltage test on the section, read from the set-up as BarToBarTestForm reads its own.
-        _testLocItemId = CInt(testSetup.TestSetupDS.Tables("q_belmemex_ts_test_locations_by_asset_id").Select("test_type_id = '" & _testTypeId & "' and belmemex_as_sect_id = '" & _belmemexAssetSectionId & "'")(0).Item("test_loc_item_id"))
+        _testLocItemId = StandardTest.TestLocationFromTestSetup(testSetup.TestSetupDS, _belmemexAssetSectionId, _testTypeId)
         _displayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         _gmtDateTime = General.convertTestDateTime(Now.ToUniversalTime, _testTypeId)
         Dim voltages As Object() = CalculateDefaultVoltageSettings(_nameplateVoltage, 0)

@@ -27,6 +27,11 @@ Friend Class MceTestDataLoader
         Return args
     End Function
 
+    ''' <summary>The name of the test's section (its SectionType) among the asset's sections, for the viewers opened by their test identity.</summary>
+    Public Shared Function SectionName(ByVal pdo As Object, ByVal args As ZenroLin.TestDataIdentifierArgs) As String
+        Return CStr(pdo.getBelmeMexSectionsByAssetList(args.Selection.AssetOrgSite, args.Selection.AssetUUID).Tables(0).Select("belmemex_as_sect_id = " & CInt(args.SectionType))(0)("belmemex_as_sect_name"))
+    End Function
+
     ''' <summary>The readings (raw_data) of measurement type mloc_type_id in the test's raw data; an empty array without them.</summary>
     Public Shared Function RawValues(ByVal test_data As DataSet, ByVal mloc_type_id As Integer) As Single()
         If test_data Is Nothing OrElse Not test_data.Tables.Contains("q_belmemex_test_raw_data") Then Return New Single() {}
@@ -134,7 +139,7 @@ Partial Public Class PIDataForm
             ' As PIData: the saved readings (type 50) in the grid, over-range at the test's set-up voltage (71), and on the
             ' chart, with that voltage and the section; then the DA ratio and PI (the PI reads the 120th reading).
             lblValVoltage.Text = MceTestDataLoader.SetupValue(_testDataDS, 71)
-            _belmemexAssetSectionName = CStr(pdo.getBelmeMexSectionsByAssetList(AssetSiteId, AssetUUID).Tables(0).Select("belmemex_as_sect_id = " & _belmemexAssetSectionId)(0)("belmemex_as_sect_name"))
+            _belmemexAssetSectionName = MceTestDataLoader.SectionName(pdo, _testDataArgs)
             lblValMotSect.Text = _belmemexAssetSectionName
             Dim readings As DataRow = _testDataDS.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = 50")(0)
             DataGrid.DataSource = GetAlertAlarms(Nothing, MceTestDataLoader.RawValues(_testDataDS, 50), CInt(lblValVoltage.Text), readings("max_units"), readings("number_of_samples"))
@@ -218,7 +223,7 @@ Partial Public Class StepVoltageDataForm
             charting = UI.getComponentRef("Charting")
             TestTypeId = CInt(selectedTest.TestType)
             Dim graphing As New MCEGraphing With {.ui = UI, .pdo = pdo, .charting = charting}
-            Dim sectionName As String = CStr(UI.activeSelection.testhistory.belmemex_as_sect_name)
+            Dim sectionName As String = MceTestDataLoader.SectionName(pdo, selectedTest)
             graphing.GraphStepVoltageHistory(ChartVoltage, ChartTime, New C1.Win.C1Chart.C1Chart, MceTestDataLoader.WithSingleRawData(m_TestData), TestTypeId, sectionName)
             lblValMotSect.Text = sectionName
             lblValStart.Text = MceTestDataLoader.SetupValue(m_TestData, 71)
