@@ -75,6 +75,8 @@ Public Class PITestFormRunTests
             ' Saved at location 1 and listed there in the history (was saved at 0, and not listed: its PI and DA ratios were
             ' saved empty, which the history's alarm check could not read).
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 2))
+            ' Stopped at 10 s, its DA ratio and PI saved as cancelled (status 1; were saved as completed, NaN).
+            Assert.Equal({1.0, 1.0}, {CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 24)")), CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 56)"))})
             ' Reopened there with its readings, voltage, section and points (was empty: the viewer filled none of them).
             Assert.Equal({"5|2200.000", "10|2200.000", "500", "Stator", "2200,2200"}, viewed.ToArray)
         End Using

@@ -45,10 +45,10 @@ Public Class PITestRunTests
                     Dim button = CType(Control(test, "ButtonTest"), Button)
                     ' The window runs on its own thread: its buttons are pressed there.
                     test.BeginInvoke(Sub()
-                                         CType(Control(test, "cboTestLength"), ComboBox).SelectedIndex = 0
+                                         CType(Control(test, "cboTestLength"), ComboBox).SelectedIndex = 1
                                          button.PerformClick()
                                      End Sub)
-                    Assert.True(WaitFor(Function() sheet.Cells(2, 1).Text <> "", 30), "no second reading")
+                    Assert.True(WaitFor(Function() sheet.Cells(12, 1).Text <> "", 90), "no 12th reading")
                     test.BeginInvoke(Sub() button.PerformClick())
                     Assert.True(WaitFor(Function() CBool(Control(test, "testEnded")), 20), "the test did not end")
                     For r As Integer = 1 To 2
@@ -78,19 +78,19 @@ Public Class PITestRunTests
                     viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
-            ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s; stopped at 10 s.
+            ' 500 V on the stand-in's winding (2200 MΩ to ground), read every 5 s; a 600 s run stopped at 60 s.
             Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
-            Assert.Equal({"0|5|2200", "0|10|2200", "1|5|2200", "1|10|2200"}, plotted.ToArray)
-            Assert.Equal({"User Stopped|User stopped test at 10 seconds", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
+            Assert.Equal((From line In {0, 1} From i In Enumerable.Range(1, 12) Select line & "|" & 5 * i & "|2200").ToArray, plotted.ToArray)
+            Assert.Equal({"User Stopped|User stopped test at 60 seconds", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
             ' The test event at the location picked, its voltage and its readings.
             Assert.Equal(2, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
-            ' Reopened from the test history: stopped before 30 s, the test has no DA ratio or PI, saved as cancelled (status 1)
-            ' and shown with that status's text, raw and averaged.
+            ' Reopened from the test history: stopped at 60 s, the test has its DA ratio (the 60 s reading over the 30 s one: 1),
+            ' shown raw and averaged (was "User Cancelled": not worked out), and no PI, saved as cancelled (status 1) and so shown.
             Assert.Equal({1.0, 1.0}, {CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 24)")), CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 56)"))})
-            Assert.Equal({"User Cancelled", "User Cancelled", "User Cancelled", "User Cancelled"}, ratios.ToArray)
+            Assert.Equal({"1.000", "1.000", "User Cancelled", "User Cancelled"}, ratios.ToArray)
         End Using
     End Sub
 

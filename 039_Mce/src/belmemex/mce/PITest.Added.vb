@@ -119,6 +119,12 @@ Partial Class PITest
         DataGrid.ActiveSheet.Cells(_testsCompleted + 1, 1).Text = ResolutionFormatter.FormatValueForResolution(_testResults(1, _testsCompleted), 50, 3)
         _chartingObj.GraphPIDAAddTestPoint(Chart, _chGroupParams, _testsCompleted + 1, _testResults(0, _testsCompleted), _testResults(1, _testsCompleted), AveragedData.Checked)
         _testsCompleted += 1
+        ' The DA part is complete at the 12th reading (60 s): its ratio is worked out then, and EndTest keeps it (as a loop run's save does).
+        If _testsCompleted = 12 Then
+            DADataStatus = DataStatus.CompletedTest
+            DALCStatus = DataLCStatus.Complete
+            CalcDARatio()
+        End If
         ProgressBar1.Value = Math.Min(_testsCompleted, ProgressBar1.Maximum)
         If _testsCompleted >= _maxTests Then
             PIDataStatus = DataStatus.CompletedTest

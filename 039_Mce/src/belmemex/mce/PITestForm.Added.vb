@@ -45,8 +45,11 @@ Partial Class PITestForm
         ReDim TestResults(1, 119)
         AvgCount = 0
         AvgStarted = False
-        PIDataStatus = DataStatus.CompletedTest
-        DADataStatus = DataStatus.CompletedTest
+        ' A run counts as cancelled and incomplete until its last reading (as after a loop's save).
+        PIDataStatus = DataStatus.UserCancelledTest
+        DADataStatus = DataStatus.UserCancelledTest
+        PILCStatus = DataLCStatus.Incomplete
+        DALCStatus = DataLCStatus.Incomplete
         CalcAATemplateDataSet = AA.getCalcAATemplate()
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
         If Not isPractice Then
@@ -92,10 +95,18 @@ Partial Class PITestForm
         DataGrid.ActiveSheet.Cells(TestsCompleted + 1, 1).Text = ResolutionFormatter.FormatValueForResolution(TestResults(1, TestsCompleted), 50, 3)
         charting.GraphPIDAAddTestPoint(Chart, ChGroup_Prm, TestsCompleted + 1, TestResults(0, TestsCompleted), TestResults(1, TestsCompleted), AveragedData.Checked)
         TestsCompleted += 1
-        ' The DA ratio at the 12th reading (60 s), which EndTest keeps for a run that got there (as a loop run's save reads it).
-        If TestsCompleted = 12 Then CalcDARatio()
+        ' The DA part is complete at the 12th reading (60 s): its ratio is worked out then, and EndTest keeps it (as a loop run's save does).
+        If TestsCompleted = 12 Then
+            DADataStatus = DataStatus.CompletedTest
+            DALCStatus = DataLCStatus.Complete
+            CalcDARatio()
+        End If
         ProgressBar1.Value = Math.Min(TestsCompleted, ProgressBar1.Maximum)
         If TestsCompleted >= MaxTests Then
+            PIDataStatus = DataStatus.CompletedTest
+            DADataStatus = DataStatus.CompletedTest
+            PILCStatus = DataLCStatus.Complete
+            DALCStatus = DataLCStatus.Complete
             tmrTestTime.Stop()
             EndTest()
         End If
