@@ -168,9 +168,12 @@ Public Class StandardTestRunTests
             ' A DC motor's armature (section 4), the DC standard test (type 7).
             Dim uuid = program.SelectNewAsset("DC Motor 1", 4, 7, 4)
             Dim grid As New Dictionary(Of Integer, String)
+            Dim colour As Drawing.Color
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' The armature's Res12 alarm set below its reading (1.305 ohms) through Assets > Warning Settings.
+                    SetWarningLimit(program.Part.Form, "Res12", "TextBoxAlarmAbove5", "1")
                     program.Part.Component.methodInterface("showdcstandardtest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     CType(Control(test, "ButtonTest"), Button).PerformClick()
@@ -179,12 +182,13 @@ Public Class StandardTestRunTests
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
                     Next
+                    colour = sheet.Rows(4).BackColor
                     CType(Control(test, "btnSave"), Button).PerformClick()
                     WaitFor(Function() False, 1)
                     test.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
-            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(1))
             ' Saved with the Save button: the test event and its readings, the resistance A1 to A2 on its location (29 of the armature).
             Assert.Contains("Save Completed|Save Completed!", shown)
             Assert.Equal(7, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
@@ -194,6 +198,8 @@ Public Class StandardTestRunTests
             Assert.Equal("Lead Res. Gnd|PASSED|", grid(2))
             Assert.Equal("Cap. A1 to Gnd|24.500|pF", grid(3))
             Assert.Equal("Res. A1 to A2|1.305|ohms", grid(4))
+            ' In the alarm's red: the armature's limits are kept under its own location (4029), not the stator's (29).
+            Assert.Equal(Drawing.Color.Red.ToArgb, colour.ToArgb)
             Assert.Equal("Ind. A1 to A2|17.323|mH", grid(5))
         End Using
     End Sub
@@ -236,18 +242,20 @@ Public Class StandardTestRunTests
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    SetWarningLimit(program.Part.Form, "Res12", "TextBoxAlarmAbove5", "1")
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
                     Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    readings.AddRange(Enumerable.Range(3, 3).Select(Function(r) sheet.Cells(r, 1).Text))
+                    readings.AddRange(Enumerable.Range(3, 3).Select(Function(r) sheet.Cells(r, 1).Text & If(sheet.Rows(r).BackColor.ToArgb = Drawing.Color.Red.ToArgb, " Red", "")))
                     CObj(window).CloseFormStackable()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
-            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
-            ' Capacitance A1 to ground, resistance and inductance A1 to A2 (as the classic DC test reads them).
-            Assert.Equal({"24.500", "1.305", "17.323"}, readings.ToArray)
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(1))
+            ' Capacitance A1 to ground, resistance and inductance A1 to A2 (as the classic DC test reads them), the resistance
+            ' in the red of its alarm (set to 1 through Warning Settings).
+            Assert.Equal({"24.500", "1.305 Red", "17.323"}, readings.ToArray)
         End Using
     End Sub
 

@@ -15,7 +15,8 @@ Namespace belmemex.mce
 		''' reading with a data status (not 0) shows the Alert Alarm component's text and colour for
 		''' that status. A good reading shows its value at its resolution; the asset's alert/alarm
 		''' settings (data layer getAssetAA: its limits by calc_type_id), rated by its type's global rules
-		''' (their rank and colour, as 037 rates them), give its colour when one of them trips (else white). LCStatus is
+		''' (their rank and colour, as 037 rates them) under the measurement location of its type (BelmeMexMlocTypeID) on
+		''' the selected test's section, give its colour when one of them trips (else white). LCStatus is
 		''' left as it is: the saves (ClsSaveMCEData) read its 1 as a questionable reading and store its data status instead.
 		''' </summary>
 		Public Function AddAlertAlarm(ByVal data As Object, ByVal RawData As Single, ByRef belmemex_mloc_over_id As Integer, ByRef DisplayText As String,
@@ -37,7 +38,10 @@ Namespace belmemex.mce
 					Try
 						Dim reading As DataRow = _alertAlarm.getCalcAATemplate().Tables("AABatchData").NewRow()
 						reading("data_value") = RawData
-						_alertAlarm.CalaTestHistoryAAByMloc(reading, settings, BelmeMexMlocTypeID, _refs.Pdo.getAAMlocsByBelmemexList(_refs.ActiveAsset.belmemex_as_type_id))
+						Dim rules As DataSet = _refs.Pdo.getAAMlocsByBelmemexList(_refs.ActiveAsset.belmemex_as_type_id)
+						' The limits are kept by measurement location: the reading's type's on the tested section (a DC armature's Res12 is 4029).
+						Dim mloc() As DataRow = rules.Tables(0).Select("belmemex_mloc_type_id = '" & BelmeMexMlocTypeID & "' and belmemex_as_sect_id = '" & _refs.ActiveSelection.test.belmemex_as_sect_id & "'")
+						_alertAlarm.CalaTestHistoryAAByMloc(reading, settings, If(mloc.Length > 0, CLng(mloc(0)("belmemex_mloc_id")), BelmeMexMlocTypeID), rules)
 						If Not IsDBNull(reading("severity_rank")) Then
 							DisplayColor = Global.belmemex.util.General.convertRGBStringToInteger(reading("display_color"))
 						End If
