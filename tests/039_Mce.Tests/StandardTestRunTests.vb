@@ -270,14 +270,17 @@ Public Class StandardTestRunTests
             MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' Perform RTG ticked in the test selection's set-up (the user's preference; the resistance to ground is skipped without it).
+                    program.Part.Component.testSelection.FormInitialize(program.Part.Form, CType(setup.TestSetupDS, DataSet))
+                    CType(ProgramFixture.Member(program.Part.Component.testSelection, "cboxPerformRTG"), CheckBox).Checked = True
                     ' The motor's resistance imbalance alert set below its reading (2.642 %) through Assets > Warning Settings.
                     SetWarningLimit(program.Part.Form, "ResistanceImbalance", "TextBoxAlertAbove1", "2")
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
-                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 150), "the test did not end")
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    rows.AddRange(Enumerable.Range(4, 9).Select(Function(r) sheet.Cells(r, 1).Text & " " & {"White", "Yellow", "Black"}.FirstOrDefault(Function(c) Drawing.Color.FromName(c).ToArgb = sheet.Rows(r).BackColor.ToArgb)))
+                    rows.AddRange(Enumerable.Range(4, 14).Select(Function(r) sheet.Cells(r, 1).Text & " " & {"White", "Yellow", "Black"}.FirstOrDefault(Function(c) Drawing.Color.FromName(c).ToArgb = sheet.Rows(r).BackColor.ToArgb)))
                     CObj(window).CloseFormStackable()
                     ' Reopened from the history as the Analyst GUI's opens it (component "1"'s data display): its standard data
                     ' window, the temperature it was saved with.
@@ -298,7 +301,9 @@ Public Class StandardTestRunTests
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' The readings on white, as the classic window shows them; the imbalances worked out (2.642 %, in the alert's
             ' yellow, and 3.850 %), where they showed "Over Range" and the other readings black on black.
-            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White", "40"}, rows)
+            ' The resistance to ground after its 60 s charge (the window stayed at "Charging circuit" before: its timer ran no reading).
+            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White",
+                          "PASSED White", "PASSED White", "PASSED White", "PASSED White", "2200.000 White", "40"}, rows)
             ' Saved at location 1 (was 0, "Not Selected") and listed there in the history with its values: the imbalance
             ' in its alert is saved as read (was saved as a questionable reading: 0, shown "Exception").
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 5))

@@ -423,7 +423,7 @@ Partial Public Class StandardTestForm
         Return True
     End Function
 
-    Private Sub ReadResistanceToGround()
+    Private Sub ReadResistanceToGround() Handles RTGTimer.Tick
         Dim status As eCaptureStatus = eCaptureStatus.NoResponse
         Dim RawDataRes As Single = 0
         Dim OutputVoltage As Single = 0
