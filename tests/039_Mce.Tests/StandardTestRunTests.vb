@@ -33,19 +33,22 @@ Public Class StandardTestRunTests
     <Fact>
     Public Sub ACStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
         Using program As New MceProgram
-            program.SelectNewAsset("Motor 1", 1, 5)
+            Dim uuid = program.SelectNewAsset("Motor 1", 1, 5)
             Dim grid As New Dictionary(Of Integer, String)
             Dim colours As Drawing.Color() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' Perform RTG ticked in the test selection's set-up.
+                    program.Part.Component.testSelection.FormInitialize(program.Part.Form, CType(program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid), DataSet))
+                    CType(ProgramFixture.Member(program.Part.Component.testSelection, "cboxPerformRTG"), CheckBox).Checked = True
                     ' The motor's resistance imbalance alert set below its reading (2.642 %) through Assets > Warning Settings.
                     SetWarningLimit(program.Part.Form, "ResistanceImbalance", "TextBoxAlertAbove1", "2")
                     program.Part.Component.methodInterface("showacstandardtest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     Assert.True(test.Visible)
                     CType(Control(test, "ButtonTest"), Button).PerformClick()
-                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 150), "the test did not end")
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
@@ -82,6 +85,8 @@ Public Class StandardTestRunTests
             Assert.Equal("Ind. Imbalance|3.850|%", grid(12))
             Assert.Equal("Lead Res. Ph 1|PASSED|", grid(13))
             Assert.Equal("Lead Res. Gnd|PASSED|", grid(16))
+            ' The resistance to ground after its 60 s charge, in its row (the window stayed at "Charging circuit" before).
+            Assert.Equal("Res. Ph 1 to Gnd|2200.000|Mohm", grid(17))
         End Using
     End Sub
 

@@ -4,8 +4,8 @@ Namespace belmemex.mce
 ''' The rows of the classic standard test's grid (the AC standard layout that FillOutDataGrid
 ''' lays out): lead checks 0 to 3, capacitance 4, phase resistances 5 to 7 and their imbalance 8,
 ''' phase inductances 9 to 11 and their imbalance 12, the lead checks again 13 to 16, resistance to
-''' ground 17. The average inductance is checked without a row of its own (shown with the
-''' imbalance); the DC layouts read their resistance from row 0 on.
+''' ground 17 (DCResistance, the resistance measured with the HV supply). The average inductance is
+''' checked without a row of its own (shown with the imbalance).
 ''' </summary>
 Public Enum ePhases As Integer
     LeadCheck = 0
@@ -23,7 +23,7 @@ Public Enum ePhases As Integer
     Phase2LeadCheck = 14
     Phase3LeadCheck = 15
     LeadCheckLead4 = 16
-    DCResistance = 0
+    DCResistance = 17
 End Enum
 
 ''' <summary>The tester's "done without error" (1), as the classic standard test compares it.</summary>

@@ -454,7 +454,7 @@ Partial Public Class StandardTest
 
     End Function
 
-    Private Sub ReadResistanceToGround()
+    Private Sub ReadResistanceToGround() Handles RTGTimer.Tick
         Dim Result As eCaptureStatus
 
         Dim Res As Single
