@@ -33,19 +33,22 @@ Public Class StandardTestRunTests
     <Fact>
     Public Sub ACStandardTest_FromComponent1_RunsOnTheTester_AndShowsItsReadings()
         Using program As New MceProgram
-            program.SelectNewAsset("Motor 1", 1, 5)
+            Dim uuid = program.SelectNewAsset("Motor 1", 1, 5)
             Dim grid As New Dictionary(Of Integer, String)
             Dim colours As Drawing.Color() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' Perform RTG ticked in the test selection's set-up.
+                    program.Part.Component.testSelection.FormInitialize(program.Part.Form, CType(program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid), DataSet))
+                    CType(ProgramFixture.Member(program.Part.Component.testSelection, "cboxPerformRTG"), CheckBox).Checked = True
                     ' The motor's resistance imbalance alert set below its reading (2.642 %) through Assets > Warning Settings.
                     SetWarningLimit(program.Part.Form, "ResistanceImbalance", "TextBoxAlertAbove1", "2")
                     program.Part.Component.methodInterface("showacstandardtest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     Assert.True(test.Visible)
                     CType(Control(test, "ButtonTest"), Button).PerformClick()
-                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Assert.True(WaitFor(Function() CType(Control(test, "btnSave"), Button).Visible, 150), "the test did not end")
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
@@ -82,6 +85,8 @@ Public Class StandardTestRunTests
             Assert.Equal("Ind. Imbalance|3.850|%", grid(12))
             Assert.Equal("Lead Res. Ph 1|PASSED|", grid(13))
             Assert.Equal("Lead Res. Gnd|PASSED|", grid(16))
+            ' The resistance to ground after its 60 s charge, in its row (the window stayed at "Charging circuit" before).
+            Assert.Equal("Res. Ph 1 to Gnd|2200.000|Mohm", grid(17))
         End Using
     End Sub
 
@@ -168,9 +173,12 @@ Public Class StandardTestRunTests
             ' A DC motor's armature (section 4), the DC standard test (type 7).
             Dim uuid = program.SelectNewAsset("DC Motor 1", 4, 7, 4)
             Dim grid As New Dictionary(Of Integer, String)
+            Dim colour As Drawing.Color
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' The armature's Res12 alarm set below its reading (1.305 ohms) through Assets > Warning Settings.
+                    SetWarningLimit(program.Part.Form, "Res12", "TextBoxAlarmAbove5", "1")
                     program.Part.Component.methodInterface("showdcstandardtest", Nothing)
                     Dim test As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "StandardTest")
                     CType(Control(test, "ButtonTest"), Button).PerformClick()
@@ -179,12 +187,13 @@ Public Class StandardTestRunTests
                     For r As Integer = 0 To sheet.RowCount - 1
                         grid(r) = sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text
                     Next
+                    colour = sheet.Rows(4).BackColor
                     CType(Control(test, "btnSave"), Button).PerformClick()
                     WaitFor(Function() False, 1)
                     test.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
-            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(1))
             ' Saved with the Save button: the test event and its readings, the resistance A1 to A2 on its location (29 of the armature).
             Assert.Contains("Save Completed|Save Completed!", shown)
             Assert.Equal(7, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
@@ -194,6 +203,8 @@ Public Class StandardTestRunTests
             Assert.Equal("Lead Res. Gnd|PASSED|", grid(2))
             Assert.Equal("Cap. A1 to Gnd|24.500|pF", grid(3))
             Assert.Equal("Res. A1 to A2|1.305|ohms", grid(4))
+            ' In the alarm's red: the armature's limits are kept under its own location (4029), not the stator's (29).
+            Assert.Equal(Drawing.Color.Red.ToArgb, colour.ToArgb)
             Assert.Equal("Ind. A1 to A2|17.323|mH", grid(5))
         End Using
     End Sub
@@ -236,18 +247,20 @@ Public Class StandardTestRunTests
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    SetWarningLimit(program.Part.Form, "Res12", "TextBoxAlarmAbove5", "1")
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
                     Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    readings.AddRange(Enumerable.Range(3, 3).Select(Function(r) sheet.Cells(r, 1).Text))
+                    readings.AddRange(Enumerable.Range(3, 3).Select(Function(r) sheet.Cells(r, 1).Text & If(sheet.Rows(r).BackColor.ToArgb = Drawing.Color.Red.ToArgb, " Red", "")))
                     CObj(window).CloseFormStackable()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
-            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(0))
-            ' Capacitance A1 to ground, resistance and inductance A1 to A2 (as the classic DC test reads them).
-            Assert.Equal({"24.500", "1.305", "17.323"}, readings.ToArray)
+            Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(1))
+            ' Capacitance A1 to ground, resistance and inductance A1 to A2 (as the classic DC test reads them), the resistance
+            ' in the red of its alarm (set to 1 through Warning Settings).
+            Assert.Equal({"24.500", "1.305 Red", "17.323"}, readings.ToArray)
         End Using
     End Sub
 
@@ -262,14 +275,17 @@ Public Class StandardTestRunTests
             MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
+                    ' Perform RTG ticked in the test selection's set-up (the user's preference; the resistance to ground is skipped without it).
+                    program.Part.Component.testSelection.FormInitialize(program.Part.Form, CType(setup.TestSetupDS, DataSet))
+                    CType(ProgramFixture.Member(program.Part.Component.testSelection, "cboxPerformRTG"), CheckBox).Checked = True
                     ' The motor's resistance imbalance alert set below its reading (2.642 %) through Assets > Warning Settings.
                     SetWarningLimit(program.Part.Form, "ResistanceImbalance", "TextBoxAlertAbove1", "2")
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
-                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
+                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 150), "the test did not end")
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    rows.AddRange(Enumerable.Range(4, 9).Select(Function(r) sheet.Cells(r, 1).Text & " " & {"White", "Yellow", "Black"}.FirstOrDefault(Function(c) Drawing.Color.FromName(c).ToArgb = sheet.Rows(r).BackColor.ToArgb)))
+                    rows.AddRange(Enumerable.Range(4, 14).Select(Function(r) sheet.Cells(r, 1).Text & " " & {"White", "Yellow", "Black"}.FirstOrDefault(Function(c) Drawing.Color.FromName(c).ToArgb = sheet.Rows(r).BackColor.ToArgb)))
                     CObj(window).CloseFormStackable()
                     ' Reopened from the history as the Analyst GUI's opens it (component "1"'s data display): its standard data
                     ' window, the temperature it was saved with.
@@ -290,7 +306,9 @@ Public Class StandardTestRunTests
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
             ' The readings on white, as the classic window shows them; the imbalances worked out (2.642 %, in the alert's
             ' yellow, and 3.850 %), where they showed "Over Range" and the other readings black on black.
-            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White", "40"}, rows)
+            ' The resistance to ground after its 60 s charge (the window stayed at "Charging circuit" before: its timer ran no reading).
+            Assert.Equal({"24.500 White", "1.305 White", "1.360 White", "1.310 White", "2.642 Yellow", "17.323 White", "18.395 White", "17.420 White", "3.850 White",
+                          "PASSED White", "PASSED White", "PASSED White", "PASSED White", "2200.000 White", "40"}, rows)
             ' Saved at location 1 (was 0, "Not Selected") and listed there in the history with its values: the imbalance
             ' in its alert is saved as read (was saved as a questionable reading: 0, shown "Exception").
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 5))
