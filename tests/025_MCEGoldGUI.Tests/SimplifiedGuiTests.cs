@@ -131,18 +131,42 @@ namespace MCEGoldGUI.Tests
                 TestSelectionForm selection = OpenTestSelection(controller, view, BelmemexTechClass.MCE);
                 selection.SelectTestToDisplay(BelmemexTestTypes.PolarizationIndex);
                 var form = (PolarizationIndexTestSetupForm)Find(selection, "testSetupPanel").Controls.OfType<Form>().First(f => f.Visible);
-                var voltage = (ComboBox)Find(Find(form, "VoltageControl"), "cboxListValues");
-                Assert.Equal("500", voltage.Text);
-                voltage.SelectedIndex = voltage.Items.Cast<object>().ToList().FindIndex(o => o.ToString() == "1000");
+                Assert.Equal("500", ((ComboBox)Find(Find(form, "VoltageControl"), "cboxListValues")).Text);
 
-                // The "saved" message box is answered as the user would.
+                // The full set-up (the form's button) opens in its dialog; there the user picks 1000 V and saves, then
+                // closes it. The "saved" message box is answered as the user would.
+                bool[] enabled = null;
                 var closer = new Timer { Interval = 300 };
                 closer.Tick += (o, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) { if (f.GetType().Name.Contains("MessageBox")) f.Close(); } };
+                var user = new Timer { Interval = 300 };
+                user.Tick += (o, e) =>
+                {
+                    user.Stop();
+                    Form dialog = Application.OpenForms.OfType<MCEGoldGUI.Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay>().Single();
+                    try
+                    {
+                        var voltage = (ComboBox)Find(Find(dialog, "VoltageControl"), "cboxListValues");
+                        var save = (Button)Find(dialog, "btnSave");
+                        enabled = new[] { voltage.Enabled, save.Enabled };
+                        voltage.SelectedIndex = voltage.Items.Cast<object>().ToList().FindIndex(v => v.ToString() == "1000");
+                        save.PerformClick();
+                    }
+                    finally
+                    {
+                        dialog.Close();
+                    }
+                };
                 closer.Start();
-                form.saveTestSetup();
+                user.Start();
+                ((Button)Find(form, "simpleTestSetup")).PerformClick();
                 closer.Stop();
 
+                // Its voltage box and Save button can be used (were greyed out: Mono's ShowDialog disabled the set-up form in it).
+                Assert.Equal(new[] { true, true }, enabled);
                 Assert.Equal(1000.0, Convert.ToDouble(_f.Scalar("SELECT data_value FROM ts_asset_num_data WHERE asset_UUID = @p0 AND ts_id = 1", asset)));
+                // The set-up the form's Start hands on to the test, and its voltage box, have the value saved.
+                Assert.Equal(ZenroLin.Enums.Voltage.OneThousand, ((ZenroLin.Mce.Test.PITestSetup)form.TestSetup).Voltage);
+                Assert.Equal("1000", ((ComboBox)Find(Find(form, "VoltageControl"), "cboxListValues")).Text);
             }
             finally
             {

@@ -24,6 +24,8 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup.Forms
             setupPanel.Controls.Add(setupForm);
             Text = setupForm.Text;
             setupForm.Show();
+            // Mono's ShowDialog disables every other open form, the set-up form embedded here too.
+            Shown += (sender, e) => setupForm.Enabled = true;
         }
 
         /// <summary>
