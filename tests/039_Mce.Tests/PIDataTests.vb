@@ -78,6 +78,7 @@ Public Class PIDataTests
 
             Dim grid As New List(Of String)
             Dim points As Double() = Nothing
+            Dim ratios As String() = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     form.Show()
@@ -119,6 +120,7 @@ Public Class PIDataTests
                     Next
                     Dim series = CType(Member(viewer, "_Chart"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList(0)
                     points = CType(series.Y.CopyDataOut(GetType(Double)), Double())
+                    ratios = {"lblRawDataDA", "lblAveragedDataDA", "lblRawDataPI", "lblAveragedDataPi"}.Select(Function(name) CType(Member(viewer, "_" & name), Label).Text).ToArray
                     viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
@@ -126,6 +128,8 @@ Public Class PIDataTests
             ' The readings at 5, 10 and 15 s (15 s over 3 samples, as saved); the third, at 5000 MΩ, shown over range.
             Assert.Equal({"5|1500.000", "10|2200.000", "15|>5000"}, grid.ToArray)
             Assert.Equal({1500.0, 2200.0, 5000.0}, points)
+            ' Stopped before 60 s: no DA ratio or PI, both saved as cancelled and so shown.
+            Assert.Equal({"User Cancelled", "User Cancelled", "User Cancelled", "User Cancelled"}, ratios)
             CloseProgram(form)
         End Using
     End Sub

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The polarization index test as a user runs it: the command of component "1" opens the PI test window as a dialog
 ''' on its own thread, with the voltage the test selection hands it; Test raises the supply over MCERunNet and the
-''' P-series tester stand-in and reads the insulation every 5 s into the grid and onto the chart; Test again stops the
-''' run; closing the window saves the test through the data layer over the SQL stand-in.
+''' P-series tester stand-in and reads the insulation every 5 s into the grid and onto the chart to the end of the
+''' run's length; closing the window saves the test through the data layer over the SQL stand-in.
 ''' </summary>
 Public Class PITestRunTests
 
@@ -21,7 +21,7 @@ Public Class PITestRunTests
     End Function
 
     <Fact>
-    Public Sub PITest_FromComponent1_ReadsTheInsulationEvery5s_StoppedAndSaved()
+    Public Sub PITest_FromComponent1_ReadsTheInsulationEvery5s_For60s_SavedAndReopened()
         Using program As New MceProgram
             ' A motor's stator (section 1), the PI test (type 2): set-up voltage 71 and duration 89, results DA 24 and
             ' PI 56, the readings (type 50).
@@ -32,6 +32,7 @@ Public Class PITestRunTests
             Dim readings As New List(Of String)
             Dim plotted As New List(Of String)
             Dim ratios As New List(Of String)
+            Dim viewed As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -45,12 +46,10 @@ Public Class PITestRunTests
                     Dim button = CType(Control(test, "ButtonTest"), Button)
                     ' The window runs on its own thread: its buttons are pressed there.
                     test.BeginInvoke(Sub()
-                                         CType(Control(test, "cboTestLength"), ComboBox).SelectedIndex = 1
+                                         CType(Control(test, "cboTestLength"), ComboBox).SelectedIndex = 0
                                          button.PerformClick()
                                      End Sub)
-                    Assert.True(WaitFor(Function() sheet.Cells(12, 1).Text <> "", 90), "no 12th reading")
-                    test.BeginInvoke(Sub() button.PerformClick())
-                    Assert.True(WaitFor(Function() CBool(Control(test, "testEnded")), 20), "the test did not end")
+                    Assert.True(WaitFor(Function() CBool(Control(test, "testEnded")), 90), "the test did not end")
                     For r As Integer = 1 To 2
                         readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
                     Next
@@ -71,26 +70,35 @@ Public Class PITestRunTests
                     history.test_type_id = 2
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 2)
                     program.Part.Component.methodInterface("showpolarizationindexdata", Nothing)
-                    Dim viewer As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "PIData")
+                    Dim viewer As Form = program.Part.Form.MdiChildren.SingleOrDefault(Function(f) f.GetType.Name = "PIData")
+                    Assert.True(viewer IsNot Nothing AndAlso viewer.Visible, "the PI data viewer did not open")
                     For Each name In {"lblRawDataDA", "lblAveragedDataDA", "lblRawDataPI", "lblAveragedDataPi"}
                         ratios.Add(CType(Control(viewer, name), Label).Text)
                     Next
+                    Dim rows = CType(Control(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    viewed.Add(String.Join(",", Enumerable.Range(0, rows.RowCount).Select(Function(r) rows.Cells(r, 0).Text & "|" & rows.Cells(r, 1).Text)))
+                    Dim points = CType(Control(viewer, "Chart"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList(0).Y
+                    viewed.Add(String.Join(",", CType(points.CopyDataOut(GetType(Double)), Double())))
+                    viewed.Add(CType(Control(viewer, "lblValVoltage"), Label).Text)
+                    viewed.Add(CType(Control(viewer, "lblValMotSect"), Label).Text)
                     viewer.Close()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK))
-            ' 500 V on the stand-in's winding (2200 MΩ to ground), read every 5 s; a 600 s run stopped at 60 s.
+            ' 500 V on the stand-in's winding (2200 MΩ to ground), read every 5 s; a 60 s run to its end.
             Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
             Assert.Equal((From line In {0, 1} From i In Enumerable.Range(1, 12) Select line & "|" & 5 * i & "|2200").ToArray, plotted.ToArray)
-            Assert.Equal({"User Stopped|User stopped test at 60 seconds", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
+            Assert.Equal({"Test Completed|Test Completed", "Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(3).ToArray)
             ' The test event at the location picked, its voltage and its readings.
             Assert.Equal(2, CInt(program.Scalar("select test_type_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
-            ' Reopened from the test history: stopped at 60 s, the test has its DA ratio (the 60 s reading over the 30 s one: 1),
-            ' shown raw and averaged (was "User Cancelled": not worked out), and no PI, saved as cancelled (status 1) and so shown.
-            Assert.Equal({1.0, 1.0}, {CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 24)")), CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 56)"))})
-            Assert.Equal({"1.000", "1.000", "User Cancelled", "User Cancelled"}, ratios.ToArray)
+            ' Reopened from the test history (the viewer opens: a 60 s test has no 120th reading for the PI, which the viewer
+            ' reads, and that no longer keeps it shut): its 12 readings in the grid and on the chart, its voltage and section,
+            ' and its DA ratio (the 60 s reading over the 30 s one: 1, as saved), raw and averaged; no PI shown.
+            Assert.Equal(1.0, CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 24)")))
+            Assert.Equal({"1.000", "1.000", "", ""}, ratios.ToArray)
+            Assert.Equal({String.Join(",", Enumerable.Range(1, 12).Select(Function(i) 5 * i & "|2200.000")), String.Join(",", Enumerable.Repeat(2200, 12)), "500", "Stator"}, viewed.ToArray)
         End Using
     End Sub
 

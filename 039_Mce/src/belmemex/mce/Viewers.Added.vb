@@ -99,18 +99,26 @@ Partial Class PIData
             _testDataDS = MceTestDataLoader.Load(PdO, args)
             If _testDataDS Is Nothing OrElse Not _testDataDS.Tables.Contains("q_belmemex_test_scalar_data") Then Return False
             Me.Text = MultiLang.TranslateFormat(If(mode = 1, "Data History | {0} ({1} - {2})", "Test Results | {0} ({1} - {2})"), _testName, _assetName, _formatedDisDT)
-            SetPIDATextBoxes()
-            ' The saved readings (type 50) in the grid, over-range at the test's set-up voltage (71), and on the chart.
+            ' As PIDataForm: the saved readings (type 50) in the grid, over-range at the test's set-up voltage (71), and on the
+            ' chart, with that voltage and the section; then the DA ratio and PI, last, since the PI reads the 120th reading,
+            ' which a 60 s test has not: its throw is caught and the viewer still shown.
+            lblValVoltage.Text = MceTestDataLoader.SetupValue(_testDataDS, 71)
+            lblValMotSect.Text = MceTestDataLoader.SectionName(PdO, args)
             Dim readings As DataRow = _testDataDS.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = 50")(0)
-            DataGrid.DataSource = GetAlertAlarms(Nothing, _rawData, CInt(MceTestDataLoader.SetupValue(_testDataDS, 71)), readings("max_units"), readings("number_of_samples"))
+            DataGrid.DataSource = GetAlertAlarms(Nothing, MceTestDataLoader.RawValues(_testDataDS, 50), CInt(lblValVoltage.Text), readings("max_units"), readings("number_of_samples"))
             Dim graphing As New MCEGraphing With {.ui = UI, .pdo = PdO, .charting = _chartingObj}
-            graphing.GraphPIDAHistory(Chart, MceTestDataLoader.WithSingleRawData(_testDataDS), _testTypeId, CStr(UI.activeSelection.testhistory.belmemex_as_sect_name))
+            graphing.GraphPIDAHistory(Chart, MceTestDataLoader.WithSingleRawData(_testDataDS), _testTypeId, lblValMotSect.Text)
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
-            Return True
         Catch ex As Exception
             Debug.DisplayError(ex, "PIData.FormInitialize")
             Return False
         End Try
+        Try
+            SetPIDATextBoxes()
+        Catch ex As Exception
+            Debug.DisplayError(ex, "PIData.FormInitialize")
+        End Try
+        Return True
     End Function
 
     ''' <summary>The DA ratio and polarization index of the test, in their boxes.</summary>
