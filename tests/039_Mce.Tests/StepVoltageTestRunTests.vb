@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The step voltage test as a user runs it: the command of component "1" opens the step voltage test window in the
 ''' main window; Test raises the supply to the start voltage over MCERunNet and the P-series tester stand-in and reads
-''' the current every 2.5 s into the grid; Test again stops the run; closing the window saves the test through the
+''' the current every 5 s into the grid; Test again stops the run; closing the window saves the test through the
 ''' data layer over the SQL stand-in.
 ''' </summary>
 Public Class StepVoltageTestRunTests
@@ -47,7 +47,7 @@ Public Class StepVoltageTestRunTests
                     Assert.True(window.IsDisposed, "the window did not close")
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
-            ' Start 500 V (nameplate below 1000 V: 500 to 1000 by 125), read every 2.5 s: the stand-in's winding (2200 MΩ to
+            ' Start 500 V (nameplate below 1000 V: 500 to 1000 by 125), read every 5 s: the stand-in's winding (2200 MΩ to
             ' ground) draws 0.2273 µA; stopped after two readings.
             Assert.Equal({"500|0.2273", "500|0.2273"}, readings.ToArray)
             Assert.Equal({"User Stopped|User stopped test at 10 seconds.", "Save Test Data|Do you want to save the test data?", "Save Test Data|Step Voltage Save Completed"}, shown.Take(3).ToArray)

@@ -65,6 +65,7 @@ Partial Class StepVoltageTestForm
         _maxTests = steps * ReadingsPerStep
         ReDim _testResults(1, _maxTests - 1)
         _testsCompleted = 0
+        _betweenTest = 0
         _userStopTest = False
         CurrentVoltage = StartVoltage
         _charting.GraphStepVoltageBeginTest(ChartVoltage, _chartGroupPrmIndex, "StepVoltageTest", FinalVoltage, VoltageIncr, StartVoltage)
@@ -87,11 +88,14 @@ Partial Class StepVoltageTestForm
     End Sub
 
     ''' <summary>
-    ''' One reading (tmrTestTime): the current at the present voltage into the next grid row; after
-    ''' the readings of a step the voltage goes up one increment (SetNewStepUISO); past the final
-    ''' voltage, or on no answer, the run ends.
+    ''' One tick of tmrTestTime (2500 ms), counted in _betweenTest; every second tick a reading (a 5 s
+    ''' grid row): the current at the present voltage into the next grid row; after the readings of a
+    ''' step the voltage goes up one increment (SetNewStepUISO); past the final voltage, or on no
+    ''' answer, the run ends.
     ''' </summary>
     Private Sub ReadCurrent()
+        _betweenTest += 1
+        If _betweenTest Mod 2 = 1 Then Exit Sub
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         Dim quality As Short = 0
         Dim current As Single = 0
