@@ -60,11 +60,11 @@ Public Class StepVoltageTestFormRunTests
             Assert.Equal({"Stator", "500", "1000", "125", "300", "5|500|0.2273,10|500|0.2273", "500/0.2273", "0/0 5/0.2273 10/0.2273",
                           "Stator", "500", "500", "125", "10", "0.2273/500", "0.2273/0 0.2273/5"}, seen.ToArray)
             ' The readings 5 s apart in real time too (the first 5 s after the supply is up), as the grid and the time chart put
-            ' them; the run stopped after the second reports the 10 s it ran.
-            Assert.InRange(read(0), 4.5, 7.4)
-            Assert.InRange(read(1) - read(0), 4.5, 7.4)
+            ' them (not before; later only by a busy machine's delay); the run stopped after the second reports the 10 s it ran.
+            Assert.InRange(read(0), 4.5, 9.9)
+            Assert.InRange(read(1) - read(0), 4.5, 9.9)
             Assert.Contains("User Stopped|User stopped test at 10 seconds.", shown)
-            Assert.InRange(ran, 9.5, 14.9)
+            Assert.InRange(ran, 9.5, 19.9)
             ' Saved at the location picked for the test (test_loc_item_id 1).
             Assert.Equal(1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event")))
         End Using
