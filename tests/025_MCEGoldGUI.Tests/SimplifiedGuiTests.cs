@@ -99,8 +99,13 @@ namespace MCEGoldGUI.Tests
             try
             {
                 TestSelectionForm selection = OpenTestSelection(controller, view, techClass);
-                Button[] buttons = Find(selection, "buttonPanel").Controls.OfType<Button>().ToArray();
+                Control panel = Find(selection, "buttonPanel");
+                Button[] buttons = panel.Controls.OfType<Button>().ToArray();
                 Assert.Equal(testNames, buttons.Select(b => b.Text).ToArray());
+                // The buttons lie in their panel's sight (was 100 x 12: none showed); the set-up panel's empty label takes no room
+                // (was a 160 x 20 "Label", drawn over the set-up form's View Message).
+                Assert.All(buttons, b => Assert.True(panel.ClientRectangle.Contains(b.Bounds), b.Text + " " + b.Bounds));
+                Assert.Equal(0, Find(selection, "label1").Width);
 
                 for (int i = 0; i < buttons.Length; i++)
                 {
@@ -108,6 +113,11 @@ namespace MCEGoldGUI.Tests
                     Form shown = Find(selection, "testSetupPanel").Controls.OfType<Form>().First(f => f.Visible);
                     Assert.IsType(formTypes[i], shown);
                     Assert.Equal(((BelmemexAssetTechSummary)buttons[i].Tag).TestType, ((ITestSetupView)shown).TestSetup.TestType);
+                    // Its Start button in the form's sight (the form was 176 x 108), its placeholder picture blank: not opaque black.
+                    var start = (Button)Find(shown, "btnStart");
+                    Assert.True(shown.ClientRectangle.Contains(start.Bounds), start.Bounds.ToString());
+                    var image = (System.Drawing.Bitmap)start.ImageList.Images[start.ImageIndex];
+                    Assert.Equal(0, image.GetPixel(image.Width / 2, image.Height / 2).A);
                 }
             }
             finally
