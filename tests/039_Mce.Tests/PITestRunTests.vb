@@ -33,6 +33,7 @@ Public Class PITestRunTests
             Dim plotted As New List(Of String)
             Dim ratios As New List(Of String)
             Dim viewed As New List(Of String)
+            Dim window As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
@@ -50,6 +51,9 @@ Public Class PITestRunTests
                                          button.PerformClick()
                                      End Sub)
                     Assert.True(WaitFor(Function() CBool(Control(test, "testEnded")), 90), "the test did not end")
+                    For Each name In {"lblRawDataPI", "lblAveragedDataPi"}
+                        window.Add(CType(Control(test, name), Label).Text)
+                    Next
                     For r As Integer = 1 To 2
                         readings.Add(sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text)
                     Next
@@ -93,11 +97,15 @@ Public Class PITestRunTests
             Assert.Equal(1, CInt(program.Scalar("select test_loc_item_id from belmemex_test_event where asset_UUID = @asset", "@asset", New Guid(uuid))))
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
-            ' Reopened from the test history (the viewer opens: a 60 s test has no 120th reading for the PI, which the viewer
-            ' reads, and that no longer keeps it shut): its 12 readings in the grid and on the chart, its voltage and section,
-            ' and its DA ratio (the 60 s reading over the 30 s one: 1, as saved), raw and averaged; no PI shown.
+            ' Reopened from the test history: its 12 readings in the grid and on the chart, its voltage and section, and its DA
+            ' ratio (the 60 s reading over the 30 s one: 1, as saved), raw and averaged.
             Assert.Equal(1.0, CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 24)")))
-            Assert.Equal({"1.000", "1.000", "", ""}, ratios.ToArray)
+            ' Its PI (the 600 s reading over the 60 s one) not tested: none in the window, saved as status 3 (lc_status 1), and
+            ' so shown in the history and the viewer (was worked out as completed from the 120th reading it has not: 0).
+            Assert.Equal({"", ""}, window.ToArray)
+            Assert.Equal({3.0, 1.0}, {CDbl(program.Scalar("select data_value from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 56)")), CDbl(program.Scalar("select lc_status from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = 56)"))})
+            Assert.Equal({"1.00", "Not Tested"}, program.HistoryValues(uuid, 2))
+            Assert.Equal({"1.000", "1.000", "Not Tested", "Not Tested"}, ratios.ToArray)
             Assert.Equal({String.Join(",", Enumerable.Range(1, 12).Select(Function(i) 5 * i & "|2200.000")), String.Join(",", Enumerable.Repeat(2200, 12)), "500", "Stator"}, viewed.ToArray)
         End Using
     End Sub

@@ -127,9 +127,10 @@ Partial Class PITest
         End If
         ProgressBar1.Value = Math.Min(_testsCompleted, ProgressBar1.Maximum)
         If _testsCompleted >= _maxTests Then
-            PIDataStatus = DataStatus.CompletedTest
+            ' The PI is the 120th reading (600 s) over the 12th: a 60 s run has not tested it (status 3, left incomplete).
+            PIDataStatus = If(_testsCompleted >= 120, DataStatus.CompletedTest, DataStatus.NotTested)
             DADataStatus = DataStatus.CompletedTest
-            PILCStatus = DataLCStatus.Complete
+            PILCStatus = If(_testsCompleted >= 120, DataLCStatus.Complete, DataLCStatus.Incomplete)
             DALCStatus = DataLCStatus.Complete
             tmrTestTime.Stop()
             EndTest()

@@ -103,9 +103,10 @@ Partial Class PITestForm
         End If
         ProgressBar1.Value = Math.Min(TestsCompleted, ProgressBar1.Maximum)
         If TestsCompleted >= MaxTests Then
-            PIDataStatus = DataStatus.CompletedTest
+            ' The PI is the 120th reading (600 s) over the 12th: a 60 s run has not tested it (status 3, left incomplete).
+            PIDataStatus = If(TestsCompleted >= 120, DataStatus.CompletedTest, DataStatus.NotTested)
             DADataStatus = DataStatus.CompletedTest
-            PILCStatus = DataLCStatus.Complete
+            PILCStatus = If(TestsCompleted >= 120, DataLCStatus.Complete, DataLCStatus.Incomplete)
             DALCStatus = DataLCStatus.Complete
             tmrTestTime.Stop()
             EndTest()

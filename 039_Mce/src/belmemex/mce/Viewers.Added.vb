@@ -101,7 +101,7 @@ Partial Class PIData
             Me.Text = MultiLang.TranslateFormat(If(mode = 1, "Data History | {0} ({1} - {2})", "Test Results | {0} ({1} - {2})"), _testName, _assetName, _formatedDisDT)
             ' As PIDataForm: the saved readings (type 50) in the grid, over-range at the test's set-up voltage (71), and on the
             ' chart, with that voltage and the section; then the DA ratio and PI, last, since the PI reads the 120th reading,
-            ' which a 60 s test has not: its throw is caught and the viewer still shown.
+            ' which a PI saved as completed without it has not: its throw is caught and the viewer still shown.
             lblValVoltage.Text = MceTestDataLoader.SetupValue(_testDataDS, 71)
             lblValMotSect.Text = MceTestDataLoader.SectionName(PdO, args)
             Dim readings As DataRow = _testDataDS.Tables("q_belmemex_test_raw_data").Select("belmemex_mloc_type_id = 50")(0)
