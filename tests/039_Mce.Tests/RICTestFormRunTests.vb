@@ -28,14 +28,20 @@ Public Class RICTestFormRunTests
                     program.Part.Form.Show()
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
-                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
-                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
-                    For Each name In {"lblValRes12", "lblValRes13", "lblValRes23"}
+                    For press As Integer = 1 To 3
+                        CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    Next
+                    For Each name In {"lblValMotSect", "lblValRes12", "lblValRes13", "lblValRes23", "lblValAverage", "lblValStd", "lblValDevFact"}
                         seen.Add(CType(ProgramFixture.Member(window, name), Label).Text)
                     Next
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    For r As Integer = 0 To 2
+                    For r As Integer = 0 To 3
                         seen.Add(String.Join("|", Enumerable.Range(0, 5).Select(Function(c) sheet.Cells(r, c).Text)))
+                    Next
+                    ' The points of the positions read: the inductance chart's 1-2, 1-3, 2-3 (its first three series), the imbalance chart's.
+                    For Each curve In {"ChartInductance|0", "ChartInductance|1", "ChartInductance|2", "ChartImbalance|0"}.Select(Function(c) c.Split("|"c))
+                        Dim series = CType(ProgramFixture.Member(window, curve(0)), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList(CInt(curve(1)))
+                        seen.Add(series.Label & "|" & String.Join(",", series.Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
                     window.Close()
                     ' Reopened in the simplified viewer: the resistances saved and each curve with its chart label and the legend's
@@ -46,7 +52,7 @@ Public Class RICTestFormRunTests
                     Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
                     Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     Dim keys = CType(ProgramFixture.Member(viewer, "ChartLegend"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
-                    For Each name In {"lblValRes12", "lblValRes13", "lblValRes23"}
+                    For Each name In {"lblValAverage", "lblValStd", "lblValDevFact", "lblValRes12", "lblValRes13", "lblValRes23"}
                         viewed.Add(CType(ProgramFixture.Member(viewer, name), Label).Text)
                     Next
                     For p As Integer = 0 To 2
@@ -64,20 +70,25 @@ Public Class RICTestFormRunTests
                     viewer.Dispose()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
-            ' The stand-in's winding: 1.25 ohm x (1 + 0.004 x (pair - 1)) for the pairs 12, 13, 23; the inductances 1-2,
-            ' 1-3, 2-3 of the positions 0° and 5° and their imbalance (as in RICTestRunTests), each in its row (were a row
-            ' below); 10° waits for its press.
-            Assert.Equal({"1.305", "1.310", "1.360", "0.0|17.323|17.420|18.395|3.88", "5.0|17.323|17.420|18.395|3.88", "10.0||||"}, seen.ToArray)
+            ' The section tested (was empty); the stand-in's winding: 1.25 ohm x (1 + 0.004 x (pair - 1)) for the pairs 12, 13, 23;
+            ' the results of the three positions as in RICTestRunTests (average 17.713, deviation 0.484, factor 48.424; were
+            ' empty); the inductances of the positions 0°, 5° and 10° and their imbalance, each in its row, 1-2 under
+            ' "Ind. 1-2", 2-3 under "Ind. 2-3" and 1-3 under "Ind. 3-1" (1-3 and 2-3 were swapped); 15° waits for its press;
+            ' each position's points on the charts (were none).
+            Assert.Equal({"Stator", "1.305", "1.310", "1.360", "17.713", "0.484", "48.424",
+                          "0.0|17.323|18.395|17.420|3.88", "5.0|17.323|18.395|17.420|3.88", "10.0|17.323|18.395|17.420|3.88", "15.0||||",
+                          "Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|18.395,18.395,18.395", "% Imbal.|3.877,3.877,3.877"}, seen.ToArray)
             Assert.Equal({"Save Test Data|Do you want to save test data?", "Save Completed|Save Completed"}, shown.Take(2).ToArray)
-            ' The resistances saved as the test's results.
-            Dim saved = {29, 117, 118}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
-            Assert.Equal({"1.305", "1.310", "1.360"}, saved)
+            ' The resistances, the deviation factor (type 25) and the average inductance (type 7) saved as the test's results
+            ' (the last two were 0).
+            Dim saved = {29, 117, 118, 25, 7}.Select(Function(id) CDbl(program.Scalar("select m.data_value from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id)).ToString("F3")).ToArray
+            Assert.Equal({"1.305", "1.310", "1.360", "48.424", "17.713"}, saved)
             ' Saved at the location picked (item 1; was 0) and listed there in the history.
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 4))
-            ' The viewer: the resistances saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the two positions,
-            ' each under its own label in the legend; each phase checked as opened, 1-3 unchecked hides its curve and takes it
-            ' off the legend.
-            Assert.Equal({"1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395",
+            ' The viewer: the average, deviation and deviation factor and the resistances saved (two decimals) and the curves
+            ' of the phases 1-2, 1-3, 2-3 at the three positions, each under its own label in the legend; each phase checked
+            ' as opened, 1-3 unchecked hides its curve and takes it off the legend.
+            Assert.Equal({"17.71", "0.48", "48.42", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395,18.395",
                           "True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, viewed.ToArray)
         End Using
     End Sub

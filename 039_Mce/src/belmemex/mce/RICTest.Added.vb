@@ -21,6 +21,7 @@ Partial Class RICTest
             _belmemexAssetSectionId = .test.belmemex_as_sect_id
             _belmemexTechClassName = .test.belmemex_class_name
             _testTypeId = .test.test_type_id
+            lblValMotSect.Text = .test.belmemex_as_sect_name
         End With
         _displayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         _GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, _testTypeId)
@@ -28,6 +29,8 @@ Partial Class RICTest
         If test_setup IsNot Nothing Then _testLocItemID = StandardTest.TestLocationFromTestSetup(test_setup, _belmemexAssetSectionId, _testTypeId)
         ClsUtil.GetCalValues(AssemblyLocation, _calValue, UI.ActiveSelection.hardWare.ZNumber)
         _overRangeDataSet = PdO.getMlocOverRangeList()
+        ' The results' measurement types (as the save stores them) and decimals (the formatter's default).
+        _belmemexMlocTypeIDDevFact = 25 : _belmemexMlocTypeIDAveInd = 7 : _deviationFactorDP = 3 : _averageDP = 3
         If _RIC <= 0 Then _RIC = 90
         If _deg <= 0 Then _deg = 5
         _defRICIncrement = Format(_deg, "#0.00")
@@ -46,7 +49,7 @@ Partial Class RICTest
     ''' <summary>
     ''' Powers the tester on and reads the phase-to-phase resistances at the first reading, then reads the rotor position of the selected row: the inductances 1-2, 1-3 and 2-3
     ''' (CaptureIndPhToPh at the test frequency) and their imbalance, into the row and the charts,
-    ''' then moves to the next position; at the last one EndTest asks whether to go on to 360°.
+    ''' and the results of the positions tested, then moves to the next position; at the last one EndTest asks whether to go on to 360°.
     ''' </summary>
     Private Sub RunTest()
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
@@ -96,6 +99,9 @@ Partial Class RICTest
                 ChartInductance.ChartGroups(_chGroup_Prm).ChartData.SeriesList(p).Y(_testRow) = _phaseTestValues(p, _testRow)
             Next
             ChartImbalance.ChartGroups(_chGroup_Prm).ChartData.SeriesList(0).Y(_testRow) = _phaseTestValues(3, _testRow)
+            ' The results of the positions tested so far (average, deviation, deviation factor, LIR/eccentricity), which the
+            ' save stores: worked out after each position, before the end of the test's question.
+            LocalLIREccenCheck()
             If _testRow >= _maxRow - 1 Then
                 EndTest()
             Else

@@ -11,6 +11,7 @@ Partial Class RICTestForm
         AssetName = UI.activeSelection.asset.name
         AgentName = UI.activeSelection.agent.agent_name
         BelmemexAssetSectionId = UI.activeSelection.test.belmemex_as_sect_id
+        lblValMotSect.Text = UI.activeSelection.test.belmemex_as_sect_name
         TestTypeId = ZenroLin.BelmemexTestTypes.RIC
         DisplayDateTime = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(Now.ToUniversalTime)
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
@@ -18,6 +19,8 @@ Partial Class RICTestForm
         TestLocID = StandardTest.TestLocationFromTestSetup(testSetup.TestSetupDS, BelmemexAssetSectionId, TestTypeId)
         ClsUtil.GetCalValues(ASsemblyLocation, CalValue, UI.ActiveSelection.hardWare.ZNumber)
         OverRangeDataSet = pdo.getMlocOverRangeList()
+        ' The results' measurement types (as the save stores them) and decimals.
+        belmemex_mloc_type_idDevFact = 25 : belmemex_mloc_type_idAveInd = 7 : DeviationFactorDP = DEFAULT_RESOLUTION : AverageDP = DEFAULT_RESOLUTION
         If RIC <= 0 Then RIC = 90
         If deg <= 0 Then deg = 5
         DefRICIncrement = deg
@@ -30,7 +33,7 @@ Partial Class RICTestForm
         If UI.runningInSimplified Then AddInitialSimplifiedControls()
     End Sub
 
-    ''' <summary>Powers the tester on and reads the phase-to-phase resistances at the first press, then the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance) and moves on.</summary>
+    ''' <summary>Powers the tester on and reads the phase-to-phase resistances at the first press, then the rotor position of the selected row (inductances 1-2, 1-3, 2-3 and their imbalance, into the row and the charts) and the results of the positions tested, and moves on.</summary>
     Private Sub RunTest()
         Dim isPractice As Boolean = UI.ActiveSelection.isPractice
         InTest = True
@@ -57,6 +60,8 @@ Partial Class RICTestForm
                 lblValRes12.Text = ResisPH12.ToString("F3") : lblValRes13.Text = ResisPH13.ToString("F3") : lblValRes23.Text = ResisPH23.ToString("F3")
                 FirstTest = False
             End If
+            ' The grid's columns: Ind. 1-2, Ind. 2-3, Ind. 3-1.
+            Dim columns() As Integer = {1, 3, 2}
             For p As Integer = 0 To 2
                 Dim value As Single = 0
                 Dim quality As Short = 0
@@ -67,12 +72,18 @@ Partial Class RICTestForm
                     Exit Sub
                 End If
                 TestValues(p, TestRow) = value
-                DataGrid.ActiveSheet.Cells(TestRow, p + 1).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
+                DataGrid.ActiveSheet.Cells(TestRow, columns(p)).Text = ResolutionFormatter.FormatValueForResolution(value, RICTestInductanceMlocTypeId.PhaseOneToTwo, 3)
             Next
             TestValues(3, TestRow) = ClsCalc.calc_imbalance(TestValues(0, TestRow), TestValues(1, TestRow), TestValues(2, TestRow))
             DataGrid.ActiveSheet.Cells(TestRow, 4).Text = TestValues(3, TestRow).ToString("F2")
             Tested(TestRow) = True
             TestsCompleted += 1
+            For p As Integer = 0 To 2
+                ChartInductance.ChartGroups(ChGroup_Prm).ChartData.SeriesList(p).Y(TestRow) = TestValues(p, TestRow)
+            Next
+            ChartImbalance.ChartGroups(ChGroup_Prm).ChartData.SeriesList(0).Y(TestRow) = TestValues(3, TestRow)
+            ' The results of the positions tested so far, which the save stores (as RICTest).
+            LocalLIREccenCheck()
             If TestRow >= MaxRow - 1 Then
                 EndTest()
             Else
