@@ -62,8 +62,7 @@ Public Class BarToBarTestFormRunTests
             Assert.Equal(12.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 4063")))
             Assert.Equal(2, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data where raw_data is not null")))
             ' Reopened in the simplified viewer (component "1"'s data display of the test, as the simplified test history asks,
-            ' with the section picked there): the section and span tested, the bars read.
-            program.Part.Form.activeSelection.testhistory.belmemex_as_sect_name = "Armature"
+            ' by section id): the section (its name among the asset's sections) and span tested, the bars read.
             Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, uuid),
                 .SectionType = ZenroLin.BelmemexSectionType.Armature, .TestType = ZenroLin.BelmemexTestTypes.BAR_TO_BAR,
                 .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}

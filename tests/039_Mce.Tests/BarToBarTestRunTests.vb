@@ -59,7 +59,6 @@ Public Class BarToBarTestRunTests
                     history.asset_org_site = MceProgram.SiteCode
                     history.asset_UUID = uuid
                     history.belmemex_as_sect_id = "4"
-                    history.belmemex_as_sect_name = "Armature"
                     history.test_type_id = 1
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 1)
                     program.Part.Component.methodInterface("showbartobardata", Nothing)

@@ -253,14 +253,16 @@ Public Class StandardTestRunTests
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
                     Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 50), "the test did not end")
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
-                    readings.AddRange(Enumerable.Range(3, 3).Select(Function(r) sheet.Cells(r, 1).Text & If(sheet.Rows(r).BackColor.ToArgb = Drawing.Color.Red.ToArgb, " Red", "")))
+                    readings.AddRange(Enumerable.Range(0, sheet.RowCount).Select(Function(r) sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text & "|" & sheet.Cells(r, 2).Text & If(sheet.Rows(r).BackColor.ToArgb = Drawing.Color.Red.ToArgb, " Red", "")))
                     CObj(window).CloseFormStackable()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.No, DialogResult.OK))
             Assert.Equal("Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?", shown(1))
-            ' Capacitance A1 to ground, resistance and inductance A1 to A2 (as the classic DC test reads them), the resistance
-            ' in the red of its alarm (set to 1 through Warning Settings).
-            Assert.Equal({"24.500", "1.305 Red", "17.323"}, readings.ToArray)
+            ' The armature's rows as the classic DC test shows them (were unlabelled, 22 rows, lead A1 "Not Tested" and the
+            ' resistance to ground's row empty): leads, capacitance A1 to ground, resistance and inductance A1 to A2, the
+            ' resistance in the red of its alarm (set to 1 through Warning Settings), leads again, resistance to ground.
+            Assert.Equal({"Lead Res. A1|PASSED|", "Lead Res. A2|PASSED|", "Lead Res. Gnd|PASSED|", "Cap. A1 to Gnd|24.500|pF", "Res. A1 to A2|1.305|ohms Red",
+                          "Ind. A1 to A2|17.323|mH", "Lead Res. A1|PASSED|", "Lead Res. A2|PASSED|", "Lead Res. Gnd|PASSED|", "Res. A1 to Gnd|Not Tested|Mohm"}, readings.ToArray)
         End Using
     End Sub
 

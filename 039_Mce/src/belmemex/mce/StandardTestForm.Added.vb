@@ -34,6 +34,13 @@ Partial Public Class StandardTestForm
             _belmemexAssetSectionName = selection.test.belmemex_as_sect_name
             _belmemexTechClassName = selection.test.belmemex_class_name
             _testTypeId = selection.test.test_type_id
+            ' The section's type by its id, as StandardTest.GetMotorSectionType takes it: FillOutDataGrid lays out the DC rows by it.
+            Select Case _belmemexAssetSectionId
+                Case 4, 20 : _sectionType = MotorSectionType.DCArmature
+                Case 5, 21 : _sectionType = MotorSectionType.DCField
+                Case 25, 26 : _sectionType = MotorSectionType.DCSeries
+                Case 27, 28 : _sectionType = MotorSectionType.DCInterpoles
+            End Select
             _doAutoTest = auto_button OrElse _testTypeId = ZenroLin.BelmemexTestTypes.AUTO
 
             Dim startTime As Date = Now.ToUniversalTime

@@ -272,10 +272,10 @@ Partial Class BarToBarData
             ' The chart laid out from the first to the last bar read, as the history graph does (MCEGraphing.GraphBarToBarHistory).
             charting.GraphBarToBar_InitTest(Chart, ChGroup_Prm)
             If bars.Length > 0 Then charting.GraphBarToBar_BeginTest(Chart, ChGroup_Prm, CInt(bars(bars.Length - 1)), bars(0))
-            ' The test's span and the section tested (as the test history names it) beside the chart.
+            ' The test's span and the section tested (by the test's section id among the asset's sections) beside the chart.
             Dim span As Integer = MceTestDataLoader.Span(_testData)
             lblValSpan.Text = CStr(span)
-            lblValMotSect.Text = CStr(UI.activeSelection.testhistory.belmemex_as_sect_name)
+            lblValMotSect.Text = MceTestDataLoader.SectionName(PdO, args)
             FillOutDataGrid(span, Math.Min(bars.Length, resistances.Length), bars, resistances)
             ConditionCodeControl1.Initialize(References, References.ActiveAsset, Nothing)
             Return True
@@ -304,10 +304,10 @@ Partial Public Class BarToBarDataForm
             charting = references.UI.getComponentRef("Charting")
             charting.GraphBarToBar_InitTest(Chart, ChGroup_Prm)
             If bars.Length > 0 Then charting.GraphBarToBar_BeginTest(Chart, ChGroup_Prm, CInt(bars(bars.Length - 1)), bars(0))
-            ' The test's span and the section tested (as the test history names it) beside the chart.
+            ' The test's span and the section tested (by the test's section id among the asset's sections) beside the chart.
             Dim span As Integer = MceTestDataLoader.Span(testData)
             lblValSpan.Text = CStr(span)
-            lblValMotSect.Text = CStr(references.UI.activeSelection.testhistory.belmemex_as_sect_name)
+            lblValMotSect.Text = MceTestDataLoader.SectionName(references.Pdo, selectedTest)
             FillOutDataGrid(span, Math.Min(bars.Length, resistances.Length), bars, resistances)
         Catch ex As Exception
             Debug.DisplayError(ex, "BarToBarDataForm.FormInitialize")
