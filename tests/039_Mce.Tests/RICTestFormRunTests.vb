@@ -52,7 +52,7 @@ Public Class RICTestFormRunTests
                     Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
                     Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     Dim keys = CType(ProgramFixture.Member(viewer, "ChartLegend"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
-                    For Each name In {"lblValAverage", "lblValStd", "lblValDevFact", "lblValRes12", "lblValRes13", "lblValRes23"}
+                    For Each name In {"lblValMotSect", "lblValAverage", "lblValStd", "lblValDevFact", "lblValRes12", "lblValRes13", "lblValRes23"}
                         viewed.Add(CType(ProgramFixture.Member(viewer, name), Label).Text)
                     Next
                     For p As Integer = 0 To 2
@@ -85,10 +85,10 @@ Public Class RICTestFormRunTests
             Assert.Equal({"1.305", "1.310", "1.360", "48.424", "17.713"}, saved)
             ' Saved at the location picked (item 1; was 0) and listed there in the history.
             Assert.Equal({"Motor Control Center"}, program.HistoryLocations(uuid, 4))
-            ' The viewer: the average, deviation and deviation factor and the resistances saved (two decimals) and the curves
-            ' of the phases 1-2, 1-3, 2-3 at the three positions, each under its own label in the legend; each phase checked
-            ' as opened, 1-3 unchecked hides its curve and takes it off the legend.
-            Assert.Equal({"17.71", "0.48", "48.42", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395,18.395",
+            ' The viewer: the section tested (was empty), the average, deviation and deviation factor and the resistances saved
+            ' (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the three positions, each under its own label in the
+            ' legend; each phase checked as opened, 1-3 unchecked hides its curve and takes it off the legend.
+            Assert.Equal({"Stator", "17.71", "0.48", "48.42", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395,18.395",
                           "True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, viewed.ToArray)
         End Using
     End Sub

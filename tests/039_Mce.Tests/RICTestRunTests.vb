@@ -56,7 +56,7 @@ Public Class RICTestRunTests
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 4)
                     program.Part.Component.methodInterface("showricdata", Nothing)
                     Dim viewer As Form = program.Part.Form.MdiChildren.Single(Function(f) f.GetType.Name = "RICData")
-                    For Each name In {"lblValIncr", "lblValFreq", "lblValAverage", "lblValStd", "lblValDevFact", "lblValRes12", "lblValRes13", "lblValRes23"}
+                    For Each name In {"lblValMotSect", "lblValIncr", "lblValFreq", "lblValAverage", "lblValStd", "lblValDevFact", "lblValRes12", "lblValRes13", "lblValRes23"}
                         viewed.Add(CType(Control(viewer, name), Label).Text)
                     Next
                     ' Each curve with its label, and the legend's label of that curve (the legend beside the charts).
@@ -99,11 +99,12 @@ Public Class RICTestRunTests
             ' were 0).
             Dim saved = Function(id As Integer, column As String) CDbl(program.Scalar("select m." & column & " from mevent_num_data m join meas_location l on l.UUID = m.meas_loc_UUID where l.lc_belmemex_mloc_id = @id", "@id", id))
             Assert.Equal({"48.42|0", "17.71|0"}, {25, 7}.Select(Function(id) saved(id, "data_value").ToString("F2") & "|" & saved(id, "lc_status")).ToArray)
-            ' Reopened from the test history: the increment and frequency saved, the average inductance, the deviation of the
+            ' Reopened from the test history by the test's identity: the section tested (was empty: the viewer took the name the
+            ' history's selection had, here none), the increment and frequency saved, the average inductance, the deviation of the
             ' nine readings and the deviation factor (two decimals; the average and the factor were 0.00), the resistances
             ' 1-2, 1-3, 2-3 saved (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the three positions, each under
             ' its own label in the legend, and the motor's nameplate.
-            Assert.Equal({"5.00", "1200", "17.71", "0.48", "48.42", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395,18.395",
+            Assert.Equal({"Stator", "5.00", "1200", "17.71", "0.48", "48.42", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395,18.395",
                       "Horsepower=50 HP", "Voltage=460 V", "Full Load Amps=60 A"}, viewed.ToArray)
             ' Each phase shown and checked as opened; 1-3 unchecked hides its curve (the axes kept) and takes it off the legend.
             Assert.Equal({"True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, toggled.ToArray)

@@ -54,7 +54,7 @@ Partial Class RICData
         _assetSiteId = args.Selection.AssetOrgSite
         _assetUUID = args.Selection.AssetUUID
         _belmemexAssetSectionId = CInt(args.SectionType)
-        _belmemexAssetSectionName = CStr(UI.activeSelection.testhistory.belmemex_as_sect_name)
+        _belmemexAssetSectionName = MceTestDataLoader.SectionName(PdO, args)
         _testTypeId = CInt(args.TestType)
         _testName = CStr(UI.activeSelection.testhistory.test_name)
         _assetName = CStr(UI.activeSelection.asset.name)
@@ -129,6 +129,7 @@ Partial Class RICDataForm
         _assetSiteId = selectedTest.Selection.AssetOrgSite
         _assetUUID = selectedTest.Selection.AssetUUID
         _belmemexAssetSectionId = CInt(selectedTest.SectionType)
+        _belmemexAssetSectionName = MceTestDataLoader.SectionName(references.Pdo, selectedTest)
         _testTypeId = CInt(selectedTest.TestType)
         _formatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(selectedTest.TestDate)
         _charting = UI.getComponentRef("Charting")
