@@ -69,6 +69,10 @@ Public Class AutoTestRunTests
             Assert.Equal(1.305, CDbl(program.Scalar("select n.data_value from mevent_num_data n inner join meas_location l on n.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 29")), 3)
             Assert.Equal(500.0, CDbl(program.Scalar("select data_value from belmemex_test_event_num_data where belmemex_mloc_id = 71 and test_type_id = 2")))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.lc_belmemex_mloc_id = 1050 and r.raw_data is not null")))
+            ' Stopped at 5 s, its DA ratio (type 24, the 12th reading over the 6th) and PI (56, the 120th over the 12th) not
+            ' reached: saved as cancelled (status 1, lc_status 1) and so listed in the history (were saved as completed, NaN).
+            Assert.Equal({"1|1", "1|1"}, {24, 56}.Select(Function(mloc) String.Join("|", {"data_value", "lc_status"}.Select(Function(column) CStr(program.Scalar("select " & column & " from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = " & mloc & ")"))))).ToArray)
+            Assert.Equal({"User Cancelled", "User Cancelled"}, program.HistoryValues(uuid, 2))
         End Using
     End Sub
 

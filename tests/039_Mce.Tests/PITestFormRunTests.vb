@@ -27,11 +27,13 @@ Public Class PITestFormRunTests
             Dim readings As New List(Of String)
             Dim plotted As New List(Of String)
             Dim viewed As New List(Of String)
+            Dim section As String = Nothing
             MessageBoxAnswerer.Run(
                 Sub()
                     program.Part.Form.Show()
                     Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
                     window.Show()
+                    section = CType(ProgramFixture.Member(window, "lblValMotSect"), Label).Text
                     Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     CType(ProgramFixture.Member(window, "cboTestLength"), ComboBox).SelectedIndex = 0
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
@@ -69,6 +71,8 @@ Public Class PITestFormRunTests
                     viewer.Dispose()
                 End Sub,
                 Function(caption, text) If(text.StartsWith("Do you want to save"), DialogResult.Yes, If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK)))
+            ' The window names the section tested in its Motor Section box (was empty).
+            Assert.Equal("Stator", section)
             ' 500 V on the stand-in's winding (2200 MΩ to ground), read at 5 and 10 s, in the grid and on the chart.
             Assert.Equal({"5|2200.000", "10|2200.000"}, readings.ToArray)
             Assert.Equal({"0|5|2200", "0|10|2200", "1|5|2200", "1|10|2200"}, plotted.ToArray)

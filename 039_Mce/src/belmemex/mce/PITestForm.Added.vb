@@ -18,6 +18,7 @@ Partial Class PITestForm
         AgentName = UI.activeSelection.agent.agent_name
         AssetLocation = UI.activeSelection.asset.asset_location
         BelmemexAssetSectionId = CurrentTestSetup.BelmemexAsSectID
+        lblValMotSect.Text = UI.activeSelection.test.belmemex_as_sect_name
         TestTypeId = ZenroLin.BelmemexTestTypes.PI
         GMTDateTime = General.convertTestDateTime(Now.ToUniversalTime, TestTypeId)
         SetVoltageSelections(CurrentTestSetup.TestSetupDS)

@@ -80,8 +80,11 @@ Partial Class StandardTest
         _PIAvgCount = 0
         _PIAvgStarted = False
         _PIMCENotRespond = False
-        _PIDataStatus = DataStatus.CompletedTest
-        _DADataStatus = DataStatus.CompletedTest
+        ' A run counts as cancelled and incomplete until its readings are in (as PITest's RunTest).
+        _PIDataStatus = DataStatus.UserCancelledTest
+        _DADataStatus = DataStatus.UserCancelledTest
+        _PILCStatus = DataLCStatus.Incomplete
+        _DALCStatus = DataLCStatus.Incomplete
         _resCorrLoc = _rtgDisplayRowIndex
 
         AddToTestText("")
@@ -138,9 +141,18 @@ Partial Class StandardTest
         _PITestResults(0, _testsCompleted) = reading
         PiDaAveraging()
         _testsCompleted += 1
+        ' The DA part is complete at the 12th reading (60 s): its ratio is worked out then, and EndTest keeps it (as PITest's).
+        If _testsCompleted = 12 Then
+            _DADataStatus = DataStatus.CompletedTest
+            _DALCStatus = DataLCStatus.Complete
+            CalcDARatio()
+        End If
         ProgressBar1.Value = Math.Min(_testsCompleted, ProgressBar1.Maximum)
         lblTestProgress.Text = MultiLang.TranslateFormat("Read Resistance For {0} seconds", _testsCompleted * 5)
         If _testsCompleted >= _PImaxTests Then
+            ' The PI is the 120th reading (600 s) over the 12th: a shorter run has not tested it (status 3, left incomplete).
+            _PIDataStatus = If(_testsCompleted >= 120, DataStatus.CompletedTest, DataStatus.NotTested)
+            _PILCStatus = If(_testsCompleted >= 120, DataLCStatus.Complete, DataLCStatus.Incomplete)
             tmrTestTime.Stop()
             EndTest()
         End If
