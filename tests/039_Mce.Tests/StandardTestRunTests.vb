@@ -319,6 +319,43 @@ Public Class StandardTestRunTests
     End Sub
 
     <Fact>
+    Public Sub SimplifiedACStandardTest_OfAPIChargeTime_StoppedInItsPI_SavesItsDAAndPIAsCancelled()
+        Using program As New MceProgram
+            ' The AC standard test on a motor whose resistance to ground charges for 300 s (set-up 17, as entered): its
+            ' resistance to ground is a PI run; component "1"'s data capture for the data layer's set-up.
+            Dim uuid = program.SelectNewAsset("Motor 6", 1, 5)
+            program.Exec("update ts_asset_num_data set data_value = 300 where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id = 5 and ts_nc_id = 17)", "@asset", New Guid(uuid))
+            Dim setup As New ZenroLin.Mce.Test.ACStandardTestSetup(program.Pdl.getTestSetupDatasetByAsset(MceProgram.SiteCode, uuid), ZenroLin.BelmemexSectionType.Stator, 1, 1)
+            Dim rows As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    Dim window As Form = CType(program.Part.Component.ShowDataCapture(setup), Form)
+                    window.Show()
+                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    ' The PI's first reading (5 s), then Stop, then Save.
+                    Dim readings = window.GetType.GetField("_TestsCompleted", BindingFlags.NonPublic Or BindingFlags.Static)
+                    Assert.True(WaitFor(Function() CInt(readings.GetValue(Nothing)) >= 1, 60), "the PI did not start")
+                    CType(ProgramFixture.Member(window, "ButtonStop"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 30), "the test did not end")
+                    Dim sheet = CType(ProgramFixture.Member(window, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
+                    rows = {0, 17}.Select(Function(r) sheet.Cells(r, 0).Text & "|" & sheet.Cells(r, 1).Text).ToArray
+                    CType(ProgramFixture.Member(window, "btnSave"), Button).PerformClick()
+                    CObj(window).CloseFormStackable()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Do you want to compose"), DialogResult.No, DialogResult.OK))
+            Assert.Equal("User Stopped|User stopped test at 5 seconds", shown(1))
+            ' Stopped before the resistance to ground's reading (the PI's 60th, at 300 s): its row untested, the first lead's
+            ' row left as checked (the stop wrote "Not Tested" over it: the run took row 0 for its row).
+            Assert.Equal({"Lead Res. Ph 1|PASSED", "Res. Ph 1 to Gnd|Not Tested"}, rows)
+            ' Its DA ratio (type 24) and PI (56) not reached: saved as cancelled (status 1, lc_status 1) and so listed in the
+            ' history (were saved as completed, NaN).
+            Assert.Equal({"1|1", "1|1"}, {24, 56}.Select(Function(mloc) String.Join("|", {"data_value", "lc_status"}.Select(Function(column) CStr(program.Scalar("select " & column & " from mevent_num_data where meas_loc_UUID in (select UUID from meas_location where lc_belmemex_mloc_id = " & mloc & ")"))))).ToArray)
+            Assert.Equal({"User Cancelled", "User Cancelled"}, program.HistoryValues(uuid, 2))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StandardTest_WithTheTesterOff_TellsTheUser_AndShowsNoReading()
         Using program As New MceProgram
             program.SelectNewAsset("Motor 2", 1, 5)

@@ -115,7 +115,7 @@ Partial Class StandardTest
     ''' <summary>
     ''' One PI reading (tmrTestTime): the resistance is kept as raw sample (row 0) and smoothed
     ''' (row 1, PiDaAveraging). The run ends when all readings are in, the user stops or the tester
-    ''' does not answer; EndTest then works out DA and PI.
+    ''' does not answer; EndTest then works out the PI (and the DA when the 12th reading is not in).
     ''' </summary>
     Private Sub ReadResistance()
         If _userStopTest OrElse _testsCompleted >= _PImaxTests Then
@@ -146,6 +146,15 @@ Partial Class StandardTest
             _DADataStatus = DataStatus.CompletedTest
             _DALCStatus = DataLCStatus.Complete
             CalcDARatio()
+        End If
+        ' The reading at the charge time (_testForHVReading: 60 s in the auto test) is the resistance to ground, shown in its
+        ' row as the RTG's end shows it (ReadResistanceToGroundTestingFinished); EndTest marks it untested only before then.
+        If _testsCompleted - 1 = _testForHVReading Then
+            Dim displayText As String = ""
+            _resToGroundMegResults = reading
+            CheckValue(_resDataStatus, _belmemexMlocOverID_Res, _belmemexMlocTypeID_Res, _resToGroundMegResults, 0, False, _selectedVoltage, True, displayText, 0, GetBelmemexTechTypeId.ForPhaseToGround)
+            AddToTestText(MultiLang.Translate("Measured Resistance = ") & displayText)
+            GetResCorrected(_resCorrLoc)
         End If
         ProgressBar1.Value = Math.Min(_testsCompleted, ProgressBar1.Maximum)
         lblTestProgress.Text = MultiLang.TranslateFormat("Read Resistance For {0} seconds", _testsCompleted * 5)

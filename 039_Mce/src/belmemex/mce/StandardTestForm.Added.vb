@@ -105,9 +105,11 @@ Partial Public Class StandardTestForm
         _PIAvgCount = 0
         _PIAvgStarted = False
         _PIMCENotRespond = False
-        _PIDataStatus = DataStatus.CompletedTest
-        _DADataStatus = DataStatus.CompletedTest
-        _resCorrLoc = _rtgDisplayRowIndex
+        ' A run counts as cancelled and incomplete until its readings are in (as StandardTest's PITest).
+        _PIDataStatus = DataStatus.UserCancelledTest
+        _DADataStatus = DataStatus.UserCancelledTest
+        _PILCStatus = DataLCStatus.Incomplete
+        _DALCStatus = DataLCStatus.Incomplete
         AddToTestText(MultiLang.Translate("Polarization Index Test"))
         If Not IsPractice Then
             Dim quality As Short = 0
@@ -128,7 +130,7 @@ Partial Public Class StandardTestForm
         tmrTestTime.Start()
     End Sub
 
-    ''' <summary>One PI reading (tmrTestTime), kept raw (row 0) and smoothed (row 1); EndTest works out DA and PI at the end.</summary>
+    ''' <summary>One PI reading (tmrTestTime), kept raw (row 0) and smoothed (row 1); EndTest works out the PI (and the DA short of 12) at the end.</summary>
     Private Sub ReadResistance()
         If _userStopTest OrElse _TestsCompleted >= _MaxTests Then
             tmrTestTime.Stop()
@@ -153,9 +155,27 @@ Partial Public Class StandardTestForm
         _TestResults(0, _TestsCompleted) = reading
         PiDaAveraging()
         _TestsCompleted += 1
+        ' The DA part is complete at the 12th reading (60 s): its ratio is worked out then, and EndTest keeps it.
+        If _TestsCompleted = 12 Then
+            _DADataStatus = DataStatus.CompletedTest
+            _DALCStatus = DataLCStatus.Complete
+            CalcDARatio()
+        End If
+        ' The reading at the charge time (_TestForHVReading) is the resistance to ground, in its row (_resCorrLoc, as
+        ' EndTest marks it) as the RTG's end shows it (ReadResistanceToGroundTestingFinished).
+        If _TestsCompleted - 1 = _TestForHVReading Then
+            Dim displayText As String = ""
+            _Res = reading
+            CheckValue(_ResDataStatus, _belmemexMlocOverID_Res, _belmemexMlocTypeID_Res, _Res, 0, False, _selectedVoltage, True, displayText, 0, GetBelmemexTechTypeId.ForPhaseToGround())
+            AddToTestText(MultiLang.Translate("Measured Resistance = ") & displayText)
+            GetResCorrected(_resCorrLoc)
+        End If
         ProgressBar1.Value = Math.Min(_TestsCompleted, ProgressBar1.Maximum)
         lblTestProgress.Text = MultiLang.TranslateFormat("Read Resistance For {0} seconds", _TestsCompleted * 5)
         If _TestsCompleted >= _MaxTests Then
+            ' The PI is the 120th reading (600 s) over the 12th: a shorter run has not tested it (status 3, left incomplete).
+            _PIDataStatus = If(_TestsCompleted >= 120, DataStatus.CompletedTest, DataStatus.NotTested)
+            _PILCStatus = If(_TestsCompleted >= 120, DataLCStatus.Complete, DataLCStatus.Incomplete)
             tmrTestTime.Stop()
             EndTest()
         End If
