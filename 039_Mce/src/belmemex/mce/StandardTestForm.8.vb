@@ -254,6 +254,8 @@ Partial Public Class StandardTestForm
             Dim intStat As Integer = _MCERun.CloseCommport(IsPractice:=UI.ActiveSelection.isPractice)
             If PauseIsOn Then pause(1000)
             ' This flag gets reset to 0 after a calc test is done
+            ' The shared reading count starts again for this run (as StandardTest's TestResisToGnd resets it).
+            _TestsCompleted = 0
             _ResDataStatus = 1
             StandardCorrResDataStatus = 1
             ' Initialze the global variable to know the status of the PI calculation.
