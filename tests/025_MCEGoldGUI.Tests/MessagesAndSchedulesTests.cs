@@ -87,6 +87,8 @@ namespace MCEGoldGUI.Tests
                 // The section list holds the motor's stator, and one of its tests is chosen.
                 Assert.Equal("Stator", Find(form, "assetSectionCB").Text);
                 var tests = (ComboBox)Find(form, "testCB");
+                // Each caption on the line of its box (were one column: the three captions above the three boxes).
+                Assert.Equal(new[] { Find(form, "testLB").Top, Find(form, "subjectLB").Top, Find(form, "assetSectionLB").Top }, new[] { tests.Top, Find(form, "subjectTB").Top, Find(form, "assetSectionCB").Top });
                 tests.SelectedItem = tests.Items.Cast<ComboBoxItem>().Single(i => i.Text == "Polarization Index");
                 Find(form, "subjectTB").Text = "Loose terminal";
                 Find(form, "messageRTB").Text = "Terminal box lid found open.";

@@ -142,10 +142,14 @@ namespace MCEGoldGUI.Tests
                 selection.SelectTestToDisplay(BelmemexTestTypes.PolarizationIndex);
                 var form = (PolarizationIndexTestSetupForm)Find(selection, "testSetupPanel").Controls.OfType<Form>().First(f => f.Visible);
                 Assert.Equal("500", ((ComboBox)Find(Find(form, "VoltageControl"), "cboxListValues")).Text);
+                // Its Simple Test Setup button in Start's row, as on the other set-up forms (was at 8,292, 64 high: cut off in
+                // the program's set-up panel, 334 high in the main window).
+                Assert.Equal(Find(form, "btnStart").Top, Find(form, "simpleTestSetup").Top);
 
                 // The full set-up (the form's button) opens in its dialog; there the user picks 1000 V and saves, then
                 // closes it. The "saved" message box is answered as the user would.
                 bool[] enabled = null;
+                string lowLimitText = null;
                 var closer = new Timer { Interval = 300 };
                 closer.Tick += (o, e) => { foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) { if (f.GetType().Name.Contains("MessageBox")) f.Close(); } };
                 var user = new Timer { Interval = 300 };
@@ -158,6 +162,7 @@ namespace MCEGoldGUI.Tests
                         var voltage = (ComboBox)Find(Find(dialog, "VoltageControl"), "cboxListValues");
                         var save = (Button)Find(dialog, "btnSave");
                         enabled = new[] { voltage.Enabled, save.Enabled };
+                        lowLimitText = Find(Find(dialog, "simpleLowLimitShutoff1"), "checkBox1").Text;
                         voltage.SelectedIndex = voltage.Items.Cast<object>().ToList().FindIndex(v => v.ToString() == "1000");
                         save.PerformClick();
                     }
@@ -173,6 +178,8 @@ namespace MCEGoldGUI.Tests
 
                 // Its voltage box and Save button can be used (were greyed out: Mono's ShowDialog disabled the set-up form in it).
                 Assert.Equal(new[] { true, true }, enabled);
+                // The low-limit check box has no placeholder text (was "Check Box"; its lblPoint names the point).
+                Assert.Equal("", lowLimitText);
                 Assert.Equal(1000.0, Convert.ToDouble(_f.Scalar("SELECT data_value FROM ts_asset_num_data WHERE asset_UUID = @p0 AND ts_id = 1", asset)));
                 // The set-up the form's Start hands on to the test, and its voltage box, have the value saved.
                 Assert.Equal(ZenroLin.Enums.Voltage.OneThousand, ((ZenroLin.Mce.Test.PITestSetup)form.TestSetup).Voltage);

@@ -3,7 +3,8 @@
 ''' (ShowDataCapture) gives the stackable test form; the first press of Test powers the P-series tester stand-in on
 ''' (through MCERunNet) and reads the three phase-to-phase resistances, each press the inductances of one rotor
 ''' position; closing saves the test, the resistances among its results, through the data layer over the SQL stand-in;
-''' the simplified viewer (component "1"'s data display of the test, as the simplified test history asks) shows its curves.
+''' a double-click on the test in the Analyst GUI's Test History opens it in the simplified viewer (component "1"'s data
+''' display of the test), which shows its curves under a caption naming the test and the motor.
 ''' </summary>
 Public Class RICTestFormRunTests
 
@@ -44,12 +45,26 @@ Public Class RICTestFormRunTests
                         seen.Add(series.Label & "|" & String.Join(",", series.Y.Cast(Of Object).Select(Function(y) CDbl(y).ToString("F3"))))
                     Next
                     window.Close()
-                    ' Reopened in the simplified viewer: the resistances saved and each curve with its chart label and the legend's
-                    ' label of that curve.
-                    Dim args As New ZenroLin.TestDataIdentifierArgs With {.Selection = New ZenroLin.SelectionIdentifier(MceProgram.SiteCode, program.Part.Form.activeSelection.asset.asset_UUID),
-                        .SectionType = ZenroLin.BelmemexSectionType.Stator, .TestType = ZenroLin.BelmemexTestTypes.RIC,
-                        .TestDate = CDate(program.Scalar("select gmt_event from belmemex_test_event")), .TechClass = ZenroLin.BelmemexTechClass.MCE}
-                    Dim viewer As Form = CType(program.Part.Component.DisplayDataInterface(args), Form)
+                    ' Reopened as the user reopens it: the Analyst GUI's Test History of the motor, MCE, its Stator's RIC tab, a
+                    ' double-click on the test's column. The viewer shows the resistances saved and each curve with its chart
+                    ' label and the legend's label of that curve.
+                    ProgramFixture.Invoke(program.Part.Form, "StartAnalystGUI")
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = MceProgram.SiteCode, .AssetUUID = uuid})
+                    Dim container = program.Part.Form.SimpleContainer.GetContainerForm()
+                    ProgramFixture.Invoke(container.Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    Dim history = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "TestHistoryForm")
+                    CType(history.Controls.Find("btnMCE", True).Single, Button).PerformClick()
+                    Dim tabs = AllControls(history).OfType(Of TabControl).Single(Function(t) t.TabPages.Cast(Of TabPage).Any(Function(p) p.Text = "RIC"))
+                    tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "RIC")
+                    ProgramFixture.Invoke(tabs, "OnClick", EventArgs.Empty)
+                    Application.DoEvents()
+                    Dim spread As Control = AllControls(tabs.SelectedTab).Single(Function(c) c.GetType.Name = "FpSpread")
+                    Dim cell = CType(ProgramFixture.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+                    ProgramFixture.Invoke(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+                    ProgramFixture.Invoke(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+                    Dim viewer As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "RICDataForm")
+                    viewed.Add(viewer.Text)
                     Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     Dim keys = CType(ProgramFixture.Member(viewer, "ChartLegend"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     For Each name In {"lblValMotSect", "lblValAverage", "lblValStd", "lblValDevFact", "lblValRes12", "lblValRes13", "lblValRes23"}
@@ -89,8 +104,14 @@ Public Class RICTestFormRunTests
             ' (two decimals) and the curves of the phases 1-2, 1-3, 2-3 at the three positions, each under its own label in the
             ' legend; each phase checked as opened, 1-3 unchecked hides its curve and takes it off the legend.
             Assert.Equal({"Stator", "17.71", "0.48", "48.42", "1.31", "1.31", "1.36", "Ind. 1-2|Ind. 1-2|17.323,17.323,17.323", "Ind. 1-3|Ind. 1-3|17.420,17.420,17.420", "Ind. 2-3|Ind. 2-3|18.395,18.395,18.395",
-                          "True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, viewed.ToArray)
+                          "True,True,True", "Show|Show|Show", "Hide|Hide|Exclude", "Show|Show|Show"}, viewed.Skip(1).ToArray)
+            ' Its caption names the test and the motor double-clicked, and the test's time (was "Data History |  ( - <date>)").
+            Assert.Equal("Data History | RIC (Motor 6 - " & Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(program.Scalar("select gmt_event from belmemex_test_event")) & ")", viewed(0))
         End Using
     End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(child) {child}.Concat(AllControls(child)))
+    End Function
 
 End Class

@@ -131,6 +131,8 @@ Partial Class RICDataForm
         _belmemexAssetSectionId = CInt(selectedTest.SectionType)
         _belmemexAssetSectionName = MceTestDataLoader.SectionName(references.Pdo, selectedTest)
         _testTypeId = CInt(selectedTest.TestType)
+        _testName = CStr(UI.activeSelection.testhistory.test_name)
+        _assetName = CStr(UI.activeSelection.testhistory.asset_name)
         _formatedDisDT = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(selectedTest.TestDate)
         _charting = UI.getComponentRef("Charting")
         _AA = UI.getComponentRef("Alert Alarm")
