@@ -278,6 +278,29 @@ Public MustInherit Class ProgramFixture
         Throw New MissingMemberException(target.GetType.Name, name)
     End Function
 
+    ''' <summary>
+    ''' The Analyst GUI's Test History of the selected asset (the container's button), the technology's button and the test
+    ''' type's tab, then a double-click on its first test's column: a saved test reopened as the user reopens it.
+    ''' </summary>
+    Public Shared Sub ReopenFromAnalystTestHistory(container As Form, technology_button As String, tab_text As String)
+        Invoke(container.Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
+        Application.DoEvents()
+        Dim history = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "TestHistoryForm")
+        CType(history.Controls.Find(technology_button, True).Single, Button).PerformClick()
+        Dim tabs = AllControls(history).OfType(Of TabControl).Single(Function(t) t.TabPages.Cast(Of TabPage).Any(Function(p) p.Text = tab_text))
+        tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = tab_text)
+        Invoke(tabs, "OnClick", EventArgs.Empty)
+        Application.DoEvents()
+        Dim spread As Control = AllControls(tabs.SelectedTab).Single(Function(c) c.GetType.Name = "FpSpread")
+        Dim cell = CType(Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
+        Invoke(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
+        Invoke(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(child) {child}.Concat(AllControls(child)))
+    End Function
+
     ''' <summary>The windows the test's runs left open closed on their own threads, as the program's exit closes them (their closing handlers run).</summary>
     Protected Sub CloseLeftWindows()
         MessageBoxAnswerer.CloseLeftWindows()

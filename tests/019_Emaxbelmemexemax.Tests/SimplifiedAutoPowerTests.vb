@@ -107,18 +107,7 @@ Public Class SimplifiedAutoPowerTests
                     Application.DoEvents()
                     saved = CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 13", "@asset", New Guid(uuid)))
                     ' The GUI's Test History, EMAX, its Power tab: a double-click on the test's column reopens it in the power window.
-                    BehindTheCheck.Invoke(container.Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
-                    Application.DoEvents()
-                    Dim history = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "TestHistoryForm")
-                    CType(history.Controls.Find("btnEMAX", True).Single, Button).PerformClick()
-                    Dim tabs = AllControls(history).OfType(Of TabControl).Single(Function(t) t.TabPages.Cast(Of TabPage).Any(Function(p) p.Text = "Power"))
-                    tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "Power")
-                    BehindTheCheck.Invoke(tabs, "OnClick", EventArgs.Empty)
-                    Application.DoEvents()
-                    Dim spread As Control = AllControls(tabs.SelectedTab).Single(Function(c) c.GetType.Name = "FpSpread")
-                    Dim cell = CType(BehindTheCheck.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
-                    BehindTheCheck.Invoke(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
-                    BehindTheCheck.Invoke(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+                    ProgramFixture.ReopenFromAnalystTestHistory(container, "btnEMAX", "Power")
                     sheet = CType(container.Controls.Find("gridPhasor", True).Single, Object).Sheets(0)
                     reopened = {sheet.Cells(1, 1).Text, sheet.Cells(7, 1).Text}
                 End Sub, Function(caption, text) If(caption = "Save Test Data", DialogResult.Yes, If(caption = "Compose Message", DialogResult.No, DialogResult.OK)))
@@ -133,10 +122,6 @@ Public Class SimplifiedAutoPowerTests
             Assert.Equal(phasor, reopened)
         End Using
     End Sub
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(child) {child}.Concat(AllControls(child)))
-    End Function
 
     ''' <summary>The simplified GUI's DC power test (test type 19), run the same way: shown in its DC power window.</summary>
     <Fact>

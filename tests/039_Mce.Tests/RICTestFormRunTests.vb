@@ -51,18 +51,7 @@ Public Class RICTestFormRunTests
                     ProgramFixture.Invoke(program.Part.Form, "StartAnalystGUI")
                     ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = MceProgram.SiteCode, .AssetUUID = uuid})
                     Dim container = program.Part.Form.SimpleContainer.GetContainerForm()
-                    ProgramFixture.Invoke(container.Controls.Find("btnTestHistory", True).Single, "OnClick", EventArgs.Empty)
-                    Application.DoEvents()
-                    Dim history = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "TestHistoryForm")
-                    CType(history.Controls.Find("btnMCE", True).Single, Button).PerformClick()
-                    Dim tabs = AllControls(history).OfType(Of TabControl).Single(Function(t) t.TabPages.Cast(Of TabPage).Any(Function(p) p.Text = "RIC"))
-                    tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "RIC")
-                    ProgramFixture.Invoke(tabs, "OnClick", EventArgs.Empty)
-                    Application.DoEvents()
-                    Dim spread As Control = AllControls(tabs.SelectedTab).Single(Function(c) c.GetType.Name = "FpSpread")
-                    Dim cell = CType(ProgramFixture.Invoke(spread, "CellRect", 0, 0), Drawing.Rectangle)
-                    ProgramFixture.Invoke(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, 2, 0))
-                    ProgramFixture.Invoke(spread, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, 2, 0))
+                    ProgramFixture.ReopenFromAnalystTestHistory(container, "btnMCE", "RIC")
                     Dim viewer As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "RICDataForm")
                     viewed.Add(viewer.Text)
                     Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
@@ -109,9 +98,5 @@ Public Class RICTestFormRunTests
             Assert.Equal("Data History | RIC (Motor 6 - " & Global.belmemex.util.BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(program.Scalar("select gmt_event from belmemex_test_event")) & ")", viewed(0))
         End Using
     End Sub
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(child) {child}.Concat(AllControls(child)))
-    End Function
 
 End Class
