@@ -57,10 +57,10 @@ namespace ZenroLin
         CTScale = CurrentTransformerScale,
         PTScale = PotentialTransformerScale,
         MaximumTemperature = MotorTemperature,
-        TsLowLimitValue = LowLimitShutOff,
+        TsLowLimitEnabled = LowLimitShutOff,
+        TsLowLimitValue = MeasuredMohmLowLimit,
         CTScaleDivisor = 28,
         PTScaleDivisor = 29,
-        TsLowLimitEnabled = 30,
         // Values the business layer forwards to every test of a section.
         LongValueBeforePeak = 31,
         LongValueAtPeak = 32,

@@ -319,6 +319,55 @@ Public Class StandardTestRunTests
     End Sub
 
     <Fact>
+    Public Sub SimplifiedACStandardTest_StopsAtTheLowLimitSetInItsSimpleTestSetup()
+        Using program As New MceProgram
+            ' A motor added with its type's global set-up, in the Analyst GUI: MCE Test, AC Standard, its Simple Test Setup.
+            Dim uuid = program.SelectNewAsset("Motor 8", 1, 5)
+            Dim item As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Part.Form.Show()
+                    ProgramFixture.Invoke(program.Part.Form, "StartAnalystGUI")
+                    ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = MceProgram.SiteCode, .AssetUUID = uuid})
+                    Dim container = program.Part.Form.SimpleContainer.GetContainerForm()
+                    ProgramFixture.Invoke(container.Controls.Find("btnMceTest", True).Single, "OnClick", EventArgs.Empty)
+                    container.Controls.Find("buttonPanel", True).Single.Controls.OfType(Of Button).Single(Function(b) b.Text = "AC Standard").PerformClick()
+                    Dim setup = container.Controls.Find("testSetupPanel", True).Single.Controls.OfType(Of Form).First(Function(f) f.Visible)
+                    CType(setup.Controls.Find("simpleTestSetup", True).Single, Button).PerformClick()
+                    ' Start, Perform RTG ticked, Test: the run with the limit saved.
+                    CType(setup.Controls.Find("cboxPerformRTG", True).Single, CheckBox).Checked = True
+                    CType(setup.Controls.Find("btnStart", True).Single, Button).PerformClick()
+                    Dim window = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "StandardTestForm")
+                    CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
+                    Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 150), "the test did not end")
+                    CObj(window).CloseFormStackable()
+                End Sub,
+                Function(caption, text) If(text.StartsWith("Use these test settings") OrElse text.StartsWith("Do you want to"), DialogResult.No, DialogResult.OK),
+                Sub(dialog)
+                    ' In the Simple Test Setup dialog the user ticks the low-limit shut-off, types 5000 (MOhm, above the tester's
+                    ' 2200 to ground) and saves.
+                    If dialog.GetType.Name <> "SimpleTestSetupDisplay" Then Return
+                    Dim control = dialog.Controls.Find("simpleLowLimitShutoff1", True).Single
+                    Dim box = CType(control.Controls.Find("checkBox1", True).Single, CheckBox), limit = control.Controls.Find("tboxPointValue", True).Single
+                    item = control.Controls.Find("lblPoint", True).Single.Text & "|" & limit.Text & "|" & box.Checked
+                    box.Checked = True
+                    limit.Text = "5000"
+                    CType(dialog.Controls.Find("btnSave", True).Single, Button).PerformClick()
+                    dialog.Close()
+                End Sub)
+            ' The item with its name, the motor's 1.5 and off (was the check box alone: no row; ticked, "Missing Info").
+            Assert.Equal("Low Limit Shut-Off|1.5|False", item)
+            ' Saved as the standard test reads it: its flag (11) on, its limit (14) 5000.
+            Assert.Equal({"1", "5000"}, {11, 14}.Select(Function(id) CDbl(program.Scalar("select data_value from ts_asset_num_data where asset_UUID = @asset and ts_id in (select ts_id from ref_belmemex_ts_setup where test_type_id = 5 and ts_nc_id = @id)", "@asset", New Guid(uuid), "@id", id)).ToString).ToArray)
+            ' The run stops at its resistance to ground with the low-limit error.
+            Assert.Equal({"Test Settings|Use these test settings for all MCE tests?", "Saved|Test setup has been saved!",
+                          "Start Test|You are about to apply 500 volts to the circuit. Do you wish to continue?",
+                          "Low Limit Reached|The Resistance to Ground (RTG) test has stopped due to excessive leakage current.",
+                          "Save Test Data|Do you want to save test data?"}, shown.ToArray)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SimplifiedACStandardTest_OfAPIChargeTime_StoppedInItsPI_SavesItsDAAndPIAsCancelled()
         Using program As New MceProgram
             ' The AC standard test on a motor whose resistance to ground charges for 300 s (set-up 17, as entered): its
