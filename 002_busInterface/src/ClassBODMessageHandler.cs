@@ -43,7 +43,7 @@ namespace busInterface
             }
             catch (Exception)
             {
-                
+                throw;
             }
         }
 
