@@ -162,9 +162,17 @@ namespace EAMDetectionLib
                     foreach (var foundDevice in foundDevices)
                     {
                         Console.WriteLine("Found " + foundDevice.Usn + " at " + foundDevice.DescriptionLocation.ToString());
-                        // An exception from GetDeviceInfo is outside the inner try. It leaves the
-                        // loop, disposes the locator and ends the whole search.
-                        var fullDevice = await foundDevice.GetDeviceInfo();
+                        // A device whose description cannot be read is skipped, and the remaining
+                        // found devices are still processed.
+                        SsdpDevice fullDevice;
+                        try
+                        {
+                            fullDevice = await foundDevice.GetDeviceInfo();
+                        }
+                        catch (Exception)
+                        {
+                            continue;
+                        }
 
                         // A failure while reading one device's details skips only that device. The
                         // remaining found devices are still processed.

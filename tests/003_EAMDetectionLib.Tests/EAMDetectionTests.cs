@@ -24,5 +24,18 @@ namespace EAMDetectionLib.Tests
                 Assert.Equal(responder.BaseUrl + "index.html", eam.PresentationURL);
             }
         }
+
+        [Fact]
+        public void AnEamIsStillFoundWhenAnotherDeviceDoesNotServeItsDescription()
+        {
+            using (var responder = new SsdpResponder(
+                new[] { "nas-0003", null, "SN-7" },
+                new[] { "eam-0001", "EAM-300", "SN-42" }))
+            {
+                var found = new EAMDetection().GetEAMsOnNetwork(true, "127.0.0.1");
+
+                Assert.Equal("SN-42", Assert.Single(found).SerialNumber);
+            }
+        }
     }
 }

@@ -74,6 +74,12 @@ namespace EAMDetectionLib.Tests
             string path = context.Request.Url.AbsolutePath;
             int index = int.Parse(path.Substring("/device".Length, path.Length - "/device".Length - ".xml".Length));
             string[] device = _devices[index];
+            if (device[1] == null) // a device that does not serve its description
+            {
+                context.Response.StatusCode = 404;
+                context.Response.Close();
+                return;
+            }
             string xml = "<?xml version=\"1.0\"?><root xmlns=\"urn:schemas-upnp-org:device-1-0\">" +
                          "<specVersion><major>1</major><minor>0</minor></specVersion><device>" +
                          "<deviceType>urn:schemas-upnp-org:device:Basic:1</deviceType>" +
