@@ -34,6 +34,17 @@ namespace eacDefinitions.Tests
         }
 
         [Fact]
+        public void CompressedObjectNounIsReadBack()
+        {
+            var sent = new bodInterface("getEamState", "9.0", "1.0", "agent-1", "", "eac-7", "", "", "",
+                "{\"eam_uuid\": \"eam-3\", \"state\": \"idle\"}", true);
+            var received = new bodInterface(sent.getJsonString);
+
+            Assert.Equal("eac-7", received.getReceiverID());
+            Assert.Equal("eam-3", received.getPropertyValue("eam_uuid"));
+        }
+
+        [Fact]
         public void NounMessageFieldsAreRead()
         {
             string noun = bodInterface.getJSonMessageStringFormat(false, "E12", "no eam", "offline");

@@ -120,15 +120,16 @@ namespace eacDefinitions
             if (noun_value.StartsWith("\"\"")) { }
             else if (!noun_value.StartsWith("{") && !noun_value.StartsWith("[")) noun_value = "{" + noun_value + "}";
 
-            // The verb is placed inside braces in the text below, so it is serialized first.
-            if (verb_value != "") { verb_value = getJSonSafeCharacters(verb_value); }
+            // The verb is placed inside braces in the text below as it is, and is serialized with
+            // the whole string.
+            if (verb_value != "") { verb_value = verb_value.Trim(); }
             setJSonSafePropertyValues(ref noun_value);
             if(bod_id== "") { bod_id = System.Guid.NewGuid().ToString(); }
             // _internal is set when the interface name has no verb part, that is when it starts
             // with a capital or has none.
             if (_internal)
             {
-                _jsonStringWithSafeCharacters = "{\"" + noun_value + "}";
+                _jsonStringWithSafeCharacters = "{\"" + interface_name + "\": " + noun_value + "}";
             }
             else
             {
@@ -569,7 +570,7 @@ namespace eacDefinitions
             try
             {
                 JObject jObject = getJObject(getJsonString);
-                return_val = (string)jObject[_interfaceName]["dataArea"][_verb];
+                return_val = jObject[_interfaceName]["dataArea"][_verb].ToString();
                 if (return_val == null)
                 {
                     return_val = "";
@@ -1056,7 +1057,7 @@ namespace eacDefinitions
                     index_val = return_val.IndexOf(":");
                     replace_val = return_val.Remove(0, index_val + 1).Trim();
                     replace_val = replace_val.Replace("{", "").Replace("}", "");
-                    if ((!new_noun_value.Trim().StartsWith("{") && new_noun_value.Contains(",")) || new_noun_value.Contains(":")) //if it contains a comma or a colon, it has to be an object not a string so re-wrap it in brackets
+                    if (!new_noun_value.Trim().StartsWith("{") && (new_noun_value.Contains(",") || new_noun_value.Contains(":"))) //if it contains a comma or a colon, it has to be an object not a string so re-wrap it in brackets
                     {
                         new_noun_value = "{" + new_noun_value + "}";
                     }
