@@ -171,16 +171,24 @@ namespace eacDefinitions
                 // Only the first row is read. An empty table leaves every value at its default.
                 if (eacDT.Rows.Count > 0)
                 {
-                    // The run_surveillance column is not read; loading always turns surveillance
-                    // on, whatever the file says.
-                    this.RUN_SURVEILLANCE = true;
+                    // The run_surveillance column is optional; without it surveillance keeps its
+                    // default.
+                    if (eacDT.Columns.Contains("run_surveillance"))
+                    {
+                        string runValue = eacDT.Rows[0]["run_surveillance"].ToString().Trim();
+                        this.RUN_SURVEILLANCE = runValue == "1" || string.Equals(runValue, "true", StringComparison.OrdinalIgnoreCase);
+                    }
                     this.SURVEILLANCE_TEST_TYPE_ID = eacDT.Rows[0]["surveillance_test_type_id"].ToString();
                     // Parse uses the current culture, so a value like "30.5" can fail on a
                     // comma-decimal locale, and the catch below hides it.
                     this._testingIntervalInSeconds = Double.Parse(eacDT.Rows[0]["eam_timer_interval_in_seconds"].ToString());
                     this._synchIntervalInSeconds = Double.Parse(eacDT.Rows[0]["synch_interval_in_seconds"].ToString());
                     // upsync
-                    this.UPSYNC_SURVEILLANCE_TESTS = true;
+                    if (eacDT.Columns.Contains("upsync_surveillance_tests"))
+                    {
+                        string upsyncValue = eacDT.Rows[0]["upsync_surveillance_tests"].ToString().Trim();
+                        this.UPSYNC_SURVEILLANCE_TESTS = upsyncValue == "1" || string.Equals(upsyncValue, "true", StringComparison.OrdinalIgnoreCase);
+                    }
                     // Optional columns are checked so older files without them still load and keep
                     // the defaults.
                     if (eacDT.Columns.Contains("surveillance_test_upsync_interval"))
