@@ -49,8 +49,9 @@ namespace ProcessLayerAPI.Controllers.Diagnostic
 
                 return Ok<string>(jSONResult);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                System.Diagnostics.Trace.TraceError("GetFaultZone failed for {0}/{1}: {2}", AssetOrgSite, AssetUUID, ex);
                 // Every exception maps to 404, so component errors and unknown assets look the
                 // same to callers.
                 return NotFound();
@@ -92,8 +93,9 @@ namespace ProcessLayerAPI.Controllers.Diagnostic
 
                 return Ok<string>(jSONResult);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                System.Diagnostics.Trace.TraceError("GetFaultZoneMessage failed for {0}/{1}/{2}: {3}", AssetOrgSite, AssetUUID, AssetTypeId, ex);
                 // As in GetFaultZone, any failure becomes a 404.
                 return NotFound();
             }
