@@ -329,7 +329,8 @@ namespace ProcessLayerAPI.Controllers
 				}
 			}
 
-			if (!HasRows(alarmDs))
+			DataTable aaTable = alarmDs != null ? alarmDs.Tables["Asset_AA_Mlocs"] : null;
+			if (aaTable == null || aaTable.Rows.Count == 0)
 				return Request.CreateResponse(HttpStatusCode.OK, EmptyThresholdPayload(queryUUID, mlocId, "none"));
 
 			// Only the four limit calc types are kept for the one measurement location; other calc
@@ -337,7 +338,7 @@ namespace ProcessLayerAPI.Controllers
 			string selectExpr = String.Format(
 				"(belmemex_mloc_id = {0}) AND (calc_type_id = 1 OR calc_type_id = 2 OR calc_type_id = 5 OR calc_type_id = 6)",
 				mlocId);
-			DataRow[] alarmRows = alarmDs.Tables[0].Select(selectExpr);
+			DataRow[] alarmRows = aaTable.Select(selectExpr);
 
 			var thresholds = new List<object>();
 			foreach (DataRow ra in alarmRows) {
