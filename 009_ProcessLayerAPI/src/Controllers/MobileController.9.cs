@@ -809,7 +809,7 @@ private static string ColumnText(DataRow row, string columnName)
                 return false;
             // Invariant culture is tried first so that "1.5" is not misread as 15 in cultures that
             // use a comma for decimals. Current culture handles values in local format.
-            if (Double.TryParse(text, NumberStyles.Any, CultureInfo.InvariantCulture, out value))
+            if (Double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out value))
                 return true;
             return Double.TryParse(text, NumberStyles.Any, CultureInfo.CurrentCulture, out value);
         }
