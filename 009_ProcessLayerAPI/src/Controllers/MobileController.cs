@@ -103,9 +103,8 @@ namespace ProcessLayerAPI.Controllers
         [Route("pushNotification/{user}/{messageEncoded}/{titleEncoded}")]
         public async Task<HttpResponseMessage> Get(string user, string messageEncoded, string titleEncoded)
         {
-            // A failure here is swallowed. messagingManager then stays null or keeps an older
-            // instance, and dataLayer stays unset, so later calls fail inside the per-token
-            // handlers instead.
+            // A failure here is logged and answered with an error response, so no sends are
+            // attempted without a data layer or messaging manager.
             try
             {
                 dataLayer = webUI.getComponentRef("pdo"); 
@@ -113,7 +112,11 @@ namespace ProcessLayerAPI.Controllers
                 // share and overwrite the same instance.
                 messagingManager = new FirebaseMessagingManager();
             }
-            catch (Exception e) { }
+            catch (Exception e)
+            {
+                LogToFile("Error initialising notification components: " + e.ToString());
+                return Request.CreateResponse(System.Net.HttpStatusCode.InternalServerError, "Error sending user notifications");
+            }
 
             try
             {
@@ -142,8 +145,10 @@ namespace ProcessLayerAPI.Controllers
                 var tokens = GetMobileTokensForUser(user);
 
                 // Each token is sent and stamped independently, so one failed device neither stops
-                // the rest nor changes the response. The endpoint reports OK even when every send
-                // failed.
+                // the rest nor changes the response. The endpoint reports an error only when every
+                // send failed.
+                int sentCount = 0;
+                int failedCount = 0;
                 foreach (var token in tokens)
                 {
                     try
@@ -151,13 +156,17 @@ namespace ProcessLayerAPI.Controllers
                         // The last-notification time is written only after a send completes
                         // without throwing, so a failed send leaves the previous stamp in place.
                         await messagingManager.SendFCMMessageAsync(token, title, message);
+                        sentCount++;
                         LogToFile("Message sent successfully to token: " + token);
 
                         try
                         {
                             // Update datetime in the database
-                            UpdateLastMobileNotification(token);
-                            LogToFile("Updated datetime for token: " + token);
+                            string updateResult = UpdateLastMobileNotification(token);
+                            if (updateResult.StartsWith("Error"))
+                                LogToFile("Error updating datetime for token " + token + ": " + updateResult);
+                            else
+                                LogToFile("Updated datetime for token: " + token);
                         }
                         catch (Exception ex)
                         {
@@ -166,12 +175,19 @@ namespace ProcessLayerAPI.Controllers
                     }
                     catch (Exception ex)
                     {
+                        failedCount++;
                         LogToFile("Error sending message to token " + token + ": " + ex.ToString());
                     }
                 }
 
-                // This line is written after the loop whether or not any individual send
-                // succeeded.
+                if (sentCount == 0 && failedCount > 0)
+                {
+                    LogToFile("No messages were sent.");
+                    return Request.CreateResponse(System.Net.HttpStatusCode.InternalServerError, "Error sending user notifications");
+                }
+
+                // This line is written after the loop when at least one send succeeded or there
+                // were no tokens.
                 LogToFile("All messages sent successfully.");
             }
             catch (Exception ex)
@@ -197,7 +213,11 @@ namespace ProcessLayerAPI.Controllers
                 dataLayer = webUI.getComponentRef("pdo");
                 messagingManager = new FirebaseMessagingManager();
             }
-            catch (Exception e) { }
+            catch (Exception e)
+            {
+                LogToFile("Error initialising notification components: " + e.ToString());
+                return Request.CreateResponse(System.Net.HttpStatusCode.InternalServerError, "Error sending");
+            }
 
             try
             {
@@ -220,18 +240,24 @@ namespace ProcessLayerAPI.Controllers
                 // Sends to every registered token, with the same per-token failure isolation as
                 // the per-user endpoint.
                 var tokens = GetAllMobileTokens();
+                int sentCount = 0;
+                int failedCount = 0;
                 foreach (var token in tokens)
                 {
                     try
                     {
                         await messagingManager.SendFCMMessageAsync(token, title, message);
+                        sentCount++;
                         LogToFile("Message sent successfully to token: " + token);
 
                         try
                         {
                             // Update datetime in the database
-                            UpdateLastMobileNotification(token);
-                            LogToFile("Updated datetime for token: " + token);
+                            string updateResult = UpdateLastMobileNotification(token);
+                            if (updateResult.StartsWith("Error"))
+                                LogToFile("Error updating datetime for token " + token + ": " + updateResult);
+                            else
+                                LogToFile("Updated datetime for token: " + token);
                         }
                         catch (Exception ex)
                         {
@@ -240,8 +266,14 @@ namespace ProcessLayerAPI.Controllers
                     }
                     catch (Exception ex)
                     {
+                        failedCount++;
                         LogToFile("Error sending message to token " + token + ": " + ex.ToString());
                     }
+                }
+                if (sentCount == 0 && failedCount > 0)
+                {
+                    LogToFile("No messages were sent.");
+                    return Request.CreateResponse(System.Net.HttpStatusCode.InternalServerError, "Error sending");
                 }
                 LogToFile("All messages sent successfully.");
             }
