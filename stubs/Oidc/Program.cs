@@ -4,8 +4,9 @@
 // trust, the key beside it in oidc.pem.pfx), and an RSA signing key it makes at each start:
 //   GET  /.well-known/openid-configuration   the discovery document (issuer = https://127.0.0.1:<port>, jwks_uri)
 //   GET  /discovery/keys                     the signing keys (JWKS: kty RSA, kid, n, e)
-//   POST /token  (form: client_id, username) signs the user in: an RS256 access token for the audience client_id, with
-//                                            the claims email and preferred_username = username, valid one hour
+//   POST /token  (form: client_id, username[, login]) signs the user in: an RS256 access token for the audience
+//                                            client_id, with the claims email = username and preferred_username = login
+//                                            (default username), valid one hour
 // Command line: --port N (default 8443), --cert <pem path>.
 using System;
 using System.Collections.Generic;
@@ -62,14 +63,14 @@ namespace OidcStandIn
             app.MapPost("/token", async (HttpRequest request) =>
             {
                 var form = await request.ReadFormAsync();
-                string clientId = form["client_id"], user = form["username"];
+                string clientId = form["client_id"], user = form["username"], login = form["login"];
                 if (string.IsNullOrWhiteSpace(clientId) || string.IsNullOrWhiteSpace(user))
                     return Results.Text("{\"error\":\"invalid_request\"}", "application/json", statusCode: 400);
                 long now = DateTimeOffset.UtcNow.ToUnixTimeSeconds();
                 string header = B64Url(JsonSerializer.SerializeToUtf8Bytes(new { alg = "RS256", typ = "JWT", kid }));
                 string payload = B64Url(JsonSerializer.SerializeToUtf8Bytes(new Dictionary<string, object>
                 {
-                    ["iss"] = issuer, ["aud"] = clientId, ["sub"] = user, ["email"] = user, ["preferred_username"] = user,
+                    ["iss"] = issuer, ["aud"] = clientId, ["sub"] = user, ["email"] = user, ["preferred_username"] = string.IsNullOrWhiteSpace(login) ? user : login,
                     ["iat"] = now, ["nbf"] = now, ["exp"] = now + 3600
                 }));
                 string signature = B64Url(signing.SignData(Encoding.ASCII.GetBytes(header + "." + payload), HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1));

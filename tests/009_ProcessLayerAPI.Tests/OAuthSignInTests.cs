@@ -50,9 +50,9 @@ namespace ProcessLayerAPI.Tests
             _site.Exec("INSERT INTO db_info (version_id, db_version, data_value) VALUES (999999, '1040.0.0', @p0)", Encoding.ASCII.GetBytes(settings));
         }
 
-        string SignInAtTheProvider(string email)
+        string SignInAtTheProvider(string email, string login = "")
         {
-            var form = new FormUrlEncodedContent(new Dictionary<string, string> { ["client_id"] = ClientId, ["username"] = email });
+            var form = new FormUrlEncodedContent(new Dictionary<string, string> { ["client_id"] = ClientId, ["username"] = email, ["login"] = login });
             using (var client = new HttpClient())
                 return (string)JObject.Parse(client.PostAsync("https://127.0.0.1:" + _port + "/token", form).Result.Content.ReadAsStringAsync().Result)["access_token"];
         }
@@ -91,6 +91,19 @@ namespace ProcessLayerAPI.Tests
                 forged = parts[0] + "." + parts[1] + "." + B64Url(other.SignData(Encoding.ASCII.GetBytes(parts[0] + "." + parts[1]), HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1));
             }
             Assert.Equal(HttpStatusCode.Unauthorized, Exchange(forged).StatusCode);
+        }
+
+        [Fact]
+        public void ProvidersToken_WithALoginNameBesideTheEmail_SignsInTheAgentWithItsEmail()
+        {
+            OAuthServer();
+            Guid agent = Guid.NewGuid();
+            _site.Exec("INSERT INTO agent (agent_uuid, name, rstat_type_code) VALUES (@p0, 'Pat Login', 1)", agent);
+            _site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code, email) VALUES (@p0, 'oauth2', 1, 'pat@example.com')", agent);
+
+            HttpResponseMessage accepted = Exchange(SignInAtTheProvider("pat@example.com", "pat.login"));
+            Assert.Equal(HttpStatusCode.OK, accepted.StatusCode);
+            Assert.Equal(agent.ToString(), (string)JObject.Parse(accepted.Content.ReadAsStringAsync().Result)["agentId"], StringComparer.OrdinalIgnoreCase);
         }
 
         public void Dispose()

@@ -95,11 +95,12 @@ namespace ProcessLayerAPI.Utils
         {
             if (principal == null) throw new ArgumentNullException(nameof(principal));
 
-            // Short JWT claim names are checked first; the ClaimTypes URIs below cover handlers
-            // that map them to long forms.
+            // Email, in short or mapped form, is checked first; the ClaimTypes URIs below cover
+            // handlers that map the other short names to long forms.
             string[] preferred = new[]
             {
                 "email",
+                ClaimTypes.Email,
                 "unique_name",
                 "preferred_username",
                 "upn"
