@@ -20,11 +20,16 @@ public class errorHandling
         else
             sw = File.CreateText(strLogFile);
 
-        sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
-        sw.WriteLine(trackingString);
-        // The file is only flushed and released here. If a write throws first, the handle stays
-        // open until finalization and later calls may fail to open the file.
-        sw.Close();
+        try
+        {
+            sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
+            sw.WriteLine(trackingString);
+        }
+        finally
+        {
+            // The file is flushed and released here, even if a write throws first.
+            sw.Close();
+        }
     }
 
     /// <summary>
@@ -39,11 +44,17 @@ public class errorHandling
         else
             sw = File.CreateText(strLogFile);
 
-        sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
-        sw.WriteLine("MESSAGE : " + ex.Message);
-        sw.WriteLine("SOURCE : " + ex.Source);
-        sw.WriteLine("STACKTRACE : " + ex.StackTrace);
-        sw.Close();
+        try
+        {
+            sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
+            sw.WriteLine("MESSAGE : " + ex.Message);
+            sw.WriteLine("SOURCE : " + ex.Source);
+            sw.WriteLine("STACKTRACE : " + ex.StackTrace);
+        }
+        finally
+        {
+            sw.Close();
+        }
     }
 
     /// <summary>
@@ -57,13 +68,19 @@ public class errorHandling
         else
             sw = File.CreateText(strLogFile);
 
-        sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
-        sw.WriteLine("MESSAGE : " + ex.Message);
-        sw.WriteLine("SOURCE : " + ex.Source);
-        sw.WriteLine("STACKTRACE : " + ex.StackTrace);
-        sw.WriteLine("FORM : " + strFormName);
-        sw.WriteLine("QUERYSTRING : " + strQueryString);
-        sw.Close();
+        try
+        {
+            sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
+            sw.WriteLine("MESSAGE : " + ex.Message);
+            sw.WriteLine("SOURCE : " + ex.Source);
+            sw.WriteLine("STACKTRACE : " + ex.StackTrace);
+            sw.WriteLine("FORM : " + strFormName);
+            sw.WriteLine("QUERYSTRING : " + strQueryString);
+        }
+        finally
+        {
+            sw.Close();
+        }
     }
 
     /// <summary>
@@ -77,13 +94,19 @@ public class errorHandling
         else
             sw = File.CreateText(strLogFile);
 
-        sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
-        sw.WriteLine("MESSAGE : " + ex.Message);
-        sw.WriteLine("SOURCE : " + ex.Source);
-        sw.WriteLine("STACKTRACE : " + ex.StackTrace);
-        sw.WriteLine("FORM : " + strFormName);
-        sw.WriteLine("QUERYSTRING : " + strQueryString);
-        sw.WriteLine("Data : "+  strData);
-        sw.Close();
+        try
+        {
+            sw.WriteLine("================================" + DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + "================================");
+            sw.WriteLine("MESSAGE : " + ex.Message);
+            sw.WriteLine("SOURCE : " + ex.Source);
+            sw.WriteLine("STACKTRACE : " + ex.StackTrace);
+            sw.WriteLine("FORM : " + strFormName);
+            sw.WriteLine("QUERYSTRING : " + strQueryString);
+            sw.WriteLine("Data : "+  strData);
+        }
+        finally
+        {
+            sw.Close();
+        }
     }
 }
