@@ -105,8 +105,8 @@ public  class refObjects{
     }
 
     /// <summary>
-    /// If the settings file cannot be read, the settings constructor swallows the error and leaves
-    /// its sections null. The first property read here then throws a NullReferenceException.
+    /// If the settings file cannot be read, the settings constructor passes the error on, so it
+    /// reaches the caller from here.
     /// </summary>
     public static void setSettingsFromDBC(string dbcPath)
     {
@@ -135,6 +135,7 @@ public  class refObjects{
         
 
         serverx509Cert = dbcSettings.x509Cert;
+        serverx509CertLoadError = dbcSettings.serverx509CertLoadError;
         securityMode = dbcSettings.localsecurityMode;
 
 
@@ -370,6 +371,7 @@ public  class refObjects{
         }
         catch (Exception ex)
         {
+            System.Diagnostics.Trace.WriteLine(debugInfo + ex.ToString());
             compRef = null;
         }
 
@@ -550,7 +552,7 @@ public class webServicesDBCSettings
     // constructors
     public webServicesDBCSettings(string filePath){
 
-        // Every failure is swallowed, leaving the remaining sections null. The AES section is
+        // Every failure is passed on to the caller. The AES section is
         // never built here, so the AES settings are always null.
         FileInfo fiFile;
         DataSet dsSettings = new DataSet();
@@ -575,7 +577,7 @@ public class webServicesDBCSettings
         }
         catch (Exception ex)
         { 
-            // nothing to do...
+            throw;
         }
     }
 
@@ -617,8 +619,6 @@ public class webServicesDBCSettings
             string strXml = dsSettings.GetXml();
 
             blnResult = General.WriteUnicodeEncodedXmlFile(ref strXml, filePath);
-            // This overwrites the writer's return value, so only an exception reports failure.
-            blnResult = true;   
         }
         catch (Exception ex)
         { 
@@ -719,9 +719,9 @@ public class databaseConnection{
         drTemp["userid"] = connectToken.Login;
         drTemp["password"] = connectToken.Password;
         drTemp["isSQL"] = intType;
-        // The stored value is the dynamic-port flag, while reading treats "1" as a fixed port, so
-        // a round trip inverts it unless the value does not serialize as "1".
-        drTemp["usePort"] = connectToken.useDynamicPort;
+        // Reading treats "1" as a fixed port, so a fixed port is stored as "1" and a dynamic port
+        // as "0".
+        drTemp["usePort"] = connectToken.useDynamicPort ? 0 : 1;
         drTemp["port"] = connectToken.portNumber;
         dtDBSettings.Rows.Add(drTemp);
         dtDBSettings.AcceptChanges();
@@ -732,8 +732,8 @@ public class databaseConnection{
 }
 
 /// <summary>
-/// Enable is stored as an int. A read maps 0 to false and anything else to true, but the setter
-/// stores true as 0, so assigning a value reads back the opposite.
+/// Enable is stored as an int. A read maps 0 to false and anything else to true, and the setter
+/// stores true as 1.
 /// </summary>
 public class timeoutInterval
 {
@@ -752,9 +752,9 @@ public class timeoutInterval
         set
         {
             if(value == true)
-                _enableTimeout = 0;
-            else
                 _enableTimeout = 1;
+            else
+                _enableTimeout = 0;
         }
     }
 
@@ -799,7 +799,7 @@ public class timeoutInterval
 }
 
 /// <summary>
-/// The same inverted setter as the timeout enable: assigning true reads back false.
+/// Stored the same way as the timeout enable: 0 is false and 1 is true.
 /// </summary>
 public class tokenization {
     private string _tableName = "tokenization";
@@ -813,9 +813,9 @@ public class tokenization {
         }
         set{
             if (value == true)
-                _renewToken = 0;
-            else
                 _renewToken = 1;
+            else
+                _renewToken = 0;
         }
     }
 
@@ -847,8 +847,8 @@ public class tokenization {
 }
 
 /// <summary>
-/// A missing or blank server disables logging and leaves the token null. createTable then throws
-/// for this section, and the whole file write fails.
+/// A missing or blank server disables logging and leaves the token null. createTable then writes
+/// only the enable flag for this section.
 /// </summary>
 public class logging {
     private string _tableName = "logging";
@@ -866,9 +866,9 @@ public class logging {
         set
         {
             if (value == true)
-                _enable = 0;
-            else
                 _enable = 1;
+            else
+                _enable = 0;
         }
     }
 
@@ -923,6 +923,15 @@ public class logging {
 
         drTemp = dtDBSettings.NewRow();
         
+        if (loggingToken == null)
+        {
+            drTemp["enable"] = _enable;
+            drTemp["server"] = "";
+            dtDBSettings.Rows.Add(drTemp);
+            dtDBSettings.AcceptChanges();
+            return dtDBSettings;
+        }
+
         intType = (int)loggingToken.connectMode;
 
         drTemp["enable"] = _enable;
@@ -933,7 +942,7 @@ public class logging {
         drTemp["userid"] = loggingToken.Login;
         drTemp["password"] = loggingToken.Password;
         drTemp["isSQL"] = intType;
-        drTemp["usePort"] = loggingToken.useDynamicPort;
+        drTemp["usePort"] = loggingToken.useDynamicPort ? 0 : 1;
         drTemp["port"] = loggingToken.portNumber;
         dtDBSettings.Rows.Add(drTemp);
         dtDBSettings.AcceptChanges();
@@ -961,9 +970,9 @@ public class AESSecurity{
         set
         {
             if (value == true)
-                _generateAESOnStartUp = 0;
-            else
                 _generateAESOnStartUp = 1;
+            else
+                _generateAESOnStartUp = 0;
         }
     }
 
