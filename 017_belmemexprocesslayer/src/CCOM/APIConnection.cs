@@ -48,7 +48,7 @@ namespace belmemex.processlayer.CCOM
                     var wai = new webAPIInterfaces();
                     // Module 1 with the "ccom/4.0/connect" route selects the connect endpoint.
                     var result = wai.runAPICall(ref _pdl, moduleID, URLaddon);
-                    rc = Newtonsoft.Json.JsonConvert.DeserializeObject<AssetsOnSegment>(result);
+                    rc = Newtonsoft.Json.JsonConvert.SerializeObject(Newtonsoft.Json.JsonConvert.DeserializeObject<AssetsOnSegment>(result));
                 }
                 else
                 {
