@@ -87,6 +87,7 @@ namespace belmemex.processlayer.CCOM
 
       // Validation runs before anything is built. It also rewrites count_only_string through ref
       // to "True" or "false", which the countOnly test below depends on.
+      errorCodeAndMessage = new Dictionary<int, string>();
       checkForBadRequest(min_gmt, max_gmt, full_time_formatter, last_n_data_string, ref count_only_string);
 
       if (errorCodeAndMessage.Count != 0)
@@ -402,8 +403,9 @@ namespace belmemex.processlayer.CCOM
 
     #region fixDateTimeToDatabase(string incoming_date)
     /// <summary>
-    /// Only Z-suffixed input is changed: the Z is dropped and zeros are appended up to 29
-    /// characters. For example, a 20-character value with Z becomes 19 characters plus 10 zeros.
+    /// Only Z-suffixed input is changed: the Z is dropped, a dot is added when there is no
+    /// fraction, and zeros are appended up to 29 characters. For example, a 20-character value
+    /// with Z becomes 19 characters, a dot and 9 zeros.
     /// Input without Z is returned unchanged.
     /// </summary>
     public string fixDateTimeToDatabase(string incoming_date)
@@ -415,6 +417,10 @@ namespace belmemex.processlayer.CCOM
       if (incoming_date.Contains("Z"))
       {
         incoming_date = incoming_date.Replace("Z", "");
+        if (!incoming_date.Contains("."))
+        {
+          incoming_date = incoming_date + ".";
+        }
 
         if (incoming_date.Length < total_possible_digits)
         {

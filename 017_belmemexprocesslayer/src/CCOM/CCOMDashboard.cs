@@ -1040,6 +1040,10 @@ namespace belmemex.processlayer.CCOM
       {
         //chop off the Z
         incoming_date = incoming_date.Replace("Z", "");
+        if (!incoming_date.Contains("."))
+        {
+          incoming_date = incoming_date + ".";
+        }
 
         //Add on zeros (this is for the database since we are CHOPPING them off when we send back..yeah I said it double dipping)
         if (incoming_date.Length < max_database_date_length)

@@ -340,10 +340,11 @@ public object getCCOMAssetsBySite_local(string site_uuid, string last_n_data_str
 
             // Validates the time bounds, LastNData and countOnly, and normalises count_only_string
             // to "True" or "false" by ref.
+            errorCodeAndMessage = new Dictionary<int, string>();
             checkForBadRequest(min_gmt, max_gmt, full_time_formatter, last_n_data_string, ref count_only_string);
 
-            // Any 400 recorded, now or by an earlier call on this instance, makes the method
-            // return the dictionary instead of a JSON string.
+            // Any 400 recorded for this request makes the method return the dictionary instead
+            // of a JSON string.
             if ( errorCodeAndMessage.Count != 0 )
             {
                 return errorCodeAndMessage;
