@@ -1122,14 +1122,15 @@ namespace belmemex.processlayer.CCOM
     public string fixBadFormattingInDatabase(string incoming_date)
     {
       // Expects a fixed-width value of at least 20 characters, with separators or digits at
-      // positions 4, 7, 13, 16 and 19. Each of those characters is overwritten in place, so the
-      // length stays the same. A shorter string throws ArgumentOutOfRangeException, and that
+      // positions 4, 7, 13, 16 and 19. The characters at 4 and 7 are overwritten in place; at 13,
+      // 16 and 19 a digit gets the separator inserted before it, otherwise the character is
+      // overwritten. A shorter string throws ArgumentOutOfRangeException, and that
       // escapes the FormatException handler in addHealthAssessment.
       incoming_date = incoming_date.Remove(4, 1).Insert(4, "-");
       incoming_date = incoming_date.Remove(7, 1).Insert(7, "-");
-      incoming_date = incoming_date.Remove(13, 1).Insert(13, ":");
-      incoming_date = incoming_date.Remove(16, 1).Insert(16, ":");
-      incoming_date = incoming_date.Remove(19, 1).Insert(19, ".");
+      incoming_date = Char.IsDigit(incoming_date[13]) ? incoming_date.Insert(13, ":") : incoming_date.Remove(13, 1).Insert(13, ":");
+      incoming_date = Char.IsDigit(incoming_date[16]) ? incoming_date.Insert(16, ":") : incoming_date.Remove(16, 1).Insert(16, ":");
+      incoming_date = Char.IsDigit(incoming_date[19]) ? incoming_date.Insert(19, ".") : incoming_date.Remove(19, 1).Insert(19, ".");
 
       return incoming_date;
     }

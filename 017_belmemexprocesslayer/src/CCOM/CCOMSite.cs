@@ -738,9 +738,9 @@ public String fixBadFormattingInDatabase(String incoming_date)
             // becomes "2019-03-05 12:30:45.123".
             incoming_date = incoming_date.Remove(4, 1).Insert(4, "-");
             incoming_date = incoming_date.Remove(7, 1).Insert(7, "-");
-            incoming_date = incoming_date.Remove(13, 1).Insert(13, ":");
-            incoming_date = incoming_date.Remove(16, 1).Insert(16, ":");
-            incoming_date = incoming_date.Remove(19, 1).Insert(19, ".");
+            incoming_date = Char.IsDigit(incoming_date[13]) ? incoming_date.Insert(13, ":") : incoming_date.Remove(13, 1).Insert(13, ":");
+            incoming_date = Char.IsDigit(incoming_date[16]) ? incoming_date.Insert(16, ":") : incoming_date.Remove(16, 1).Insert(16, ":");
+            incoming_date = Char.IsDigit(incoming_date[19]) ? incoming_date.Insert(19, ".") : incoming_date.Remove(19, 1).Insert(19, ".");
             return incoming_date;
         }
 /// <summary>
