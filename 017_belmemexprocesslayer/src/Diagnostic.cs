@@ -162,10 +162,10 @@ namespace belmemex.processlayer
                                 abs.Condition = Convert.ToString(d["Condition"]);
                                 abs.BackColor = Convert.ToString(d["backcolor"]);
                                 abs.ForeColor = Convert.ToString(d["forecolor"]);
-                                // Convert.ToBoolean throws on DBNull or text that isn't a boolean,
-                                // which makes the whole conversion return null. Details keeps bold
-                                // as a string, so it doesn't have this failure.
-                                abs.Bold = Convert.ToBoolean(d["bold"]);
+                                // A DBNull or empty bold counts as false; Convert.ToBoolean throws on
+                                // other text that isn't a boolean, which makes the whole conversion
+                                // return null. Details keeps bold as a string, so it doesn't have this failure.
+                                abs.Bold = d["bold"] != DBNull.Value && Convert.ToString(d["bold"]).Trim() != "" && Convert.ToBoolean(d["bold"]);
                                 abs.FaultZone_ID = Convert.ToString(d["FaultZone_ID"]);
                                 abs.SeverityRank = Convert.ToString(d["severity_rank"]);
                                 fzres.Abstract.Add(abs);
