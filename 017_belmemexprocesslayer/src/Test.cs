@@ -170,7 +170,7 @@ namespace belmemex.processlayer
 
 
                 // Success is set to 1 whether or not any test rows were found.
-                rlte.oAPIMessage = new ProcessLayerDef.APIMessage() { Success = 1, MessageCode = 1, MessageText = "boom" };
+                rlte.oAPIMessage = new ProcessLayerDef.APIMessage() { Success = 1, MessageCode = 1, MessageText = "Success" };
             }
             catch (Exception ex)
             {
