@@ -391,8 +391,8 @@ namespace belmemex.processlayer
                                 {
                                     DataRow[] baseline_rows = test_event_metadata.Tables["q_belmemex_test_scalar_data"].Select("gmt_event='" + baseline_gmt_event + "' AND belmemex_mloc_id = '" + current_event["belmemex_mloc_id"].ToString() + "'");
                                     // If no baseline row exists for this location, baseline_event
-                                    // keeps the value found for an earlier location or event.
-                                    if (baseline_rows.Length > 0) baseline_event = baseline_rows[0];
+                                    // is null and no baseline comparison is made.
+                                    baseline_event = baseline_rows.Length > 0 ? baseline_rows[0] : null;
                                 }
 
                                 tsd.belmemex_mloc_id = int.Parse(current_event["belmemex_mloc_id"].ToString());
