@@ -144,6 +144,16 @@ namespace ProcessLayer.Tests
             Assert.Equal("2|Test the insulation", string.Join(";", ((System.Collections.IEnumerable)texts.Recommendation).Cast<dynamic>().Select(r => (string)r.FaultZoneId + "|" + (string)r.Recommendation)));
         }
 
+        [Fact]
+        public void Login_GivesTheTokenOfTheCredentials()
+        {
+            var login = WebServicesProcessLayer().Security.Login("wl;secret");
+            string expected;
+            using (var sha = System.Security.Cryptography.SHA256.Create())
+                expected = Convert.ToBase64String(sha.ComputeHash(System.Text.Encoding.ASCII.GetBytes("wl;secret")));
+            Assert.Equal(expected, (string)login.Token);
+        }
+
         public void Dispose()
         {
             WebRequest.DefaultWebProxy = _proxyBefore;

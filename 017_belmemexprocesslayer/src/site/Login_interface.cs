@@ -67,7 +67,7 @@ namespace belmemex.processlayer.site
 
                     int integratorId = 1;
 
-                    string Json = "test;";
+                    string Json = incoming_creds;
 
                     string actionUrl = "api/security/tokenrequest/" + Json;
 
