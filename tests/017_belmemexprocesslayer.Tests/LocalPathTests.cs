@@ -76,6 +76,14 @@ namespace ProcessLayer.Tests
         }
 
         [Fact]
+        public void SiteCondition_OfANewSiteWithoutAssets_GivesZeroPercents()
+        {
+            _p.Exec("INSERT INTO site (site_code, enterprise_id, site_id, user_tag_ident, name, rstat_type_code) VALUES ('C200', 7, 401, 'C200', 'C200', 1)");
+            var condition = _p.ProcessLayer.SiteCondition_interface.getSiteCondition("C200", false);
+            Assert.All(((System.Collections.IEnumerable)condition.AssetConditions).Cast<dynamic>(), c => Assert.Equal(0.0, (double)c.percent));
+        }
+
+        [Fact]
         public void FaultZones_OfAMotorWithoutReadings_AreItsTypesZones_NotTested_WithTheAssetsInfo()
         {
             var s = NewSite("F100");

@@ -269,12 +269,12 @@ namespace belmemex.processlayer.site
                 // apart from rounding to one decimal. For example, bad 3, waste 2, live 5, good
                 // 10, not tested 4 and not set 1 give a base of 25, so bad is 12.0 and good is
                 // 40.0. If every count is zero, the base is zero.
-                badCondition.percent = Math.Round((double)(100 * badCount) / totalHealthCount, 1);
-                wasteCondition.percent = Math.Round((double)(100 * wasteCount) / totalHealthCount, 1);
-                liveCondition.percent = Math.Round((double)(100 * liveCount) / totalHealthCount, 1);
-                goodCondition.percent = Math.Round((double)(100 * goodCount) / totalHealthCount, 1);
-                notTestedCondition.percent = Math.Round((double)(100 * notTestedCount) / totalHealthCount, 1);
-                notSetCondition.percent = Math.Round((double)(100 * notSetCount) / totalHealthCount, 1);
+                badCondition.percent = totalHealthCount == 0 ? 0 : Math.Round((double)(100 * badCount) / totalHealthCount, 1);
+                wasteCondition.percent = totalHealthCount == 0 ? 0 : Math.Round((double)(100 * wasteCount) / totalHealthCount, 1);
+                liveCondition.percent = totalHealthCount == 0 ? 0 : Math.Round((double)(100 * liveCount) / totalHealthCount, 1);
+                goodCondition.percent = totalHealthCount == 0 ? 0 : Math.Round((double)(100 * goodCount) / totalHealthCount, 1);
+                notTestedCondition.percent = totalHealthCount == 0 ? 0 : Math.Round((double)(100 * notTestedCount) / totalHealthCount, 1);
+                notSetCondition.percent = totalHealthCount == 0 ? 0 : Math.Round((double)(100 * notSetCount) / totalHealthCount, 1);
 
 
 
