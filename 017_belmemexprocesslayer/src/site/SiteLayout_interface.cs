@@ -96,13 +96,13 @@ namespace belmemex.processlayer.site
                 res.site = site_code;
                 DataSet theDS = new DataSet();
                 string errm = "";
-                // The call is repeated until it returns a DataSet, so a store that keeps returning
-                // null blocks this thread indefinitely; errm is overwritten on each attempt.
+                // The call is made once; a null DataSet leaves the segment list empty and errm
+                // holds the store's message.
                 do
                 {
                     theDS = _pdl.getSiteSegmentChildrenList(site_code, false, ref errm);
                 }
-                while (theDS == null);
+                while (false);
                 
             
                 List<Segment> theSegments = new List<Segment>();
