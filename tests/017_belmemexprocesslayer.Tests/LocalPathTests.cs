@@ -170,6 +170,26 @@ namespace ProcessLayer.Tests
         }
 
         [Fact]
+        public void NewerSeriesByDays_GivesTheValuesOfTheAskedSection()
+        {
+            var s = NewSite("D200");
+            // Readings of measurement type 5 on section 2 (section and type differ).
+            foreach (var (at, value) in new[] { ("2024-06-01 08:00:00", 10.0), ("2024-06-02 08:00:00", 11.0) })
+                _p.Exec("INSERT INTO time_series_data (gmt_event, asset_UUID, belmemex_mloc_type_id, belmemex_as_sect_id, test_type_id, data_value) VALUES (@p0, @p1, 5, 2, 13, @p2)", at, s.motor, value);
+            dynamic tsd = _p.Pdl._TSDconnectToken;
+            tsd.connectMode = belmemex.util.ConnectionToken.connectionType.SQL_Authentication;
+            tsd.Server = "127.0.0.1," + _p.Port;
+            tsd.Database = ProgramComponents.Database;
+            tsd.Login = "sa";
+            tsd.Password = SqlServerStandIn.StandInFixture.Password;
+            tsd.useDynamicPort = false;
+            var series = _p.ProcessLayer.TimeSeries_interface.getNewerSeriesByDays(s.motor.ToString(), 5, 2, 13, 2, "2024-05-31T00:00:00", 0, 0);
+            var xml = System.Text.Encoding.UTF8.GetString(Convert.FromBase64String((string)series.data));
+            var values = System.Xml.Linq.XDocument.Parse(xml).Root.Elements().Select(e => (string)e.Element("Value")).ToArray();
+            Assert.Equal(new[] { "10", "11" }, values);
+        }
+
+        [Fact]
         public void WatchlistFill_GivesTheListAndItsAssetsInOrder()
         {
             var s = NewSite("L200");

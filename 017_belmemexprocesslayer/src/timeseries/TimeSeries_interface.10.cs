@@ -20,9 +20,9 @@ namespace belmemex.processlayer.timeseries
             {
                 ts.UUID = UUID;
                 ts.type = TimeSeriesType.NEWER_SERIES_BY_DAYS;
-                ts.belmemexMlocTypeId = 0;
-                ts.belmemexAsSectId = 0;
-                ts.testTypeId = 13;
+                ts.belmemexMlocTypeId = belmemexMlocTypeId;
+                ts.belmemexAsSectId = belmemexAsSectId;
+                ts.testTypeId = testTypeID;
 
                 DataSet ds0 = new DataSet(); 
 
@@ -41,11 +41,11 @@ namespace belmemex.processlayer.timeseries
                 // it in the first. The other argument stays empty.
                 if (isSegment == true)
                 {
-                    ds0 = apiContext.getNewerSeriesByDays("", UUID, belmemexMlocTypeId.ToString(), testTypeID.ToString(), belmemexMlocTypeId.ToString(), days, firstEvent, aggregateFunction, timeZoneOffset.ToString(), false, ref _webSvcError);
+                    ds0 = apiContext.getNewerSeriesByDays("", UUID, belmemexAsSectId.ToString(), testTypeID.ToString(), belmemexMlocTypeId.ToString(), days, firstEvent, aggregateFunction, timeZoneOffset.ToString(), false, ref _webSvcError);
                 }
                 else
                 {
-                    ds0 = apiContext.getNewerSeriesByDays(UUID, "", belmemexMlocTypeId.ToString(), testTypeID.ToString(), belmemexMlocTypeId.ToString(), days, firstEvent, aggregateFunction, timeZoneOffset.ToString(), false, ref _webSvcError);
+                    ds0 = apiContext.getNewerSeriesByDays(UUID, "", belmemexAsSectId.ToString(), testTypeID.ToString(), belmemexMlocTypeId.ToString(), days, firstEvent, aggregateFunction, timeZoneOffset.ToString(), false, ref _webSvcError);
                 }
 
                 // Missing days are filled in before conversion, so the output has one row per day
