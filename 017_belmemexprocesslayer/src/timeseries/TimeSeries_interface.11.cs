@@ -20,11 +20,10 @@ namespace belmemex.processlayer.timeseries
             {
                 returningObject.UUID = UUID;
                 returningObject.type = ProcessLayerDef.TimeSeries.TimeSeriesType.GENERIC;
-                // The returned header always carries fixed ids and test type 13, whatever was
-                // requested; the caller's values only drive the queries.
-                returningObject.belmemexMlocTypeId = 0;
-                returningObject.belmemexAsSectId = 0;
-                returningObject.testTypeId = 13;
+                // The returned header carries the requested ids and test type.
+                returningObject.belmemexMlocTypeId = belmemexMlocTypeId;
+                returningObject.belmemexAsSectId = belmemexAsSectId;
+                returningObject.testTypeId = testTypeID;
 
                 DataSet inDataSet = new DataSet();
                 DataSet inDataSetOriginal = new DataSet();

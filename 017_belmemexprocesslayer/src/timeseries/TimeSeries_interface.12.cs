@@ -91,8 +91,8 @@ namespace belmemex.processlayer.timeseries
                 // Asset-level previous series are tagged computed, while the segment variant tags
                 // measurement.
                 retTS.type = ProcessLayerDef.TimeSeries.TimeSeriesType.computed;
-                retTS.belmemexMlocTypeId = 0;
-                retTS.belmemexAsSectId = 0;
+                retTS.belmemexMlocTypeId = belmemexMlocTypeId;
+                retTS.belmemexAsSectId = belmemexAsSectId;
                 // The test type is always 13 on this local path, matching the "13" passed to the
                 // query. No test type parameter is taken.
                 retTS.testTypeId = 13;
@@ -164,8 +164,8 @@ namespace belmemex.processlayer.timeseries
                 // Segment-level previous series are tagged measurement, while the asset variant
                 // tags computed.
                 retTS.type = ProcessLayerDef.TimeSeries.TimeSeriesType.measurement;
-                retTS.belmemexMlocTypeId = 0;
-                retTS.belmemexAsSectId = 0;
+                retTS.belmemexMlocTypeId = belmemexMlocTypeId;
+                retTS.belmemexAsSectId = belmemexAsSectId;
                 retTS.testTypeId = 13;
                 System.Data.DataSet dsPrev = new DataSet();
                 retTS.data = "";

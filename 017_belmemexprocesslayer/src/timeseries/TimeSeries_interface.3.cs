@@ -84,11 +84,10 @@ namespace belmemex.processlayer.timeseries
             {
                 rr.UUID = UUID;
                 rr.type = TimeSeriesType.MlocAsset;
-                // The local result always reports mloc type 0, section 0 and test type 13,
-                // whatever arguments were requested.
-                rr.belmemexMlocTypeId = 0;
-                rr.belmemexAsSectId = 0;
-                rr.testTypeId = 13;
+                // The local result reports the requested mloc type, section and test type.
+                rr.belmemexMlocTypeId = belmemexMlocTypeId;
+                rr.belmemexAsSectId = belmemexAsSectId;
+                rr.testTypeId = testTypeID;
 
                 DataSet dd = new DataSet();
                 DataSet tt = new DataSet();
@@ -179,8 +178,8 @@ namespace belmemex.processlayer.timeseries
             {
                 rr.UUID = UUID;
                 rr.type = TimeSeriesType.MlocSegment;
-                rr.belmemexMlocTypeId = 0;
-                rr.belmemexAsSectId = 0;
+                rr.belmemexMlocTypeId = belmemexMlocTypeId;
+                rr.belmemexAsSectId = belmemexAsSectId;
                 rr.testTypeId = 13;
 
                 DataSet dd = new DataSet();

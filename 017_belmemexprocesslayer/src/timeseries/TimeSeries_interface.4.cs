@@ -84,12 +84,12 @@ namespace belmemex.processlayer.timeseries
             
             try
             {
-                // These header fields are fixed values and do not depend on the ids passed in.
+                // These header fields record the ids passed in.
                 return_ts.UUID = UUID;
                 return_ts.type = TimeSeriesType.Tag;
-                return_ts.belmemexMlocTypeId = 0;
-                return_ts.belmemexAsSectId = 0;
-                return_ts.testTypeId = 13;
+                return_ts.belmemexMlocTypeId = belmemexMlocTypeId;
+                return_ts.belmemexAsSectId = belmemexAsSectId;
+                return_ts.testTypeId = testTypeID;
 
                 DataSet ds_data = new DataSet();
                 DataSet ds_time_interval_data = new DataSet();

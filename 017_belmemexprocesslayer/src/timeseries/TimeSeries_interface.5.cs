@@ -23,11 +23,10 @@ namespace belmemex.processlayer.timeseries
 
                 PDMATS.UUID = UUID;
                 PDMATS.type = ProcessLayerDef.TimeSeries.TimeSeriesType.TIME;
-                // The returned header always carries type ids 0 and test type 13, whatever ids
-                // were passed in.
-                PDMATS.belmemexMlocTypeId = 0;
-                PDMATS.belmemexAsSectId = 0;
-                PDMATS.testTypeId = 13;
+                // The returned header carries the ids and test type passed in.
+                PDMATS.belmemexMlocTypeId = belmemexMlocTypeId;
+                PDMATS.belmemexAsSectId = belmemexAsSectId;
+                PDMATS.testTypeId = testTypeID;
 
                 DataSet ds = new DataSet();
                 DataSet dsTableForWriteXML = new DataSet();

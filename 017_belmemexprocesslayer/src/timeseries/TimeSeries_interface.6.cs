@@ -161,10 +161,9 @@ namespace belmemex.processlayer.timeseries
                 // don't change
                 tts.UUID = UUID;
                 tts.type = TimeSeriesType.TimeSeriesSummaryByDateInterval;
-                // The mloc type and section are reset to zero on the output even though they were
-                // used in the query, so callers cannot read them back from the result.
-                tts.belmemexMlocTypeId = 0;
-                tts.belmemexAsSectId = 0;
+                // The mloc type and section used in the query are reported on the output.
+                tts.belmemexMlocTypeId = belmemexMlocTypeId;
+                tts.belmemexAsSectId = belmemexAsSectId;
                 // The test type is fixed to 13 here and in the query below; the caller has no way
                 // to choose another in this path.
                 tts.testTypeId = 13; // Gain
@@ -330,8 +329,8 @@ namespace belmemex.processlayer.timeseries
                 // The segment variant reports raw data while the asset variant reports a summary
                 // by date interval, although both call the same data layer method.
                 tts.type = TimeSeriesType.TimeSeriesRaw;
-                tts.belmemexMlocTypeId = 0;
-                tts.belmemexAsSectId = 0;
+                tts.belmemexMlocTypeId = belmemexMlocTypeId;
+                tts.belmemexAsSectId = belmemexAsSectId;
                 tts.testTypeId = 13; // Gain
 
                 DataSet tds = new DataSet();

@@ -75,11 +75,10 @@ namespace belmemex.processlayer.timeseries
             {
                 _ds.UUID = UUID;
                 _ds.type = TimeSeriesType.ByInterval;
-                // The output header always carries zero type and section ids and test type 13,
-                // whatever was requested.
-                _ds.belmemexMlocTypeId = 0;
-                _ds.belmemexAsSectId = 0;
-                _ds.testTypeId = 13;
+                // The output header carries the requested type and section ids and test type.
+                _ds.belmemexMlocTypeId = belmemexMlocTypeId;
+                _ds.belmemexAsSectId = belmemexAsSectId;
+                _ds.testTypeId = testTypeID;
 
                 DataSet dataSet;
                 DataSet ds = new DataSet();

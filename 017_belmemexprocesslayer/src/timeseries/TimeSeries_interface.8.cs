@@ -23,11 +23,10 @@ namespace belmemex.processlayer.timeseries
 
                 _series.UUID = UUID;
                 _series.type = TimeSeriesType.DATE_RANGED;
-                // The series metadata is fixed here regardless of the requested area, section and
-                // test type.
-                _series.belmemexMlocTypeId = 0;
-                _series.belmemexAsSectId = 0;
-                _series.testTypeId = 13;
+                // The series metadata records the requested area, section and test type.
+                _series.belmemexMlocTypeId = belmemexMlocTypeId;
+                _series.belmemexAsSectId = belmemexAsSectId;
+                _series.testTypeId = testTypeID;
 
                 DataSet ds = new DataSet();
                 DataSet dsOut = new DataSet();

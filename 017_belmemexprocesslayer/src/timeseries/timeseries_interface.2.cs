@@ -26,9 +26,9 @@ namespace belmemex.processlayer.timeseries
             {
                 aa.UUID = UUID;
                 aa.type = TimeSeriesType.Numeric;
-                aa.belmemexMlocTypeId = 0;
-                aa.belmemexAsSectId = 0;
-                aa.testTypeId = 13;
+                aa.belmemexMlocTypeId = belmemexMlocTypeId;
+                aa.belmemexAsSectId = belmemexAsSectId;
+                aa.testTypeId = testTypeID;
                
                DataSet ds = new DataSet();
                DataSet dsReturn = new DataSet();
