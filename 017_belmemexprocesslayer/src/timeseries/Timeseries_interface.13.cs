@@ -23,11 +23,10 @@ namespace belmemex.processlayer.timeseries
             {
                 rr.UUID = UUID;
                 rr.type = ProcessLayerDef.TimeSeries.TimeSeriesType.RECENT;
-                // The id fields on the result are fixed here and not taken from the request
-                // arguments.
-                rr.belmemexMlocTypeId = 0;
-                rr.belmemexAsSectId = 0;
-                rr.testTypeId = 13;
+                // The id fields on the result are taken from the request arguments.
+                rr.belmemexMlocTypeId = belmemexMlocTypeId;
+                rr.belmemexAsSectId = belmemexAsSectId;
+                rr.testTypeId = testTypeID;
 
                 DataSet assetData = new DataSet();
                 DataSet dsRet = new DataSet();
@@ -48,9 +47,9 @@ namespace belmemex.processlayer.timeseries
                 }
                 else
                 {
-                    // For an asset the UUID takes the first argument and the measurement-location
-                    // type is fixed at "2" regardless of belmemexMlocTypeId.
-                    assetData = apiContext.getNewerSeriesByWeeks(UUID, "", belmemexAsSectId.ToString(), testTypeID.ToString(), "2", weeks, firstevent, aggregateFunction, timeZoneOffset.ToString(), false, ref errorString);
+                    // For an asset the UUID takes the first argument; the measurement-location
+                    // type is passed through.
+                    assetData = apiContext.getNewerSeriesByWeeks(UUID, "", belmemexAsSectId.ToString(), testTypeID.ToString(), belmemexMlocTypeId.ToString(), weeks, firstevent, aggregateFunction, timeZoneOffset.ToString(), false, ref errorString);
                 }
 
                 // Weekly gaps are filled before the rows are copied, so the returned XML has one
