@@ -206,5 +206,24 @@ namespace ProcessLayer.Tests
             Assert.Equal("Line 1 motors", (string)fill.oWatchlistBase.Name);
             Assert.Equal(new[] { pump, s.motor }, ((System.Collections.IEnumerable)fill.oAssets).Cast<dynamic>().Select(a => (Guid)a.asset_UUID).ToArray());
         }
+
+        [Fact]
+        public void WatchlistFill_GivesEachAssetItsOwnTagAndCircuit_InNumericOrder()
+        {
+            var s = NewSite("L300");
+            Guid pump = Guid.NewGuid(), agent = Guid.NewGuid();
+            _p.Exec("UPDATE asset SET lc_user_as_tag = 'M-1', lc_circuit = 'MCC 1' WHERE UUID = @p0", s.motor);
+            _p.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, lc_health_level_id, rstat_type_code, lc_user_as_tag, lc_circuit) VALUES (@p0, 1, 'BELMEMEX', 1, @p1, 'Feed pump', 3, 1, 'P-9', 'MCC 2')", pump, s.site);
+            _p.Exec("INSERT INTO agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, rstat_type_code) VALUES (@p0, 'Wendy Lister', '0000000000000000', 1, 3, 1)", agent);
+            _p.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code) VALUES (@p0, 'wl3', 1)", agent);
+            string items = "<NewDataSet>" +
+                "<item><asset_org_site>" + s.site + "</asset_org_site><asset_UUID>" + s.motor + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>10</ordering_seq></item>" +
+                "<item><asset_org_site>" + s.site + "</asset_org_site><asset_UUID>" + pump + "</asset_UUID><as_db_site>BELMEMEX</as_db_site><as_db_id>1</as_db_id><ordering_seq>9</ordering_seq></item></NewDataSet>";
+            _p.Exec("INSERT INTO belmemex_watch_list (watch_list_id, belmemex_agent_uuid, name, is_shared, site_code, data_value, gmt_created, gmt_last_updated, rstat_type_code) VALUES (83, @p0, 'Line 3 motors', 1, @p1, @p2, '2024-04-01', '2024-04-02', 1)",
+                agent, s.site, System.Text.Encoding.ASCII.GetBytes(items));
+            var fill = _p.ProcessLayer.Watchlist_interface.getWatchlistFill("83");
+            Assert.Equal(new[] { (pump, "P-9", "MCC 2"), (s.motor, "M-1", "MCC 1") },
+                ((System.Collections.IEnumerable)fill.oAssets).Cast<dynamic>().Select(a => ((Guid)a.asset_UUID, (string)a.UserTag, (string)a.Circuit)).ToArray());
+        }
 }
 }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using System.Xml;
 using Newtonsoft.Json;
 using ProcessLayerDef;
@@ -155,9 +156,10 @@ namespace belmemex.processlayer.watchlist
 
                     string sSearch = "";
                     dsAssets = ((dynamic)_pdl).getAssetsListByWatchList(ds, false, ref sSearch);
-                    // Assets are added in ascending ordering_seq. ordering_seq comes from XML, so
-                    // it sorts as text: "10" comes before "2".
+                    // Assets are added in ascending ordering_seq. ordering_seq comes from XML as
+                    // text, so it is ordered by its numeric value.
                     DataRow[] aRows = ds.Tables["item"].Select("", "ordering_seq ASC");
+                    aRows = aRows.OrderBy(r => { long n; return long.TryParse(r["ordering_seq"].ToString(), out n) ? n : long.MaxValue; }).ToArray();
                     foreach (DataRow row in aRows)
                     {
                         Asset oA = new Asset();
@@ -170,14 +172,15 @@ namespace belmemex.processlayer.watchlist
                         oA.oAssetType.AssetDBSite = row["as_db_site"].ToString();
                         oA.oAssetType.AssetDBID = row["as_db_id"].ToString();
                         oA.ModelCreated = "0";
-                        // These fields are filled only when the watchlist query returns exactly
-                        // one row, and that row is used for every asset; with zero or several rows
-                        // each asset keeps ModelCreated "0" and no circuit or user tag.
-                        if ((dsAssets.Tables["query_as_by_watch_list"].Rows.Count == 1))
+                        // These fields are filled from the watchlist query row for this asset;
+                        // without a matching row the asset keeps ModelCreated "0" and no circuit
+                        // or user tag.
+                        DataRow[] asRows = dsAssets.Tables["query_as_by_watch_list"].Select("asset_UUID = '" + oA.asset_UUID.ToString() + "'");
+                        if ((asRows.Length >= 1))
                         {
-                            oA.Circuit = dsAssets.Tables[0].Rows[0]["circuit"].ToString();
-                            oA.UserTag = dsAssets.Tables[0].Rows[0]["lc_user_as_tag"].ToString();
-                            oA.ModelCreated = dsAssets.Tables[0].Rows[0]["lc_model_created"].ToString();
+                            oA.Circuit = asRows[0]["circuit"].ToString();
+                            oA.UserTag = asRows[0]["lc_user_as_tag"].ToString();
+                            oA.ModelCreated = asRows[0]["lc_model_created"].ToString();
                         }
 
                     // Type, health, segment and test dates are set only when a last-health-change
