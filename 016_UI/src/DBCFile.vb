@@ -98,7 +98,7 @@ Public Class DBCFile
     End Function
     ''' <summary>
     ''' ETC mode looks for mcegold_local; every other mode looks for mcegold_ft. Server and database
-    ''' come from the matching row, but userid and password come from row 0 of localserver. A
+    ''' come from the matching row, and so do userid and password. A
     ''' missing userid column gives "sa", and a missing password column asks SQLSMO_Interface for
     ''' the server's default. With no match or on any error, this returns an empty ConnectionToken,
     ''' never Nothing.
@@ -119,13 +119,13 @@ Public Class DBCFile
                 Dim userid As String
                 Dim password As String
                 If _loginDS.Tables("localserver").Columns.Contains("userid") Then
-                    userid = _loginDS.Tables("localserver").Rows(0)("userid")
+                    userid = serverRow("userid")
                 Else
                     userid = "sa"
                 End If
 
                 If _loginDS.Tables("localserver").Columns.Contains("password") Then
-                    password = _loginDS.Tables("localserver").Rows(0)("password")
+                    password = serverRow("password")
                 Else
                     Dim sqlInterface As New Global.belmemex.util.SQLSMO_Interface
                     password = sqlInterface.getMCEGoldEEDefaultPassword(serverRow("server"))

@@ -93,9 +93,8 @@ namespace MiscVb
                     //get local_security
 
                     DataRow[] foundSecurity;
-                    // The matching rows only gate the block: the certificate details are always
-                    // read from the first local_security row, not from the row whose web_url
-                    // matched.
+                    // The certificate details are read from the first local_security row whose
+                    // web_url matched.
                     foundSecurity = _loginDS.Tables["local_security"].Select(Conversions.ToString("web_url='" + rw["server"] + "'"));
 
                     try
@@ -105,7 +104,7 @@ namespace MiscVb
                         {
                             //primary record
                             DataRow rClientSecurity;
-                            rClientSecurity = _loginDS.Tables["local_security"].Rows[0];
+                            rClientSecurity = foundSecurity[0];
                             // location_type is compared as text: "0" loads by subject from the
                             // machine store, "1" loads from a file with a password, and any other
                             // value leaves the client certificate null.
@@ -210,8 +209,8 @@ namespace MiscVb
                     //get local_security
 
                     DataRow[] foundSecurity;
-                    // The same gating applies here: the match only enables the block, and the
-                    // certificate data comes from the first local_security row.
+                    // The same applies here: the certificate data comes from the first matching
+                    // local_security row.
                     foundSecurity = _loginDS.Tables["local_security"].Select(Conversions.ToString("web_url='" + rw["server"] + "'"));
 
                     try
@@ -221,7 +220,7 @@ namespace MiscVb
                         {
                             //primary record
                             DataRow rClientSecurity;
-                            rClientSecurity = _loginDS.Tables["local_security"].Rows[0];
+                            rClientSecurity = foundSecurity[0];
                             if (Operators.ConditionalCompareObjectEqual(rClientSecurity["location_type"], "0", false))  // localmachine
                             {
                                 client_certificate = x509Encryption.GetX509Certificate(Conversions.ToString(rClientSecurity["certificate_subject"]));
@@ -308,10 +307,9 @@ namespace MiscVb
                     string userid;
                     if (_loginDS.Tables["localserver"].Columns.Contains("userid"))
                     {
-                        // userid and password come from Rows[0], not from the matched row rw, so
-                        // they can belong to a different database entry than the server and
-                        // database used below.
-                        userid = Conversions.ToString(_loginDS.Tables["localserver"].Rows[0]["userid"]);
+                        // userid and password come from the matched row rw, the same entry as the
+                        // server and database used below.
+                        userid = Conversions.ToString(rw["userid"]);
                     }
                     else
                     {
@@ -321,7 +319,7 @@ namespace MiscVb
                     string password;
                     if (_loginDS.Tables["localserver"].Columns.Contains("password"))
                     {
-                        password = Conversions.ToString(_loginDS.Tables["localserver"].Rows[0]["password"]);
+                        password = Conversions.ToString(rw["password"]);
                     }
                     else
                     {

@@ -58,5 +58,18 @@ namespace MiscVb.Tests
             Assert.Equal("Administrator", dbc.SelectedUsername);
             Assert.Equal("Main", dbc.SelectedAlias);
         }
+
+        [Fact]
+        public void LocalServerLogin_TakesTheCredentialsOfTheMatchedDatabase()
+        {
+            string xml = Settings.Replace("<localserver>", "<localserver><server>etc-pc</server><database>mcegold_local</database><userid>etc</userid><password>etcpw</password></localserver><localserver>");
+            string path = Path.Combine(_dir, "mcegold.dbc");
+            Assert.True(General.WriteUnicodeEncodedXmlFile(ref xml, path));
+
+            ConnectionToken local = new DBCFile(_dir).GetLocalServerLogin(AppMode.FieldTesterLocal);
+            Assert.Equal("mcegold_ft", local.Database);
+            Assert.Equal("sa", local.Login);
+            Assert.Equal("local", local.Password);
+        }
     }
 }
