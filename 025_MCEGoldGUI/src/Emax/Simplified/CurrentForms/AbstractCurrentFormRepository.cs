@@ -69,6 +69,7 @@ namespace MCEGoldGUI.Emax.Simplified.CurrentForms {
                     default: return new Form();
                 }
             } catch (Exception e) {
+                System.Diagnostics.Trace.TraceError("Failed to build form for " + testType + ": " + e);
                 return null;
             }
         }
