@@ -75,7 +75,7 @@ namespace MCEGoldGUI.Emax.Simplified.PowerForms {
 					default: return new Form();
 				}
 			} catch (Exception e) {
-				return null;
+				throw;
 			}
 		}
 
