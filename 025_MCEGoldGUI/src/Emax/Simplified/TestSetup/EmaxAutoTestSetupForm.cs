@@ -149,7 +149,11 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
         public ITestSetup TestSetup
         {
             get => this.testSetup;
-            set => this.testSetup = value;
+            set
+            {
+                this.testSetup = value;
+                InitializeGui();
+            }
         }
 
         private void simpleTestSetup_Click(object sender, EventArgs e)
@@ -164,6 +168,8 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             var simplifiedGui = new Forms.SimpleTestSetupDisplay(emaxTestSetupForm);
             // Modal, so this form waits until the dialog closes.
             simplifiedGui.ShowDialog();
+            simplifiedGui.Dispose();
+            emaxTestSetupForm.Dispose();
         }
 
         protected override void Dispose(bool disposing)
