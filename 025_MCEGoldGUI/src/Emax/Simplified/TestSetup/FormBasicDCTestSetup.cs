@@ -84,7 +84,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
         public PreTestNote Note { set { this.simplePreTestNote1.Refresh(); } get { return this.simplePreTestNote1.Note; } }
         public ZenroLin.ITestSetup TestSetup
         {
-            set { this.testSetup = value; }
+            set { this.testSetup = value; InitializeGui(this.testSetup.TestType); }
             get { return this.testSetup; }
         }
         private void simpleTestSetup_Click(object sender, EventArgs e)
@@ -96,8 +96,11 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             // reach the copy.
             frm1.RunTestRequested = this.RunTestRequested;
             frm1.SaveTestSetupRequested = this.SaveTestSetupRequested;
-            Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay f = new Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay(frm1);
-            f.ShowDialog();
+            using (Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay f = new Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay(frm1))
+            {
+                f.ShowDialog();
+            }
+            frm1.Dispose();
         }
     }
 
