@@ -89,13 +89,17 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
         private void simpleTestSetup_Click(object sender, EventArgs e)
         {
             // The popup form shares this setup object, so changes there apply here too.
-            FormBasicTestSetup frm1 = new MCEGoldGUI.Emax.Simplified.TestSetup.FormBasicTestSetup(ref testSetup, this.messagingBL);
+            using (FormBasicTestSetup frm1 = new MCEGoldGUI.Emax.Simplified.TestSetup.FormBasicTestSetup(ref testSetup, this.messagingBL))
+            {
             // Subscribers are copied as they stand now. Later subscriptions on this form are not
             // passed on.
             frm1.RunTestRequested = this.RunTestRequested;
             frm1.SaveTestSetupRequested = this.SaveTestSetupRequested;
-            Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay f = new Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay(frm1);
-            f.ShowDialog();
+            using (Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay f = new Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay(frm1))
+            {
+                f.ShowDialog();
+            }
+            }
         }
     }
 
