@@ -135,6 +135,8 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay f = new Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay(frm1);
             // ShowDialog blocks this form until the separate window closes.
             f.ShowDialog();
+            f.Dispose();
+            frm1.Dispose();
         }
     }
 

@@ -110,6 +110,8 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             frm1.SaveTestSetupRequested = this.SaveTestSetupRequested;
             Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay f = new Emax.Simplified.TestSetup.Forms.SimpleTestSetupDisplay(frm1);
             f.ShowDialog();
+            f.Dispose();
+            frm1.Dispose();
         }
     }
 
