@@ -54,6 +54,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
         {
             // Subscribed before the controls are initialised so the phase angle row can react to
             // selection changes on the phase connection list.
+            this.phaseConfigControl.SelectionChanged -= new EventHandler<MCEGoldGUI.Simplified.TestSetup.SelectionChangedEventArgs>(DisplayPhaseAngle);
             this.phaseConfigControl.SelectionChanged += new EventHandler<MCEGoldGUI.Simplified.TestSetup.SelectionChangedEventArgs>(DisplayPhaseAngle);           
             // Every control is handed the same testSetup reference, so edits made in any row land
             // in one shared setup object.

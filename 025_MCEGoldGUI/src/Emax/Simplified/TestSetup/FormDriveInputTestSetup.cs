@@ -39,6 +39,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             // The handler is attached before the phase connection control is initialized, so a
             // selection change raised during initialization already sets the phase angle item's
             // visibility.
+            phaseConfigControl.SelectionChanged -= DisplayPhaseAngle;
             phaseConfigControl.SelectionChanged += DisplayPhaseAngle;
             // Every control receives the testSetup field by reference and edits that one shared
             // setup object.

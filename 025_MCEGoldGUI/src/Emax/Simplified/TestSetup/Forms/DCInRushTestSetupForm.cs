@@ -74,6 +74,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup.Forms
         /// </summary>
         private void InitializeGui()
         {
+            triggerTypeControl.SelectionChanged -= new EventHandler<SelectionChangedEventArgs>(TriggerTypeSelectionChanged);
             triggerTypeControl.SelectionChanged += new EventHandler<SelectionChangedEventArgs>(TriggerTypeSelectionChanged);
 
             probeControl.InitializeControl(ref testSetup, BelmemexTestTypes.DCInrushTest);
@@ -185,11 +186,15 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup.Forms
         /// </summary>
         private void simpleTestSetup_Click(object sender, EventArgs e)
         {
-            DCInRushTestSetupForm form = new DCInRushTestSetupForm(ref testSetup, messagingBL);
-            form.RunTestRequested = this.RunTestRequested;
-            form.SaveTestSetupRequested = this.SaveTestSetupRequested;
-            SimpleTestSetupDisplay s = new SimpleTestSetupDisplay(form);
-            s.ShowDialog();
+            using (DCInRushTestSetupForm form = new DCInRushTestSetupForm(ref testSetup, messagingBL))
+            {
+                form.RunTestRequested = this.RunTestRequested;
+                form.SaveTestSetupRequested = this.SaveTestSetupRequested;
+                using (SimpleTestSetupDisplay s = new SimpleTestSetupDisplay(form))
+                {
+                    s.ShowDialog();
+                }
+            }
 
         }
         #endregion
