@@ -78,6 +78,8 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup.Forms
         /// </summary>
         private void InitializeGui()
         {
+            captureTypeControl.SelectionChanged -= new EventHandler<SelectionChangedEventArgs>(DisplaySixChannelOptions);
+            triggerTypeControl.SelectionChanged -= new EventHandler<SelectionChangedEventArgs>(TriggerTypeSelectionChanged);
             captureTypeControl.SelectionChanged += new EventHandler<SelectionChangedEventArgs>(DisplaySixChannelOptions);
             triggerTypeControl.SelectionChanged += new EventHandler<SelectionChangedEventArgs>(TriggerTypeSelectionChanged);
 
@@ -252,11 +254,15 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup.Forms
         /// </summary>
         private void simpleTestSetup_Click(object sender, EventArgs e)
         {
-            InRushTestSetupForm form = new InRushTestSetupForm(ref testSetup, messagingBL);
-            form.RunTestRequested = this.RunTestRequested;
-            form.SaveTestSetupRequested = this.SaveTestSetupRequested;
-            SimpleTestSetupDisplay s = new SimpleTestSetupDisplay(form);
-            s.ShowDialog();
+            using (InRushTestSetupForm form = new InRushTestSetupForm(ref testSetup, messagingBL))
+            {
+                form.RunTestRequested = this.RunTestRequested;
+                form.SaveTestSetupRequested = this.SaveTestSetupRequested;
+                using (SimpleTestSetupDisplay s = new SimpleTestSetupDisplay(form))
+                {
+                    s.ShowDialog();
+                }
+            }
 
         }
         #endregion
