@@ -51,7 +51,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             {
                 // Old test buttons are cleared first, so the panel only ever shows the tests of
                 // the selected section.
-                buttonPanel.Controls.Clear();
+                ClearButtonPanel();
 
                 var dd = (DropDownTag)sectionDropDown.SelectedItem;
                 // The Tag is the list built in LoadSectionAndTestTypes. Any failure here is caught
@@ -78,6 +78,16 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
             catch (Exception ex)
             {
                 Util.Debug.DisplayError(ex, "");
+            }
+        }
+
+        private void ClearButtonPanel()
+        {
+            while (buttonPanel.Controls.Count > 0)
+            {
+                var ctrl = buttonPanel.Controls[0];
+                buttonPanel.Controls.RemoveAt(0);
+                ctrl.Dispose();
             }
         }
 
@@ -261,6 +271,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
         public void LoadSectionAndTestTypes(List<BelmemexAssetTechSummary> assetTechSummary, List<BelmemexTechSummaryAttributes> availableSectionsToTest)
         {
             sectionDropDown.Items.Clear();
+            ClearButtonPanel();
 
             foreach (BelmemexTechSummaryAttributes sectionType in availableSectionsToTest)
             {
@@ -285,8 +296,7 @@ namespace MCEGoldGUI.Emax.Simplified.TestSetup
                     btn.Tag = test;
                 }
             }
-            // With no sections, nothing is selected and the panel keeps whatever buttons were
-            // added.
+            // With no sections, nothing is selected and the panel stays empty.
             if (sectionDropDown.Items.Count > 0)
             {
                 // Setting index 0 raises SelectedIndexChanged. That clears the buttons for every
