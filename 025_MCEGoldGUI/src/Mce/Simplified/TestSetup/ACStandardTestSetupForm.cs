@@ -173,8 +173,11 @@ namespace MCEGoldGUI.Mce.Simplified.TestSetup
             form.RunTestRequested = RunTestRequested;
             form.SaveTestSetupRequested = SaveTestSetupRequested;
 
-            SimpleTestSetupDisplay display = new SimpleTestSetupDisplay(form);
-            display.ShowDialog();
+            using (SimpleTestSetupDisplay display = new SimpleTestSetupDisplay(form))
+            {
+                display.ShowDialog();
+            }
+            form.Dispose();
         }
     }
 }
