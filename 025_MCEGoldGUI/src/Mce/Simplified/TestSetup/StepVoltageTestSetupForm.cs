@@ -123,6 +123,8 @@ namespace MCEGoldGUI.Mce.Simplified.TestSetup
 
             SimpleTestSetupDisplay display = new SimpleTestSetupDisplay(form);
             display.ShowDialog();
+            display.Dispose();
+            form.Dispose();
         }
     }
 }
