@@ -121,6 +121,51 @@ namespace MCEGoldGUI.Tests
             }
         }
 
+        /// <summary>A note on the asset by the agent, as the Compose window saves it (asset note: class 1, type 1).</summary>
+        void AddNote(string asset, string agent, string title)
+        {
+            // The motor is installed in the plant: the message list lists the notes of installed assets.
+            _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, segment_site, rstat_type_code) VALUES (@p0, @p1, '2024-01-01', @p2, @p2, 1)",
+                asset, Guid.NewGuid().ToString(), AnalystGuiFixture.AssetSite);
+            string msg = Guid.NewGuid().ToString().ToUpper();
+            _f.Exec("INSERT INTO messages (UUID, gmt_created, msg_type_id, agent_uuid, msg_class_id, data_value, title, rstat_type_code) VALUES (@p0, '2024-02-01 08:00:00', 1, @p1, 1, @p2, @p3, 1)",
+                msg, agent, Encoding.Unicode.GetBytes(title), title);
+            _f.Exec("INSERT INTO asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) VALUES (@p0, @p1, @p2, 1)", asset, msg, AnalystGuiFixture.AssetSite);
+        }
+
+        [Fact]
+        public void MessageCenterShowsTheNotesOfTheAssetSelectedWhileItIsOpen()
+        {
+            string agent = AddAgent("Terry", "Tester");
+            string first = _f.NewActiveInductionMotor();
+            AddNote(first, agent, "Loose terminal");
+            string second = _f.NewActiveInductionMotor();
+            AddNote(second, agent, "Bearing noise");
+
+            SimpleContainerController controller = _f.NewController();
+            Form view = controller.GetContainerForm();
+            view.Show();
+            SelectAsset(first);
+            MessageCenter center = null;
+            try
+            {
+                controller.DisplayMessageCenter();
+                center = Find(view, "mainPanel").Controls.OfType<MessageCenter>().Single();
+                ListView messages = (ListView)Find(center, "messagesListView");
+                Assert.Equal(new[] { "Loose terminal" }, messages.Items.Cast<ListViewItem>().Select(i => i.SubItems[2].Text));
+
+                // Another motor chosen in the asset list while the message center stays open: its notes alone.
+                SelectAsset(second);
+                Assert.Equal(new[] { "Bearing noise" }, messages.Items.Cast<ListViewItem>().Select(i => i.SubItems[2].Text));
+            }
+            finally
+            {
+                center?.CloseFormStackable();
+                view.Dispose();
+                controller.Dispose();
+            }
+        }
+
         static T Field<T>(object o, string name)
         {
             return (T)o.GetType().GetField(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(o);

@@ -269,6 +269,9 @@ namespace MCEGoldGUI.Simplified.Messaging
             this.selectedAsset = new SelectionIdentifier(e.Asset.AssetOrgSite, e.Asset.AssetType, e.Asset.AssetUUID);
             ComboBoxItem selected = (ComboBoxItem)this.messageTypesCB.SelectedItem;
             string messageTypeId = selected.Value.ToString();
+            this.messagesListView.Items.Clear();
+            this.list = this.GetMessagesList(this.selectedAsset, messageTypeId);
+            list = this.list.OrderBy(e1 => DateTime.Parse(e1.DateCreated.ToString())).ToList();
             this.PopulateMessageList(new SelectionIdentifier(e.Asset.AssetOrgSite, e.Asset.AssetUUID), this.list);
         }
 
@@ -426,7 +429,13 @@ namespace MCEGoldGUI.Simplified.Messaging
             // the attachment is written to the user's documents folder
             string path = Environment.GetFolderPath(Environment.SpecialFolder.Personal);
 
-            string filePath = Path.Combine(path, Path.GetFileName(mb.FileName));
+            string fileName = Path.GetFileName(mb.FileName);
+            string filePath = Path.Combine(path, fileName);
+            int copy = 1;
+            while (System.IO.File.Exists(filePath))
+            {
+                filePath = Path.Combine(path, Path.GetFileNameWithoutExtension(fileName) + " (" + copy++ + ")" + Path.GetExtension(fileName));
+            }
 
             // File.Create leaves the file open for writing, so we need to store a reference to it
             FileStream stream = System.IO.File.Create(filePath);
