@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Data;
+using System.Globalization;
 using System.IO;
 using System.Text;
 using System.Windows.Forms;
@@ -78,7 +79,7 @@ namespace MCEGoldGUI.Simplified.Scheduler
                     // MM/dd/yyyy, so the date column compares as a date in ListViewItemComparer.
                     DateTime scheduleDate = DateTime.Parse(scheduleObj.scheduleDate.ToString());
 
-                    item.SubItems.Add(scheduleDate.ToString("MM/dd/yyyy").Trim());
+                    item.SubItems.Add(scheduleDate.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture).Trim());
                     // "Created by" and "assigned to" both show the same agent name.
                     item.SubItems.Add(scheduleObj.byAgentFirstName.ToString() + " " + scheduleObj.byAgentLastName);
                     item.SubItems.Add(scheduleObj.byAgentFirstName.ToString() + " " + scheduleObj.byAgentLastName.ToString());
@@ -155,16 +156,17 @@ namespace MCEGoldGUI.Simplified.Scheduler
                             DateTime.Parse(aduitObj.gmtAudit.Substring(0, 19)));
                         item.SubItems.Add(updateDateStr);
                         // Expects at least one agent row; an unknown agent id throws, and the
-                        // rethrow leaves the audit list half built.
+                        // audit list is then cleared.
                         item.SubItems.Add(agentDs.Tables["q_belmemex_belmemex_agent"].Rows[0]["logon"].ToString());
                         item.Tag = aduitObj;
                         auditLV.Items.Add(item);
                     }
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                throw ex;
+                auditLV.Items.Clear();
+                MessageBox.Show(MultiLang.Translate("Error loading schedule audit list"), MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
         }
 
@@ -332,8 +334,8 @@ namespace MCEGoldGUI.Simplified.Scheduler
             int returnVal;
             try //try to sort list as date
             {
-                DateTime stringX = DateTime.Parse(((ListViewItem)x).SubItems[col].Text);
-                DateTime stringY = DateTime.Parse(((ListViewItem)y).SubItems[col].Text);
+                DateTime stringX = DateTime.Parse(((ListViewItem)x).SubItems[col].Text, CultureInfo.InvariantCulture);
+                DateTime stringY = DateTime.Parse(((ListViewItem)y).SubItems[col].Text, CultureInfo.InvariantCulture);
                 returnVal = DateTime.Compare(stringX, stringY);
             }
             catch //sort list as string
