@@ -74,7 +74,7 @@ namespace MCEGoldGUI.Simplified
             this.view = new SimpleContainer(this, ref references);
             this.categoryController = new FormCategoryController(view.MainPanel);
             // These static event subscriptions keep this controller alive until they are removed.
-            // Dispose removes only the asset selection handler, not the nameplate handler.
+            // Dispose removes both the asset selection handler and the nameplate handler.
             AssetSelectionEvents.Changed += AssetSelectionChangedHandler;
             NameplateEvents.Updated += NameplateEvents_Updated;
             // The view and category controller must exist before this call, because it clears the
@@ -129,6 +129,7 @@ namespace MCEGoldGUI.Simplified
 
                 //unsubscribe from events
                 AssetSelectionEvents.Changed -= AssetSelectionChangedHandler;
+                NameplateEvents.Updated -= NameplateEvents_Updated;
                 // Clearing the view here is what lets GetContainerForm rebuild a fresh container
                 // later.
                 this.view = null;
@@ -154,6 +155,7 @@ namespace MCEGoldGUI.Simplified
                 this.view = new SimpleContainer(this, ref References);
                 this.categoryController = new FormCategoryController(view.MainPanel);
                 AssetSelectionEvents.Changed += AssetSelectionChangedHandler;
+                NameplateEvents.Updated += NameplateEvents_Updated;
                 StartHomeScreen();
             }
             return this.view;
@@ -547,8 +549,9 @@ namespace MCEGoldGUI.Simplified
             }
             catch (Exception ex)
             {
-                // The wait cursor is not reset on this error path.
+                // The wait cursor is reset on this error path as well.
                 Debug.DisplayError(ex);
+                view.Cursor = Cursors.Default;
             }
         }
         #endregion
@@ -662,6 +665,7 @@ namespace MCEGoldGUI.Simplified
         public void Dispose()
         {
             AssetSelectionEvents.Changed -= AssetSelectionChangedHandler;
+            NameplateEvents.Updated -= NameplateEvents_Updated;
         }
     }
 }
