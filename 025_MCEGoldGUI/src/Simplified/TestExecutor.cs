@@ -93,8 +93,8 @@ namespace MCEGoldGUI.Simplified
             References.ActiveSelection.test.belmemex_as_sect_id = ((int)testSetup.AssetSectionType).ToString();
             List<BelmemexTechSummaryAttributes> sections = testSetupBL.GetAssetSectionsAvailableToTest(testSetup.SelectionIdentification);
             // FirstOrDefault returns null when no available section matches the setup's section
-            // type, and reading the name then throws.
-            References.ActiveSelection.test.belmemex_as_sect_name = sections.Where(x => x.AssetSectionType == testSetup.AssetSectionType).FirstOrDefault().AssetSectionName;
+            // type, and the name is then left null.
+            References.ActiveSelection.test.belmemex_as_sect_name = sections.Where(x => x.AssetSectionType == testSetup.AssetSectionType).FirstOrDefault()?.AssetSectionName;
             References.ActiveSelection.test.belmemex_class_name = testSetup.TechClassName;
             References.ActiveSelection.test.test_name = testSetup.TestName;
             References.ActiveSelection.test.test_type_id = ((int)testSetup.TestType).ToString();
