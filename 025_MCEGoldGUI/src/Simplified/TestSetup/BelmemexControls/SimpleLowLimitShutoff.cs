@@ -198,6 +198,8 @@ namespace MCEGoldGUI.Simplified.TestSetup.BelmemexControls
         /// </summary>
         private void checkBox1_CheckedChanged(object sender, EventArgs e)
         {
+            if (!this.EntryExists())
+                return;
             if (checkBox1.Checked)
             {
                 SetValueOnNumData(BelmemexTestSetupNumericItem.TsLowLimitEnabled, 1);
