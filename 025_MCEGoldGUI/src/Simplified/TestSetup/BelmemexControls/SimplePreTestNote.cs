@@ -161,6 +161,10 @@ namespace MCEGoldGUI.Simplified.TestSetup.BelmemexControls
                     // The note and its q_belmemex_msg row are both updated before the list is saved.
                     // Refresh then reloads the notes and resets the button image.
                     note.Contents = display.NotesText;
+                    if (pretestNotes != null && !pretestNotes.Contains(note))
+                    {
+                        pretestNotes.Add(note);
+                    }
 
                     string queryString = string.Format("msg_UUID='{0}'", note.MessageUUId.ToString());
                     DataRow[] foundRows = note.DSTag.Tables["q_belmemex_msg"].Select(queryString);
