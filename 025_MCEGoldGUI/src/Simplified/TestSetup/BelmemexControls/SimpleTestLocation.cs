@@ -132,9 +132,9 @@ namespace MCEGoldGUI.Simplified.TestSetup.BelmemexControls
 
         private void SetSelectedTestLocation(int locationId)
         {
-            // Filters by test type and asset section only. If no row matches, the selection is not
+            // Filters by test type, asset section and tech class. If no row matches, the selection is not
             // stored.
-            string queryString = string.Format("test_type_id={0} AND belmemex_as_sect_id={1}", (int)TestSetup.TestType, (int)TestSetup.AssetSectionType);
+            string queryString = string.Format("test_type_id={0} AND belmemex_as_sect_id={1} and belmemex_tech_class_id={2}", (int)TestSetup.TestType, (int)TestSetup.AssetSectionType, TestSetup.belmemexTechClassID);
             DataRow[] foundRows = TestSetupDS.Tables["q_belmemex_ts_test_locations_by_asset_id"].Select(queryString);
             if (foundRows.Length != 0)
             {
