@@ -185,6 +185,7 @@ namespace MCEGoldGUI.Simplified.TestSetup.BelmemexControls
                 }
                 else
                 {
+                    this.changedCToF = false;
                     DisplayInCorrectValues();
                 }
             }
