@@ -107,7 +107,7 @@ namespace MCEGoldGUI.Simplified.TestSetup
 
             // The placeholder is added only when the setup has no valid probe, so a valid
             // selection cannot be switched back to "none".
-            if ((selectedProbeRow == null) || (Convert.ToInt16(selectedProbeRow["probe_id"]) == -1))
+            if ((selectedProbeRow == null) || (Convert.ToInt32(selectedProbeRow["probe_id"]) == -1))
             {
                 this.cboxProbes.Items.Add(new ProbeDropDownItem(-1, belmemex.util.MultiLang.Translate("Select a Probe")));
             }
