@@ -19,6 +19,8 @@ namespace MCEGoldGUI.UserControls
 
         private SelectionIdentifier currentSelection;
 
+        private BackgroundWorker latestWorker;
+
         private TestSetupBL testSetupBL;
 
         /// <summary>
@@ -47,17 +49,19 @@ namespace MCEGoldGUI.UserControls
 
         /// <summary>
         /// When backgroundWorker1 is still running, a new one-off worker runs the same DoWork, so
-        /// the loads can overlap and whichever finishes last sets the labels.
+        /// the loads can overlap, and only the most recently started load sets the labels.
         /// </summary>
         private void RefreshData(SelectionIdentifier currentSelection)
         {
             if (!this.backgroundWorker1.IsBusy)
             {
+                this.latestWorker = this.backgroundWorker1;
                 this.backgroundWorker1.RunWorkerAsync(currentSelection);
             }
             else
             {
                 var subworker = new BackgroundWorker();
+                this.latestWorker = subworker;
                 subworker.RunWorkerCompleted += this.bgWorker_RunWorkerCompleted;
                 subworker.DoWork += this.backgroundWorker1_DoWork;
                 subworker.RunWorkerAsync(currentSelection);
@@ -73,20 +77,29 @@ namespace MCEGoldGUI.UserControls
             SelectionIdentifier currentSelectionArgument = (SelectionIdentifier)e.Argument;
 
             var dsLegacyTestSetup = this.assetInfoBL.GetBelmemexAssetSummaryList(currentSelectionArgument);
-            // The selection passed in e.Argument is used only on the line above, and the calls
-            // from here on read the currentSelection field instead.
-            var dsTechSummary = this.assetInfoBL.GetBelmemexAssetTechSummaryList(this.currentSelection, true);
+            // The selection passed in e.Argument is used for every call below as well.
+            var dsTechSummary = this.assetInfoBL.GetBelmemexAssetTechSummaryList(currentSelectionArgument, true);
             var dsArguments = this.CreateArgumentDataset(dsTechSummary);
-            var ds = this.testSetupBL.GetTestSetupByTestType(this.currentSelection, dsArguments);
+            var ds = this.testSetupBL.GetTestSetupByTestType(currentSelectionArgument, dsArguments);
             e.Result = ds;
         }
 
         /// <summary>
-        /// If DoWork threw, reading e.Result throws instead of returning null, so no labels are
-        /// updated.
+        /// If DoWork threw, the error is reported and no labels are updated.
         /// </summary>
         private void bgWorker_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (sender != this.latestWorker)
+            {
+                return;
+            }
+
+            if (e.Error != null)
+            {
+                Debug.DisplayError(e.Error, string.Empty);
+                return;
+            }
+
             this.DisplayTestSetupData(e.Result as DataSet);
         }
 
