@@ -96,5 +96,16 @@ namespace ZenroLin.Tests
             setup.TriggerFactor = InRushTriggerFactor.ZeroPointFive;
             Assert.Equal("0.5", ds.Tables["q_belmemex_ts_num_data_by_asset"].Select("ts_nc_id=3")[0]["ts_list_value"]);
         }
+
+        [Fact]
+        public void DCInRushSetupStoresTheHalfTriggerFactor()
+        {
+            var ds = NewSetupDataSet();
+            AddRow(ds, BelmemexTestTypes.INRUSH_DC, BelmemexSectionType.Armature, (int)BelmemexTestSetupListItem.TriggerFactor, "2");
+            var setup = new DCInRushTestSetup(ref ds);
+
+            setup.TriggerFactor = InRushTriggerFactor.ZeroPointFive;
+            Assert.Equal(0.5f, setup.GetTriggerFactor());
+        }
     }
 }

@@ -91,7 +91,7 @@ namespace ZenroLin.Emax.Test
                 if (value == InRushTriggerFactor.ZeroPointFive)
                 {
                     DataRow[] rows = GetNumDataRows(3);
-                    rows[0]["ts_list_value"] = "0.5";
+                    rows[0]["data_value"] = "0.5";
                     // Commits every pending change in the data set, not only this row.
                     TestSetupDS.AcceptChanges();
                 }
