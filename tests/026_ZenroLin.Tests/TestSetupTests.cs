@@ -92,9 +92,9 @@ namespace ZenroLin.Tests
 
             setup.TriggerFactor = InRushTriggerFactor.Four;
             Assert.Equal(4f, setup.GetTriggerFactor());
-            // One half has no integer code: it is written as text into ts_list_value.
+            // One half has no integer code (its enum value is 0): it is stored as 0.5 and read back so.
             setup.TriggerFactor = InRushTriggerFactor.ZeroPointFive;
-            Assert.Equal("0.5", ds.Tables["q_belmemex_ts_num_data_by_asset"].Select("ts_nc_id=3")[0]["ts_list_value"]);
+            Assert.Equal(0.5f, setup.GetTriggerFactor());
         }
 
         [Fact]

@@ -89,7 +89,7 @@ namespace ZenroLin.Emax.Test
                 if (value == InRushTriggerFactor.ZeroPointFive)
                 {
                     DataRow[] rows = GetNumDataRows(3);
-                    rows[0]["ts_list_value"] = "0.5";
+                    rows[0]["data_value"] = "0.5";
                     // AcceptChanges applies to the whole data set, so other pending edits are
                     // committed with this one.
                     TestSetupDS.AcceptChanges();
