@@ -30,12 +30,13 @@ namespace ZenroLin.Events
         public static event AssetSelectedEventHandler Changed;
 
         /// <summary>
-        /// No null check and no catch, so raising with no subscribers throws a
-        /// NullReferenceException to the caller.
+        /// No catch; raising with no subscribers does nothing.
         /// </summary>
         public static void RaiseAssetSelectedEvent(object sender, Asset asset)
         {
-            Changed(sender, new AssetSelectedChangedEventArgs(asset));
+            AssetSelectedEventHandler handler = Changed;
+            if (handler != null)
+                handler(sender, new AssetSelectedChangedEventArgs(asset));
         }
     }
 }
