@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using belmemex.util;
 
 namespace ZenroLin.Events
@@ -20,20 +21,34 @@ namespace ZenroLin.Events
         public static event ScheduleCreationEventHandler Changed;
 
         /// <summary>
-        /// With no subscribers Changed is null and the call throws; the catch logs it, so raising
-        /// is always silent.
+        /// With no subscribers raising is silent; a handler failure is logged, the remaining
+        /// handlers still run, and the failures are then thrown together.
         /// </summary>
         public static void RaiseScheduleCreationEvent(object sender, SelectionIdentifier asset)
         {
-            try
+            ScheduleCreationEventHandler handler = Changed;
+            if (handler == null)
             {
-                Changed(sender, new ScheduleCreationEventArgs(asset));
+                return;
             }
-            catch 
+            var args = new ScheduleCreationEventArgs(asset);
+            var errors = new List<Exception>();
+            foreach (ScheduleCreationEventHandler h in handler.GetInvocationList())
             {
-                // Every failure, including one from a handler, is logged with the same message and
-                // the exception is discarded.
-                Debug.Info("ScheduleCreation Event was caught");
+                try
+                {
+                    h(sender, args);
+                }
+                catch (Exception ex)
+                {
+                    // A handler failure is logged and kept so the caller learns of it.
+                    Debug.Info("ScheduleCreation Event was caught");
+                    errors.Add(ex);
+                }
+            }
+            if (errors.Count > 0)
+            {
+                throw new AggregateException(errors);
             }
         }
     }
