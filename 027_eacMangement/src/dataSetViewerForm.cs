@@ -33,8 +33,7 @@ namespace eacMangement {
         " order by eam_schedule.gmt_creation_date desc";
 
       try {
-        // runSQLQuery returns null when the query fails, so the Tables[0] access below throws and
-        // the catch shows that message instead of the SQL error.
+        // runSQLQuery throws when the query fails, so the catch below shows the SQL error.
         ds = runSQLQuery(sql_string, _connectionString);
         if (show_data_value) {
           System.Text.ASCIIEncoding enc = new System.Text.ASCIIEncoding();
@@ -173,8 +172,7 @@ namespace eacMangement {
     }
 
     /// <summary>
-    /// Any failure in connecting or filling gives null instead of an exception, so callers cannot
-    /// see why it failed.
+    /// Any failure in connecting or filling is passed on to the caller as an exception.
     /// </summary>
     private System.Data.DataSet runSQLQuery(string query_string, string connection_string) {
       System.Data.DataSet dataSetResults = new System.Data.DataSet();
@@ -186,7 +184,7 @@ namespace eacMangement {
           da.Fill(dataSetResults);
         }
       } catch (Exception) {
-        dataSetResults = null;
+        throw;
       }
       return dataSetResults;
     }
