@@ -51,15 +51,15 @@ namespace eacMangement
         }
 
         /// <summary>
-        /// Derives EAC.exe and SignalRSelfHost.exe paths from where this program runs. If "bin"
-        /// appears anywhere in the start path (any case), three levels are climbed. For example,
+        /// Derives EAC.exe and SignalRSelfHost.exe paths from where this program runs. If a folder
+        /// named "bin" (any case) appears in the start path, three levels are climbed. For example,
         /// X\eacMangement\eacMangement\bin\Debug gives X\eacMangement\EAC\EAC\bin\EAC.exe.
         /// Otherwise the exes sit in sibling folders: X\Mgmt gives X\EAC\EAC.exe and
         /// X\SignalRSelfHost\SignalRSelfHost.exe.
         /// </summary>
         private void setOtherEXEFileLocations()
         {
-            if (Application.StartupPath.ToLower().Contains("bin"))
+            if (Application.StartupPath.ToLower().Split(Path.DirectorySeparatorChar).Contains("bin"))
             {
                 _EACEXEFilePath = Directory.GetParent(Directory.GetParent(Directory.GetParent(Application.StartupPath).ToString()).ToString()).ToString();
                 _EACEXEFilePath = Path.Combine(_EACEXEFilePath, "EAC", "EAC", "bin");
@@ -81,9 +81,9 @@ namespace eacMangement
         }
 
         /// <summary>
-        /// Only row 0 of dbc_output_paths is used, so row order in config.xml decides which DBC
-        /// wins. If no usable row exists, a recursive search runs instead. If that search also
-        /// fails, _eacDBC stays null and _signalRURL keeps its default.
+        /// The first row of dbc_output_paths whose file exists is used, so row order in config.xml
+        /// decides which DBC wins. If no usable row exists, a recursive search runs instead. If
+        /// that search also fails, _eacDBC stays null and _signalRURL keeps its default.
         /// </summary>
         public void setDBCConnPath()
         {
@@ -91,11 +91,11 @@ namespace eacMangement
             //try to retrieve the value for _dbcPath from _configDS
             if (_configDS.Tables.Contains("dbc_output_paths"))
             {
-                if (_configDS.Tables["dbc_output_paths"].Rows.Count > 0)
+                foreach (DataRow row in _configDS.Tables["dbc_output_paths"].Rows)
                 {
-                    if (_configDS.Tables["dbc_output_paths"].Rows[0]["path"].ToString().Length > 0)
+                    if (!valid_found && row["path"].ToString().Length > 0 && File.Exists(row["path"].ToString()))
                     {
-                        _dbcPath = _configDS.Tables["dbc_output_paths"].Rows[0]["path"].ToString();
+                        _dbcPath = row["path"].ToString();
                         valid_found = true;
                     }
                 }
@@ -489,6 +489,11 @@ namespace eacMangement
             // The UUID comes from the node Tag set in buildTreeview and is passed as a parameter
             // rather than concatenated.
             scm_ds = runSQLQuery("select * from scm_on_eam where eam_uuid=@eam_uuid", connection_string, new SqlParameter("@eam_uuid", (object)eam_uuid ?? DBNull.Value));
+            if (scm_ds == null)
+            {
+                sendToScreenFromLocal("Loading SCMs ERROR");
+                return;
+            }
             bool is_new;
             foreach(System.Data.DataRow row in scm_ds.Tables[0].Rows)
             {
@@ -585,19 +590,21 @@ namespace eacMangement
         }
 
         /// <summary>
-        /// Returns null on any failure, including a failed open. Callers index Tables[0] directly,
-        /// so a failure surfaces as an exception in the caller.
+        /// Returns null on any failure, including a failed open. Most callers index Tables[0]
+        /// directly, so a failure surfaces as an exception in the caller.
         /// </summary>
         private System.Data.DataSet runSQLQuery(string query_string, string connection_string, params SqlParameter[] parameters)
         {
             System.Data.DataSet new_ds = new DataSet();
             try
             {
-                SqlConnection new_con = new SqlConnection(connection_string);
-                new_con.Open();
-                SqlDataAdapter da = new SqlDataAdapter(query_string, new_con);
-                da.SelectCommand.Parameters.AddRange(parameters);
-                da.Fill(new_ds);
+                using (SqlConnection new_con = new SqlConnection(connection_string))
+                using (SqlDataAdapter da = new SqlDataAdapter(query_string, new_con))
+                {
+                    new_con.Open();
+                    da.SelectCommand.Parameters.AddRange(parameters);
+                    da.Fill(new_ds);
+                }
 
             }
             catch (Exception ex)
@@ -993,6 +1000,13 @@ namespace eacMangement
             }
             finally
             {
+                if (proc != null)
+                {
+                    foreach (Process p in proc)
+                    {
+                        p.Dispose();
+                    }
+                }
             }
             return is_running;
         }
@@ -1035,6 +1049,7 @@ namespace eacMangement
             catch (Exception ex)
             {
                 _signalRValid = false;
+                sendToScreenFromLocal("signalR could not connect - " + ex.Message);
             }
 
         }

@@ -125,6 +125,33 @@ namespace eacMangement.Tests
             }
         }
 
+        /// <summary>config.xml as the console's own repair writes it, the Files folder first (no settings file there) and the
+        /// SignalR folder second: the console takes the settings file from the second and reads its database.</summary>
+        [Fact]
+        public void SettingsFileIsTakenFromTheSecondListedFolder()
+        {
+            string config = System.IO.Path.Combine(_eac.Folder, "config.xml");
+            string kept = System.IO.File.ReadAllText(config);
+            var paths = new System.Data.DataSet("interface").Tables.Add("dbc_output_paths");
+            paths.Columns.Add("path");
+            paths.Rows.Add(System.IO.Path.Combine(_eac.Folder, "Files", "config.dbc"));
+            paths.Rows.Add(System.IO.Path.Combine(_eac.Folder, "config.dbc"));
+            paths.DataSet.WriteXml(config);
+            try
+            {
+                using (var form = _eac.NewConsole())
+                {
+                    var tree = Field<TreeView>(form, "mainTV");
+                    Assert.Equal(1, tree.Nodes.Count);
+                    Assert.Equal("Plant EAC - [North Plant]", tree.Nodes[0].Text);
+                }
+            }
+            finally
+            {
+                System.IO.File.WriteAllText(config, kept);
+            }
+        }
+
         /// <summary>With no hub at the SignalR address the console opens unconnected and says so.</summary>
         [Fact]
         public void NoHubRunningLeavesTheConsoleUnconnected()
