@@ -28,9 +28,9 @@ namespace CalreLin
 
 		public bool Setup()
 		{
-			// Setup shows a fresh MCEmaxProduct, not this instance, so edits made in the page
-			// never reach this object's fields.
-			new MCI.PropertyPage(new MCEmaxProduct(), "MciMCEmaxProduct.xml").Show();
+			// Setup shows this instance, so edits made in the page
+			// reach this object's fields.
+			new MCI.PropertyPage(this, "MciMCEmaxProduct.xml").Show();
 			return true;
 		}
 
