@@ -169,9 +169,12 @@ namespace CalreLin
                 serializer = new XmlSerializer(data.GetType());
                 // FileMode.Open throws FileNotFoundException when the file is missing; the catch
                 // below turns that into a message instead of letting it escape.
-                stream = new FileStream(path, FileMode.Open, FileAccess.Read);
-                data = (PerformanceData) serializer.Deserialize(stream);
-                stream.Close();
+                using (stream = new FileStream(path, FileMode.Open, FileAccess.Read))
+                {
+                    data = (PerformanceData) serializer.Deserialize(stream);
+                    stream.Close();
+                }
+                this.m_PerformanceData = data;
                 MessageText = belmemex.util.MultiLang.Translate("LoadPerformanceData SUCEEDED");
                 return true;
             }
@@ -1618,9 +1621,11 @@ namespace CalreLin
                 // The serializer type is taken from the runtime type of the argument, so the
                 // argument must not be null.
                 serializer = new XmlSerializer(inductanceFieldData.GetType());
-                stream = new FileStream(FilePath, FileMode.Open, FileAccess.Read);
-                inductanceFieldData = (InductanceFieldData)serializer.Deserialize(stream);
-                stream.Close();
+                using (stream = new FileStream(FilePath, FileMode.Open, FileAccess.Read))
+                {
+                    inductanceFieldData = (InductanceFieldData)serializer.Deserialize(stream);
+                    stream.Close();
+                }
                 return true;
             }
             catch (Exception exception1)
@@ -1655,9 +1660,11 @@ namespace CalreLin
                 // Passing false to append overwrites any existing file. ASCII encoding turns
                 // non-ASCII characters into '?', which does not matter here because the stored
                 // fields are integers.
-                writer = new StreamWriter(FilePath, false, Encoding.ASCII);
-                serializer.Serialize(writer, inductanceFieldData);
-                writer.Close();
+                using (writer = new StreamWriter(FilePath, false, Encoding.ASCII))
+                {
+                    serializer.Serialize(writer, inductanceFieldData);
+                    writer.Close();
+                }
                 MessageText = belmemex.util.MultiLang.Translate("StoreInductanceFieldData SUCEEDED");
                 return true;
             }
