@@ -429,11 +429,16 @@ namespace CalreLin
             {
                 simData = new SimData();
                 XmlSerializer fileSerializer = new XmlSerializer(simData.GetType());
-                // The stream is closed only on success; an exception during deserialization leaves
-                // it to be finalized.
+                // The stream is closed whether or not deserialization succeeds.
                 fileStream = new System.IO.FileStream(SimDataFileName, FileMode.Open, FileAccess.Read);
-                simData = (SimData)fileSerializer.Deserialize(fileStream);
-                fileStream.Close();
+                try
+                {
+                    simData = (SimData)fileSerializer.Deserialize(fileStream);
+                }
+                finally
+                {
+                    fileStream.Close();
+                }
 
                 // DataQuality is boxed as a short, not as the enum, so callers unbox it as short.
                 DataQuality = (short)simData.DataQuality;
@@ -482,8 +487,14 @@ namespace CalreLin
                 XmlSerializer fileSerializer = new XmlSerializer(simData.GetType());
                 // StreamWriter overwrites any existing file of the same name.
                 TextWriter writer = new StreamWriter(SimDataFileName);
-                fileSerializer.Serialize(writer, simData);
-                writer.Close();
+                try
+                {
+                    fileSerializer.Serialize(writer, simData);
+                }
+                finally
+                {
+                    writer.Close();
+                }
 
                 MessageText = MultiLang.Translate("StoreSimData SUCEEDED");
 
@@ -575,17 +586,23 @@ namespace CalreLin
                     // Writes an analysis file named after the test with "Analysis" added, using
                     // the same naming rule as the raw file.
                     StreamWriter analWriter = new StreamWriter(AnalysisFileName);
-                    if (WyeCurrentData == true)
+                    try
                     {
-                        XmlSerializer analysisSerial = new XmlSerializer(AnalysisVolCur.GetType());
-                        analysisSerial.Serialize(analWriter, AnalysisVolCur);
+                        if (WyeCurrentData == true)
+                        {
+                            XmlSerializer analysisSerial = new XmlSerializer(AnalysisVolCur.GetType());
+                            analysisSerial.Serialize(analWriter, AnalysisVolCur);
+                        }
+                        else
+                        {
+                            XmlSerializer analysisSerial = new XmlSerializer(analysisData.GetType());
+                            analysisSerial.Serialize(analWriter, analysisData);
+                        }
                     }
-                    else
+                    finally
                     {
-                        XmlSerializer analysisSerial = new XmlSerializer(analysisData.GetType());
-                        analysisSerial.Serialize(analWriter, analysisData);
+                        analWriter.Close();
                     }
-                    analWriter.Close();
                     // A second success message replaces the first when analysis data is written
                     // too.
                     MessageText = MultiLang.Translate("StoreCurrentData SUCEEDED");
@@ -628,8 +645,14 @@ namespace CalreLin
                 // Uses the type of the passed object, so simCalData must not be null on entry.
                 XmlSerializer fileSerializer = new XmlSerializer(simCalData.GetType());
                 FileStream fileStream = new System.IO.FileStream(SimDataFileName, FileMode.Open, FileAccess.Read);
-                simCalData = (SimCalData)fileSerializer.Deserialize(fileStream);
-                fileStream.Close();
+                try
+                {
+                    simCalData = (SimCalData)fileSerializer.Deserialize(fileStream);
+                }
+                finally
+                {
+                    fileStream.Close();
+                }
                 return true;
             }
             catch (Exception er)
