@@ -61,8 +61,10 @@ namespace CalreLin
         [return: MarshalAs(UnmanagedType.U1)]
         public bool Properties(IWin32Window Owner) 
         {
-            MCI.PropertyPage p = new MCI.PropertyPage(this, "gunk.xml");
-            p.ShowDialog(Owner);
+            using (MCI.PropertyPage p = new MCI.PropertyPage(this, "gunk.xml"))
+            {
+                p.ShowDialog(Owner);
+            }
             return true;
         }
 
