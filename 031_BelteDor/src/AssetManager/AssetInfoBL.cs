@@ -71,8 +71,8 @@ namespace BelteDor.AssetManager
         /// <returns></returns>
         public DataSet GetBelmemexAssetTechSummaryList(SelectionIdentifier selection, bool forAllTests)
         {
-            // forAllTests is ignored; true is always passed.
-            return AssetManagerRepository.GetBelmemexTechSummaryByAssetList(selection, true);
+            // forAllTests is passed through to the repository.
+            return AssetManagerRepository.GetBelmemexTechSummaryByAssetList(selection, forAllTests);
         }
     }
 }
