@@ -310,6 +310,7 @@ namespace BelteDor.AssetManager
             {
 
                 Debug.DisplayError(ex, "");
+                throw;
             }
         }
 
