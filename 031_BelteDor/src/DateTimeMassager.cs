@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using belmemex;
 using ZenroLin;
 
@@ -10,7 +11,7 @@ namespace BelteDor {
     public class DateTimeMassager {
         public static String convertTestDateTime(DateTime date, BelmemexTestTypes testType) {
             try {
-                String gmtt = date.ToString("yyyy-MM-dd HH:mm:ss");
+                String gmtt = date.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture);
                 // The type id is padded to nine digits, e.g. type 14 at 2020-01-02 03:04:05 gives
                 // "2020-01-02 03:04:05.000000014".
                 gmtt = gmtt + "." + ((int)testType).ToString("000000000");
