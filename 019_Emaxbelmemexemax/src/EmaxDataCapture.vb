@@ -98,7 +98,7 @@ Public Class EmaxDataCapture
 
       SetupMtapInfo(atd, testSetup.UseMtap2Voltage)
       Dim test As New ClsTest(refs)
-      If test.PowerCapture(atd, 1) = False Then
+      If test.PowerCapture(atd, 2) = False Then
         Debug.Danger("Test.PowerCapture returned false")
         Return atd
       End If

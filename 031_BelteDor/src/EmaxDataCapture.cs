@@ -159,7 +159,7 @@ namespace BelteDor
 
                 // Capture the data from the core board
                 Emax.belmemex.emax.ClsTest testDriver = new Emax.belmemex.emax.ClsTest(ref refs);
-                if (!testDriver.PowerCapture(atd, 1)) // 2 = DC
+                if (!testDriver.PowerCapture(atd, 2)) // 2 = DC
                 {
                     Debug.Danger("Test.PowerCapture returned false");
                     // should return, calc's down the road blow up the program

@@ -129,8 +129,8 @@ Public Class SimplifiedAutoPowerTests
         Using program As New ProgramBehindTheCheck
             ' Its DC line frequency 60 Hz, CT and PT of 1 (set-up items 30, 25, 28).
             Dim sheet = RunDCSetupWindow(program, ZenroLin.BelmemexTestTypes.DCPowerAnalysis, {30, 25, 28}, "gridRMSData")
-            ' The board's two currents (RMS) as its power capture gives them: EmaxDataCapture.DCPower captures with PowerType 1.
-            Assert.Equal({"20.02", "20.02"}, {sheet.Cells(1, 1).Text, sheet.Cells(2, 1).Text})
+            ' The board's two DC currents as its DC power capture (PowerType 2) gives them (20.02 before: captured as AC power).
+            Assert.Equal({"20.00", "20.00"}, {sheet.Cells(1, 1).Text, sheet.Cells(2, 1).Text})
         End Using
     End Sub
 
