@@ -86,6 +86,48 @@ Public Class MtapTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Before a test on an M-series tester whose M-TAP (serial 5150) is linked to no asset, the user answers Yes to configuring it to
+    ''' the selected asset: the M-TAP configuration opens, the user links it there, and the test may go on (failed before: Yes went on
+    ''' at once, the window never opened and the asset stayed unlinked).
+    ''' </summary>
+    <Fact>
+    Public Sub PreTestLinking_Yes_OpensTheMtapConfigurationAndTheAssetIsLinked()
+        Dim settings = Path.GetTempFileName()
+        File.WriteAllText(settings, File.ReadAllText(Path.Combine(ProgramFixture.ProgramFolder, "Req", "McTesterStandIn.xml")).Replace("<MTapSerialNumber>0<", "<MTapSerialNumber>5150<"))
+        Environment.SetEnvironmentVariable("MCI_TESTER_STANDIN", settings)
+        Try
+            Using program As New ProgramBehindTheCheck()
+                ' Write rights, which linking asks for.
+                program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.User_write)
+                program.Pdl.setAgent = program.Form.activeSelection.agent
+                Dim asset_uuid = program.NewAsset("Compressor 1", program.NewFolder("Line 5"))
+                ' An M-series tester, as its licence gives it.
+                CType(ProgramFixture.Member(program.AssetManager, "_refs"), ReferenceObjects).isMSeries = True
+                Dim may_test As Object = Nothing
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                        SelectAsset(navigator, "Compressor 1")
+                        may_test = program.AssetManager.methodInterface("mtap.setupMtapBeforeTest", New Object() {True})
+                    End Sub, Function(caption, text) If(caption = "MTAP Not Linked", DialogResult.Yes, DialogResult.OK),
+                    Sub(window)
+                        If window.GetType.Name <> "MtapConfiguration" Then Return
+                        ProgramBehindTheCheck.Click(window, "btnLinkCurrentSelectedAsset")
+                        ProgramBehindTheCheck.Click(window, "btnOkay")
+                    End Sub)
+
+                Assert.Equal({"MTAP Not Linked|An un-linked MTAP has been found. Would you like to configure this MTAP to the active asset?"}, shown)
+                Assert.Equal("5150", program.Scalar("select lc_mtap_id from asset where UUID = @uuid", "@uuid", asset_uuid).ToString)
+                Assert.Equal(True, may_test)
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("MCI_TESTER_STANDIN", Nothing)
+            File.Delete(settings)
+        End Try
+    End Sub
+
     ''' <summary>Right-clicks an asset's row in the navigator's list: it becomes the selection (its menu that opens is left unused).</summary>
     Private Shared Sub SelectAsset(navigator As Form, asset_name As String)
         Dim spread As Control = CType(ProgramBehindTheCheck.Member(navigator, "fpsSegmentsAndAssets"), Control)

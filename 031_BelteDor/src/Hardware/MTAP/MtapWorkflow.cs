@@ -94,17 +94,13 @@ namespace BelteDor.Hardware.MTAP
                     var result = AskUser.Question(MultiLang.Translate("An un-linked MTAP has been found. Would you like to configure this MTAP to the active asset?"),
                                                              MultiLang.Translate("MTAP Not Linked"));
 
-                    // Yes returns true at once; the configuration screen only runs on a third
-                    // answer that is neither Yes nor No.
-                    if (result == AskUser.QuestionResponse.Yes)
-                    {
-                        return true;
-                    }
-                    else if (result == AskUser.QuestionResponse.No)
+                    // No returns false at once; the configuration screen only runs on Yes, and
+                    // any other answer returns false.
+                    if (result == AskUser.QuestionResponse.No)
                     {
                         return false;
                     }
-                    else if (CanDisplayMtapConfiguration(true))
+                    else if (result == AskUser.QuestionResponse.Yes && CanDisplayMtapConfiguration(true))
                     {
                         // Runs with rights bypassed because rights were already checked above; a
                         // null result counts as not linked.
