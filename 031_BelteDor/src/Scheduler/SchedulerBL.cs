@@ -49,9 +49,11 @@ namespace BelteDor.Scheduler
                 schedulesRes = ScheduleReporsitory.GetAsScheduleSummaryList(asset_org_site, asset_UUID, getStructureOnly);
                 foreach (DataRow dr in schedules.Tables["q_belmemex_as_schedule_name_list"].Rows)
                 {
-                    // Rows are matched on the string form of the schedule id. Every name row must
-                    // have a matching summary; one that does not throws a NullReferenceException.
-                    schedulesRes.Where(c => c.assetScheduleId.ToString() == dr["as_schedule_id"].ToString()).FirstOrDefault().scheduleName = dr["user_tag_ident"].ToString();
+                    // Rows are matched on the string form of the schedule id. A name row with no
+                    // matching summary is skipped.
+                    AssetSchedule match = schedulesRes.Where(c => c.assetScheduleId.ToString() == dr["as_schedule_id"].ToString()).FirstOrDefault();
+                    if (match != null)
+                        match.scheduleName = dr["user_tag_ident"].ToString();
                 }
                 return schedulesRes;
             }
