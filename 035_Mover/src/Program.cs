@@ -14,12 +14,11 @@ namespace Mover
             string targetDir = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), ConfigurationManager.AppSettings["toDir"].ToString());
             string sourceDir = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), ConfigurationManager.AppSettings["fromDir"].ToString());
 
-            // FileInfo treats targetDir as a file path, so the directory created below is its
-            // parent folder.
+            // FileInfo treats targetDir as a file path; the target folder itself is created below.
             FileInfo backupDir = new FileInfo(targetDir); 
 
             if (!Directory.Exists(targetDir))
-                backupDir.Directory.Create();
+                Directory.CreateDirectory(targetDir);
 
 
             string[] uppers = Directory.GetDirectories(sourceDir);
@@ -41,8 +40,8 @@ namespace Mover
 
             Process updateProc = new Process();
             updateProc.StartInfo.FileName = Path.Combine(targetDir, "MCEGoldUpdateManager.exe");
-            // Throws when no argument is given.
-            updateProc.StartInfo.Arguments = args[0];
+            // Passes no argument when none is given.
+            updateProc.StartInfo.Arguments = args.Length > 0 ? args[0] : string.Empty;
             updateProc.Start();
         }
     }

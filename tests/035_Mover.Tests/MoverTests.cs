@@ -52,5 +52,31 @@ namespace Mover.Tests
             Assert.Equal("AccountManager", File.ReadAllText(args).Trim());
             Directory.Delete(dir, true);
         }
+
+        [Fact]
+        public void StartedWithoutArgumentItStillStartsTheUpdateManager()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "Mover.Tests." + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            File.Copy(Path.Combine(ProgramBin, "Mover.exe"), Path.Combine(dir, "Mover.exe"));
+            File.Copy(Path.Combine(ProgramBin, "Mover.exe.config"), Path.Combine(dir, "Mover.exe.config"));
+            string package = Path.Combine(dir, "Temp", "MCEGoldUpdater");
+            Write(Path.Combine(package, "Updater.dll"), "new updater");
+            string ran = Path.Combine(dir, "ran.txt");
+            string manager = Path.Combine(package, "MCEGoldUpdateManager.exe");
+            Write(manager, "#!/bin/sh\necho ran > \"" + ran + "\"\n");
+            Process.Start("chmod", "+x \"" + manager + "\"").WaitForExit();
+
+            using (Process mover = Process.Start(new ProcessStartInfo(Path.Combine(dir, "Mover.exe")) { UseShellExecute = false }))
+            {
+                Assert.True(mover.WaitForExit(60000), "Mover did not end");
+                Assert.Equal(0, mover.ExitCode);
+            }
+            for (int i = 0; i < 200 && !File.Exists(ran); i++) System.Threading.Thread.Sleep(100);
+
+            Assert.Equal("new updater", File.ReadAllText(Path.Combine(dir, "Updater.dll")));
+            Assert.True(File.Exists(ran), "MCEGoldUpdateManager.exe was not started");
+            Directory.Delete(dir, true);
+        }
     }
 }
