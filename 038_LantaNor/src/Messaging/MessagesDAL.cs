@@ -220,9 +220,7 @@ namespace LantaNor.Messaging
                     asSchedule.byAgentSite = row["by_agent_site"].ToString();
                     asSchedule.byAgentUUID = row["by_agent_uuid"].ToString();
                     asSchedule.byAgentFirstName = row["by_agent_first_name"].ToString();
-                    // This reads by_agent_last_name into assignedAgentLastName, and the line below
-                    // overwrites it, so byAgentLastName is left unset.
-                    asSchedule.assignedAgentLastName = row["by_agent_last_name"].ToString();
+                    asSchedule.byAgentLastName = row["by_agent_last_name"].ToString();
                     asSchedule.lcDefualtMessage = "";
                     asSchedule.assignedAgentSite = row["assigned_agent_site"].ToString();
                     asSchedule.assignedAgentUUID = row["assigned_agent_uuid"].ToString();
@@ -252,7 +250,7 @@ namespace LantaNor.Messaging
                     AssetScheduleAduit scheduleAudit = new AssetScheduleAduit();
                     scheduleAudit.assetScheduleId = row["as_sched_id"].ToString();
                     scheduleAudit.asScheduleAuditDbSite = row["as_sched_audit_db_site"].ToString();
-                    scheduleAudit.asScheduleAuditDbId = row["as_sched_audit_db_site"].ToString();
+                    scheduleAudit.asScheduleAuditDbId = row["as_sched_audit_db_id"].ToString();
                     scheduleAudit.asScheduleAuditTypeCode = row["as_sched_audit_type_code"].ToString();
                     scheduleAudit.byAgentUUID = row["by_agent_uuid"].ToString();
                     scheduleAudit.byAgentSite = row["by_agent_site"].ToString();
