@@ -99,13 +99,12 @@ namespace LantaNor.PdL
         }
 
         /// <summary>
-        /// The section and tech id parameters are accepted but empty strings are passed in their
-        /// place.
+        /// The section and tech id parameters are passed through as given.
         /// </summary>
         public DataSet getBelmeMexTechSummaryByAssetList(string asset_UUID, bool is_all_tests = false, string belmemex_as_sect_id="", string belmemex_tech_id="")
         {
             string rowcount = "";
-            return PdlReference.getBelmeMexTechSummaryByAssetList(asset_UUID, is_all_tests,"","",false,ref rowcount);
+            return PdlReference.getBelmeMexTechSummaryByAssetList(asset_UUID, is_all_tests,belmemex_as_sect_id,belmemex_tech_id,false,ref rowcount);
         }
 
 
@@ -122,8 +121,8 @@ namespace LantaNor.PdL
         }
 
         /// <summary>
-        /// Runs only when saveMotorTempAsCelsius is true; with false, nothing is converted and
-        /// nothing is saved.
+        /// Converts Motor Temp only when saveMotorTempAsCelsius is true; with false, nothing is
+        /// converted but the dataset is still saved.
         /// </summary>
         public void editAssetTestSetupDataset(DataSet testSetupDS, string asset_org_site, bool saveMotorTempAsCelsius = false)
         {
@@ -188,6 +187,10 @@ namespace LantaNor.PdL
                     // Rethrowing the caught object resets its stack trace to this line.
                     throw e;
                 }
+            }
+            else
+            {
+                PdlReference.editAssetTestSetupDataset(ref testSetupDS, asset_org_site, false);
             }
         }
 
