@@ -74,9 +74,8 @@ namespace LantaNor.Scheduler
                     ZenroLin.Scheduler.AssetScheduleAduit scheduleAudit = new ZenroLin.Scheduler.AssetScheduleAduit();
                     scheduleAudit.assetScheduleId = row["as_sched_id"].ToString();
                     scheduleAudit.asScheduleAuditDbSite = row["as_sched_audit_db_site"].ToString();
-                    // Reads the same column as the DbSite field above, so both fields hold the
-                    // same value.
-                    scheduleAudit.asScheduleAuditDbId = row["as_sched_audit_db_site"].ToString();
+                    // Reads the audit id column, separate from the DbSite field above.
+                    scheduleAudit.asScheduleAuditDbId = row["as_sched_audit_db_id"].ToString();
                     scheduleAudit.asScheduleAuditTypeCode = row["as_sched_audit_type_code"].ToString();
                     scheduleAudit.byAgentId = row["by_agent_uuid"].ToString();
                     scheduleAudit.byAgentSite = row["by_agent_site"].ToString();
