@@ -534,6 +534,7 @@ namespace MCELauncher
         {
             MessageBox.Show("Error updating MCEGold", "MCEGold Update Error", MessageBoxButtons.OK, MessageBoxIcon.Stop);
             LaunchMCEGold(uiPath, appLaunchName);
+            System.Environment.Exit(0);
         }
 
         public static void LaunchMCEGold(string _path, string _launchName)
