@@ -280,6 +280,14 @@ namespace MCELauncher
                                 UpdaterClient.writeMCEGoldUpdatedSuccessfullyToStuFile(DateTime.UtcNow, 1);
                                 setLaunchButtons();
                             }
+                            else
+                            {
+                                ErrorQuit();
+                            }
+                        }
+                        else
+                        {
+                            ErrorQuit();
                         }
                     }
                 }
@@ -386,7 +394,11 @@ namespace MCELauncher
                     lblMessage.Text = "Downloading MCEGold Package";
                     btnLeft.Visible = false;
 
-                    Task.Factory.StartNew(() => DownloadSegments());
+                    Task.Factory.StartNew(() => DownloadSegments()).ContinueWith(t =>
+                    {
+                        log.Error("Error downloading:" + t.Exception.GetBaseException().Message);
+                        ErrorQuit();
+                    }, TaskContinuationOptions.OnlyOnFaulted);
                 }
             }
             catch (Exception ex)
