@@ -93,11 +93,12 @@ Public Class FormUpdate
 
     End Sub
     ''' <summary>
-    ''' e.Cancel is not set, so the form closes whatever the answer. The flag only tells a running
-    ''' loop to stop at its next check.
+    ''' While an update runs, e.Cancel is set, so the form stays open whatever the answer. The flag
+    ''' only tells a running loop to stop at its next check.
     ''' </summary>
     Private Sub FormUpdate_Closing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If _runningProcess Then
+            e.Cancel = True
             If MessageBox.Show("The database update process is still running. Do you wish to stop it?", "Database update", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                 _stopProcess = True
                 statusLabel.Text = "Status: Stopping Process"
@@ -518,7 +519,6 @@ Public Class FormUpdate
         Try
             sql_smo.initialize(_connectToken, False, "-1")
             sql_smo.RDMS_Info(version, "0", "0", "0", "0", "0", "0")
-            sql_smo.closeConnection()
             ' Anything not containing "2000" is treated as 2005 or later.
             If Not version.Contains("2000") Then
                 return_value = "2005"
@@ -527,6 +527,8 @@ Public Class FormUpdate
             'do nothing as it's run in try catch later. 
             return_value = False
 
+        Finally
+            sql_smo.closeConnection()
         End Try
         Return return_value
     End Function
@@ -704,6 +706,7 @@ Public Class FormUpdate
         Dim return_value As Boolean = False
         Dim tempSQLString As String = ""
         Dim dataAdapter As New SqlClient.SqlDataAdapter
+        Dim originalDatabase As String = _connectToken.Database
 
         Try
             With _connectToken
@@ -746,6 +749,7 @@ Public Class FormUpdate
             If dbServerConnection.State = ConnectionState.Open Then
                 dbServerConnection.Close()
             End If
+            _connectToken.Database = originalDatabase
         End Try
         Return return_value
     End Function
@@ -759,6 +763,7 @@ Public Class FormUpdate
         Dim return_value As Boolean = False
         Dim dbName As String = ""
         Dim current_log_error As String = ""
+        Dim sqlAlterDatabase As SQLSMO_Interface = Nothing
         Try
             With _connectToken
 
@@ -768,7 +773,7 @@ Public Class FormUpdate
                 updateDatabaseStructure = False
 
                 current_log_error &= "b4 SQLSMO_Interface" & Environment.NewLine
-                Dim sqlAlterDatabase = New SQLSMO_Interface
+                sqlAlterDatabase = New SQLSMO_Interface
                 current_log_error &= "b4 initialize" & Environment.NewLine
                 sqlAlterDatabase.initialize(_connectToken, True, current_log_error)
                 current_log_error &= "_connectionToken = " & _connectToken.GetSqlAuthenticationConnectionString & Environment.NewLine
@@ -862,6 +867,10 @@ Public Class FormUpdate
                 createLog(current_log_error, dbName & "_" & Now.ToString("s").Replace(":", "-") & ".txt")
             End If
             Throw ex
+        Finally
+            If Not sqlAlterDatabase Is Nothing Then
+                sqlAlterDatabase.closeConnection()
+            End If
         End Try
 
     End Function
@@ -1306,13 +1315,14 @@ Public Class FormUpdate
         End If
     End Sub
     Private Sub runQueueItems()
+        Dim SQLSMOInterface As SQLSMO_Interface = Nothing
         Try
             Dim qConnToken As New ConnectionToken
             Dim tempResult As Boolean
             If buildConnToken(qConnToken) Then
                 Dim database_detached As Boolean = False
                 Dim updateSpecificDB As Boolean = False
-                Dim SQLSMOInterface As New SQLSMO_Interface
+                SQLSMOInterface = New SQLSMO_Interface
                 SQLSMOInterface.initialize(qConnToken, False, "-1")
                 Dim attachDBException As New Exception
 
@@ -1372,6 +1382,7 @@ Public Class FormUpdate
                             If Not tempResult Then
                                 ' The interface is initialized again after a failed attach, and
                                 ' the original pair is copied to "problem DBs".
+                                SQLSMOInterface.closeConnection()
                                 SQLSMOInterface.initialize(qConnToken, False, "-1")
 
                                 createAndCopyFiles(rootFilePath, "problem DBs", IO.Path.GetFileName(mdfFullPath), IO.Path.GetFileName(ldfFullPath))
@@ -1391,6 +1402,7 @@ Public Class FormUpdate
                                 nodeDB.SelectedImageIndex = 3
                                 nodeDB.EnsureVisible()
                                 ' False keeps the form open when a file is already up to date.
+                                _currentDBVersion = ""
                                 runUpdateSequence(False)
                                 ' The database is detached again after the update so the next file
                                 ' can be attached under the same name.
@@ -1407,7 +1419,7 @@ Public Class FormUpdate
                                 End If
                                 ' Success is judged by testVersions against the _currentDBVersion
                                 ' left by runUpdateSequence.
-                                If testVersions() Then
+                                If _currentDBVersion <> "" AndAlso testVersions() Then
                                     nodeDB.Tag = 1
                                     nodeDB.ImageIndex = 1
                                     nodeDB.SelectedImageIndex = 1
@@ -1445,6 +1457,10 @@ Public Class FormUpdate
             End If
         Catch ex As Exception
             MessageBox.Show("An error occurred in queue : " & ex.Message)
+        Finally
+            If Not SQLSMOInterface Is Nothing Then
+                SQLSMOInterface.closeConnection()
+            End If
         End Try
 
     End Sub

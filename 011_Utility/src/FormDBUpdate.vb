@@ -341,11 +341,12 @@ Public Class FormDBUpdate
         Dim updateNeeded As Boolean
         Dim logStr As String = ""
         Dim dbName As String = ""
+        Dim sqlSmo As SQLSMO_Interface = Nothing
 
         Try
             _dsDBInfo = New DataSet()
             logStr = logStr & "b4 SQLSMO_Interface" & Environment.NewLine
-            Dim sqlSmo As New SQLSMO_Interface
+            sqlSmo = New SQLSMO_Interface
 
             updateNeeded = False
             logStr = logStr & "b4 initialize" & Environment.NewLine
@@ -432,6 +433,10 @@ Public Class FormDBUpdate
             ' then shows a second message.
             MessageBox.Show("log EX = " & logStr)
             Throw ex2
+        Finally
+            If Not sqlSmo Is Nothing Then
+                sqlSmo.closeConnection()
+            End If
         End Try
 
     End Function
@@ -684,6 +689,7 @@ Public Class FormDBUpdate
         Dim userID As String
         Dim success As Boolean = False
         Dim cToken As ConnectionToken = _connectToken
+        Dim originalDatabase As String = _connectToken.Database
         Try
 
             rights_dataset = New DataSet
@@ -722,6 +728,7 @@ Public Class FormDBUpdate
             If sqlCon.State = ConnectionState.Open Then
                 sqlCon.Close()
             End If
+            cToken.Database = originalDatabase
         End Try
         Return success
 
@@ -735,7 +742,6 @@ Public Class FormDBUpdate
 
             sqlSmo.initialize(_connectToken, False, "-1")
             sqlSmo.RDMS_Info(resultStr2, "0", "0", "0", "0", "0", "0")
-            sqlSmo.closeConnection()
             ' Any version text without "2000" counts as 2005 or later.
             If Not resultStr2.Contains("2000") Then
                 resultStr = "2005"
@@ -744,6 +750,8 @@ Public Class FormDBUpdate
             ' Assigning False stores the string "False". The caller treats that as not 2000, so a
             ' failed probe falls back to the sys-catalog rights check.
             resultStr = False
+        Finally
+            sqlSmo.closeConnection()
         End Try
         Return resultStr
 

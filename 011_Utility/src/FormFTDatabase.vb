@@ -528,8 +528,6 @@ Public Class FormFTDatabase
 
             sql_srv.RDMS_Info(SQLVersion, "0", "0", "0", "0", "0", "0")
 
-            sql_srv.closeConnection()
-
             If Not SQLVersion.Contains("2000") Then
                 SQLCurrent = "2005"
             End If
@@ -537,6 +535,8 @@ Public Class FormFTDatabase
 
             MessageBox.Show(belmemex.util.MultiLang.Translate("Error connecting to database. Please check the entered information.") & Environment.NewLine & ex.Message, belmemex.util.MultiLang.Translate("Connection failed"), MessageBoxButtons.OK)
 
+        Finally
+            sql_srv.closeConnection()
         End Try
         getSQLVersion = SQLCurrent
     End Function
