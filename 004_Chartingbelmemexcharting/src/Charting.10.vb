@@ -108,6 +108,7 @@ Partial Public Class Charting
 
         Chart.Legend.Visible = True
 
+        Return True
     End Function
 
     'Graph History Data: Graph the data points for each twave
@@ -134,7 +135,7 @@ Partial Public Class Charting
 
         ' maxY starts at 500000000 and ends as the smallest value below that, skipping the
         ' -100000000.0 marker. It is used only when the chart minimum is that marker.
-        For tmpGrp = 0 To ChartGroups(1).ChartData.SeriesList.Count - 1
+        For tmpGrp = 0 To tmpNumGroups - 1
             For tmpSer = 0 To ChartGroups(tmpGrp).ChartData.SeriesList.Count - 1
                 For GroupNum = 0 To NumPoints
                     If Data(tmpGrp, tmpSer, GroupNum) < maxY And Data(tmpGrp, tmpSer, GroupNum) <> -100000000.0 Then
@@ -216,7 +217,7 @@ Partial Public Class Charting
 
         Dim chartNameFormatted As String = chartNameFormatter(chartName)
 
-        chartName = General.RemoveIllegalFilePaths(chartName)
+        chartNameFormatted = General.RemoveIllegalFilePaths(chartNameFormatted)
 
         Try
             With dialog
@@ -259,7 +260,10 @@ Partial Public Class Charting
                         imgType = 0
                 End Select
 
-                chartToImage(C1, filename, imgType, False)
+                If Not chartToImage(C1, filename, imgType, False) Then
+                    MessageBox.Show(MultiLang.Translate("File could not be saved."), MultiLang.Translate("Save Results"), MessageBoxButtons.OK)
+                    Return False
+                End If
                 If C2 IsNot Nothing Then
                     Dim secondFileName As String
                     ' The second image uses the first file's name without its extension, plus a
@@ -359,7 +363,7 @@ Partial Public Class Charting
                                  Optional showError As Boolean = False) As Boolean
         chartToImage = False
         Try
-            Dim img As Image = C1.GetImage()
+            Using img As Image = C1.GetImage()
             Dim imgFormat As System.Drawing.Imaging.ImageFormat
 
             Select Case imageType
@@ -374,6 +378,7 @@ Partial Public Class Charting
             End Select
 
             img.Save(savePath, imgFormat)
+            End Using
 
             ' Success is judged by the file existing after the save. Exceptions never leave this
             ' method; they only show a message when showError is True.

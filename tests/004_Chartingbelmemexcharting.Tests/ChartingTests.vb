@@ -363,6 +363,16 @@ Public Class ChartingTests
         Assert.Empty(Directory.GetFiles(_folder))
     End Sub
 
+    ''' <summary>A chart image that can't be written where the user chose is reported as not saved, and nothing says it was.</summary>
+    <Fact>
+    Public Sub AnImageThatCannotBeWrittenIsReportedAsNotSaved()
+        Dim result As Boolean = True
+        Dim shown = WithSaveDialog("/proc/spectrum.bmp", Sub() result = _charting.saveChartToFileDialog(_chart, "Motor 1"))
+
+        Assert.False(result)
+        Assert.Equal({"Save Results|File could not be saved."}, shown)
+    End Sub
+
     ''' <summary>A second image whose name is taken gets the next free _1, _2 suffix instead of replacing it.</summary>
     <Fact>
     Public Sub TheSecondImageTakesTheNextFreeName()
