@@ -211,14 +211,18 @@ Partial Public Class Charting
                 End Select
 
                 NumSeries = NumSeries + 1
+                Dim xs As New System.Collections.Generic.List(Of Double)
+                Dim ys As New System.Collections.Generic.List(Of Double)
                 For i = 0 To count
                     ' A point qualifies when its Y value is at or below the threshold.
                     If d >= sColl(S).Y(i) Then
-                        sColl(NumSeries).X.CopyDataIn(sColl(S).X(i))
-                        sColl(NumSeries).Y.CopyDataIn(sColl(S).Y(i))
+                        xs.Add(CDbl(sColl(S).X(i)))
+                        ys.Add(CDbl(sColl(S).Y(i)))
 
                     End If
                 Next i
+                sColl(NumSeries).X.CopyDataIn(xs.ToArray())
+                sColl(NumSeries).Y.CopyDataIn(ys.ToArray())
 
             Next u
         Next S
