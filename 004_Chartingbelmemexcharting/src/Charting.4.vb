@@ -402,9 +402,8 @@ Partial Public Class Charting
         End With
         SetAnnotation(Chart, annoStr, ChGroup_Prm)
         Dim dataChartPowerSeriesCollection As ChartDataSeriesCollection
-        ' This styles the first series of group 0. It is the plotted series only when ChGroup_Prm
-        ' is 0.
-        With Chart.ChartGroups.Item(0).ChartData
+        ' This styles the first series of the primary group, which is the plotted series.
+        With Chart.ChartGroups.Item(ChGroup_Prm).ChartData
             dataChartPowerSeriesCollection = .SeriesList
         End With
         With dataChartPowerSeriesCollection.Item(0)
@@ -424,7 +423,7 @@ Partial Public Class Charting
             .Item(1).Visible = True
             .Item(2).Visible = False
 
-            If cd.MaxX < .Item(1).Min Then
+            If cd.MaxX < .Item(0).Min Then
                 .Item(0).Min = cd.MinX
                 .Item(0).Max = cd.MaxX
             Else
@@ -537,7 +536,7 @@ Partial Public Class Charting
                 .Item(1).Visible = True
                 .Item(2).Visible = False
 
-                If cd.MaxX < .Item(1).Min Then
+                If cd.MaxX < .Item(0).Min Then
                     .Item(0).Min = cd.MinX
                     .Item(0).Max = cd.MaxX
                 Else
@@ -631,7 +630,7 @@ Partial Public Class Charting
                 .Item(1).OnTop = True
                 .Item(0).Visible = True
 
-                If cd.MaxX < .Item(1).Min Then
+                If cd.MaxX < .Item(0).Min Then
                     .Item(0).Min = cd.MinX
                     .Item(0).Max = cd.MaxX
                 Else
