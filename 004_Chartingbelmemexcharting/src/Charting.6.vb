@@ -393,15 +393,15 @@ Partial Public Class Charting
                     RArray(2) = DisplayData(8) / maxYScale
                 Case 6
                     ThetaArray(1) = DisplayData(13)
-                    RArray(1) = maxP / maxYScale * 0.75
+                    RArray(1) = maxP / maxPScale * 0.75
                     RArray(2) = DisplayData(12) / maxPScale
                 Case 7
                     ThetaArray(1) = DisplayData(15)
-                    RArray(1) = maxP / maxYScale * 0.75
+                    RArray(1) = maxP / maxPScale * 0.75
                     RArray(2) = DisplayData(14) / maxPScale
                 Case 8
                     ThetaArray(1) = DisplayData(17)
-                    RArray(1) = maxP / maxYScale * 0.75
+                    RArray(1) = maxP / maxPScale * 0.75
                     RArray(2) = DisplayData(16) / maxPScale
             End Select
 
@@ -626,7 +626,7 @@ Partial Public Class Charting
             .AutoMajor = False
             .AutoMinor = False
             .TickMajor = C1.Win.C1Chart.TickMarksEnum.Cross
-            .TickMajor = C1.Win.C1Chart.TickMarksEnum.Cross
+            .TickMinor = C1.Win.C1Chart.TickMarksEnum.Cross
             .UnitMajor = 45
             .UnitMinor = 15
         End With

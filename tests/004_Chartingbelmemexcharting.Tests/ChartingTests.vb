@@ -218,6 +218,23 @@ Public Class ChartingTests
         Assert.Equal("Power (kW)", _chart.Header.Text)
     End Sub
 
+    ''' <summary>
+    ''' 019 PowerGraphs' phasor plot of ordinary three-phase readings: each set of vectors is scaled by its own largest
+    ''' magnitude, so the line voltages (above the phase voltages) stay within the 0..1 radius as the others do.
+    ''' </summary>
+    <Fact>
+    Public Sub PhasorScalesTheLineVoltagesByTheirOwnLargest()
+        ' V1, I1, V2, I2, V3, I3 as magnitude and angle, then V1-2, V2-3, V1-3.
+        Dim data As Double() = {277, 0, 10, -30, 276, -120, 10, -150, 278, 120, 10, 90, 480, 30, 478, -90, 482, 150}
+        Assert.True(_charting.GraphPhasor(_chart, CByte(0), New Double() {}, data, 0L, 0.0F, 1, 0))
+
+        Dim series = _chart.ChartGroups(0).ChartData.SeriesList
+        For Each vector In {6, 7, 8}
+            Assert.Equal(478 / 482 * 0.75, Values(series(vector).Y)(1), 4)
+        Next
+        Assert.Equal(480 / 482, Values(series(6).Y)(2), 4)
+    End Sub
+
 #End Region
 
 #Region "Six-channel start-up"
