@@ -137,9 +137,9 @@ Partial Public Class Charting
         End If
 
         viewRange = Ax.Max - Ax.Min
-        ' This uses the SmallChange in effect before it is reset below, so the order of these
-        ' steps changes the result.
-        sliderMax = pSlider.Maximum - (pSlider.SmallChange + 1)
+        ' This uses the same LargeChange that SetSlider derived from the slider bounds, so the
+        ' step sizes reset below do not change the result.
+        sliderMax = pSlider.Maximum - (CInt((pSlider.Maximum - pSlider.Minimum) / pSlider.Maximum) + 1)
 
         ' Step sizes are three axis units, rounded up, and never below 1.
         Dim majorStep As Integer = CInt(Math.Ceiling(Ax.UnitMajor * 3))

@@ -880,8 +880,8 @@ Public Class FormTrendPlotChart
 
         Dim length As Double = Ax.Max - Ax.Min
 
-        ' sliderMax is taken from SmallChange before the lines below reassign it.
-        Dim sliderMax As Double = pSlider.Maximum - (pSlider.SmallChange + 1)
+        ' sliderMax uses the LargeChange SetSlider derived from the slider bounds, whatever the lines below reassign.
+        Dim sliderMax As Double = pSlider.Maximum - (CInt((pSlider.Maximum - pSlider.Minimum) / pSlider.Maximum) + 1)
         'move the slider so you can see all your data
         Dim largeAxis As Integer = CInt(Math.Ceiling(Ax.UnitMajor * 3))
         Dim smallAxis As Integer = CInt(Math.Ceiling(Ax.UnitMinor * 3))

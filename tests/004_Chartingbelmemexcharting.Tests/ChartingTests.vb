@@ -465,6 +465,38 @@ Public Class ChartingTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The slider position ChartZoom gives stands for the zoomed window: scrolled to it, first or after another scroll
+    ''' has set the slider's steps, the window is the one the zoom showed.
+    ''' </summary>
+    <Fact>
+    Public Sub ScrollingToTheZoomsSliderPositionShowsTheZoomedWindow()
+        _charting.InitializeChart(_chart)
+        _charting.AddGroups(_chart, CByte(0), 1, 0)
+        Dim xs = Enumerable.Range(0, 101).Select(Function(i) CDbl(i)).ToArray
+        With _chart.ChartGroups(0).ChartData.SeriesList(0)
+            .X.CopyDataIn(xs)
+            .Y.CopyDataIn(xs)
+        End With
+        _chart.ChartArea.AxisX.Min = 0
+        _chart.ChartArea.AxisX.Max = 100
+        Using slider As New HScrollBar
+            _charting.ChartZoom(_chart.ChartArea.AxisX, _chart.ChartGroups(0), 2, slider)
+            Dim zoomed = slider.Value
+
+            _charting.SliderScroll(_chart.ChartArea.AxisX, _chart.ChartGroups(0), slider)
+            Assert.Equal(37.5, _chart.ChartArea.AxisX.Min, 6)
+            Assert.Equal(62.5, _chart.ChartArea.AxisX.Max, 6)
+
+            slider.Value = 0
+            _charting.SliderScroll(_chart.ChartArea.AxisX, _chart.ChartGroups(0), slider)
+            slider.Value = zoomed
+            _charting.SliderScroll(_chart.ChartArea.AxisX, _chart.ChartGroups(0), slider)
+            Assert.Equal(37.5, _chart.ChartArea.AxisX.Min, 6)
+            Assert.Equal(62.5, _chart.ChartArea.AxisX.Max, 6)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Markers and axis formats"
