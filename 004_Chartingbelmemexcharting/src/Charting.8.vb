@@ -41,7 +41,7 @@ Partial Public Class Charting
         Try
 
             'get chart information
-            Dim rng As Single = c.ChartArea.AxisX.Max - c.ChartArea.AxisX.Min
+            Dim rng As Single = c.ChartArea.Axes(Ax).Max - c.ChartArea.Axes(Ax).Min
             Dim maxVal As Single
             Dim minVal As Single
             If Ax = 0 Then
@@ -258,7 +258,8 @@ Partial Public Class Charting
 
         'Find the Index that represents the middle of the two known 
         'points halfway post LM and Halfway Pre LM
-        For i = 0 To ArraySize
+        CenterIndex = ArraySize - 1
+        For i = 0 To ArraySize - 1
             ' X must be ascending. This finds the first sample to the right of center_value,
             ' then picks whichever of it and its left neighbour is nearer. For example, with X
             ' 10 and 12, a center of 11.5 is past the midpoint 11, so index i is taken. A
@@ -302,12 +303,13 @@ Partial Public Class Charting
         End If
 
         If BottomInd < 0 Then BottomInd = 0
-        If TopIndex > ArraySize Then TopIndex = ArraySize
+        If TopIndex > ArraySize - 1 Then TopIndex = ArraySize - 1
 
 
         'Now perform some analysis for a revised PEak and/or locatin
         return_y_peak = CType(peak_chart_data_series.Y(BottomInd), Single)
         xPeak = CType(peak_chart_data_series.X(BottomInd), Single)
+        return_array_location_of_peak = BottomInd
 
         'Check for a new local Peak
         For i = BottomInd + 1 To TopIndex
@@ -496,9 +498,11 @@ egress:
         ' sample 10 with Change -3 moves to sample 7. At either end of the series, a step
         ' outward keeps the same sample.
         For i = 0 To tser.Length - 1
-            If Val(Format(Axis.X(0), "#.0000")) <= CDbl(Format(tser.X(i), "#.0000")) Then
+            If CDbl(Format(Axis.X(0), "#.0000")) <= CDbl(Format(tser.X(i), "#.0000")) Then
                 If Not ((i = tser.Length - 1 And Change > 0) Or (i = 0 And Change < 0)) Then
                     i = i + Change
+                    If i < 0 Then i = 0
+                    If i > tser.Length - 1 Then i = tser.Length - 1
                 End If
                 Exit For
             End If
@@ -551,7 +555,7 @@ egress:
             If Ax.Max >= 0 Then
                 axisCY = Ax.Max - Ax.Min
             Else
-                axisCY = Ax.Min - Ax.Max
+                axisCY = Ax.Max - Ax.Min
             End If
         End If
         If axisCY < 5 Then

@@ -545,6 +545,29 @@ Public Class ChartingTests
         Assert.Equal(11, location)
     End Sub
 
+    ''' <summary>
+    ''' The peak search gives the sample it found as the peak's place: also where that is the first sample of the
+    ''' window, and for a cursor past the last sample, where the last samples are searched.
+    ''' </summary>
+    <Fact>
+    Public Sub ThePeakSearchGivesThePlaceOfThePeakItFound()
+        _charting.InitializeChart(_chart)
+        _charting.AddGroups(_chart, CByte(0), 1, 0)
+        Dim xs = Enumerable.Range(0, 21).Select(Function(i) CDbl(i)).ToArray
+        Dim data = _chart.ChartGroups(0).ChartData.SeriesList(0)
+        data.X.CopyDataIn(xs)
+        data.Y.CopyDataIn(xs.Select(Function(x) 20 - x).ToArray)
+
+        Dim peak As Single, location As Integer = -1
+        Assert.Equal(8.0F, CSng(_charting.GetPeakAtX(data, 10.0, 2, peak, location)))
+        Assert.Equal(12.0F, peak)
+        Assert.Equal(8, location)
+
+        Assert.Equal(18.0F, CSng(_charting.GetPeakAtX(data, 25.0, 2, peak, location)))
+        Assert.Equal(2.0F, peak)
+        Assert.Equal(18, location)
+    End Sub
+
     ''' <summary>The axis label format follows the axis reach: decimals down to the first significant digit below 5, whole numbers above.</summary>
     <Fact>
     Public Sub AxisFormatsFollowTheAxisReach()

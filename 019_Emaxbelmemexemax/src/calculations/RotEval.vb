@@ -268,7 +268,8 @@ Public Class RotEval
         'First Find The x_series index that matches center value
         Dim length As Long = peak_series_array.Length
         Dim count, index_center As Long
-        For count = 0 To length
+        index_center = length - 1
+        For count = 0 To length - 1
             If center_value < x_series_array(count) Then
 
                 If count > 0 Then
@@ -306,6 +307,7 @@ Public Class RotEval
 
             return_y_peak = peak_series_array(start_pt)
             Dim return_x_peak As Single = x_series_array(start_pt)
+            return_array_location_of_peak = start_pt
 
             For count = start_pt + 1 To stop_pt
                 If return_y_peak < peak_series_array(count) Then
