@@ -46,11 +46,11 @@ Partial Public Class Charting
                         ' left as they were.
                         If Not Single.IsNaN(XLocation) Then
                             If ChDt.MaxY < ca.AxisY.Max Then
-                                ca.AxisY2.Min = ChDt.MinY - XLocation
-                                ca.AxisY2.Max = ChDt.MaxY + XLocation
+                                ca.AxisY.Min = ChDt.MinY - XLocation
+                                ca.AxisY.Max = ChDt.MaxY + XLocation
                             Else
-                                ca.AxisY2.Max = ChDt.MaxY + XLocation
-                                ca.AxisY2.Min = ChDt.MinY - XLocation
+                                ca.AxisY.Max = ChDt.MaxY + XLocation
+                                ca.AxisY.Min = ChDt.MinY - XLocation
                             End If
                         End If
                     ElseIf GraphInfo(1) = 4 Then
@@ -535,7 +535,8 @@ Partial Public Class Charting
                 tempArray = tText.ToString.Split(".")
                 decimalIndex = tempArray(0).Length
             ElseIf Not tText.ToString.Contains(",") Then
-                ' pass it on
+                tempArray = New String() {tText}
+                decimalIndex = tText.Length
             Else
                 tempArray = tText.ToString.Split(",")
                 decimalIndex = tempArray(0).Length

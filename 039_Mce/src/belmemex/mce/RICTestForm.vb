@@ -1338,7 +1338,7 @@ Public Class RICTestForm
 
   Private Sub cboValIncr_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cboValIncr.KeyPress
     Dim decimalPlaces As Integer = 2
-    e.Handled = Not charting.TextBox_ComboBox_NumbersOnly(sender, e.KeyChar, NumericValueType.number_decimals, decimalPlaces)
+    e.Handled = Not charting.TextBox_ComboBox_NumbersOnly(sender, e.KeyChar, 3, decimalPlaces)
   End Sub
   Private Sub cboValIncr_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboValIncr.LostFocus
     Dim Newdeg As Single
