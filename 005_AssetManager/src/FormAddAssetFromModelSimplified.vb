@@ -139,6 +139,7 @@ Public Class FormAddAssetFromModelSimplified : Inherits BelmemexForm : Implement
             _view.CreateAsset()
 
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         Finally
             ' This runs whether or not CreateAsset throws, so the cursor, the buttons and the
