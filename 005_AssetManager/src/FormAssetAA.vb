@@ -652,8 +652,10 @@ Partial Public Class FormAssetAA
         End If
         If _currentlySelectedListView.Items.Count > 0 Then
             Dim tag As ListViewTag
-            Dim lvItem As ListViewItem = _currentlySelectedListView.Items(_currentlySelectedListView.SelectedIndices.Item(0))
-            tag = lvItem.Tag
+            If _currentlySelectedListView.SelectedIndices.Count > 0 Then
+                Dim lvItem As ListViewItem = _currentlySelectedListView.Items(_currentlySelectedListView.SelectedIndices.Item(0))
+                tag = lvItem.Tag
+            End If
             UpdateDataRow(current_textbox_tag, text_value, current_textbox)
         End If
     End Sub
@@ -723,8 +725,11 @@ Partial Public Class FormAssetAA
     Private Sub CheckMinMax(ByRef display_val As String, ByVal text_value As Single, ByVal tag_data_row As DataRow, ByVal old_val As String)
         ' Showing the range message moves focus off the text box, which raises LostFocus and
         ' re-enters this check through LostFocusHandler. The flag makes that nested call return at
-        ' once, so display_val stays as that caller passed it in.
-        If _inMinMaxCheck Then Exit Sub
+        ' once with display_val set to old_val, so the stored value is kept.
+        If _inMinMaxCheck Then
+            display_val = old_val
+            Exit Sub
+        End If
         ' The template row must carry min_value, max_value and decimal_point. A DBNull in any of
         ' them makes these conversions throw.
         Dim async_min_value As Single = tag_data_row("min_value")
@@ -819,11 +824,11 @@ Partial Public Class FormAssetAA
         ' which tab is selected.
         Select Case e.Index
             Case 0
-                e.Graphics.FillRectangle(New SolidBrush(Color.Red), e.Bounds)
+                e.Graphics.FillRectangle(Brushes.Red, e.Bounds)
             Case 1
-                e.Graphics.FillRectangle(New SolidBrush(Color.Blue), e.Bounds)
+                e.Graphics.FillRectangle(Brushes.Blue, e.Bounds)
             Case 2
-                e.Graphics.FillRectangle(New SolidBrush(Color.Magenta), e.Bounds)
+                e.Graphics.FillRectangle(Brushes.Magenta, e.Bounds)
 
 
         End Select
@@ -913,6 +918,10 @@ Partial Public Class FormAssetAA
     Private Sub TextBoxAlert_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim digits_to_right As Integer
         Dim tag_data = CType(sender.tag, TextBoxTag)
+        If tag_data.RowGlobal Is Nothing Then
+            e.Handled = True
+            Exit Sub
+        End If
         digits_to_right = tag_data.RowGlobal("decimal_point")
         ' The helper returns True to accept the key, so Handled is its negation. The allowed
         ' digits after the point come from the template's decimal_point.
@@ -922,6 +931,10 @@ Partial Public Class FormAssetAA
     Private Sub TextBoxAlertPercent_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim digits_to_right As Integer
         Dim tag_data = CType(sender.tag, TextBoxTag)
+        If tag_data.RowGlobal Is Nothing Then
+            e.Handled = True
+            Exit Sub
+        End If
         digits_to_right = tag_data.RowGlobal("decimal_point")
         ' The percent boxes use the same check as the absolute boxes.
         e.Handled = Not _charting.TextBox_ComboBox_NumbersOnly(sender, e.KeyChar, 5, digits_to_right, True)
@@ -1017,7 +1030,9 @@ Partial Public Class FormAssetAA
             aa_datatable.Columns.Add("last_upd_db_site", GetType(String))
             aa_datatable.Columns.Add("last_upd_db_id", GetType(String))
             model_aad_dataset.Tables.Add(aa_datatable)
-            _originalAADS.Tables("user_aa_mlocs").TableName = "asset_aa_mlocs"
+            If _originalAADS.Tables.Contains("user_aa_mlocs") Then
+                _originalAADS.Tables("user_aa_mlocs").TableName = "asset_aa_mlocs"
+            End If
 
             Dim datarow As DataRow = aa_datatable.NewRow
             datarow("asset_org_site") = _assetOrgSite

@@ -447,10 +447,11 @@ Partial Public Class FormModelAA
 
         Dim lvi As ListViewItem
 
-        ' SelectedIndices(0) requires a selected item in the current list.
-        lvi = currentlySelectedListView.Items(currentlySelectedListView.SelectedIndices(0))
         Dim ltag As New ListViewTag
-        ltag = lvi.Tag
+        If currentlySelectedListView.SelectedIndices.Count > 0 Then
+            lvi = currentlySelectedListView.Items(currentlySelectedListView.SelectedIndices(0))
+            ltag = lvi.Tag
+        End If
 
         UpdateDataRow(CurrentTag, Text, CurrentTextBox)
     End Sub

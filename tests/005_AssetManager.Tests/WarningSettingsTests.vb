@@ -44,6 +44,42 @@ Public Class WarningSettingsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ShowWarningSettings_OutOfRangeLimitEntered_KeepsTheStoredLimit()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.cLO)
+            Dim folder = program.NewFolder("Line 6")
+            Dim asset_uuid = program.NewAsset("Motor 10", folder)
+            GiveOwnLimits(program, asset_uuid)
+            Dim shown_after As String = Nothing
+            Dim alarm As TextBox = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 6")
+                    ProgramBehindTheCheck.AssetMenu(navigator, "Motor 10", "Show Warning Settings")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAssetAA")
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
+                    alarm = CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox)
+                    ' The voltage imbalance takes 0 to 100.
+                    ProgramBehindTheCheck.TypeInto(alarm, "500")
+                    shown_after = alarm.Text
+                    ProgramBehindTheCheck.Click(window, "ButtonOK")
+                End Sub,
+                Function(caption, text)
+                    ' The range message takes the focus from the box, as on Windows.
+                    If caption = "Invalid Number" Then GetType(Control).GetMethod("OnLostFocus", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(alarm, {EventArgs.Empty})
+                    Return DialogResult.OK
+                End Function)
+
+            Assert.Equal({"Invalid Number|Value must be between 0 and 100"}, shown)
+            Assert.Equal("3", shown_after)
+            Dim saved As New DataSet
+            saved.ReadXml(New MemoryStream(CType(program.Scalar("select data_value from aa_asset where asset_UUID = @uuid", "@uuid", Guid.Parse(asset_uuid)), Byte())))
+            Assert.Equal("3", saved.Tables(0).Select("belmemex_mloc_id = '82' and calc_type_id = '5'").Single()("value"))
+        End Using
+    End Sub
+
     ''' <summary>The asset's own limits, as the add-asset window gives them from the type's global template (voltage imbalance: alert above 2, alarm above 3).</summary>
     Friend Shared Sub GiveOwnLimits(program As ProgramBehindTheCheck, asset_uuid As String)
         program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)
