@@ -18,7 +18,7 @@ Public Class FormChangeHealthLevel : Inherits Global.belmemex.util.BelmemexForm
     Private Sub SetCurrenthealthLevel()
         Try
             Dim condition_code_id As Integer = PdO.getAssetHealthLevelID(ActiveAsset.asset_org_site, ActiveAsset.asset_UUID)
-            Dim labelToChange As Control = Nothing
+            Dim labelToChange As Control = Me.lblCurrentCC
             ' These ids come from PdO and differ from the button Tag values: 2 is critical, 3
             ' warning, 4 observe, 5 normal.
             Select Case condition_code_id
