@@ -81,6 +81,12 @@ Public Class FormChangeTestLocation
         Set(ByVal value As String)
             Me._testLocation = value
             testLocations.SelectedItem = _testLocation
+            For Each item As Object In testLocations.Items
+                If String.Equals(item.ToString(), _testLocation) Then
+                    testLocations.SelectedItem = item
+                    Exit For
+                End If
+            Next
         End Set
     End Property
 
