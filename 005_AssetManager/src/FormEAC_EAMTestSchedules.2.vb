@@ -132,6 +132,7 @@ Partial Public Class FormEAC_EAMTestSchedules
         Panel68.Visible = False
         datePickStart_Eccen.Visible = False
         Panel33.Visible = False
+        datePickEnd_Eccen.Visible = False
         btnClearDate_Eccen.Visible = False
         comboTestInterval_Eccen.Visible = False
         Panel66.Visible = False
