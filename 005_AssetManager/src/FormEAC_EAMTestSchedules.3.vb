@@ -175,7 +175,7 @@ Partial Public Class FormEAC_EAMTestSchedules
 
     ''' <summary>
     ''' A multi_mode of "3" disables the pre-trigger checkbox and sets _eamModeTrioMode. Errors are
-    ''' swallowed and leave the checkbox as it was.
+    ''' reported and leave the checkbox as it was.
     ''' </summary>
     Private Sub disablePreTriggerCheckBoxBasedOnEAMMode()
         Try
@@ -194,7 +194,7 @@ Partial Public Class FormEAC_EAMTestSchedules
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Test Schedule"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -202,7 +202,7 @@ Partial Public Class FormEAC_EAMTestSchedules
     ''' <summary>
     ''' Links each multi_mode 3 segment that has no schedule to the schedule of the first multi_mode
     ''' 3 segment that has one. Nothing is created when no such segment has a schedule, or when
-    ''' there are fewer than two connections. Any exception is swallowed.
+    ''' there are fewer than two connections. Any exception is reported to the user.
     ''' </summary>
     Private Sub createMissingSegmentScheduleForMultiModeEAM()
         Try
@@ -244,7 +244,7 @@ Partial Public Class FormEAC_EAMTestSchedules
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Test Schedule"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
