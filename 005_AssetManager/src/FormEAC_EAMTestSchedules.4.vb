@@ -30,9 +30,9 @@ Partial Public Class FormEAC_EAMTestSchedules
         curRow.Item("test_order") = test_order
         curRow.Item("test_mode") = getTestModeFromCombo(test_mode_combobox.Text)
 
-        ' The displayed Text is parsed rather than Value, so this depends on the current culture
-        ' reading the picker's format. The local time is then shifted to UTC before formatting.
-        curRow.Item("gmt_start_date") = convertTestDateTimeStandardFormat(DateTime.Parse(start_date_picker.Text).ToUniversalTime, 0)
+        ' The picker's Value is used, so this does not depend on the current culture. The local
+        ' time is then shifted to UTC before formatting.
+        curRow.Item("gmt_start_date") = convertTestDateTimeStandardFormat(start_date_picker.Value.ToUniversalTime, 0)
 
         ' The picker's CustomFormat, not its value, marks "no end date". The clear buttons set
         ' "Never", " " is treated the same way, and the ValueChanged handlers restore the date
@@ -40,7 +40,7 @@ Partial Public Class FormEAC_EAMTestSchedules
         If end_date_picker.CustomFormat = " " Or end_date_picker.CustomFormat = "Never" Then
             curRow.Item("gmt_end_date") = ""
         Else
-            curRow.Item("gmt_end_date") = convertTestDateTimeStandardFormat(DateTime.Parse(end_date_picker.Text).ToUniversalTime, 0)
+            curRow.Item("gmt_end_date") = convertTestDateTimeStandardFormat(end_date_picker.Value.ToUniversalTime, 0)
         End If
 
         curRow.Item("test_interval_in_hours") = getHoursFromCombo(test_interval_combobox.Text)
@@ -71,17 +71,17 @@ Partial Public Class FormEAC_EAMTestSchedules
             rows(0).Item("belmemex_as_sect_id") = belmemex_as_sect_id
             rows(0).Item("test_mode") = getTestModeFromCombo(test_mode_combobox.Text)
 
-            rows(0).Item("gmt_start_date") = convertTestDateTimeStandardFormat(DateTime.Parse(start_date_picker.Text).ToUniversalTime, 0)
+            rows(0).Item("gmt_start_date") = convertTestDateTimeStandardFormat(start_date_picker.Value.ToUniversalTime, 0)
 
             If end_date_picker.CustomFormat = " " Or end_date_picker.CustomFormat = "Never" Then
                 rows(0).Item("gmt_end_date") = ""
                 ' With no end date the schedule never expires, so it is always active.
                 rows(0).Item("active") = "1"
             Else
-                rows(0).Item("gmt_end_date") = convertTestDateTimeStandardFormat(DateTime.Parse(end_date_picker.Text).ToUniversalTime, 0)
+                rows(0).Item("gmt_end_date") = convertTestDateTimeStandardFormat(end_date_picker.Value.ToUniversalTime, 0)
 
                 ' if the end date is earler than the current date, then set the row's active status to 0 (i.e. inactive)
-                If DateTime.Parse(end_date_picker.Text).ToUniversalTime < DateTime.Parse(Date.Now).ToUniversalTime Then
+                If end_date_picker.Value.ToUniversalTime < DateTime.Parse(Date.Now).ToUniversalTime Then
                     rows(0).Item("active") = "0"
                 Else
                     rows(0).Item("active") = "1"
