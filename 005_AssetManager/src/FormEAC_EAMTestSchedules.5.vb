@@ -53,6 +53,7 @@ Partial Public Class FormEAC_EAMTestSchedules
             Case "1x/ Day"
                 comboSaveInterval_Power.Items.Clear()
                 comboSaveInterval_Power.Items.Add("1x/ Day")
+                comboSaveInterval_Power.Items.Add("1x/ Week")
                 comboSaveInterval_Power.Items.Add("1x/ Month")
 
             Case "1x/ Week"
