@@ -24,10 +24,10 @@ Partial Public Class FormEAC_SCMConfiguration
             Dim item_name As String = CStr(row!scm_physical_configuration)
             Dim item_selected_value As String = CStr(If(IsDBNull(row!scm_physical_configuration_value), String.Empty, row!scm_physical_configuration_value))
 
-            ' An empty or DBNull value ends the whole fill, not just this row, so later rows in
-            ' the array are never applied.
+            ' An empty or DBNull value skips only this row; later rows in the array are still
+            ' applied.
             If String.IsNullOrEmpty(item_selected_value) Then
-                Exit Sub
+                Continue For
             End If
             ' A droplist row whose configuration name matches takes priority; its value is
             ' selected instead of the stored one.
@@ -94,10 +94,14 @@ Partial Public Class FormEAC_SCMConfiguration
                                AndAlso CStr(dr!scm_physical_configuration_value) = CStr(tempChannelItemDataRow!sensor_output_rating)).FirstOrDefault()
                     If Not IsNothing(physical_config_droplist_datarow_update) Then
                         combobox_scm_config.SelectedIndex = combobox_scm_config.FindStringExact(CStr(physical_config_droplist_datarow_update!scm_physical_configuration_value))
-                        ' The labels are written again from the slot's droplist row, this time
-                        ' without the DBNull checks made above.
-                        lbl_scm_config_pre_text.Text = CStr(selected_scm_config_value_datarow!pre_value_label)
-                        lbl_scm_config_post_text.Text = CStr(selected_scm_config_value_datarow!post_value_label)
+                        ' The labels are written again from the slot's droplist row, with the
+                        ' same DBNull checks made above.
+                        If Not IsDBNull(selected_scm_config_value_datarow!pre_value_label) Then
+                            lbl_scm_config_pre_text.Text = CStr(selected_scm_config_value_datarow!pre_value_label)
+                        End If
+                        If Not IsDBNull(selected_scm_config_value_datarow!post_value_label) Then
+                            lbl_scm_config_post_text.Text = CStr(selected_scm_config_value_datarow!post_value_label)
+                        End If
                     Else
                         combobox_scm_config.SelectedIndex = combobox_scm_config.FindStringExact(CStr(item_selected_value))    'default back to original item value
                     End If ' update of droplist change

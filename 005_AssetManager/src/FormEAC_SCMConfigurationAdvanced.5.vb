@@ -189,9 +189,9 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             Application.DoEvents()
             Dim scm_physical_configuration As String = channel_item_row.Item("scm_physical_configuration")
             Dim scm_physical_configuration_value As String = If(IsDBNull(channel_item_row.Item("scm_physical_configuration_value")), String.Empty, channel_item_row.Item("scm_physical_configuration_value"))
-            ' An empty or DBNull value ends the whole method, not just this row, so later channel
-            ' rows for the slot set no selection or labels.
-            If String.IsNullOrEmpty(scm_physical_configuration_value) Then Exit Sub
+            ' An empty or DBNull value skips only this row; later channel rows for the slot are
+            ' still applied.
+            If String.IsNullOrEmpty(scm_physical_configuration_value) Then Continue For
 
             'this is just a check to add the value if somehow the value isn't contained within the droplist
             Dim rowData As DataRow = _dtDroplist.Rows.Cast(Of Object).Where(Function(r) r.Item("scm_physical_configuration").Equals(scm_physical_configuration)).FirstOrDefault
