@@ -81,8 +81,7 @@ Partial Public Class FormEAC_SCMConfiguration
     ''' </summary>
     ''' <returns>The UUID of the created task, or an empty string</returns>
     Private Function addToEACTaskQueue() As String
-        ' Any exception in the body is swallowed and "" is returned, so callers only see failure
-        ' as an empty string.
+        ' Any exception in the body is passed on to the caller.
         Dim bodUUID As String = ""
         Dim eacTaskQueueTemplate As New DataSet
         Dim eacTaskQueueResp As New DataSet
@@ -149,11 +148,11 @@ Partial Public Class FormEAC_SCMConfiguration
                                                                  """message"" : ""sync status""", _
                                                                  False)
 
-            ' The message is sent even when no UUID came back. If sending throws, "" is returned
-            ' although the queue row has already been created.
+            ' The message is sent even when no UUID came back. If sending throws, the exception
+            ' reaches the caller although the queue row has already been created.
             AzureBus.SendMessage(localEACBOD.getJsonString)
         Catch ex As Exception
-            bodUUID = ""
+            Throw
         End Try
         Return bodUUID
     End Function
@@ -255,8 +254,8 @@ Partial Public Class FormEAC_SCMConfiguration
                 ' The site comes from the first channel item row, so an empty table throws here
                 ' and the error box below is shown.
                 _pdl.editChannelInfoDataset(_scmConfigDS, _scmConfigDS.Tables("q_belmemex_channel_items").Rows(0)("last_upd_db_site"))
-                ' The returned UUID is not checked. addToEACTaskQueue returns "" on failure
-                ' without telling the user, so "Saved" is still shown.
+                ' The returned UUID is not checked. An exception from addToEACTaskQueue goes to
+                ' the error box below instead of "Saved".
                 addToEACTaskQueue()
                 MessageBox.Show(MultiLang.Translate("SCM Configuration Saved"))
                 Me.Close()
@@ -319,7 +318,7 @@ Partial Public Class FormEAC_SCMConfiguration
 
             ' A False result becomes an exception so that it reaches DisplayError. It does not
             ' stop the caller.
-            If _pdl.createEAMConfigurationHistory(configurationHistoryTemplate, configurationHistoryResp) = False Then Throw New Exception("Unknown error in createEAMConfigurationHistory")
+            If multiMode <> 3 AndAlso _pdl.createEAMConfigurationHistory(configurationHistoryTemplate, configurationHistoryResp) = False Then Throw New Exception("Unknown error in createEAMConfigurationHistory")
 
         Catch ex As Exception
             DisplayError(ex, "Could not create EAM Configuration History")

@@ -194,8 +194,8 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
     End Sub
 
     ''' <summary>
-    ''' Returns the first cell of the first result row, or "" when there are no result rows or any
-    ''' step throws. Exceptions are swallowed here, so the caller is never told that queuing failed.
+    ''' Returns the first cell of the first result row, or "" when there are no result rows. Any
+    ''' exception is passed on to the caller.
     ''' </summary>
     Private Function addToEACTaskQueue() As String
         Dim syncStatusStr As String = ""
@@ -217,7 +217,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             dsExistingQueue.Tables(0).Rows.Clear()
             dsExistingQueue.AcceptChanges()
 
-            ' Rows(0) throws when the segment has no EAM; the catch below then returns "".
+            ' Rows(0) throws when the segment has no EAM; the exception reaches the caller.
             Dim dsEAM As DataSet = PdO.getEAMOnSegment(_ui.activeSelection.segment.segment_uuid)
             Dim eamUUID = dsEAM.Tables(0).Rows(0)("eam_uuid").ToString
 
@@ -257,7 +257,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             AzureBus.SendMessage(syncTask.getJsonString)
 
         Catch ex As Exception
-            syncStatusStr = ""
+            Throw
         End Try
 
         Return syncStatusStr
@@ -426,8 +426,8 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             _pdl.editChannelInfoDataset(_scmConfigDS, _scmConfigDS.Tables("q_belmemex_channel_items").Rows(0)("last_upd_db_site"))
             _pdl.editscmCorrections(corrections)
             _pdl.editEam(eam)
-            ' The returned status is ignored, so a queuing failure still ends with the "Saved"
-            ' message.
+            ' The returned status is not checked. An exception from addToEACTaskQueue goes to
+            ' the error box below instead of "Saved".
             addToEACTaskQueue() 'this triggers a message back to the analysis layer for the processing of the synchronization task.
             _refs.UI.activeselection.testhistory.SCMConfigChanged = False
 
