@@ -91,11 +91,12 @@ Partial Public Class FormEAC_SCMConfiguration
             Application.DoEvents()
 
         Catch ex As Exception
-            ' A failed load only restores the cursor, and the form stays open with whatever was
-            ' loaded.
+            ' A failed load restores the cursor, tells the user, and closes the form.
             Me.Cursor = Cursors.Default
             Application.UseWaitCursor = False
             Application.DoEvents()
+            MessageBox.Show(ex.Message)
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
 
         End Try
 
@@ -467,7 +468,7 @@ Partial Public Class FormEAC_SCMConfiguration
             Dim dr As DataRow = test.FirstOrDefault()
             ' An application type of 1 on the slot's first active row blocks all typing, even of
             ' digits.
-            If dr("application_type") = "1" Then
+            If dr IsNot Nothing AndAlso dr("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
@@ -495,7 +496,7 @@ Partial Public Class FormEAC_SCMConfiguration
             Dim test = From column In _dtChannelItems.Rows
                        Where column("slot") = "2" And column("application_type") <> 0
             Dim dr As DataRow = test.FirstOrDefault()
-            If dr("application_type") = "1" Then
+            If dr IsNot Nothing AndAlso dr("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
@@ -524,7 +525,7 @@ Partial Public Class FormEAC_SCMConfiguration
             Dim test = From column In _dtChannelItems.Rows
                        Where column("slot") = "3" And column("application_type") <> 0
             Dim dr As DataRow = test.FirstOrDefault()
-            If dr("application_type") = "1" Then
+            If dr IsNot Nothing AndAlso dr("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
@@ -550,7 +551,7 @@ Partial Public Class FormEAC_SCMConfiguration
             Dim test = From column In _dtChannelItems.Rows
                        Where column("slot") = "4" And column("application_type") <> 0
             Dim dr As DataRow = test.FirstOrDefault()
-            If dr("application_type") = "1" Then
+            If dr IsNot Nothing AndAlso dr("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
