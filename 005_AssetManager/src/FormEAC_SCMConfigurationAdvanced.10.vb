@@ -42,7 +42,8 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
                     row.Item("data_value") = configuration_dataset.GetXml
                     row.Item("segment_uuid") = segment_row.Item("segment_uuid").ToString
                     configurationHistory_template.Tables(0).Rows.Add(row)
-                    _pdl.createEAMConfigurationHistory(configurationHistory_template, configurationHistory)
+                    Dim loopRetVal As Object = _pdl.createEAMConfigurationHistory(configurationHistory_template, configurationHistory)
+                    If loopRetVal = False Then Throw New Exception("Unknown error in createEAMConfigurationHistory")
                 Next
             Else
                 'old prototype still has to create a single row with segment uuid
@@ -56,8 +57,10 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
 
             ' Saves the template built above. A False result is turned into an exception so that
             ' it reaches the same error report.
-            Dim pdlRetVal As Object = _pdl.createEAMConfigurationHistory(configurationHistory_template, configurationHistory)
-            If pdlRetVal = False Then Throw New Exception("Unknown error in createEAMConfigurationHistory")
+            If multi_mode <> 3 Then
+                Dim pdlRetVal As Object = _pdl.createEAMConfigurationHistory(configurationHistory_template, configurationHistory)
+                If pdlRetVal = False Then Throw New Exception("Unknown error in createEAMConfigurationHistory")
+            End If
         Catch ex As Exception
             Debug.DisplayError(ex, "Could not create EAM Configuration History")
         End Try
@@ -129,7 +132,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
                                Select row
                 scm_row = filteredRows.FirstOrDefault
             End If
-            _scmConfigDS.Tables("q_belmemex_channel_items").Rows(slot_index_list.Item(index1)).Item("scm_physical_configuration") = scm_row.Item("scm_physical_configuration")
+            If Not IsNothing(scm_row) Then _scmConfigDS.Tables("q_belmemex_channel_items").Rows(slot_index_list.Item(index1)).Item("scm_physical_configuration") = scm_row.Item("scm_physical_configuration")
 
             Dim section_row As DataRow
             ' Matched by display name; when several rows share a name, the first one wins.
