@@ -130,11 +130,12 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced : Inherits Global.belmemex
             Application.DoEvents()
 
         Catch ex As Exception
-            ' Any exception stops the load where it happened. Only the cursor is restored, and no
-            ' message is shown.
+            ' Any exception stops the load where it happened. The cursor is restored and the error
+            ' is shown to the user.
             Me.Cursor = Cursors.Default
             Application.UseWaitCursor = False
             Application.DoEvents()
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
