@@ -15,8 +15,8 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
 
 #Region "Private Functions"
     ''' <summary>
-    ''' This fills all four slots for display only, with the save and action buttons hidden. Any
-    ''' exception is swallowed, so a failure leaves the form partly filled with no message.
+    ''' This fills all four slots for display only, with the save and action buttons hidden. An
+    ''' exception that reaches this method is shown to the user, and the form may be left partly filled.
     ''' </summary>
     Private Sub showTestSCMConfiguration()
         Dim ts_list_dataset As DataSet
@@ -96,6 +96,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             toggleComboBoxes()
 
         Catch ex As Exception
+            Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Sub
