@@ -339,12 +339,19 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced : Inherits Global.belmemex
             ' The file exists so move onto next part
         Else
             ' When the file is missing, it is created next to the executing assembly with 5. If
-            ' that folder is not writable, the exception reaches the Catch in the Load handler.
-            File.Create(specificFile).Dispose()
-            File.WriteAllText(specificFile, "5")
+            ' that folder is not writable, the box shows 5 without a file.
+            Try
+                File.Create(specificFile).Dispose()
+                File.WriteAllText(specificFile, "5")
+            Catch ex As IOException
+
+            Catch ex As UnauthorizedAccessException
+
+            End Try
         End If
 
-        Dim text As String = File.ReadAllText(specificFile)
+        Dim text As String = "5"
+        If File.Exists(specificFile) Then text = File.ReadAllText(specificFile)
 
         ' The file text is shown as it is, with no parsing or range check.
         tbTriggerDuration.Text = text

@@ -217,6 +217,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
         ' The file sits in the folder of the executing assembly. The diagnostic flag file below
         ' uses _refs.UI.getUiAssemblyLocation instead.
         Dim fileLocation As String = System.IO.Path.Combine(configUpDirectory, "triggerduration.txt")
+        Try
 
         If System.IO.File.Exists(fileLocation) Then
 
@@ -229,6 +230,11 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
         ' This runs on every keystroke and replaces the whole file. The file always holds exactly
         ' the current box text, including an empty string when the box is cleared.
         System.IO.File.WriteAllText(fileLocation, tbTriggerDuration.Text)
+        Catch ex As IOException
+
+        Catch ex As UnauthorizedAccessException
+
+        End Try
     End Sub
 
 
@@ -257,7 +263,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' of the column values.
             Dim row As DataRow = (From column In _dtChannelItems.Rows Where column("slot") = "2" And column("application_type") <> 0).FirstOrDefault
 
-            If row("application_type") = "1" Then
+            If row IsNot Nothing AndAlso row("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
@@ -329,7 +335,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' Same rule as slot 2, applied to the slot 1 row.
             Dim row As DataRow = (From column In _dtChannelItems.Rows Where column("slot") = "1" And column("application_type") <> 0).FirstOrDefault
 
-            If row("application_type") = "1" Then
+            If row IsNot Nothing AndAlso row("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
@@ -345,7 +351,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' Same rule as slot 2, applied to the slot 3 row.
             Dim row As DataRow = (From column In _dtChannelItems.Rows Where column("slot") = "3" And column("application_type") <> 0).FirstOrDefault
 
-            If row("application_type") = "1" Then
+            If row IsNot Nothing AndAlso row("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
@@ -384,7 +390,7 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' Same rule as slot 2, applied to the slot 4 row.
             Dim row As DataRow = (From column In _dtChannelItems.Rows Where column("slot") = "4" And column("application_type") <> 0).FirstOrDefault
 
-            If row("application_type") = "1" Then
+            If row IsNot Nothing AndAlso row("application_type") = "1" Then
                 e.Handled = True
             End If
         End If
