@@ -239,8 +239,8 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
 
                 combobox_scm_config.SelectedIndex = combobox_scm_config.FindStringExact(scm_physical_configuration_value)
 
-                If Not (IsDBNull(rowData.Item("pre_value_label"))) Then lbl_scm_config_pre_text.Text = rowData.Item("pre_value_label")
-                If Not (IsDBNull(rowData.Item("post_value_label"))) Then lbl_scm_config_post_text.Text = rowData.Item("post_value_label")
+                If Not IsNothing(rowData) AndAlso Not (IsDBNull(rowData.Item("pre_value_label"))) Then lbl_scm_config_pre_text.Text = rowData.Item("pre_value_label")
+                If Not IsNothing(rowData) AndAlso Not (IsDBNull(rowData.Item("post_value_label"))) Then lbl_scm_config_post_text.Text = rowData.Item("post_value_label")
 
                 Dim row_scm_on_chan As DataRow = _dtSCMOnChannel.Rows.Cast(Of Object).Where(Function(r) r.Item("label").Equals("scm_on_chan")).FirstOrDefault
                 Select Case row_scm_on_chan.Item("scm_physical_type").ToString.Trim
