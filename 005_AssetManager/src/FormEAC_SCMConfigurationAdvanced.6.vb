@@ -113,27 +113,27 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
             ' no case and selects nothing.
             Select Case drListItem.Item("ts_nc_id").ToString
                 Case "28" 'update
-                    ' Looks up the list row whose ts_list_id equals this correction's data_value
+                    ' Looks up the list row whose ts_list_value equals this correction's data_value
                     ' and selects by its caption, not by index.
                     Dim dataRow As DataRow = DirectCast(_dtSCMSetupListValues.Rows.Cast(Of Object).
-                        Where(Function(column) column("ts_list_id") = drItemValue).FirstOrDefault, DataRow)
+                        Where(Function(column) column("ts_list_id").ToString = "30" AndAlso column("ts_list_value") = drItemValue).FirstOrDefault, DataRow)
 
                     ' FindStringExact returns -1 when no caption matches exactly, which leaves the
                     ' dropdown unselected and later hidden.
                     If Not IsNothing(dataRow) Then combobox_missing_voltage.SelectedIndex = combobox_missing_voltage.FindStringExact(dataRow.Item("ts_caption"))
                 Case "29" 'update
                     Dim dataRow As DataRow = DirectCast(_dtSCMSetupListValues.Rows.Cast(Of Object).
-                        Where(Function(column) column("ts_list_id") = drItemValue).FirstOrDefault, DataRow)
+                        Where(Function(column) column("ts_list_id").ToString = "28" AndAlso column("ts_list_value") = drItemValue).FirstOrDefault, DataRow)
 
                     If Not IsNothing(dataRow) Then combobox_invert_channel.SelectedIndex = combobox_invert_channel.FindStringExact(dataRow.Item("ts_caption"))
                 Case "30" 'update
                     Dim dataRow As DataRow = DirectCast(_dtSCMSetupListValues.Rows.Cast(Of Object).
-                        Where(Function(column) column("ts_list_id") = drItemValue).FirstOrDefault, DataRow)
+                        Where(Function(column) column("ts_list_id").ToString = "29" AndAlso column("ts_list_value") = drItemValue).FirstOrDefault, DataRow)
 
                     If Not IsNothing(dataRow) Then combobox_swap_channel.SelectedIndex = combobox_swap_channel.FindStringExact(dataRow.Item("ts_caption"))
                 Case "31" 'update
                     Dim dataRow As DataRow = DirectCast(_dtSCMSetupListValues.Rows.Cast(Of Object).
-                        Where(Function(column) column("ts_list_id") = drItemValue).FirstOrDefault, DataRow)
+                        Where(Function(column) column("ts_list_id").ToString = "11" AndAlso column("ts_list_value") = drItemValue).FirstOrDefault, DataRow)
 
                     If Not IsNothing(dataRow) Then combobox_rev_phase_sequence.SelectedIndex = combobox_rev_phase_sequence.FindStringExact(dataRow.Item("ts_caption"))
             End Select
