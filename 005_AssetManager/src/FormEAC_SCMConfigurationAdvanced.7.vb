@@ -342,7 +342,9 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
                 Dim conig_row As DataRow = (From rows In _dtListValues.Rows
                                             Where CInt(rows("ts_nc_id")) = CInt(ts_nc_id) And CInt(rows("ts_index")) = CInt(index_val)
                                             Select rows).FirstOrDefault
-                comboPhaseAngle_slot1.SelectedIndex = comboPhaseAngle_slot1.FindStringExact(CStr(conig_row("ts_caption")))
+                If Not IsNothing(conig_row) Then
+                    comboPhaseAngle_slot1.SelectedIndex = comboPhaseAngle_slot1.FindStringExact(CStr(conig_row("ts_caption")))
+                End If
                 _builtPhaseAngleCombo_slot1 = True
             Case 2
                 For Each angle_dr As DataRow In (From rows As DataRow In _dtListValues.Rows
@@ -357,7 +359,9 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
                 Dim conig_row As DataRow = (From rows In _dtListValues.Rows
                             Where CInt(rows("ts_nc_id")) = CInt(ts_nc_id) And CInt(rows("ts_index")) = CInt(index_val)
                             Select rows).FirstOrDefault
-                comboPhaseAngle_slot2.SelectedIndex = comboPhaseAngle_slot2.FindStringExact(CStr(conig_row("ts_caption")))
+                If Not IsNothing(conig_row) Then
+                    comboPhaseAngle_slot2.SelectedIndex = comboPhaseAngle_slot2.FindStringExact(CStr(conig_row("ts_caption")))
+                End If
                 _builtPhaseAngleCombo_slot2 = True
             Case 3
                 For Each angle_dr As DataRow In (From rows As DataRow In _dtListValues.Rows
@@ -373,7 +377,9 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
                                     Where CInt(rows("ts_nc_id")) = CInt(ts_nc_id) And CInt(rows("ts_index")) = CInt(index_val)
                                     Select rows).FirstOrDefault
 
-                comboPhaseAngle_slot3.SelectedIndex = comboPhaseAngle_slot3.FindStringExact(CStr(conig_row("ts_caption")))
+                If Not IsNothing(conig_row) Then
+                    comboPhaseAngle_slot3.SelectedIndex = comboPhaseAngle_slot3.FindStringExact(CStr(conig_row("ts_caption")))
+                End If
                 _builtPhaseAngleCombo_slot3 = True
             Case 4
                 For Each angle_dr As DataRow In (From rows As DataRow In _dtListValues.Rows
@@ -388,7 +394,9 @@ Partial Public Class FormEAC_SCMConfigurationAdvanced
                 Dim config_result As DataRow = (From rows In _dtListValues.Rows
                             Where CInt(rows("ts_nc_id")) = CInt(ts_nc_id) And CInt(rows("ts_index")) = CInt(index_val)
                             Select rows).FirstOrDefault
-                comboPhaseAngle_slot4.SelectedIndex = comboPhaseAngle_slot4.FindStringExact(CStr(config_result("ts_caption")))
+                If Not IsNothing(config_result) Then
+                    comboPhaseAngle_slot4.SelectedIndex = comboPhaseAngle_slot4.FindStringExact(CStr(config_result("ts_caption")))
+                End If
                 _builtPhaseAngleCombo_slot4 = True
         End Select
     End Sub
