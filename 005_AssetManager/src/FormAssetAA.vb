@@ -676,9 +676,13 @@ Partial Public Class FormAssetAA
                 Else
                     oldVal = current_textbox_tag.RowAsset("value")
                 End If
-                ' CSng reads the text in the current culture. Text it cannot convert throws, and
-                ' the catch below rethrows it.
-                CheckMinMax(displayVal, CSng(text_value), current_textbox_tag.RowGlobal, oldVal)
+                ' CSng reads the text in the current culture. Text that is not a number, such as a
+                ' lone "." or "-", puts back the stored value instead.
+                If IsNumeric(text_value) Then
+                    CheckMinMax(displayVal, CSng(text_value), current_textbox_tag.RowGlobal, oldVal)
+                Else
+                    displayVal = oldVal
+                End If
                 current_textbox.Text = displayVal
                 ' An empty displayVal here means the entry was out of range and there was no
                 ' stored value to put back.

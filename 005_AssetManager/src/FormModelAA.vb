@@ -485,7 +485,11 @@ Partial Public Class FormModelAA
 
             ' CSng parses with the current culture and throws on text that does not parse. oldVal
             ' comes back as either the rounded accepted value or the previously stored value.
-            CheckMinMax(oldVal, CSng(Text), CurrentTag.RowGlobal, CurValue) ' - global limits check
+            If IsNumeric(Text) Then
+                CheckMinMax(oldVal, CSng(Text), CurrentTag.RowGlobal, CurValue) ' - global limits check
+            Else
+                oldVal = CurValue
+            End If
             ' The box is always rewritten, either with the rounded value or with the restored one,
             ' so it never keeps unrounded or out-of-range text.
             CurrentTextBox.Text = oldVal
@@ -697,7 +701,7 @@ Partial Public Class FormModelAA
                     ElseIf ModelDR.Length > 0 And AssetDR.Length > 0 Then
                         'Update
                         If ModelDR(0)("value") <> AssetDR(0)("value") Then
-                            msgTxt = MultiLang.TranslateFormat("{0} {1} on section {2}", prefix, MultiLang.TranslateFormat(" value changed from {0} to {1} for", AssetDR(0)("value"), ModelDR(0)("value"), DR("display")), sectionRow("belmemex_as_sect_name"))
+                            msgTxt = MultiLang.TranslateFormat("{0} {1} on section {2}", prefix, MultiLang.TranslateFormat(" value changed from {0} to {1} for", AssetDR(0)("value"), ModelDR(0)("value")) & " " & DR("display").ToString, sectionRow("belmemex_as_sect_name"))
                             If firstMsgFlag Then
                                 msgcomplete = msgcomplete & vbCr & msgTxt
                             Else
@@ -850,6 +854,10 @@ Partial Public Class FormModelAA
         CurrentTag = sender.tag
 
 
+        If CurrentTag.RowGlobal Is Nothing Then
+            e.Handled = True
+            Exit Sub
+        End If
         Dim decimalPt As Integer = CurrentTag.RowGlobal("decimal_point")
 
         e.Handled = Not charting.TextBox_ComboBox_NumbersOnly(sender, e.KeyChar, numberLimit, decimalPt, NumericOnly)
@@ -934,6 +942,9 @@ Partial Public Class FormModelAA
     ''' and key for that item.
     ''' </summary>
     Private Sub processEvent(ByVal sender As Object)
+        If CType(sender, ListView).SelectedIndices.Count = 0 Then
+            Exit Sub
+        End If
         currentlySelectedListView = sender
 
         Dim lvi As ListViewItem

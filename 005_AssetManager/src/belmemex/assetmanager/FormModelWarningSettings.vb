@@ -846,10 +846,13 @@ Partial Public Class FormModelWarningSettings
     End Sub
     ''' <summary>
     ''' Shared by Click and KeyUp, so moving the selection with the keyboard also reloads the boxes.
-    ''' It needs a selected item.
+    ''' With no selected item it does nothing.
     ''' </summary>
     Private Sub processEvent(sender As Object)
 
+        If CType(sender, ListView).SelectedIndices.Count = 0 Then
+            Exit Sub
+        End If
         ' Determine which ListView controls' item displays is selected
         _currentlySelectedListView = CType(sender, ListView)
 
