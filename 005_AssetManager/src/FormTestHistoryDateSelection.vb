@@ -67,16 +67,19 @@ Public Class FormTestHistoryDateSelection
             testDateRows = _testDatesDS.Tables(0).Select("display_gmt_event >= '" & sel_start & "'")
             ' With no event on that day, the stored time comes from the first row at or after it,
             ' labelled with the picked day.
-            Dim newObj As dateObject = New dateObject(testDateRows(0).Item("gmt_event").ToString(), sel_start.ToString("MM/dd/yy hh:mm:ss tt"))
-            eventDateCBL.Items.Add(newObj)
+            If testDateRows.Length > 0 Then
+                Dim newObj As dateObject = New dateObject(testDateRows(0).Item("gmt_event").ToString(), sel_start.ToString("MM/dd/yy hh:mm:ss tt"))
+                eventDateCBL.Items.Add(newObj)
+            End If
         End If
 
-        ' Both branches add an item, so index 0 exists.
-        Me.eventDateCBL.SelectedIndex = 0
+        ' Index 0 is selected only when an item was added.
+        If Me.eventDateCBL.Items.Count > 0 Then Me.eventDateCBL.SelectedIndex = 0
 
     End Sub
 
     Private Sub useDateBtn_Click(sender As Object, e As EventArgs) Handles useDateBtn.Click
+        If Me.eventDateCBL.SelectedItem Is Nothing Then Return
         DATE_PICKED = True
         Dim sel_start As dateObject = CType(Me.eventDateCBL.SelectedItem, dateObject)
         GMT_END_DATE = sel_start.GMT_DATE
