@@ -316,7 +316,7 @@ Public Class FormTestLocSelection
     ''' </summary>
     Private Sub newPanel_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
         Me.Cursor = Cursors.Default
-        panelToolTip.Hide(Panel1)
+        panelToolTip.Hide(CType(sender, Panel))
         For Each c As Control In Me.PicTestLoc.Controls
             If TypeOf c Is Panel Then
                 c.BackColor = Color.Transparent
