@@ -190,11 +190,11 @@ Public Class HistorySpreadGeneration
             drArrayPeak = oScalarData.Tables("q_belmemex_spa_peak").Select(query)
 
             If drArrayPeak.Length > 0 Then
-                ' Appends five rows only when defrow is at or past the end, which holds one block
-                ' when defrow equals the row count.
-                If defrow >= FpSpread1.Sheets(0).Rows.Count Then
+                ' Appends rows when the five-row block would run past the end, so the sheet
+                ' always holds the whole block.
+                If defrow + 5 > FpSpread1.Sheets(0).Rows.Count Then
                     Dim oldcnt As Integer = FpSpread1.Sheets(0).Rows.Count
-                    FpSpread1.Sheets(0).Rows.Add(oldcnt, 5)
+                    FpSpread1.Sheets(0).Rows.Add(oldcnt, defrow + 5 - oldcnt)
                 End If
 
                 'blank row

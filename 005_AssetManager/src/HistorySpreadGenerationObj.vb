@@ -621,11 +621,11 @@ Public Class HistorySpreadGenerationObj
         For Each currentDemodData In test_event_item_list(0).testDemodData
             'Make sure that we don't exceed the list limits.
             Dim tmpRowTag As RowTag
-            ' When labels run past the current row count, five rows are added at the end, one
-            ' group's worth.
-            If def_row >= fp_spread.Sheets(0).Rows.Count Then
+            ' When the five-row group would run past the current row count, rows are added at
+            ' the end so the sheet holds the whole group.
+            If def_row + 5 > fp_spread.Sheets(0).Rows.Count Then
                 Dim tmpRowIdx As Integer = fp_spread.Sheets(0).Rows.Count
-                fp_spread.Sheets(0).Rows.Add(tmpRowIdx, 5)
+                fp_spread.Sheets(0).Rows.Add(tmpRowIdx, def_row + 5 - tmpRowIdx)
             End If
 
             tmpRowTag = New RowTag
@@ -1141,9 +1141,9 @@ Public Class HistorySpreadGenerationObj
             If current_demod_data.peak_freq <= 60 Then
 
                 Dim tmpRowTag As RowTag
-                If def_row_index >= fp_spread.Sheets(0).Rows.Count Then
+                If def_row_index + 5 > fp_spread.Sheets(0).Rows.Count Then
                     Dim tmpRowIdx As Integer = fp_spread.Sheets(0).Rows.Count
-                    fp_spread.Sheets(0).Rows.Add(tmpRowIdx, 5)
+                    fp_spread.Sheets(0).Rows.Add(tmpRowIdx, def_row_index + 5 - tmpRowIdx)
                 End If
 
                 tmpRowTag = New RowTag
