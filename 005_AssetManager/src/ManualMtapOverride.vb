@@ -52,8 +52,9 @@ Public Class ManualMtapOverride
                 Dim ai As belmemex.assetmanager.AssetInterface = belmemex.assetmanager.AssetInterface.GetInstance()
                 ai.updateAssetActiveSelections(dockOrgId, dockAssetId, True, belmemex.assetmanager.tree_form_type.none, "", "")
             End If
-            Dim frm As New belmemex.mtap.MtapConfiguration(_refs, config, True)
-            frm.ShowDialog()
+            Using frm As New belmemex.mtap.MtapConfiguration(_refs, config, True)
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             Debug.DisplayError(ex, "")
         End Try
