@@ -17,13 +17,14 @@ Public Class Util
         Dim i As Integer
         Dim new_path As String = ""
         For i = 0 To path_parts.Length - (CDbl(numnerOfStepsBack) + 1)
-            new_path = IO.Path.Combine(new_path, path_parts(i))
+            If i > 0 Then new_path &= System.IO.Path.DirectorySeparatorChar
+            new_path &= path_parts(i)
         Next
 
         If new_path Is Nothing Then
             Return Nothing
         Else
-            Return new_path.Substring(1)
+            Return new_path
         End If
 
     End Function
