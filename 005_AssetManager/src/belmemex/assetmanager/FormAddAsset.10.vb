@@ -233,6 +233,7 @@ Partial Public Class FormAddAsset
     End Sub
 
     Protected Overrides Sub OnVisibleChanged(ByVal e As System.EventArgs)
+        MyBase.OnVisibleChanged(e)
         ' Runs on every visibility change, and any error here is ignored.
         Try
             If _isCopy Then
@@ -333,7 +334,7 @@ Partial Public Class FormAddAsset
         ' A minimum entered without a maximum fails. Two empty boxes pass.
         If Not _driveMaxFreqTB.Text = "" Then
             ' CInt rounds to a whole number, so fractional entries are compared after rounding.
-            If CInt(_driveMinFreqTB.Text) > CInt(_driveMaxFreqTB.Text) Then
+            If Not _driveMinFreqTB.Text = "" AndAlso CInt(_driveMinFreqTB.Text) > CInt(_driveMaxFreqTB.Text) Then
                 MessageBox.Show(MultiLang.Translate("Minimum Range cannot be more than Maximum range"))
                 Return False
             End If

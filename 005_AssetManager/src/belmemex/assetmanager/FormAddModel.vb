@@ -1889,7 +1889,7 @@ record_name As String, combobox_tag_row As DataRow)
         HighlightFirstEditable()
     End Sub
     Protected Overrides Sub OnVisibleChanged(e As EventArgs)
-
+        MyBase.OnVisibleChanged(e)
         Try
             ' On copy or edit, the model name gets focus whenever visibility changes; any error
             ' here is ignored.

@@ -86,6 +86,7 @@ Namespace belmemex.assetmanager
         End Sub
 
         Protected Overrides Sub OnVisibleChanged(e As System.EventArgs)
+            MyBase.OnVisibleChanged(e)
             HighlightFirstEditable(_tabPageIdentification)
         End Sub
 
@@ -166,7 +167,7 @@ Namespace belmemex.assetmanager
         Public Function compareFrequencyBoxRange() As Boolean
             If _driveMaxFreqTB Is Nothing Or _driveMinFreqTB Is Nothing Then Return True
             If _driveMaxFreqTB.Text <> "" Then
-                If CInt(_driveMinFreqTB.Text) > CInt(_driveMaxFreqTB.Text) Then
+                If _driveMinFreqTB.Text <> "" AndAlso CInt(_driveMinFreqTB.Text) > CInt(_driveMaxFreqTB.Text) Then
                     MessageBox.Show(MultiLang.Translate("Minimum Range cannot be more than Maximum range"))
                     Return False
                 End If
