@@ -114,7 +114,7 @@ Namespace belmemex.assetmanager
                     End If
                 Next
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 #End Region

@@ -1913,7 +1913,7 @@ record_name As String, combobox_tag_row As DataRow)
             For Each temp_row As DataRow In _dsModelTemplate.Tables("q_belmemex_ts_user_test_locations").Rows
                 ' Section and tech class ids are inserted unquoted, so they must be numeric. Only
                 ' the first matching item is used; no match leaves the row unchanged, and any
-                ' error ends the whole pass silently.
+                ' error ends the whole pass with a message.
                 ll = _pdmatestLocationItems.Tables(0).Select("display=1 and test_loc_type_id=0 and excite_type=0 and ordering_seq=-1 and has_drive=" & has_drive & " and belmemex_as_sect_id=" & temp_row("belmemex_as_sect_id") & " and belmemex_tech_class_id=" & temp_row("belmemex_tech_class_id"))
                 If ll.Length > 0 Then
                     temp_row("test_loc_item_id") = ll(0)("test_loc_item_id")
@@ -1921,7 +1921,8 @@ record_name As String, combobox_tag_row As DataRow)
                     Dim ff As String = ""
                 End If
             Next
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
