@@ -89,7 +89,7 @@ Partial Public Class FormAddAsset
         Dim row As DataRow = tag.row
         Dim field As String = tag.field
 
-        Dim row_field As String = row(field)
+        Dim row_field As String = row(field).ToString()
         Dim text As String = sender.text
 
         'if string passed in is numeric it is converted to Double
@@ -130,7 +130,7 @@ Partial Public Class FormAddAsset
         Dim field As String = tag.field
 
 
-        Dim row_field As String = row(field)
+        Dim row_field As String = row(field).ToString()
         Dim text As String = sender.text
 
         Try
@@ -261,8 +261,8 @@ Partial Public Class FormAddAsset
         Dim text As String = sender.Text
         Dim row As DataRow = sender.tag.row
 
-        If text.Length() > row("max_value") Then
-            e.Handled = False
+        If text.Length() >= row("max_value") And Not Char.IsControl(e.KeyChar) Then
+            e.Handled = True
 
         End If
 
@@ -434,6 +434,11 @@ Partial Public Class FormAddAsset
                     row(field) = value
                 End If
             Catch ex As Exception
+                Try
+                    row(field) = value
+                Catch
+                    MessageBox.Show(MultiLang.Translate("Invalid Entry"))
+                End Try
             End Try
         End If
 
@@ -539,8 +544,13 @@ Partial Public Class FormAddAsset
             End If
 
         Else
-            ' Any non-empty text is stored here with no maximum check.
-            row(field) = text
+            ' Any non-empty text is stored here if the column accepts it.
+            Try
+                row(field) = text
+            Catch ex As Exception
+                MessageBox.Show(MultiLang.Translate("Invalid Entry"))
+                sender.Text = row_field
+            End Try
         End If
     End Sub
 

@@ -397,8 +397,8 @@ Namespace belmemex.assetmanager
             Dim nptag As NamePlateTag = sender.tag
             Dim txt_val As String = sender.Text
             Dim rowData As DataRow = nptag.row
-            If txt_val.Length > rowData("max_value") Then
-                e.Handled = False
+            If txt_val.Length >= rowData("max_value") And Not Char.IsControl(e.KeyChar) Then
+                e.Handled = True
             End If
         End Sub
 
