@@ -172,9 +172,11 @@ Partial Public Class FormAddAsset
                             While sngFieldValue > dr!max_value
                                 sngFieldValue = sngFieldValue / 10
                             End While
+                        ElseIf sngFieldValue = 0 Then
+                            sngFieldValue = dr!min_value
                         Else 'The only other possiblity is sngFieldValue < dr!minvalue
                             While sngFieldValue < dr!min_value
-                                sngFieldValue = sngFieldValue * 10
+                                sngFieldValue = Abs(sngFieldValue * 10)
                             End While
                         End If
                         sender.text = FormatNumber(sngFieldValue, dr!decimal_point) 'User will see what it converts to instead of just resetting
@@ -185,6 +187,7 @@ Partial Public Class FormAddAsset
                         End If
 
                     End If
+                    _showOutOfRangePopUp = True
                 Else
                     _showOutOfRangePopUp = True
                 End If
@@ -258,7 +261,7 @@ Partial Public Class FormAddAsset
         Dim dr As DataRow = pTag.row
         Dim field As String = pTag.field
 
-        If sFieldValue.Length > dr!max_value Then e.Handled = False
+        If sFieldValue.Length >= dr!max_value And Not Char.IsControl(e.KeyChar) Then e.Handled = True
     End Sub
 
     Private Sub ManuComboBox_SelectedIndexChanged(sender As Object, e As System.EventArgs)

@@ -835,8 +835,8 @@ Partial Public Class FormAddModel
         Dim col_val As String = sender.Text
         Dim row As DataRow = tag.row
         Dim field As String = tag.field
-        If col_val.Length > row("max_value") Then
-            e.Handled = False
+        If col_val.Length >= row("max_value") And Not Char.IsControl(e.KeyChar) Then
+            e.Handled = True
         End If
         Exit Sub
 

@@ -352,8 +352,8 @@ Partial Public Class NamePlateTabControl
         Dim sValue As String = sender.text
         Dim row As DataRow = ntbTag.row
         Dim field As String = ntbTag.field
-        If (sValue.Length > row("max_value")) Then
-            e.Handled = False
+        If (sValue.Length >= row("max_value")) And Not Char.IsControl(e.KeyChar) Then
+            e.Handled = True
         End If
     End Sub
 
