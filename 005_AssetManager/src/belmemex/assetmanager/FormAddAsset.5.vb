@@ -182,7 +182,7 @@ Namespace belmemex.assetmanager
                     ' A drive_on_asset row is added only when the type's drive option is 1. In
                     ' copy mode, every column the two tables share is copied except asset_uuid. If
                     ' the copied asset has no drive row, the new row keeps its defaults. Any
-                    ' exception is swallowed, which leaves the template without a drive row.
+                    ' exception is shown to the user and leaves the template without a drive row.
                     Dim new_drive_row As DataRow = _dsAssetTemplate.Tables("drive_on_asset").NewRow
                     'if this is a copy, utilize the existing data to populate a new row
                     If _isCopy Then
@@ -201,7 +201,7 @@ Namespace belmemex.assetmanager
                     ' The row is added after it is filled, so a copy failure above skips the add.
                     _dsAssetTemplate.Tables("drive_on_asset").Rows.Add(new_drive_row)
                 Catch ex As Exception
-
+                    MessageBox.Show(MultiLang.Translate("The drive data could not be added to the asset.") & " " & ex.Message)
                 End Try
             End If
 
