@@ -531,7 +531,7 @@ Partial Public Class FormAddAsset
 
 
         If temp_datarow("list_style") Is DBNull.Value Then
-            temp_field.list_style = ""
+            temp_field.list_style = "99"
         Else
             temp_field.list_style = temp_datarow("list_style")
         End If
