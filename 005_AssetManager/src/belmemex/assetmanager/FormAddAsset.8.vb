@@ -118,8 +118,8 @@ Partial Public Class FormAddAsset
     Private Sub addToEACTaskQueue(asset_org_site As String, asset_uuid As String)
         Dim ds_result_add_eac As New DataSet
         Dim successfully_added_error_msg As String = ""
-        ' Any failure here is swallowed. The caller gets no sign that the install task was not
-        ' queued.
+        ' Any failure here is reported through DisplayError (written to the error log), so a task
+        ' that was not queued is on record.
         Try
             ' _segmentUUID is overwritten by createNewAssetsSegment, so this lookup uses whichever
             ' segment UUID was set last.
@@ -167,6 +167,7 @@ Partial Public Class FormAddAsset
             End If
         Catch ex As Exception
             'couldn't add to EAC Queue
+            DisplayError(ex)
 
         End Try
     End Sub
@@ -330,7 +331,9 @@ Partial Public Class FormAddAsset
             newSegmentData.Tables("q_belmemex_sg_on_site_tmp").Rows.Add(sg_row)
 
             result_ds = New DataSet
-            createNewAssetsSegment = PdO.createSegment(newSegmentData, result_ds, UI.activeSelection.site.site_code)
+            If Not PdO.createSegment(newSegmentData, result_ds, UI.activeSelection.site.site_code) Then
+                Return False
+            End If
             'new_asset_segment_uuid should now be assigned a value since segment template is a table with result
             'from create method includes in key field "uuid_list" and its value will be the new uuid in the dbset
             _segmentUUID = result_ds.Tables("keys").Rows(0)("value")

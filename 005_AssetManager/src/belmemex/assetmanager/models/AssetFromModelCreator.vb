@@ -210,7 +210,9 @@ Public Class AssetFromModelCreator
 
             responseDs = New DataSet
             '    Save the Segment description.
-            createNewAssetsSegment = (_refs.Pdo.createSegment(fragmentData, responseDs, _refs.ActiveSelection.site.site_code))
+            If Not _refs.Pdo.createSegment(fragmentData, responseDs, _refs.ActiveSelection.site.site_code) Then
+                Return False
+            End If
             ' This hands the new segment's UUID back to the caller through the ByRef parameter,
             ' taken from the first row of the "keys" table.
             segment_uuid = responseDs.Tables("keys").Rows(0).Item("value")
