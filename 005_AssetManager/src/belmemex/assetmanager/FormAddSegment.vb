@@ -326,7 +326,7 @@ Public Class FormAddSegment
             Return True
         End If
         If _driveMaxFreqTB.Text <> "" Then
-            If CInt(_driveMinFreqTB.Text) > CInt(_driveMaxFreqTB.Text) Then
+            If _driveMinFreqTB.Text <> "" AndAlso CInt(_driveMinFreqTB.Text) > CInt(_driveMaxFreqTB.Text) Then
                 MessageBox.Show(MultiLang.Translate("Minimum Range cannot be more than Maximum range"))
                 Return False
             End If
@@ -711,6 +711,8 @@ Public Class FormAddSegment
                 TabControl1.Controls.RemoveAt(ndx)
             Next
             _formHeight = _initialFormHeight
+            _driveMaxFreqTB = Nothing
+            _driveMinFreqTB = Nothing
         Catch ex As Exception
         End Try
     End Sub
@@ -831,13 +833,13 @@ Public Class FormAddSegment
         newUnitLabel.Text = units_text
         newUnitLabel.Location = New Point(valTB.Right + 10, row_position)
         newUnitLabel.Size = New Size(40, 16)
-        ' Compared with label_text as passed, which callers pass already translated.
-        If label_text = "Location" Then
-            Dim tt As New ToolTip()
-            tt.SetToolTip(valTB, General.GetDisplayPathIncludingSegment(PdO, _siteCode, _parentSegmentUUID, ""))
-            tt.AutoPopDelay = 3276
+        ' Compared with the translated captions, since callers pass label_text already translated.
+        If label_text = MultiLang.Translate("Location") Then
+            _toolTip1 = New ToolTip()
+            _toolTip1.SetToolTip(valTB, General.GetDisplayPathIncludingSegment(PdO, _siteCode, _parentSegmentUUID, ""))
+            _toolTip1.AutoPopDelay = 3276
         Else
-            If label_text = "Name" Then
+            If label_text = MultiLang.Translate("Name") Then
                 ' The ErrorProvider shows the info icon set in formInitialize next to the name
                 ' box, with the disallowed characters as its hover text.
                 TxtBoxProvider.SetError(valTB, MultiLang.Translate("Invalid characters: ' "" < > | "))
@@ -1282,6 +1284,7 @@ Public Class FormAddSegment
                         _siteCode = ActiveAsset.asset_segmentsite
                         _parentSegmentType = GetSegmentTypeCode(_parentSegmentUUID)
                         _parentIsSite = False
+                        _parentName = GetSegmentName(_siteCode, _parentSegmentUUID)
                 End Select
                 ' Exit For leaves only the inner loop; the outer loop still visits later tab
                 ' pages.
@@ -1294,9 +1297,10 @@ Public Class FormAddSegment
                             If cntrl.Tag.field = "Location" Then
                                 If _toolTip1 IsNot Nothing Then
                                     _toolTip1.RemoveAll()
+                                Else
+                                    _toolTip1 = New ToolTip()
                                 End If
-                                Dim tt As New ToolTip()
-                                tt.SetToolTip(cntrl, General.GetDisplayPathIncludingSegment(PdO, _siteCode, _parentSegmentUUID, _parentName))
+                                _toolTip1.SetToolTip(cntrl, General.GetDisplayPathIncludingSegment(PdO, _siteCode, _parentSegmentUUID, _parentName))
                                 cntrl.Text = _parentName
                                 Exit For
                             End If
@@ -1524,9 +1528,9 @@ Public Class FormAddSegment
         ' Determine the screen the form is displayed on.
         Dim currentScreen As Screen = Screen.FromPoint(Me.Location)
         ' Places the top-left corner at half the working area's width and a third of its height,
-        ' using only the working area's size. Example: 1920 x 1040 gives (960, 347) after
-        ' rounding.
-        Me.Location = New Point(currentScreen.WorkingArea.Width / 2, currentScreen.WorkingArea.Height / 3)
+        ' offset by the working area's origin. Example at the origin: 1920 x 1040 gives (960, 347)
+        ' after rounding.
+        Me.Location = New Point(currentScreen.WorkingArea.Left + currentScreen.WorkingArea.Width / 2, currentScreen.WorkingArea.Top + currentScreen.WorkingArea.Height / 3)
     End Sub
 
 End Class
