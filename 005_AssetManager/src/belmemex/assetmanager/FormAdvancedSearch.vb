@@ -233,10 +233,12 @@ Partial Public Class FormAdvancedSearch
     Private Sub btnSearch_Click(sender As System.Object, e As System.EventArgs) Handles btnSearch.Click
         Me.Cursor = Cursors.WaitCursor
         Try
-            ' Exceptions from the search are discarded here; Finally restores the cursor in every
+            ' Exceptions from the search are reported here; Finally restores the cursor in every
             ' case.
             DoAdvancedSearch()
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("Error running advanced search: ") & ex.Message, MultiLang.Translate("Advanced Search"), MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -611,6 +613,11 @@ Partial Public Class FormAdvancedSearch
 
     Private Sub addAComboBoxToTestData(test_search_options_datarow As DataRow())
         lblLessGreater2.Width = 64
+        If _cboTestGroupBoxControl IsNot Nothing Then
+            RemoveHandler _cboTestGroupBoxControl.SelectedIndexChanged, AddressOf cboTestGroupBoxControl_SelectedIndexChanged
+            gbTest.Controls.Remove(_cboTestGroupBoxControl)
+            _cboTestGroupBoxControl.Dispose()
+        End If
         _cboTestGroupBoxControl = New ComboBox
 
         _cboTestGroupBoxControl.DisplayMember = "Text"
