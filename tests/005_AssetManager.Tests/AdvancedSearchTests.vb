@@ -58,4 +58,48 @@ Public Class AdvancedSearchTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A click on the results' HP header sorts the motors by their horsepower as numbers (its hidden numeric copy), so 50 hp
+    ''' comes before 100 hp (as text "100" sorts before "50").
+    ''' </summary>
+    <Fact>
+    Public Sub AdvancedSearchResults_HeaderClickOnHP_SortsByTheNumber()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            Dim folder = program.NewFolder("Line 13")
+            Dim big = program.NewAsset("Motor 100", folder)
+            Dim small = program.NewAsset("Motor 50", folder)
+            program.Exec("update asset_num_data set data_value = 100 where asset_UUID = @uuid", "@uuid", big)
+            program.Exec("update asset_num_data set data_value = 50 where asset_UUID = @uuid", "@uuid", small)
+            Dim order As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 13")
+                    SelectAsset(navigator, "Motor 50")
+                    program.AssetManager.methodInterface("showAdvancedSearch")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+                    Dim nameplate = CType(ProgramBehindTheCheck.Member(window, "pnl_NP_NC"), Panel)
+                    Dim row = nameplate.Controls.Cast(Of Panel)().Single(Function(p) p.Controls.OfType(Of Label)().Any(Function(l) l.Text = "Horsepower"))
+                    CType(row.Controls("cbGreater"), CheckBox).Checked = True
+                    row.Controls("txtValue").Text = "1"
+                    ProgramBehindTheCheck.Click(window, "btnSearch")
+                    Dim results = ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults")
+                    Dim spread = CType(ProgramBehindTheCheck.Member(results, "fpAdvSearch"), Control)
+                    ' The user clicks the HP header (column 2), just above its first row.
+                    Dim cell = CType(ProgramBehindTheCheck.Invoke(spread, "CellRect", 0, 2), Drawing.Rectangle)
+                    ProgramBehindTheCheck.RaiseOn(spread, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + cell.Width \ 2, cell.Y - 3, 0))
+                    Application.DoEvents()
+                    Dim sheet = spread.GetType.GetProperty("ActiveSheet").GetValue(spread)
+                    For r = 0 To sheet.RowCount - 1
+                        order.Add(sheet.Cells(r, 0).Text)
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal({"Motor 50", "Motor 100"}, order)
+        End Using
+    End Sub
+
 End Class

@@ -121,10 +121,10 @@ Public Class FormAdvancedSearchResults
                 Me._ssAssetList.Columns(colLastSortedColumn).SortIndicator = FarPoint.Win.Spread.Model.SortIndicator.Descending
             End If
             Me._ssAssetList.Columns(colLastSortedColumn).SortIndicator = lastSortedDirection
-            ' Clicks on columns 1 to 5 sort the rows by the column 17 positions to the right, not
-            ' by the clicked one. A click on column 2 sorts by column 19, so moving a layout row
+            ' Clicks on columns 1 to 5 sort the rows by the column 19 positions to the right, not
+            ' by the clicked one. A click on column 2 sorts by column 21, so moving a layout row
             ' changes which column that is.
-            Me._ssAssetList.AutoSortColumn(Me._ssAssetList.ColumnAutoSorted + 17, bool_is_asc)
+            Me._ssAssetList.AutoSortColumn(Me._ssAssetList.ColumnAutoSorted + 19, bool_is_asc)
         ElseIf (Me._ssAssetList.ColumnAutoSorted < 18) Then
             colLastSortedColumn = Me._ssAssetList.ColumnAutoSorted
             lastSortedDirection = Me._ssAssetList.Columns(colLastSortedColumn).SortIndicator
@@ -489,7 +489,7 @@ Public Class FormAdvancedSearchResults
             MessageBox.Show(MultiLang.Translate("Select All has Failed!"))
         End Try
         ' The cursor is reset after both success and failure.
-        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.AppStarting
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
     Private Function getActiveTagFromRow(ByVal current_row_index As Int16) As TagDataTreeList
