@@ -235,7 +235,7 @@ Partial Public Class FormAssetHealth
         Dim dt As DataTable = ds.Tables("q_belmemex_test_type_by_asset_id")
         ' The asset must have a test type row matching test_type in the Stator section of the EMAX
         ' class. With none, r is Nothing and the next line throws, which the double-click handler
-        ' swallows without a message.
+        ' reports.
         Dim r As DataRow = (From column In dt.Rows Where column("test_type_id") = test_type And column("belmemex_as_sect_name") = "Stator" And column("belmemex_class_name") = "EMAX").FirstOrDefault()
         Dim belmemex_as_sect_id As Integer = Convert.ToInt32(r("belmemex_as_sect_id").ToString)
 
@@ -586,8 +586,8 @@ Partial Public Class FormAssetHealth
                     _colHealthImage = intColumn
                 Case "Health"
                     _colHealthCaption = intColumn
-                Case "ImageIndex"
-                    ' _colAssetName takes the position of ImageIndex, which is 0 in both layouts.
+                Case "AssetName"
+                    ' _colAssetName takes the position of AssetName, which is 5 in both layouts.
                     ' This is the column the closing sort uses unless an unsaved row has changed
                     ' it to 16.
                     _colAssetName = intColumn
@@ -637,8 +637,10 @@ Partial Public Class FormAssetHealth
                     blnSortAscending = False
                     ' This is a relative path, resolved against the process working directory
                     ' rather than _assemblyLocation as the health icons are.
-                    Dim savebmp As Image = New Icon("Icons/save.ico").ToBitmap
-                    Dim bfy As Image = New Bitmap(savebmp, New Size(16, 16))
+                    Dim bfy As Image
+                    Using saveico As New Icon("Icons/save.ico"), savebmp As Image = saveico.ToBitmap
+                        bfy = New Bitmap(savebmp, New Size(16, 16))
+                    End Using
                     CType(sortCell.CellType, EditBaseCellType).BackgroundImage = New Picture(bfy)
 
                 Else
@@ -664,8 +666,10 @@ Partial Public Class FormAssetHealth
                 ButtonSelectAll.Visible = False
                 _colAssetName = 16
                 blnSortAscending = False
-                Dim savebmp As Image = New Icon("Icons/save.ico").ToBitmap
-                Dim bfy As Image = New Bitmap(savebmp, New Size(16, 16))
+                Dim bfy As Image
+                Using saveico As New Icon("Icons/save.ico"), savebmp As Image = saveico.ToBitmap
+                    bfy = New Bitmap(savebmp, New Size(16, 16))
+                End Using
                 CType(sortCell.CellType, EditBaseCellType).BackgroundImage = New Picture(bfy)
             End Try
 
@@ -710,7 +714,7 @@ Partial Public Class FormAssetHealth
         SI.Add(New SortInfo(_colAssetName, blnSortAscending))
         Dim sortInfoList As SortInfo() = CType(SI.ToArray(GetType(SortInfo)), SortInfo())
 
-        _ssAssetList.SortRows(_colAssetName, _ssAssetList.RowCount, sortInfoList)
+        _ssAssetList.SortRows(0, _ssAssetList.RowCount, sortInfoList)
 
         _ssAssetList.Columns.Default.ShowSortIndicator = True
         _ssAssetList.Columns.Item(_colAssetName).ShowSortIndicator = True
@@ -775,8 +779,7 @@ Partial Public Class FormAssetHealth
         aryRanges = _ssAssetList.GetSelections
 
         ' SelectionCount counts ranges, not rows. One range of one row is a single select, and one
-        ' range of several rows or two ranges is a multi select. Three or more ranges match no
-        ' case and leave the published selection unchanged.
+        ' range of several rows or two or more ranges is a multi select.
         Select Case _ssAssetList.SelectionCount
             Case 0
                 AssetList_UpdateNoSelection()
@@ -786,7 +789,7 @@ Partial Public Class FormAssetHealth
                 Else
                     AssetList_UpdateMultiSelect(aryRanges)
                 End If
-            Case 2
+            Case Is > 1
                 AssetList_UpdateMultiSelect(aryRanges)
         End Select
 
@@ -853,7 +856,7 @@ Partial Public Class FormAssetHealth
         ' Date columns hold display text, so a click on one sorts the hidden column whose label is
         ' the same text plus " GMT". Example: "Last Emax Test Date" (column 7) sorts "Last Emax
         ' Test Date GMT" (column 12).
-        If sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Condition Change") Then
+        If sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Health Level Change") Then
 
             ' Clicking the same date column again flips the direction; a different date column
             ' always starts ascending.
@@ -878,7 +881,7 @@ Partial Public Class FormAssetHealth
             ' The GMT columns are hidden in both layouts, so a header click cannot reach this
             ' branch. It puts the indicator back on the visible date column recorded in
             ' _lastColumnSortedIndex.
-            If sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date GMT") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date GMT") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Condition Change GMT") Then
+            If sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date GMT") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date GMT") Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Health Level Change GMT") Then
                 sender.activesheet.columns(_lastColumnSortedIndex).ShowSortIndicator = True
 
                 If _lastColumnSortedAscending Then
@@ -1056,8 +1059,8 @@ Partial Public Class FormAssetHealth
     End Sub
 
     ''' <summary>
-    ''' A double-click publishes a row only in Unsaved mode. Errors are swallowed with no message,
-    ''' and the cursor is always restored.
+    ''' A double-click publishes a row only in Unsaved mode. Errors are reported, and the cursor
+    ''' is always restored.
     ''' </summary>
     Private Sub fpsAssetCondition_CellDoubleClick(sender As Object, e As CellClickEventArgs) Handles fpsAssetCondition.CellDoubleClick
         Try
@@ -1080,6 +1083,7 @@ Partial Public Class FormAssetHealth
             End If
 
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         Finally
             Cursor = Cursors.Default
         End Try
