@@ -141,8 +141,8 @@ Public Class FormAssetSummary
         ' loadStatusListView.
         _isPassed = False
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        GroupBoxRight.Controls.Clear()
-        GroupBoxLeft.Controls.Clear()
+        ClearAndDispose(GroupBoxRight.Controls)
+        ClearAndDispose(GroupBoxLeft.Controls)
         Try
             ' Fault zones must be fetched before the nameplate is drawn, because
             ' loadStatusListView draws it only when GetFaultZones has stored the fault zones
@@ -164,8 +164,8 @@ Public Class FormAssetSummary
         ' was given, while name and type ID are not compared.
         If asset_UUID <> _asset_UUIDVal Or asset_org_site <> _asset_org_siteVal Or as_db_id <> _as_db_idVal Or as_db_site <> _as_db_siteVal Or as_type_code <> _as_type_codeVal Then Return
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        GroupBoxRight.Controls.Clear()
-        GroupBoxLeft.Controls.Clear()
+        ClearAndDispose(GroupBoxRight.Controls)
+        ClearAndDispose(GroupBoxLeft.Controls)
         ' asset_dataset must hold an "asset" table with at least one row. This line runs outside
         ' any Try.
         Text = MultiLang.TranslateFormat("Asset Summary - Asset Name: {0}", asset_dataset.Tables("asset").Rows(0).Item("user_tag_ident"))
@@ -184,6 +184,16 @@ Public Class FormAssetSummary
         End Try
         System.Windows.Forms.Cursor.Current = Cursors.AppStarting
 
+    End Sub
+    Private Sub ClearAndDispose(ByVal controls As Control.ControlCollection)
+        Dim old(controls.Count - 1) As Control
+        For k As Integer = 0 To controls.Count - 1
+            old(k) = controls(k)
+        Next k
+        controls.Clear()
+        For Each c As Control In old
+            c.Dispose()
+        Next c
     End Sub
     Private Sub GetFaultZones()
         ' creates the fault zone request for the given asset
@@ -254,8 +264,7 @@ Public Class FormAssetSummary
                 .Top = GroupFaultZone.Top + (i * _lblFaultZone(i).Height)
                 .Left = 30
                 .TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-                .Anchor = AnchorStyles.Top
-                .Anchor = AnchorStyles.Left
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
                 .Visible = True
                 ' Both labels in a row call LoadFaultZone, which ignores the sender and opens the
                 ' report for the whole asset.
@@ -278,8 +287,7 @@ Public Class FormAssetSummary
                 ' of the fault zone labels, which span 30 to 142.
                 .Left = _lblCondition(i).Width + GroupFaultZone.Left
                 .TextAlign = System.Drawing.ContentAlignment.MiddleRight
-                .Anchor = AnchorStyles.Top
-                .Anchor = AnchorStyles.Left
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
                 .Visible = True
                 AddHandler _lblCondition(i).LinkClicked, AddressOf LoadFaultZone
                 GroupFaultZone.Controls.Add(_lblCondition(i))
@@ -432,6 +440,7 @@ Public Class FormAssetSummary
                         full_array_i += 1
                         topPosition = topPosition + 20
                     Next row
+                    g.Dispose()
 
                     Dim single_max_time As LinkLabel = Nothing
 
@@ -469,7 +478,7 @@ Public Class FormAssetSummary
         Try
 
             'Clearing the drawing surface
-            GroupBoxRight.Controls.Clear()
+            ClearAndDispose(GroupBoxRight.Controls)
             'Loading the diagraminformation and displaying it
             If Not _dsFaultZones Is Nothing Then
                 ' This is the only place _isPassed is set True.
@@ -614,6 +623,7 @@ Public Class FormAssetSummary
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
         ' Clears the shared reference to this form as it closes.
         clsFormRef.AssetSummary = Nothing
+        MyBase.OnClosing(e)
     End Sub
     Private Sub FormAssetSummary_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.loadLabels()
