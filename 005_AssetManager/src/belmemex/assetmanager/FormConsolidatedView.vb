@@ -123,13 +123,14 @@ Public Class FormConsolidatedView
     ''' Builds a repeatable row color from an asset type code, so rows of one type share a color.
     ''' </summary>
     Private Function CreateColorFromTypeCode(asset_type_code As Integer) As Color
-        ' Each channel is a power of the type code reduced modulo 255, so every channel is 0 to
-        ' 254 and a type code always maps to the same color. For example, code 2 gives 64, 128 and
-        ' 256 Mod 255 = 1, so the color is (64, 128, 1).
+        ' Each channel is a power of the type code reduced modulo 255, then halved and lifted into
+        ' 128 to 255 so the row stays light enough for black text, and a type code always maps to
+        ' the same color. For example, code 2 gives 64, 128 and 256 Mod 255 = 1, so the color is
+        ' (160, 192, 128).
         Dim r As Integer = CInt(Math.Pow(asset_type_code, 6) Mod 255)
         Dim g As Integer = CInt(Math.Pow(asset_type_code, 7) Mod 255)
         Dim b As Integer = CInt(Math.Pow(asset_type_code, 8) Mod 255)
-        Return Color.FromArgb(r, g, b)
+        Return Color.FromArgb(128 + r \ 2, 128 + g \ 2, 128 + b \ 2)
     End Function
     Private Function CreateDisplayDataset() As DataSet
         Try
