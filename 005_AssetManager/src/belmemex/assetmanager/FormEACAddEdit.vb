@@ -152,7 +152,7 @@ Public Class FormEACAddEdit
                     Dim selectCurrentEACRow() As DataRow = currentEACDS.Tables(0).Select("user_tag_ident='" & eacNameTB.Text.Trim.Replace("'", "''") & "'")
 
                     If selectCurrentEACRow.Length > 0 Then
-                        MessageBox.Show(MultiLang.TranslateFormat("The Controller name '" & eacNameTB.Text.Trim & "' already exists.{0}Please try another name", Environment.NewLine),
+                        MessageBox.Show(MultiLang.TranslateFormat("The Controller name '" & eacNameTB.Text.Trim.Replace("{", "{{").Replace("}", "}}") & "' already exists.{0}Please try another name", Environment.NewLine),
                                         MultiLang.Translate("Duplicate Names"),
                                         MessageBoxButtons.OK,
                                         MessageBoxIcon.Information)
@@ -175,8 +175,8 @@ Public Class FormEACAddEdit
                             MessageBoxIcon.Information)
             Return
         End If
-        ipAdddress = ipAdddress.Replace("000", "").Trim
-        If ipAdddress = "..." Then ipAdddress = ""
+        ipAdddress = ipAdddress.Trim
+        If ipAdddress.Replace("000", "") = "..." Then ipAdddress = ""
 
         ' A saved empty filter with the boxes left blank compares equal, so no prompt appears. The
         ' default button is No, and any answer other than Yes abandons the whole save.
@@ -197,17 +197,25 @@ Public Class FormEACAddEdit
         End With
 
         ' This call is outside any Try, so an error here stops the agent, whitelist, task and bus
-        ' steps that follow. Each of those later steps swallows its own errors.
+        ' steps that follow. The agent, whitelist and bus steps swallow their own errors.
         _pdo.editEAC(_eacDS)
 
         updateEACAgent()
         updateEACIPWhitelist(ipAdddress)
         'add cmmand for task sync to queue
         Dim bodJson As New eacDefinitions.bodInterface("syncEacTableChanges", """eac_uuid"": """ & _eacUUID & """")
-        createEacTask(_eacUUID, bodJson.getJsonString)
+        Try
+            createEacTask(_eacUUID, bodJson.getJsonString)
+        Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("An error occurred while trying to queue the Controller task - ") & ex.Message,
+                            MultiLang.Translate("Error"),
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Information)
+            Return
+        End Try
 
         If removeEAM = True Then
-            removeEAMFromEACViaIPFilter(ipFilterTB_0.Text.Trim)
+            removeEAMFromEACViaIPFilter(ipAdddress)
         End If
 
         sendBusSyncTaskMessage(_eacUUID)
@@ -437,7 +445,7 @@ Public Class FormEACAddEdit
             _pdo.createEACTaskQueue(dsTaskQueue, dsResults)
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
