@@ -65,4 +65,33 @@ Public Class EamAddEditTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The dashboard marks "IP Mismatch" only on the EAM whose address is outside its EAC's filter (10.0.0.0): the one at
+    ''' 192.168.1.31, not the one at 10.0.0.31 listed after it.
+    ''' </summary>
+    <Fact>
+    Public Sub ControllerDashboard_MarksIpMismatchOnlyOnTheEamOutsideTheFilter()
+        Using program As New ProgramBehindTheCheck()
+            Dim eac = Guid.NewGuid
+            program.Exec("insert into eac (UUID, user_serial, user_tag_ident, conn_info, local_ip, ip_filter, rstat_type_code) values (@e, 'EAC-1', 'Main controller', '10.0.0.5', '10.0.0.5', '10.0.0.0', 1)", "@e", eac)
+            program.Exec("insert into eac_on_site (eac_UUID, site_code) values (@e, @s)", "@e", eac, "@s", ProgramBehindTheCheck.SiteCode)
+            For Each unit In {("Far EAM", "EM-1", "192.168.1.31"), ("Near EAM", "EM-2", "10.0.0.31")}
+                Dim uuid = Guid.NewGuid
+                program.Exec("insert into eam (UUID, user_tag_ident, serial, multi_mode, user_serial, conn_info, rstat_type_code) values (@m, @n, @s, '0', @s, @c, 1)", "@m", uuid, "@n", unit.Item1, "@s", unit.Item2, "@c", unit.Item3)
+                program.Exec("insert into eam_on_eac (eam_UUID, eac_uuid) values (@m, @e)", "@m", uuid, "@e", eac)
+            Next
+            Dim listed As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("showEACManager", "AssetManager")
+                    Dim controller = CType(ProgramBehindTheCheck.Member(ProgramBehindTheCheck.OpenForm("FormEACSiteManager"), "eacTV"), TreeView).Nodes(0).Nodes(0)
+                    listed = String.Join("|", controller.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).OrderBy(Function(t) t))
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal("Far EAM <IP Mismatch>|Near EAM", listed)
+        End Using
+    End Sub
+
 End Class

@@ -84,8 +84,8 @@ Partial Public Class FormEACSiteManager
                     eac_agent_treenode.SelectedImageKey = "eac_icon"
                     eac_agent_treenode.Tag = eac_data_tag
                 Else
-                    ' Reusing the tag of an existing node keeps ipMisMatch from earlier refreshes,
-                    ' and this method only ever sets it to True. The ip_filter and other fields
+                    ' Reusing the tag of an existing node keeps ipMisMatch from earlier refreshes
+                    ' until it is recomputed below. The ip_filter and other fields
                     ' are not reloaded from the row for a node that already exists.
                     eac_data_tag = CType(eac_agent_treenode.Tag, eacEAMTag)
                 End If
@@ -111,6 +111,7 @@ Partial Public Class FormEACSiteManager
 
 
                 Dim eam_node_tag As eacEAMTag
+                eac_data_tag.ipMisMatch = False
 
 
                 'These are representing the EAMs connected to the EAC
@@ -127,19 +128,19 @@ Partial Public Class FormEACSiteManager
                     'A return of false indicates the node is null and no EAM connection has been detected
                     isEAMtreeNode = getTreeNode(_siteCode, eac_datarow.Item("UUID").ToString, eam_datarow("UUID").ToString, eam_treenode)
 
-                    ' Once any module under this controller fails the prefix check, ipMisMatch
-                    ' stays True for every later module on it. Modules handled before the first
-                    ' failing one are not flagged on this pass. The EAM loop order therefore
-                    ' decides which nodes show "<IP Mismatch>".
+                    ' Each module is checked against the prefix on its own. The controller's
+                    ' ipMisMatch is set when any of its modules fails the check on this pass.
+                    Dim eam_ip_mismatch As Boolean = False
                     If lastLoggerIPAddress <> "" Then
                         If Not eam_datarow("conn_info").ToString().Trim.StartsWith(lastLoggerIPAddress) Then
+                            eam_ip_mismatch = True
                             eac_data_tag.ipMisMatch = True
                         End If
                     End If
 
                     ' The fresh tag replaces the one on a reused node, so scm_list and status
                     ' always reflect this pass.
-                    eam_node_tag = buildEAMNodeTag(eam_datarow, eac_data_tag.ipMisMatch, eam_status, eam_status_text)
+                    eam_node_tag = buildEAMNodeTag(eam_datarow, eam_ip_mismatch, eam_status, eam_status_text)
 
                     If Not isEAMtreeNode Then
                         eam_treenode = New TreeNode
@@ -267,11 +268,10 @@ Partial Public Class FormEACSiteManager
         return_node_text = ""
         return_node_text = eamTag.user_tag_ident
 
-        ' The early return skips the status switch, so an IP mismatch hides any eam_status text.
-        ' return_image_key_val is left as the caller set it, which is "0" from initializeTree.
+        ' An IP mismatch adds its suffix, and the status switch below still sets the image key
+        ' and any eam_status text.
         If eac_ip_mismatch Then
             return_node_text = return_node_text + " <IP Mismatch>"
-            Return eamTag
         End If
 
         If eam_datarow("eam_status") IsNot DBNull.Value Then
@@ -289,7 +289,7 @@ Partial Public Class FormEACSiteManager
                     return_node_text = return_node_text + " <SCM Mismatch>"
                 Case "3" 'ipmismatch
                     return_image_key_val = "1"
-                    return_node_text = return_node_text + " <IP Mismatch>"
+                    If Not eac_ip_mismatch Then return_node_text = return_node_text + " <IP Mismatch>"
                 Case "4" 'noscms
                     return_image_key_val = "1"
                     return_node_text = return_node_text + " <No SCMs>"
@@ -341,10 +341,9 @@ Partial Public Class FormEACSiteManager
                     eacTreeNode = eacTV.Nodes(0).Nodes(i)
                     eac_node_tag = eacTreeNode.Tag
 
-                    ' Controllers are kept if their UUID is anywhere in _eacOnSiteDS. That is the
-                    ' full getEACList result, not only the rstat_type_code='1' rows that
-                    ' initializeTree builds.
-                    eac_uuid_on_site_datarows = _eacOnSiteDS.Tables(0).Select("uuid='" + eac_node_tag.UUID + "'")
+                    ' Controllers are kept only if their UUID is among the rstat_type_code='1'
+                    ' rows of _eacOnSiteDS, the same rows that initializeTree builds.
+                    eac_uuid_on_site_datarows = _eacOnSiteDS.Tables(0).Select("uuid='" + eac_node_tag.UUID + "' AND rstat_type_code='1'")
 
                     If eac_uuid_on_site_datarows.Length > 0 Then
                         'Getting the list of EAMs for the eac node
@@ -392,7 +391,7 @@ Partial Public Class FormEACSiteManager
             If InvokeRequired Then
                 'Each time FormEACSiteManager.initializeTree is called, nodes of the tree are rebuilt because of the timer Thread
                 'When using the timer, you cannot access Windows Form objects from within the thread the Timer create. So you need to use windows.form invoker to handle it. 
-                Invoke(New initializeTreeDelegate(AddressOf initializeTree))
+                Invoke(New initializeTreeDelegate(AddressOf initializeTree_old))
                 Exit Sub
             End If
 
