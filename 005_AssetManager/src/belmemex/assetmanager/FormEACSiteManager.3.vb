@@ -217,6 +217,7 @@ Partial Public Class FormEACSiteManager
                 Call initializeTree()
             End If
         Catch ex As Exception
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("An error occurred while trying to remove this PdMAEYE - ") + ex.Message, Global.belmemex.util.MultiLang.Translate("Remove PdMAEYE Error"))
         End Try
     End Sub
 
@@ -269,6 +270,7 @@ Partial Public Class FormEACSiteManager
                 References.Pdo.editEACTaskQueueNoDataValue(queue_ds)
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -302,6 +304,8 @@ Partial Public Class FormEACSiteManager
                 Call initializeTree()
             End If
         Catch ex As Exception
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("An error occurred while trying to update the PdMAEYE status - ") + ex.Message, Global.belmemex.util.MultiLang.Translate("EAM Status Error"))
+            Call initializeTree()
         End Try
     End Sub
 
