@@ -75,9 +75,9 @@ Partial Public Class FormEACSiteManager
                         progressForm.SetStatusValueAndIncreaseProgressValue = Global.belmemex.util.MultiLang.TranslateFormat("Creating Channel Messages for Asset Assignment {0}", asset_assignment)
                         PdO.createMultipleChannelMsgs(eacDataSet, , segment_site)
 
-                        ' Overwrites the create result, so the function returns the outcome of the
-                        ' correction routine for the first row.
-                        result = sci.SCMCorrectionChangeRoutine(eam_uuid)
+                        ' Combined with the create result, so the function returns True only when both
+                        ' the creation and the correction routine for the first row succeed.
+                        result = result And sci.SCMCorrectionChangeRoutine(eam_uuid)
 
                         ' This channel UUID is reused by all later rows. It comes from the first
                         ' row of q_belmemex_channel in the built dataset.
@@ -121,14 +121,13 @@ Partial Public Class FormEACSiteManager
 
 
         Catch ex As Exception
-
+            result = False
         Finally
             ' Runs on success and on exception, so the progress window is never left open.
             progressForm.Close()
         End Try
 
-        ' Stays False when no rows are returned, or when an exception occurs before the first
-        ' row's creation step.
+        ' Stays False when no rows are returned, and is False when any step throws an exception.
         Return result
 
 
