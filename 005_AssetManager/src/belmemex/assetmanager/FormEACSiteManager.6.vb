@@ -178,11 +178,14 @@ Namespace belmemex.assetmanager
                         Dim status As String = "In Queue"
 
                         Dim completed As String = "Completed"
-                        ' Only finished tasks get their status decoded; an unfinished task always
-                        ' shows "In Progress" with status "In Queue", whatever its status column
-                        ' holds.
+                        ' Only finished tasks get their status decoded; an unfinished task shows
+                        ' "In Progress" with status "In Queue", unless the user has cancelled it.
                         If row("completed").ToString = "0" Then
                             completed = "In Progress"
+                            If row("status").ToString = "2" Then
+                                status = "User Cancelled"
+                                completed = "Cancel In Progress"
+                            End If
                         Else
                             If Not String.IsNullOrEmpty(row("status").ToString) Then
                                 Select Case row("status").ToString
