@@ -176,7 +176,7 @@ Partial Public Class FormEACSiteManager
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("An error occurred while trying to cancel the task - ") + ex.Message, MultiLang.Translate("Task Status"))
         End Try
 
     End Sub
