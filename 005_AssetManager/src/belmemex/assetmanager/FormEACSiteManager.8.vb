@@ -30,6 +30,7 @@ Partial Public Class FormEACSiteManager
         Dim eac_uuid As String = ""
         Dim eam_uuid As String = ""
         Dim eam_serial As String = ""
+        Dim removalStarted As Boolean = False
         Try
 
 
@@ -47,6 +48,7 @@ Partial Public Class FormEACSiteManager
                     ' below removes only the others and the selected unit is kept.
                     dra = ds.Tables(0).Select("UUID='" & eam_uuid & "'")
                     If dra.Length > 0 Then ds.Tables(0).Rows.Remove(dra(0))
+                    removalStarted = True
                     For Each eamRow As DataRow In ds.Tables(0).Rows
                         Dim eamDs As New DataSet
                         eam_uuid = eamRow.Item("UUID").ToString
@@ -80,7 +82,11 @@ Partial Public Class FormEACSiteManager
                 MessageBox.Show(MultiLang.TranslateFormat("No duplicates exist for PdMAEYE [{0}]", eam_serial), MultiLang.Translate("Duplicate PdMAEYEs"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
-
+            If removalStarted Then
+                removeFloatingSCMs()
+                initializeTree()
+                MessageBox.Show(MultiLang.TranslateFormat("An error occurred while removing duplicate PdMAEYEs.{0}{1}", Environment.NewLine, ex.Message), MultiLang.Translate("Remove Duplicate PdMAEYEs"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
         End Try
 
     End Sub
