@@ -237,9 +237,10 @@ Partial Public Class FormEACSiteManager
     End Sub
 
     Private Sub startTimer()
-        ' System.Timers.Timer raises Elapsed on a thread-pool thread. Here 15000 ms means one
-        ' change check every 15 seconds.
+        ' Elapsed is marshalled to the form's thread through SynchronizingObject. Here 15000 ms
+        ' means one change check every 15 seconds.
         _eamTableCheckTimer = New System.Timers.Timer(15000)
+        _eamTableCheckTimer.SynchronizingObject = Me
         _eamTableCheckTimer.Enabled = True
         AddHandler _eamTableCheckTimer.Elapsed, AddressOf eamTimerElapsed
         _eamTableCheckTimer.Start()
@@ -247,6 +248,7 @@ Partial Public Class FormEACSiteManager
 
         ' 2000 ms means the grid refresh is attempted every 2 seconds.
         _eacLastGMTCheckTimer = New System.Timers.Timer(2000)
+        _eacLastGMTCheckTimer.SynchronizingObject = Me
         _eacLastGMTCheckTimer.Enabled = True
         AddHandler _eacLastGMTCheckTimer.Elapsed, AddressOf eacLastGMTTimerElapsed
         _eacLastGMTCheckTimer.Start()
