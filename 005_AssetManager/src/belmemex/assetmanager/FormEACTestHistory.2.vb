@@ -138,7 +138,7 @@ Namespace belmemex.assetmanager
             Dim _mainMenuItem As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Show in Clipboard"), Nothing, New EventHandler(AddressOf MenuItem1_Click), Keys.Control Or Keys.S)
             Dim _saveExcelMenuItem As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Save as Excel"), Nothing, New EventHandler(AddressOf saveExcel_Click), Keys.Control Or Keys.E)
             Dim _mainMenuItem3 As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Print"), Nothing, New EventHandler(AddressOf printMenu_Click), Keys.Control Or Keys.P)
-            Dim _mainMenuItemPrintPreview As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, New EventHandler(AddressOf printPreviewMenu_Click), Keys.Control Or Keys.P)
+            Dim _mainMenuItemPrintPreview As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, New EventHandler(AddressOf printPreviewMenu_Click), Keys.Control Or Keys.Shift Or Keys.P)
             Dim _mainExitMenuItem As New ToolStripMenuItem(MultiLang.Translate("Exit"), Nothing, New EventHandler(AddressOf Exit_Click), Keys.Control Or Keys.X)
 
             _mainFileMenu.DropDownItems.Add(_saveExcelMenuItem)

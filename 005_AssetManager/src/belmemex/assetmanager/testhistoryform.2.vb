@@ -214,7 +214,7 @@ Namespace belmemex.assetmanager
             Dim menuItemClipboard As New ToolStripMenuItem(MultiLang.Translate("Show in Clipboard"), Nothing, AddressOf MenuItem1_Click, Keys.Control Or Keys.S)
             Dim menuItemSaveExcel As New ToolStripMenuItem(MultiLang.Translate("Save as Excel"), Nothing, AddressOf saveExcel_Click, Keys.Control Or Keys.E)
             Dim menuItemPrint As New ToolStripMenuItem(MultiLang.Translate("Print"), Nothing, AddressOf printMenu_Click, Keys.Control Or Keys.P)
-            Dim menuItemPrintPreview As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click, Keys.Control Or Keys.P)
+            Dim menuItemPrintPreview As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click, Keys.Control Or Keys.Shift Or Keys.P)
             Dim menuItemExit As New ToolStripMenuItem(MultiLang.Translate("Exit"), Nothing, AddressOf Exit_Click, Keys.Control Or Keys.X)
 
             menuItemFile.DropDownItems.Add(menuItemSaveExcel)
