@@ -185,7 +185,6 @@ Partial Public Class FormEACTestHistory
 		_leftTabControl.Dock = DockStyle.Fill
 		_leftTabControl.Show()
 		Panel2.Controls.Add(_leftTabControl)
-		AddHandler _leftTabControl.Click, AddressOf leftTabControl_SelectedIndexChanged
 		' One entry per section. With no sections this gives an empty array.
 		ReDim _viewedTests(sect_name_group.Count - 1)
 		Dim ii As Integer = 0
@@ -256,6 +255,7 @@ test_loop_next:
 
 		Next ' For Each belmemex_tech_summary_attribs In sect_name_group
 		_rightTabControl = spread_ref
+		AddHandler _leftTabControl.SelectedIndexChanged, AddressOf leftTabControl_SelectedIndexChanged
 	End Sub
 	Private Sub innerTabControl_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 		TestSelectionChanged(sender)
@@ -406,6 +406,7 @@ test_loop_next:
 
 		Catch ex As Exception
 			Debug.WriteLine("failed to retrieve PL" & ex.ToString)
+			ocTHE = _ui.activeSelection.testHistory.eacTestHistory
 		End Try
 		Dim history_spread_generator As New HistorySpreadGenerationObj(MyBase.References)
 
