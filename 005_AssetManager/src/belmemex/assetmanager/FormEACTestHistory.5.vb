@@ -124,9 +124,8 @@ Partial Public Class FormEACTestHistory
         If _memberSpreadSender Is Nothing Then Return
 
         Dim thisRange As FarPoint.Win.Spread.Model.CellRange
-        ' Selections are read from the previously remembered spread before the clicked sender
-        ' replaces it.
-        Dim range() As FarPoint.Win.Spread.Model.CellRange = _memberSpreadSender.ActiveSheet.GetSelections()
+        ' Selections are read from the clicked sender, which then replaces the remembered spread.
+        Dim range() As FarPoint.Win.Spread.Model.CellRange = CType(sender, FpSpread).ActiveSheet.GetSelections()
 
         _memberSpreadSender = sender
         _memberSpreadEvent = e
@@ -210,10 +209,9 @@ Partial Public Class FormEACTestHistory
         Next
 
         Dim menu_item As ToolStripMenuItem
-        ' With no sub-menu name the top-level item is always disabled, whatever enable_button
-        ' holds.
+        ' With no sub-menu name the top-level item is enabled or disabled by enable_button.
         If sub_menu_name = "" Then
-            _menuBar.Items(i).Enabled = False
+            _menuBar.Items(i).Enabled = (enable_button <> 0)
             Return
         End If
 
