@@ -40,12 +40,13 @@ Namespace belmemex.assetmanager
                 Dim agentName As String = UI.activeSelection.EAC.UUID
 
                 Dim reqData As New bodInterface("getRequestedTest", "9.0", "1.0", UI.activeSelection.Agent.agent_uuid, "", agentName, "", "", "", taskFilter, False)
-                ' Any failure while building or sending the message is swallowed, leaving
-                ' _currentTaskID already set to the new id.
+                ' Any failure while building or sending the message clears _currentTaskID
+                ' and is reported to the user.
                 AzureBus.SendMessage(reqData.getJsonString)
 
             Catch ex As Exception
-
+                _currentTaskID = Nothing
+                InformUser.ProgramError(MultiLang.Translate("The test request could not be sent."), MultiLang.Translate("Test History"))
             End Try
         End Sub
 
@@ -283,21 +284,22 @@ Namespace belmemex.assetmanager
 
             Dim RowIndex As Integer
             Dim ColumnIndex As Integer
-            Dim last_good_value As Integer = 0
+            Dim last_good_value As Object = 0
 
             For RowIndex = points_to_chart_array.GetLowerBound(0) To points_to_chart_array.GetUpperBound(0)
+                last_good_value = 0
                 For ColumnIndex = points_to_chart_array.GetLowerBound(1) To points_to_chart_array.GetUpperBound(1)
                     If points_to_chart_array.GetValue(RowIndex, ColumnIndex) Is Nothing Then
 
-                        ' Empty cells take the last non-empty value seen, starting from 0. The
-                        ' value carries over from the end of one row to the start of the next. For
+                        ' Empty cells take the last non-empty value seen in the same row,
+                        ' starting from 0 at each row. For
                         ' example, rows [Nothing, 3, Nothing] and [Nothing, 5] become [0, 3, 3]
-                        ' and [3, 5]. The array is changed in place as well as returned.
+                        ' and [0, 5]. The array is changed in place as well as returned.
                         points_to_chart_array.SetValue(last_good_value, RowIndex, ColumnIndex)
                     Else
                         Try
-                            ' The value is stored as an Integer, so fractions are rounded. A value
-                            ' that cannot convert resets the fill value to 0.
+                            ' The value is kept as read, so fractions are preserved. A value
+                            ' that cannot be read resets the fill value to 0.
                             last_good_value = points_to_chart_array.GetValue(RowIndex, ColumnIndex)
                         Catch ex As Exception
                             last_good_value = 0
