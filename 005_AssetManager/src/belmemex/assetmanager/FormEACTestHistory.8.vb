@@ -63,7 +63,8 @@ Partial Public Class FormEACTestHistory
                 If cr.Column = -1 And cr.ColumnCount = -1 Then
                     full_select_flag = True
                     For lrow = cr.Row To cr.Row + cr.RowCount - 1
-                        If rt.rowType <> 0 Then
+                        rt = _memberSpreadSender.ActiveSheet.Rows(lrow).Tag
+                        If rt IsNot Nothing AndAlso rt.rowType <> 0 Then
                             selected_row_count += 1
                         End If
                     Next
@@ -81,7 +82,8 @@ Partial Public Class FormEACTestHistory
                     block_select_flag = True
                     visible_block_column_count += cr.ColumnCount
                     For lrow = cr.Row To cr.Row + cr.RowCount - 1
-                        If rt.rowType <> 0 Then
+                        rt = _memberSpreadSender.ActiveSheet.Rows(lrow).Tag
+                        If rt IsNot Nothing AndAlso rt.rowType <> 0 Then
                             visible_row_header_count += 1
                         End If
                     Next
@@ -344,6 +346,7 @@ Partial Public Class FormEACTestHistory
                     Else
                         cell_font = orig_sheet.Cells(lrow, lcol).Font
                     End If
+                    new_sheet.Cells(lrow, lcol + lcol_new).Font = cell_font
 
                     new_sheet.Cells(lrow, lcol + lcol_new).ForeColor = orig_sheet.Cells(lrow, lcol).ForeColor
                     new_sheet.Cells(lrow, lcol + lcol_new).Tag = orig_sheet.Cells(lrow, lcol).Tag
