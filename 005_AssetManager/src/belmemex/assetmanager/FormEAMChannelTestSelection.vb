@@ -499,9 +499,9 @@ Partial Public Class FormEAMChannelTestSelection
             If Me._dataChanged Then
 
                 If Me._testLocChanged Then
-                    ' Index 0 is never copied into the channel location rows here. The selection
-                    ' handler has already written the choice into q_belmemex_channel_test_location.
-                    If Me.cboTestLocation.SelectedIndex > 0 Then
+                    ' Any selected entry, index 0 included, is copied into the channel location rows
+                    ' here. The selection handler has already written the choice into q_belmemex_channel_test_location.
+                    If Me.cboTestLocation.SelectedIndex >= 0 Then
                         Dim test_setup_rows() As DataRow = _dsTestSetup.Tables("q_belmemex_ts_channel_test_location_by_channel_id").Select("belmemex_as_sect_id=" & _selectedSectionID & " and belmemex_tech_class_id=" & _selectedTechClass)
                         For Each row As DataRow In test_setup_rows
                             row("test_loc_item_id") = Me.cboTestLocation.SelectedItem.tag
@@ -516,8 +516,8 @@ Partial Public Class FormEAMChannelTestSelection
                 ' AcceptChanges runs first so this copy carries no pending changes. The copy
                 ' becomes the baseline that ButtonReset restores.
                 MyBase.UI.activeSelection.test.test_setup = _dsTestSetup.Copy
-                ' The queue result is not checked. A failure there is swallowed inside
-                ' addToEACTaskQueue and the save still returns True.
+                ' The queue result is not checked. A failure there is passed on by
+                ' addToEACTaskQueue to the catch below, and the save returns False.
                 addToEACTaskQueue()
 
                 Me._dataChanged = False
@@ -581,9 +581,10 @@ Partial Public Class FormEAMChannelTestSelection
             MyBase.AzureBus.SendMessage(dbSide.getJsonString)
 
         Catch e As Exception
-            ' Any failure, in the insert or in the bus send, returns an empty id; the two cannot
-            ' be told apart.
+            ' Any failure, in the insert or in the bus send, is passed on to the caller; the two
+            ' cannot be told apart.
             syncmessageID = ""
+            Throw
         End Try
 
         Return syncmessageID
@@ -983,10 +984,11 @@ Partial Public Class FormEAMChannelTestSelection
 
     Private Sub BtnTestLoc_Click(sender As Object, e As EventArgs) Handles BtnTestLoc.Click
         Try
-            Dim new_form_test_loc_selection As New FormTestLocSelection()
-            Dim selectedTechClassID As Integer = CInt(Me._rightTabAttribs.belmemex_tech_class_id)
-            new_form_test_loc_selection.formInitialize(_dsTestSetup, _selectedTestTypeID, _selectedSectionID, selectedTechClassID, _driveOnAsset, _exciteType, False, -1, True)
-            new_form_test_loc_selection.ShowDialog()
+            Using new_form_test_loc_selection As New FormTestLocSelection()
+                Dim selectedTechClassID As Integer = CInt(Me._rightTabAttribs.belmemex_tech_class_id)
+                new_form_test_loc_selection.formInitialize(_dsTestSetup, _selectedTestTypeID, _selectedSectionID, selectedTechClassID, _driveOnAsset, _exciteType, False, -1, True)
+                new_form_test_loc_selection.ShowDialog()
+            End Using
             ' The dialog receives _dsTestSetup, so the list is rebuilt from it afterwards.
             LoadTestLocations()
         Catch ex As Exception
@@ -1309,9 +1311,15 @@ Partial Public Class FormEAMChannelTestSelection
                 result = MyBase.PdO.createChannelEAMTSAndSCM(tmpDBDS, , _segmentSiteVal)
                 MyBase.PdO.CreateChannelMsg(tmpDBDS, , _segmentSiteVal)
             End If
-            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Test setup has been reset successfully"),
-                            Global.belmemex.util.MultiLang.Translate("Reset Test Setup"), MessageBoxButtons.OK,
-                            MessageBoxIcon.Information)
+            If result Then
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Test setup has been reset successfully"),
+                                Global.belmemex.util.MultiLang.Translate("Reset Test Setup"), MessageBoxButtons.OK,
+                                MessageBoxIcon.Information)
+            Else
+                MessageBox.Show(Global.belmemex.util.MultiLang.Translate("An error occurred while resetting the Channel test Setup"),
+                                Global.belmemex.util.MultiLang.Translate("Reset Test Setup Error"), MessageBoxButtons.OK,
+                                MessageBoxIcon.Error)
+            End If
         Catch ex As Exception
             MessageBox.Show(Global.belmemex.util.MultiLang.Translate("An error occurred while resetting the Channel test Setup"),
                             Global.belmemex.util.MultiLang.Translate("Reset Test Setup Error"), MessageBoxButtons.OK,
