@@ -565,7 +565,7 @@ Partial Public Class FormEAMTestProgress
 
             ' Test type 12 scales by the cycle count in the setup row with ts_nc_id 5. Example:
             ' 25% done and 20 cycles give pctPerCycle 4, remainingCycles 5, cyclesAfterTrigger 15,
-            ' remainingPercentage 96 and a step of 96/15 = 6.4% per second. With no such row dr is
+            ' remainingPercentage 75 and a step of 75/15 = 5% per second. With no such row dr is
             ' Nothing, and the outer Catch closes the form.
             If UI.activeselection.test.test_type_id = 12 Then
                 Dim dc As DataTable = UI.activeSelection.Test.test_setup.Tables("q_belmemex_ts_channel_num_data_by_channel")
@@ -586,11 +586,11 @@ Partial Public Class FormEAMTestProgress
                     Exit Sub
                 Else
 
-                    remainingPercentage = remainingPercentage - pctPerCycle 'Remove the pctCompleted as the incrementing loop will get to this number.
+                    remainingPercentage = remainingPercentage - pctCompleted 'Remove the pctCompleted as the incrementing loop will get to this number.
 
-                    ' fakepct is inferred as Integer, so each step is rounded to a whole percent:
-                    ' 25 + 6.4 gives 31.
-                    Dim fakepct = pctCompleted
+                    ' fakepct is a Double, so fractional steps add up; the bar shows the rounded
+                    ' value.
+                    Dim fakepct As Double = pctCompleted
                     howOftenToUpdate = remainingPercentage / cyclesAfterTrigger
                     While fakepct < 100 AndAlso _finishedTask = False
                         WaitNSeconds(1)
@@ -619,8 +619,8 @@ Partial Public Class FormEAMTestProgress
                 End If
             ElseIf UI.activeselection.test.test_type_id = 15 Then
                 ' Test type 15 uses a fixed 60 in place of a cycle count. Example: 25% gives
-                ' pctPerCycle 4, remainingCycles 15, cyclesAfterTrigger 45 and a step of 96/45 =
-                ' 2.13%. At 100% cyclesAfterTrigger is 0, and the bar goes straight to waiting for
+                ' pctPerCycle 4, remainingCycles 15, cyclesAfterTrigger 45 and a step of 75/45 =
+                ' 1.67%. At 100% cyclesAfterTrigger is 0, and the bar goes straight to waiting for
                 ' data.
                 Dim secondsTakenToReachPercentage2 As Integer = 60
                 Dim pctPerCycle As Double = remainingPercentage / pctCompleted
@@ -637,7 +637,7 @@ Partial Public Class FormEAMTestProgress
                     Exit Sub
                 Else
 
-                    remainingPercentage = remainingPercentage - pctPerCycle 'Remove the pctCompleted as the incrementing loop will get to this number.
+                    remainingPercentage = remainingPercentage - pctCompleted 'Remove the pctCompleted as the incrementing loop will get to this number.
 
                     Dim fakepct = pctCompleted
                     howOftenToUpdate = remainingPercentage / cyclesAfterTrigger
@@ -812,14 +812,16 @@ Partial Public Class FormEAMTestProgress
     ''' </summary>
     Private Sub FormEAMTestProgress_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
-            Try
-                UI.activeSelection.Segment.taskList.Add(Guid.Parse(UI.activeSelection.Segment.currentOnDemandTestTaskUUID.ToString))
+            If UI.activeSelection.Segment.currentOnDemandTestTaskUUID.ToString <> Guid.Empty.ToString Then
+                Try
+                    UI.activeSelection.Segment.taskList.Add(Guid.Parse(UI.activeSelection.Segment.currentOnDemandTestTaskUUID.ToString))
 
-            Catch ex As Exception
-                Dim listItemsInGridView As New List(Of Guid)
-                listItemsInGridView.Add(Guid.Parse(UI.activeSelection.Segment.currentOnDemandTestTaskUUID.ToString))
-                UI.activeSelection.Segment.taskList = listItemsInGridView
-            End Try
+                Catch ex As Exception
+                    Dim listItemsInGridView As New List(Of Guid)
+                    listItemsInGridView.Add(Guid.Parse(UI.activeSelection.Segment.currentOnDemandTestTaskUUID.ToString))
+                    UI.activeSelection.Segment.taskList = listItemsInGridView
+                End Try
+            End If
             UI.activeSelection.Segment.currentOnDemandTestTaskUUID = Guid.Empty
             UI.activeSelection.Test.eacProgressDismissed = True
         End If
