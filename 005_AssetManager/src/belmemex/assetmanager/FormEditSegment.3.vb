@@ -58,7 +58,7 @@ Partial Public Class FormEditSegment : Inherits BelmemexForm
                 ' The reset runs before the new link is written, and its history entry stores the
                 ' old link's XML as it was read.
                 If pendingEAMCorrectionReset Then
-                    removeEAMFromSegment(_eamUUID, False)
+                    removeEAMFromSegment(_segmentEAMUUID.ToString, False)
                     addToEACTaskQueue(_segmentEACUUID.ToString, "3", "", _channelUUID.ToString)
                     addToEAMHistory(_segmentEAMUUID.ToString, eamOnSegmentDS.GetXml, EAMHistoryActionCodes.REMOVED)
                     UI.activeselection.segment.hasEAMAttached = False
@@ -112,13 +112,15 @@ Partial Public Class FormEditSegment : Inherits BelmemexForm
                             '3. Save to database
                             success = PdO.createChannelEAMTSAndSCM(eamTS, , _segmentSite)
 
-                            '4. Send create msgs at each site
-                            PdO.createMultipleChannelMsgs(eamTS, , UI.activeSelection.site.site_code)
+                            If success Then
+                                '4. Send create msgs at each site
+                                PdO.createMultipleChannelMsgs(eamTS, , UI.activeSelection.site.site_code)
 
-                            '5. Link SCM Corrections to BelmeMex Eye
-                            ''''Needs to be called after the ChannelTestSetup query has returned
-                            ''''15516 Fix - Empty Correction will pass as successful so as to not affect creation of TCD
-                            success = scm.SCMCorrectionChangeRoutine(_eamUUID)
+                                '5. Link SCM Corrections to BelmeMex Eye
+                                ''''Needs to be called after the ChannelTestSetup query has returned
+                                ''''15516 Fix - Empty Correction will pass as successful so as to not affect creation of TCD
+                                success = scm.SCMCorrectionChangeRoutine(_eamUUID)
+                            End If
                         Else
                             eamTS = PdO.getChannelOnSegment(_segmentUUID)
                             existingTestSetups = eamTS.Tables(0).Select("channel_uuid ='" & tsGUID & "'")
