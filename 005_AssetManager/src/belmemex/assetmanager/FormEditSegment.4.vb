@@ -25,14 +25,14 @@ Partial Public Class FormEditSegment
             If (delete_scm_corrections = True) Then ' remove scm channel references
                 ' Channels, then corrections, then the segment link are removed in that order;
                 ' when delete_scm_corrections is False only the link is removed.
-                removeChannelViaSegment(_segmentUUID) ' eam and segment_uuid defined via add/edit eam form
+                If Not removeChannelViaSegment(_segmentUUID) Then Return False ' eam and segment_uuid defined via add/edit eam form
                 Dim scm_corrections As New DataSet
                 scm_corrections = PdO.getSCMCorrections(, _segmentEAMUUID.ToString)
                 PdO.removeSCMCorrections(scm_corrections)
             End If
             removeEAMFromSegment = PdO.removeEAMOnSegment(ds)
         Catch ex As Exception
-
+            removeEAMFromSegment = False
         End Try
     End Function
 
