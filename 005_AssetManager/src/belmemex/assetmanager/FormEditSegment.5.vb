@@ -26,12 +26,12 @@ Partial Public Class FormEditSegment
         segment_value = GetSegmentName(_segmentSite, _parentSegmentUUID)
         AddTextBoxControlsToTab(MultiLang.Translate("Location"), segment_value, "", "Location", _dsSegment.Tables("segment").Rows(0), segment_tab, 90, False, False, False, 2, 32)
 
-        ' The static tab steps 30 per row. The drive checkbox takes 120, so anything after it
-        ' starts at 150.
+        ' The static tab steps 30 per row. The drive checkbox takes 120 and the drive type list,
+        ' when there is a drive, 150, so anything after them starts at 150 or 180.
         Dim row_position As Integer = 120
         If UI.activeselection.segment.isSegment Then
             AddHasDriveCBToStaticTab(segment_tab, row_position, _segmentHasDrive)
-            row_position = 150
+            row_position = If(_segmentHasDrive, 180, 150)
         End If
 
         ' The EAM section appears only when this row's site column equals this fixed string and an
@@ -91,7 +91,7 @@ Partial Public Class FormEditSegment
             ' throws.
             Dim selected_value As String = _dsSegment.Tables("drive_on_segment").Rows(0).Item("belmemex_as_type_id")
 
-            _driveAssetCBL = AddDropDownControlsToTab(MultiLang.Translate("Drive Asset Type"), selected_value, "belmemex_as_type_id", _dsSegment.Tables("drive_on_segment").Rows(0), current_tab_page, 120, False, False, dd_names, dd_values)
+            _driveAssetCBL = AddDropDownControlsToTab(MultiLang.Translate("Drive Asset Type"), selected_value, "belmemex_as_type_id", _dsSegment.Tables("drive_on_segment").Rows(0), current_tab_page, row_position + 30, False, False, dd_names, dd_values)
         End If
     End Sub
 
