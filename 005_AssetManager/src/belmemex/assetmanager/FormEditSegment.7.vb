@@ -161,12 +161,12 @@ Partial Public Class FormEditSegment
                     newDr("lc_ispending") = "0"
                     ds_segment_meas_locations.Tables(0).Rows.Add(newDr)
                 Next
-                ds_segment_meas_locations = PdO.createSegmentMeasLocation(ds_segment_meas_locations)
+                PdO.createSegmentMeasLocation(ds_segment_meas_locations)
                 ' Reloading means the check at the top sees the locations just created.
                 setSegmentMeasLocationDataset()
             End If
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     Private Sub EAMAssetAssignmentCB_SelectedIndexChanged(sender As Object, e As EventArgs)
@@ -188,8 +188,8 @@ Partial Public Class FormEditSegment
             If ds_assets_on_segment.Tables(0).Rows.Count > 0 Then
                 _segmentHasAsset = True
                 ' Only the first asset row is checked. When it has no drive UUID, _assetHasDrive
-                ' keeps its earlier value.
-                If ds_assets_on_segment.Tables(0).Rows(0)("drive_asset_UUID").ToString.Trim.Length > 0 Then _assetHasDrive = 1
+                ' is set to 0.
+                _assetHasDrive = If(ds_assets_on_segment.Tables(0).Rows(0)("drive_asset_UUID").ToString.Trim.Length > 0, 1, 0)
             Else
                 _segmentHasAsset = False
                 _assetHasDrive = 0
