@@ -205,6 +205,7 @@ Partial Public Class FormHistorian
         ' Capture baseline font sizes before any font is changed so every
         ' subsequent tick scales from the original size.
         CaptureBaseFontSizes()
+        CaptureBaseControlBounds()
         Try
             For Each kv As KeyValuePair(Of Control, Single) In _baseFontSizes
                 Dim c As Control = kv.Key
@@ -301,9 +302,8 @@ Partial Public Class FormHistorian
 
     ''' <summary>One-shot snapshot of each chrome control's design-time bounds.</summary>
     Private Sub CaptureBaseControlBounds()
-        ' Bounds are captured once, on the first reflow. ApplyTextScale runs that reflow after it
-        ' has already set the fonts for its first scale, so an AutoSize label's size here reflects
-        ' that first font.
+        ' Bounds are captured once, by the first ApplyTextScale before it sets any scaled font, so
+        ' an AutoSize label's size here reflects its unscaled font.
         If _baseControlBounds.Count > 0 Then Return
         Dim controls As Control() = {lblSITE, lblSiteName, lblSegName, lblAssetLabel,
                                      lblAssetSegmentInfo, labelPeak, lblPeak,
