@@ -253,7 +253,9 @@ Partial Public Class FormHistorian
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
     Private Sub formsPlot1_RightClicked(sender As Object, e As EventArgs)
         ' A new menu is built on every right click and shown at the screen cursor position.
+        If _lastChartContextMenu IsNot Nothing Then _lastChartContextMenu.Dispose()
         Dim ctxMenu As New ContextMenuStrip()
+        _lastChartContextMenu = ctxMenu
 
         ' — date point actions —————————————————————————————
         Dim itemGetTests As New ToolStripMenuItem(MultiLang.Translate("Get Tests"))
@@ -293,6 +295,9 @@ Partial Public Class FormHistorian
 
         ctxMenu.Show(Cursor.Position)
     End Sub
+
+    ' Menu from the previous right click, disposed when the next one is built.
+    Private _lastChartContextMenu As ContextMenuStrip
 
     ''' <summary>
     ''' Handles the MouseDown event of the formsPlot1 control.
@@ -339,15 +344,23 @@ Partial Public Class FormHistorian
 
     Private Sub SaveAsPng_Click(sender As Object, e As EventArgs)
         Try
-            Dim sfd As New SaveFileDialog()
+            Using sfd As New SaveFileDialog()
             sfd.Filter = "PNG Image|*.png|JPEG Image|*.jpg|Bitmap|*.bmp"
             sfd.Title = MultiLang.Translate("Save Chart Image")
             ' The default file name uses local time, for example Historian_20240101_093000.
             sfd.FileName = "Historian_" & DateTime.Now.ToString("yyyyMMdd_HHmmss")
 
             If sfd.ShowDialog() = DialogResult.OK Then
-                formsPlot1.Plot.SavePng(sfd.FileName, formsPlot1.Width, formsPlot1.Height)
+                Select Case sfd.FilterIndex
+                    Case 2
+                        formsPlot1.Plot.SaveJpeg(sfd.FileName, formsPlot1.Width, formsPlot1.Height)
+                    Case 3
+                        formsPlot1.Plot.SaveBmp(sfd.FileName, formsPlot1.Width, formsPlot1.Height)
+                    Case Else
+                        formsPlot1.Plot.SavePng(sfd.FileName, formsPlot1.Width, formsPlot1.Height)
+                End Select
             End If
+            End Using
         Catch ex As Exception
             MessageBox.Show(MultiLang.Translate("Failed to save image"), MultiLang.Translate("Historian"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -360,8 +373,9 @@ Partial Public Class FormHistorian
             ' The image goes through BMP bytes at quality 100 because Clipboard.SetImage needs a
             ' System.Drawing image.
             Using ms As New System.IO.MemoryStream(image.GetImageBytes(ScottPlot.ImageFormat.Bmp, 100))
-                Dim bmp As New Bitmap(ms)
-                Clipboard.SetImage(bmp)
+                Using bmp As New Bitmap(ms)
+                    Clipboard.SetImage(bmp)
+                End Using
             End Using
         Catch ex As Exception
             MessageBox.Show(MultiLang.Translate("Failed to copy to clipboard"), MultiLang.Translate("Historian"), MessageBoxButtons.OK, MessageBoxIcon.Error)
