@@ -85,7 +85,7 @@ Partial Public Class FormHistorian
                     End If
 
                     Dim numericValue As Double
-                    If Not Double.TryParse(valueText, Globalization.NumberStyles.Any, Globalization.CultureInfo.InvariantCulture, numericValue) Then
+                    If Not Double.TryParse(valueText, Globalization.NumberStyles.Any And Not Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, numericValue) Then
                         If Not Double.TryParse(valueText, Globalization.NumberStyles.Any, Globalization.CultureInfo.CurrentCulture, numericValue) Then
                             ' A row with a date but an unreadable value is kept as NaN, not
                             ' dropped. BuildHistorianCsvDataSet writes it out as an empty string.
