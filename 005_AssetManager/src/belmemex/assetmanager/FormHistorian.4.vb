@@ -452,7 +452,7 @@ Partial Public Class FormHistorian
                 Dim fileContents As String = ""
                 fileContents = File.ReadAllText(configFilePath)
                 ' An empty file deserialises to Nothing, which leaves the app-setting colours and
-                ' aggregation in place.
+                ' aggregation in place; the settings then start from their defaults.
                 userCustomConfig = JsonConvert.DeserializeObject(Of clsCustomHistorian)(fileContents)
                 If userCustomConfig IsNot Nothing Then
                     _lineColor = userCustomConfig.LineColor
@@ -465,6 +465,7 @@ Partial Public Class FormHistorian
                 If userCustomConfig IsNot Nothing Then
                     _showAlarmLines = userCustomConfig.ShowAlarmLines
                 End If
+                If userCustomConfig Is Nothing Then userCustomConfig = New clsCustomHistorian
             Else
                 'not existing, create new file
                 Dim configFileStream1 As FileStream = File.Create(configFilePath)

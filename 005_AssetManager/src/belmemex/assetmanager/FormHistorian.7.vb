@@ -28,9 +28,16 @@ Partial Public Class FormHistorian
                 thisPlot.Remove(_activeScatter)
             End If
 
+            ' Styled chart types are redrawn in full so they keep their style
+            Dim chartType = cboChartType.Text
+            If chartType = "Area" OrElse chartType = "Step" OrElse chartType = "Bar" Then
+                PlotData(False)
+                Return
+            End If
+
             ' Add a new scatter plot with updated data
             Dim lineColor = GetSafePlotColor(_lineColor, "#1A73E8", "line (UpdateScatterData)")
-            ' This always draws a plain line with markers off, whatever chart type is selected.
+            ' This draws a plain line with markers off; Area, Step and Bar are redrawn above.
             Dim newScatter = thisPlot.Add.Scatter(_xData, _yData)
             newScatter.Color = lineColor
             newScatter.LineWidth = 2
@@ -642,13 +649,15 @@ Partial Public Class FormHistorian
     Private Sub OpenSettingsDialog()
         Dim SettingsDialog = New FormHistorianConfig
         Dim res = SettingsDialog.ShowDialog
+        SettingsDialog.Dispose()
         If res = DialogResult.OK Then
             Dim mfi = Directory.GetParent(System.Reflection.Assembly.GetExecutingAssembly().Location)
             Dim hconfig As String = Path.Combine(mfi.ToString(), "req", "HistorianConfiguration.txt")
             If File.Exists(hconfig) Then
                 Dim strInput = ""
                 strInput = System.IO.File.ReadAllText(hconfig)
-                userCustomConfig = JsonConvert.DeserializeObject(Of clsCustomHistorian)(strInput)
+                Dim loadedConfig = JsonConvert.DeserializeObject(Of clsCustomHistorian)(strInput)
+                If loadedConfig IsNot Nothing Then userCustomConfig = loadedConfig
             Else
                 ' If the file is missing, an empty one is created and userCustomConfig keeps its
                 ' current values.
