@@ -39,7 +39,7 @@ Namespace belmemex.assetmanager
                 ' fully rounded ends.
                 Dim r = Math.Min(radius, System.Math.Min(w, h) \ 2)
                 Dim d = r * 2
-                Dim path As New Drawing2D.GraphicsPath()
+                Using path As New Drawing2D.GraphicsPath()
                 ' A zero or negative radius falls back to a plain rectangular region.
                 If r <= 0 Then
                     path.AddRectangle(New Rectangle(0, 0, w, h))
@@ -52,7 +52,10 @@ Namespace belmemex.assetmanager
                     path.AddArc(0, h - d - 1, d, d, 90, 90)
                     path.CloseFigure()
                 End If
+                Dim oldRegion = ctrl.Region
                 ctrl.Region = New Region(path)
+                If oldRegion IsNot Nothing Then oldRegion.Dispose()
+                End Using
             Catch ex As Exception
                 Debug.WriteLine("[CHROME] ApplyRoundedRegion error: " & ex.Message)
             End Try
