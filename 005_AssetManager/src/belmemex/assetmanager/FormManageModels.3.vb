@@ -148,6 +148,9 @@ Namespace belmemex.assetmanager
         End Sub
         Private Sub loadNamePlateInfo(ByVal model_db_site As String, ByVal model_db_id As String, ByVal model_id As String)
             ' Clearing first keeps a single nameplate panel when another model is selected.
+            For i As Integer = panelNP.Controls.Count - 1 To 0 Step -1
+                panelNP.Controls(i).Dispose()
+            Next
             panelNP.Controls.Clear()
             Dim nplateds As DataSet = PdO.getBelmeMexModelSummaryList(model_db_site, model_db_id, model_id)
 

@@ -36,6 +36,9 @@ Namespace belmemex.assetmanager
             ClearAATextBoxes()
             ClearFZTextBoxes()
             ClearMlocTextBoxes()
+            For i As Integer = panelNP.Controls.Count - 1 To 0 Step -1
+                panelNP.Controls(i).Dispose()
+            Next
             panelNP.Controls.Clear()
             PanelAATabControl.Controls.Clear()
 
