@@ -15,7 +15,7 @@ Partial Public Class FormManageModels
 	Private Sub applyTheChanges()
 
 		Dim success As Boolean
-		Dim success_ts As Boolean
+		Dim success_ts As Boolean = True
 		Dim success_fz As Boolean
 		Dim success_mloc_desc As Boolean
 
@@ -74,16 +74,20 @@ Partial Public Class FormManageModels
 				End If
 
 				' update the users data
-				success_ts = PdO.editUserTS(
-					_dsTestSetup, MyBase.UI.activeSelection.site.site_code)
+				Try
+					success_ts = PdO.editUserTS(
+						_dsTestSetup, MyBase.UI.activeSelection.site.site_code)
+				Finally
+					If _dsTestSetup.Tables.Contains("ts_user_test_location") Then
+						_dsTestSetup.Tables("ts_user_test_location").TableName = "q_belmemex_ts_user_test_location"
+					End If
+				End Try
 
-				If _dsTestSetup.Tables.Contains("ts_user_test_location") Then
-					_dsTestSetup.Tables("ts_user_test_location").TableName = "q_belmemex_ts_user_test_location"
-				End If
-
-				' This runs whatever editUserTS returned, so the same rows are not sent again on
+				' This runs only when editUserTS succeeded, so a failed save is sent again on
 				' the next apply.
-				_dsTestSetup.AcceptChanges()
+				If success_ts Then
+					_dsTestSetup.AcceptChanges()
+				End If
 
 			End If
 
@@ -118,7 +122,7 @@ Partial Public Class FormManageModels
 
 					' update the users data
 					success_ts = PdO.editUserTS(
-						_dsTestSetupForTabs, MyBase.UI.activeSelection.site.site_code)
+						_dsTestSetupForTabs, MyBase.UI.activeSelection.site.site_code) And success_ts
 
 					If _dsTestSetupForTabs.Tables.Contains("ts_user_global_num_data") Then
 						If isGlobal = True Then
@@ -151,7 +155,7 @@ Partial Public Class FormManageModels
 			   (_FZDataSetUpdated And Not success_fz) Or
 			   (_MlocDescDataSetUpdated And Not success_mloc_desc) Then
 
-				' Addand is only read before the last two parts. Failing fault zone and location
+				' Addand is read before every part after the first. Failing fault zone and location
 				' texts gives "Unable to update Faultzone Text and Measurement Location
 				' Descriptions in database."
 				Dim Addand = False
@@ -160,8 +164,11 @@ Partial Public Class FormManageModels
 					failTxt = failTxt & MultiLang.Translate("Alarms")
 					Addand = True
 				End If
-				' success_ts holds only the result of the last editUserTS call made in this apply.
+				' success_ts is False if any editUserTS call made in this apply failed.
 				If _TSDataSetUpdated And Not success_ts Then
+					If Addand Then
+						failTxt = failTxt & MultiLang.Translate(" and ")
+					End If
 					failTxt = failTxt & MultiLang.Translate("Test Setup")
 					Addand = True
 				End If
@@ -369,8 +376,10 @@ Partial Public Class FormManageModels
 
 		' ok load the first set of data
 
+		If _listViewPtrList.Count = 0 Then Exit Sub
 		Dim listViewAARef As ListView = CType(_listViewPtrList.Item(0), ListView)
 		listViewAARef.Select()
+		If listViewAARef.Items.Count = 0 Then Exit Sub
 		listViewAARef.Items(0).Selected = True
 
 		_currentlyAASelectedListView = listViewAARef
@@ -480,8 +489,9 @@ Partial Public Class FormManageModels
 			Dim selectRowStr As String
 			selectRowStr = "test_type_id = '" & _tsTestTypeID & "' and belmemex_as_sect_id = '" & _tsPDMAASSectId & "'"
 			foundRows = _dsTestSetup.Tables.Item("q_belmemex_ts_user_test_location").Select(selectRowStr)
-			' SelectedIndex is -1 when the selection is cleared, and Items.Item(-1) then throws.
+			' SelectedIndex is -1 when the selection is cleared, and no item is read then.
 			Dim selectedIndex As Integer = testLocationCB.SelectedIndex
+			If selectedIndex < 0 Then Exit Sub
 			Dim test_loc_item_id As Integer = testLocationCB.Items.Item(selectedIndex).tag
 			If foundRows.Length > 0 Then
 				' Only the first matching row takes the new location.
