@@ -169,6 +169,41 @@ Public Class ModelManagerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The chosen warning point Ctrl-clicked off, then Ctrl released: the list has nothing selected and the limits shown
+    ''' stay (reading the selection's first item threw out of the key handler).
+    ''' </summary>
+    <Fact>
+    Public Sub ManageModels_PointDeselectedWithCtrlClick_KeyReleased_KeepsTheLimitsShown()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
+            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
+            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim limits As New List(Of String)
+
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageModels(program)
+                    AddModelThroughWindow(manager, "Fan 75 hp", "75")
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    tree.SelectedNode = InductionMotor(tree).Nodes(0)
+                    Application.DoEvents()
+                    Dim points = ListViews(CType(ProgramBehindTheCheck.Member(manager, "PanelAATabControl"), Control)).Single(Function(l) l.Items.Cast(Of ListViewItem)().Any(Function(i) i.Text = "VoltLtLFundRMSImbal_13"))
+                    CType(points.Parent.Parent, TabControl).SelectedTab = CType(points.Parent, TabPage)
+                    Application.DoEvents()
+                    points.SelectedItems.Cast(Of ListViewItem)().ToList().ForEach(Sub(i) i.Selected = False)
+                    ProgramBehindTheCheck.RaiseOn(points, "OnKeyUp", New KeyEventArgs(Keys.ControlKey))
+                    For Each box_name In {"TextBoxAlertAbove1", "TextBoxAlarmAbove5"}
+                        limits.Add(CType(ProgramBehindTheCheck.Member(manager, box_name), TextBox).Text)
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"2", "3"}, limits)
+        End Using
+    End Sub
+
     ''' <summary>The induction motor's node of the tree (the types are its top nodes).</summary>
     Private Shared Function InductionMotor(tree As TreeView) As TreeNode
         Return tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor")

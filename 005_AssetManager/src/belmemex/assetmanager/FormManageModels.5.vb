@@ -89,7 +89,7 @@ Partial Public Class FormManageModels
             ' The handler is attached before the first item is selected, so that selection raises
             ' SelectedIndexChanged and fills the test boxes and test locations for the first test.
             AddHandler newListView.SelectedIndexChanged, AddressOf lvTS_Click
-            newListView.Items.Item(0).Selected = True
+            If newListView.Items.Count > 0 Then newListView.Items.Item(0).Selected = True
 
             new_tab_page.Dock = DockStyle.Fill
             new_tab_page.Controls.Add(newListView)
@@ -202,7 +202,7 @@ Partial Public Class FormManageModels
                 new_combobox.Tag = test_loc_item_id_str
                 testLocationCB.Items.Add(new_combobox)
             Next
-            testLocationCB.SelectedIndex = row_index
+            If testLocationCB.Items.Count > 0 Then testLocationCB.SelectedIndex = row_index
 
         End If
 
@@ -273,6 +273,7 @@ Partial Public Class FormManageModels
     Private Sub processAAEvent(ByVal sender As Object)
         Dim tag As MyAAListViewTag
         _currentlyAASelectedListView = CType(sender, ListView)
+        If _currentlyAASelectedListView.SelectedIndices.Count = 0 Then Return
         Dim item As ListViewItem = _currentlyAASelectedListView.Items(_currentlyAASelectedListView.SelectedIndices.Item(0))
 
         tag = CType(item.Tag, MyAAListViewTag)

@@ -362,11 +362,12 @@ Partial Public Class FormManageTemplates
     End Sub
 
     ''' <summary>
-    ''' Shared by click and key up. It requires a selected item, because SelectedIndices(0) throws
-    ''' when nothing is selected.
+    ''' Shared by click and key up. With nothing selected, as after a key released in an empty
+    ''' selection, it does nothing.
     ''' </summary>
     Private Sub processAAEvent(sender As Object)
         _currentlyAASelectedListView = CType(sender, ListView)
+        If _currentlyAASelectedListView.SelectedIndices.Count = 0 Then Exit Sub
         Dim selected_list_item As ListViewItem
         Dim selected_list_item_tag As MyAAListViewTag
 
