@@ -73,7 +73,8 @@ Partial Public Class FormManageModels
             form.Show(False)
 
         Catch ex As Exception
-            clsFormRef.FormAddAsset = Nothing
+            clsFormRef.FormAddModel = Nothing
+            MessageBox.Show(ex.Message, MultiLang.Translate("Edit Model"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
 
