@@ -741,7 +741,7 @@ Partial Public Class FormManageModels
         '
         'lblFZSevere
         '
-        Me.lblFZSevere.Location = New System.Drawing.Point(333, 118)
+        Me.lblFZSevere.Location = New System.Drawing.Point(16, 118)
         Me.lblFZSevere.Name = "lblFZSevere"
         Me.lblFZSevere.Size = New System.Drawing.Size(152, 16)
         Me.lblFZSevere.TabIndex = 6
@@ -749,7 +749,7 @@ Partial Public Class FormManageModels
         '
         'lblFZCaution
         '
-        Me.lblFZCaution.Location = New System.Drawing.Point(16, 118)
+        Me.lblFZCaution.Location = New System.Drawing.Point(333, 118)
         Me.lblFZCaution.Name = "lblFZCaution"
         Me.lblFZCaution.Size = New System.Drawing.Size(152, 16)
         Me.lblFZCaution.TabIndex = 5
