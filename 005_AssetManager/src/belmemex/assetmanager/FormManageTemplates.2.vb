@@ -11,6 +11,8 @@ Partial Public Class FormManageTemplates
 
 #Region "Methods"
 
+    Private _limitHandlersAdded As Boolean = False
+
     ''' <summary>
     '''   Inits this instance.
     ''' </summary>
@@ -39,6 +41,7 @@ Partial Public Class FormManageTemplates
         _agentOrgSite = UI.activeSelection.agent.agent_org_site
         loadNavigationImageList()
 
+        If Not _limitHandlersAdded Then
         'Add keypress handlers for alert/alarm textboxes
         AddHandler TextBoxAlertAbove1.KeyPress, AddressOf TextBox_KeyPress
         ' All eight limit boxes share one KeyPress and one LostFocus handler.
@@ -58,6 +61,8 @@ Partial Public Class FormManageTemplates
         AddHandler TextBoxAlarmBelow6.LostFocus, AddressOf TextBox_LostFocus
         AddHandler TextBoxAlarmAbovePercent7.LostFocus, AddressOf TextBox_LostFocus
         AddHandler TextBoxAlarmBelowPercent8.LostFocus, AddressOf TextBox_LostFocus
+            _limitHandlersAdded = True
+        End If
 
         ' Clear also removes the columns, so repeated calls to init do not add them twice.
         lvAssetList.Clear()
