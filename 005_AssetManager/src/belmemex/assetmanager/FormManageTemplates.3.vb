@@ -118,7 +118,7 @@ Partial Public Class FormManageTemplates
             MessageBox.Show(MultiLang.Translate("Error updating name on Manage Template tree."), MultiLang.Translate("Manage Templates"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             success = False
         End Try
-        Cursor.Current = Cursors.AppStarting
+        Cursor.Current = Cursors.Default
         Return success
     End Function
 
@@ -257,7 +257,8 @@ Partial Public Class FormManageTemplates
         ' We want to select a listview before calling the load routine
         Dim listview As ListView
         ' Requires at least one technology tab with test points, because only non-empty list views
-        ' are stored in the list. With none, index 0 throws.
+        ' are stored in the list. With none, there is nothing to select.
+        If _listViewPtrList.Count = 0 Then Exit Sub
         listview = CType(_listViewPtrList(0), ListView)
         ' Its tabs come to the front (the first technology may have no test points), so the list
         ' shown is the one whose point the boxes below hold.
