@@ -134,7 +134,7 @@ Partial Public Class FormManageModels
         Me.TextBoxCreatedBy.Text = ""
         Me.TextBoxCreatedBy.Tag = Nothing
         Me.TextBoxDateCreated.Text = ""
-        Me.TextBoxCreatedBy.Tag = Nothing
+        Me.TextBoxDateCreated.Tag = Nothing
         Me.TextBoxModelName.Text = ""
         Me.TextBoxModelName.Tag = Nothing
 
@@ -269,6 +269,7 @@ Partial Public Class FormManageModels
                     DeleteRows(current_aa_tag.RowGlobal("belmemex_mloc_base_type_id"), current_aa_tag.RowGlobal("belmemex_as_sect_id"), current_aa_tag.RowGlobal("calc_type"), current_aa_tag.RowAsset)
                 End If
             Else
+                If _inMinMaxCheck Then Return
                 Dim text_val_checked As String
                 text_val_checked = ""
                 CheckMinMax(text_val_checked, text_val, current_aa_tag.RowGlobal)

@@ -131,7 +131,7 @@ Partial Public Class FormManageTemplates
 		TextBoxCreatedBy.Text = ""
 		TextBoxCreatedBy.Tag = Nothing
 		TextBoxDateCreated.Text = ""
-		TextBoxCreatedBy.Tag = Nothing
+		TextBoxDateCreated.Tag = Nothing
 		TextBoxTemplateName.Text = ""
 		TextBoxTemplateName.Tag = Nothing
 	End Sub
@@ -178,10 +178,12 @@ Partial Public Class FormManageTemplates
 		If (areYouSure = True) Then
 			result = MultiLang.Translate("Do you want to save changes?")
 			If MessageBox.Show(result, MultiLang.Translate("Template Changes"), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
-				applyTheChanges()
+				If Not applyTheChanges() Then
+					Exit Sub
+				End If
 			End If
-			' The flags are cleared after either answer, so choosing No drops those edits from
-			' later prompts as well.
+			' The flags are cleared after No or a completed save, so choosing No drops those edits
+			' from later prompts as well.
 			_AADataSetUpdated = False
 			_dsFZUpdated = False
 			_dsMlocDescUpdated = False
@@ -267,6 +269,9 @@ Partial Public Class FormManageTemplates
 					DeleteRows(CurrentTag.RowGlobal("belmemex_mloc_base_type_id"), CurrentTag.RowGlobal("belmemex_as_sect_id"), CurrentTag.RowGlobal("calc_type"), CurrentTag.RowAsset)
 				End If
 			Else
+				If _inMinMaxCheck Then
+					Exit Sub
+				End If
 				' CSng throws on text that is not a number, and the Catch below throws it again.
 				CheckMinMax(DisplayVal, CSng(Text), CurrentTag.RowGlobal)
 				CurrentTextBox.Text = DisplayVal
@@ -302,6 +307,7 @@ Partial Public Class FormManageTemplates
 		End If
 
 		_inMinMaxCheck = True
+		Try
 		Dim min As Single = Row("min_value")
 		Dim max As Single = Row("max_value")
 		Dim decimalPoint As Integer = Row("decimal_point")
@@ -322,7 +328,9 @@ Partial Public Class FormManageTemplates
 			DisplayVal = value
 		End If
 
-		_inMinMaxCheck = False
+		Finally
+			_inMinMaxCheck = False
+		End Try
 	End Sub
 
 	Public Shared Function DecimalFormat(OriginalNum As Single, DecimalPoint As Integer) As String
