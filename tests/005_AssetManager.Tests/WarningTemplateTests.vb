@@ -116,6 +116,33 @@ Public Class WarningTemplateTests
     End Sub
 
     ''' <summary>
+    ''' A template's fault zone Ctrl-clicked off in its list, then Ctrl released: nothing is selected, and the window stays
+    ''' with its fault zones listed (reading the selection's first item threw out of the key handler).
+    ''' </summary>
+    <Fact>
+    Public Sub ManageTemplates_FaultZoneDeselectedWithCtrlClick_KeyReleased_KeepsItsZonesListed()
+        Using program As New ProgramBehindTheCheck()
+            AddTemplate(program)
+            Dim listed As Integer
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim manager = OpenManageTemplates(program)
+                    Dim tree = CType(ProgramBehindTheCheck.Member(manager, "TreeViewLeft"), TreeView)
+                    Dim motor = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor")
+                    tree.SelectedNode = motor.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Pumps")
+                    Application.DoEvents()
+                    Dim zones = CType(ProgramBehindTheCheck.Member(manager, "lvFZ"), ListView)
+                    zones.SelectedItems.Cast(Of ListViewItem)().ToList().ForEach(Sub(i) i.Selected = False)
+                    ProgramBehindTheCheck.RaiseOn(zones, "OnKeyUp", New KeyEventArgs(Keys.ControlKey))
+                    listed = If(manager.Visible, zones.Items.Count, -1)
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal(CInt(program.Scalar("select count(*) from ref_belmemex_faultzone")), listed)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Manage Warning Templates' Add for the DC motor and the wound-rotor motor (each ended in "Error in adding template.": the schema
     ''' had no global warning set of theirs): each template is saved and shows its type's points; Edit Template opens on the DC
     ''' motor's, then on the wound-rotor motor's when the user picks that type (it threw on an empty list of points).

@@ -536,7 +536,7 @@ Namespace belmemex.assetmanager
             u_rtb_tag = sender.tag
             row = u_rtb_tag.dataRow
 
-            old_text = row("recommendation")
+            old_text = Replace(row("recommendation").ToString, vbCr, "")
 
             ' An unchanged text returns early, so simply leaving the box does not mark the dataset
             ' updated or change lc_IsPending.
@@ -573,7 +573,7 @@ Namespace belmemex.assetmanager
             user_txt_tag = sender.tag
             row = user_txt_tag.dataRow
 
-            old_text = row("description")
+            old_text = Replace(row("description").ToString, vbCr, "")
 
             If new_text = old_text Then
                 Exit Sub
@@ -608,7 +608,7 @@ Namespace belmemex.assetmanager
             user_txt_tag = sender.tag
             row = user_txt_tag.dataRow
 
-            old_text = row("recommendation")
+            old_text = Replace(row("recommendation").ToString, vbCr, "")
 
             ' Unlike Caution and Description, the comparison here is trimmed, so whitespace-only
             ' edits are not saved. When saved, the untrimmed text is stored.

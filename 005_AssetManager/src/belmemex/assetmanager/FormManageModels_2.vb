@@ -153,7 +153,7 @@ Partial Public Class FormManageModels
         Dim utag As New UserNoteRTBTag
         utag = sender.tag
         Dim rData As DataRow = utag.dataRow
-        Dim saveDesc As String = rData("description")
+        Dim saveDesc As String = Replace(rData("description").ToString, vbCr, "")
 
         'if the two do not match then update mark the data as modifed and needing an update.
         If txt <> saveDesc Then

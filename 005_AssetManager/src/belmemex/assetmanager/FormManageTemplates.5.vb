@@ -168,8 +168,9 @@ Partial Public Class FormManageTemplates
         Dim listtag As MyFZListViewTag
 
         lv = sender
-        ' SelectedIndices(0) requires a selected item and throws when none is selected. KeyUp is
-        ' handled too, so arrow-key navigation reloads the boxes.
+        ' SelectedIndices(0) requires a selected item, so the event is ignored when none is
+        ' selected. KeyUp is handled too, so arrow-key navigation reloads the boxes.
+        If lv.SelectedIndices.Count < 1 Then Exit Sub
         lvi = lv.Items(lv.SelectedIndices(0))
         listtag = lvi.Tag
 
@@ -322,7 +323,8 @@ Partial Public Class FormManageTemplates
             ' Does Analyst Note DataSet need updating
 
             rrRec = strTag.dataRow
-            oldText = rrRec.Item("description")
+            oldText = rrRec.Item("description").ToString
+            oldText = Replace(oldText, vbCr, "")
 
             If newText <> (oldText) Then
                 rrRec.Item("description") = newText
@@ -357,7 +359,8 @@ Partial Public Class FormManageTemplates
 
             rrRec = strTag.dataRow
 
-            oldText = rrRec.Item("recommendation")
+            oldText = rrRec.Item("recommendation").ToString
+            oldText = Replace(oldText, vbCr, "")
 
             If newText <> (oldText) Then
                 rrRec.Item("recommendation") = newText
@@ -385,10 +388,10 @@ Partial Public Class FormManageTemplates
             maxTextLength = strDataDefRow("max")
 
             If sender.text.Length > maxTextLength Then
-                ' Truncation keeps max - 1 characters, not max. With max 200, a 250 character
-                ' paste is cut to 199. Setting Text raises TextChanged again, which then finds the
-                ' length within the limit and stops. A max below 1 makes Substring throw.
-                sender.text = sender.text.Substring(0, maxTextLength - 1)
+                ' Truncation keeps max characters. With max 200, a 250 character
+                ' paste is cut to 200. Setting Text raises TextChanged again, which then finds the
+                ' length within the limit and stops. A max below 0 makes Substring throw.
+                sender.text = sender.text.Substring(0, maxTextLength)
             End If
         Catch ex As Exception
 
@@ -431,8 +434,8 @@ Partial Public Class FormManageTemplates
             maxTextLength = strDataDefRow("max")
 
             If sender.text.Length > maxTextLength Then
-                ' Same rule as the caution box: an over-long text is cut to max - 1 characters.
-                sender.text = sender.text.Substring(0, maxTextLength - 1)
+                ' Same rule as the caution box: an over-long text is cut to max characters.
+                sender.text = sender.text.Substring(0, maxTextLength)
             End If
         Catch ex As Exception
 
@@ -471,8 +474,8 @@ Partial Public Class FormManageTemplates
             maxTextLength = strDataDefRow("max")
 
             If sender.text.Length > maxTextLength Then
-                ' Same rule as the caution box: an over-long text is cut to max - 1 characters.
-                sender.text = sender.text.Substring(0, maxTextLength - 1)
+                ' Same rule as the caution box: an over-long text is cut to max characters.
+                sender.text = sender.text.Substring(0, maxTextLength)
             End If
         Catch ex As Exception
 
@@ -566,8 +569,9 @@ Partial Public Class FormManageTemplates
         Dim listtag As MyMlocBaseListViewTag
 
         lv = sender
-        ' SelectedIndices(0) requires a selected item and throws when none is selected. KeyUp is
-        ' handled too, so arrow-key navigation reloads the boxes.
+        ' SelectedIndices(0) requires a selected item, so the event is ignored when none is
+        ' selected. KeyUp is handled too, so arrow-key navigation reloads the boxes.
+        If lv.SelectedIndices.Count < 1 Then Exit Sub
         lvi = lv.Items(lv.SelectedIndices(0))
         listtag = lvi.Tag
 

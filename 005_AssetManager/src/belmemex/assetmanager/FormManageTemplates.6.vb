@@ -71,7 +71,7 @@ Partial Public Class FormManageTemplates
             newVal = sender.text
             ntb = sender.tag
             r = ntb.dataRow
-            curVal = r("description")
+            curVal = Replace(r("description").ToString, vbCr, "")
             ' The row is only touched when the text really changed, so focus moves alone never
             ' mark data as updated.
             If Not newVal = curVal Then
