@@ -71,6 +71,7 @@ Partial Public Class FormManageModels
                 _navigationIL.ColorDepth = ColorDepth.Depth32Bit
                 _navigationIL.ImageSize = New Size(16, 16)
                 _navigationIL.Images.Add(icon.ToBitmap())
+                icon.Dispose()
             Catch ex As Exception
 
             End Try

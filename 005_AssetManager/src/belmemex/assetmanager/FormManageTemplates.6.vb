@@ -80,7 +80,7 @@ Partial Public Class FormManageTemplates
 
                 'IsPending(0,NotPending,1,Pending,2,Rejected)
                 If UI.getAppMode = AppMode.maintain Then
-                    r("lc_IsPending") = 2
+                    r("lc_IsPending") = 1
                 Else
                     r("lc_IsPending") = 0
                 End If
@@ -262,6 +262,7 @@ Partial Public Class FormManageTemplates
 
             Next
         Catch ex As Exception
+            Debug.DisplayError(ex, "set asset list")
         End Try
     End Sub
     Private Sub lvAssetList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvAssetList.SelectedIndexChanged
@@ -335,11 +336,12 @@ Partial Public Class FormManageTemplates
                     End If
                 End If
 
-                Dim icon As Icon = New Icon(icoName, New Size(16, 16))
+                Using icon As Icon = New Icon(icoName, New Size(16, 16))
 
-                _navigationIL.ColorDepth = ColorDepth.Depth32Bit
-                _navigationIL.ImageSize = New Size(16, 16)
-                _navigationIL.Images.Add(icon.ToBitmap())
+                    _navigationIL.ColorDepth = ColorDepth.Depth32Bit
+                    _navigationIL.ImageSize = New Size(16, 16)
+                    _navigationIL.Images.Add(icon.ToBitmap())
+                End Using
             Catch ex As Exception
 
             End Try
