@@ -187,13 +187,20 @@ Partial Public Class FormModelWarningSettings
             _isPassed = False
             Exit Sub
         Else
-            ' The first model row of the type seeds these fields, whichever model the combo box
-            ' preselects.
+            ' The first model row of the type seeds these fields; they are then taken from the
+            ' model the combo box preselects.
             _modelDBSite = _modelListDS.Tables(0).Rows(0).Item("model_db_site")
             _modelDBID = _modelListDS.Tables(0).Rows(0).Item("model_db_id")
             _modelID = _modelListDS.Tables(0).Rows(0).Item("model_id")
 
             loadComboBoxTemplate()
+
+            Dim selected_model As UserModelList = CType(modelCB.SelectedItem, UserModelList)
+            If selected_model IsNot Nothing Then
+                _modelDBSite = selected_model.model_db_site
+                _modelDBID = selected_model.model_db_id
+                _modelID = selected_model.model_id
+            End If
 
             Cursor.Current = Cursors.WaitCursor
 
