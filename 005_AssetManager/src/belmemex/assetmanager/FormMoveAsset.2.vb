@@ -30,7 +30,7 @@ Partial Public Class FormMoveAsset
                           _toSiteCode, _toSegmentUUID, General.GetNowGMT(), _installedByAgentSite, _installedByAgentUUID,
                           False, relative_seq.ToString, False)
             addToAssetSegmentHistory(_fromSiteCode, _fromSegmentUUID, _assetUUID, _toSiteCode, _toSegmentUUID)
-            If PdO.getEAMOnSegment(_fromSegmentUUID).Tables(0).Rows.Count > 0 Then addToEACTaskQueue(_fromSiteCode, _fromSegmentUUID, _assetUUID, 2, True)
+            If PdO.getEAMOnSegment(_fromSegmentUUID).Tables(0).Rows.Count > 0 Then addToEACTaskQueue(_fromSiteCode, _fromSegmentUUID, _assetUUID, 0, True)
             If PdO.getEAMOnSegment(_toSegmentUUID).Tables(0).Rows.Count > 0 Then addToEACTaskQueue(_toSiteCode, _toSegmentUUID, _assetUUID, 1, True)
 
             If clsFormRef.FormSiteNavigator IsNot Nothing Then

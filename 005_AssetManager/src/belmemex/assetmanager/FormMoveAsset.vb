@@ -133,6 +133,8 @@ Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
 
                 End Select
 
+                If eam_action_type = 0 AndAlso data_value = "" Then Return
+
                 'Adding to the Task queue
                 retval_tq_ds = PdO.getEACTaskQueue(System.Reflection.Missing.Value,
                                                     System.Reflection.Missing.Value,
@@ -163,7 +165,7 @@ Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
                 newRowTQ("last_upd_db_id") = "1"
                 newRowTQ("rstat_type_code") = "1" 'rstat_valid
                 newRowTQ("lc_isPending") = "1"
-                newRowTQ("eam_action_type") = "1"
+                newRowTQ("eam_action_type") = eam_action_type.ToString
                 newRowTQ("data_value") = data_value
                 retval_tq_ds.Tables(0).Rows.Add(newRowTQ)
 
@@ -410,6 +412,10 @@ Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
         If _updatingTree Then
             Return
         End If
+        Dim prevSegmentType As Integer = _toSegmentType
+        Dim prevSegmentUUID As String = _toSegmentUUID
+        Dim prevSiteCode As String = _toSiteCode
+        Dim prevOrderingSeq As String = _orderingSeq
         _orderingSeq = ""
 
         Try
@@ -459,7 +465,10 @@ Partial Public Class FormMoveAsset : Inherits Global.belmemex.util.BelmemexForm
             End If
 
         Catch ex As Exception
-
+            _toSegmentType = prevSegmentType
+            _toSegmentUUID = prevSegmentUUID
+            _toSiteCode = prevSiteCode
+            _orderingSeq = prevOrderingSeq
         End Try
     End Sub
 
