@@ -213,7 +213,7 @@ Partial Public Class FormMoveSegment
             Return count + 1
           Else
             Dim ordering_seq As Integer
-            ordering_seq = seg.Tables("segment_children").Rows.Item(0)("ordering_seq")
+            ordering_seq = 1
             For Each row_obj In seg.Tables("segment_children").Rows
               ' The result ends one past the highest ordering_seq among the other children,
               ' whatever the row order; seqs 1, 2, 3 give 4.
@@ -287,9 +287,9 @@ Partial Public Class FormMoveSegment
 
   Private Sub FormMoveSegment_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Dim ActiveScreen As Screen = Screen.FromPoint(Me.Location)
-    ' The left edge goes to half the working-area width and the top to a third of its height. For
-    ' example, 1920x1040 gives (960, 347).
-    Me.Location = New System.Drawing.Point(CInt(ActiveScreen.WorkingArea.Width / 2), CInt(ActiveScreen.WorkingArea.Height / 3))
+    ' The left edge goes half the working-area width and the top a third of its height past the
+    ' working area's origin. For example, 1920x1040 at the origin gives (960, 347).
+    Me.Location = New System.Drawing.Point(ActiveScreen.WorkingArea.Left + CInt(ActiveScreen.WorkingArea.Width / 2), ActiveScreen.WorkingArea.Top + CInt(ActiveScreen.WorkingArea.Height / 3))
   End Sub
 End Class
 End Namespace
