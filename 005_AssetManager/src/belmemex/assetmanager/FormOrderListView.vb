@@ -35,7 +35,7 @@ Public Class FormOrderListView
     Catch ex As Exception
       MessageBox.Show(MultiLang.TranslateFormat("Form failed to initialize - {0}", ex.Message), MultiLang.Translate("Form Status"))
     End Try
-    Cursor.Current = Cursors.AppStarting
+    Cursor.Current = Cursors.Default
   End Sub
   Private Sub ButtonCancel_Click(sender As Object, e As EventArgs) Handles ButtonCancel.Click
     Me.Close()
