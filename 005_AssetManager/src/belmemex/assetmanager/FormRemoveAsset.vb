@@ -87,7 +87,7 @@ Public Class FormRemoveAsset
                 success = PdO.removeAsScheduleByAsset(_assetOrgSite, _assetUUID)
 
                 dbg += "Pdo.removeAsScheduleConfigByAsset" & Environment.NewLine
-                success = PdO.removeAsScheduleConfigByAsset(_assetOrgSite, _assetUUID)
+                If success Then success = PdO.removeAsScheduleConfigByAsset(_assetOrgSite, _assetUUID)
             Else
                 dbg += "ui.activeselection.DBVersion < 1003" & Environment.NewLine
                 success = True
