@@ -59,9 +59,9 @@ Public Class FormRemoveSegment
 
                 If _allowJCCRTCode Then
                     tmpDataSetRT = Pdo.getSegmentRTConfigs(_segmentSite, _segmentUUID)
-                    ' This overwrites retval, so when real-time configs are handled, success
-                    ' depends on their removal.
-                    retval = Pdo.removeSegmentRTConfigs(tmpDataSetRT)
+                    ' When real-time configs are handled, success depends on both the segment
+                    ' removal and their removal.
+                    retval = Pdo.removeSegmentRTConfigs(tmpDataSetRT) And retval
 
                 End If
 
