@@ -198,7 +198,7 @@ Partial Public Class FormSiteCondition
             MessageBox.Show(MultiLang.TranslateFormat("Form SiteCondition failed to initialize - {0}", ex.Message), MultiLang.Translate("Form Status"))
         End Try
         ' This is outside the Try, so the cursor changes back after both success and failure.
-        System.Windows.Forms.Cursor.Current = Cursors.AppStarting()
+        System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
     ''' <summary>
@@ -515,6 +515,8 @@ Partial Public Class FormSiteCondition
         ' At 1 there is no remainder to draw, and at 0 there is no value segment.
         If percent_val < 1 Then incoming_graphic.DrawLines(remaining_pen, remaining_line_points)
         If percent_val > 0 Then incoming_graphic.DrawLines(value_pen, value_line_points)
+        value_pen.Dispose()
+        remaining_pen.Dispose()
 
     End Sub
 
@@ -602,7 +604,11 @@ Partial Public Class FormSiteCondition
             newForm.TopLevel = False
             ' TopLevel must already be False here, because a top-level form cannot be added to a
             ' control collection. Clearing first keeps only one list in the panel.
+            Dim old_forms As List(Of Control) = pnlWorkspace.Controls.Cast(Of Control)().ToList()
             pnlWorkspace.Controls.Clear()
+            For Each old_form As Control In old_forms
+                If old_form IsNot newForm Then old_form.Dispose()
+            Next
             pnlWorkspace.Controls.Add(newForm)
 
             With newForm
@@ -687,7 +693,7 @@ Partial Public Class FormSiteCondition
             End If
             ' set name plate data fields.
 
-            abUserAssetIDLabel.Text = pl.oAsset.UserTag
+            abUserAssetIDLabel.Text = ls_val
             attribute_list = pl.oAsset.oAttribute
             For Each attv In attribute_list
                 ' Each attribute has its own Try, so one bad attribute does not stop the others
