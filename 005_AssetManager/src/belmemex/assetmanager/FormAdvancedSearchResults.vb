@@ -390,7 +390,7 @@ Public Class FormAdvancedSearchResults
         al.Add(New FarPoint.Win.Spread.SortInfo(colAssetName, bool_issuccess))
 
         Dim sort_info() As FarPoint.Win.Spread.SortInfo = CType(al.ToArray(GetType(FarPoint.Win.Spread.SortInfo)), FarPoint.Win.Spread.SortInfo())
-        Me._ssAssetList.SortRows(colAssetName, Me._ssAssetList.RowCount, sort_info)
+        Me._ssAssetList.SortRows(0, Me._ssAssetList.RowCount, sort_info)
 
         Me._ssAssetList.Columns.Default.ShowSortIndicator = True
         Me._ssAssetList.Columns(colAssetName).ShowSortIndicator = True

@@ -817,7 +817,7 @@ Partial Public Class FormAssetHealth
             End If
 
             Dim sortInfoList As SortInfo() = CType(asPlainClick.ToArray(GetType(SortInfo)), SortInfo())
-            _ssAssetList.SortRows(_colHealthImageIndex, _ssAssetList.RowCount, sortInfoList)
+            _ssAssetList.SortRows(0, _ssAssetList.RowCount, sortInfoList)
             _colLastSortedColumn = _colHealthImageIndex
         Else
             _lastSortedDirection = _ssAssetList.Columns.Item(_colLastSortedColumn).SortIndicator

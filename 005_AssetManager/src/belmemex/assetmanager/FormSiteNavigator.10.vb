@@ -235,7 +235,7 @@ Partial Public Class FormSiteNavigator
 
             With _ssAssetList.Cells(rowDefData.Item("ItemID"), _colDriveImage)
                 .CellType = New GeneralCellType
-                If rowDefData.Item("tag").ItemImage IsNot Nothing Then
+                If rowDefData.Item("tag").DriveImage IsNot Nothing Then
                     Dim driveImage As Image = rowDefData.Item("tag").DriveImage
                     DirectCast(.CellType, GeneralCellType).BackgroundImage = New FarPoint.Win.Picture(driveImage)
                 End If
@@ -309,7 +309,7 @@ Partial Public Class FormSiteNavigator
 
         Dim infoArraySorted() As SortInfo = infoArray.ToArray(GetType(SortInfo))
 
-        _ssAssetList.SortRows(_colAssetName, _ssAssetList.RowCount, infoArraySorted)
+        _ssAssetList.SortRows(0, _ssAssetList.RowCount, infoArraySorted)
 
         _ssAssetList.Columns.Default.ShowSortIndicator = True
         _ssAssetList.Columns(_colAssetName).ShowSortIndicator = True

@@ -453,7 +453,7 @@ Public Class FormSearchResults
             ''-------------------- sort listing by column
             comp_array.Add(New FarPoint.Win.Spread.SortInfo(colAssetName, comp_descending))
             Dim comp As FarPoint.Win.Spread.SortInfo() = CType(comp_array.ToArray(GetType(FarPoint.Win.Spread.SortInfo)), FarPoint.Win.Spread.SortInfo())
-            ssAssetList.SortRows(colAssetName, ssAssetList.RowCount, comp)
+            ssAssetList.SortRows(0, ssAssetList.RowCount, comp)
             ssAssetList.Columns.Default.ShowSortIndicator = True
             ssAssetList.Columns(colAssetName).ShowSortIndicator = True
 
