@@ -326,6 +326,7 @@ Partial Public Class FormSiteNavigator
                     Exit For
                 End If
             Next
+            _updateOtherForms = True
 
         Catch ex As Exception
             Debug.DisplayError(ex)
