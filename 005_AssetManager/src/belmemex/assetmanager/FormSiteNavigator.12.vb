@@ -116,10 +116,10 @@ Namespace belmemex.assetmanager
                     Me.menuItemAddSegment.Enabled = Me._layoutRight
 
                 ElseIf e.Button = System.Windows.Forms.MouseButtons.Left Then
-                    ' GetNodeAt returns Nothing over empty space, and that also clears the segment
+                    ' GetNodeAt returns Nothing over empty space, and that also clears the site
                     ' tree's selection.
                     Dim selected_node As TreeNode = Me.TreeViewRS.GetNodeAt(e.X, e.Y) ' use x and y from event to get node
-                    Me.TreeViewSegment.SelectedNode = selected_node
+                    Me.TreeViewRS.SelectedNode = selected_node
                     ' Stop unless the node under the cursor is the one TreeViewRS reports as
                     ' selected.
                     If Not Me.TreeViewRS.SelectedNode Is selected_node Then
@@ -234,7 +234,7 @@ Namespace belmemex.assetmanager
             'since the site navigator raises the register test history event we can no longer rely on getting the ActiveAsset first from the preview pane
             'this ActiveAsset should point at the (parent) asset assigned to this machine
             'just grab the last test event from the process layer in this active selection
-            Dim oPL = ui_ref.getComponentRef("ProcessLayer")
+            Dim oPL = If(ui_ref Is Nothing, Nothing, ui_ref.getComponentRef("ProcessLayer"))
 
             Dim LastTest_temp
             Try
@@ -288,6 +288,9 @@ Namespace belmemex.assetmanager
         Public Sub SetupTestSetupPanel(ByVal asset_summary_dataset As DataSet)
             Dim sp As FarPoint.Win.Spread.FpSpread
             ' Clearing first keeps exactly one spread in the panel across repeated refreshes.
+            Do While Me.pnlTestSetup.Controls.Count > 0
+                Me.pnlTestSetup.Controls(0).Dispose()
+            Loop
             Me.pnlTestSetup.Controls.Clear()
             sp = Global.belmemex.util.Spreads.CreateTestSetupPanel(Me.UI, asset_summary_dataset, True, Nothing)
 
