@@ -288,6 +288,8 @@ Partial Public Class FormSiteNavigator
                                                 End If
                                             Next
                                         Catch ex As Exception
+                                            System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+                                            DisplayError(ex, "")
                                         End Try
                                     End If
                                 End If
@@ -320,6 +322,7 @@ Partial Public Class FormSiteNavigator
 
         ' A new ImageList is built on every call, so calling this again replaces the icons for
         ' both trees.
+        Dim oldImageList As ImageList = ImageListTree
         ImageListTree = New ImageList
         With ImageListTree
             .ImageSize = New Drawing.Size(16, 16)
@@ -343,7 +346,9 @@ Partial Public Class FormSiteNavigator
 
                 ' The icon is loaded at the list's 16x16 size and converted to a bitmap before it
                 ' is added.
-                img = New Icon(icon_path, ImageListTree.ImageSize).ToBitmap
+                Using ico As New Icon(icon_path, ImageListTree.ImageSize)
+                    img = ico.ToBitmap
+                End Using
                 ImageListTree.Images.Add(img)
             Catch ex As Exception
                 DisplayError(ex, "")
@@ -352,6 +357,9 @@ Partial Public Class FormSiteNavigator
 
         TreeViewRS.ImageList = ImageListTree
         TreeViewSegment.ImageList = ImageListTree
+        If oldImageList IsNot Nothing AndAlso oldImageList IsNot ImageListTree Then
+            oldImageList.Dispose()
+        End If
     End Sub
 
     ''' <summary>
