@@ -123,9 +123,9 @@ Partial Public Class FormSiteNavigator
                     item_type_selected = TagDataTreeList.itemTypes.segment
                 Else
                     If asset_UUID = "" Then
-                        item_type_selected = TagDataTreeList.itemTypes.asset
+                        item_type_selected = TagDataTreeList.itemTypes.segment
                     Else
-                        item_type_selected = TagDataTreeList.itemTypes.site
+                        item_type_selected = TagDataTreeList.itemTypes.asset
                     End If
 
                 End If
@@ -293,7 +293,7 @@ Partial Public Class FormSiteNavigator
         Select Case oTreeRSNodeData.nodeType
             Case "site"
                 loadSegmentTree(oTreeRSNodeData.siteCode)
-                UpdateSelection(TagDataTreeList.itemTypes.segment, False, False, oTreeRSNodeData.siteCode, 0, oTreeRSNodeData.name)
+                UpdateSelection(TagDataTreeList.itemTypes.segment, False, False, oTreeRSNodeData.siteCode, 0, site_name:=oTreeRSNodeData.name, site_full_path:=oTreeRSNodeData.name)
 
                 ' Other forms only follow the site change when _updateOtherForms is set.
                 If _updateOtherForms Then
@@ -359,6 +359,7 @@ Partial Public Class FormSiteNavigator
                     count += 1
                 Catch ex As Exception
                     Debug.WriteLine("failed to retrieve PL" + ex.ToString)
+                    result = Nothing
                     count += 1
                 End Try
             End While
