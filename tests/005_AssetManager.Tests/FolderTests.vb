@@ -110,4 +110,33 @@ Public Class FolderTests
         End Using
     End Sub
 
+    ''' <summary>A folder inside another folder, right-clicked in the navigator's folder tree, gets the folder menu (Add, Edit, Move Folder).</summary>
+    <Fact>
+    Public Sub FolderInAFolder_RightClicked_GetsTheFolderMenu()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            Dim hall = program.NewFolder("Hall 4")
+            Dim bay = program.NewFolder("Bay 1")
+            program.Exec("update segment_child set segment_uuid = @hall where child_segment_uuid = @bay", "@hall", hall, "@bay", bay)
+            Dim items As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    Dim tree = CType(ProgramBehindTheCheck.Member(navigator, "TreeViewSegment"), TreeView)
+                    Dim hall_node = tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Hall 4")
+                    hall_node.Expand()
+                    Application.DoEvents()
+                    Dim bay_node = hall_node.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Bay 1")
+                    ProgramBehindTheCheck.RaiseOn(tree, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, bay_node.Bounds.X + 2, bay_node.Bounds.Y + 2, 0))
+                    Application.DoEvents()
+                    items = CType(ProgramBehindTheCheck.Member(navigator, "ContextMenu1"), ContextMenu).MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToArray()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Contains("Add Folder", items)
+            Assert.Contains("Edit Folder", items)
+            Assert.Contains("Move Folder", items)
+        End Using
+    End Sub
+
 End Class

@@ -49,9 +49,10 @@ Partial Public Class FormSiteNavigator
         tData.eamUUID = DirectCast(site_seg.eamUUID, Guid)
 
         tData.nodeType = "segment"
-        ' Here the icon follows site_seg.isFolder rather than the type-field pair used for root
-        ' nodes, and tData.isFolder is not assigned in this method.
+        ' Here the icon and tData.isFolder follow site_seg.isFolder rather than the type-field pair
+        ' used for root nodes.
         If site_seg.isFolder = True Then
+            tData.isFolder = True
             segTNode.ImageIndex = 1
             segTNode.SelectedImageIndex = 2
         Else
@@ -354,6 +355,7 @@ Partial Public Class FormSiteNavigator
             Dim bodMessage As New eacDefinitions.bodInterface("getAllLiveEAMStatus", "9.0", "1.0", UI.activeSelection.Agent.agent_uuid, "", eacUUID, "", "", "", """message"" : ""getAllLiveEAMStatus""", False)
             AzureBus.SendMessage(bodMessage.getJsonString)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -369,6 +371,7 @@ Partial Public Class FormSiteNavigator
             Dim bodMessage As New eacDefinitions.bodInterface("getEamState", "9.0", "1.0", UI.activeSelection.Agent.agent_uuid, "", eacUUID, "", "", "", eamStateJson, False)
             AzureBus.SendMessage(bodMessage.getJsonString)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
