@@ -104,7 +104,7 @@ Partial Public Class FormSiteNavigator : Inherits BelmemexForm
             Dim cell_ranges = _ssAssetList.GetSelections()
             ' With a multi-row selection, segment rows are dropped so that only assets stay
             ' selected.
-            If cell_ranges.Length > 1 Or cell_ranges(0).RowCount > 1 Then
+            If cell_ranges.Length > 1 OrElse (cell_ranges.Length = 1 AndAlso cell_ranges(0).RowCount > 1) Then
                 Dim current_tag As TagDataTreeList
                 Dim i As Integer
                 For Each cell_range In cell_ranges
@@ -118,6 +118,12 @@ Partial Public Class FormSiteNavigator : Inherits BelmemexForm
             End If
             ' Read again, because the removals above may have split or shrunk the ranges.
             cell_ranges = _ssAssetList.GetSelections()
+            If cell_ranges.Length = 0 Then
+                updateActiveDataBasedOnSelectedAsset(cell_ranges)
+                updateSelectionCount()
+                UI.updateMenuItems()
+                Exit Sub
+            End If
             ' The type of the first remaining row decides whether this is an asset or a segment
             ' selection.
             Dim current_asset_tag As TagDataTreeList = getActiveTagFromRow(cell_ranges(0).Row)
@@ -251,7 +257,7 @@ Partial Public Class FormSiteNavigator : Inherits BelmemexForm
     Private Sub updateActiveDataBasedOnSelectedAsset(cell_range_array As CellRange())
         Try
             ' An empty selection clears the active asset and the grid selection.
-            If cell_range_array.Length <= 1 And cell_range_array(0).RowCount = 0 Then
+            If cell_range_array.Length = 0 OrElse (cell_range_array.Length = 1 AndAlso cell_range_array(0).RowCount = 0) Then
                 UI.activeSelection.setSingleSelectMode()
                 ActiveAsset.asset_org_site = Nothing
                 ActiveAsset.asset_UUID = Nothing
