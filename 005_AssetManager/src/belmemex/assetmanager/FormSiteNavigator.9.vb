@@ -153,8 +153,8 @@ Partial Public Class FormSiteNavigator
 
                 Debug.WriteLine("getting process layer assets on segment")
                 Dim process_layer = UI.getComponentRef("ProcessLayer")
-                ' A failure inside this block is only logged. The fill then continues with
-                ' whatever PLAssetsOnSegment holds at that point.
+                ' A failure inside this block is logged, PLAssetsOnSegment is cleared and the
+                ' fill returns False with no rows added.
                 Try
                     Debug.WriteLine("retrieved PL")
                     PLAssetsOnSegment = process_layer.AssetsOnSegment
@@ -167,6 +167,8 @@ Partial Public Class FormSiteNavigator
                     Debug.WriteLine("returned from sucessful PL call")
                 Catch ex As Exception
                     Debug.WriteLine("failed to retrieve PL" + ex.ToString)
+                    PLAssetsOnSegment = Nothing
+                    Exit Function
                 End Try
             Else
                 PLAssetsOnSegment = Nothing
@@ -280,7 +282,7 @@ Partial Public Class FormSiteNavigator
                     td_return.asset_UUID = incoming_process_layer_object.asset_UUID.ToString
 
                     ' A missing or empty ModelCreated is stored as 0.
-                    If incoming_process_layer_object.ModelCreated Is DBNull.Value Or incoming_process_layer_object.ModelCreated = "" Then
+                    If incoming_process_layer_object.ModelCreated Is DBNull.Value OrElse incoming_process_layer_object.ModelCreated = "" Then
                         td_return.lc_model_created = 0
                     Else
                         td_return.lc_model_created = incoming_process_layer_object.ModelCreated
