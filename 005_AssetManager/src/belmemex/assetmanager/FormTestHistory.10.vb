@@ -86,7 +86,7 @@ Partial Class FormTestHistory
                 dr_eac_task_queue.Item("data_value") = btask.getJsonString
                 ds_task_queue_Template.Tables(0).Rows.Add(dr_eac_task_queue)
                 _pdo.transferEACTaskQueue(ds_task_queue_Template)
-                If ds_eam_activity.Tables(0).Rows.Count > 0 Then
+                If ds_task_queue_Template.Tables(0).Rows.Count > 0 Then
                     Dim b_task As eacDefinitions.bodInterface = New eacDefinitions.bodInterface("syncTaskOnly", "9.0", "1.0", _ui.activeSelection.Agent.agent_uuid,
                                                                                                 "", "", "", "", "", """message"" : ""sync status""", False)
                     _azureBus.SendMessage(b_task.getJsonString)
