@@ -176,6 +176,7 @@ Partial Public Class FormTestHistory
             ' with nothing selected.
             If right_tab_attribs.test_loc_names Is Nothing Then
                 Me.ComboBoxTestLocation.Visible = False
+                _testLocName = ""
                 Exit Sub
             End If
             Me.ComboBoxTestLocation.Visible = True
