@@ -441,6 +441,7 @@ Partial Public Class FormTestHistory
                 _deleteTestRight = True
             End If
         Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("There was an error in checking rights."), MultiLang.Translate("Test History"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
