@@ -261,7 +261,6 @@ Namespace belmemex.assetmanager
 
             Me.Controls.Add(_menuBar)
             MainMenuStrip = _menuBar
-            MainMenuStrip = New MenuStrip
         End Sub
 
         ' Tells the viewing tool strip to enable the right and disable the wrong tool strips.

@@ -118,14 +118,12 @@ Partial Public Class FormEditTempWarningSettings
     End Property
 
     ''' <summary>
-    ''' menuBar is the strip added to the form's controls. MainMenuStrip ends up pointing to a
-    ''' separate strip that is not added.
+    ''' menuBar is the strip added to the form's controls, and the form's main menu.
     ''' </summary>
     Private Sub initMenu()
 
         Controls.Add(menuBar)
         Me.MainMenuStrip = menuBar
-        Me.MainMenuStrip = New MenuStrip
 
     End Sub
 

@@ -157,7 +157,6 @@ Public Class FormHistoryGraph
 
         Controls.Add(_menuBar)
         MainMenuStrip = _menuBar
-        MainMenuStrip = New MenuStrip
     End Sub
 
     Private Sub showInClipBoardMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -34,7 +34,7 @@ Partial Public Class FormTestHistory
         Dim printPreviewMenuButton As New ToolStripMenuItem(MultiLang.Translate("Print Preview"),
                                                             Nothing,
                                                             AddressOf printPreviewMenu_Click,
-                                                            Keys.Control Or Keys.P)
+                                                            Keys.Control Or Keys.Shift Or Keys.P)
         Dim exitButton As New ToolStripMenuItem(MultiLang.Translate("Exit"),
                                                 Nothing,
                                                 AddressOf Exit_Click,
@@ -221,7 +221,6 @@ Partial Public Class FormTestHistory
         End If
         Me.Controls.Add(_menuBar)
         Me.MainMenuStrip = _menuBar
-        Me.MainMenuStrip = New Global.System.Windows.Forms.MenuStrip()
     End Sub
 
     Private Sub warningSettingsMenuHandler(sender As Object, e As MouseEventArgs)
