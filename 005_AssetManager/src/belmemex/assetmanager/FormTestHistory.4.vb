@@ -327,10 +327,11 @@ Namespace belmemex.assetmanager
         Private Sub MenuItemReport_Click(sender As Object, e As EventArgs)
 
             Try
-                ' Any failure while building the report is ignored with no message.
+                ' Any failure while building the report is shown to the user.
                 _report.showSinglePageHistoryReport(_memberSpreadSender)
 
             Catch ex As Exception
+                MessageBox.Show(MultiLang.Translate("There was an error in creating the report."), MultiLang.Translate("Test History"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         End Sub
