@@ -52,6 +52,7 @@ Namespace belmemex.assetmanager
 
 
         Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+            MyBase.OnGotFocus(e)
             ' The form's saved date is written back into the shared active selection, and its
             ' attributes are reapplied. Nothing happens until _gmtDateTime has been set.
             If _gmtDateTime IsNot Nothing Then

@@ -245,11 +245,11 @@ Partial Public Class FormTestHistory
         End If
 
         Dim selRange As FarPoint.Win.Spread.Model.CellRange
-        ' Captures the selections of the previously remembered spread before it is replaced by the
-        ' clicked one, so the pruning below works on that earlier spread's ranges.
-        Dim cellRanges() As FarPoint.Win.Spread.Model.CellRange = _memberSpreadSender.ActiveSheet.GetSelections
         _memberSpreadSender = sender
         _memberSpreadEvent = e
+        ' Captures the selections of the clicked spread, so the pruning below works on that
+        ' spread's own ranges.
+        Dim cellRanges() As FarPoint.Win.Spread.Model.CellRange = _memberSpreadSender.ActiveSheet.GetSelections
 
         'select entire column when click column head or column cell, or blank column
         If e.Column <> 0 Then
@@ -372,6 +372,7 @@ Partial Public Class FormTestHistory
 
 
     Protected Overrides Sub OnGotFocus(e As EventArgs)
+        MyBase.OnGotFocus(e)
 
         ' Restores this form's test into the shared active selection, which other windows may have
         ' changed.

@@ -138,6 +138,7 @@ Partial Public Class TestHistoryForm
     ''' <param name="e"></param>
 
     Protected Overrides Sub OnGotFocus(e As System.EventArgs)
+        MyBase.OnGotFocus(e)
         ' The shared active selection is set back to this form's stored test date, but only if one
         ' was stored.
         If Not _gmtDateTime Is Nothing Then
