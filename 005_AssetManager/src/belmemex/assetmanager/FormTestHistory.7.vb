@@ -39,7 +39,7 @@ Partial Public Class FormTestHistory
                 For i1 As Integer = 0 To user_selection_cell_range.Length - 1
                     For X As Integer = 0 To user_selection_cell_range(i1).RowCount - 1
                         Dim row_number As Integer = X + user_selection_cell_range(i1).Row
-                        If isColumnHidden(row_number) = False Then
+                        If _memberSpreadSender.Sheets(0).Rows(row_number).Visible = True Then
                             ' The row Tag is expected to carry a belmemex_mloc_id member. Access is
                             ' late-bound because the spread is held as Object.
                             Dim mloc_struc = _memberSpreadSender.Sheets(0).Rows(row_number).Tag
