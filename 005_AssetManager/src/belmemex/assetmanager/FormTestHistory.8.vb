@@ -202,10 +202,9 @@ Partial Public Class FormTestHistory
                     allRowsSelected = True
                     For iR As Integer = y.Row To (y.Row + y.RowCount - 1)
                         Dim layoutRow As RowTag = CType(_memberSpreadSender.Sheets(0).Rows(iR).tag, RowTag)
-                        ' The row tag is read without a null check. An untagged row inside a
-                        ' whole-row selection throws, and the outer Catch then makes the whole
-                        ' copy return False.
-                        If layoutRow.rowType = RowType.HeaderInfo Then
+                        ' An untagged row inside a whole-row selection is not counted, and the
+                        ' copy continues with the next row.
+                        If Not layoutRow Is Nothing AndAlso layoutRow.rowType = RowType.HeaderInfo Then
                             selectedRowCnt += 1
                             selectedVisibleRowCount += 1
                         End If
@@ -220,7 +219,7 @@ Partial Public Class FormTestHistory
                         selectedVisibleColCount += y.ColumnCount
                         For iR As Integer = y.Row To (y.Row + y.RowCount - 1)
                             layoutRowTag = CType(_memberSpreadSender.Sheets(0).Rows(iR).tag, RowTag)
-                            If layoutRowTag.rowType = RowType.HeaderInfo Then
+                            If Not layoutRowTag Is Nothing AndAlso layoutRowTag.rowType = RowType.HeaderInfo Then
                                 selectedVisibleRowCount += 1
                             End If
                         Next
