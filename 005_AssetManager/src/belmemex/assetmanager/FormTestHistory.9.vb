@@ -86,6 +86,7 @@ Partial Public Class FormTestHistory
                     Else
                         dfont = orig_view.Cells(row_cnt, i).Font
                     End If
+                    new_view.Cells(row_cnt, i + cnt).Font = dfont
 
                     new_view.Cells(row_cnt, i + cnt).ForeColor = orig_view.Cells(row_cnt, i).ForeColor
                     new_view.Cells(row_cnt, i + cnt).Tag = orig_view.Cells(row_cnt, i).Tag
@@ -377,9 +378,9 @@ Partial Public Class FormTestHistory
         totalTestCount = rtaAttrib.numberOfTests
 
         ' The label reads "first-last/total". With 30 dates and 10 tests it shows "21-30/30", and
-        ' "22-30/30" when the baseline is anchored. When there is no date list and the count fits
-        ' in one page, it shows "1-n/n".
-        If totalTestCount <= _pageInterval And _dateList Is Nothing Then
+        ' "22-30/30" when the baseline is anchored. When there is no date list, it shows
+        ' "1-n/n".
+        If _dateList Is Nothing Then
             numberOfTestsNumLabel.Text = "1" + "-" + CType(totalTestCount, String) + "/" + CType(totalTestCount, String)
         ElseIf _dateList.Count = 0 Then
             numberOfTestsNumLabel.Text = "0"
@@ -411,7 +412,7 @@ Partial Public Class FormTestHistory
                             totalTestCount = testCount - getHiddenColumnCount() 'Replacing the 500 number with active 500 limit.
                         End If
 
-                        If totalTestCount <= _pageInterval And _dateList Is Nothing Then
+                        If _dateList Is Nothing Then
                             numberOfTestsNumLabel.Text = "1" + "-" + CType(totalTestCount, String) + "/" + CType(totalTestCount, String)
                         ElseIf _dateList.Count = 0 Then
                             numberOfTestsNumLabel.Text = "0"
@@ -438,7 +439,7 @@ Partial Public Class FormTestHistory
                 totalTestCount = testCount - getHiddenColumnCount() 'Replacing the 500 number with active 500 limit.
             End If
 
-            If totalTestCount <= _pageInterval And _dateList Is Nothing Then
+            If _dateList Is Nothing Then
                 numberOfTestsNumLabel.Text = "1" + "-" + CType(totalTestCount, String) + "/" + CType(totalTestCount, String)
             ElseIf _dateList.Count = 0 Then
                 numberOfTestsNumLabel.Text = "0"
