@@ -87,6 +87,46 @@ Public Class TestSelectionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' On the Power test (its stored set-up phase to ground) the user picks phase to phase, then clicks Reset: the set-up shown is
+    ''' the stored one again (failed before: the new panel was built but never shown, the edited one stayed).
+    ''' </summary>
+    <Fact>
+    Public Sub TestSelection_Reset_ShowsTheStoredPowerSetupAgain()
+        Using program As New ProgramBehindTheCheck()
+            Dim asset_uuid = SeedAssetWithPreTestNote(program)
+            ' Its power test set-up (test type 13, items 9 to 15): 60 Hz, CT and PT of 1, phase to ground, clockwise, 120 degrees, no missing current.
+            For Each item In {({9, 60}), ({10, 1}), ({11, 1}), ({12, 0}), ({13, 0}), ({14, 0}), ({15, 0})}
+                program.Exec("insert into ts_asset_num_data (UUID, ts_id, asset_UUID, data_value, asset_org_site, rstat_type_code) values (newid(), @ts, @asset, @value, @site, 1)",
+                             "@ts", item(0), "@asset", New Guid(asset_uuid), "@value", item(1), "@site", ProgramBehindTheCheck.SiteCode)
+            Next
+            Dim configs As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("testSelection", "AssetManager")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType.Name <> "FormTestSelection" Then Return
+                    Dim techs = CType(ProgramBehindTheCheck.Member(window, "TabTechClass"), TabControl)
+                    Dim tests = CType(ProgramBehindTheCheck.Member(window, "ListTestType"), ListBox)
+                    techs.SelectedTab = techs.TabPages.Cast(Of TabPage).Single(Function(page) page.Text = "EMAX")
+                    tests.SelectedIndex = tests.FindStringExact(" Power")
+                    Dim panel = CType(ProgramBehindTheCheck.Member(window, "PanelForms"), Panel)
+                    Dim config = CType(panel.Controls.Find("cboPhaseConfig", True).Single, ComboBox)
+                    configs.Add(config.Text)
+                    config.SelectedIndex = 1
+                    configs.Add(config.Text)
+                    ProgramBehindTheCheck.Click(window, "ButtonReset")
+                    configs.Add(panel.Controls.Find("cboPhaseConfig", True).Single.Text)
+                    window.Close()
+                End Sub)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Phase to Ground", "Phase to Phase", "Phase to Ground"}, configs)
+        End Using
+    End Sub
+
     ''' <summary>An asset in a folder of the site, selected (the schema holds the pre-test note of its AC Standard test, 5); practice mode, the right to test.</summary>
     Private Function SeedAssetWithPreTestNote(program As ProgramBehindTheCheck) As String
         ' The site's enterprise and site numbers (the messages' keys are made from them); the system agent, author of the pre-test notes.

@@ -789,8 +789,6 @@ Partial Public Class FormEAMChannelTestSelection
         'pre select the first section - must be done to avoid exceptions when adjusting tabs
         _selectedSectionID = tmp(0).belmemex_as_sect_id
 
-        ' The section id above comes from the first group before the drive filter, so it can name
-        ' a section that gets no tab.
         TabSection.TabPages.Clear()
         For tab_section_cnt As Integer = 0 To tmp.Count - 1
             single_Test_Setup = tmp(tab_section_cnt)
@@ -803,6 +801,9 @@ Partial Public Class FormEAMChannelTestSelection
             End If
 
         Next
+        If TabSection.TabPages.Count > 0 Then
+            _selectedSectionID = TabSection.TabPages(0).Tag
+        End If
         Cursor.Current = Cursors.AppStarting
 
     End Sub

@@ -511,6 +511,10 @@ Partial Public Class FormTestSelection
             End With
         Next
 
+        If TabSection.TabPages.Count > 0 Then
+            _selectedSection = TabSection.TabPages(0).Tag
+        End If
+
         Cursor.Current = Cursors.AppStarting
 
     End Sub
@@ -718,6 +722,9 @@ Partial Public Class FormTestSelection
 
                 'Populate the test panel.
                 frm = tclass.testSelection()
+                _testSelect = frm
+                PanelForms.Controls.Clear()
+                PanelForms.Controls.Add(frm.PanelMain)
                 frm.forminitialize(Me.UI, _dsTestSetup)
 
                 LoadTestLocations()
@@ -1110,6 +1117,7 @@ Partial Public Class FormTestSelection
             End If
 
         Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("Pretest Message update failed!"), MultiLang.Translate("Pretest Message"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
 
