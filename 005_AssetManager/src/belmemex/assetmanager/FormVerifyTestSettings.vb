@@ -114,12 +114,21 @@ Public Class FormVerifyTestSettings
                 Dim valueAsC As String = ""
                 ' Fahrenheit input is converted back so that _temperature ends up in Celsius in
                 ' every branch.
-                valueAsC = General.ConvertFahrenheitToCelsius(Convert.ToDouble(tboxTemp.Text)).ToString
+                Dim valueAsF As Double
+                If Not Double.TryParse(tboxTemp.Text, valueAsF) Then
+                    Me.DialogResult = DialogResult.None
+                    Return
+                End If
+                valueAsC = General.ConvertFahrenheitToCelsius(valueAsF).ToString
                 _temperature = CSng(MultiLang.ParseNumberToInvariantCulture(valueAsC))
 
             Case Else
                 _temperature = CSng(MultiLang.ParseNumberToInvariantCulture(tboxTemp.Text))
         End Select
+        If cboxTestLocation.SelectedItem Is Nothing Then
+            Me.DialogResult = DialogResult.None
+            Return
+        End If
         _testLocItemID = cboxTestLocation.SelectedItem.tag
 
     End Sub
@@ -146,7 +155,9 @@ Public Class FormVerifyTestSettings
             indexItem += 1
         Next
 
-        cboxTestLocation.SelectedIndex = currentSelectedItem
+        If cboxTestLocation.Items.Count > 0 Then
+            cboxTestLocation.SelectedIndex = currentSelectedItem
+        End If
 
     End Sub
 
@@ -226,6 +237,7 @@ Public Class VerifyTestSetupSettings
         If _isMceTest = False Then testLocationSearchType = 2
         updateTestLocForm.formInitialize(_setupDS, _testTypeId, _assetSectId, testLocationSearchType, assetId, excite_type, False, -1, False)
         updateTestLocForm.ShowDialog()
+        updateTestLocForm.Dispose()
 
         _formVerifyTestSettings.WindowState = FormWindowState.Normal
 
@@ -271,6 +283,8 @@ Public Class VerifyTestSetupSettings
         Catch ex As Exception
             ' Callers get only this translated message in place of whatever was thrown.
             Throw New Exception(MultiLang.Translate("An exception occurred while attempting to verify the test location and temperature"))
+        Finally
+            _formVerifyTestSettings.Dispose()
         End Try
     End Sub
 End Class
