@@ -83,7 +83,7 @@ Partial Public Class FormWatchList
             Else
                 sender.activesheet.columns(e.Column).SortIndicator = SortIndicator.Descending
                 sender.activesheet.columns(e.Column).ShowSortIndicator = True
-                _lastColumnSortedAscending = True
+                _lastColumnSortedAscending = False
                 _lastColumnSortedIndex = e.Column
             End If
         Catch ex As Exception
