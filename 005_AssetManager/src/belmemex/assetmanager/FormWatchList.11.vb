@@ -148,7 +148,7 @@ Namespace belmemex.assetmanager
 
 
             Catch ex As Exception
-
+                Throw
             End Try
         End Sub
 
@@ -432,6 +432,7 @@ Namespace belmemex.assetmanager
                 _selectedWatchListLayoutDataDS.Tables.Add(dt)
 
                 watchList_filldsTable_Layout()
+                Return True
 
             Catch e As Exception
             End Try
