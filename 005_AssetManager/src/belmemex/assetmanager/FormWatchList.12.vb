@@ -89,7 +89,7 @@ Partial Public Class FormWatchList
             If PdO.PostWatchListChanges(_watchListTemplateDS, UI.activeSelection.site.site_code) = True Then
                 _newWatchListName = _tmpName.Trim
                 _watchListTemplateDS.AcceptChanges()
-                _selectedWatchListDS = temp_ds.Copy
+                _selectedWatchListDS = _watchListTemplateDS.Copy
                 _selectedWatchListDS.AcceptChanges()
 
                 _wlDateCreated = _tmpDateCreated
