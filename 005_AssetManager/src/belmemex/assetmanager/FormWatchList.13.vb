@@ -42,10 +42,10 @@ Partial Public Class FormWatchList
                 End If
             End If
 
-            ' The branch follows the type of the node selected in the tree, not the row passed in,
-            ' so a tooltip for another list is filled in only while a list node is selected. Other
-            ' types leave the box empty after the clear above.
-            Select Case _selectedWLTreeViewTag.treetype
+            ' With no row passed in, the branch follows the type of the node selected in the tree;
+            ' a row passed in is always for a list. Other types leave the box empty after the clear
+            ' above.
+            Select Case If(is_Export, _selectedWLTreeViewTag.treetype, selectedTreeItemTypes.MyList)
 #Region "None"
                 Case selectedTreeItemTypes.None
 
@@ -81,10 +81,10 @@ Partial Public Class FormWatchList
                     End Try
 
 
-                    ' The creator and site come from _wlCreatorAgentUUID and _wlSiteCode, which
-                    ' belong to the selected list, not from incoming_data_row. A lookup that finds
-                    ' no row shows "unknown".
-                    Dim ds_agent = CType(PdO.getAgentList(, , _wlCreatorAgentUUID), DataSet)
+                    ' The creator and site come from the row passed in, or from _wlCreatorAgentUUID
+                    ' and _wlSiteCode for the selected list. A lookup that finds no row shows
+                    ' "unknown".
+                    Dim ds_agent = CType(PdO.getAgentList(, , If(is_Export, _wlCreatorAgentUUID, incoming_data_row("belmemex_agent_uuid").ToString)), DataSet)
                     rich_text_box.SelectedText &= vbCr
                     Dim creator_agent_name_str As String
                     If ds_agent.Tables("q_belmemex_agent_list").Rows.Count > 0 Then
@@ -99,7 +99,7 @@ Partial Public Class FormWatchList
 
                     rich_text_box.SelectedText &= vbCr
 
-                    Dim ds_site = CType(PdO.getSitesList(_wlSiteCode), DataSet)
+                    Dim ds_site = CType(PdO.getSitesList(If(is_Export, _wlSiteCode, incoming_data_row("site_code").ToString)), DataSet)
                     Dim site_name_str As String
                     If ds_site.Tables("site").Rows.Count > 0 Then
                         site_name_str = ds_site.Tables("site").Rows(0)("user_tag_ident").ToString
@@ -133,7 +133,7 @@ Partial Public Class FormWatchList
 
             End Select
         Catch ex As Exception
-            rtfSummary = New RichTextBox
+            rich_text_box.Text = ""
         End Try
     End Sub
     ''' <summary>
@@ -231,15 +231,16 @@ Partial Public Class FormWatchList
                     Dim nd As TreeNode = TreeViewLeft.GetNodeAt(e.X, e.Y)
                     ' Clicking the node already remembered shows nothing new until the pointer
                     ' leaves the tree, which clears _listTooltipCurrentNode.
-                    If nd IsNot _listTooltipCurrentNode Then
+                    If nd IsNot Nothing AndAlso nd IsNot _listTooltipCurrentNode Then
                         Dim wlt As WatchListTreeViewTag = CType(nd.Tag, WatchListTreeViewTag)
                         Select Case wlt.treetype
                             Case selectedTreeItemTypes.MyList, selectedTreeItemTypes.OtherList
-                                Dim toolTipRTF As New Windows.Forms.RichTextBox
-                                getRTFSummaryForList(toolTipRTF, wlt.row)
-                                ' The tip is offset 15 pixels from the pointer and lasts 10000 ms,
-                                ' 50000 ms for a site.
-                                ToolTip1.Show(toolTipRTF.Text, TreeViewLeft, e.X + 15, e.Y + 15, 10000)
+                                Using toolTipRTF As New Windows.Forms.RichTextBox
+                                    getRTFSummaryForList(toolTipRTF, wlt.row)
+                                    ' The tip is offset 15 pixels from the pointer and lasts 10000 ms,
+                                    ' 50000 ms for a site.
+                                    ToolTip1.Show(toolTipRTF.Text, TreeViewLeft, e.X + 15, e.Y + 15, 10000)
+                                End Using
                             Case selectedTreeItemTypes.MyName, selectedTreeItemTypes.OtherName
                                 ToolTip1.Show(MultiLang.Translate("Owner Name : ") & nd.Text, TreeViewLeft, e.X + 15, e.Y + 15, 10000)
                             Case selectedTreeItemTypes.MySite, selectedTreeItemTypes.OtherSite
