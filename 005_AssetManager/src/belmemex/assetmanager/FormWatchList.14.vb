@@ -210,6 +210,7 @@ Partial Public Class FormWatchList
         Catch ex As Exception
             ' Any exception returns False instead of propagating. By then the data table may
             ' already be cleared and only partly refilled.
+            System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Return False
         End Try
     End Function
