@@ -107,6 +107,54 @@ Public Class WatchListTests
     End Sub
 
     ''' <summary>
+    ''' The user's saved list with its asset, the asset's row selected: Edit > Delete Selected WatchList asks to delete the list
+    ''' (answered No here), and does not take the selected asset off the list.
+    ''' </summary>
+    <Fact>
+    Public Sub EditMenusDeleteSelectedWatchList_AsksToDeleteTheList_NotItsSelectedAsset()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.createWatchlist)
+            program.NewAsset("Motor 3", program.NewFolder("Line 5"))
+            GiveWarningReference(program)
+            SignInOnTheSite(program)
+            Dim listed As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                    SelectAssetRow(navigator, "Motor 3")
+                    program.Form.ConstructUIMenus()
+                    Dim assets_menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Assets")
+                    assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Watch Lists").PerformClick()
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormWatchList")
+                    ProgramBehindTheCheck.Click(window, "btnAddList")
+                    ProgramBehindTheCheck.Click(window, "btnAddItem")
+                    ProgramBehindTheCheck.Click(window, "btnUpdateList")
+                    ProgramBehindTheCheck.Member(window, "fpList").ActiveSheet.AddSelection(0, 0, 1, 1)
+                    Dim menu_bar = CType(ProgramBehindTheCheck.Member(window, "_menuBar"), MenuStrip)
+                    Dim edit_menu = menu_bar.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Edit")
+                    edit_menu.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Delete Selected WatchList").PerformClick()
+                    Application.DoEvents()
+                    listed = ListedRows(window)
+                End Sub, Function(caption, text) If(caption = "Confirm Delete", DialogResult.No, DialogResult.OK),
+                Sub(dialog)
+                    If dialog.GetType.Name = "FormWatchListTemplate" Then
+                        CType(ProgramBehindTheCheck.Member(dialog, "textName"), TextBox).Text = "Line 5 motors"
+                        CType(ProgramBehindTheCheck.Member(dialog, "ButtonApply"), Button).PerformClick()
+                    End If
+                End Sub)
+
+            Assert.Single(shown)
+            Assert.StartsWith("Confirm Delete|Do you want to delete the selected watch list?", shown(0))
+            ' The question shows the list's summary.
+            Assert.Contains("Name : Line 5 motors", shown(0))
+            Assert.Single(listed)
+            Assert.Contains("|Motor 3|", listed(0))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A second list made in the window after a first one, its name typed with a trailing blank: each list is saved under
     ''' its own id with its own asset (the second starts empty, not with the first one's items) and shows that asset once saved.
     ''' </summary>

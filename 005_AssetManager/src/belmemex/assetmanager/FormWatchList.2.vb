@@ -435,7 +435,7 @@ Partial Public Class FormWatchList
         _menuAddList = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Add WatchList"), Nothing, AddressOf btnAddList_click, Keys.Control Or Keys.N)
         _menuEditList = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Edit Selected WatchList"), Nothing, AddressOf btnEditList_click)
         _menuCopyList = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Copy Selected WatchList"), Nothing, AddressOf btnCopyList_click)
-        _menuRemoveList = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Delete Selected WatchList"), Nothing, AddressOf btnRemoveItem_click)
+        _menuRemoveList = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Delete Selected WatchList"), Nothing, AddressOf btnRemoveList_click)
         ' Keys.Add is the numeric keypad plus key, so this shortcut is Ctrl with keypad plus, not
         ' the plus on the main keyboard.
         _menuAddListItem = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Add Selected Item"), Nothing, AddressOf btnAddItem_click, Keys.Control Or Keys.Add)
@@ -464,10 +464,10 @@ Partial Public Class FormWatchList
         ' adding menus to control
         Me.Controls.Add(_menuBar)
         Me.MainMenuStrip = _menuBar
-        Me.MainMenuStrip = New MenuStrip
+        Me.MainMenuStrip = _menuBar
         Me.Controls.Add(_menuBar)
         Me.MainMenuStrip = _menuBar
-        Me.MainMenuStrip = New MenuStrip
+        Me.MainMenuStrip = _menuBar
     End Sub
 
 End Class
