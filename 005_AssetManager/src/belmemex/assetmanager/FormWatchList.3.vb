@@ -55,7 +55,7 @@ Partial Public Class FormWatchList
 
                 ' Create sfd and browse for folder (no file name).
                 Dim sfd As SaveFileDialog = New SaveFileDialog
-                sfd.DefaultExt = "xml"
+                sfd.DefaultExt = "xls"
                 sfd.CheckFileExists = False
                 sfd.InitialDirectory = UI.GetFileSaveLocation
                 sfd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
@@ -340,6 +340,7 @@ Partial Public Class FormWatchList
                 End If
             End If
         Catch ex As Exception
+            Global.belmemex.util.Debug.DisplayError(ex, "Watch List Refresh Error")
         End Try
     End Sub
 
@@ -407,7 +408,7 @@ Partial Public Class FormWatchList
                 End If
 
                 sortInfos = CType(alSort.ToArray(GetType(SortInfo)), SortInfo())
-                _sheetView.SortRows(_colHealthImageIndex, _sheetView.RowCount, sortInfos)
+                _sheetView.SortRows(0, _sheetView.RowCount, sortInfos)
                 _colLastSortedColumn = _colHealthImageIndex
             Else
                 _lastSortedDirection = _sheetView.Columns(_colLastSortedColumn).SortIndicator
