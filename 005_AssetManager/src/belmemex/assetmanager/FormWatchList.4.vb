@@ -443,6 +443,7 @@ Namespace belmemex.assetmanager
             ' a placeholder, so every later image moves down one index.
             Dim iconNames() As String = {"base_site.ico", "watchlist.ico", "worldh.ico", "myList.ico", "condition_normal.ico", "condition_observe.ico", "condition_warning.ico", "condition_severe.ico", "condition_unassigned.ico"}
 
+            Dim oldImageList As ImageList = ImageList1
             ImageList1 = New ImageList()
             ImageList1.ImageSize = New Size(16, 16)
             ImageList1.ColorDepth = ColorDepth.Depth32Bit
@@ -461,12 +462,17 @@ Namespace belmemex.assetmanager
                     End If
                     ' Asking for 16x16 picks the closest size stored in the .ico file before
                     ' converting it to a bitmap.
-                    ImageList1.Images.Add(New Icon(iconPath, ImageList1.ImageSize).ToBitmap())
+                    Using ico As New Icon(iconPath, ImageList1.ImageSize)
+                        ImageList1.Images.Add(ico.ToBitmap())
+                    End Using
                 Catch ex As Exception
                 End Try
             Next
 
             TreeViewLeft.ImageList = ImageList1
+            If oldImageList IsNot Nothing AndAlso oldImageList IsNot ImageList1 Then
+                oldImageList.Dispose()
+            End If
         End Sub
 
         Private Sub purgeOffSiteWatchLists()
