@@ -21,7 +21,8 @@ Partial Public Class FormWatchList
         If Me.UI.activeSelection.UISelectionMode Is Nothing Then
             MessageBox.Show(MultiLang.Translate("Please Select an asset."))
         Else
-            Dim selectedNodeTag As WatchListTreeViewTag = TreeViewLeft.SelectedNode.Tag
+            Dim selectedNodeTag As WatchListTreeViewTag = Nothing
+            If TreeViewLeft.SelectedNode IsNot Nothing Then selectedNodeTag = TreeViewLeft.SelectedNode.Tag
             Dim selectedAssetSiteCode As String = ""
             Try
                 If Me.UI.activeSelection.isMultiSelectMode Then
@@ -230,7 +231,8 @@ Partial Public Class FormWatchList
             End If
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "Delete Items from Watchlist")
+            MessageBox.Show(MultiLang.Translate("An error occurred while deleting items from the watchlist."))
         End Try
 
     End Sub
@@ -260,7 +262,7 @@ Partial Public Class FormWatchList
         Dim ds As New DataSet
         ' The copy keeps the current selection's columns; clearing it leaves only watch-list rows
         ' to be added.
-        ds = Me.UI.activeSelection.UIMultiSelectionDataSet.copy
+        ds = If(Me.UI.activeSelection.UIMultiSelectionDataSet, BelmemexDataset.GetMultiSelectDataset()).Copy
         ds.Tables(0).Clear()
         'add a new item.
         Dim dr As DataRow

@@ -43,7 +43,7 @@ Partial Public Class FormWatchListLocal
             ' The copy keeps the "item" table schema of the current multi-selection. It is cleared
             ' and refilled, and it replaces the live dataset only if at least one row was added.
             ' An empty result leaves the previous multi-selection as it was.
-            multiSelectDS = UI.activeSelection.UIMultiSelectionDataSet.copy
+            multiSelectDS = If(UI.activeSelection.UIMultiSelectionDataSet, BelmemexDataset.GetMultiSelectDataset()).Copy
 
             'Clear Dataset
             multiSelectDS.Tables(0).Clear()
