@@ -210,7 +210,7 @@ Partial Public Class FormWatchList
 
             ' Site grouping compares each row only with the previous one, so rows of one site must
             ' be adjacent. The sort by site_name provides that.
-            wl_rows = _watchListsListDS.Tables("q_belmemex_watch_list_list").Select("belmemex_agent_uuid = '" & UI.activeselection.agent.agent_uuid & "'", "site_name ASC")
+            wl_rows = _watchListsListDS.Tables("q_belmemex_watch_list_list").Select("belmemex_agent_uuid = '" & UI.activeselection.agent.agent_uuid & "'", "site_name ASC, site_code ASC")
 
             For Each mywlRow As DataRow In wl_rows
                 ' Lists for BELMEMEX_SITE_CODE never go under MyList. They appear only under
@@ -282,7 +282,7 @@ Partial Public Class FormWatchList
 
                         TreeViewLeft.Nodes.Add(myNewTreeNode)
 
-                        otherUserwl_rows = _watchListsListDS.Tables("q_belmemex_watch_list_list").Select("belmemex_agent_uuid = '" & lastUserWatchList & "' AND is_shared = true", "site_name ASC")
+                        otherUserwl_rows = _watchListsListDS.Tables("q_belmemex_watch_list_list").Select("belmemex_agent_uuid = '" & lastUserWatchList & "' AND is_shared = true", "site_name ASC, site_code ASC")
 
                         For Each myOtherWatchListsRow As DataRow In otherUserwl_rows
 
@@ -324,6 +324,7 @@ Partial Public Class FormWatchList
 
 
         Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("The watch lists could not be loaded.") & " " & ex.Message)
         End Try
         Cursor.Current = Cursors.AppStarting
     End Sub
