@@ -254,6 +254,7 @@ Partial Public Class FormWatchList
             listChanged(False)
             setFormCaption()
         Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("Unable to load the selected WatchList.") & Environment.NewLine & ex.Message, MultiLang.Translate("Watch List"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' This sits outside the Try, so the changing flag is cleared even when loading fails.
         _isFPlistChanging = False
