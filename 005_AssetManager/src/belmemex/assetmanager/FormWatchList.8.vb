@@ -32,9 +32,8 @@ Partial Public Class FormWatchList
             Dim oUIComponent = UI.getComponentRef("ProcessLayer")
             Dim caughtPLFillWatchlistData As Object = Nothing
 
-            ' Failures here are only logged. What reaches the next step is the last value
-            ' assigned: Nothing if the first call failed, or the WatchlistFill result if only the
-            ' second call failed.
+            ' Failures here are only logged. What reaches the next step is Nothing if either
+            ' call failed.
             Try
                 Debug.WriteLine("retrieved PL in Watchlist")
                 caughtPLFillWatchlistData = oUIComponent.WatchlistFill()
@@ -45,6 +44,7 @@ Partial Public Class FormWatchList
                 Debug.WriteLine("returned from sucessful PL call")
             Catch ex As Exception
                 Debug.WriteLine("failed to retrieve PL" & ex.ToString())
+                caughtPLFillWatchlistData = Nothing
             End Try
 
             ' This is stored even when it is Nothing.
