@@ -316,6 +316,7 @@ Partial Public Class FormWatchList
             End If
             rvalue = True
         Catch ex As Exception
+            Debug.DisplayError(ex, "WatchList_FillWatchList")
         End Try
         Return rvalue
     End Function
