@@ -33,7 +33,7 @@ Partial Public Class FormWatchList
             Dim tempColumnlabel As String = MultiLang.TranslateFormat("{0} GMT", sender.activesheet.columns(e.Column).Label)
             If (sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date") _
                 Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date") _
-                Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Condition Change") _
+                Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Health Level Change") _
                     ) Then
 
                 ' Direction toggles only on repeat clicks of the same date column. Descending or a
@@ -65,7 +65,7 @@ Partial Public Class FormWatchList
 
             ElseIf (sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date GMT") _
                     Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date GMT") _
-                    Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Condition Change GMT")
+                    Or sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Health Level Change GMT")
                     ) Then
                 ' A sort that lands on a GMT column shows its indicator on the visible date column
                 ' recorded in _lastColumnSortedIndex. The hidden column gets none.

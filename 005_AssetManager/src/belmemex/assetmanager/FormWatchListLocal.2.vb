@@ -53,7 +53,7 @@ Partial Public Class FormWatchListLocal
 
         ElseIf (sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Emax Test Date GMT") Or
             sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last MCE Test Date GMT") Or
-            sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Health Change GMT")) Then
+            sender.activesheet.columns(e.Column).Label = MultiLang.Translate("Last Health Level Change") & MultiLang.Translate(" GMT")) Then
 
             ' When a GMT column reports a sort, the indicator goes on the date column clicked
             ' last, so the visible header shows the direction.

@@ -260,7 +260,7 @@ Partial Public Class FormWatchListLocal
         AddLayoutRow(layout_Datatable, ordering_seq, "Tag", "Tag", False)
         AddLayoutRow(layout_Datatable, ordering_seq, "LastEmaxTestDateGMT", "Last Emax Test Date GMT", False)
         AddLayoutRow(layout_Datatable, ordering_seq, "LastMCETestDateGMT", "Last MCE Test Date GMT", False)
-        AddLayoutRow(layout_Datatable, ordering_seq, "LastHealthLevelChangeGMT", "Last Health Change GMT", False)
+        AddLayoutRow(layout_Datatable, ordering_seq, "LastHealthLevelChangeGMT", "Last Health Level Change GMT", False)
         Return True
 
     End Function
