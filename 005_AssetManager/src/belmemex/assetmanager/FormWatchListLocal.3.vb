@@ -94,8 +94,9 @@ Partial Public Class FormWatchListLocal
 
         Else
 
+            ' Only while hidden: showing an asset's panel (LoadSelectionInfoPanelForAsset) takes it back too.
+            If Not pnlSelectionInfo.Visible Then containerSC.Width = containerSC.Width - pnlSelectionInfo.Width
             pnlSelectionInfo.Visible = True
-            containerSC.Width = containerSC.Width - pnlSelectionInfo.Width
         End If
     End Sub
 
@@ -123,7 +124,9 @@ Partial Public Class FormWatchListLocal
                     iconPath = UI.returnDefaultIcon()
                 End If
             End If
-            ImageList1.Images.Add(New Icon(iconPath, ImageList1.ImageSize).ToBitmap())
+            Using ico As New Icon(iconPath, ImageList1.ImageSize)
+                ImageList1.Images.Add(ico.ToBitmap())
+            End Using
         Next
 
         Me.TreeViewLeft.ImageList = ImageList1
