@@ -22,6 +22,10 @@ Partial Public Class FormWatchListLocal
 
     ' holds all cached watchlist dataset - these items will be not reloaded when a watchlist was selected
 
+    ' set while the tree is being built; a load requested meanwhile runs once the current one ends
+    Private _treeLoading As Boolean = False
+    Private _treeReloadPending As Boolean = False
+
 #Region "Multiselect Functions for Local WatchList"
     'MultiSelect in Local WatchList
     'Sub is called by MultiSelect Button from Asset Ribbon Bar
@@ -58,7 +62,7 @@ Partial Public Class FormWatchListLocal
                     ' as_type_code are skipped. The fallback below therefore fires only for a
                     ' missing as_db_site or as_db_id. When it does, all three values come from
                     ' ActiveAsset together.
-                    If _activeTag.as_type_code = Nothing Then Continue For ' in some cases there is no info, goto next row
+                    If _activeTag Is Nothing OrElse _activeTag.as_type_code = Nothing Then Continue For ' in some cases there is no info, goto next row
 
                     'Else continue and put info into dataset        
                     Dim row As DataRow = multiSelectDS.Tables("item").NewRow()
@@ -134,7 +138,7 @@ Partial Public Class FormWatchListLocal
             watchList_template_dataset.ReadXmlSchema(watchListXsdPath)
             loadWatchListXSD = True
         Catch ex As Exception
-            MessageBox.Show(MultiLang.TranslateFormat("Error with loading File : ", watchListXsdPath), MultiLang.Translate("XSD Error"))
+            MessageBox.Show(MultiLang.TranslateFormat("Error with loading File : {0}", watchListXsdPath), MultiLang.Translate("XSD Error"))
             loadWatchListXSD = False
         End Try
     End Function
@@ -382,6 +386,10 @@ Partial Public Class FormWatchListLocal
     ''' </summary>
     Public Sub treeView_Load()
 
+        If _treeLoading Then
+            _treeReloadPending = True
+            Exit Sub
+        End If
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -392,6 +400,7 @@ Partial Public Class FormWatchListLocal
 
         Dim _myUserAgentUUID As String = UI.activeSelection.agent.agent_uuid
 
+        _treeLoading = True
         Try
             '===============================
             'CREATE Watchlist/Folder Structure
@@ -421,11 +430,18 @@ Partial Public Class FormWatchListLocal
             addSharedWLToTreeView()
 
         Catch ex As Exception
+        Finally
+            _treeLoading = False
         End Try
 
         '=and expand everything:
         TreeViewLeft.Nodes(0).ExpandAll()
         Cursor.Current = Cursors.AppStarting
+
+        If _treeReloadPending Then
+            _treeReloadPending = False
+            treeView_Load()
+        End If
 
     End Sub
 
