@@ -19,15 +19,17 @@ Namespace belmemex.assetmanager
         Private Sub UpdateSelectedAssetCount()
             Try
                 Dim selections As CellRange() = _sheetView.GetSelections()
-                Dim mScount As Int16 = 0
+                Dim mScount As Integer = 0
                 If selections.Length > 0 Then
                     Dim SelArea As CellRange
+                    Dim rowSet As New System.Collections.Generic.HashSet(Of Integer)
                     For Each SelArea In selections
-                        ' The row counts of the ranges are summed, so overlapping ranges count a
-                        ' row twice. A total above Int16 range throws, and the empty Catch then
-                        ' keeps the previous label text.
-                        mScount = mScount + SelArea.RowCount
+                        ' Each selected row is counted once, even when ranges overlap.
+                        For r As Integer = SelArea.Row To SelArea.Row + SelArea.RowCount - 1
+                            rowSet.Add(r)
+                        Next
                     Next
+                    mScount = rowSet.Count
                 End If
 
                 Me.LabelSelectedCount.Text = MultiLang.TranslateFormat("{0} Selected", mScount)
@@ -66,7 +68,7 @@ Namespace belmemex.assetmanager
                 fpList.AllowRowMove = Not cbFilterAssets.Checked ' Note: AllowRowMove doesn't work when datasource is set. 
                 Me.Cursor = Cursors.WaitCursor
                 _runningActivity = True
-                ' The grid is emptied before the rebuild, so if an exception is swallowed below,
+                ' The grid is emptied before the rebuild, so if an exception occurs below,
                 ' no rows from the previous list stay visible.
                 _sheetView.DataSource = Nothing
                 _sheetView.Rows.Count = 0
@@ -75,10 +77,13 @@ Namespace belmemex.assetmanager
                 If TreeViewLeft.SelectedNode IsNot Nothing Then
                     _wlActiveTreeViewTag = CType(TreeViewLeft.SelectedNode.Tag, WatchListTreeViewTag)
                     If _wlActiveTreeViewTag.row IsNot Nothing Then
-                        ' An id of 0 (unassigned assets) is not rebuilt here, so toggling the
-                        ' filter on that node leaves the grid empty.
-                        If _wlActiveTreeViewTag.row("watch_list_id") <> 0 Then
-                            buildAndSetSelectedWatchListAssets()
+                        ' An id of 0 stands for the site's assets that are on no watch list.
+                        If _wlActiveTreeViewTag.row.Table.Columns.Contains("watch_list_id") Then
+                            If _wlActiveTreeViewTag.row("watch_list_id") = 0 Then
+                                buildDsUnassignedWatchListItems()
+                            Else
+                                buildAndSetSelectedWatchListAssets()
+                            End If
                         End If
                     End If
                 End If
@@ -88,9 +93,10 @@ Namespace belmemex.assetmanager
                 listChanged()
                 setFormCaption()
             Catch ex As Exception
+                Debug.DisplayError(ex, "WL Filter Change - cbFilterClick")
             End Try
             ' These resets sit after the Try block, so the cursor and activity flag are restored
-            ' even when an exception was swallowed.
+            ' even when an exception was caught.
             _isFPlistChanging = False
             Me.Cursor = Cursors.Default
             _runningActivity = False
@@ -128,6 +134,7 @@ Namespace belmemex.assetmanager
                     End If
                 End If
             Catch ex As Exception
+                Debug.DisplayError(ex, "WL Tree Selection - treeviewAfterItemSelected")
             End Try
             _isFPlistChanging = False
             _runningActivity = False
@@ -323,7 +330,7 @@ Namespace belmemex.assetmanager
         Private Function buildAndSetSelectedWatchListAssets() As Boolean
             Dim WLcreatedDate As String
             ' Rows(0) assumes the id exists. If there is no row, this throws and the caller's
-            ' empty Catch leaves the grid cleared.
+            ' Catch reports it and leaves the grid cleared.
             _selectedWatchListDS = PdO.getWatchList(_wlActiveTreeViewTag.row("watch_list_id"))
             ' Marking the loaded rows unchanged means only later edits show as pending changes.
             _selectedWatchListDS.AcceptChanges()
