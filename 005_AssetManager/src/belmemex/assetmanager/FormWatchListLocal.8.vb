@@ -17,6 +17,7 @@ Partial Public Class FormWatchListLocal
 
     Private Sub getRTFSummaryForList(ByVal rich_text_box As RichTextBox, Optional ByVal Watchlist_tag_datarow As DataRow = Nothing)
         Dim itemCount As String = "0"
+        Dim rowPassed As Boolean = Watchlist_tag_datarow IsNot Nothing
         Try
             rich_text_box.Text = ""
             If Watchlist_tag_datarow Is Nothing Then
@@ -40,9 +41,10 @@ Partial Public Class FormWatchListLocal
                     End If
                 End If
             End If
-            ' Which fields get written depends on the type of the active tree node, not on the row
-            ' passed in. Only MyList and OtherList produce any text.
-            Select Case _wlActiveTreeViewTag.treetype
+            ' With a row passed in, the list fields are written for that row. Otherwise which
+            ' fields get written depends on the type of the active tree node. Only MyList and
+            ' OtherList produce any text.
+            Select Case If(rowPassed, selectedTreeItemTypes.MyList, _wlActiveTreeViewTag.treetype)
                 Case selectedTreeItemTypes.None
                     ' do nothing
                 Case selectedTreeItemTypes.MyName, selectedTreeItemTypes.OtherName
@@ -68,10 +70,9 @@ Partial Public Class FormWatchListLocal
 
                     ' UserName
                     Dim createdByName As String
-                    ' The creator and site come from _wlCreatorAgentUUID and _wlSiteCode, not from
-                    ' the row. A summary built for another node's row still shows these form-level
-                    ' values.
-                    Dim result_agent As DataSet = PdO.getAgentList(, , _wlCreatorAgentUUID)
+                    ' The creator and site come from the row passed in, or from
+                    ' _wlCreatorAgentUUID and _wlSiteCode when no row is passed.
+                    Dim result_agent As DataSet = PdO.getAgentList(, , If(rowPassed, Watchlist_tag_datarow("belmemex_agent_uuid").ToString, _wlCreatorAgentUUID))
                     If result_agent.Tables("q_belmemex_agent_list").Rows.Count > 0 Then
                         createdByName = result_agent.Tables("q_belmemex_agent_list").Rows(0).Item("name").ToString
                     Else
@@ -82,7 +83,7 @@ Partial Public Class FormWatchListLocal
                     rich_text_box.SelectedText &= vbCr
 
                     ' Site name
-                    Dim site_result As DataSet = PdO.getSitesList(_wlSiteCode)
+                    Dim site_result As DataSet = PdO.getSitesList(If(rowPassed, Watchlist_tag_datarow("site_code").ToString, _wlSiteCode))
                     Dim siteName As String
                     If site_result.Tables("site").Rows.Count > 0 Then
                         siteName = site_result.Tables("site").Rows(0).Item("user_tag_ident").ToString
@@ -108,7 +109,7 @@ Partial Public Class FormWatchListLocal
 
             End Select
         Catch ex As Exception
-            rtfSummary = New RichTextBox
+            rich_text_box.Clear()
         End Try
 
     End Sub
@@ -257,14 +258,14 @@ Partial Public Class FormWatchListLocal
     End Sub
 
     ''' <summary>
-    ''' Returns False only if an exception reaches this level. Both inner calls catch their own
-    ''' errors and return False, and those results are not checked here.
+    ''' Returns False if an exception reaches this level or if either inner call, which catch
+    ''' their own errors, returns False.
     ''' </summary>
     Public Function removeAndSaveSelectedAssetFromList() As Boolean
         Try
-            removeSelectedAssetFromList()
-            UpdateSelectedList()
-            Return True
+            Dim removed As Boolean = removeSelectedAssetFromList()
+            Dim saved As Boolean = UpdateSelectedList()
+            Return removed AndAlso saved
         Catch ex As Exception
             Return False
         End Try
@@ -392,12 +393,13 @@ Partial Public Class FormWatchListLocal
 
             If _listTooltipMouseMoveRow <> _listTooltipCurrentRow And (_listTooltipMouseMoveRow > -1) And (_listTooltipMouseMoveRow = fpList.GetCellFromPixel(0, 0, e.X, e.Y).Row) Then
                 Dim listItem As TagDataTreeList = getActiveTagFromRow(_listTooltipMouseMoveRow)
-                Dim rtb As New RichTextBox
-                ' Layout rows are matched to the item by comparing OrderSeq text with the item's
-                ' ordering_seq.
-                Dim foundRows As DataRow() = _selectedWatchListLayoutDataDS.Tables("data").Select("OrderSeq='" + listItem.ordering_seq + "'")
-                getRTFAssetSummary(foundRows, listItem, rtb)
-                ToolTip1.SetToolTip(fpList, rtb.Text)
+                Using rtb As New RichTextBox
+                    ' Layout rows are matched to the item by comparing OrderSeq text with the item's
+                    ' ordering_seq.
+                    Dim foundRows As DataRow() = _selectedWatchListLayoutDataDS.Tables("data").Select("OrderSeq='" + listItem.ordering_seq + "'")
+                    getRTFAssetSummary(foundRows, listItem, rtb)
+                    ToolTip1.SetToolTip(fpList, rtb.Text)
+                End Using
             ElseIf _listTooltipMouseMoveRow = -1 Or _sheetView.RowCount = 0 Then
                 ToolTip1.SetToolTip(fpList, MultiLang.Translate("Place mouse pointer over an item in watch list for details."))
             End If
@@ -442,9 +444,10 @@ Partial Public Class FormWatchListLocal
                     Dim selectedType As WatchListTreeViewTag = CType(n.Tag, WatchListTreeViewTag)
                     Select Case selectedType.treetype
                         Case selectedTreeItemTypes.MyList, selectedTreeItemTypes.OtherList
-                            Dim rtb As New RichTextBox
-                            getRTFSummaryForList(rtb, selectedType.row)
-                            ToolTip1.Show(rtb.Text, TreeViewLeft, e.X + 15, e.Y + 15, 10000)
+                            Using rtb As New RichTextBox
+                                getRTFSummaryForList(rtb, selectedType.row)
+                                ToolTip1.Show(rtb.Text, TreeViewLeft, e.X + 15, e.Y + 15, 10000)
+                            End Using
                         Case selectedTreeItemTypes.MySite, selectedTreeItemTypes.OtherSite
                             ' Site tooltips stay up for 50 seconds. List and owner tooltips stay
                             ' up for 10 seconds.
@@ -484,7 +487,11 @@ Partial Public Class FormWatchListLocal
     End Sub
 
     Public Sub SetupTestSetupPanel(ByVal my_dataset As DataSet)
+        Dim oldControls As Control() = pnlTestSetup.Controls.Cast(Of Control)().ToArray()
         pnlTestSetup.Controls.Clear()
+        For Each oldControl As Control In oldControls
+            oldControl.Dispose()
+        Next
         ' The panel takes the height of the new spread, which then fills it.
         Dim testSetupPane As FpSpread = Global.belmemex.util.Spreads.CreateTestSetupPanel(UI, my_dataset, True)
         With testSetupPane
