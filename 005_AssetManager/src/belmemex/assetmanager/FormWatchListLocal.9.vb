@@ -42,6 +42,9 @@ Partial Public Class FormWatchListLocal
 
         ' Clear first so the pane only ever holds the newest nameplate, then size it to that
         ' panel's height.
+        While pnlNameplate.Controls.Count > 0
+            pnlNameplate.Controls(0).Dispose()
+        End While
         pnlNameplate.Controls.Clear()
         pnlNameplate.Height = nameplate_panel.Height
         pnlNameplate.Controls.Add(nameplate_panel)
