@@ -94,7 +94,7 @@ Public Class FormWatchListTemplate
 
         End Try
         ' Runs whether or not setup threw, so the wait cursor never stays on.
-        Cursor.Current = Cursors.AppStarting
+        Cursor.Current = Cursors.Default
     End Sub
     Private Sub SetUpForAdd()
         Me.Text = Global.belmemex.util.MultiLang.Translate("Watch List Create")
@@ -170,7 +170,7 @@ Public Class FormWatchListTemplate
     Private Sub UpdateParentForm()
         pForm.setTemplateName = textName.Text
         pForm.setTemplateIsShared = chkIsShared.Checked
-        pForm.setTemplateDateCreated = GetDateCreated()
+        If m_FormType <> selectedFormTypes.Edit Then pForm.setTemplateDateCreated = GetDateCreated()
         pForm.setTemplateCreatorName = LabelCreatedByVal.Text
         pForm.setTemplateDescription = rtfDescription.Text
         pForm.setTemplateSiteName = LabelSiteVal.Text
