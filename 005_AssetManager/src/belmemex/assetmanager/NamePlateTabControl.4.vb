@@ -295,10 +295,10 @@ Partial Public Class NamePlateTabControl
                     aParentControl.Height = aParentControl.Height + 30
                     aRowPosition = 10
 
-                    ' Inside a panel, the given row_position is replaced by 30 plus 30 for each
+                    ' Inside a panel, the given row_position is replaced by 30 for each
                     ' Label child. For example, a panel holding only its header label puts the
-                    ' checkbox at y=60.
-                    Dim aRowLabelCount As Integer = 30
+                    ' checkbox at y=30.
+                    Dim aRowLabelCount As Integer = 0
                     For Each tmp_childcontrol As Control In aParentControl.Controls
                         If tmp_childcontrol.GetType Is GetType(Windows.Forms.Label) Then
                             aRowLabelCount = aRowLabelCount + 30
