@@ -72,6 +72,12 @@ Partial Public Class NamePlateTabControl
         ' salmon colour for required = 1 carries over; light cyan does not.
         If GetAssetFieldValue("lc_IsPending") = "0" And _modifyRight = False Then
             Dim textbox As TextBox = New TextBox
+            textbox.Tag = New NamePlateTag()
+            textbox.Tag.row = field_struct.row
+            textbox.Tag.field = "data_value"
+            textbox.Tag.upDateAble = False
+            textbox.TabStop = False
+            textbox.Name = field_struct.ancTypeCode
             If new_combobox.BackColor = Color.Salmon Then
                 textbox.BackColor = new_combobox.BackColor
             End If
