@@ -117,8 +117,8 @@ Partial Public Class NamePlateTabControl
         Dim gmt_request_time As String = ""
         Dim taskID As Guid = Guid.NewGuid()
 
-        ' An exception anywhere in this block ends it with no task and no message, and the caller
-        ' is not told.
+        ' An exception anywhere in this block ends it with no task. A message is shown to the user,
+        ' and the caller is not told.
         Try
             ' The UTC request time is also written as the row's gmt_last_updated.
             dt = DateTime.Now.ToUniversalTime()
@@ -177,7 +177,7 @@ Partial Public Class NamePlateTabControl
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("The asset configuration task could not be queued: ") & ex.Message)
         End Try
 
     End Sub
