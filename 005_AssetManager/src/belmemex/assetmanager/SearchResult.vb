@@ -26,10 +26,10 @@ Public Class SearchResult
             Dim indexDr As DataRow = searchResults(index)
             parent_id = indexDr.Item("parent_id").ToString()
             entity_id = indexDr.Item("entity_id").ToString()
-            parent_site = indexDr.Item("parent_site")
-            entity_site = indexDr.Item("entity_site")
-            type = indexDr.Item("type")
-            user_tag_ident = indexDr.Item("user_tag_ident")
+            parent_site = indexDr.Item("parent_site").ToString()
+            entity_site = indexDr.Item("entity_site").ToString()
+            type = indexDr.Item("type").ToString()
+            user_tag_ident = indexDr.Item("user_tag_ident").ToString()
         Else
             ' With no rows or a Nothing array, every field becomes Nothing so callers see no
             ' current match.
