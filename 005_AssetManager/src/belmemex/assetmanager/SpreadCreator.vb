@@ -115,14 +115,14 @@ Public Class SpreadCreator
         If display_tester_id = True Then
             'set row 3 to the 'Tester Serial'
             fp_spread.Sheets(0).Cells(3, 0).Text = MultiLang.Translate("Tester Serial")
-            fp_spread.Sheets(0).Rows(1).Tag = "tester"
+            fp_spread.Sheets(0).Rows(3).Tag = "tester"
             row_location = row_location + 1
         End If
 
         If display_m_tap_id = True Then
             'set row 4 to the 'MTap ID'
             fp_spread.Sheets(0).Cells(4, 0).Text = MultiLang.Translate("MTap ID")
-            fp_spread.Sheets(0).Rows(1).Tag = "mtap"
+            fp_spread.Sheets(0).Rows(4).Tag = "mtap"
             row_location = row_location + 1
         End If
 
