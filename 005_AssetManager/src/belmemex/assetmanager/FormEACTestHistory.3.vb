@@ -72,13 +72,14 @@ Partial Public Class FormEACTestHistory
                 Catch ex As Exception
                     ' nothing
                 End Try
-            End If
-            ' This sets localAssMenuItem.Visible again after the review block, so it replaces
-            ' whatever that block chose. modelAssMenuItem keeps the review block's value.
-            If sentDs.Tables(0).Rows(0).Item("warning_assignment_index") = "2" Then
-                localAssMenuItem.Visible = False
             Else
-                localAssMenuItem.Visible = True
+                ' Runs outside review mode only, so the review block above keeps its own
+                ' visibility for localAssMenuItem.
+                If sentDs.Tables(0).Rows(0).Item("warning_assignment_index") = "2" Then
+                    localAssMenuItem.Visible = False
+                Else
+                    localAssMenuItem.Visible = True
+                End If
             End If
             ' When local_aa is "0", at most one of the three items ends up checked, chosen by
             ' warning_assignment_index. Otherwise only assetGlobalAss is checked.

@@ -91,15 +91,15 @@ Namespace belmemex.assetmanager
                     Catch ex As Exception
 
                     End Try
-                End If
-
-                ' This runs in every mode after the monitor-mode block and overrides the asset
-                ' item's visibility set there. If the summary has no rows, reading Rows(0) throws
-                ' into the outer handler.
-                If lds_assign_to_asset_settings.Tables(0).Rows(0).Item("warning_assignment_index") = "2" Then
-                    l_assign_asset_menuitem.Visible = False
                 Else
-                    l_assign_asset_menuitem.Visible = True
+                    ' Runs outside monitor mode only, so the monitor-mode block above keeps its own
+                    ' visibility. If the summary has no rows, reading Rows(0) throws into the outer
+                    ' handler.
+                    If lds_assign_to_asset_settings.Tables(0).Rows(0).Item("warning_assignment_index") = "2" Then
+                        l_assign_asset_menuitem.Visible = False
+                    Else
+                        l_assign_asset_menuitem.Visible = True
+                    End If
                 End If
 
                 'check the default alarm selection from database and mark on menu accordingly

@@ -86,14 +86,14 @@ Partial Public Class TestHistoryForm
                 Catch ex As Exception
 
                 End Try
-            End If
-
-            ' Runs in every mode and overrides the global visibility set above. Global is hidden
-            ' only for index "2", so in TREND mode index "3" ends with global visible again.
-            If currentGlobalAssetAA.Tables(0).Rows(0).Item("warning_assignment_index") = "2" Then
-                globalAA_Menu.Visible = False
             Else
-                globalAA_Menu.Visible = True
+                ' Runs outside TREND mode only, so the TREND block above keeps its own global
+                ' visibility. Global is hidden only for index "2".
+                If currentGlobalAssetAA.Tables(0).Rows(0).Item("warning_assignment_index") = "2" Then
+                    globalAA_Menu.Visible = False
+                Else
+                    globalAA_Menu.Visible = True
+                End If
             End If
 
             ' When local_aa is "0", the warning assignment index picks the checked item. Otherwise
