@@ -225,7 +225,7 @@ Namespace belmemex.assetmanager
                 Dim rptRef As Object = _ui.getcomponentref("Report")
                 rptRef.showSinglePageHistoryReport(_memberSpreadSender)
             Catch ex As Exception
-
+                MessageBox.Show(Translate("There was an error in creating the report."), Translate("Test History"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
         End Sub
@@ -264,6 +264,7 @@ Namespace belmemex.assetmanager
                 cntrllerMessaging.methodInterface("composeDiagnosticMsg", composeMsg)
 
             Catch ex As Exception
+                MessageBox.Show(Translate("There was an error in composing the message."), Translate("Compose Message"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End Sub
 
