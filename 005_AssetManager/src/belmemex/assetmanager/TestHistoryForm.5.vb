@@ -87,12 +87,12 @@ Partial Public Class TestHistoryForm
                 If isFirstTest Then
                     ' only the first test of each section is filled with data right away
                     _rightTabControl.Controls.Add(buildSpreadSheetGui(tabPageTop, testAttribs, isFirstTab))
-                    If testAttribs.dataButtonSelected Then
-                        _rawDataButton.Enabled = True
-                    Else
-                        _rawDataButton.Enabled = False
-                    End If
                     If isFirstTab Then
+                        If testAttribs.dataButtonSelected Then
+                            _rawDataButton.Enabled = True
+                        Else
+                            _rawDataButton.Enabled = False
+                        End If
                         selectFirstItemInSpread(testAttribs)
                         setActiveSelection(testAttribs)
                         _rightTabAttribs = testAttribs
