@@ -17,13 +17,13 @@ Partial Public Class TestHistoryForm
         If _memberSpreadSender Is Nothing Then
             Return
         End If
-        ' Selections are read from the spread stored by an earlier click, before it is replaced by
-        ' sender. Until some handler has stored a spread, this handler returns and never stores
+        ' Selections are read from the clicked spread, after it replaces the stored one. Until
+        ' some handler has stored a spread, this handler returns and never stores
         ' one itself.
-        Dim ranges As FarPoint.Win.Spread.Model.CellRange() = _memberSpreadSender.ActiveSheet.GetSelections()
-        Dim range As FarPoint.Win.Spread.Model.CellRange
         _memberSpreadSender = sender
         _memberSpreadEvent = e
+        Dim ranges As FarPoint.Win.Spread.Model.CellRange() = _memberSpreadSender.ActiveSheet.GetSelections()
+        Dim range As FarPoint.Win.Spread.Model.CellRange
 
         If e.Column = 0 Then
             Exit Sub
