@@ -60,7 +60,8 @@ Partial Public Class TestHistoryForm
                     FoundHeader = True
 
                     For j As Integer = block.Row To block.Row + block.RowCount - 1
-                        If RowTag.rowType <> 0 Then
+                        Dim rowTagJ As RowTag = TryCast(_memberSpreadSender.ActiveSheet.Rows(j).Tag, RowTag)
+                        If rowTagJ IsNot Nothing AndAlso rowTagJ.rowType <> 0 Then
                             HeaderCount += 1
                         End If
                     Next j
@@ -72,7 +73,8 @@ Partial Public Class TestHistoryForm
                     FoundBlock = True
                     BlockColumnCount += block.ColumnCount
                     For j As Integer = block.Row To block.Row + block.RowCount - 1
-                        If RowTag.rowType <> 0 Then
+                        Dim rowTagJ As RowTag = TryCast(_memberSpreadSender.ActiveSheet.Rows(j).Tag, RowTag)
+                        If rowTagJ IsNot Nothing AndAlso rowTagJ.rowType <> 0 Then
                             BlockHeaderCount += 1
                         End If
                     Next j
@@ -319,6 +321,7 @@ Partial Public Class TestHistoryForm
                     Else
                         FC = hSheet.Cells(y, x).Font
                     End If
+                    sheet.Cells(y, x + ColSize).Font = FC
                     sheet.Cells(y, x + ColSize).ForeColor = hSheet.Cells(y, x).ForeColor
 
                     sheet.Cells(y, x + ColSize).Tag = hSheet.Cells(y, x).Tag
