@@ -357,14 +357,17 @@ Namespace belmemex.assetmanager.alertalarm
                     End If
                 End If
 
-                ' The first selected row supplies site, id, name and type for the template lookup.
+                ' The first selected row supplies site, id, name and, when the column exists, type
+                ' for the template lookup.
                 ' A DBNull in any of these columns makes CType throw.
                 multiAssetAssetDataset = ActiveSelection.UIMultiSelectionDataSet.Copy()
 
                 model_db_site = CType(multiAssetAssetDataset.Tables(0).Rows(0).Item("asset_org_site"), String)
                 model_id = multiAssetAssetDataset.Tables(0).Rows(0).Item("asset_UUID").ToString()
                 asset_nme = CType(multiAssetAssetDataset.Tables(0).Rows(0).Item("name"), String)
-                as_type_code = CType(multiAssetAssetDataset.Tables(0).Rows(0).Item("as_type_code"), String)
+                If multiAssetAssetDataset.Tables(0).Columns.Contains("as_type_code") Then
+                    as_type_code = CType(multiAssetAssetDataset.Tables(0).Rows(0).Item("as_type_code"), String)
+                End If
                 as_db_site = CType(multiAssetAssetDataset.Tables(0).Rows(0).Item("as_db_site"), String)
                 as_db_id = CType(multiAssetAssetDataset.Tables(0).Rows(0).Item("as_db_id"), String)
             Else
