@@ -65,6 +65,26 @@ Public Class TestHistoryTests
     End Sub
 
     <Fact>
+    Public Sub ShowTests_TheCheckedViewClickedAgain_StaysChecked()
+        Using program As New ProgramBehindTheCheck()
+            NewMotorWithTwoPowerTests(program)
+            Dim checked As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim history = OpenPowerHistory(program)
+                    ' Test > Show Tests > From Last Baseline, the view already checked, clicked again.
+                    Dim menu = AllControls(history).OfType(Of MenuStrip)().Single()
+                    Dim show_tests = menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Test").DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "Show Tests")
+                    show_tests.DropDownItems.OfType(Of ToolStripMenuItem)().Single(Function(m) m.Text = "From Last Baseline").PerformClick()
+                    checked = show_tests.DropDownItems.OfType(Of ToolStripMenuItem)().Where(Function(m) m.Checked).Select(Function(m) m.Text).ToArray()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"From Last Baseline"}, checked)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SetAsBaseline_TheChosenTest_IsMarkedBaselineInTheDatabase()
         Using program As New ProgramBehindTheCheck()
             Dim asset_uuid = NewMotorWithTwoPowerTests(program)

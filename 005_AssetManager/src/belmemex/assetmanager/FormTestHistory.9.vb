@@ -569,9 +569,10 @@ Partial Public Class FormTestHistory
         _firstNumTestsRunOnce = True
         showAllTests(False, False)
 
-        _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
-
-        menuItem.Checked = Not menuItem.Checked
+        If _showAllTestsLastToggleButtonRef IsNot menuItem Then
+            _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
+            menuItem.Checked = Not menuItem.Checked
+        End If
         showAllTests(False, False)
 
         ' The clicked item becomes the reference for the next toggle.
@@ -589,9 +590,10 @@ Partial Public Class FormTestHistory
 
         ' Uses the same check swap as ViewFromLastBaseline, then refreshes once with all tests
         ' shown.
-        _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
-
-        menuItem.Checked = Not menuItem.Checked
+        If _showAllTestsLastToggleButtonRef IsNot menuItem Then
+            _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
+            menuItem.Checked = Not menuItem.Checked
+        End If
         showAllTests(True, False)
 
         _showAllTestsLastToggleButtonRef = sender

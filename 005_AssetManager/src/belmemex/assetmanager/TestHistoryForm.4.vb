@@ -341,8 +341,10 @@ Namespace belmemex.assetmanager
             ' Gives the previously clicked toggle this item's old state, then flips this item. For
             ' example, clicking an unchecked "all tests" while the other toggle is checked swaps
             ' the two.
-            _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
-            menuItem.Checked = Not menuItem.Checked
+            If _showAllTestsLastToggleButtonRef IsNot menuItem Then
+                _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
+                menuItem.Checked = Not menuItem.Checked
+            End If
             showAllTests(True)
             _showAllTestsLastToggleButtonRef = CType(sender, ToolStripMenuItem)
 
@@ -354,8 +356,10 @@ Namespace belmemex.assetmanager
             menuItem = CType(sender, ToolStripMenuItem)
             _firstNumTestsRunOnce = True
             showAllTests(False)
-            _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
-            menuItem.Checked = Not menuItem.Checked
+            If _showAllTestsLastToggleButtonRef IsNot menuItem Then
+                _showAllTestsLastToggleButtonRef.Checked = menuItem.Checked
+                menuItem.Checked = Not menuItem.Checked
+            End If
             showAllTests(False)
             _showAllTestsLastToggleButtonRef = CType(sender, ToolStripMenuItem)
 

@@ -121,9 +121,10 @@ Partial Public Class FormEACTestHistory
         Dim radioBtn As System.Windows.Forms.ToolStripMenuItem = sender
         _firstNumTestsRunOnce = True
         showAllTests(False)
-        _showAllTestsLastToggleButtonRef.Checked = radioBtn.Checked
-
-        radioBtn.Checked = Not radioBtn.Checked
+        If _showAllTestsLastToggleButtonRef IsNot radioBtn Then
+            _showAllTestsLastToggleButtonRef.Checked = radioBtn.Checked
+            radioBtn.Checked = Not radioBtn.Checked
+        End If
         showAllTests(False)
         _showAllTestsLastToggleButtonRef = sender
     End Sub
@@ -131,9 +132,10 @@ Partial Public Class FormEACTestHistory
     Private Sub ViewAllTests(sender As System.Windows.Forms.ToolStripMenuItem)
         Dim radioBtn As System.Windows.Forms.ToolStripMenuItem = sender
         _firstNumTestsRunOnce = True
-        _showAllTestsLastToggleButtonRef.Checked = radioBtn.Checked
-
-        radioBtn.Checked = Not radioBtn.Checked
+        If _showAllTestsLastToggleButtonRef IsNot radioBtn Then
+            _showAllTestsLastToggleButtonRef.Checked = radioBtn.Checked
+            radioBtn.Checked = Not radioBtn.Checked
+        End If
         showAllTests(True)
         _showAllTestsLastToggleButtonRef = sender
     End Sub
@@ -172,7 +174,7 @@ Partial Public Class FormEACTestHistory
             dsEAC = _pdo.getAssetsOnSegmentList(_ui.activeSelection.Segment.segment_site, _ui.activeSelection.Segment.segment_uuid)
             ' A request is only queued when the segment has assets. The first EAM row and first
             ' EAC row are used. If either lookup returns no rows, Rows(0) throws and the catch
-            ' below drops the request with no notice.
+            ' below reports that the request was not queued.
             If dsEAC.Tables(0).Rows.Count > 0 Then
                 dsEAC = New DataSet
                 dsEAC = _pdo.getEAMOnSegment(_ui.activeSelection.Segment.segment_uuid)
@@ -226,7 +228,8 @@ Partial Public Class FormEACTestHistory
                 End If
             End If
         Catch ex As Exception
-            'Nothing to do...
+            'Tell the user the chart request was not queued
+            MessageBox.Show("The history chart request could not be queued: " & ex.Message)
         End Try
     End Sub
 
@@ -276,7 +279,7 @@ Partial Public Class FormEACTestHistory
             'Get the eam uuid
             dsDownsyncObject = _pdo.getEAMOnSegment(_ui.activeSelection.Segment.segment_uuid)
             ' Nothing is queued or sent unless the segment has an EAM row. A missing EAC row
-            ' throws, and the catch swallows it.
+            ' throws, and the catch reports it.
             If dsDownsyncObject.Tables(0).Rows.Count > 0 Then
                 eamUUID = dsDownsyncObject.Tables(0).Rows(0)("eam_uuid").ToString
                 dsDownsyncObject = New DataSet
@@ -312,7 +315,8 @@ Partial Public Class FormEACTestHistory
                 sendBusSyncTaskMessage()
             End If
         Catch ex As Exception
-            'Nothing to do...
+            'Tell the user the baseline request was not queued
+            MessageBox.Show("The baseline request could not be queued: " & ex.Message)
         End Try
     End Sub
 
