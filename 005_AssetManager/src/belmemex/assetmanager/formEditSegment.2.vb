@@ -120,11 +120,13 @@ Partial Public Class FormEditSegment
                 ' follow a successful segment save.
                 UpdateSegment = False
             Else
-                updateAssetOnSegmentWithSegmentDriveInfo()
+                Dim _driveOK As Boolean = updateAssetOnSegmentWithSegmentDriveInfo()
                 updateEAMOnSegment()
-                UpdateSegment = True
-                _dataChanged = False
-                btnApply.Enabled = False
+                UpdateSegment = _driveOK
+                If _driveOK Then
+                    _dataChanged = False
+                    btnApply.Enabled = False
+                End If
             End If
         Catch ex As Exception
             ' Any exception during the save reports as a failure through the common message below.
@@ -160,17 +162,18 @@ Partial Public Class FormEditSegment
         Return UpdateSegment
     End Function
     ''' <summary>
-    ''' Copies segment drive data onto the first asset on the segment. Returns False when there is
-    ''' no asset, when this is not a segment, or on an exception.
+    ''' Copies segment drive data onto the first asset on the segment, if any. Returns False only on
+    ''' an exception.
     ''' </summary>
     Private Function updateAssetOnSegmentWithSegmentDriveInfo() As Boolean
+        updateAssetOnSegmentWithSegmentDriveInfo = True
         Try
             If _segmentHasAsset And _isSegment Then
                 Dim dsSigVal As New DataSet
                 dsSigVal = PdO.getAssetOnSegmentTableList(_segmentSite, _segmentUUID)
                 If dsSigVal.Tables(0).Rows.Count > 0 Then
                     Dim _assetUUID As String = dsSigVal.Tables(0).Rows(0)("asset_UUID").ToString
-                    updateAssetOnSegmentWithSegmentDriveInfo = PdO.copySegmentDriveToAssetDrive(_segmentUUID, _assetUUID)
+                    PdO.copySegmentDriveToAssetDrive(_segmentUUID, _assetUUID)
                 End If
             End If
         Catch ex As Exception
