@@ -123,7 +123,7 @@ Partial Public Class FormSiteNavigator
                 row("task_uuid") = task_uuid.ToString
                 row("eac_uuid") = Eac_uuid
                 row("gmt_request_time") = dtm
-                row("belmemex_as_sect_id") = "1"
+                row("belmemex_as_sect_id") = section_id_i.ToString
                 row("org_agent_site") = UI.activeSelection.Agent.agent_org_site
                 row("agent_uuid") = UI.activeSelection.Agent.agent_uuid
                 row("priority") = "1"
