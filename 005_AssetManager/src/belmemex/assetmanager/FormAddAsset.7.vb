@@ -149,7 +149,7 @@ Partial Public Class FormAddAsset
             If _isCopy Then
                 ' When several manufacturers match, the last match wins. With no match, the
                 ' selection stays on the first entry.
-                If dataRow(asset_field_name) = selectedRow(asset_field_name) Then
+                If Not IsDBNull(dataRow(asset_field_name)) AndAlso Not IsDBNull(selectedRow(asset_field_name)) AndAlso dataRow(asset_field_name) = selectedRow(asset_field_name) Then
                     selectInt = i
                 End If
             End If

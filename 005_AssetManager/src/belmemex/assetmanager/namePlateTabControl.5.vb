@@ -429,7 +429,7 @@ Namespace belmemex.assetmanager
                 manuCB.Items.Add(cboTmp)
 
                 ' Rows match on asset_field_name. If several match, the last one stays selected.
-                If ManufRow(asset_field_name) = combobox_tag_datarow(asset_field_name) Then
+                If Not IsDBNull(ManufRow(asset_field_name)) AndAlso Not IsDBNull(combobox_tag_datarow(asset_field_name)) AndAlso ManufRow(asset_field_name) = combobox_tag_datarow(asset_field_name) Then
                     manuCB.SelectedIndex = row_cnt
                     manu_combobox_is_populated = True
                 End If
