@@ -40,13 +40,13 @@ Public Class Search
                 siteCode = ActiveSelection.site.site_code
                 siteName = ActiveSelection.site.site_name
             Case Else
-                siteCode = ""
-                siteName = ""
+                siteCode = ActiveSelection.site.site_code
+                siteName = ActiveSelection.site.site_name
         End Select
 
         Dim searchForm = New FormSearch(_refs)
-        searchForm.setSiteCode = ActiveSelection.site.site_code
-        searchForm.setSiteName = ActiveSelection.site.site_name
+        searchForm.setSiteCode = siteCode
+        searchForm.setSiteName = siteName
         searchForm.setLocation = _refs.Location
         searchForm.forminitialize()
         _refs.UI.addform(searchForm)
