@@ -62,6 +62,36 @@ Public Class TestSelectionMenuTests
         End Using
     End Sub
 
+    ''' <summary>Station settings enabled with 25 degrees, switched off and on again in the shop settings: the 25 degrees are kept and saved.</summary>
+    <Fact>
+    Public Sub ShopSettings_SwitchedOffAndOnAgain_KeepTheTemperature()
+        Using program As New ProgramBehindTheCheck()
+            SelectMotorInPracticeMode(program)
+            Dim shown_again As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.Form.executeMethod("simpleTestSelection", "AssetManager")
+                    ProgramBehindTheCheck.Click(ProgramBehindTheCheck.OpenForm("FormTestSelectionSimple"), "btnShopMeasurements")
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType.Name <> "FormShopSettings" Then Return
+                    ProgramBehindTheCheck.Click(window, "btnUseStationSettings")
+                    CType(ProgramBehindTheCheck.Member(window, "tboxTemperature"), TextBox).Text = "25"
+                    ProgramBehindTheCheck.Click(window, "btnUseStationSettings")
+                    ProgramBehindTheCheck.Click(window, "btnUseStationSettings")
+                    shown_again = CType(ProgramBehindTheCheck.Member(window, "tboxTemperature"), TextBox).Text
+                    ProgramBehindTheCheck.Click(window, "btnSave")
+                End Sub)
+
+            Assert.Empty(shown)
+            Assert.Equal("25", shown_again)
+            With program.Form.SimplifiedModeData
+                Assert.Equal({"True", "25"}, {CStr(.UseStationSettings), CStr(.StationTesterTemperature)})
+            End With
+        End Using
+    End Sub
+
     ''' <summary>A motor in a folder of the site, selected; what the check and the login give: the licence's tables, practice mode, the right to test.</summary>
     Private Function SelectMotorInPracticeMode(program As ProgramBehindTheCheck) As String
         program.Form.activeSelection.AppSecurity = program.Form.Licensing.LicenseDataset

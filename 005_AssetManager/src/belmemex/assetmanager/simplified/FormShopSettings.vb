@@ -63,7 +63,9 @@ Public Class FormShopSettings
             btnUseStationSettings.Text = MultiLang.Translate("Enable Test Station Settings")
             gbSettings.Enabled = False
             ' Clearing the box raises TextChanged, which sets StationTesterTemperature to 0.
+            Dim savedTemperature As Single = _simplifiedData.StationTesterTemperature
             tboxTemperature.Text = ""
+            _simplifiedData.StationTesterTemperature = savedTemperature
         End If
 
         cboxVoltage.SelectedItem = _simplifiedData.StationTesterVoltage
@@ -113,17 +115,18 @@ Public Class FormShopSettings
                 btnSave.Enabled = False
             End If
         Else
-            ' Blank text stores 0 without validation, and the error marker and Save button keep
-            ' their last state.
+            ' Blank text stores 0 without validation; Save is disabled while station settings are
+            ' in use, and the error marker keeps its last state.
             _simplifiedData.StationTesterTemperature = 0.0F
+            btnSave.Enabled = Not _simplifiedData.UseStationSettings
         End If
 
     End Sub
 
     Private Sub btnRestoreDefaults_Click(sender As Object, e As EventArgs) Handles btnRestoreDefaults.Click
 
-        ' With station settings disabled, SetValuesOnForm clears the box, so the stored
-        ' temperature ends up 0 rather than 40.
+        ' With station settings disabled, SetValuesOnForm clears the box but keeps the stored
+        ' temperature.
         _simplifiedData.StationTesterTemperature = 40.0F
         _simplifiedData.StationTesterVoltage = 500
         SetValuesOnForm()
@@ -151,6 +154,7 @@ Public Class FormShopSettings
             If fNumbers.ShowDialog = DialogResult.OK Then
                 _simplifiedData.StationTesterTemperature = CSng(fNumbers.InputNumber)
             End If
+            fNumbers.Dispose()
             ' Rewriting the box text raises TextChanged, which validates the keypad value again.
             SetValuesOnForm()
         End If
