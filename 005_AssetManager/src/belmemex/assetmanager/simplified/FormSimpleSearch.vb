@@ -31,9 +31,15 @@ Partial Public Class FormSimpleSearch
         ' With no matches, the list is hidden, focus returns to the query box and the controller
         ' decides which creation options to offer.
         If resultsList.Count >= 1 Then
+            Dim truncated As Boolean = _agentSearchPrefs.LimitResults AndAlso resultsList.Count > _agentSearchPrefs.ResultLimit
+            If truncated Then resultsList = resultsList.GetRange(0, _agentSearchPrefs.ResultLimit)
             AddItemsToBox(resultsList)
 
             ToggleAssetsFoundLabel(True)
+            If truncated Then
+                lblMessage.Text = MultiLang.TranslateFormat("Results have been truncated to {0} based on the preferences", _agentSearchPrefs.ResultLimit)
+                lblMessage.Visible = True
+            End If
             lvAssetList.Visible = True
             Label2.Visible = True
             Rem after the items are set lets select the first one
@@ -45,7 +51,6 @@ Partial Public Class FormSimpleSearch
             Label2.Visible = False
             _controller.DisplayAssetCreationOptions()
         End If
-        If resultsList.Count > _agentSearchPrefs.ResultLimit Then lblMessage.Text = MultiLang.TranslateFormat("Results have been truncated to {0} based on the preferences", _agentSearchPrefs.ResultLimit)
     End Sub
 
     Private Sub AddItemsToBox(list As List(Of SearchResultObject))
@@ -249,7 +254,7 @@ Partial Public Class FormSimpleSearch
 
 	Private Sub SearchUsingActiveAssetAndSelectedSite()
 		Dim activeAssetName As String
-		activeAssetName = ActiveAsset.name
+		activeAssetName = tbSearchQuery.Text
 		Search(activeAssetName, CType(cboxSitesList.SelectedItem, SiteInfo), -1)
 	End Sub
 
