@@ -150,7 +150,9 @@ Namespace belmemex.assetmanager.simplified
             Next
 
             'take first of  tech_type_array_list
-            Dim first_tech_summary_attrib As belmemexTechSummaryAttribs = CType(tech_type_array_list(0), belmemexTechSummaryAttribs)
+            If tech_type_array_list.Count > 0 Then
+                Dim first_tech_summary_attrib As belmemexTechSummaryAttribs = CType(tech_type_array_list(0), belmemexTechSummaryAttribs)
+            End If
 
         End Sub
 
@@ -555,6 +557,7 @@ Namespace belmemex.assetmanager.simplified
                 End If
 
             Catch ex As Exception
+                EnableEmaxButton()
                 Debug.DisplayError(ex, "Attempting to run EMAX test from simplified form")
                 MessageBox.Show(MultiLang.Translate("An error occurred while attempting to run the EMax test:") & Environment.NewLine & ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
