@@ -81,7 +81,7 @@ Namespace belmemex.assetmanager.simplified
                         If _systemPrefs.AllowPartialSearch = False And _searchResultCount > 0 Then
                             _searchDisplay.EnableAssetCreation(addAssetFromModel:=False, addSingleAsset:=False)
                         Else
-                            _searchDisplay.EnableAssetCreation(addAssetFromModel:=True, addSingleAsset:=True)
+                            DisplayAssetCreationOptions()
                         End If
                     Case LastActionTaken.SearchInvoked
                         'do nothing.  We have to perform a search after an asset selection change.
