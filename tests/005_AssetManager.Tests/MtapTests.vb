@@ -87,6 +87,46 @@ Public Class MtapTests
     End Sub
 
     ''' <summary>
+    ''' The tester's M-TAP (serial 5150), linked to the selected asset with Link, is unlinked with Remove Link in the same window
+    ''' (failed before: Remove Link stayed hidden until the window was opened again).
+    ''' </summary>
+    <Fact>
+    Public Sub MtapConfiguration_TestersMtap_LinkedThenRemovedInTheSameWindow()
+        Dim settings = Path.GetTempFileName()
+        File.WriteAllText(settings, File.ReadAllText(Path.Combine(ProgramFixture.ProgramFolder, "Req", "McTesterStandIn.xml")).Replace("<MTapSerialNumber>0<", "<MTapSerialNumber>5150<"))
+        Environment.SetEnvironmentVariable("MCI_TESTER_STANDIN", settings)
+        Try
+            Using program As New ProgramBehindTheCheck()
+                program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+                program.Pdl.setAgent = program.Form.activeSelection.agent
+                Dim asset_uuid = program.NewAsset("Compressor 1", program.NewFolder("Line 5"))
+                Dim ids As New List(Of Integer)
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        Dim navigator = program.OpenNavigatorAtSite()
+                        ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                        SelectAsset(navigator, "Compressor 1")
+                        program.AssetManager.methodInterface("showMtapConfiguration")
+                    End Sub, Function(caption, text) DialogResult.OK,
+                    Sub(window)
+                        If window.GetType.Name <> "MtapConfiguration" Then Return
+                        For Each button_name In {"btnLinkCurrentSelectedAsset", "btnRemoveLinkCurrentMtap"}
+                            ProgramBehindTheCheck.Click(window, button_name)
+                            ids.Add(CInt(program.Scalar("select lc_mtap_id from asset where UUID = @uuid", "@uuid", asset_uuid)))
+                        Next
+                        ProgramBehindTheCheck.Click(window, "btnOkay")
+                    End Sub)
+
+                Assert.Equal({5150, 0}, ids)
+                Assert.Equal({"Remove Link|Unlink MTAP #5150 from Compressor 1?"}, shown)
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("MCI_TESTER_STANDIN", Nothing)
+            File.Delete(settings)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Before a test on an M-series tester whose M-TAP (serial 5150) is linked to no asset, the user answers Yes to configuring it to
     ''' the selected asset: the M-TAP configuration opens, the user links it there, and the test may go on (failed before: Yes went on
     ''' at once, the window never opened and the asset stayed unlinked).

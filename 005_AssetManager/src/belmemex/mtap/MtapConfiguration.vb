@@ -57,8 +57,8 @@ Public Class MtapConfiguration
             btnUnlinkActiveAsset.Visible = showUnlinkOfActiveAsset
             btnUnlinkActiveAsset.Enabled = showUnlinkOfActiveAsset
 
-            ' Visible is set only here, at construction. RefreshAndDisplayInfo later changes only
-            ' Enabled on this button.
+            ' Visible and Enabled are set here at construction. RefreshAndDisplayInfo later updates
+            ' both on this button.
             btnRemoveLinkCurrentMtap.Enabled = _controller.Mtap.isLinked()
             btnRemoveLinkCurrentMtap.Visible = _controller.Mtap.isLinked()
         Catch ex As Exception
@@ -100,6 +100,7 @@ Public Class MtapConfiguration
                 linkedToMtapId = CStr(_controller.Mtap.MtapId)
             End If
             btnRemoveLinkCurrentMtap.Enabled = isMtapLinked
+            btnRemoveLinkCurrentMtap.Visible = isMtapLinked
             lblCurrentMtapLinkedAssetMtapId.Text = CType(linkedToMtapId, String)
 
             ' Linking is blocked when the MTAP is already linked to the selected asset.
