@@ -20,14 +20,14 @@ Public Class HistoryExportToExcel
     Public Sub Export(ByVal selection As SelectionIdentifier, sheetName As String, techSummaryAttributes As belmemex.assetmanager.belmemexTechSummaryAttribs)
         Try
             'CREATE EXCEL AND SHEETS OBJECTS
-            Dim spread As New FarPoint.Win.Spread.FpSpread
-            Dim sf As New SaveFileDialog
+            Using spread As New FarPoint.Win.Spread.FpSpread
+            Using sf As New SaveFileDialog
             sf.DefaultExt = "xml"
             sf.CheckFileExists = False
             sf.InitialDirectory = refs.UI.GetFileSaveLocation()
             sf.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             sf.Title = MultiLang.Translate("Save Data")
-            sf.FileName = "data_" + Format(Now(), "yyyyddmmhhmmss") + ".xls"
+            sf.FileName = "data_" + Format(Now(), "yyyyMMddHHmmss") + ".xls"
             ' Cancelling the dialog ends the export before any query or file write.
             If sf.ShowDialog() = DialogResult.OK Then
                 Dim ds As DataSet = refs.Pdo.getBelmeMexAssetSummaryList(selection.AssetOrgSite, selection.AssetUUID)
@@ -142,7 +142,10 @@ Public Class HistoryExportToExcel
                 End If
                 refs.UI.UpdateDefaultSaveLocation(sf.FileName)
             End If
+            End Using
+            End Using
         Catch ex As Exception
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save to excel"))
         End Try
     End Sub
 End Class
