@@ -20,7 +20,9 @@ Public Class AppStart
         isProcessAlreadyRunning("obroto")
         getComponentsToBypassFromCommandLine(MainForm._compsToBypass)
         isValidOperatingSystem(MainForm._appInfo)
-        arePreInstallUninstallRequirementsMet(MainForm._appInfo.preReqPath)
+        If Not arePreInstallUninstallRequirementsMet(MainForm._appInfo.preReqPath) Then
+            End
+        End If
         addInstallerTransferFolders(MainForm._appInfo)
         addRootTransferFolders(MainForm._appInfo)
         MainForm._appinstallationMode = AppinstallationMode
@@ -129,8 +131,8 @@ Public Class AppStart
             updater.encoder.getEncodedXMLFile(appInfo.isnPath, isnFileDataSet)
             If isnFileDataSet.Tables.Contains("root_transfer_folders") Then
                 For Each row As DataRow In isnFileDataSet.Tables("root_transfer_folders").Rows
-                    ' A failure on one row is ignored so the remaining folders are still
-                    ' processed.
+                    ' A failure on one row is passed to the outer handler, which shows a message
+                    ' and ends the program.
                     Try
                         addFolder = False
                         ' Root folders come from the parent of the startup folder, not the startup
@@ -167,7 +169,7 @@ Public Class AppStart
                         End If
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                 Next
@@ -215,7 +217,7 @@ Public Class AppStart
                             End If
                         End If
                     Catch ex As Exception
-
+                        Throw
                     End Try
                 Next
             End If
@@ -400,7 +402,7 @@ Public Class AppStart
                         End If
 
                     End If
-                    ' The message is only shown here; it does not end the program.
+                    ' The message is only shown here; the caller ends the program on False.
                     MessageBox.Show(messageBody, messageHeader, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 End If

@@ -80,6 +80,29 @@ Public Class InstallerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ACleanInstallationStopsWhenAPrerequisiteIsMissing()
+        ' The media's preReq.rif asks for MSXML 6, which this machine lacks: the installer says so and ends before any page.
+        Dim default_folder = Path.Combine(Path.GetPathRoot(Path.GetTempPath()), "BelmeMex Corporation")
+        Dim media = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"), "Installations")
+        Try
+            CopyMedia(media)
+            WriteEncoded("<prerequisites>" &
+                         "<pre_uninstall_components><name>None</name><check_if_installed>false</check_if_installed></pre_uninstall_components>" &
+                         "<pre_install_components><name>MSXML 6</name><check_if_installed>true</check_if_installed>" &
+                         "<is_installed_call>isMsxmlInstalled</is_installed_call><is_installed_call_parameters></is_installed_call_parameters>" &
+                         "<message_header>MSXML 6 required</message_header><message_body>Please install MSXML 6 and try again.</message_body>" &
+                         "</pre_install_components></prerequisites>", Path.Combine(media, "preReq.rif"))
+            Dim output = Run(media, "clean")
+
+            Assert.Contains("box: MSXML 6 required|Please install MSXML 6 and try again.", output)
+            Assert.DoesNotContain("page:", output)
+            Assert.False(Directory.Exists(default_folder))
+        Finally
+            Directory.Delete(Path.GetDirectoryName(media), True)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' An installed copy in a folder the test made, registered for uninstalling in Mono's registry (no licence file), made
     ''' from the built media's component package as installed by an older build: its Utility\setup.isn (the media's, of the
