@@ -64,7 +64,8 @@ Public Class AppStartUpdateLogic
 
             Dim fileInstalledLocallyVersion As String = currentSetupIsn.Tables("AppInfo").Rows(0).Item("version")
             Dim minimumSupported As String = updatedSetupIsn.Tables("AppInfo").Rows(0).Item("minimum_supported_mcegold_version")
-            If fileInstalledLocallyVersion < minimumSupported Then
+            Dim versionChecker As New updater.installations
+            If versionChecker.compareVersions(fileInstalledLocallyVersion, minimumSupported) < 0 Then
                 Return False
             End If
         Catch ex As Exception

@@ -107,9 +107,10 @@ Public Class InstallerTests
     ''' An installed copy in a folder the test made, registered for uninstalling in Mono's registry (no licence file), made
     ''' from the built media's component package as installed by an older build: its Utility\setup.isn (the media's, of the
     ''' given version) dates MCEGold.exe before the media's, whose copy is the older one. The built media (its setup.isn,
-    ''' dep.rif, MCEGold\index.isn and UI.zip) copied beside; runs the update page's steps and gives what was printed.
+    ''' dep.rif, MCEGold\index.isn and UI.zip) copied beside, its setup.isn with the given version and minimum if any; runs
+    ''' the update page's steps and gives what was printed.
     ''' </summary>
-    Private Shared Function RunUpdate(ByVal root As String, ByVal installed_version As String) As String
+    Private Shared Function RunUpdate(ByVal root As String, ByVal installed_version As String, Optional ByVal media_version As String = Nothing, Optional ByVal minimum As String = Nothing) As String
         Dim installation = Path.Combine(root, "BelmeMex Corporation", "MCEGold")
         Dim media = Path.Combine(root, "media", "Installations")
         ZipFile.ExtractToDirectory(Path.Combine(MediaFolder, "MCEGold", "UI.zip"), installation)
@@ -126,6 +127,13 @@ Public Class InstallerTests
             key.SetValue("Uninstallstring", Path.Combine(installation, "Utility", "uninstaller.exe"))
         End Using
         CopyMedia(media)
+        If media_version IsNot Nothing Then
+            Dim media_isn As New DataSet
+            Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(media, "setup.isn"), media_isn))
+            media_isn.Tables("AppInfo").Rows(0)("version") = media_version
+            media_isn.Tables("AppInfo").Rows(0)("minimum_supported_mcegold_version") = minimum
+            WriteEncoded(media_isn.GetXml, Path.Combine(media, "setup.isn"))
+        End If
         Directory.CreateDirectory(Path.Combine(media, "MCEGold"))
         For Each name In {"index.isn", "UI.zip"}
             File.Copy(Path.Combine(MediaFolder, "MCEGold", name), Path.Combine(media, "MCEGold", name))
@@ -161,6 +169,21 @@ Public Class InstallerTests
             Assert.Contains("box: |The version of MCEGold you are attempting to update is too old for this installation.", output)
             Assert.DoesNotContain("page:", output)
             Assert.Equal("0.9.0", File.ReadAllText(Path.Combine(installation, "UI", "MCEGold.exe")))
+        Finally
+            If IsRegistered("MCEGold") Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & "MCEGold")
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnInstalledCopyWithATwoDigitMajorVersionIsNotTakenForOlderThanTheMinimum()
+        Dim root = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"))
+        Try
+            ' Media 10.1.0 updates 9.0.0 and later: the installed 10.0.0 gets the update page.
+            Dim output = RunUpdate(root, "10.0.0", "10.1.0", "9.0.0")
+
+            Assert.DoesNotContain("too old", output)
+            Assert.Contains("page: FormUpdate", output)
         Finally
             If IsRegistered("MCEGold") Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & "MCEGold")
             If Directory.Exists(root) Then Directory.Delete(root, True)
