@@ -138,12 +138,15 @@ Public Class ClassEvents
                 installationRow("password") = dbPassWord
             End If
 
-            ' This row's mode is set only when the row already exists; a newly added row is left
-            ' without it.
+            ' The mode is set on the existing row, or on a new row when the table has none.
             If xmlConfig.Tables.Item("application").Rows.Count > 0 Then
                 xmlConfig.Tables.Item("application").Rows(0).Item("mode") = mode
             Else
+                If Not xmlConfig.Tables.Item("application").Columns.Contains("mode") Then
+                    xmlConfig.Tables.Item("application").Columns.Add("mode")
+                End If
                 Dim appRow As DataRow = xmlConfig.Tables.Item("application").NewRow()
+                appRow.Item("mode") = mode
                 xmlConfig.Tables.Item("application").Rows.Add(appRow)
             End If
             Dim xml As String = xmlConfig.GetXml
