@@ -57,7 +57,7 @@ Public Class FinalizeComponentInstallation
         Dim mceGoldRegDataSet As New DataSet
         encoder.getEncodedXMLFile(compRegFullPath, compRegDataSet)
         encoder.getEncodedXMLFile(mceRegFullPath, mceGoldRegDataSet)
-        ' Each assembly row is added on its own, and a failing row is skipped.
+        ' Each assembly row is added on its own, and a failing row ends the installation with an error.
         For Each newCompRow In compRegDataSet.Tables("assembly").Rows
             Try
                 Application.DoEvents()
@@ -65,7 +65,7 @@ Public Class FinalizeComponentInstallation
                                                       newCompRow.Item("interfaceLocation"), newCompRow.Item("componentName"))
                 Application.DoEvents()
             Catch ex As Exception
-
+                Throw
             End Try
 
         Next
