@@ -202,11 +202,10 @@ Public Class FinalizeInstallation
                                 formdataset.Tables("globals").Rows(0).Item("basedir") = baseDirPath
                                 formdataset.AcceptChanges()
                             Else
-                                ' NewRow does not add the row to the table. ImportRow adds a copy
-                                ' of it.
+                                ' NewRow does not add the row to the table. Rows.Add adds it.
                                 Dim myRow As DataRow = formdataset.Tables("globals").NewRow
                                 myRow.Item("basedir") = baseDirPath
-                                formdataset.Tables("globals").ImportRow(myRow)
+                                formdataset.Tables("globals").Rows.Add(myRow)
                                 formdataset.AcceptChanges()
                             End If
                             Dim updt As New update
@@ -266,7 +265,7 @@ Public Class FinalizeInstallation
                             Case "desktop"
                                 shortCutPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                             Case "startup"
-                                shortCutPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+                                shortCutPath = getStartMenuPath()
                                 shortCutPath = Path.Combine(shortCutPath, "Startup")
                             Case "programfiles"
                                 shortCutPath = getStartMenuPath()
@@ -285,6 +284,8 @@ Public Class FinalizeInstallation
                         Dim windowStype As Integer = row.Item("window_style")
                         If Not IsDBNull(row.Item("icon_argument")) Then
                             iconArgument = row.Item("icon_argument")
+                        Else
+                            iconArgument = ""
                         End If
                         ' A start_in value containing ':' is used as an absolute path. An empty
                         ' value sets no working folder. Any other value is relative to

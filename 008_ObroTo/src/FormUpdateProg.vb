@@ -674,7 +674,8 @@ Public Class FormUpdateProg
                 Try
                     ' An empty basedir is filled with the local install path and the file is
                     ' written back encoded.
-                    If localRegDS.Tables("globals").Rows(0)("basedir") = "" Then
+                    If localRegDS.Tables("globals").Rows.Count = 0 Then localRegDS.Tables("globals").Rows.Add(localRegDS.Tables("globals").NewRow)
+                    If localRegDS.Tables("globals").Rows(0)("basedir").ToString = "" Then
                         localRegDS.Tables("globals").Rows(0)("basedir") = localSOLREZOGoldPath
                         txtReg = localRegDS.GetXml()
                         updater.encoder.WriteEncodedXMLFile(txtReg, mcegoldRegPath)

@@ -1825,9 +1825,8 @@ Public Class update
                         Case "desktop"                                                                                      'Sets the desktop path
                             shortcutPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                         Case "startup"                                                                                      'Sets the startup path 
-                            ' Startup shortcuts go to the Startup folder under common application
-                            ' data.
-                            shortcutPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+                            ' Startup shortcuts go to the Startup folder of the common Start Menu.
+                            shortcutPath = getStartMenuPath()
                             shortcutPath = Path.Combine(shortcutPath, "Startup")
                         Case "programfiles"                                                                                 'Sets the start menu path
                             shortcutPath = getStartMenuPath()
@@ -1852,6 +1851,8 @@ Public Class update
                     'get the arguments
                     If Not IsDBNull(shortcutRow.Item("icon_argument")) Then
                         iconArgument = shortcutRow.Item("icon_argument")
+                    Else
+                        iconArgument = ""
                     End If
                     'Get the start in folder which is stored only after the sub-directory specification (i.e. within the application folder or within the bios folder)
                     If shortcutRow.Item("start_in").ToString.Contains(":") Then
