@@ -206,7 +206,7 @@ Public Class FormFileTransfer
 
             If isnDS.Tables.Contains("installer_transfer_files") Then
                 For Each row As DataRow In isnDS.Tables("installer_transfer_files").Rows()
-                    ' A failure on one row is swallowed and the loop moves on to the next file.
+                    ' A failure on one row stops the loop and is passed to the caller.
                     Try
                         Dim overwrite As Integer = 0
 
@@ -249,12 +249,13 @@ Public Class FormFileTransfer
                                 transferOb.updateOldDSWithNewerDS(oldpath, destinationPath, encoded, encoded)
                         End Select
                     Catch ex As Exception
+                        Throw
                     End Try
                 Next
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -350,9 +351,8 @@ Public Class FormFileTransfer
                         If overwrite Then
                             If Directory.Exists(oldPath) Then
                                 If Directory.Exists(newPath) Then
-                                    ' Without recursion this succeeds only on an empty folder.
-                                    ' Otherwise the exception skips this row.
-                                    Directory.Delete(newPath)
+                                    ' The existing folder and its contents are removed before copying.
+                                    Directory.Delete(newPath, True)
                                 End If
                                 installations.copyDirectory(oldPath, newPath)
                             End If

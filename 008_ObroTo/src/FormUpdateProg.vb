@@ -579,8 +579,8 @@ Public Class FormUpdateProg
 
     ''' <summary>
     ''' Copies installer transfer files by the row's overwrite value. 0 keeps an existing file, 1
-    ''' replaces it, and 2 merges the newer data set into the existing one. Errors on one row are
-    ''' swallowed so the other rows still run.
+    ''' replaces it, and 2 merges the newer data set into the existing one. An error on one row
+    ''' stops the loop and is passed to the caller.
     ''' </summary>
     Public Sub copyInstallerTransferFiles(ByVal isn_path As String, ByVal local_mcegold_path As String)
         Dim isn_ds As New DataSet
@@ -632,13 +632,13 @@ Public Class FormUpdateProg
                                 insData.updateOldDSWithNewerDS(sourceFile, local_path, isEncoded, isEncoded)
                         End Select
                     Catch ex As Exception
-
+                        Throw
                     End Try
                 Next
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
