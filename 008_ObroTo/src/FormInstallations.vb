@@ -60,16 +60,19 @@ Public Class FormInstallations
 
 		End If
 		advancedCB.Enabled = False
-        Call installComponents()
-		advancedCB.Enabled = True
-		If Directory.Exists(_renameSentinelPath) Then
-			Try
-				Directory.Move(_renameSentinelPath, _sentinelPath)
-			Catch ex As Exception
+		Try
+			Call installComponents()
+		Finally
+			advancedCB.Enabled = True
+			If Directory.Exists(_renameSentinelPath) Then
+				Try
+					Directory.Move(_renameSentinelPath, _sentinelPath)
+				Catch ex As Exception
+					MessageBox.Show("The folder " & _renameSentinelPath & " could not be renamed back to " & _sentinelPath & ": " & ex.Message)
+				End Try
 
-			End Try
-
-		End If
+			End If
+		End Try
 
 	End Sub
     Public Sub New()
@@ -287,9 +290,10 @@ Public Class FormInstallations
 						Application.DoEvents()
 					Loop While MainForm.pause
 				End If
-				' Table rows and list items are matched by position: the index advances once per
-				' table row, so the list must hold one item per row, in table order. Unchecked
-				' items are the ones to install.
+				' Table rows and list items are matched by position: the list holds one item per
+				' row whose is_installed is 0, in table order, and the index advances only for
+				' those rows. Unchecked items are the ones to install.
+				If Not currentComponentRow("is_installed").ToString = "0" Then Continue For
 				If Not Me.installationsCLB.GetItemChecked(currentComponentIndex) Then
 					method = tempInstallations.GetType.GetMethod("runExe")
 					redirectPath = IO.Path.Combine(desktopInstallationUtilityPath, currentComponentRow("location"))
@@ -356,11 +360,11 @@ Public Class FormInstallations
 										textToReplaceInRow = currentCommandString
 									End If
 
-									' The target ini file is created or truncated before the XML
-									' source is read.
-									Dim iniFileStream As New FileStream(iniFileInfo.DirectoryName & System.IO.Path.DirectorySeparatorChar & iniFileName, IO.FileMode.Create, IO.FileAccess.Write)
-
+									' The XML source is read before the target ini file is
+									' created or truncated.
 									iniSet.ReadXml(iniFilePath)
+
+									Dim iniFileStream As New FileStream(iniFileInfo.DirectoryName & System.IO.Path.DirectorySeparatorChar & iniFileName, IO.FileMode.Create, IO.FileAccess.Write)
 
 									Dim iniFileStreamWriter As New StreamWriter(iniFileStream)
 
@@ -384,11 +388,14 @@ Public Class FormInstallations
 									Next
 									iniFileStreamWriter.Close()
 								Catch ex As Exception
-
+									MessageBox.Show("Installation could not be compeleted." & Environment.NewLine _
+										& "The ini file for the " & currentComponentRow("name") & " component could not be written: " & ex.Message)
+									_currentlyInstalling = False
+									Exit For
 								End Try
 								' After the ini is written, the component's location is still run
 								' through runExe with an empty argument.
-								ReturnValue = method.Invoke(tempInstallations,
+								datasmashResult = method.Invoke(tempInstallations,
 												System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.SuppressChangeType,
 												Nothing,
 												New Object() {redirectPath, ""}, Nothing)

@@ -1556,9 +1556,6 @@ Public Class update
                                 ' edit, [4] new value. Both files sit in the command file's
                                 ' folder.
                                 Dim ini_File_FullPath As String = Path.Combine(redistFile.DirectoryName, tmpCommandStringArray(1))
-                                ' FileMode.Create truncates an existing output file.
-                                Dim newSetupConfig As New IO.FileStream(Path.Combine(redistFile.DirectoryName, tmpCommandStringArray(2)), FileMode.Create, FileAccess.Write)
-                                Dim w2 As New IO.StreamWriter(newSetupConfig)
                                 Dim tableNameStr As String = tmpCommandStringArray(3)
                                 Dim editVal As String = tmpCommandStringArray(4)
                                 If editVal.ToLower.Contains("*installdirectory*") Then
@@ -1572,6 +1569,9 @@ Public Class update
                                 Using iniReader As Xml.XmlReader = Xml.XmlReader.Create(ini_File_FullPath, iniReaderSettings)
                                     Call setupConfigINI2.ReadXml(iniReader)
                                 End Using
+                                ' The source is read first; FileMode.Create then truncates an existing output file.
+                                Dim newSetupConfig As New IO.FileStream(Path.Combine(redistFile.DirectoryName, tmpCommandStringArray(2)), FileMode.Create, FileAccess.Write)
+                                Dim w2 As New IO.StreamWriter(newSetupConfig)
                                 Dim ScsTable2 As DataTable
                                 Dim ScsRow2 As DataRow
                                 ' Each table becomes an INI section. Example: table "Opt" with
@@ -1592,12 +1592,11 @@ Public Class update
                                 Next
                                 Call w2.Close()
                             Catch ex As Exception
-
+                                ' A failed conversion counts as a failed install of this row.
+                                Return 0
                             End Try
 
 
-                            ' The command file runs even if the conversion above failed, because
-                            ' that failure is swallowed.
                             Dim installScript As Process = Process.Start(commandFilePath, "")
 
                             ' Pumps UI messages until the process exits. Its exit code is read
