@@ -30,10 +30,11 @@ Public Class FormSelectInstallationPath
             virtualNameLB.Visible = True
         End If
 
-        ' A non-empty argument empties the box and leaves appPath unchanged. Only an empty
+        ' A non-empty argument is shown in the box and stored as appPath. Only an empty
         ' argument fills in the default.
         If installationPath <> "" Then
-            installationPathTB.Text = ""
+            installationPathTB.Text = installationPath
+            MainForm._appInfo.appPath = installationPath
         Else
             Dim strBelmeMex As String = "BelmeMex Corporation"
             ' Takes the drive root of the system folder, for example "C:\".
@@ -45,7 +46,8 @@ Public Class FormSelectInstallationPath
     End Sub
 
     Private Sub pathSelectButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pathSelectButton.Click
-        With New FolderBrowserDialog
+        Using dlg As New FolderBrowserDialog
+        With dlg
             .RootFolder = Environment.SpecialFolder.Desktop
             .SelectedPath = installationPathTB.Text
             .Description = "Select the installation directory"
@@ -60,6 +62,7 @@ Public Class FormSelectInstallationPath
                 End If
             End If
         End With
+        End Using
     End Sub
 
     Private Sub applyButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
