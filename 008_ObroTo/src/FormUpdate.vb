@@ -132,7 +132,7 @@ Public Class FormUpdate
     ''' <summary>
     ''' Order matters: running programs are checked first, then transfer files are removed, then the
     ''' service is stopped, and only then is the database checked. Any exception ends the click
-    ''' without a message.
+    ''' with an error message.
     ''' </summary>
     Private Sub updateButton_Click(sender As Object, e As EventArgs) Handles updateButton.Click
         Try
@@ -157,14 +157,16 @@ Public Class FormUpdate
                 Return
             End If
             If appmode = 0 Then
-                ' Only app mode 0 stops the service, and only that mode restarts it below, after a
-                ' completed update.
+                ' Only app mode 0 stops the service, and only that mode restarts it below.
                 serviceControl("BelmeMex Corp. Element79", 0)
             End If
             ' A repair skips the network database version check.
             If Not MainForm._appInfo.isRepair Then
                 If isNetwordDbCheckNeeded(appmode) Then
                     If Not networkDbValidation() Then
+                        If appmode = 0 Then
+                            serviceControl("BelmeMex Corp. Element79", 1)
+                        End If
                         Return
                     End If
                 End If
@@ -185,7 +187,13 @@ Public Class FormUpdate
                 MainForm.Close()
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Update failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If MainForm._appInfo.appmode = 0 Then
+                Try
+                    serviceControl("BelmeMex Corp. Element79", 1)
+                Catch
+                End Try
+            End If
         End Try
 
 
@@ -307,7 +315,7 @@ Public Class FormUpdate
                     If serviceAll.ServiceName.ToLower = serviceName.ToLower Then
                         If serviceAll.Status = System.ServiceProcess.ServiceControllerStatus.Stopped Then
                             serviceAll.Start()
-                            Do While serviceAll.Status = System.ServiceProcess.ServiceControllerStatus.Running
+                            Do While serviceAll.Status <> System.ServiceProcess.ServiceControllerStatus.Running
                                 System.Threading.Thread.Sleep(1000)
                                 serviceAll.Refresh()
                             Loop
@@ -322,7 +330,7 @@ Public Class FormUpdate
                             serviceAll.Stop()
                             ' Refresh is needed because Status keeps its cached value otherwise.
                             ' This polls once a second with no time limit.
-                            Do While serviceAll.Status = System.ServiceProcess.ServiceControllerStatus.Running
+                            Do While serviceAll.Status <> System.ServiceProcess.ServiceControllerStatus.Stopped
                                 System.Threading.Thread.Sleep(1000)
                                 serviceAll.Refresh()
                             Loop
