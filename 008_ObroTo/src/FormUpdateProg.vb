@@ -8,7 +8,7 @@ Public Class FormUpdateProg
 #Region "Private Member Variables"
     Private _installationDirectory As String
     Private _mode As Integer
-    Private _sentinelPath As String = IO.Path.Combine(CStr(37), "Sentinel")
+    Private _sentinelPath As String = IO.Path.Combine(Environment.GetFolderPath(CType(37, Environment.SpecialFolder)), "Sentinel")
     Private _renameSentinelPath As String = _sentinelPath & "_Temp"
     Private _updateVersion As String
     Private _pause As Boolean = False
@@ -660,6 +660,7 @@ Public Class FormUpdateProg
         Try
 
             For i = 0 To installerRegFilePath.Length - 1
+                Try
                 installerRegDS = New DataSet
                 localRegDS = New DataSet
                 fileInfo = New System.IO.FileInfo(installerRegFilePath(i))
@@ -697,6 +698,9 @@ Public Class FormUpdateProg
                     End Try
 
                 Next
+                Catch ex As Exception
+
+                End Try
             Next
         Catch ex As Exception
 
