@@ -107,6 +107,10 @@ Public Class InstallationModeDecider
                 isCompInstallRestricted = False
                 If (applicationInfo.isSpIncluded = 1) Then
                     isCompInstallRestricted = spVersionComparison(appInfoReg.version, applicationInfo.appName, applicationInfo.isnPath, errorMessage)
+                    If (isCompInstallRestricted) Then
+                        MessageBox.Show(errorMessage, "Update can't proceed", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        End
+                    End If
 
                 Else
                     ' An installed version of "0.0.0" is taken as no usable installation, and the
@@ -154,7 +158,7 @@ Public Class InstallationModeDecider
             encode.getEncodedXMLFile(isnPath, mce_gold_prereq_data)
             encode.getEncodedXMLFile(preReqPath, comp_prereq_info)
             ' When exactly one matching row exists, every prerequisite check below is skipped.
-            If (comp_prereq_info.Tables("pre_install_components").Select("name='mcegold' check_if_installed='false'").Length = 1) Then
+            If (comp_prereq_info.Tables("pre_install_components").Select("name='mcegold' AND check_if_installed='false'").Length = 1) Then
                 check_prerequisites = False
             End If
             If check_prerequisites = True Then
