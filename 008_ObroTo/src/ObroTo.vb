@@ -187,8 +187,8 @@ Public Class ObroTo
             loaderAnim.Show()
 
             'initialize the BackGroundWorker
-            AppPreProcessingWorker.RunWorkerAsync()
             AppPreProcessingWorker.WorkerSupportsCancellation = True
+            AppPreProcessingWorker.RunWorkerAsync()
 
             'wait for the thread to finish (the worker isBusy until it completes
             While AppPreProcessingWorker.IsBusy
@@ -263,6 +263,7 @@ Public Class ObroTo
         appStarter.ProcessPreAppInfoAndRequirements()
         If Me._appinstallationMode = InstallationModeDecider.installationMode.belmemexEyeInstall Then
             AppPreProcessingWorker.CancelAsync()
+            e.Cancel = True
             ' The form belongs to the UI thread, so closing it goes through Invoke; this relies on
             ' the DoEvents loop in Load to run the call.
             Me.Invoke(Sub() Me.Close())
@@ -309,6 +310,10 @@ Public Class ObroTo
     Private Sub AppPreProcessingWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles AppPreProcessingWorker.RunWorkerCompleted
         'load the required setup dialogs and logic
         Me.loaderAnim.Close()
+
+        If e.Cancelled Then
+            Exit Sub
+        End If
 
         runInstaller()
 
