@@ -4,7 +4,7 @@ Public Class CancelPageDecider
     Public InstallationExecutor As CleanInstallationExecutor
     Public UpdateExecutor As UpdateInstallationExecutor
     Public test As CleanInstallationExecutor.currentPage
-    Public _sentinelPath As String = Path.Combine(CStr(37), "Sentinel")
+    Public _sentinelPath As String = Path.Combine(Environment.GetFolderPath(CType(37, Environment.SpecialFolder)), "Sentinel")
     ''' <summary>
     ''' This is set once from the initial _sentinelPath, so later changes to _sentinelPath do not
     ''' update it.
