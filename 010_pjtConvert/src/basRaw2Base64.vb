@@ -244,7 +244,7 @@ Module basRaw2Base64
                 iFrac = iRawData(iPtr * 2)
             End If
             If iRawData(iPtr * 2 + 1) < 0 Then
-                iExp = iRawData(iPtr * 2 + 1) * (2 ^ 15)
+                iExp = iRawData(iPtr * 2 + 1) + (2 ^ 15)
                 bFrac = True
             Else
                 iExp = iRawData(iPtr * 2 + 1)
@@ -254,7 +254,7 @@ Module basRaw2Base64
             iExp = iExp * (2 ^ 16)
             iExp = iExp + iFrac 'Add in the fraction
             If bFrac Then 'if our iexp is negative
-                iExp = iExp - (2 ^ 63) 'adjust
+                iExp = iExp - (2 ^ 31) 'adjust
             End If
             Call CopyMemory(iTotA, iExp, 4) 'change it over to a single
             sData(iPtr) = iTotA
