@@ -66,7 +66,7 @@ Partial Public Class clsconvert
                         & "ON ([Test Info].TestDateTime = [Test Data].TestDateTime) AND ([Test Info].KeyVal = [Test Data].KeyVal) AND " _
                         & "([Test Info].[Test Type] = conv_ref_point_info.wv_test_type) AND ([Test Info].MtrSection = conv_ref_point_info.wv_section) " _
                         & "WHERE ((([Test Data].KeyVal)=?) AND (([Test Data].TestDateTime)=#" _
-                        & MEventRow.Item("TestDateTime") & "#)) ORDER BY conv_ref_point_info.ordering_seq"
+                        & CDate(MEventRow.Item("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)) ORDER BY conv_ref_point_info.ordering_seq"
                 dAdapt = New OleDbDataAdapter(sQuery, AccessOleConnection)
                 ' OleDb binds parameters by position, so this value fills the single "?" and its
                 ' name is ignored. The test date is placed in the text as a #...# literal instead.
@@ -99,14 +99,14 @@ Partial Public Class clsconvert
                         End If
                     ElseIf IsDBNull(drTemp.Item("Tester ID")) Then
                         If drTemp.Item("Voltage") >= 3500 Then
-                            If drTemp.Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                            If drTemp.Item("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                                 iDataValue = 4
                             Else
                                 iDataValue = 3
                             End If
                         End If
-                    ElseIf drTemp.Item("Tester ID") Like "%HV" Then
-                        If drTemp.Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                    ElseIf drTemp.Item("Tester ID") Like "*HV" Then
+                        If drTemp.Item("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                             iDataValue = 4
                         Else
                             iDataValue = 3
@@ -143,8 +143,8 @@ Partial Public Class clsconvert
                     ElseIf (MEventRow.Item("belmemex_as_sect_id") = 4 Or MEventRow.Item("belmemex_as_sect_id") = 5) And drTemp(1) = 9999.9 And drTemp(0) = "G" Then
                         '----Create The Meas Event Exception Row if no data ------------------------------
                         InsertException(drTemp, Doc.Tables(0).Rows(iMeasLocRow), dsMeasEvent, iDataValue, iTechType, AccessOleConnection, _
-                            sTestDateTime, sNowGMT, AssetOrgSite, AssetUUId, 2, CStr(drTemp.Item("Meas_Loc_Site")), _
-                            CInt(drTemp.Item("Meas_Loc_Id")), dsMeasEventData, ifilenum, CShort(MEventRow.Item("belmemex_as_sect_id")))
+                            sTestDateTime, sNowGMT, AssetOrgSite, AssetUUId, 2, CStr(Doc.Tables(0).Rows(iMeasLocRow).Item("Meas_Loc_Site")), _
+                            CInt(Doc.Tables(0).Rows(iMeasLocRow).Item("Meas_Loc_Id")), dsMeasEventData, ifilenum, CShort(MEventRow.Item("belmemex_as_sect_id")))
                     ElseIf drTemp(1) < 0 Or (drTemp(0) = "D" And drTemp(1) = 9999999) Or _
                                                 ((drTemp(0) = "II" Or drTemp(0) = "RI") And drTemp(1) = 100) Then
                         '----------------------------------------------------------------------------------
