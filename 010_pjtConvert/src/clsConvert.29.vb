@@ -53,8 +53,10 @@ Partial Public Class clsconvert
             For Each dr In ds.Tables("TestNotes").Rows
                 Dim New_Notes As String
                 Dim New_Section As String
-                ' MotorSectionID and TestType are declared outside the loop. They change only when
-                ' a lookup assigns them, so a row may keep the previous row's value.
+                ' MotorSectionID and TestType are declared outside the loop. They are cleared for
+                ' each row, so a failed or unmatched lookup leaves them empty.
+                MotorSectionID = ""
+                TestType = ""
                 GetCorrectedSectionID(AccessOleConnection, dr("MtrSection"), dr("MtrType"), MotorSectionID, ifilenum)
                 GetCorrectedTestType(AccessOleConnection, dr("Test Type"), dr("MtrType"), TestType, ifilenum)
 
@@ -62,10 +64,10 @@ Partial Public Class clsconvert
                 msg_time = Util.clsUtil.ConvertToGMTAndFormat(dr("Date"))
                 GetAgentID(org_agent_site, agent_uuid, dr("User"), ifilenum)
 
-                ' A null User or Subject reaches the late-bound calls below and throws. The Catch
-                ' then logs it and skips the remaining rows for this machine.
+                ' A null User or Subject is read as an empty string by the calls below, so the
+                ' row is migrated as an ordinary note.
                 If msg_id = "" Then
-                ElseIf dr("User").tolower.trim = "system" And dr("Subject") = "Condition Code Change" Then
+                ElseIf dr("User").ToString.ToLower.Trim = "system" And dr("Subject").ToString = "Condition Code Change" Then
 
                     New_Notes = RemoveEndOfNotes(dr("Notes"), ifilenum)
                     New_Section = getConditionCode(New_Notes, ifilenum)
@@ -73,22 +75,22 @@ Partial Public Class clsconvert
                     ' The message row is written first, and the data and link rows reuse its
                     ' msg_id. Return values are not checked, so the later inserts still run after
                     ' a failed one.
-                    InsertTbl_Messages(msg_id, 1, 7, org_agent_site, agent_uuid, dr("subject"), msg_time, New_Notes, msg_time, ifilenum)
+                    InsertTbl_Messages(msg_id, 1, 7, org_agent_site, agent_uuid, dr("subject").ToString, msg_time, New_Notes, msg_time, ifilenum)
                     ' For condition-code changes, the section comes from the note text, not from
                     ' MotorSectionID, and is stored as numeric data type 3.
                     InsertTbl_msg_num_data(msg_id, 3, New_Section, msg_time, ifilenum)
                     InsertTbl_asset_msgs(msg_id, asset_uuid, asset_org_site, msg_time, ifilenum)
-                ElseIf dr("User").tolower.trim = "system" And dr("Subject") = "Warning Levels Change" Then
+                ElseIf dr("User").ToString.ToLower.Trim = "system" And dr("Subject").ToString = "Warning Levels Change" Then
                     New_Notes = RemoveEndOfNotes(dr("Notes"), ifilenum)
 
-                    InsertTbl_Messages(msg_id, 1, 6, org_agent_site, agent_uuid, dr("subject"), msg_time, New_Notes, msg_time, ifilenum)
+                    InsertTbl_Messages(msg_id, 1, 6, org_agent_site, agent_uuid, dr("subject").ToString, msg_time, New_Notes, msg_time, ifilenum)
                     InsertTbl_msg_chr_data(msg_id, 1, MotorSectionID, msg_time, ifilenum)
                     InsertTbl_asset_msgs(msg_id, asset_uuid, asset_org_site, msg_time, ifilenum)
 
                 Else
-                    If dr("User").tolower.trim = "system" Then
-                    ElseIf dr("Subject") = "Condition Code Change" Then
-                    ElseIf dr("Subject") = "Warning Levels Change" Then
+                    If dr("User").ToString.ToLower.Trim = "system" Then
+                    ElseIf dr("Subject").ToString = "Condition Code Change" Then
+                    ElseIf dr("Subject").ToString = "Warning Levels Change" Then
                     End If
 
                     ' Ordinary notes are always written under the administrator agent, not the
@@ -97,7 +99,7 @@ Partial Public Class clsconvert
                                             1, _
                                             Administrator_Org_Agent_Site, _
                                             Administrator_Agent_UUID, _
-                                            dr("subject"), msg_time, dr("Notes"), msg_time, ifilenum)
+                                            dr("subject").ToString, msg_time, dr("Notes"), msg_time, ifilenum)
                     InsertTbl_msg_chr_data(msg_id, 1, MotorSectionID, msg_time, ifilenum)
                     InsertTbl_msg_chr_data(msg_id, 2, TestType, msg_time, ifilenum)
                     InsertTbl_asset_msgs(msg_id, asset_uuid, asset_org_site, msg_time, ifilenum)
@@ -106,6 +108,7 @@ Partial Public Class clsconvert
 
             Next dr
             daImportDB.Dispose()
+            Return True
 
         Catch exc As Exception
             PrintLine(ifilenum, Now & vbCrLf & "Error Occurred In Function InsertPreTestNotes: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf & " asset_uuid: " & asset_uuid & " asset_org_site:" & asset_org_site & " msg_id:" & msg_id & vbCrLf)
@@ -168,6 +171,7 @@ Partial Public Class clsconvert
             da.Update(ds, "Messages")
             daCommand.Dispose()
             da.Dispose()
+            Return True
         Catch exc As Exception
             PrintLine(ifilenum, Now & vbCrLf & "Error Occurred In Function InsertTbl_Message: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf & " msg_id:" & msg_id & vbCrLf)
             Return False
@@ -194,6 +198,7 @@ Partial Public Class clsconvert
                 cmd.Parameters.AddWithValue("@gmt_last_updated", If(gmt_last_updated, ""))
                 ExecuteInsertCommand(cmd)
             End Using
+            Return True
 
         Catch exc As Exception
             PrintLine(ifilenum, Now & vbCrLf & "Error Occurred In Function InsertTbl_msg_chr_data: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf & " msg_id:" & msg_id & vbCrLf)
@@ -218,6 +223,7 @@ Partial Public Class clsconvert
                 cmd.Parameters.AddWithValue("@gmt_last_updated", If(gmt_last_updated, ""))
                 ExecuteInsertCommand(cmd)
             End Using
+            Return True
 
         Catch exc As Exception
             PrintLine(ifilenum, Now & vbCrLf & "Error Occurred In Function InsertTbl_msg_num_data: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf & " msg_id:" & msg_id & vbCrLf)
@@ -241,6 +247,7 @@ Partial Public Class clsconvert
                 cmd.Parameters.AddWithValue("@gmt_last_updated", If(gmt_last_updated, ""))
                 ExecuteInsertCommand(cmd)
             End Using
+            Return True
 
         Catch exc As Exception
             PrintLine(ifilenum, Now & vbCrLf & "Error Occurred In Function InsertTbl_asset_msgs: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf & "AssetOrgSite: " & asset_org_site & " asset_uuid:" & asset_uuid & " msg_id:" & msg_id & vbCrLf)
