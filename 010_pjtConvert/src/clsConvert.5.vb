@@ -56,9 +56,9 @@ Partial Public Class clsconvert
             bPreIPDA = False
 
             ' Single quotes are doubled so the key can sit inside a quoted literal in the Access
-            ' SQL. TestDate is placed between # signs unchanged, so it must already be in a form
-            ' Access reads as a date.
+            ' SQL. TestDate is placed between # signs, written month-first as Access reads it.
             Dim sKeyVal As String = Replace(MachineNum, "'", "''")
+            TestDate = CDate(TestDate).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 
             ' The inner join with conv_ref_Sections keeps only tests whose old section and test
             ' type map to the requested BelmeMex section and test type. A test with no mapping
@@ -266,7 +266,8 @@ Partial Public Class clsconvert
                                               "conv_ref_point_info.default_value, conv_ref_point_info.wv_section, conv_ref_point_info.point_name " &
                                               "FROM conv_ref_point_info INNER JOIN [" & mGlobal_sOrigDB & "].[Test Info] " &
                                               "ON (conv_ref_point_info.wv_test_type = [Test Info].[Test Type]) AND (conv_ref_point_info.wv_section = [Test Info].MtrSection) " &
-                                              "WHERE ((([Test Info].KeyVal)='" & sKeyVal & "' and TestDateTime = #" & TestDate & "#) AND ((conv_ref_point_info.point_type)='2')) and conv_ref_point_info.test_type_id = " & iTestType
+                                              "WHERE ((([Test Info].KeyVal)='" & sKeyVal & "' and TestDateTime = #" & TestDate & "#) AND ((conv_ref_point_info.point_type)='2')) and conv_ref_point_info.test_type_id = " & iTestType &
+                                              " and conv_ref_point_info.belmemex_as_sect_id = " & BelmeMexSection
                                 _progressFormInstance.lblProgress.Text = "Inserting MCE Test - " & iTestType
 
                         End Select
@@ -353,7 +354,7 @@ Partial Public Class clsconvert
                                                 End If
                                             Else
                                                 If Not IsDBNull(Row(PointName)) Then
-                                                    If Row(PointName) <> "" Then
+                                                    If CStr(Row(PointName)) <> "" Then
                                                         NewRowData("data_value") = Row(PointName)
                                                     End If
                                                 End If
@@ -376,7 +377,7 @@ Partial Public Class clsconvert
                                                 ' Null or empty source values leave data_value
                                                 ' unset, but the row is still added.
                                                 If Not IsDBNull(Row(PointName)) Then
-                                                    If Row(PointName) <> "" Then
+                                                    If CStr(Row(PointName)) <> "" Then
                                                         NewRowData("data_value") = Row(PointName)
                                                     End If
                                                 End If
