@@ -89,7 +89,7 @@ Partial Public Class clsconvert
                             & "(conv_ref_mlocs.belmemex_mloc_id = conv_ref_point_info.belmemex_mloc_id) AND " _
                             & "(conv_ref_mlocs.section_id = conv_ref_point_info.belmemex_as_sect_id) " _
                             & "WHERE ((([Test Data].KeyVal)=?) AND " _
-                            & "(([Test Data].TestDateTime)=#" & MEventRow("TestDateTime") & "#) AND " _
+                            & "(([Test Data].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#) AND " _
                             & "((conv_ref_mlocs.AssetId)=?" _
                             & ")) ORDER BY conv_ref_point_info.ordering_seq"
                 'get the inspection date
@@ -137,7 +137,7 @@ Partial Public Class clsconvert
 
                     ElseIf IsDBNull(drAiPoint("Tester ID")) Then
                         If drAiPoint("Voltage") >= 3500 Then
-                            If drAiPoint("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                            If drAiPoint("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                                 iClassId = 4
                                 Exit For
                             Else
@@ -147,8 +147,8 @@ Partial Public Class clsconvert
 
                         End If
 
-                    ElseIf drAiPoint("Tester ID") Like "%HV" Then
-                        If drAiPoint("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                    ElseIf drAiPoint("Tester ID") Like "*HV" Then
+                        If drAiPoint("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                             iClassId = 4
                             Exit For
 
@@ -359,6 +359,8 @@ Partial Public Class clsconvert
                             daMeasLocs.Fill(dsMeasLocs, "MeasLocs")
                     End Select
 
+                    If dsMeasLocs.Tables.Count > 0 Then
+
                     drMeasEvent("Meas_Loc_Id") = dsMeasLocs.Tables(0).Rows(0)("Meas_Loc_Id")
 
                     drMeasEvent("gmt_event") = strGMTDate
@@ -388,6 +390,7 @@ Partial Public Class clsconvert
                     drMeasEvent("lc_belmemex_class_type_id") = 1
                     drMeasEvent("lc_belmemex_tech_type_id") = iClassId
                     dsInsMeasEventData.Tables(0).Rows.Add(drMeasEvent)
+                    End If
                 End If
 
                 'do a final update to the mevent/mevent_num_data tables

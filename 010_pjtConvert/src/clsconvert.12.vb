@@ -59,7 +59,7 @@ Partial Public Class clsconvert
                        & "TBL_POWER_DATA.INT_NUM_SAMP " _
                        & "FROM [" & mGlobal_sOrigDB & "].[Test Info] INNER JOIN [" & mGlobal_sOrigDB & "].TBL_POWER_DATA ON ([Test Info].TestDateTime = TBL_POWER_DATA.DAT_DATE_TIME) " _
                        & "AND ([Test Info].KeyVal = TBL_POWER_DATA.TXT_KEY_VAL) " _
-                       & "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#))"
+                       & "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#))"
             mDataAdapter = New OleDb.OleDbDataAdapter(sGetDynamicData, AccessOleConnection)
             ' OleDb binds ? parameters by position, not by name. A Nothing machine number is sent
             ' as an empty string.
@@ -152,7 +152,7 @@ Partial Public Class clsconvert
                     sGetDynamicData = "SELECT Machine.OpSpeed, TBL_POWER_DATA.SGL_CARRIER_FREQ, " _
                         & "Machine.HP FROM [" & mGlobal_sOrigDB & "].TBL_POWER_DATA INNER JOIN [" & mGlobal_sOrigDB & "].Machine " _
                         & "ON TBL_POWER_DATA.TXT_KEY_VAL = Machine.KeyVal " _
-                        & "WHERE (((Machine.KeyVal)=?) AND ((TBL_POWER_DATA.DAT_DATE_TIME)=#" & MEventRow("TestDateTime") & "#))"
+                        & "WHERE (((Machine.KeyVal)=?) AND ((TBL_POWER_DATA.DAT_DATE_TIME)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#))"
                     TestDataScalar = New DataSet
 
                     ' Get test specific data
@@ -172,7 +172,7 @@ Partial Public Class clsconvert
                     ' the event rows.
                     sqlstm = sqlstm & "Machine.FLA FROM [" & mGlobal_sOrigDB & "].TBL_POWER_DATA " _
                         & "INNER JOIN [" & mGlobal_sOrigDB & "].Machine ON TBL_POWER_DATA.TXT_KEY_VAL = Machine.KeyVal WHERE TXT_KEY_VAL =? " _
-                        & "AND DAT_DATE_TIME=#" & MEventRow("TestDateTime") & "#"
+                        & "AND DAT_DATE_TIME=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     ' Get test specific data
                     TestDataScalar = New DataSet
@@ -193,7 +193,7 @@ Partial Public Class clsconvert
                 & "AND (ref_belmemex_meas_loc.belmemex_as_sect_id = conv_ref_point_info.belmemex_as_sect_id)) " _
                 & "INNER JOIN [" & mGlobal_sOrigDB & "].[Test Info] ON conv_ref_mlocs.KeyVal = [Test Info].KeyVal " _
             & "Where (((conv_ref_point_info.test_type_id) = 13) And ((conv_ref_point_info.point_type) = '1')) " _
-            & "and [Test Info].TestDateTime=#" & MEventRow("TestDateTime") & "# " _
+            & "and [Test Info].TestDateTime=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# " _
             & "ORDER BY conv_ref_point_info.ordering_seq"
 
                     mDataAdapter = New OleDb.OleDbDataAdapter(sqlstm, AccessOleConnection)

@@ -214,10 +214,10 @@ Partial Public Class clsconvert
             da.Fill(MeasLocsDS, "MeasLocs")
 
             If MeasLocsDS.Tables(0).Rows.Count > 0 Then
-                ' The test time goes in as an Access #date# literal built from the value's string
-                ' form. Machine number is the only bound parameter.
+                ' The test time goes in as an Access #date# literal, written month-first. Machine
+                ' number is the only bound parameter.
                 sqlSelect = "SELECT conv_ref_point_info.eu_db_site, conv_ref_point_info.eu_db_id, conv_ref_point_info.eu_type_code, conv_ref_point_info.belmemex_mloc_id, conv_ref_point_info.belmemex_as_sect_id, [Test Info].Temperature, [Test Info].Voltage, [Test Info].TestDateTime, [Test Info].Freq, [Test Info].[Tester ID], [Test Info].KeyVal, [Test Info].TestDateTime, TBL_DEMOD.SGL_SPEED_RPM, TBL_DEMOD.SGL_LOAD_VAR, TBL_DEMOD.SGL_MAX_LOAD_VAR, TBL_DEMOD.SGL_PER_FLA FROM ([" & mGlobal_sOrigDB & "].[Test Info] INNER JOIN conv_ref_point_info ON ([Test Info].MtrSection = conv_ref_point_info.wv_section) AND ([Test Info].[Test Type] = conv_ref_point_info.wv_test_type)) INNER JOIN [" & mGlobal_sOrigDB & "].TBL_DEMOD ON ([Test Info].KeyVal = TBL_DEMOD.TXT_KEY_VAL) AND ([Test Info].TestDateTime = TBL_DEMOD.DAT_DATE_TIME) AND ([Test Info].KeyVal = TBL_DEMOD.TXT_KEY_VAL) " &
-                               "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & MEventRow.Item("TestDateTime") & "#))  AND ((conv_ref_point_info.belmemex_as_sect_id)=" & MEventRow.Item("belmemex_as_sect_id") & "" &
+                               "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & CDate(MEventRow.Item("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#))  AND ((conv_ref_point_info.belmemex_as_sect_id)=" & MEventRow.Item("belmemex_as_sect_id") & "" &
                                ") AND ((conv_ref_point_info.point_type)='1') ORDER BY conv_ref_point_info.ordering_seq"
 
                 da = New OleDbDataAdapter(sqlSelect, AccessOleConnection)
@@ -294,7 +294,7 @@ Partial Public Class clsconvert
 
                 MEventDS = New DataSet
                 sqlSelect = "SELECT TBL_DEMOD.OLE_RAW_DATA, TBL_DEMOD.SGL_SAMP_FREQ, TBL_DEMOD.LNG_NUM_SAMP FROM [" & mGlobal_sOrigDB & "].[Test Info] INNER JOIN [" & mGlobal_sOrigDB & "].TBL_DEMOD ON ([Test Info].TestDateTime = TBL_DEMOD.DAT_DATE_TIME) AND ([Test Info].KeyVal = TBL_DEMOD.TXT_KEY_VAL) " &
-                         "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & MEventRow.Item("TestDateTime") & "#))"
+                         "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & CDate(MEventRow.Item("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#))"
 
                 da = New OleDbDataAdapter(sqlSelect, AccessOleConnection)
                 da.SelectCommand.Parameters.AddWithValue("@KeyVal", If(MachineNumber, ""))
