@@ -56,7 +56,7 @@ Public Class clsDiagnostic
 
             'Counts number of assets in the selected sites to use the count in building the progressbar
             If IsAllSites Then
-                sqlStmt = "SELECT COUNT(asset_uuid) AS AssetCount FROM asset"
+                sqlStmt = "SELECT COUNT(asset_uuid) AS AssetCount FROM asset_on_segment"
                 getData(_dbConn, sqlStmt, AssetCountDS)
             Else
                 sqlStmt = "SELECT COUNT(asset_uuid) AS AssetCount FROM asset_on_segment WHERE(segment_site = @siteCode)"
@@ -126,7 +126,7 @@ Public Class clsDiagnostic
     ''' <summary>
     ''' For each NaN reading that matches a recorded test event, this deletes the test's meas_event
     ''' and BelmeMex_spa_peak rows, then the test event itself, and logs it. The first exception
-    ''' returns False and skips the remaining readings for this asset. No transaction is used, so
+    ''' is passed on to the caller and skips the remaining readings for this asset. No transaction is used, so
     ''' deletions already made stay in place.
     ''' </summary>
     Private Function MeasNumDataCheck(ByRef dbConn As SqlConnection, dsMeventNumData As DataSet, AssetOrgSite As String, AssetUUID As String, AssetName As String) As Boolean
@@ -148,6 +148,8 @@ Public Class clsDiagnostic
             Dim MeasLocId As Integer 'holds the value of meas_loc_id to use in deleting mevent_num_data
             Dim GmtEvent As String 'holds the value of gmt_event for use in deleting mevent_num_data
             For Each drNumData As DataRow In mevent_num_dataRows
+                'a null reading holds no value to test
+                If IsDBNull(drNumData.Item("data_value")) Then Continue For
                 'get data values from the mevent_num_data dataset-set in the mevent_num_data dataset
                 DataValue = drNumData.Item("data_value")
                 MeasLocSite = drNumData.Item("meas_loc_site")
@@ -240,12 +242,12 @@ Public Class clsDiagnostic
             MeasNumDataCheck = True
         Catch ex As Exception
             MeasNumDataCheck = False
-
+            Throw
         End Try
     End Function
     ''' <summary>
-    ''' Fills DS into a table named ReturnData, which callers read as Tables(0). It returns False
-    ''' instead of throwing, and callers do not check the result.
+    ''' Fills DS into a table named ReturnData, which callers read as Tables(0). It passes any error
+    ''' on to the caller, and callers do not check the result.
     ''' </summary>
     Private Function getData(ByRef dbconn As SqlConnection, sqlStmt As String, ByRef DS As DataSet, ParamArray parameters() As SqlParameter) As Boolean
         'returns requested dataset based on passed sqlstmt
@@ -270,6 +272,7 @@ Public Class clsDiagnostic
             returnValue = True
         Catch ex As Exception
             returnValue = False
+            Throw
         End Try
         Return returnValue
     End Function
@@ -277,7 +280,7 @@ Public Class clsDiagnostic
     Private _siteCode As String
     Private _ifilenum As Short
     ''' <summary>
-    ''' Runs one parameterized statement on dbConn and returns False instead of throwing on failure.
+    ''' Runs one parameterized statement on dbConn and passes any failure on to the caller.
     ''' </summary>
     Private Function DeleteData(ByRef dbConn As SqlConnection, SQLStmt As String, ParamArray parameters() As SqlParameter) As Boolean
         Try
@@ -296,6 +299,7 @@ Public Class clsDiagnostic
             DeleteData = True
         Catch ex As Exception
             DeleteData = False
+            Throw
         End Try
     End Function
     ''' <summary>
