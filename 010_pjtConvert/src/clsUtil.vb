@@ -223,7 +223,7 @@ Public Class clsUtil
                     Dim emaxCalTable As DataSet
                     Dim tempstring As String
 
-                    Dim dBConnection As OleDb.OleDbConnection = New OleDb.OleDbConnection()
+                    Using dBConnection As OleDb.OleDbConnection = New OleDb.OleDbConnection()
                     ' The Jet 4.0 provider is available only to 32-bit processes.
                     dBConnection.ConnectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbPath_and_name
                     dBConnection.Open()
@@ -242,10 +242,11 @@ Public Class clsUtil
                         dbPath_and_name = selection_dialog.FileName
                         return_bool = True
                     Else
-                        MessageBox.Show(MultiLang.TranslateFormat("You are currently at Winvis version {0}{0}Please upgrade your database to version 5.09 before converting.", WinvisVersion, Chr(13)), _
+                        MessageBox.Show(MultiLang.TranslateFormat("You are currently at Winvis version {0}{1}Please upgrade your database to version 5.09 before converting.", WinvisVersion, Chr(13)), _
                                         MultiLang.Translate("Wrong WinVis Version"), MessageBoxButtons.OK, MessageBoxIcon.Information)
                         return_bool = False
                     End If
+                    End Using
                 End If
             End If
 
@@ -370,13 +371,15 @@ Public Class clsUtil
 
             getDatasyncDefaultDBFilePaths(default_mdf_path, default_ldf_path)
 
-            ' Copy results are not checked. A failed copy is only appended to tracking_string, and
-            ' the attach below is where the run then stops.
+            ' A failed copy throws, and the run stops before any existing database is detached. The
+            ' file rights are set where the file system has them; a failure there is only tracked.
             tracking_string += "Copying MDF - " & default_mdf_path & Environment.NewLine
-            CopyFileAndSetUsersGroupToFileAndFullControl(default_mdf_path, dest_mdf_path, tracking_string)
+            System.IO.File.Copy(default_mdf_path, dest_mdf_path, True)
+            SetUsersGroupToFileAndFullControl(dest_mdf_path, tracking_string)
 
             tracking_string += "Copying LDF - " & default_ldf_path & Environment.NewLine
-            CopyFileAndSetUsersGroupToFileAndFullControl(default_ldf_path, dest_ldf_path, tracking_string)
+            System.IO.File.Copy(default_ldf_path, dest_ldf_path, True)
+            SetUsersGroupToFileAndFullControl(dest_ldf_path, tracking_string)
 
 
             ' Returns False only when the check itself throws. Whether the name is in use comes
