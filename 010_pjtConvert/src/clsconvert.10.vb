@@ -130,14 +130,16 @@ Partial Public Class clsconvert
 
                     'If the test voltage is greater than 3.5kV rows use the appropriate HV technology
                     If MAxmyDataSet.Tables(0).Rows(0).Item("Voltage") > 3500 Or MAxmyDataSet.Tables(0).Rows(0).Item("Voltage") = 3500 Then
-                        If MAxmyDataSet.Tables(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                        If MEventRow.Item("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                             TechType = 4 ' GPRS
                         Else
                             TechType = 3 ' Leeds & Northup
                         End If
+                    Else
+                        TechType = 1 ' Miscellaneous
                     End If
-                ElseIf MAxmyDataSet.Tables(0).Rows(0).Item("Tester ID") Like "%HV" Then
-                    If MAxmyDataSet.Tables(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                ElseIf MAxmyDataSet.Tables(0).Rows(0).Item("Tester ID") Like "*HV" Then
+                    If MEventRow.Item("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                         TechType = 4 ' GPRS
                     Else
                         TechType = 3 ' Leeds & Northup

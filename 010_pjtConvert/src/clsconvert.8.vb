@@ -61,7 +61,7 @@ Partial Public Class clsconvert
                         "AND (conv_ref_point_info.belmemex_mloc_id = ref_BelmeMex_meas_loc.belmemex_mloc_id)) " &
                         "INNER JOIN [" & mGlobal_sOrigDB & "].[Test Info] ON conv_ref_mlocs.KeyVal = [Test Info].KeyVal " &
                         "WHERE (((conv_ref_point_info.point_type)='1') AND ((conv_ref_point_info.test_type_id)=2) " &
-                        "AND (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#)) " &
+                        "AND (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)) " &
                         "ORDER BY conv_ref_point_info.ordering_seq"
 
             Dim MeasLocsadapter As New OleDb.OleDbDataAdapter(strEvent, AccessOleConnection)
@@ -115,7 +115,7 @@ Partial Public Class clsconvert
                                "ON ([Test Info].[Test Type] = conv_ref_Sections.wv_test_type) AND ([Test Info].MtrSection = conv_ref_Sections.wv_section)) " &
                                "INNER JOIN [" & mGlobal_sOrigDB & "].[PiDa Testdata] ON ([Test Info].TestDateTime = [PiDa Testdata].TestDateTime) " &
                                "AND ([Test Info].KeyVal = [PiDa Testdata].KeyVal) WHERE ((([Test Info].KeyVal)=?) " &
-                               "AND (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#) " &
+                               "AND (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#) " &
                                "AND ((conv_ref_Sections.test_type_id)=2)) " &
                                "ORDER BY [PiDa Testdata].Point"
                 Else
@@ -124,7 +124,7 @@ Partial Public Class clsconvert
                                "ON ([Test Info].[Test Type] = conv_ref_Sections.wv_test_type) AND ([Test Info].MtrSection = conv_ref_Sections.wv_section)) " &
                                "INNER JOIN [" & mGlobal_sOrigDB & "].[PiDa Testdata] ON ([Test Info].TestDateTime = [PiDa Testdata].TestDateTime) " &
                                "AND ([Test Info].KeyVal = [PiDa Testdata].KeyVal) WHERE ((([Test Info].KeyVal)=?) " &
-                               "AND (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#) " &
+                               "AND (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#) " &
                                "AND ((conv_ref_Sections.test_type_id)=2)) " &
                                "ORDER BY [PiDa Testdata].Point"
                 End If
@@ -165,7 +165,7 @@ Partial Public Class clsconvert
                         " (conv_ref_mlocs.section_id = ref_belmemex_meas_loc.belmemex_as_sect_id) AND" &
                         " (conv_ref_mlocs.belmemex_mloc_id = ref_belmemex_meas_loc.belmemex_mloc_id)" &
                         " WHERE ((([Test Info].KeyVal)=?) AND" &
-                        " (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#)" &
+                        " (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)" &
                         " AND ((conv_ref_point_info.point_type)='1') AND" &
                         " ((conv_ref_mlocs.AssetId)=?))" &
                         " ORDER BY ref_belmemex_meas_loc.belmemex_ml_name"
@@ -194,16 +194,18 @@ Partial Public Class clsconvert
                 'Determine the tech type for this entry
                 If IsDBNull(myDataSet.Tables(0).Rows(0).Item("Tester ID")) Then
                     ' 3500 V or more counts as high voltage. Below that, with no Tester ID,
-                    ' iTestTech stays 0.
+                    ' it is low voltage.
                     If myDataSet.Tables(0).Rows(0).Item("Voltage") > 3500 Or myDataSet.Tables(0).Rows(0).Item("Voltage") = 3500 Then
-                        If myDataSet.Tables(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then ' digital hv
+                        If MEventRow("TestDateTime") > #11/30/2001 11:59:59 PM# Then ' digital hv
                             iTestTech = 4
                         Else
                             iTestTech = 3 'unknown hv
                         End If
+                    Else
+                        iTestTech = 1 'lv
                     End If
-                ElseIf myDataSet.Tables(0).Rows(0).Item("Tester ID") Like "%HV" Then
-                    If myDataSet.Tables(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then ' digital hv
+                ElseIf myDataSet.Tables(0).Rows(0).Item("Tester ID") Like "*HV" Then
+                    If MEventRow("TestDateTime") > #11/30/2001 11:59:59 PM# Then ' digital hv
                         iTestTech = 4
                     Else
                         iTestTech = 3 'unknown hv
