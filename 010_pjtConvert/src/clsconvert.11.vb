@@ -3,6 +3,7 @@ Option Explicit On
 
 Imports System.Data.SqlClient
 Imports System.Data.OleDb
+Imports System.Globalization
 
 Partial Public Class clsconvert
     ''' <summary>
@@ -96,6 +97,8 @@ Partial Public Class clsconvert
                     "[Test Info].Res13, " &
                     "[Test Info].Res23, " &
                     "[Test Info].[Tester ID]," &
+                    "[Test Info].Voltage," &
+                    "[Test Info].TestDateTime," &
                     "[Test Info].Increment," &
                               "[Test Info].AvInductance, " &
                               "[Test Info].DeviationFactor," &
@@ -119,7 +122,7 @@ Partial Public Class clsconvert
                                    "(conv_ref_mlocs.section_id = conv_ref_point_info.belmemex_as_sect_id) AND " &
                                    "(conv_ref_mlocs.belmemex_mloc_id = conv_ref_point_info.belmemex_mloc_id) " &
                    "WHERE ((([Test Info].KeyVal)=?) AND " &
-                        "(([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#) AND " &
+                        "(([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "#) AND " &
                         "((conv_ref_point_info.point_type)='1'))"
 
                 ' The machine number goes in as a parameter, and Nothing is replaced by an empty
@@ -133,15 +136,15 @@ Partial Public Class clsconvert
                 ' them. An empty result throws here, and the function returns False.
                 If IsDBNull(MeasEventData.Tables(0).Rows(0).Item("Tester ID")) Then
                     If MeasEventData.Tables(0).Rows(0).Item("Voltage") > 3500 Or MeasEventData.Tables(0).Rows(0).Item("Voltage") = 3500 Then
-                        If MeasEventData.Tables(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                        If MeasEventData.Tables(0).Rows(0).Item("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                             TmpTechnique = 4
                         Else
                             TmpTechnique = 3
                         End If
                     End If
                 Else
-                    If MeasEventData.Tables(0).Rows(0).Item("Tester ID") Like "%HV" Then
-                        If MeasEventData.Tables(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                    If MeasEventData.Tables(0).Rows(0).Item("Tester ID") Like "*HV" Then
+                        If MeasEventData.Tables(0).Rows(0).Item("TestDateTime") > #11/30/2001 11:59:59 PM# Then
                             TmpTechnique = 4
                         Else
                             TmpTechnique = 3
@@ -163,7 +166,7 @@ Partial Public Class clsconvert
                 Dim mevds As New DataSet()
                 mevdm.Fill(mevds, "InsMeasEvent")
 
-                TmpTechnique = 1
+                If TmpTechnique = 0 Then TmpTechnique = 1
 
                 ' Same empty-schema load as above, for the numeric reading rows.
                 mSQLStr = "select * from mevent_num_data where 0 = 1"
@@ -207,7 +210,7 @@ Partial Public Class clsconvert
                                     "([Test Info].KeyVal = [Diagnostic Data].KeyVal) " & _
                         "WHERE ((([Test Info].[Test Type])=" & "" & MEventRow("test_type_id") & ") AND " & _
                                "(([Diagnostic Data].KeyVal)=?) AND " & _
-                               "(([Diagnostic Data].TestDateTime)=#" & MEventRow("TestDateTime") & "#))" & _
+                               "(([Diagnostic Data].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "#))" & _
                                 " order by degree"
 
                 ' Same parameter handling as above. The degree ordering fixes which row counts as
@@ -344,7 +347,7 @@ Partial Public Class clsconvert
                                                                 "([Test Info].KeyVal = [Diagnostic Data].KeyVal) " & _
                                                     "WHERE ((([Test Info].[Test Type])=" & "" & MEventRow("test_type_id") & ") AND " & _
                                                            "(([Diagnostic Data].KeyVal)=?) AND " & _
-                                                           "(([Diagnostic Data].TestDateTime)=#" & MEventRow("TestDateTime") & "#))"
+                                                           "(([Diagnostic Data].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "#))"
 
                                             MeasLocsDataAdp = New OleDbDataAdapter(sSql, AccessOleConnection)
                                             MeasLocsDataAdp.SelectCommand.Parameters.AddWithValue("?", If(MachineNumber, ""))
@@ -443,9 +446,9 @@ Partial Public Class clsconvert
 
                             End If
                         Else
-                            ' AvInductance here holds whatever the recompute branch set earlier in
-                            ' this loop, or 0 if that branch has not run yet. The result depends
-                            ' on the order in which point rows came back.
+                            ' AvInductance is recomputed here from the inductance samples in
+                            ' DynData, so the stored value does not depend on the order in which
+                            ' point rows came back.
                             If text_data_label = "AvInductance" And IsDBNull(datadr(text_data_label)) Then
 
                                 MeasEventDr = mevds.Tables(0).NewRow
@@ -473,6 +476,14 @@ Partial Public Class clsconvert
                                     NumDataDr("lc_status") = 1
                                     NumDataDr("data_value") = 2
                                 Else
+                                    iRowCount = DynData.Tables(0).Rows.Count
+                                    ReDim IndRic(iRowCount, 2)
+                                    For i = 0 To iRowCount - 1
+                                        IndRic(i, 0) = DynData.Tables(0).Rows(i)("Ind12")
+                                        IndRic(i, 1) = DynData.Tables(0).Rows(i)("Ind13")
+                                        IndRic(i, 2) = DynData.Tables(0).Rows(i)("Ind23")
+                                    Next i
+                                    CalcStdDev(IndRic, AvInductance, LIR, 3, 3)
                                     NumDataDr("lc_status") = 0
                                     NumDataDr("data_value") = AvInductance
                                 End If
@@ -527,7 +538,7 @@ Partial Public Class clsconvert
                                     "([Test Info].KeyVal = [Diagnostic Data].KeyVal) " & _
                         "WHERE ((([Test Info].[Test Type])=" & "" & MEventRow("test_type_id") & ") AND " & _
                                "(([Diagnostic Data].KeyVal)=?) AND " & _
-                               "(([Diagnostic Data].TestDateTime)=#" & MEventRow("TestDateTime") & "#))" & _
+                               "(([Diagnostic Data].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "#))" & _
                                 " order by degree"
 
 
