@@ -86,7 +86,7 @@ Partial Public Class clsconvert
            ' Left drops the trailing ", " left by the loop. The reading columns come out in
            ' ordering_seq order, matching the location rows read next.
            Strsql = Left(Strsql, Len(Strsql) - 2) & " from [" & mGlobal.mGlobal_sOrigDB & "].TBL_ECCENTRICITY WHERE TXT_KEY_VAL =?" & _
-             " AND DAT_DATE_TIME=#" & MEventRow.Item("TestDateTime") & "#"
+             " AND DAT_DATE_TIME=#" & CDate(MEventRow.Item("TestDateTime")).ToString("MM\/dd\/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
 
            ScalarDS = New DataSet
            MEventsAdaptor = New OleDb.OleDbDataAdapter(Strsql, AccessOleConnection)
@@ -193,7 +193,7 @@ Partial Public Class clsconvert
          "TBL_ECCENTRICITY.INT_NUM_SAMP " & _
          "FROM [" & mGlobal.mGlobal_sOrigDB & "].[Test Info] INNER JOIN [" & mGlobal.mGlobal_sOrigDB & "].TBL_ECCENTRICITY " & _
          "ON ([Test Info].TestDateTime = TBL_ECCENTRICITY.DAT_DATE_TIME) AND ([Test Info].KeyVal = TBL_ECCENTRICITY.TXT_KEY_VAL) " & _
-         "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & MEventRow.Item("TestDateTime") & "#))"
+         "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & CDate(MEventRow.Item("TestDateTime")).ToString("MM\/dd\/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#))"
 
        MEventsAdaptor = New OleDb.OleDbDataAdapter(Strsql, AccessOleConnection)
        MEventsAdaptor.SelectCommand.Parameters.AddWithValue("@KeyVal", If(MachineNumber, String.Empty))
@@ -207,7 +207,7 @@ Partial Public Class clsconvert
          "WHERE (((conv_ref_mlocs.section_id)=" & MEventRow.Item("belmemex_as_sect_id") & ") AND ((conv_ref_point_info.test_type_id)=11) " & _
          "AND ((conv_ref_point_info.point_type)='3'))"
        'add other if raw
-       If dynds.Tables(0).Rows(0).Item("ole_raw_data").length = 98304 Then
+       If dynds.Tables(0).Rows.Count > 0 AndAlso Not IsDBNull(dynds.Tables(0).Rows(0).Item("ole_raw_data")) AndAlso dynds.Tables(0).Rows(0).Item("ole_raw_data").length = 98304 Then
            MEventsAdaptor = New OleDb.OleDbDataAdapter(Strsql, AccessOleConnection)
 
            MEventsAdaptor.Fill(MeasEventDS, "MeasLocs")
