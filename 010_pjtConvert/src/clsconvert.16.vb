@@ -84,7 +84,7 @@ Partial Public Class clsconvert
 				"([Test Info].KeyVal = [Bartest Data].KeyVal)) ON (conv_ref_point_info.wv_test_type = conv_ref_Sections.wv_test_type) AND " & _
 				"(conv_ref_point_info.wv_section = conv_ref_Sections.wv_section)) INNER JOIN ref_belmemex_meas_loc ON (conv_ref_point_info.belmemex_as_sect_id = " & _
 				"ref_belmemex_meas_loc.belmemex_as_sect_id) AND (conv_ref_point_info.belmemex_mloc_id = ref_belmemex_meas_loc.belmemex_mloc_id) WHERE " & _
-				"((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#)  " & _
+				"((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)  " & _
 				"AND ((conv_ref_point_info.point_type)='3') AND " & _
 				"((conv_ref_Sections.test_type_id)=1) and ((ref_belmemex_meas_loc.ml_type_code)=192)) ORDER BY [Bartest Data].Point"
 			' The query above embeds TestDateTime as an Access # literal, so it has to match [Test
@@ -172,7 +172,7 @@ Partial Public Class clsconvert
 				SPRawDataDataRow.Item("x_eu_db_id") = 0
 				SPRawDataDataRow.Item("x_eu_type_code") = 30 '  Time wave form ' added 5/14/2000
 
-				byteArray = CType(raw_data(0), Byte())
+				byteArray = CType(raw_data(i), Byte())
 				SPRawDataDataRow.Item("raw_data") = byteArray
 
 				SPRawDataDataRow.Item("gmt_last_updated") = cGMTNow
@@ -206,7 +206,7 @@ Partial Public Class clsconvert
 								   "INNER JOIN ref_belmemex_meas_loc ON " & _
 																"(conv_ref_point_info.belmemex_as_sect_id = ref_belmemex_meas_loc.belmemex_as_sect_id) AND " & _
 															  "(conv_ref_point_info.belmemex_mloc_id = ref_belmemex_meas_loc.belmemex_mloc_id) " & _
-					   "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & MEventRow("TestDateTime") & "#)  AND " & _
+					   "WHERE ((([Test Info].KeyVal)=?) AND (([Test Info].TestDateTime)=#" & CDate(MEventRow("TestDateTime")).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)  AND " & _
 												  "((conv_ref_point_info.point_type)='3') AND " & _
 												"((conv_ref_Sections.test_type_id)=1) and ((ref_belmemex_meas_loc.ml_type_code)=60)) " & _
 					 "ORDER BY [Bartest Data].Point"
@@ -254,7 +254,7 @@ Partial Public Class clsconvert
 				SPRawDataDataRow.Item("x_eu_db_id") = 0
 				SPRawDataDataRow.Item("x_eu_type_code") = 30 '  Time wave form ' added 5/14/2000
 
-				byteArray = CType(raw_data(0), Byte())
+				byteArray = CType(raw_data(i), Byte())
 				SPRawDataDataRow.Item("raw_data") = byteArray
 
 				SPRawDataDataRow.Item("gmt_last_updated") = cGMTNow
