@@ -181,8 +181,8 @@ Partial Public Class clsconvert
                         Call InsertException(MeasRow, MeasLocDataSet.Tables(0).Rows(cnt),
                             ExDataSet, TstTypeCode, TecCode, AccessOleConnection, GMTEvent,
                             ConvDateTime, AssetOrgSite, AssetUUId,
-                            2, CStr(MeasRow("Meas_Loc_Site")),
-                            CInt(MeasRow("Meas_Loc_Id")), InDataSet, ifilenum,
+                            2, CStr(MeasLocDataSet.Tables(0).Rows(cnt)("Meas_Loc_Site")),
+                            CInt(MeasLocDataSet.Tables(0).Rows(cnt)("Meas_Loc_Id")), InDataSet, ifilenum,
                             CShort(MEventRow("belmemex_as_sect_id")))
                     ElseIf (MeasRow(1) < 0) Or ((MeasRow(0) = "D") And (MeasRow(1) = 9999999)) Or
                             (((MeasRow(0) = "II") Or (MeasRow(0) = "RI")) And
