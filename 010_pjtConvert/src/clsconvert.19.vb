@@ -124,14 +124,14 @@ Partial Public Class clsconvert
                     If IsDBNull(Rsds5am2.Tables.Item(0).Rows(0).Item("Tester ID")) Then
                         '                If no tester defined
                         If Rsds5am2.Tables.Item(0).Rows(0).Item("Voltage") >= 3500 Then
-                            If Rsds5am2.Tables.Item(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                            If CDate(MEventRow("TestDateTime")) >= #12/1/2001# Then
                                 TechId = 4
                             Else
                                 TechId = 3
                             End If
                         End If
                     ElseIf Rsds5am2.Tables.Item(0).Rows(0).Item("Tester ID") Like "*HV" Then
-                        If Rsds5am2.Tables.Item(0).Rows(0).Item("TestDateTime") > "11/31/2001 11:59:99 PM" Then
+                        If CDate(MEventRow("TestDateTime")) >= #12/1/2001# Then
                             TechId = 4
                         Else
                             TechId = 3
