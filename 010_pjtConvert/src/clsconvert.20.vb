@@ -104,7 +104,8 @@ Partial Public Class clsconvert
 
             ' Throws if the joined query returned no rows, which sends the whole test to the log.
             sinterval = sspdmaDataset.Tables(0).Rows(0).Item("StepVIncrement")
-            ReDim dataarray(NumberOfPoints - 1)
+            ' One slot more than there are points, as Raw2Base64 encodes all slots but the last.
+            ReDim dataarray(NumberOfPoints)
 
             For ipoint = 0 To NumberOfPoints - 1
                 'sOffset is (first point)
@@ -200,7 +201,7 @@ Partial Public Class clsconvert
             BckgRowSP.Item("eu_db_id") = 0
             BckgRowSP.Item("eu_type_code") = 358
             BckgRowSP.Item("off_units") = 5
-            BckgRowSP.Item("max_units") = iinterval_prev
+            BckgRowSP.Item("max_units") = ipoint_prev
             ' Samples are taken every 5 interval units, matching off_units. For example, a highest
             ' Interval of 60 gives 12 samples.
             BckgRowSP.Item("number_of_samples") = ipoint_prev / 5
@@ -239,11 +240,11 @@ Partial Public Class clsconvert
             mCmd = New System.Data.OleDb.OleDbDataAdapter(sSQL, AccessOleConnection)
             mCmd.SelectCommand.Parameters.AddWithValue("?", MEventRow("belmemex_as_sect_id"))
             mCmd.Fill(smeasdataset, "MeasLocs")
-            NumberOfPoints = 1
+            NumberOfPoints = 0
             Dim iRow As Integer = 0
             ' Rows are now ascending, so iinterval_prev ends as the largest Point value.
-            ' NumberOfPoints starts at 1 and adds one per full block of 12. For example, 48 rows
-            ' give 5, and 50 rows also give 5, because the trailing partial block is not counted.
+            ' NumberOfPoints starts at 0 and adds one per full block of 12. For example, 48 rows
+            ' give 4, and 50 rows also give 4, because the trailing partial block is not counted.
             For iRow = 0 To sspdmaDataset.Tables(0).Rows.Count - 1 Step 12
                 iinterval_prev = sspdmaDataset.Tables(0).Rows(iRow).Item("Point")
                 If Not iRow > (sspdmaDataset.Tables(0).Rows.Count - 12) Then NumberOfPoints = NumberOfPoints + 1
