@@ -128,6 +128,7 @@ Partial Public Class clsconvert
             OvrRangeAdapter = New OleDbDataAdapter(strSelect, AccessOleConnection)
             OvrRangeAdapter.Fill(dsOverrange, "OverRange")
 
+            Dim ovrId As Object = dsOverrange.Tables(0).Rows(0)("belmemex_mloc_ovr_id")
             Dim mne As DataRow
             ' NewRow only builds the row, and Rows.Add attaches it. Nothing is written to the
             ' database here; the caller's datasets hold the pending rows.
@@ -157,7 +158,7 @@ Partial Public Class clsconvert
             DataRow("eu_type_code") = MeasEventDataRow("eu_type_code")
             ' Out-of-range events use status 2, while InsertException writes status 1.
             DataRow("lc_status") = 2		' all parameters have status = 2
-            DataRow("data_value") = dsOverrange.Tables(0).Rows(0)("belmemex_mloc_ovr_id")
+            DataRow("data_value") = ovrId
             DataRow("gmt_last_updated") = strTime
             DataRow("last_upd_db_site") = mGlobal_iSiteCode
             DataRow("last_upd_db_id") = mGlobal_iDbId
@@ -165,6 +166,7 @@ Partial Public Class clsconvert
             DataRow("lc_belmemex_class_type_id") = iTechClass
             DataRow("lc_belmemex_tech_type_id") = iTechType
             dsInsMeasEventData.Tables(0).Rows.Add(DataRow)
+            InsertOverrange = True
         Catch ex As Exception
             ' ifilenum must already be open for output. Errors are only logged here, and any rows
             ' added before the failure stay in the caller's datasets.
@@ -213,9 +215,9 @@ Partial Public Class clsconvert
                 Dim DataRow As DataRow
 
                 DataRow = dsInsMeasEventData.Tables(0).NewRow
-                ' Meas_Loc_Site comes from MeasLocsRow, while Meas_Loc_Id comes from the looked-up
+                ' Meas_Loc_Site and Meas_Loc_Id both come from the looked-up
                 ' location.
-                DataRow("Meas_Loc_Site") = MeasLocsRow("Meas_Loc_Site")
+                DataRow("Meas_Loc_Site") = dsMeasLoc.Tables(0).Rows(0)("Meas_Loc_Site")
                 DataRow("Meas_Loc_Id") = dsMeasLoc.Tables(0).Rows(0)("Meas_Loc_Id")
                 DataRow("gmt_event") = strMeasEventTime
                 DataRow("eu_db_site") = MeasEventDataRow("eu_db_site")
@@ -268,6 +270,7 @@ Partial Public Class clsconvert
                 DataRow("lc_belmemex_tech_type_id") = iTechType
                 dsInsMeasEventData.Tables(0).Rows.Add(DataRow)
             End If
+            InsertException = True
         Catch ex As Exception
             ' AssetOrgSite and AssetUUId are used only in this log line, to identify the asset.
             PrintLine(ifilenum, Now() & vbCrLf & "Error Occurred In Function InsertException: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf & "AssetOrgSite: " & AssetOrgSite & " AssetUUId:" & AssetUUId & vbCrLf)
