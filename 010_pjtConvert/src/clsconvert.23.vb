@@ -50,7 +50,7 @@ Partial Public Class clsconvert
 				dsInsMeasEvent.Tables(0).Rows.Add(MeasEventFakeRow)
 
 				Dim MeasEventDataFakeRow As DataRow = dsInsMeasEventData.Tables(0).NewRow
-				MeasEventDataFakeRow.Item("Meas_Loc_Site") = MeasLocsRow.Item("Meas_Loc_Site")
+				MeasEventDataFakeRow.Item("Meas_Loc_Site") = dsAv.Tables(0).Rows(0).Item("Meas_Loc_Site")
 				MeasEventDataFakeRow.Item("Meas_Loc_Id") = dsAv.Tables(0).Rows(0).Item("Meas_Loc_Id")
 				MeasEventDataFakeRow.Item("gmt_event") = strMeasEventTime
 				MeasEventDataFakeRow.Item("eu_db_site") = MeasEventDataRow.Item("eu_db_site")
@@ -102,6 +102,7 @@ Partial Public Class clsconvert
 
 				dsInsMeasEventData.Tables(0).Rows.Add(MeasEventDataFakeRow)
 			End If
+			Return True
 		Catch ex As Exception
 			' Errors are logged and swallowed, never rethrown. ifilenum must name a file already
 			' opened with FileOpen. Err reflects the exception caught here.
