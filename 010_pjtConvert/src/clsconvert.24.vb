@@ -344,6 +344,7 @@ Partial Public Class clsconvert
                         ' codes. For example, 3 gives 2, 100, 1. For 0 the result depends on
                         ' voltage: above 600 gives 2, 100, 0, otherwise 1, 1, 0. Any other value
                         ' keeps the codes from the previous time, or 0.
+                        If Not IsDBNull(TSValuesDs.Tables(0).Rows(0).Item(rowCount)) Then
                         Select Case TSValuesDs.Tables(0).Rows(0).Item(rowCount)
                             Case 1
                                 TSValueANCondCode = 1
@@ -380,6 +381,7 @@ Partial Public Class clsconvert
                                     TSValueResidualCondCode = 0
                                 End If
                         End Select
+                        End If
 
                         ' Index 0 writes the A-N code to the first ts_id, 1 the B-N code to the
                         ' second, and 2 the residual code to the third.
@@ -436,11 +438,11 @@ Partial Public Class clsconvert
                                     Else 'Make a Proportional Trigger Fact Value
                                         Dim nan As Object
 
-                                        nan = CDec(Math.Round(TSValuesDs.Tables(0).Rows(0).Item("'TriggerFactor'") / FlaDs.Tables(0).Rows(0).Item("FLA"), 1))
+                                        nan = CDec(Math.Round(TSValuesDs.Tables(0).Rows(0).Item(rowCount) / FlaDs.Tables(0).Rows(0).Item("FLA"), 1))
                                         If nan = 0.5 Then
                                             TSValuesDs.Tables(0).Rows(0).Item(rowCount) = nan
                                         Else
-                                            nan = Math.Round(TSValuesDs.Tables(0).Rows(0).Item("'TriggerFactor'") / FlaDs.Tables(0).Rows(0).Item("FLA"))
+                                            nan = Math.Round(TSValuesDs.Tables(0).Rows(0).Item(rowCount) / FlaDs.Tables(0).Rows(0).Item("FLA"))
                                             If nan = 1 Or nan = 2 Or nan = 3 Or nan = 4 Or nan = 5 Then
                                                 TSValuesDs.Tables(0).Rows(0).Item(rowCount) = nan
                                             Else
