@@ -230,6 +230,8 @@ Partial Public Class clsconvert
 
                 If Not IsDBNull(drUser("fullname")) Then
                     sFullName = DecryptField(drUser("fullname"))
+                Else
+                    sFullName = ""
                 End If
 
                 ' check if the user already exists in belmemex_agent
