@@ -235,7 +235,7 @@ Namespace belmemex.assetmanager
             Dim nptag As NamePlateTag = sender.tag
             Dim rowData As DataRow = nptag.row
             Dim fieldName As String = nptag.field
-            Dim preValue As String = rowData(fieldName)
+            Dim preValue As String = rowData(fieldName).ToString()
             Dim text_val As String = sender.text
 
             If _util.isNumeric(text_val) Then
@@ -278,7 +278,7 @@ Namespace belmemex.assetmanager
             Dim nptag As NamePlateTag = sender.tag
             Dim rowData As DataRow = nptag.row
             Dim fieldName As String = nptag.field
-            Dim preValue As String = rowData(fieldName)
+            Dim preValue As String = rowData(fieldName).ToString()
             Dim text_val As String = sender.text
 
             Try
@@ -434,12 +434,12 @@ Namespace belmemex.assetmanager
                     _dataChanged = True
                 ElseIf _util.isNumeric(sender.Text) Then
                     Dim double_val As Double = Global.belmemex.util.MultiLang.ParseNumberToInvariantCulture(text_val)
-                    ' An out-of-range number never reaches the row. The box shows the parsed
-                    ' number, and _dataChanged stays as it was.
+                    ' An out-of-range number never reaches the row. The box shows the stored
+                    ' value again, and _dataChanged stays as it was.
                     If double_val < rowData.Item("min_value") Then
-                        sender.text = double_val
+                        sender.text = tmpVal
                     ElseIf double_val > rowData.Item("max_value") Then
-                        sender.text = double_val
+                        sender.text = tmpVal
 
                     Else
                         rowData.Item(fieldName) = double_val
