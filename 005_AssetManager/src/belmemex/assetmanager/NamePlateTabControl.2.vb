@@ -97,8 +97,8 @@ Partial Public Class NamePlateTabControl
                                     dValue = dValue / 10
                                 Loop
                             Else
-                                ' Zero times ten stays zero, so the loop below would never end.
-                                If dValue <> 0 Then
+                                ' Zero or less times ten never reaches the minimum; the loop would never end.
+                                If dValue > 0 Then
                                     ' With min 10, 0.3 becomes 3 and then 30.
                                     Do While dValue < row("min_value")
                                         dValue = dValue * 10
@@ -246,7 +246,7 @@ Partial Public Class NamePlateTabControl
                                     dValue = dValue / 10
                                 Loop
                             Else
-                                If dValue <> 0 Then
+                                If dValue > 0 Then
                                     Do While dValue < row("min_value")
                                         dValue = dValue * 10
                                     Loop
