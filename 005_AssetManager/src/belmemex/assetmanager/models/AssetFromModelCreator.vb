@@ -82,7 +82,7 @@ Public Class AssetFromModelCreator
 
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "error adding to EAC task queue")
         End Try
 
 
@@ -93,7 +93,7 @@ Public Class AssetFromModelCreator
             Dim iface As New bodInterface("syncTaskOnly", "9.0", "1.0", _refs.UI.activeSelection.Agent.agent_uuid, "", eac_uuid, "", "", "", """message"" : ""sync status""", False)
             _refs.AzureBus.SendMessage(iface.getJsonString())
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "error sending bus sync task message")
         End Try
 
     End Sub
