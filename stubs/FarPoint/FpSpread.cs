@@ -102,8 +102,17 @@ namespace FarPoint.Win.Spread
         internal void SheetChanged(SheetView sheet)
         {
             if (initializing || sheet != ActiveSheet) return;
+            if (InvokeRequired) { LayoutOnOwnThread(); return; }
             UpdateScrollBars();
             Invalidate();
+        }
+        // A sheet changed on another thread (the test history fills its columns from several at once): the scroll bars
+        // and the drawing are redone once on the control's own thread, as a window may only be changed there.
+        private int layoutPosted;
+        private void LayoutOnOwnThread()
+        {
+            if (System.Threading.Interlocked.Exchange(ref layoutPosted, 1) == 1) return;
+            BeginInvoke((Action)(() => { layoutPosted = 0; UpdateScrollBars(); Invalidate(); }));
         }
 
         // ---- settings the callers set ----
