@@ -57,12 +57,16 @@ Partial Public Class clsconvert
 
                 If Not IsDBNull(foundrow("notes")) Then
                     uNotes = CStr(Trim(foundrow("notes")))
+                Else
+                    uNotes = ""
                 End If
 
                 ' Any positive legacy test type maps to note type 1, unless the subject overrides
                 ' it below.
                 If foundrow("test type") > 0 Then
                     testType = 1
+                Else
+                    testType = 0
                 End If
 
                 ' Condition-code and warning-level notes become system notes (types 8 and 7). They
@@ -114,11 +118,11 @@ Partial Public Class clsconvert
                 uNotes = Replace(uNotes, "'", Chr(180))
 
                 Dim siteCode As String = "" & mGlobal_iSiteCode
-                ' IIf evaluates both branches, so every note's user needs a matching agent row,
-                ' system notes included. Otherwise drFound is Nothing and the function ends in the
+                ' Only an ordinary note's user needs a matching agent row. Otherwise drFound is
+                ' Nothing and the function ends in the
                 ' Catch.
-                Dim byAgentSite As String = "" & IIf(bIsSystemNote, "000003F0066FD34F", drFound("org_agent_site"))
-                Dim byAgentUuid As String = "" & IIf(bIsSystemNote, 0, drFound("agent_uuid").ToString)
+                Dim byAgentSite As String = "" & If(bIsSystemNote, "000003F0066FD34F", drFound("org_agent_site"))
+                Dim byAgentUuid As String = "" & If(bIsSystemNote, "0", drFound("agent_uuid").ToString)
                 Dim noteDate As String = "" & foundrow("Date")
 
                 cmdInsertUser = "Insert into notes (asset_org_site, asset_uuid, note_site, note_id, by_agent_site, by_agent_uuid, note_type_id, gmt_note, gmt_event, subject, note_text, gmt_stored, belmemex_as_sect_id, gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code) values (@asset_org_site, @asset_uuid, @note_site, @note_id, @by_agent_site, @by_agent_uuid, @note_type_id, @gmt_note, @gmt_event, @subject, @note_text, @gmt_stored, @belmemex_as_sect_id, @gmt_last_updated, @last_upd_db_site, @last_upd_db_id, 1)" & vbCrLf
