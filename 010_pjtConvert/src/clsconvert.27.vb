@@ -93,10 +93,10 @@ Partial Public Class clsconvert
             ' Each even column (peak frequency) is paired with the next odd one (peak level), and
             ' band 1 is saved on its own before bands 2 to 10.
             For iCounter = 0 To 1
-                ' A zero peak frequency ends this test, so later bands are not read even if they
+                ' A zero or null peak frequency ends this test, so later bands are not read even if they
                 ' hold values. If no TBL_DEMOD row matched, Rows(0) throws, the error is logged
                 ' and False is returned.
-                If ds2.Tables(0).Rows(0).Item(iCounter) <> 0 Then
+                If Not IsDBNull(ds2.Tables(0).Rows(0).Item(iCounter)) AndAlso ds2.Tables(0).Rows(0).Item(iCounter) <> 0 Then
                     dr = dsAssets.Tables(0).NewRow
                     dr("alarm_db_site") = "000003F0066FD34F"
                     dr("alarm_db_id") = 0
@@ -135,7 +135,7 @@ Partial Public Class clsconvert
             ' This loop also steps by two: columns 2, 4 ... 18 give bands 2 to 10, with their
             ' levels in columns 3 to 19.
             For iCounter = 2 To 19
-                If ds2.Tables(0).Rows(0).Item(iCounter) <> 0 Then
+                If Not IsDBNull(ds2.Tables(0).Rows(0).Item(iCounter)) AndAlso ds2.Tables(0).Rows(0).Item(iCounter) <> 0 Then
                     dr = dsAssets.Tables(0).NewRow
                     dr("alarm_db_site") = "000003F0066FD34F"
                     dr("alarm_db_id") = 0
@@ -415,7 +415,9 @@ closeout:
                         sIns = "Update asset set lc_active_session_id = @p0 where asset_org_site = @p1 and UUID = @p2"
                         ExecuteBoundNonQuery(sIns, sessionId, mGlobal.mGlobal_iSiteCode, sAssetUuid)
 
-                        ' Condition codes 0 to 4 map to ranks -1, 0, 1, 5 and 10.
+                        ' Condition codes 0 to 4 map to ranks -1, 0, 1, 5 and 10; any other code keeps
+                        ' rank 0, as in getMotors.
+                        iConditionCode = 0
                         Select Case r.Item("CondCode")
                             Case 0
                                 iConditionCode = -1
@@ -436,6 +438,7 @@ closeout:
 
                 Next
             End If
+            getLooseMotors = True
 
         Catch ex As Exception
             ' One Try covers the whole loop, so an error on one motor also stops the motors after
