@@ -144,7 +144,7 @@ Partial Public Class clsconvert
 
       Catch ex As Exception
          ' A missing table counts as success, so this can be called before every re-create.
-         If Err.Number = -2147217865 Then  'Invalid Object Name
+         If Err.Number = -2147217865 OrElse (TypeOf ex Is SqlException AndAlso DirectCast(ex, SqlException).Number = 208) Then  'Invalid Object Name
             DropTable = True
          Else
             DropTable = False
