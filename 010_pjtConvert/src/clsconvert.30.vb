@@ -30,8 +30,8 @@ Partial Public Class clsconvert
             Dim UnassignedIdx, ReconGoodIdx, ReconObserveIdx, ReconCautionIdx, ReconSevereIdx As Integer
             Dim WinningIdx As Integer = -2
 
-            ' IndexOf is case-sensitive. A keyword at index 0 fails every > 0 test below and
-            ' counts as absent.
+            ' IndexOf is case-sensitive. A keyword at index 0 passes every >= 0 test below and
+            ' counts as present.
             UnassignedIdx = msg.IndexOf("Un-Assigned")
             ReconGoodIdx = msg.IndexOf("Good")
             ReconObserveIdx = msg.IndexOf("Observe")
@@ -39,20 +39,20 @@ Partial Public Class clsconvert
             ReconSevereIdx = msg.IndexOf("Severe")
 
             'Bad way here to find out the max of idx
-            If UnassignedIdx > 0 Then
-                If ReconGoodIdx > 0 Then
+            If UnassignedIdx >= 0 Then
+                If ReconGoodIdx >= 0 Then
                     If UnassignedIdx > ReconGoodIdx Then
                         WinningIdx = -1
                     Else
                         WinningIdx = 0
                     End If
-                ElseIf ReconObserveIdx > 0 Then
+                ElseIf ReconObserveIdx >= 0 Then
                     If UnassignedIdx > ReconObserveIdx Then
                         WinningIdx = -1
                     Else
                         WinningIdx = 1
                     End If
-                ElseIf ReconCautionIdx > 0 Then
+                ElseIf ReconCautionIdx >= 0 Then
                     If UnassignedIdx > ReconCautionIdx Then
                         WinningIdx = -1
                     Else
@@ -65,14 +65,14 @@ Partial Public Class clsconvert
                         WinningIdx = 10
                     End If
                 End If
-            ElseIf ReconGoodIdx > 0 Then
-                If ReconObserveIdx > 0 Then
+            ElseIf ReconGoodIdx >= 0 Then
+                If ReconObserveIdx >= 0 Then
                     If ReconGoodIdx > ReconObserveIdx Then
                         WinningIdx = 0
                     Else
                         WinningIdx = 1
                     End If
-                ElseIf ReconCautionIdx > 0 Then
+                ElseIf ReconCautionIdx >= 0 Then
                     If ReconGoodIdx > ReconCautionIdx Then
                         WinningIdx = 0
                     Else
@@ -85,8 +85,8 @@ Partial Public Class clsconvert
                         WinningIdx = 10
                     End If
                 End If
-            ElseIf ReconObserveIdx > 0 Then
-                If ReconCautionIdx > 0 Then
+            ElseIf ReconObserveIdx >= 0 Then
+                If ReconCautionIdx >= 0 Then
                     If ReconObserveIdx > ReconCautionIdx Then
                         WinningIdx = 1
                     Else
@@ -99,9 +99,8 @@ Partial Public Class clsconvert
                         WinningIdx = 10
                     End If
                 End If
-            Else
-                ' When neither word is found, both indexes are -1 and the test is false. Text with
-                ' no keyword therefore comes out as 10.
+            ElseIf ReconCautionIdx >= 0 OrElse ReconSevereIdx >= 0 Then
+                ' When neither word is found, this branch is skipped and WinningIdx stays -2.
                 If ReconCautionIdx > ReconSevereIdx Then
                     WinningIdx = 5
                 Else

@@ -222,6 +222,49 @@ Public Class PjtConvertTests
     End Sub
 
     ''' <summary>
+    ''' WinvisConvertdb behind the check with the system's condition code notes on a motor: a note whose text starts with its
+    ''' code keeps that code (Good, 0), and one with no code is unmatched (-1).
+    ''' </summary>
+    <Fact>
+    Public Sub WinvisConversionKeepsTheConditionCodeOfTheSystemsNotes()
+        Dim root = Installation()
+        Dim here = Path.GetDirectoryName(New Uri(GetType(PjtConvertTests).Assembly.CodeBase).LocalPath)
+        For Each file_path In Directory.GetFiles(here).Where(Function(f) f.EndsWith(".dll") OrElse f.EndsWith(".exe"))
+            Dim target = Path.Combine(root, "Utility", Path.GetFileName(file_path))
+            If Not File.Exists(target) Then File.Copy(file_path, target)
+        Next
+        Dim winvis As New DataSet("WinVis")
+        AddTable(winvis, "machine", "KeyVal,mtrtype:int,vlt,Date:date,ManuID,DateMan:date,DateInst:date,manumodel,Tag,Desc,machserial,AssetID",
+                 New Object() {"M-100", 3, "480", New DateTime(2004, 3, 1), DBNull.Value, DBNull.Value, DBNull.Value, "", "Cooling Pump", "Pump house", "", ""})
+        AddTable(winvis, "Test Setup", "KeyVal,MtrSection:int,DefProbeSetting:int,Def TestLoc,DefCarrierFreq:int", New Object() {"M-100", 51, 0, "1", 50})
+        AddTable(winvis, "Treefolder", "FoldNum:int,FoldName,foldParent:int,FoldPrev:int,FoldNext:int", New Object() {2, "Pump House", 1, 0, 0})
+        AddTable(winvis, "TreeMotor", "KeyVal,MotParent:int,CondCode:int,MotPrev,MotNext", New Object() {"M-100", 2, 0, "0", "0"})
+        AddTable(winvis, "Test Info", "KeyVal,TestDateTime:date,MtrSection:int,Test Type:int")
+        AddTable(winvis, "BelmeMex_test_loc_items", "Test_Loc_Item_ID:int,name,ordering_seq:int,Test_Loc_ID:int,wv_point", New Object() {7, "Motor terminals", 1, 3, "1"})
+        AddTable(winvis, "ref_BelmeMex_ts_nc_type", "ts_nc_id:int,wv_ts_name,ts_point_name,ts_point_name_abbr,rstat_type_code:int", New Object() {19, "DefCarrierFreq", "Carrier Frequency", "CF", 1})
+        AddTable(winvis, "ref_BelmeMex_ts_setup", "belmemex_as_type_id:int,belmemex_as_sect_id:int,ts_nc_id:int,test_type_id:int,ts_list_id:int,ts_id:int", New Object() {3, 6, 19, 13, 19, 31})
+        AddTable(winvis, "conv_ref_Sections", "belmemex_as_type_id:int,belmemex_as_sect_id:int,wv_test_type:int,wv_section:int,test_type_id:int")
+        AddTable(winvis, "conv_ref_mlocs", "keyval,AssetUUId,belmemex_mloc_id:int,meas_loc_id:int,section_id:int,ml_db_site,ml_db_id:int,ml_type_code:int,meas_loc_site")
+        AddTable(winvis, "Notes", "KeyVal,Notes,Test Type")
+        AddTable(winvis, "TestNotes", "KeyVal,MtrSection:int,Date:date,Subject,User,Test Type,Notes",
+                 New Object() {"M-100", 1, New DateTime(2004, 4, 1), "Condition Code Change", "System", "1", "Good"},
+                 New Object() {"M-100", 1, New DateTime(2004, 4, 2), "Condition Code Change", "System", "1", "Checked"})
+        Dim source = Path.Combine(root, "winvis.mdb")
+        winvis.WriteXml(source, XmlWriteMode.WriteSchema)
+        Dim arguments = """" & Path.Combine(root, "Utility", "010_pjtConvert.Tests.exe") & """ 127.0.0.1," & _server.Port & " " & StandInFixture.Password & " ""North Plant"" """ & source & """"
+        Using program = Process.Start(New ProcessStartInfo("mono", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output = program.StandardOutput.ReadToEndAsync()
+            Dim ended = program.WaitForExit(180000)
+            If Not ended Then program.Kill()
+            Assert.True(ended, "the run did not end: " & output.Result)
+            Assert.True(output.Result.StartsWith("Conversion Complete: 1 Asset"), output.Result)
+        End Using
+        Assert.Equal("0|-1", String.Join("|", From r In Rows("select n.data_value from msg_num_data n inner join messages m on m.UUID = n.UUID where n.belmemex_msg_nc_type_id = 3 order by m.gmt_created") Select CStr(r(0))))
+        DetachDatabase()
+        Directory.Delete(Path.GetDirectoryName(root), True)
+    End Sub
+
+    ''' <summary>
     ''' WinvisConvertdb behind the check with a motor whose WinVis test set-up has no phase configuration: its other set-up
     ''' values are converted all the same.
     ''' </summary>
