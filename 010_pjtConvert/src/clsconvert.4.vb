@@ -61,6 +61,8 @@ Partial Public Class clsconvert
                 End If
             Next rWork
 
+            ' With no spec columns, keyval keeps the query valid; iCount never reads it.
+            If sSelSql = "Select " Then sSelSql = "Select keyval, "
             ' Drops the trailing ", " left after the last column.
             sSelSql = Left(sSelSql, Len(sSelSql) - 2)
             sSelSql = sSelSql & " from [" & mGlobal_sOrigDB & "].machine " & "where keyval = ?"
