@@ -275,8 +275,8 @@ Partial Public Class clsconvert
 
             Dim attemptCounter As Integer = 0
             ' Redraws while the candidate id already exists for this site. The function gives up
-            ' by throwing once 11 replacement ids have been drawn, and the catch returns False
-            ' without logging.
+            ' by throwing once 11 replacement ids have been drawn, and the catch logs it and
+            ' returns False.
             While row.Length > 0
 
                 loose_motor_segment_id = Int(2000000000.0! * Rnd() + 1)
@@ -341,6 +341,7 @@ Partial Public Class clsconvert
         Catch ex As Exception
 
             InsertLooseMotorFolder = False
+            PrintLine(ifilenum, Now & vbCrLf & "Error Occurred In Function InsertLooseMotorFolder: " & Err.Description & vbCrLf & "Number: " & Err.Number & vbCrLf & "Source: " & Err.Source & vbCrLf)
 
         End Try
     End Function
