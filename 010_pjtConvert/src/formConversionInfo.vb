@@ -53,8 +53,8 @@ Public Class formConversionInfo
     ''' Resets the cancel flag and the boxes so the same instance can be shown again.
     ''' </summary>
     Public Sub formInitialize()
-        txtServerName.Enabled = False
-        txtUserPassword.Enabled = False
+        txtServerName.Enabled = cbStandAlone.Checked
+        txtUserPassword.Enabled = cbStandAlone.Checked
         _isCancelled = False
         CenterToScreen()
     End Sub
