@@ -152,7 +152,7 @@ Public Class frmProgress
             System.Windows.Forms.Application.DoEvents()
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -191,6 +191,7 @@ Public Class frmProgress
 
         Dim str As String = ""
         Dim oRow As DataRow
+        Dim iFailed As Short = 0
 
         For Each oRow In dsAccess.Tables(0).Rows
 
@@ -266,6 +267,8 @@ Public Class frmProgress
                 ' machine.
                 clsUtil.ExecuteOleNonQuery(AccessOleConnection, "Update keyrefs set asset_converted = 'Y' where keyval = '" & oRow("KeyVal").ToString().Replace("'", "''") & "'")
             Catch ex As Exception
+                iFailed += 1
+                PrintLine(int1, MultiLang.Translate("Error During Conversion: ") & oRow("KeyVal").ToString() & " " & ex.Message)
                 'Throw exception and delete asset record to prevent fake records 
                 Dim sSQLString As String = "Delete from asset where asset_org_site = '" & mGlobal.mGlobal_iSiteCode & "' and UUID = '" & oRow("asset_uuid").ToString().Replace("'", "''") & "'"
                 clsUtil.ExecuteNonQuery(_sqlConnection, sSQLString, "")
@@ -314,16 +317,17 @@ Public Class frmProgress
             Me.Text = MultiLang.TranslateFormat("{0} Conversion Terminated Time: {1}", mGlobal.mGlobal_sSiteName, Now)
             exitBtn.Visible = True
             StatusBar1.Text = MultiLang.Translate("Conversion Complete")
-            ' tcount is taken to start at 1, so the count shown is tcount - 1. For example, tcount
+            ' tcount is taken to start at 1, so the count shown is tcount - 1 less the failed
+            ' machines. With no failures, tcount
             ' = 2 gives "1 Asset Converted" and tcount = 4 gives "3 Assets Converted".
-            lblProgress.Text = MultiLang.TranslateFormat("{0} Asset {1} Converted", (tcount - 1), IIf(tcount = 2, "", "s"))
+            lblProgress.Text = MultiLang.TranslateFormat("{0} Asset {1} Converted", (tcount - 1 - iFailed), IIf(tcount - iFailed = 2, "", "s"))
             Label1.Text = MultiLang.Translate("Conversion Complete")
         Else
             'End of conversion
             Me.Text = MultiLang.TranslateFormat("{0} Conversion Terminated Time: {1}", mGlobal.mGlobal_sSiteName, Now)
             exitBtn.Visible = True
             StatusBar1.Text = MultiLang.Translate("Conversion Terminated")
-            lblProgress.Text = MultiLang.TranslateFormat("{0} Asset {1} Converted", (tcount - 1), IIf(tcount = 2, "", "s"))
+            lblProgress.Text = MultiLang.TranslateFormat("{0} Asset {1} Converted", (tcount - 1 - iFailed), IIf(tcount - iFailed = 2, "", "s"))
             Label1.Text = MultiLang.Translate("Conversion Terminated")
 
             PrintLine(int1, MultiLang.Translate("Error During Conversion: ") & sqlResults)
