@@ -226,6 +226,22 @@ Public Class frmSite
             Return
          End If
 
+         If clsUtil.Trim(txtSiteCode.Text) = "" Then
+            MessageBox.Show(MultiLang.Translate("Site Code Is Required."), MultiLang.Translate("Required Field Missing"), MessageBoxButtons.OK)
+            cmdStart.Enabled = True
+            Return
+         End If
+         If clsUtil.Trim(txtCompanyName.Text) = "" Then
+            MessageBox.Show(MultiLang.Translate("Company Name Is Required."), MultiLang.Translate("Required Field Missing"), MessageBoxButtons.OK)
+            cmdStart.Enabled = True
+            Return
+         End If
+         If clsUtil.Trim(txtSiteName.Text) = "" Then
+            MessageBox.Show(MultiLang.Translate("Site Name Is Required."), MultiLang.Translate("Required Field Missing"), MessageBoxButtons.OK)
+            cmdStart.Enabled = True
+            Return
+         End If
+
          If _getNewLocation Then
             ldb_status = clsUtil.CopyAndAttachInitialDatabaseFiles(_connectToken, _SQLConnection, _dbPathName, dbpdmaInit, sStatusMsg)
          End If
@@ -278,22 +294,6 @@ Public Class frmSite
 
             now_gmt = clsUtil.GetNowGMT()
 
-            If clsUtil.Trim(txtSiteCode.Text) = "" Then
-               MessageBox.Show(MultiLang.Translate("Site Code Is Required."), MultiLang.Translate("Required Field Missing"), MessageBoxButtons.OK)
-                  cmdStart.Enabled = True
-               Return
-            End If
-            If clsUtil.Trim(txtCompanyName.Text) = "" Then
-               MessageBox.Show(MultiLang.Translate("Company Name Is Required."), MultiLang.Translate("Required Field Missing"), MessageBoxButtons.OK)
-                  cmdStart.Enabled = True
-                  Return
-               End If
-            If clsUtil.Trim(txtSiteName.Text) = "" Then
-               MessageBox.Show(MultiLang.Translate("Site Name Is Required."), MultiLang.Translate("Required Field Missing"), MessageBoxButtons.OK)
-               cmdStart.Enabled = True
-               Return
-            End If
-
             'BEGIN PATCH # IL-001 - CR# 1064002165:  ALLOW FOR USE OF APOSTROPHES IN ALL SITE TABLE FIELDS
             If InStr(1, txtSiteCode.Text, "'") > 0 Then txtSiteCode.Text = Replace(txtSiteCode.Text, "'", "''")
             If InStr(1, txtCompanyName.Text, "'") > 0 Then txtCompanyName.Text = Replace(txtCompanyName.Text, "'", "''")
@@ -336,20 +336,23 @@ Public Class frmSite
                Dim formprogress As New frmProgress
                formprogress.formInitialize(_SQLConnection, mGlobal_NewConversion, True)
                formprogress.ShowDialog()
-               formprogress.Visible = True
+               formprogress.Dispose()
 
             End If
             dbpdmaInit &= "Start DB Routine Completed..." & Environment.NewLine
             Cursor = Cursors.Default
          Else
             MessageBox.Show(sStatusMsg, MultiLang.Translate("Conversion Error"), MessageBoxButtons.OK)
+            cmdStart.Enabled = True
             Return
          End If
 
       Catch exSql As Exception
          dbpdmaInit &= "ERROR in Start ..." & exSql.Message & Environment.NewLine
+         MessageBox.Show(exSql.Message, MultiLang.Translate("Conversion Error"), MessageBoxButtons.OK)
          PrintLine(_iFileNum, CStr(Now) & vbCrLf & MultiLang.Translate("Error Occurred In Function cmdSave.click in frmSite: ") & Err.Description & vbCrLf & MultiLang.Translate("Number: ") & CStr(Err.Number) & vbCrLf & MultiLang.Translate("Source: ") & Err.Source & vbCrLf)
       Finally
+         Cursor = Cursors.Default
          writeToLog(dbpdmaInit)
       End Try
       Close()
@@ -475,7 +478,7 @@ Public Class frmSite
 
    Public Sub FillOutDiagnostic()
       Try
-         ComboDiagnostic.DisplayMember = MultiLang.Translate("Text")
+         ComboDiagnostic.DisplayMember = "Text"
          ComboDiagnostic.Items.Add(New ListItem(CStr(0), MultiLang.Translate("New Site Only")))
          ComboDiagnostic.Items.Add(New ListItem(CStr(0), MultiLang.Translate("All Sites")))
          ComboDiagnostic.SelectedIndex = 0
