@@ -368,7 +368,8 @@ Partial Public Class clsconvert
 
                                             ' The AvInductance and LIR used below come from this
                                             ' call. Nothing else in this function assigns them.
-                                            CalcStdDev(IndRic, AvInductance, LIR, 3, 3)
+                                            ' IndRic is (reading, phase), so all readings' three phases are taken.
+                                            CalcStdDev(IndRic, AvInductance, LIR, iRowCount, 3)
 
                                             ' Picks the resolution step from the average
                                             ' inductance. Example: AvInductance 120 gives DeltaMin
@@ -483,7 +484,7 @@ Partial Public Class clsconvert
                                         IndRic(i, 1) = DynData.Tables(0).Rows(i)("Ind13")
                                         IndRic(i, 2) = DynData.Tables(0).Rows(i)("Ind23")
                                     Next i
-                                    CalcStdDev(IndRic, AvInductance, LIR, 3, 3)
+                                    CalcStdDev(IndRic, AvInductance, LIR, iRowCount, 3)
                                     NumDataDr("lc_status") = 0
                                     NumDataDr("data_value") = AvInductance
                                 End If

@@ -129,7 +129,7 @@ Module mGlobal
         ' args(0) is the program path. With arguments, at least four entries are needed: type,
         ' server and password. Both dialogs are skipped, isStandAlone and getNewLocation stay
         ' True, and an unmatched type leaves the default Newdb.
-        If args.Length > 1 Then
+        If args.Length > 3 Then
             Select Case args(1).ToLower()
                 Case NameOf(ConvType.Newdb).ToLower()
                     mGlobal_ConvType = ConvType.Newdb
@@ -598,14 +598,13 @@ Module mGlobal
         nCount = 0
         nSumOfSquares = 0
 
-        ' Every pass reads the same values, and repeating a whole set does not change its mean or
-        ' population deviation. With MaxRow or MaxValues at 0 or below, the mean stays 0 and the
-        ' deviation stays -99999.
+        ' Each pass reads the values of one row, from row 0 up to MaxRow - 1. With MaxRow or
+        ' MaxValues at 0 or below, the mean stays 0 and the deviation stays -99999.
         For Row = 0 To MaxRow - 1
             For Count = 0 To MaxValues - 1
                 nCount = nCount + 1
-                nTotal = nTotal + TestValues(Count, 0)
-                nSumOfSquares = nSumOfSquares + TestValues(Count, 0) ^ 2
+                nTotal = nTotal + TestValues(Count, Row)
+                nSumOfSquares = nSumOfSquares + TestValues(Count, Row) ^ 2
             Next Count 'numValues
         Next Row
 
