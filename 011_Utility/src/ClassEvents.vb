@@ -91,6 +91,7 @@ Public Class ClassEvents
                 label_object.Text = return_message
                 Application.DoEvents()
             End If
+            Return cal_converted
 
         Catch ex As Exception
             If label_object IsNot Nothing Then
@@ -117,6 +118,7 @@ Public Class ClassEvents
                 label_object.Text = return_message
                 Application.DoEvents()
             End If
+            Return cal_converted
         Catch ex As Exception
             If label_object IsNot Nothing Then
                 label_object.Text = MultiLang.Translate("Error in Emax calibration conversion")
@@ -149,6 +151,7 @@ Public Class ClassEvents
                 label_object.Text = MultiLang.Translate("Creating new database completed")
                 Application.DoEvents()
             End If
+            Return True
         Catch ex As Exception
             If label_object IsNot Nothing Then
                 label_object.Text = MultiLang.Translate("Error creating new database")
@@ -176,6 +179,7 @@ Public Class ClassEvents
                 label_object.Text = MultiLang.Translate("Converting new database completed")
                 Application.DoEvents()
             End If
+            Return True
         Catch ex As Exception
             If label_object IsNot Nothing Then
                 label_object.Text = MultiLang.Translate("Error converting new database")
@@ -304,6 +308,7 @@ Public Class ClassEvents
                 recon_cfg_ds.Tables("application").Rows(0)("mode") = application_mode
             Else
                 app_row = recon_cfg_ds.Tables("application").NewRow
+                app_row("mode") = application_mode
                 recon_cfg_ds.Tables("application").Rows.Add(app_row)
             End If
             ' The whole dataset is written back over the same file it was read from.
