@@ -29,9 +29,8 @@ Public Class FormCreateBackup
         m_ConnToken = connect_token
         m_ApplicationMode = application_mode
         m_MDF_full_path = mdf_full_path
-        ' Every ".mdf" in the path is replaced, case-sensitively. With ".MDF" the log path stays
-        ' equal to the data path.
-        m_LDF_full_path = m_MDF_full_path.Replace(".mdf", ".ldf")
+        ' The data path's extension is changed to ".ldf", whatever its case.
+        m_LDF_full_path = Path.ChangeExtension(m_MDF_full_path, ".ldf")
         m_CancelCopy = 0
         m_DB_Server.initialize(m_ConnToken, False, -1)
         Me.openLocationBtn.Visible = False
@@ -135,7 +134,8 @@ Public Class FormCreateBackup
                 End If
             End If
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "Backup sequence")
+            Me.infoLabel.Text = ex.Message
         End Try
     End Sub
 
@@ -176,7 +176,7 @@ Public Class FormCreateBackup
             Me.fileTransferLabel.Text = MultiLang.Translate("Backing up file 1 of 2")
             Application.DoEvents()
 
-            CopyFileEx(mdf_full_path, newFullPath, callback, 0, m_CancelCopy, 0)
+            Dim mdfCopied As Integer = CopyFileEx(mdf_full_path, newFullPath, callback, 0, m_CancelCopy, 0)
 
             ' If the first copy was cancelled, the log file is not copied and the result stays
             ' False.
@@ -193,7 +193,7 @@ Public Class FormCreateBackup
                 CopyFileEx(ldf_full_path, newLDF, callback, 0, m_CancelCopy, 0)
                 ' Success needs both the source log file and its copy to exist, so a missing log
                 ' file fails the backup even if the data file copied.
-                If (IO.File.Exists(newLDF) And IO.File.Exists(ldf_full_path)) Then
+                If (mdfCopied <> 0 And IO.File.Exists(newLDF) And IO.File.Exists(ldf_full_path)) Then
                     bolSuccess = True
                 End If
             End If
