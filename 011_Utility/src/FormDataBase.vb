@@ -369,9 +369,9 @@ Public Class FormDataBase
 
 
             dbfStatus = _localSRV.isDBFValidForSQLAttachment(dbf_location_path, Nothing, Nothing, Nothing)
-            ' Status 0 goes straight to attaching. Any other status goes through
-            ' allowDBToBeAttached, which can refuse or ask the user.
-            If dbfStatus <> 0 Then
+            ' Status 0 goes straight to attaching, and status -1 was already confirmed above. Any
+            ' other status goes through allowDBToBeAttached, which can refuse or ask the user.
+            If dbfStatus <> 0 AndAlso dbfStatus <> -1 Then
                 validLdf = allowDBToBeAttached(dbfStatus)
             End If
 
@@ -409,7 +409,9 @@ Public Class FormDataBase
 
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "attach local database")
+            MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            formInitialize(_localConnectToken)
         End Try
 
 
@@ -527,6 +529,9 @@ Public Class FormDataBase
             formInitialize(_localConnectToken)
 
         Catch ex As Exception
+            Debug.DisplayError(ex, "detach local database")
+            MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            formInitialize(_localConnectToken)
         End Try
 
     End Sub
