@@ -293,11 +293,11 @@ Public Class FormDiagnostics
 
         'Get a database connection
         Dim sql_conn As New SqlConnection
-        ' The connection opened here is closed on both the success path and the error path below.
-        getDBConn(_globalConnectionToken, sql_conn)
         MainForm.inProcess = True
 
         Try
+            ' The connection opened here is closed on both the success path and the error path below.
+            getDBConn(_globalConnectionToken, sql_conn)
 
             ' Without the test table nothing is deleted, yet the status below still reports the
             ' data as cleared.
@@ -325,6 +325,7 @@ Public Class FormDiagnostics
             MainForm.Cursor = Cursors.Default
             resultsLB.Items.Clear()
             statusLabel.Text = MultiLang.TranslateFormat("An error occurred while trying{0}to clean the database.", Environment.NewLine)
+            repairDBBtn.Enabled = True
             repairDBBtn.Visible = False
             runScanBtn.Visible = True
             sql_conn.Close()
@@ -436,6 +437,8 @@ Public Class FormDiagnostics
 
         Catch ex As Exception
             validityCheck = False
+            sql_connection.Close()
+            sql_connection.Dispose()
         End Try
 
         Return validityCheck
@@ -571,6 +574,8 @@ Public Class FormDiagnostics
             If resultsDS.Tables(0).Rows.Count = 0 Then
                 statusLabel.Text = MultiLang.Translate("There were no sites attached to this database.")
                 _testCompleted = True
+                sql_conn.Close()
+                sql_conn.Dispose()
                 Exit Sub
             End If
 
@@ -582,6 +587,8 @@ Public Class FormDiagnostics
             If assetCountDS.Tables(0).Rows(0).Item("AssetCount") = 0 Then
                 statusLabel.Text = MultiLang.Translate("There were no assets attached to this database.")
                 _testCompleted = True
+                sql_conn.Close()
+                sql_conn.Dispose()
                 Exit Sub
             End If
 
@@ -1075,6 +1082,9 @@ stopAllDiagnostic:
                 ' the first hit is stored as 0 and return_index then becomes 1.
                 If tcdext = True Or mcdext = True Or scdext = True Then
                     return_index += 1
+                    tcdext = False
+                    mcdext = False
+                    scdext = False
                 End If
 
                 i += 1
