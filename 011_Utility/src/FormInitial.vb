@@ -102,6 +102,8 @@ Public Class FormInitial
         If txtMCECalLoc.Text.Trim = "" Then
             MessageBox.Show(MultiLang.Translate("Please select a CalValue.txt"), MultiLang.Translate("Select CalValue.txt"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             If Not ClassEvents.SetNewMCECalVal(txtMCECalLoc, lblMCECal) Then
+                Application.DoEvents()
+                MyBase.Cursor = Cursors.Default
                 Exit Sub
             End If
             Application.DoEvents()
