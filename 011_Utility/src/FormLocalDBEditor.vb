@@ -114,7 +114,7 @@ Public Class FormLocalDBEditor
     End Sub
 
     ''' <summary>
-    ''' Returns True without writing when the file gives no data or has no "installations" table.
+    ''' Returns True without writing when the file gives no data or has no "installation" table.
     ''' </summary>
     Public Function clearDBCInstallation() As Boolean
         Dim success As Boolean = True
@@ -123,8 +123,8 @@ Public Class FormLocalDBEditor
             mydata = util.General.getEncodedXMLFileWithUnknownEncoding(_dbcPath) 'get data in dbc file
             'update DBC file structure is necessary
             If mydata IsNot Nothing Then
-                If mydata.Tables.Contains("installations") Then
-                    mydata.Tables("installations").Clear()
+                If mydata.Tables.Contains("installation") Then
+                    mydata.Tables("installation").Clear()
                     mydata.AcceptChanges()
                     util.General.WriteEncodedXMLFile(mydata.GetXml(), _dbcPath)
                 End If
@@ -156,12 +156,12 @@ Public Class FormLocalDBEditor
                         mydata.Tables("localserver").Rows(0)("alias") = database_name
                     End If
                     mydata.AcceptChanges()
-                    ' These in-memory updates run before the file is written, so
-                    ' MainForm.localConnectToken already holds the new login if the write throws.
+                    ' These in-memory updates run after the file is written, so
+                    ' MainForm.localConnectToken keeps the old login if the write throws.
+                    util.General.WriteEncodedXMLFile(mydata.GetXml(), _dbcPath)
                     _localPassword = user_password
                     MainForm.localConnectToken.password = user_password
                     MainForm.localConnectToken.login = user_id
-                    util.General.WriteEncodedXMLFile(mydata.GetXml(), _dbcPath)
                     success = True
                 End If
             End If
