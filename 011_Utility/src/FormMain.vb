@@ -77,9 +77,10 @@ Public Class FormMain
                 ' Writing to the machine Run key needs admin rights. A missing key, a missing
                 ' value or denied access all end in the empty Catch.
                 Try
-                    Dim regKey2 As RegistryKey = Registry.LocalMachine.OpenSubKey("Software" + Path.DirectorySeparatorChar + "Microsoft" + Path.DirectorySeparatorChar + "Windows" + Path.DirectorySeparatorChar + "CurrentVersion" + Path.DirectorySeparatorChar + "Run", True)
-                    regKey2.DeleteValue("BelmeMex Utilities SetUp", True)
-                    regKey2.Close()
+                    Using regKey2 As RegistryKey = Registry.LocalMachine.OpenSubKey("Software" + Path.DirectorySeparatorChar + "Microsoft" + Path.DirectorySeparatorChar + "Windows" + Path.DirectorySeparatorChar + "CurrentVersion" + Path.DirectorySeparatorChar + "Run", True)
+                        regKey2.DeleteValue("BelmeMex Utilities SetUp", True)
+                        regKey2.Close()
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
