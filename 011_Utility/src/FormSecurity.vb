@@ -193,7 +193,7 @@ Partial Public Class FormSecurity
     Private Sub loadX509LB(Optional ByVal selectedCertSubject As String = "")
         Dim tempStoreName As StoreName
         Dim tempStoreLoc As StoreLocation
-        Dim store As X509Store
+        Dim store As X509Store = Nothing
         Dim certificates As X509Certificate2Collection
         Dim selectedIndex As Integer = -1
         Dim currentIndex As Integer = 0
@@ -226,6 +226,9 @@ Partial Public Class FormSecurity
             ' the user picks one.
             If (selectedIndex >= 0) Then : x509LB.SelectedIndex = selectedIndex : End If
         Catch ex As Exception
+            MessageBox.Show(belmemex.util.MultiLang.Translate("Couldn't load X509 certificates. - ") & ex.Message, "MCEGold", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Finally
+            If (store IsNot Nothing) Then : store.Close() : End If
         End Try
     End Sub
 
@@ -308,8 +311,10 @@ Partial Public Class FormSecurity
                 serverSecurityLabel.Text = fileLocation
             End If
 
+            results = True
         Catch ex As Exception
             results = False
+            MessageBox.Show(belmemex.util.MultiLang.Translate("Couldn't test the web service connection. - ") & ex.Message, "MCEGold", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
         Return results
