@@ -48,6 +48,7 @@ Public Class FormStartup
                 ' Remove before Add so that repeat calls leave exactly one Click handler. Removing
                 ' a handler that is not attached does nothing.
                 RemoveHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
+                RemoveHandler databaseBtn.Click, AddressOf pbDataBase_Click
                 AddHandler databaseBtn.Click, AddressOf pbDataBase_Click
 
             Case "2"
@@ -56,21 +57,25 @@ Public Class FormStartup
                 End If
                 serverKeyGB.Visible = False
                 RemoveHandler databaseBtn.Click, AddressOf pbDataBase_Click
+                RemoveHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
                 AddHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
             Case "3"
                 versionLabel.Text = MultiLang.Translate("Version: Network Tester")
                 RemoveHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
+                RemoveHandler databaseBtn.Click, AddressOf pbDataBase_Click
                 AddHandler databaseBtn.Click, AddressOf pbDataBase_Click
             Case "4"
                 versionLabel.Text = MultiLang.Translate("Version: Network Desktop")
                 DatabaseGB.Visible = True
                 serverKeyGB.Visible = True
                 RemoveHandler databaseBtn.Click, AddressOf pbDataBase_Click
+                RemoveHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
                 AddHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
             Case "6"
                 versionLabel.Text = MultiLang.Translate("Version: Workstation")
                 serverKeyGB.Visible = False
                 RemoveHandler databaseBtn.Click, AddressOf pbDataBase_Click
+                RemoveHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
                 AddHandler databaseBtn.Click, AddressOf FormFTDatabase_Click
         End Select
 
