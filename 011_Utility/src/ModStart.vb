@@ -161,11 +161,6 @@ Module ModStart
             End If
 
 
-            Debug.WriteLine("b4 Dispose")
-            _frmSplash.Dispose()
-            Application.DoEvents()
-            Debug.WriteLine("after Dispose")
-
             ' A RunOnce value named _restartName means a restart is pending, so the main window is
             ' withheld until after the reboot.
             If doesRunOnceEntryExits() = False Then
@@ -173,6 +168,11 @@ Module ModStart
                 _frmSplash.statusLabel.Text = MultiLang.Translate("Initializing Utility...")
                 Application.DoEvents()
                 Debug.WriteLine("after status change")
+
+                Debug.WriteLine("b4 Dispose")
+                _frmSplash.Dispose()
+                Application.DoEvents()
+                Debug.WriteLine("after Dispose")
 
                 Dim dlgMain As New FormMain
                 Debug.WriteLine("b4 formInitialize")
@@ -182,6 +182,8 @@ Module ModStart
                 Debug.WriteLine("after formInitialize")
                 dlgMain.ShowDialog()
             Else
+                _frmSplash.Dispose()
+                Application.DoEvents()
                 MessageBox.Show(MultiLang.Translate("Please restart your computer before running MCEGold Utility."), MultiLang.Translate("Restart computer"), MessageBoxButtons.OK)
             End If
 
@@ -227,6 +229,7 @@ Module ModStart
             Else
                 retVal = False
             End If
+            relOnceKey.Close()
 
         Catch ex As Exception
             retVal = False
@@ -580,7 +583,7 @@ Module ModStart
                             ' The port column is optional. Without it the port stays "".
                             If connStringTb.Tables("connectionstring").Columns.Contains("port") Then port = CType(connRow.Item("port"), String)
                             If connStringTb.Tables("connectionstring").Columns.Contains("usePort") Then
-                                If connRow.Item("port") = "1" Then
+                                If connRow.Item("usePort").ToString() = "1" Then
                                     usePort = False
                                 End If
                             End If
