@@ -24,7 +24,9 @@ Public Class clsRestfull
                 requestUri = "api/AutoConfig/time/" & ent_id & "/" & app_mode_id & "/" & product_id & "/Info"
                 Dim full_uri = New Uri(Path.Combine(api_url, requestUri))
                 Using Response As System.Net.Http.HttpResponseMessage = Client.GetAsync(full_uri).Result
-                    returnString = Response.Content.ReadAsStringAsync().Result
+                    If (Response.IsSuccessStatusCode) Then
+                        returnString = Response.Content.ReadAsStringAsync().Result
+                    End If
                 End Using
             End Using
         Catch ex As Exception
