@@ -134,7 +134,7 @@ Public Class ClsFormControlUtil
                 End If
             End With
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Diagnostics"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #End Region
@@ -192,7 +192,7 @@ Public Class ClsFormControlUtil
             'First we need an EAM_UUID
             eam_ds = Me.PdO.getEAMOnSegment(Me.UI.activeSelection.Segment.segment_uuid)
             ' A segment with no EAM queues nothing. An EAC list with no rows throws at Rows(0),
-            ' and the handler below swallows it, so again nothing is queued.
+            ' and the handler below reports it, so again nothing is queued.
             If eam_ds.Tables(0).Rows.Count > 0 Then
                 eam_uuid = eam_ds.Tables(0).Rows(0).Item("eam_uuid").ToString()
                 eam_ds = New DataSet
@@ -246,7 +246,7 @@ Public Class ClsFormControlUtil
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Diagnostics"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
     Private Sub sendBusSyncTaskMessage()
@@ -441,6 +441,7 @@ Public Class ClsFormControlUtil
             Case Is = 3
             Case Is = 4
         End Select
+        Return CInt(RGBString)
     End Function
     ''' <summary>
     ''' The row must have every column read below. A missing column throws and is reported as "Raw
