@@ -43,7 +43,7 @@ Public Class DiagnosticInterface
 
 		Try
 			' CBool throws on an empty array or a string it cannot convert; the Catch below then
-			' returns Nothing with no message.
+			' reports it and returns Nothing.
 			ReportingMode = CBool(str_params(0))
 			Dim process_layer As Object = UI.getComponentRef("ProcessLayer")
 			Dim diag_obj As Object = process_layer.Diagnostic
@@ -85,8 +85,8 @@ Public Class DiagnosticInterface
 			End If
 
 		Catch ex As Exception
-			' Any exception, such as no active selection, returns Nothing without showing a
-			' message.
+			' Any exception, such as no active selection, is reported and returns Nothing.
+			Debug.DisplayError(ex, "")
 			Return Nothing
 		End Try
 	End Function
@@ -326,13 +326,14 @@ Public Class DiagnosticInterface
 			End If
 
 		Catch ex As Exception
+			Debug.DisplayError(ex, "")
 			Return Nothing
 		End Try
 	End Function
 
 
 	''' <summary>
-	''' Exceptions are swallowed, so a failure leaves no window and no message.
+	''' Exceptions are reported through Debug.DisplayError, and a failure leaves no window.
 	''' </summary>
 	Public Sub ShowFaultZonesReportByDataSetInterface(ByVal faultzone_dataset As DataSet)
 		Dim faultzone_form As stackedDoughnutForm
@@ -345,6 +346,7 @@ Public Class DiagnosticInterface
 			UI.addform(faultzone_form)
 			faultzone_form.Show()
 		Catch ex As Exception
+			Debug.DisplayError(ex, "")
 		End Try
 	End Sub
 
