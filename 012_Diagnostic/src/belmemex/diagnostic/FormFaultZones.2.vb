@@ -205,7 +205,6 @@ Namespace belmemex.diagnostic
 
             Me.Controls.Add(menuBar)
             Me.MainMenuStrip = menuBar
-            MainMenuStrip = New MenuStrip
         End Sub
 
         Private Sub showInClipBoardMenu_Click(sender As Object, e As System.EventArgs)
@@ -256,7 +255,7 @@ Namespace belmemex.diagnostic
                 Cursor.Current = Cursors.WaitCursor
                 ThreadRefreshFaultZone()
             Catch ex As Exception
-
+                Debug.DisplayError(ex, "")
             End Try
 
             ' This runs after the swallowed exception too, so the cursor is always restored.
@@ -499,6 +498,8 @@ Namespace belmemex.diagnostic
 
         Public Overloads Function RefreshFaultZone(ByVal faultzone_dataset As DataSet) As Boolean
             _dsFaultZones = faultzone_dataset
+            _gridFaultZone.ActiveSheet.ClearRange(1, 0, _gridFaultZone.ActiveSheet.RowCount - 1,
+                                                  _gridFaultZone.ActiveSheet.ColumnCount, True)
 
             With _dsFaultZones.Tables("AssetInfo").Rows(0)
                 _AssetUUID = .Item("AssetUUID").ToString
@@ -557,7 +558,7 @@ Namespace belmemex.diagnostic
 
                         ' Details for one zone are matched by the FaultZone name, not by
                         ' FaultZone_ID.
-                        Dim details() As DataRow = .Tables("Details").Select("FaultZone='" & faultZoneRow("FaultZone") & "'")
+                        Dim details() As DataRow = .Tables("Details").Select("FaultZone='" & CStr(faultZoneRow("FaultZone")).Replace("'", "''") & "'")
 
                         cell(grid, 0).Text = faultZoneRow("FaultZone")
                         cell(grid, 0).Tag = faultZoneRow("FaultZone_ID")
@@ -677,6 +678,9 @@ Namespace belmemex.diagnostic
 
             Try
                 ' Clearing first keeps a refresh from stacking a second nameplate panel.
+                For i As Integer = Me.PanelNP.Controls.Count - 1 To 0 Step -1
+                    Me.PanelNP.Controls(i).Dispose()
+                Next
                 Me.PanelNP.Controls.Clear()
                 panelTemp = Spreads.CreateNamePlatePanel(UI, _dsFaultZones, True, True, True, Nothing,
                                                                   False, Nothing)
