@@ -114,7 +114,6 @@ Public Class FormFaultZones
         CreateHealthLevelMenu(Me)
         Me.Controls.Add(Me.menuBar)
         Me.MainMenuStrip = menuBar
-        Me.MainMenuStrip = New MenuStrip
     End Sub
 
 #Region "Menu Functions"
@@ -146,7 +145,7 @@ Public Class FormFaultZones
 
         Try
             ' Messaging is reached through the component registry and called late-bound. Any
-            ' failure, including a missing component, is swallowed with no feedback.
+            ' failure, including a missing component, goes to Debug.DisplayError.
             messageComponent = MyBase.UI.getComponentRef("Messaging")
 
             composeDiagnosticMsg.AssetOrgSite = _AssetOrgSite
@@ -156,7 +155,7 @@ Public Class FormFaultZones
             messageComponent.methodInterface("composeDiagnosticMsg", composeDiagnosticMsg)
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex)
         End Try
 
 
@@ -173,7 +172,7 @@ Public Class FormFaultZones
 
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex)
         End Try
         Cursor.Current = Cursors.Default
     End Sub
@@ -879,7 +878,8 @@ Public Class FormFaultZones
                 End If
                 row_value = Nothing
             Catch ex As Exception
-
+                i += 1
+                return_total_rows += 1
             End Try
         Loop Until i > incoming_fz_template.Tables(0).Rows.Count - 1
         ' After the loop the count is one past the last data row. The increment and the final
@@ -1031,7 +1031,7 @@ Public Class FormFaultZones
                 End If
 
                 ' Details are matched to the zone by its name, not by its ID.
-                selectRows = _dsFaultZones.Tables("Details").Select("FaultZone='" & rowAbstract("FaultZone") & "'")
+                selectRows = _dsFaultZones.Tables("Details").Select("FaultZone='" & CStr(rowAbstract("FaultZone")).Replace("'", "''") & "'")
 
                 For Each rowDetail In selectRows
                     System.Windows.Forms.Application.DoEvents()
