@@ -267,7 +267,7 @@ Partial Class stackedDoughnutForm
         Me.Controls.Add(Me.rightPNL)
         Me.Controls.Add(Me.chartPNL)
         Me.Controls.Add(Me.ocularFileMenu)
-        Me.MainMenuStrip = Me.miniToolStrip
+        Me.MainMenuStrip = Me.ocularFileMenu
         Me.Name = "stackedDoughnutForm"
         Me.descriptionPNL.ResumeLayout(False)
         Me.descriptionPNL.PerformLayout()
