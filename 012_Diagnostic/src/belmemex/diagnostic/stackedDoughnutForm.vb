@@ -120,6 +120,7 @@ Partial Public Class stackedDoughnutForm
 
         Catch ex As Exception
             Debug.WriteLine("failed to retrieve PL for SITENAV 3" + ex.ToString())
+            Exit Sub
         End Try
 
 
@@ -313,7 +314,7 @@ Partial Public Class stackedDoughnutForm
         Dim firstSubdivision As String = ""
         For Each row As DataRow In row_collection
             subdivision = row("SubZone")
-            If subZoneName <> subdivision Then
+            If subDivisionCount = 0 OrElse subZoneName <> subdivision Then
                 Select Case subDivisionCount
                     Case 0
                         ' Button tags are String() {name, FaultZone_ID}, read back through the
@@ -472,9 +473,13 @@ Partial Public Class stackedDoughnutForm
         Chart1.ChartAreas("OUTER_AREA").Visible = True
         subDivisionOneBT.Visible = False
         subDivisionTwoBT.Visible = False
+        subDivisionThreeBT.Visible = False
+        subDivisionFourBT.Visible = False
 
         subDivisionOneBT.BackColor = Color.LightGray
         subDivisionTwoBT.BackColor = Color.White
+        subDivisionThreeBT.BackColor = Color.White
+        subDivisionFourBT.BackColor = Color.White
 
         Dim selectedFaultZoneTag(1) As Object
         ' This requires INNER_SERIES to already be in Chart1 with at least one point.
@@ -897,6 +902,7 @@ Partial Public Class stackedDoughnutForm
         faultZoneMessageDisplayer.loadMessage(messageList)
         faultZoneMessageDisplayer.StartPosition = FormStartPosition.CenterParent
         faultZoneMessageDisplayer.ShowDialog()
+        faultZoneMessageDisplayer.Dispose()
     End Sub
 
     Private Sub descriptionMI_Click(sender As Object, e As EventArgs) Handles descriptionMI.Click
@@ -912,6 +918,7 @@ Partial Public Class stackedDoughnutForm
         faultZoneMessageDisplayer.loadMessage(messageList)
         faultZoneMessageDisplayer.StartPosition = FormStartPosition.CenterParent
         faultZoneMessageDisplayer.ShowDialog()
+        faultZoneMessageDisplayer.Dispose()
     End Sub
 
     ''' <summary>
