@@ -150,7 +150,7 @@ Public Class FormCommCheck
         Dim assemblyLocation As String
         Try
             Dim regFileFullPath As String
-            If Application.StartupPath.ToLower.EndsWith("bin") Then
+            If Application.StartupPath.ToLower.EndsWith("bin") AndAlso Application.StartupPath.ToLower.IndexOf("recon") >= 0 Then
                 Dim pos As Integer = Application.StartupPath.ToLower.IndexOf("recon")
                 ' 5 is the length of "recon". For example, "C:\dev\Recon\CommCheck\bin" becomes
                 ' "C:\dev\Recon", and then "C:\dev\Recon\UI\bin".

@@ -21,20 +21,22 @@ Public Class CommCheckProgramTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub StartedAsInstalledItStopsAtItsLicenceCheck()
-        ' As installed: the program in Utility\, the main program's registry file in UI\ beside it, no MCEGold.dss.
+    <Theory>
+    <InlineData("Utility")>
+    <InlineData("bin")>
+    Public Sub StartedAsInstalledItStopsAtItsLicenceCheck(folder As String)
+        ' As installed: the program in Utility\ (or a folder named bin), the main program's registry file in UI\ beside it, no MCEGold.dss.
         Dim root As String = Path.Combine(Path.GetTempPath(), "mcegold-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(root, "UI"))
-        Directory.CreateDirectory(Path.Combine(root, "Utility"))
+        Directory.CreateDirectory(Path.Combine(root, folder))
         File.Copy(Path.Combine(TesterProgram.ProgramBin, "mcegold.reg"), Path.Combine(root, "UI", "mcegold.reg"))
         ' With the libraries it and the component it loads use (the registry names the component by its folder and "\<file>").
         Dim utility As String = Path.Combine(TesterProgram.ProgramBin, "..", "Utility")
         For Each name In {"MCEGoldCommCheck.exe", "MCEGoldCommCheck.exe.config", "belmemex.util.dll", "ZenroLin.belmemex.dll"}.
                          Concat(Directory.GetFiles(TesterProgram.ProgramBin, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
-            File.Copy(Path.Combine(If(name.StartsWith("System."), TesterProgram.ProgramBin, utility), name), Path.Combine(root, "Utility", name))
+            File.Copy(Path.Combine(If(name.StartsWith("System."), TesterProgram.ProgramBin, utility), name), Path.Combine(root, folder, name))
         Next
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(root, "Utility", "MCEGoldCommCheck.exe") & """") With {.UseShellExecute = False}
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(root, folder, "MCEGoldCommCheck.exe") & """") With {.UseShellExecute = False}
         Using program = Process.Start(start)
             Try
                 Dim titles As String = ""
