@@ -109,6 +109,17 @@ Public Class AlertAlarmTests
     End Sub
 
     <Fact>
+    Public Sub ABaselineOfZeroTripsNoPercentRule()
+        Dim settings = Rules({32, 1, "50", 1, BLUE}, {32, 3, "10", 10, RED})
+        Dim ds = Batch()
+        Dim reading = AddReading(ds, 32, "60", baseline:="0")
+        _aa.calcAABatch(ds, settings)
+        AssertRated(reading, "1", BLUE)
+        _aa.CalculateBaseline(settings, 32L, "0", reading)
+        AssertRated(reading, "1", BLUE)
+    End Sub
+
+    <Fact>
     Public Sub GlobalRulesTakeTheAssetsValuesAndCanBeLimitedToOneSection()
         Dim global_rules As New DataSet
         Dim g As DataTable = global_rules.Tables.Add("q_belmemex_aa_mlocs")

@@ -130,6 +130,9 @@ Public Class AlertAlarm
                     aa_batch_data_datarow.Item("baseline_severity_rank") = "0"
                 End If
 
+                ' A baseline of 0 counts as no baseline and avoids the division in the percent check.
+                If CSng(aa_batch_data_datarow.Item("baseline_value")) = 0 Then Return
+
                 If global_aa_settings_dataset Is Nothing Then
                     severity = Me.CalcBaselineValueAA(CInt(aa_batch_data_datarow.Item("belmemex_mloc_id")), asset_aa_settings_dataset, lc_color, CSng(aa_batch_data_datarow.Item("data_value")), CSng(aa_batch_data_datarow.Item("baseline_value")))
                 Else
@@ -578,11 +581,13 @@ Public Class AlertAlarm
 
     ''' <summary>
     ''' display_color is defaulted to white because it is passed ByRef and CalcBaselineValueAA
-    ''' writes it only when a rule trips. severity_rank is always overwritten, with 0 when nothing
+    ''' writes it only when a rule trips. Unless the baseline is 0, severity_rank is overwritten, with 0 when nothing
     ''' trips.
     ''' </summary>
     Sub CalculateBaseline(ByVal asset_aa_settings_dataset As DataSet, ByVal belmemex_mloc_id As Long, ByVal base_value As String, ByRef incoming_row As DataRow, Optional ByRef global_aa_settings_dataset As DataSet = Nothing)
         If incoming_row("display_color") Is DBNull.Value Then incoming_row("display_color") = "255,255,255"
+        ' A baseline of 0 counts as no baseline: the percent check, which divides by it, is skipped.
+        If CSng(base_value) = 0 Then Return
 
         If global_aa_settings_dataset Is Nothing Then
             incoming_row("severity_rank") = Me.CalcBaselineValueAA(CInt(belmemex_mloc_id), asset_aa_settings_dataset, incoming_row("display_color"), incoming_row("Data_Value"), base_value)
