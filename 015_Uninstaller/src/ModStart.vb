@@ -90,7 +90,7 @@ Module ModStart
             Exit Sub
         End Try
 
-        Dim utilityLoc As String = Path.Combine(belmemexPath, installName & Path.DirectorySeparatorChar & "Utility" & Path.DirectorySeparatorChar & "setup.isn")
+        Dim utilityLoc As String = Path.Combine(Path.Combine(belmemexPath, installName), "Utility" & Path.DirectorySeparatorChar & "setup.isn")
         ' Repeats until no doubled separator remains, because one pass leaves "\\" from runs of
         ' three or more.
         Do While utilityLoc.Contains("\\")
@@ -141,10 +141,11 @@ Module ModStart
                     viewer.formInitialize(loc, updaterLocation, belmemexPath, installName, compGet)
                     viewer.ShowDialog()
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "Uninstaller", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End Try
             End If
         Else
-            Dim mString As String = "The necessary files needed to run this program are missing." & Environment.NewLine & "Please use the """ & compString & " Installation Disk"" to uninstall."
+            Dim mString As String = "The necessary files needed to run this program are missing." & Environment.NewLine & "Please use the """ & If(compGet, compString, installName) & " Installation Disk"" to uninstall."
             Dim mCaption As String = "Missing files"
             MessageBox.Show(mString, mCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
