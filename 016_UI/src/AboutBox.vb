@@ -68,8 +68,7 @@ Partial Public NotInheritable Class AboutBox
                 .Top = activated_tech_count * lblActivatedTech(activated_tech_count).Height
                 .Left = 0
                 .TextAlign = ContentAlignment.MiddleLeft
-                .Anchor = AnchorStyles.Top
-                .Anchor = AnchorStyles.Left
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
                 .Visible = True
                 PanelActivatedTech.Controls.Add(lblActivatedTech(activated_tech_count))
             End With
@@ -90,8 +89,7 @@ Partial Public NotInheritable Class AboutBox
                 .Top = activated_tech_count * lblTechDetailName(activated_tech_count).Height
                 .Left = lblActivatedTech(activated_tech_count).Width + 5
                 .TextAlign = ContentAlignment.MiddleRight
-                .Anchor = AnchorStyles.Top
-                .Anchor = AnchorStyles.Left
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
                 .Visible = True
                 PanelActivatedTech.Controls.Add(lblTechDetailName(activated_tech_count))
             End With
@@ -116,10 +114,9 @@ Partial Public NotInheritable Class AboutBox
                 End Select
 
                 .Top = activated_tech_count * lblTechDetail(activated_tech_count).Height
-                .Left = lblTechDetailName(activated_tech_count).Width + lblTechDetailName(activated_tech_count).Width + 10
+                .Left = lblTechDetailName(activated_tech_count).Left + lblTechDetailName(activated_tech_count).Width + 5
                 .TextAlign = ContentAlignment.MiddleLeft
-                .Anchor = AnchorStyles.Top
-                .Anchor = AnchorStyles.Left
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
                 .Visible = True
                 PanelActivatedTech.Controls.Add(lblTechDetail(activated_tech_count))
             End With
