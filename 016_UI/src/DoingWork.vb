@@ -40,5 +40,10 @@ Public Class DoingWork
         Me.Close()
     End Sub
 
+    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
+        RemoveHandler DataAccessEvents.DataRetrievalFinished, AddressOf CloseUpShop
+        MyBase.OnFormClosed(e)
+    End Sub
+
     Public Delegate Sub CloseFormDelegate()
 End Class
