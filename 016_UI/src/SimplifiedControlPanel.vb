@@ -107,6 +107,7 @@ Public Class SimplifiedControlPanel
             ' 120x92 buttons.
             Dim actualIcon As System.Drawing.Icon = New Icon(iconPath, New Size(64, 64))
             Dim image As System.Drawing.Image = actualIcon.ToBitmap()
+            actualIcon.Dispose()
 
             button.Image = image
             ' The text is cleared so only the image shows. The tooltips set in the MouseHover
@@ -319,6 +320,7 @@ Public Class SimplifiedControlPanel
 
         Catch ex As Exception
 
+            _inBackProcess = False
             MessageBox.Show(MultiLang.Translate("An error occurred while closing the form!"), MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Debug.DisplayError(ex)
         Finally
