@@ -38,8 +38,7 @@ Public NotInheritable Class SplashScreen
                 .Top = (iCnt * lblActivatedTech(iCnt).Height)
                 .Left = 30
                 .TextAlign = ContentAlignment.MiddleLeft
-                .Anchor = AnchorStyles.Top
-                .Anchor = AnchorStyles.Left
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
                 .Visible = True
                 PanelActivatedTech.Controls.Add(lblActivatedTech(iCnt))
             End With
