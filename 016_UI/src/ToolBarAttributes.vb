@@ -115,16 +115,16 @@ Public Class ToolBarAttributes
     End Property
 
     ''' <summary>
-    ''' CInt of True is -1 and of False is 0, so this returns -1 when x.Order is less than y.Order
-    ''' and 0 otherwise. Stature values 1 and 2 are never returned.
+    ''' Returns -1 when x.Order is less than y.Order, 1 when it is greater, and 0 when they are
+    ''' equal. The Stature names do not describe these returned values.
     ''' </summary>
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
         Dim TbAFirst As ToolBarAttributes = x
         Dim TbASecond As ToolBarAttributes = y
         Dim eState As Stature
 
-        ' Orders 2 and 5 give -1, while 5 and 2 give 0, the same as equal orders.
-        eState = CInt(TbAFirst.Order < TbASecond.Order)
+        ' Orders 2 and 5 give -1, 5 and 2 give 1, and equal orders give 0.
+        eState = Math.Sign(TbAFirst.Order.CompareTo(TbASecond.Order))
         Return eState
     End Function
 
