@@ -353,7 +353,7 @@ Namespace belmemex.ui
                                 DatasetDataPopulateHelper.SetValueIfExisting(timezoneRow, "id", .Id)
                                 DatasetDataPopulateHelper.SetValueIfExisting(timezoneRow, "daylight_name", .DaylightName)
                                 DatasetDataPopulateHelper.SetValueIfExisting(timezoneRow, "display_name", .DisplayName)
-                                .BaseUtcOffset = New TimeSpan(DateTime.Now.Ticks)
+                                .BaseUtcOffset = TimeZoneInfo.Local.BaseUtcOffset
                                 DatasetDataPopulateHelper.SetValueIfExisting(timezoneRow, "base_utc_offset", .BaseUtcOffset)
                                 DatasetDataPopulateHelper.SetValueIfExisting(timezoneRow, "standard_name", .StandardName)
                                 DatasetDataPopulateHelper.SetValueIfExisting(timezoneRow, "supports_daylight_saving_time", .SupportsDaylightSavingTime)
