@@ -73,11 +73,14 @@ Public Class DisplaySuite
                 Case 21
                     If hasRights Then
                         suiteName = "SIMPLE"
-                    Else
-                        ' Without rights for 21 the user is moved to RECON, with no further rights
-                        ' check.
+                    ElseIf _uiRef.CheckRights(22, defaultSite) Then
+                        ' Without rights for 21 the user is moved to RECON only when rights for 22
+                        ' are granted; otherwise launch is refused.
                         suiteName = "RECON"
                         InformUserNoPermissionsForSelectedDisplayMode(suiteName)
+                    Else
+                        MessageBox.Show(MultiLang.Translate("You currently have no rights to run MCEGold in Station Tester mode. Please contact an administrator to have rights assigned."), MultiLang.Translate("Permission Denied"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Return False
                     End If
             End Select
 
