@@ -163,8 +163,8 @@ Namespace belmemex.ui
 
     ''' <summary>
     ''' The technology initializer depends on IsMSeries and the mode initializer on AppMode. An
-    ''' unknown mode throws NotSupportedException. The technology initializer is built even for
-    ''' INTERNAL, which does not use it, so a missing MCIRunM still throws there on M-series.
+    ''' unknown mode throws NotSupportedException. The technology initializer is not built for
+    ''' INTERNAL, which does not use it.
     ''' </summary>
     Public Class TesterInitializerFactory
         Public Shared Function Create(ByRef ui As IUI) As IModeInitializer
@@ -172,7 +172,9 @@ Namespace belmemex.ui
             Dim techInitializer As ITechnologyInitializer = Nothing
 
             Dim mode As Integer = ui.GetAppMode()
-            If ui.IsMSeries Then
+            If mode = Tester.AppMode.INTERNAL Then
+                ' DesktopModeInitializer does not take a technology initializer.
+            ElseIf ui.IsMSeries Then
                 techInitializer = New MSeriesTechInitializer(ui)
             Else
                 techInitializer = New PreMSeriesTechInitializer(ui)
