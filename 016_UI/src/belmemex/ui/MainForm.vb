@@ -813,7 +813,9 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
         Dim local_var_version_segment_4 As String
 
 
-        Version.TryParse(UIVersion, local_var_version)
+        If Not Version.TryParse(mcegold_version, local_var_version) Then
+            Return mcegold_version
+        End If
         local_var_version_segment_2 = local_var_version.Major
         local_var_version_segment_4 = local_var_version.Minor
         Dim local_value_version_3 As String
@@ -1512,6 +1514,7 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
             If Me.HasLocalDatabase Then
                 Dim sql_smo_interface As New Global.belmemex.util.SQLSMO_Interface
                 sql_smo_interface.initialize(pdo.connectToken, False)
+                Try
 
                 ' The column is created as varchar(12) when it is absent, and converted when it
                 ' exists with an integer type, because the code below stores strings such as
@@ -1539,8 +1542,10 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
 
                     End If
 
-                    sql_smo_interface.closeConnection()
                 End If
+                Finally
+                    sql_smo_interface.closeConnection()
+                End Try
             End If
 
         Catch ex As Exception
@@ -2106,7 +2111,7 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
     ''' A valid Start Up Method will be returned. If none is found a null string will be returned.
     ''' </remarks>
     Public Function getStartUpMethodName(ByVal interface_file_full_path As String) As String
-        Dim mcegoldInterfaceTextReader As System.Xml.XmlTextReader
+        Dim mcegoldInterfaceTextReader As System.Xml.XmlTextReader = Nothing
 
         Try
             mcegoldInterfaceTextReader = New System.Xml.XmlTextReader(interface_file_full_path)
@@ -2136,6 +2141,10 @@ Public activeSelection As New Global.belmemex.util.selection.ActiveSelection
             End While
         Catch ex As Exception
             Debug.DisplayError(ex, "")
+        Finally
+            If mcegoldInterfaceTextReader IsNot Nothing Then
+                mcegoldInterfaceTextReader.Close()
+            End If
         End Try
 
         Return ""
