@@ -102,7 +102,7 @@ Public Class MenuItemEventHandler
 
     Public Sub ProductMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            Dim fileNameBrowser As New OpenFileDialog()
+            Using fileNameBrowser As New OpenFileDialog()
             Dim windowReturnInfo As DialogResult
             Dim dr As New DirectoryInfo(Windows.Forms.Application.StartupPath())
             ' Help lives beside the startup folder: a startup path of "C:\MCEGold\bin" gives
@@ -123,6 +123,7 @@ Public Class MenuItemEventHandler
                     System.Diagnostics.Process.Start(fileNameBrowser.FileName)
                 End If
             End If
+            End Using
         Catch ex As Exception
             Debug.DisplayError(ex, "")
             MessageBox.Show(MultiLang.Translate("Unable to open, verify you have a pdf reader installed"))
@@ -157,6 +158,7 @@ Public Class MenuItemEventHandler
         _aboutBoxForm.Version.Text = MultiLang.Translate("Version: ") & _mainForm.UIVersion & strServicePackVersion & strSpecialReleaseVersion
         _aboutBoxForm.SetActivatedTechLabel(_mainForm.activeSelection.TechComponent.Tables)
         _aboutBoxForm.ShowDialog()
+        _aboutBoxForm.Dispose()
     End Sub
 End Class
 End Namespace
