@@ -31,6 +31,7 @@ Public Class RegFile
             'make backwards compatible
             If _registryDS.Tables("assembly").Columns.Contains("basedir") Then hasBaseDir = True
             For Each dr As DataRow In _registryDS.Tables("assembly").Rows
+                basedir = Me.BaseDirectory
                 Try
                     If hasBaseDir = True Then
                         ' An empty per-row basedir falls back to the globals basedir. A value that
