@@ -128,6 +128,12 @@ Partial Public Class TimeZoneForm
                 cboUserDateFormat.SelectedItem = cur
             End If
         Next
+        ' A saved date pattern that is not among the defaults is added at the top and selected.
+        Dim savedDatePattern As String = ui.DateTimeFormat.DatePattern(0)
+        If cboUserDateFormat.SelectedItem Is Nothing AndAlso Not String.IsNullOrEmpty(savedDatePattern) Then
+            cboUserDateFormat.Items.Insert(0, savedDatePattern)
+            cboUserDateFormat.SelectedIndex = 0
+        End If
 
         cboUserTimeFormat.Items.Clear()
         cboUserTimeFormat.DisplayMember = "Text"
