@@ -240,6 +240,8 @@ Namespace belmemex.ui
                 MessageBox.Show(Global.belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to build the menu using - {0}", xml_config_file), _
                                 Global.belmemex.util.MultiLang.TranslateFormat("Component - {0}", component_name))
                 Return False
+            Finally
+                xmlr.Close()
             End Try
             ' Assigned only after the whole section was read without an XML error.
             _mainForm.Menu = _mainForm.MainMenu1
@@ -433,8 +435,9 @@ Namespace belmemex.ui
                     ' the list's 32x32 size. Other files are added as they are and scaled by the
                     ' ImageList.
                     If System.IO.Path.GetExtension(image_to_load) = ".ico" Then
-                        Dim iconBmp = New Icon(image_to_load, _toolBarImageList.ImageSize)
-                        _toolBarImageList.Images.Add(iconBmp.ToBitmap())
+                        Using iconBmp = New Icon(image_to_load, _toolBarImageList.ImageSize)
+                            _toolBarImageList.Images.Add(iconBmp.ToBitmap())
+                        End Using
                     Else
                         _toolBarImageList.Images.Add(System.Drawing.Image.FromFile(image_to_load))
                     End If
