@@ -260,6 +260,7 @@ Public Class oAuthForm
             AUTH_TOKEN = Await _mainFormRef.OAuthClass.GetAccessTokenAsync()
 
         Catch ex As Exception
+            Debug.WriteLine("OAuth token request failed - " + ex.ToString())
         End Try
 
         _processRunning = False
