@@ -102,7 +102,7 @@ Public Class passwordResetForm
 
 
             MessageBox.Show(result_message, MultiLang.Translate("Password Status"), MessageBoxButtons.OK, MessageBoxIcon.Information)
-            is_successful = True
+            is_successful = Me._passwordWasUpdated
 
         Catch ex As Exception
             MessageBox.Show(MultiLang.Translate("An error occurred while trying to update the password") & " - " & Environment.NewLine & ex.Message, MultiLang.Translate("Password Error"), MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -174,7 +174,7 @@ Public Class passwordResetForm
 
 #End Region
 #Region "events"
-    Private Sub confPasswordTB_TextChanged(sender As Object, e As EventArgs) Handles confPasswordTB.TextChanged
+    Private Sub confPasswordTB_TextChanged(sender As Object, e As EventArgs) Handles confPasswordTB.TextChanged, newPasswordTB.TextChanged
 
         If Me.doesNewPasswordMatchConfirmPassword() = False Then
             Me.mismatchPasswordErrorProvider.SetError(Me.confPasswordTB, MultiLang.Translate("Passwords Do Not Match"))
@@ -188,6 +188,10 @@ Public Class passwordResetForm
     Private Sub ButtonApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles updateBtn.Click
         Dim return_message As String = ""
 
+        If Me.currentPasswordTB.Enabled AndAlso Me.currentPasswordTB.Text.Trim() <> Me._oldPassword Then
+            MessageBox.Show(MultiLang.Translate("Current password is incorrect"), MultiLang.Translate("Password Error"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return
+        End If
 
         If Me.doesPasswordFitRequirements(return_message) = True Then
             If Me.updatePassword() = True Then
