@@ -174,7 +174,7 @@ Public Class AutoTest
     ''' </summary>
     Private Function FoundCalValues(ByRef test_setup_dataset As DataSet) As Boolean
         If PreModularCalValues.findCalValueForAuto(test_setup_dataset, _refs.Location, _refs.UI) = False Then
-            Dim formSelect As New FormSelectProbeSettings(_refs)
+            Using formSelect As New FormSelectProbeSettings(_refs)
             formSelect.setUiRef(_refs.UI)
             formSelect.setpdoRef(_refs.Pdo)
             formSelect.setAssemblyLocation = _refs.Location
@@ -183,6 +183,7 @@ Public Class AutoTest
             If formSelect.ShowDialog() = DialogResult.Cancel Then
                 Return False
             End If
+            End Using
         End If
         Return True
     End Function
