@@ -162,7 +162,9 @@ Public Class AutoTestCapture
             dlgSelectProbeSettings.setAssemblyLocation = _refs.Location
             dlgSelectProbeSettings.FormInitialize(testSetupDS)
             dlgSelectProbeSettings.StartPosition = FormStartPosition.CenterScreen
-            If dlgSelectProbeSettings.ShowDialog = Windows.Forms.DialogResult.Cancel Then Return False
+            Dim dlgResult As DialogResult = dlgSelectProbeSettings.ShowDialog
+            dlgSelectProbeSettings.Dispose()
+            If dlgResult = Windows.Forms.DialogResult.Cancel Then Return False
         End If
         Return True
     End Function
@@ -277,7 +279,7 @@ Public Class AutoTestCapture
                 Dim ProbeRows As DataRow()
                 ProbeRows = ds.Tables("q_belmemex_ts_probe").Select(selection)
                 If ProbeRows.Length > 0 Then
-                    atd.eccen.ProbeSetting = ProbeRows(0).Item("probe_id")
+                    atd.inrush.ProbeSetting = ProbeRows(0).Item("probe_id")
                 End If
 
             ' Power1 reads carrier frequency code 19, while MotorStart1 and Power2 read code 24;

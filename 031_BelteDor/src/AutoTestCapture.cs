@@ -292,8 +292,7 @@ namespace BelteDor {
                             atd.eccen.ProbeSetting = int.Parse(dra[0]["probe_id"].ToString());
                         break;
                     }
-                // This case filters on test type 12 instead of the shared location filter, and
-                // writes its probe setting to the eccentricity object.
+                // This case filters on test type 12 instead of the shared location filter.
                 case BelmemexTestTypes.OnlineInrushRotorR: {
                         dra = ds.Tables["q_belmemex_ts_num_data_by_asset"].Select("test_type_id='12' AND ts_nc_id='19'"); //Carrier Frequency
                         if (dra.Length != 0) 
@@ -321,7 +320,7 @@ namespace BelteDor {
 
                         dra = ds.Tables["q_belmemex_ts_probe"].Select(testLocItemTest);//Probe Setting
                         if (dra.Length != 0) 
-                            atd.eccen.ProbeSetting = int.Parse(dra[0]["probe_id"].ToString());
+                            atd.inrush.ProbeSetting = int.Parse(dra[0]["probe_id"].ToString());
                         break;
                     }
                 case BelmemexTestTypes.OnlinePowerQuality:
