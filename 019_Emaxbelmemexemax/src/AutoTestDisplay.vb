@@ -48,12 +48,12 @@ Public Class AutoTestDisplay
 
             Dim atdList As ZenroLin.belmemex.emax.ActiveTestData()
 
-            ' Eccentricity and demodulation are left out of the list only when both are
+            ' Eccentricity and demodulation are left out of the list when they are
             ' Nothing.
             If EccenATD Is Nothing And DemodATD Is Nothing Then
                 atdList = {RotEvalATD, PowerATD}
             Else
-                atdList = {EccenATD, DemodATD, RotEvalATD, PowerATD}
+                atdList = {EccenATD, DemodATD, RotEvalATD, PowerATD}.Where(Function(a) a IsNot Nothing).ToArray()
             End If
 
             'set this atd's report title name
@@ -159,6 +159,7 @@ Public Class AutoTestDisplay
             addRowTo_dsAutoResults(RotEvalATD, dtAutoResults)
             addRowTo_dsAutoResults(PowerATD, dtAutoResults)
 
+            _refs.UI.SetToDefaultCursor()
             Return dtAutoResults
         End If
 
