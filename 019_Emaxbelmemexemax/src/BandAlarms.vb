@@ -67,9 +67,12 @@ Public Class BandAlarms
             End Try
 
             'Create new row
+            If ds_correct.Tables("q_belmemex_spa_alarm_reg").Rows.Count = 0 Then
+                Return (highest_ordering_seq + 1)
+            End If
             existing_row = ds_correct.Tables("q_belmemex_spa_alarm_reg").Rows(0)
             ' Site, id and unit columns are copied from the first existing reg row. With an empty
-            ' reg table Rows(0) throws, and the outer handler returns -1.
+            ' reg table no reg row is added, and only the new number is returned.
             new_row = ds_correct.Tables("q_belmemex_spa_alarm_reg").NewRow
 
             new_row.Item("alarm_db_site") = existing_row.Item("alarm_db_site")
@@ -137,7 +140,7 @@ Public Class BandAlarms
                 If selected_rows.Length > 0 Then
                     For i = 0 To selected_rows.Length - 1
                         Dim updated_rows() As DataRow = ds_correct.Tables("q_belmemex_spa_alarm_reg").Select("ordering_seq = '" & selected_rows(i).Item("ordering_seq") & "' AND rstat_type_code <> '0'")
-                        updated_rows(0).Item("lc_display_ordering_seq") = selected_rows(i).Item("lc_display_ordering_seq")
+                        updated_rows(0).Item("lc_display_ordering_seq") = selected_rows(i).Item("lc_display_ordering_seq") + 1
                     Next
                 End If
 
@@ -424,7 +427,7 @@ Public Class BandAlarms
                 Dim createNewPeak As Boolean = True
                 Try
 
-                    If atd.com.m_TestDataDataSet.Tables.Contains("q_belmemex_spa_peak") Then
+                    If Not atd.com.m_TestDataDataSet.Tables.Contains("q_belmemex_spa_peak") Then
                         createNewPeak = False
                     End If
                 Catch ex As Exception
@@ -1213,6 +1216,7 @@ Public Class BandAlarms
                 ' Rows are taken in stored order. Display order comes only from each row's
                 ' lc_display_ordering_seq.
                 For Each spa_alarm_loop_each As DataRow In spa_alarm_dataset.Tables("q_belmemex_spa_alarm_reg").Rows
+                    If spa_alarm_loop_each.RowState = DataRowState.Deleted Then Continue For
 
                     Dim b_percentFLAAbove150 As Boolean = False
                     Dim newrow As DataRow = parent_ds.Tables(0).NewRow
@@ -1274,10 +1278,13 @@ Public Class BandAlarms
                             center_freq = (new_min_freq + new_max_freq) / 2
                     End Select
 
-                    ' A zero amplitude leaves the dB and line level variables unchanged.
+                    ' A zero amplitude sets the dB and line level variables to 0.
                     new_Alarm_Max_Amp = spa_alarm_loop_each.Item("max_amplitude")
                     'Skip if Alarm_Max_Amp is 0. This happens when there are no values and don't want to set the line level.
                     If new_Alarm_Max_Amp = 0 Then
+                        new_db_Alarm_Max_Amp = 0
+                        alarm_line_Level = 0
+                        dBalarm_line_Level = 0
                     Else
                         new_db_Alarm_Max_Amp = VoltageCurrentConversion.ConvertToDecibelVC(new_Alarm_Max_Amp, 20)
                         alarm_line_Level = new_Alarm_Max_Amp
@@ -1286,6 +1293,9 @@ Public Class BandAlarms
 
                     new_Alert_Max_Amp = spa_alarm_loop_each.Item("lc_alert_max_amplitude")
                     If new_Alert_Max_Amp = 0 Then
+                        new_db_Alert_Max_Amp = 0
+                        alert_line_Level = 0
+                        dBalert_line_Level = 0
                     Else
                         new_db_Alert_Max_Amp = VoltageCurrentConversion.ConvertToDecibelVC(new_Alert_Max_Amp, 20)
                         alert_line_Level = new_Alert_Max_Amp
@@ -1414,7 +1424,7 @@ Public Class BandAlarms
                         If llcRows.Length = 1 Then
                             newrow.Item("LCOrderSeq") = llcRows(0).Item("lc_display_ordering_seq")
                         Else
-                            newrow.Item("LCOrderSeq") = spa_alarms_sorted("lc_display_ordering_seq")
+                            newrow.Item("LCOrderSeq") = spa_alarm_loop_each.Item("lc_display_ordering_seq")
                         End If
 
                         InsertPeak(spa_alarm_loop_each, newrow)
