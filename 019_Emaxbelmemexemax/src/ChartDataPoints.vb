@@ -91,8 +91,8 @@ Public Class ChartDataPoints
             LastPointP1 = TestPoint
 
             ' Walks up past every X not above XVal. LastPointP1 ends as the last index at or
-            ' below XVal, and LastPoint below becomes the first index above it.
-            While xPointData(TestPoint) <= XVal And TestPoint < xPointData.Length
+            ' below XVal, and LastPoint below becomes the first index above it, or the last index.
+            While TestPoint < xPointData.Length - 1 AndAlso xPointData(TestPoint) <= XVal
                 xSubsequent = xPointData(TestPoint)
                 LastPointP1 = TestPoint
                 TestPoint = TestPoint + 1
@@ -193,8 +193,8 @@ Public Class ChartDataPoints
             '' Start with an estimate,
             TestPoint = CLng(XVal / delX)
 
-            If TestPoint > (XPointData.Length - 1) Then
-                TestPoint = XPointData.Length - 1
+            If TestPoint > XPointData.GetUpperBound(1) Then
+                TestPoint = XPointData.GetUpperBound(1)
             End If
 
             If TestPoint < 0 Then
@@ -227,7 +227,7 @@ Public Class ChartDataPoints
             Dim LastPointP1 As Long         'Last point plus one
             LastPointP1 = TestPoint
 
-            While XPointData(0, TestPoint) <= XVal And TestPoint < XPointData.Length
+            While TestPoint < XPointData.GetUpperBound(1) AndAlso XPointData(0, TestPoint) <= XVal
                 xSubsequent = XPointData(0, TestPoint)
                 LastPointP1 = TestPoint
                 TestPoint = TestPoint + 1

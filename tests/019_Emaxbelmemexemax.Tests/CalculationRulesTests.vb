@@ -167,4 +167,12 @@ Public Class CalculationRulesTests
         Assert.Equal(12 * Sqrt2, results(110), 3)
         Assert.Equal(60.0, results(113), 3)
     End Sub
+
+    <Fact>
+    Public Sub FindPoint_OnTheLastX_ReturnsTheLastIndex()
+        ' Row 0 holds the X values, unevenly spaced at the end, so the first guess (index 2) misses.
+        Dim x(,) As Double = {{0, 1, 2, 2.5}}
+        Dim find = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ChartDataPoints").GetMethods().First(Function(m) m.Name = "FindPoint" AndAlso m.GetParameters()(0).ParameterType Is GetType(Double(,)))
+        Assert.Equal(3L, CLng(find.Invoke(Nothing, Reflection.BindingFlags.OptionalParamBinding, Nothing, {x, 2.5, Type.Missing}, Nothing)))
+    End Sub
 End Class
