@@ -20,6 +20,8 @@ Public Class ChartForReport
     ''' </summary>
     Public Shared Function getChartForReport(ByRef refs As ReferenceObjects, ByVal ChartID As String, ByVal atd As ActiveTestData) As Object()
 
+        Dim charts As C1.Win.C1Chart.C1Chart() = Nothing
+        Dim keep As Object = Nothing
         Try
             Dim calc As Calculations.Demod
             ' This is built for every chart code, but only the demodulation codes 1501 and 1502
@@ -31,6 +33,7 @@ Public Class ChartForReport
             Dim chTwo As New C1.Win.C1Chart.C1Chart
             Dim chThree As New C1.Win.C1Chart.C1Chart
             Dim chFour As New C1.Win.C1Chart.C1Chart
+            charts = New C1.Win.C1Chart.C1Chart() {chOne, chTwo, chThree, chFour}
 
             Dim charting = refs.GetComponentRef("Charting")
             Dim ds As DataSet = Nothing
@@ -346,6 +349,7 @@ Public Class ChartForReport
                 arr(1) = ds
             End If
 
+            keep = arr(0)
             Return arr
 
 
@@ -353,6 +357,12 @@ Public Class ChartForReport
             ' Any exception is shown to the user and reported to the caller as Nothing.
             Debug.DisplayError(ex, "")
             Return Nothing
+        Finally
+            If charts IsNot Nothing Then
+                For Each ch As C1.Win.C1Chart.C1Chart In charts
+                    If ch IsNot keep Then ch.Dispose()
+                Next
+            End If
         End Try
     End Function
 End Class
