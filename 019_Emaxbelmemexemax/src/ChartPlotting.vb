@@ -45,7 +45,7 @@ Public Class VCFFTChartPlotting
 
         'change axes titles
         ch.ChartArea.Axes.Item(ATD.power.vc_FFT.chGroup_Prm + 1).Text = MultiLang.Translate("Current (A)")
-        ch.ChartArea.Axes.Item(ATD.power.vc_FFT.chGroup_Sec + 1).Text = MultiLang.Translate("Voltage (dB)")
+        ch.ChartArea.Axes.Item(ATD.power.vc_FFT.chGroup_Sec + 1).Text = MultiLang.Translate("Voltage (V)")
 
          With ch.ChartArea.AxisX
             .Compass = CompassEnum.South
@@ -134,7 +134,7 @@ Public Class VCFFTChartPlotting
             ds = Nothing
         Next
 
-        If min > axisprm.Max Then
+        If min > axissec.Max Then
             axissec.Min = min
             axissec.Max = max
         Else
