@@ -89,7 +89,8 @@ Partial Public Class ContinuousPower
 
         Catch ex As Exception
             AddStatusMessage("FAILED testing prep")
-            ' On failure the form stays open, and testing can still be started.
+            ' On failure the form stays open, but testing cannot be started.
+            btnStart.Enabled = False
             Debug.DisplayError(ex, "")
         End Try
     End Sub
