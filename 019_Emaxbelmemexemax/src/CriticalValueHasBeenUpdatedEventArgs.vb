@@ -92,11 +92,11 @@ Public Class SixChannelInrushChartDataHelper
             Case ZenroLin.belmemex.emax.SixChannelData.chI3
                 Return _chartHelper.GetSeriesWithTag(_seriesListPrimary, "current-peak-3")
             Case ZenroLin.belmemex.emax.SixChannelData.chV1
-                Return _chartHelper.GetSeriesWithTag(_seriesListSecondary, "current-peak-3")
+                Return _chartHelper.GetSeriesWithTag(_seriesListSecondary, "voltage-peak-1")
             Case ZenroLin.belmemex.emax.SixChannelData.chV2
-                Return _chartHelper.GetSeriesWithTag(_seriesListPrimary, "current-peak-3")
+                Return _chartHelper.GetSeriesWithTag(_seriesListSecondary, "voltage-peak-2")
             Case ZenroLin.belmemex.emax.SixChannelData.chV3
-                Return _chartHelper.GetSeriesWithTag(_seriesListPrimary, "current-peak-3")
+                Return _chartHelper.GetSeriesWithTag(_seriesListSecondary, "voltage-peak-3")
             Case Else
                 Return Nothing
         End Select
