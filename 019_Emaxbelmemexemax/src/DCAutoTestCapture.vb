@@ -100,7 +100,7 @@ Public Class DCAutoTestCapture
                 testDS = _refs.Pdo.getTestSetupDatasetByAsset(testSetup.SelectionIdentification.AssetOrgSite, testSetup.SelectionIdentification.AssetUUID)
 
                 If Not preModularCalValues.findCalValueForAuto(testDS, _refs.Location, _refs.UI) Then
-                    Dim frmSPS As New FormSelectProbeSettings(_refs)
+                    Using frmSPS As New FormSelectProbeSettings(_refs)
                     frmSPS.setUiRef(_refs.UI)
                     frmSPS.setpdoRef(_refs.Pdo)
                     frmSPS.setAssemblyLocation = _refs.Location
@@ -109,6 +109,7 @@ Public Class DCAutoTestCapture
                     ' Cancelling returns ATD as it stands, before the asset and test type are
                     ' set on it for this run.
                     If frmSPS.ShowDialog = DialogResult.Cancel Then Return ATD
+                    End Using
                 End If
             End If
 
@@ -409,7 +410,7 @@ Public Class DCAutoTestCapture
                 If rows.Length > 0 Then atd.inrush.PreTriggerLengthIndex = rows(0).Item("data_value")
 
                 rows = ds.Tables("q_belmemex_ts_probe").Select(capNumAutoTestCriteria)
-                If rows.Length > 0 Then atd.eccen.ProbeSetting = rows(0).Item("probe_id")
+                If rows.Length > 0 Then atd.inrush.ProbeSetting = rows(0).Item("probe_id")
 
             Case BelmemexTestTypes.RotorEval, BelmemexTestTypes.ExpertPQElectricalPower, BelmemexTestTypes.Current_Analytics_Auto
                 If testTypeId = 13 Then
@@ -596,9 +597,9 @@ Public Class DCAutoTestCapture
         Dim DemodCalc = New Global.Emax.belmemex.emax.calculations.Demod(_refs, DemodATD, Nothing)
         If DemodCalc.CalcSpectrum(True, False, Nothing, False) Then
             Dim verify = DemodCalc.VerifySpeed(DemodATD, speed_scanned)
-            ' The selection is compared case-sensitively to a lowercase literal, so it must
-            ' already be lowercase to take the graph branch.
-            If selection = "AutoShowGraphs".ToLower() Then
+            ' The selection is compared ignoring case to decide whether to take the graph
+            ' branch.
+            If selection.ToLower() = "AutoShowGraphs".ToLower() Then
                 Select Case verify
                     Case SpeedVerification.UseORDemodValue
                         DemodATD.demod.Speed = speed_scanned
