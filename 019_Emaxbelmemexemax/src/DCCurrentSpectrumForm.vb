@@ -137,6 +137,7 @@ Public Class DCCurrentSpectrumForm
     End Property
 
     Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+        MyBase.OnGotFocus(e)
         ' Records this form, by hash code, as the selected form in the shared UI state.
         UI.openFormData.selectedForm = GetHashCode()
         UI.activeFormSelectionGroup = Emax.name
@@ -175,7 +176,7 @@ Public Class DCCurrentSpectrumForm
             saveFile.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveFile.Title = MultiLang.Translate("Save Data")
 
-            saveFile.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            saveFile.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             If saveFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(saveFile.FileName)
 
@@ -306,6 +307,7 @@ Public Class DCCurrentSpectrumForm
         correctionForm.FormInitialize()
         correctionForm.StartPosition = FormStartPosition.CenterParent
         correctionForm.ShowDialog(Me)
+        correctionForm.Dispose()
 
     End Sub
 
@@ -845,7 +847,7 @@ Public Class DCCurrentSpectrumForm
         ' Get the value of the series
         cSeries = chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.SeriesList
         ' Find the appropriate point
-        xValue = _chartingRef.GetPeakAtX(cSeries.Item(0), cLineChart_VLine.X.Item(0), cboTolerance.SelectedIndex + 2)
+        xValue = _chartingRef.GetPeakAtX(cSeries.Item(0), cLineChart_VLine.X.Item(0), cboTolerance.SelectedIndex + 3)
 
         ' Position the vertical line at the position of the active point
         _chartingRef.MoveVerticle(cLineChart_VLine, xValue)
@@ -986,7 +988,7 @@ Public Class DCCurrentSpectrumForm
                 ' from index 3 on are removed.
                 With gridSpectrum.ActiveSheet.Columns
                     Dim count As Short = CShort(.Count())
-                    .Remove(3, count)
+                    If count > 3 Then .Remove(3, count - 3)
                 End With
             End If
 
@@ -1054,7 +1056,7 @@ Public Class DCCurrentSpectrumForm
             row = reportDS.NewRow
             row.Item("Name") = "Title"
             row.Item("Display_Name") = rds.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            EccenTitle = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
+            EccenTitle = ReportTitle.Generate(assemblyLocation, CInt(atd.RotEval.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
             row.Item("Value") = EccenTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             reportDS.Rows.Add(row)
 
@@ -1262,6 +1264,7 @@ Public Class DCCurrentSpectrumForm
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         Dim SaveRotorEvalData As New SaveRotorEvaluationData(atd)
         SaveTest(SaveRotorEvalData)
+        Return True
     End Function
 
     Public Sub CloseFormStackable() Implements IFormStackable.CloseFormStackable

@@ -156,13 +156,13 @@ Public Class RotorEvalSpectrumForm
 
             For i = 3 To 21
                 'This offset here aligns the selected tolerance with the index of the combo box.
-                ' In other words a selected tolerance of 2 records is 0 index of combo box.
+                ' In other words a selected tolerance of 3 records is 0 index of combo box.
                 With cboTolerance.Items
                     .Add(i)
                 End With
             Next
-            ' The list holds 3 through 21, and index 3 shows 6. FindPeak passes SelectedIndex + 2,
-            ' which for index 3 is 5.
+            ' The list holds 3 through 21, and index 3 shows 6. FindPeak passes SelectedIndex + 3,
+            ' the value shown.
             cboTolerance.SelectedIndex = 3
 
             InitializeNamePlateData()
@@ -328,9 +328,9 @@ Public Class RotorEvalSpectrumForm
 
             Dim fp As Double
             If tolerance = 0 Then
-                ' The tolerance is the combo index plus 2, so index 0 gives 2 and the default
-                ' index 3 gives 5.
-                fp = _chartingRef.GetPeakAtX(dataSeries(0), cLineChart_VLine.X(0), Me.cboTolerance.SelectedIndex + 2)
+                ' The tolerance is the value shown, the combo index plus 3, so index 0 gives 3 and
+                ' the default index 3 gives 6.
+                fp = _chartingRef.GetPeakAtX(dataSeries(0), cLineChart_VLine.X(0), Me.cboTolerance.SelectedIndex + 3)
             Else
                 fp = _chartingRef.GetPeakAtX(dataSeries(0), cLineChart_VLine.X(0), tolerance)
             End If
