@@ -218,7 +218,7 @@ Public Class DCCurrentTimeDomainForm
             _chartingRef.EditChartInfo(atd.RotEval.TD.dsChartXML, "", lblValProbeSetting.Text, "", True)
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 #Region " Chart Information "
@@ -241,6 +241,7 @@ Public Class DCCurrentTimeDomainForm
         Try
             _chartingRef.AddChartInfo(atd.RotEval.TD.dsChartXML, "", lblValProbeSetting.Text, "", True)
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
@@ -352,6 +353,7 @@ Public Class DCCurrentTimeDomainForm
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         Dim saveData As New SaveRotorEvaluationData(atd)
         SaveTest(saveData)
+        Return True
     End Function
 
 
