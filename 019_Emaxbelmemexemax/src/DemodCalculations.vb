@@ -69,9 +69,9 @@ ExitFunction:
                         ' overlap by half.
                         actual_index = (samp_freq_factor / (2 * (demod_range / 60)) * i + demod) * 3
 
-                        ' Reaching exactly the array length ends this window early, and the
+                        ' Reaching the array length ends this window early, and the
                         ' remaining slots keep the previous window's values.
-                        If actual_index = raw_data_array.Length Then Exit For
+                        If actual_index >= raw_data_array.Length Then Exit For
 
                         ' A cal_i1 of zero leaves raw values unscaled instead of dividing by zero.
                         If cal_i1 <> 0 Then
@@ -194,7 +194,7 @@ ExitFunction:
 
         ' This converts Hz to rpm.
         mechanical_speed = v_cursor_freq * 60
-        reflected_speed = carrier_freq * (v_cursor_freq + carrier_freq)
+        reflected_speed = 60 * (v_cursor_freq + carrier_freq)
 
         EmaxCalculations.LogCalculation("CalcDemodSpeed", mechanical_speed, data_mode)
     End Sub
