@@ -73,7 +73,7 @@ Partial Public Class DemodSpectrumForm
             Dim printPreviewMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
             Dim printMenu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
             Dim closeMenu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.X Or Keys.Control)
-            Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.X Or Keys.Control)
+            Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.X Or Keys.Control Or Keys.Shift)
 
             With fileMenu.DropDownItems
                 .Add(SaveTestDataMenu)
@@ -215,7 +215,7 @@ Partial Public Class DemodSpectrumForm
         End If
 
         'print report
-        _reportObj.showDemodSpectrumReport(chart, prepNPGrid, prepAlarmGrid, prepCursorGrid, atd.demod.Spec.dsChart, IsPreview)
+        _reportObj.showDemodSpectrumReport(prepChart, prepNPGrid, prepAlarmGrid, prepCursorGrid, atd.demod.Spec.dsChart, IsPreview)
     End Sub
 
     Public Sub CorrectDisplayUpdated()
