@@ -380,7 +380,7 @@ Partial Public Class DemodSpectrumForm
             dr = dt.NewRow
             dr("Name") = "Title"
             dr("Display_Name") = dsLabels.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim strTitle As String = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
+            Dim strTitle As String = ReportTitle.Generate(assemblyLocation, CInt(atd.demod.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
             dr("Value") = strTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dt.Rows.Add(dr)
 
