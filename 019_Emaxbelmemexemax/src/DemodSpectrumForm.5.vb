@@ -108,10 +108,10 @@ Partial Public Class DemodSpectrumForm
             changeBandAlarmBGColor(-1)
             InitNewBandAlarm(ds)
         Else
-            ' A selection of -1 (no band, as set after a delete) is replaced by 0 so the edit or
-            ' delete dialog still opens.
+            ' A selection of -1 (no band, as set after a delete) is replaced by 1, the first band,
+            ' so the edit or delete dialog still opens.
             If _gridAlarmsSelectedCol = -1 Then  '-1 means no col is selected
-                _gridAlarmsSelectedCol = 0
+                _gridAlarmsSelectedCol = 1
             End If
             changeBandAlarmBGColor(_gridAlarmsSelectedCol)
 
