@@ -141,6 +141,7 @@ Partial Public Class DemodSpectrumForm
         ' The dialog is modal and this form is its owner, so CenterParent centers it over this
         ' window and this handler waits until it closes.
         correctionsDialogObj.ShowDialog(Me)
+        correctionsDialogObj.Dispose()
     End Sub
     Private Sub cboRange_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -313,13 +314,15 @@ Partial Public Class DemodSpectrumForm
         tmpSaveFileDialog.InitialDirectory = Application.StartupPath
         tmpSaveFileDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         tmpSaveFileDialog.Title = MultiLang.Translate("Save Data")
-        tmpSaveFileDialog.FileName = "data_" + Format(Now(), "yyyyddmmhhmmss") + ".xls"
+        tmpSaveFileDialog.FileName = "data_" + Format(Now(), "yyyyMMddHHmmss") + ".xls"
 
         'Save Data?
         DialogResultMsg = tmpSaveFileDialog.ShowDialog()
 
         'Cancel was pressed.
         If DialogResultMsg <> System.Windows.Forms.DialogResult.OK Then
+            tmpSaveFileDialog.Dispose()
+            tempFpSpread.Dispose()
             Exit Sub
         End If
 
@@ -333,6 +336,8 @@ Partial Public Class DemodSpectrumForm
         If tempFpSpread.SaveExcel(user_file_name) = False Then
             MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save to excel"))
         End If
+        tmpSaveFileDialog.Dispose()
+        tempFpSpread.Dispose()
 
     End Sub
     Private Sub saveBitmapMenu_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
