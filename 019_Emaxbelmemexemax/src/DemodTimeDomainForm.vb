@@ -125,7 +125,7 @@ Public Class DemodTimeDomainForm
             sfd.InitialDirectory = UI.GetFileSaveLocation
             sfd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             sfd.Title = MultiLang.Translate("Save Data")
-            sfd.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            sfd.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If sfd.ShowDialog() = DialogResult.OK Then
                 ' The folder is remembered before exporting, so the next dialog starts there even
@@ -188,7 +188,7 @@ Public Class DemodTimeDomainForm
             _chartingRef.saveChartToFileDialog(chart, strTitle)
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -269,16 +269,16 @@ Public Class DemodTimeDomainForm
         changeMenuButtonCheck(ShowPatternsMenu)
         ' The same setting is applied to the chart and the legend so that their series styles
         ' match.
-        _chartingRef.SetPatternUse(chart, atd.eccen.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
-        _chartingRef.SetPatternUse(Me.ChartLegend, atd.eccen.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
+        _chartingRef.SetPatternUse(chart, atd.demod.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
+        _chartingRef.SetPatternUse(Me.ChartLegend, atd.demod.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
         chart.Refresh()
         Me.ChartLegend.Refresh()
     End Sub
 
     Private Sub ShowMarkersMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         changeMenuButtonCheck(ShowMarkersMenu)
-        _chartingRef.SetMarkerUse(chart, atd.eccen.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
-        _chartingRef.SetMarkerUse(Me.ChartLegend, atd.eccen.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
+        _chartingRef.SetMarkerUse(chart, atd.demod.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
+        _chartingRef.SetMarkerUse(Me.ChartLegend, atd.demod.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
         chart.Refresh()
         Me.ChartLegend.Refresh()
     End Sub
@@ -395,7 +395,7 @@ Public Class DemodTimeDomainForm
             drReportInfo = dtReportInfo.NewRow
             drReportInfo.Item("Name") = "Title"
             drReportInfo.Item("Display_Name") = DsReportLabelDef.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            Dim sTitle As String = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
+            Dim sTitle As String = ReportTitle.Generate(assemblyLocation, CInt(atd.demod.TD.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
             ' The value reads as short title, then asset name and test time in parentheses, for
             ' example "ShortTitle (Asset - time)".
             drReportInfo.Item("Value") = sTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
@@ -448,6 +448,7 @@ Public Class DemodTimeDomainForm
         Try
             _chartingRef.AddChartInfo(atd.demod.TD.dsChartXML, lblProbeSetting.Text, lblValProbeSetting.Text, "", True)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     ''' <summary>
