@@ -102,6 +102,7 @@ Partial Public Class DemodWaterfall : Inherits BelmemexForm
 
             Dim tag As New WaterFallTag
             Dim chartSeries = CreateSeriesDataForGraph(atd)
+            If chartSeries Is Nothing Then Continue For
 
             tag.atd = atd
             tag.chartSeries = chartSeries
