@@ -60,7 +60,7 @@ Public Class EccentricityGraphs
             _chartLegend.Create(chart, chartLegend, chGrpPri, chGrpSec, 3, 0)
             Try
                 With chart.ChartArea.Axes
-                    .Item(0).Visible = True : .Item(1).Visible = True : .Item(2).Visible = False
+                    .Item(0).Visible = True : .Item(1).Visible = (chGrpPri = 0) : .Item(2).Visible = (chGrpPri <> 0)
                 End With
             Catch ex As Exception
 
