@@ -219,7 +219,7 @@ Partial Public Class EccentricitySpectrumForm
               MultiLang.Translate("Save Data As"),
               Nothing,
               New EventHandler(AddressOf saveChartDataAsMenu_Click),
-              Keys.Control Or Keys.S)
+              Keys.Control Or Keys.Shift Or Keys.S)
 
           SaveTestDataMenu = New ToolStripMenuItem(
               MultiLang.Translate("Save Test Data"),
@@ -231,7 +231,7 @@ Partial Public Class EccentricitySpectrumForm
               MultiLang.Translate("Save Changed Data"),
               Nothing,
               New EventHandler(AddressOf SaveChangedDataMenu_Click),
-              Keys.Control Or Keys.S)
+              Keys.Control Or Keys.Alt Or Keys.S)
 
           Dim saveBitmapMenu As ToolStripMenuItem = New ToolStripMenuItem(
               MultiLang.Translate("Save Graph Image As..."),
@@ -263,7 +263,7 @@ Partial Public Class EccentricitySpectrumForm
               MultiLang.Translate("Close All"),
               Nothing,
               New EventHandler(AddressOf closeAllMenu_Click),
-              Keys.Control Or Keys.X)
+              Keys.Control Or Keys.Shift Or Keys.X)
 
           With FileMenu.DropDownItems
               .Add(SaveTestDataMenu)
@@ -408,12 +408,12 @@ Partial Public Class EccentricitySpectrumForm
           results = New FpSpread
           Dim result As DialogResult
           Dim path As System.Windows.Forms.SaveFileDialog = New System.Windows.Forms.SaveFileDialog
-          path.DefaultExt = "xml"
+          path.DefaultExt = "xls"
           path.CheckFileExists = False
           path.InitialDirectory = UI.GetFileSaveLocation
           path.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
           path.Title = MultiLang.Translate("Save Data")
-          path.FileName = "data_" + Format(Now(), "yyyyddmmhhmmss") + ".xls"
+          path.FileName = "data_" + Format(Now(), "yyyyMMddHHmmss") + ".xls"
           result = path.ShowDialog()
           ' Nothing is written when the dialog is cancelled. The default folder is updated only
           ' after OK.
@@ -448,8 +448,10 @@ Partial Public Class EccentricitySpectrumForm
           ' the on-screen chart keeps no header.
           chart.Header.Visible = True
           _chartingRef.saveChartToFileDialog(chart, title)
-          chart.Header.Visible = False
       Catch
+          MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
+      Finally
+          chart.Header.Visible = False
       End Try
   End Sub
 
