@@ -238,8 +238,8 @@ Partial Public Class EccentricitySpectrumForm
                 If (insideRange) Then
                     Dim isOverAlarm = spectralLinePoint.Y > cLineChart_Alarm.MaxY
                     If (isOverAlarm) Then
-                        Dim pointBeforeSpectralPoint As New XYPoint(currentSeries.X(i - 1), currentSeries.Y(i - 1))
-                        Dim pointAfterSpectralPoint As New XYPoint(currentSeries.X(i + 1), currentSeries.Y(i + 1))
+                        Dim pointBeforeSpectralPoint As New XYPoint(currentSeries.X(Math.Max(i - 1, 0)), currentSeries.Y(Math.Max(i - 1, 0)))
+                        Dim pointAfterSpectralPoint As New XYPoint(currentSeries.X(Math.Min(i + 1, currentSeries.Length - 1)), currentSeries.Y(Math.Min(i + 1, currentSeries.Length - 1)))
 
                         Dim pointBeforeIsLessThanCurr = harmonicIgnorePoint.Y < spectralLinePoint.Y
 
