@@ -156,8 +156,8 @@ Partial Public Class EccentricitySpectrumForm
 
 	'Redraws the charts and refreshes the grids and chart information
 	Public Sub DisplayChanged()
-		' Errors are ignored here, so a failure partway leaves the charts and grids partly
-		' updated.
+		' Errors are passed on to the caller, since a failure partway leaves the charts and
+		' grids partly updated.
 		Try
 			_eccenGraphs.Spectrum(chart, ChartLegend, atd)
 			Dim chartSeries, legendSeries As ChartDataSeriesCollection
@@ -180,6 +180,7 @@ Partial Public Class EccentricitySpectrumForm
 			lblValProbeSetting.Text = FormControlSharedMethods.GetProbeIdDisplay(Me, CShort(atd.eccen.ProbeSetting), Nothing)
 			_chartingRef.EditChartInfo(atd.eccen.Spec.dsChartXML, "", lblValProbeSetting.Text, "", True)
 		Catch ex As Exception
+			Throw
 		End Try
 	End Sub
 
@@ -219,10 +220,16 @@ Partial Public Class EccentricitySpectrumForm
 				Dim yBefore As Double = CDbl(cLineChart_I1.Y(currentIndex - 1))
 				Dim xAfter As Double = CDbl(cLineChart_I1.X(currentIndex + 1))
 				Dim yAfter As Double = CDbl(cLineChart_I1.Y(currentIndex + 1))
-				' x0 stays 0 unless the previous point is below the alarm, which widens the
-				' half-width computed later.
+				' x0 is the last point before this one that is below the alarm, or the first
+				' point of the series when there is none.
 				If yBefore < cLineChart_Alarm.MaxY Then
 					x0 = xBefore
+				Else
+					Dim before As Integer = Math.Max(currentIndex - 2, 0)
+					Do While before > 0 AndAlso CDbl(cLineChart_I1.Y(before)) >= cLineChart_Alarm.MaxY
+						before -= 1
+					Loop
+					x0 = CDbl(cLineChart_I1.X(before))
 				End If
 				If y1 > max1 Then
 					i1 = x1
