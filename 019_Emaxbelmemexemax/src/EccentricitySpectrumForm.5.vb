@@ -200,8 +200,8 @@ Partial Public Class EccentricitySpectrumForm
         Dim seriesList As C1.Win.C1Chart.ChartDataSeriesCollection
         seriesList = chart.ChartGroups(atd.eccen.Spec.chGroup_Prm).ChartData.SeriesList
         ' Searches only the first series of the primary group, whatever traces are checked. The
-        ' tolerance is the list index plus 2, so the first entry gives 2.
-        x = _chartingRef.GetPeakAtX(seriesList(0), cLineChart_VLine.X(0), cboTolerance.SelectedIndex + 2)
+        ' tolerance is the value shown, the list index plus 3.
+        x = _chartingRef.GetPeakAtX(seriesList(0), cLineChart_VLine.X(0), cboTolerance.SelectedIndex + 3)
         _chartingRef.MoveVerticle(cLineChart_VLine, x)
         DisplayGridSpectrum(False)
     End Sub
@@ -268,6 +268,7 @@ Partial Public Class EccentricitySpectrumForm
                         ' Don't know why *.995(actually .9785 produces a better matchup), that's what test showed. They don't align well for N-Series.
                         If harmonicFreq1 >= 150 Then index = CLng(index * 0.99785) ' pSeries needs to multiply this factor.
                     End If
+                    If index > count - 1 Then index = count - 1
 
                     _xListHarmonics.Add(CSng(chart.ChartGroups(atd.eccen.Spec.chGroup_Prm).ChartData(seriesIndex).X(index)))
                     yList.Add(CSng(chart.ChartGroups(atd.eccen.Spec.chGroup_Prm).ChartData(seriesIndex).Y(index)))
