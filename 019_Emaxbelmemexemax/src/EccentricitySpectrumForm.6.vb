@@ -118,6 +118,7 @@ Partial Public Class EccentricitySpectrumForm
                 If frmCursorInterface.DialogResult = DialogResult.OK Then
                     ActiveCellSheet.Cells(0, col).Text = _cursorName
                 End If
+                frmCursorInterface.Dispose()
                 frmCursorInterface = Nothing
             End If
         Catch ex As Exception
