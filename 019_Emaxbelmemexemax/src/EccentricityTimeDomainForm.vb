@@ -213,7 +213,7 @@ Public Class EccentricityTimeDomainForm
                 .InitialDirectory = UI.GetFileSaveLocation
                 .Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
                 .Title = MultiLang.Translate("Save Data")
-                .FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+                .FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
                 If (.ShowDialog = Windows.Forms.DialogResult.OK) Then
                     UI.UpdateDefaultSaveLocation(.FileName)
                     ExportToExcel.SaveChartDataToExcel(atd, Text, tempSheet, chart.ChartGroups(atd.eccen.TD.chGroup_Prm).ChartData.SeriesList, 0, 3, Nothing, -1, 0)
@@ -247,7 +247,7 @@ Public Class EccentricityTimeDomainForm
             _chartingRef.saveChartToFileDialog(chart, fileName)
             chart.Header.Visible = True
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -304,7 +304,8 @@ Public Class EccentricityTimeDomainForm
             Return
         End If
         ' The dialog is modal to this form and receives it as ISaveTestData.
-        With New FormCorrectionsDialog(_refs, CType(Me, ISaveTestData))
+        Using dlg As New FormCorrectionsDialog(_refs, CType(Me, ISaveTestData))
+        With dlg
             .SetActiveTestData = atd
             .SetParentForm = Me
             .setUiRef(UI)
@@ -313,6 +314,7 @@ Public Class EccentricityTimeDomainForm
             .StartPosition = FormStartPosition.CenterParent
             .ShowDialog(Me)
         End With
+        End Using
     End Sub
 
     ''' <summary>
@@ -526,7 +528,7 @@ Public Class EccentricityTimeDomainForm
     ''' <summary>
     ''' Rebuilds values, grid and charts after the data changes. The zoom is reset to index 2
     ''' whatever the test type, and the slider maximum is not recomputed here. Any exception is
-    ''' swallowed, leaving the display partly updated.
+    ''' reported, and the display may be left partly updated.
     ''' </summary>
     Public Sub DisplayChanged()
 
@@ -565,7 +567,7 @@ Public Class EccentricityTimeDomainForm
 
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
 
     End Sub
@@ -605,7 +607,7 @@ Public Class EccentricityTimeDomainForm
             _rowReportInfo = _reportInfo.NewRow
             _rowReportInfo.Item("Name") = "Title"
             _rowReportInfo.Item("Display_Name") = dsReportLabels.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            Dim title As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim title As String = ReportTitle.Generate(assemblyLocation, atd.eccen.TD.FormID(atd.com.m_TestTypeId), "ShortTitle")
             ' For example, a short title T, asset A and test date D give "T (A - D)".
             _rowReportInfo.Item("Value") = String.Concat(title, " (", atd.com.m_AssetName, " - ", atd.com.m_GMTDisplayTestDateTime, ")")
             _reportInfo.Rows.Add(_rowReportInfo)
@@ -730,10 +732,10 @@ Public Class EccentricityTimeDomainForm
         Dim dataMaxX As Double = GetDataMaxX()
         Dim dataMinX As Double = GetDataMinX()
 
-        ' The last two slider steps are held back from the divisor, so with SmallChange 1 the
-        ' divisor is Maximum - 2. For data 0..1000 and a view of 250, Maximum is 40, the divisor
-        ' is 38 and the step is 750 / 38, about 19.7 units. Value 38 then shows 750..1000.
-        Dim SliderMax As Double = ScrollHChart.Maximum - (ScrollHChart.SmallChange + 1)
+        ' The divisor is the highest value the user can reach, Maximum - LargeChange + 1. For
+        ' data 0..1000 and a view of 250, Maximum is 40, the divisor is 39 and the step is
+        ' 750 / 39, about 19.2 units. Value 39 then shows 750..1000.
+        Dim SliderMax As Double = ScrollHChart.Maximum - ScrollHChart.LargeChange + 1
 
         ' When the divisor is zero or negative, the axis is left where it is rather than dividing
         ' by zero.
