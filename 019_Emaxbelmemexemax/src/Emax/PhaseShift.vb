@@ -101,7 +101,7 @@ Public Class PhaseShift
             Next
             PhaseShift = 0.0!
             Dim i, ch, M As Integer
-            M = LogSet.Length - 2
+            M = Num - 2
             ' Time is the outer loop and channel the inner, so the earliest qualifying crossing
             ' wins, with ties going to the lower channel.
             For i = 0 To M
@@ -117,6 +117,7 @@ Public Class PhaseShift
         Catch ex As Exception
 
             Console.WriteLine(ex.Message)
+            Throw
         End Try
     End Function
     Function MeasurePhaseShift(ByRef PowerDataPoints As PowerData(), ByVal currentSampleIndex As Integer, ByRef crossingZeroIndex As Integer, ByRef channelIndex As Integer, ByRef PhaseShift As Single, ByRef FirstCross As Integer, ByRef SecondCross As Integer) As Boolean
