@@ -51,7 +51,7 @@ Partial Class TestLoopDelaySplashScreen
       ContinueLooping.TabIndex = 2
       ContinueLooping.Text = "&Continue Looping"
       ContinueLooping.UseVisualStyleBackColor = True
-      AddHandler ContinueLooping.MouseClick, AddressOf Me.ContinueLooping_MouseClick
+      AddHandler ContinueLooping.Click, Sub(s As Object, e As System.EventArgs) Me.ContinueLooping_MouseClick(s, New System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))
       '
       'MainLayoutPanel
       '
