@@ -206,7 +206,7 @@ Public Class EmaxAutoTestFormController
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("Error closing the forms."), MultiLang.Translate("Error!"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -419,13 +419,15 @@ Public Class EmaxAutoTestFormController
     Public Function RemoveForm(key As String) As Boolean
         'Remove a form from the Form Auto Test Container
         If Me._formDict.ContainsKey(key) Then
-            Me._formDict.Item(key).Close()
+            Dim form As Form = Me._formDict.Item(key)
+            form.Close()
 
             ' Remove the form from the workspace
-            Me._autoTestContainer.RemoveFormFromWorkspace(Me._formDict.Item(key))
+            Me._autoTestContainer.RemoveFormFromWorkspace(form)
 
-            ' Remove the form from the dictionary
+            ' Remove the form from the dictionaries
             Me._formDict.Remove(key)
+            Me._formStateMemory.Remove(key)
 
             Return True
         Else
