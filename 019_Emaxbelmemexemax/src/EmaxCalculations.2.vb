@@ -104,7 +104,7 @@ Partial Public Class EmaxCalculations
 
                 If run_in_diagnostic_mode = True Then
                     If diagnostic_file_location <> "" AndAlso File.Exists(diagnostic_file_location) Then
-                        Dim parser As New FileIO.TextFieldParser(diagnostic_file_location)
+                        Using parser As New FileIO.TextFieldParser(diagnostic_file_location)
                         parser.Delimiters = New String() {","}
                         parser.TextFieldType = FileIO.FieldType.Delimited
                         ' The first line is consumed as a header. Some branches compare it as
@@ -190,6 +190,7 @@ Partial Public Class EmaxCalculations
                                     End While
                                 End If
                         End Select
+                        End Using
                         ' An empty list gives ReDim (0 To -1), a zero-length array, not
                         ' Nothing.
                         ReDim inRushLines(0 To (list_inRushLines.Count - 1))

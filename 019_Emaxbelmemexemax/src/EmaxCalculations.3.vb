@@ -490,7 +490,7 @@ Partial Public Class EmaxCalculations
 
                     If Not diagnostic_file = "" Then
                         If System.IO.File.Exists(diagnostic_file) Then
-                            Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(diagnostic_file)
+                            Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(diagnostic_file)
                             MyReader.Delimiters = New String() {","}
                             MyReader.TextFieldType = FileIO.FieldType.Delimited
                             'Loop through rows in the file 
@@ -514,6 +514,7 @@ Partial Public Class EmaxCalculations
                                 counter = counter + 1
 
                             End While
+                            End Using
                             arrDiagnosticData = New Integer(lstdata.Count - 1) {}
                             For ii = 0 To lstdata.Count - 1
                                 arrDiagnosticData(ii) = lstdata(ii)
@@ -811,7 +812,7 @@ Partial Public Class EmaxCalculations
                     diagnostic_file = "c:\misc\EAMData\INRUSH_SIM.csv"
                     If Not diagnostic_file = "" Then
                         If System.IO.File.Exists(diagnostic_file) Then
-                            Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(diagnostic_file)
+                            Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(diagnostic_file)
                             MyReader.Delimiters = New String() {","}
                             MyReader.TextFieldType = FileIO.FieldType.Delimited
                             'Loop through rows in the file 
@@ -836,6 +837,7 @@ Partial Public Class EmaxCalculations
                                 counter = counter + 1
 
                             End While
+                            End Using
                             ' A file holding only the header leaves lstdata empty, and ReDim to -1
                             ' gives a zero-length array.
                             ReDim arrData(lstdata.Count - 1)
@@ -995,8 +997,8 @@ Partial Public Class EmaxCalculations
             Select Case m_test_type_id
 
                 Case "15"
-                    ' The outer Try has an empty Catch. Any failure in demodulation is dropped,
-                    ' and the method still returns active_test_data, possibly unsaved.
+                    ' The outer Try passes any failure in demodulation on to the outer Catch,
+                    ' which logs it and returns the error string.
                     Try
                         Try
                             Dim arrData() As Integer = Nothing
@@ -1009,7 +1011,7 @@ Partial Public Class EmaxCalculations
                             diagnostic_file = "c:\misc\EAMData\DEMOD_SIM.csv"
                             If Not diagnostic_file = "" Then
                                 If System.IO.File.Exists(diagnostic_file) Then
-                                    Dim MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(diagnostic_file)
+                                    Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(diagnostic_file)
                                     MyReader.Delimiters = New String() {","}
                                     MyReader.TextFieldType = FileIO.FieldType.Delimited
                                     'Loop through rows in the file 
@@ -1024,6 +1026,7 @@ Partial Public Class EmaxCalculations
                                         counter = counter + 1
 
                                     End While
+                                    End Using
                                     ReDim arrData(lstdata.Count - 1)
                                     For ii = 0 To lstdata.Count - 1
                                         arrData(ii) = lstdata(ii)
@@ -1134,7 +1137,7 @@ Partial Public Class EmaxCalculations
                         TestDataFiller.FillGMTEvent(active_test_data.com.m_TestDataTemplate, active_test_data.com)
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
 
