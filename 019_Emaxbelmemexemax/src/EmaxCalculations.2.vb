@@ -210,9 +210,8 @@ Partial Public Class EmaxCalculations
             Dim cs As ReferenceObjects = New ReferenceObjects()
             Dim pdata As ZenroLin.belmemex.emax.ActiveTestData = New ZenroLin.belmemex.emax.ActiveTestData
 
-            ' CodeBase is a file URI rather than a plain path. Path.Combine with a single
-            ' argument returns that argument unchanged.
-            pdata.assemblyLocation = System.IO.Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase))
+            ' CodeBase is a file URI, converted to a local path through Uri.LocalPath.
+            pdata.assemblyLocation = System.IO.Path.Combine(New Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath)
 
             pdata.com.m_TestTypeId = emax_test_type
             ' When V1 is mapped, V2 and V3 must be mapped too, or the lookup throws
@@ -596,7 +595,7 @@ Partial Public Class EmaxCalculations
                     Dim inrush_calc As New calculations.InRush(cs, pdata)
                     ' cs.Location is set after the InRush object is created but before
                     ' CalcSpectrum.
-                    cs.Location = System.IO.Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase))
+                    cs.Location = System.IO.Path.Combine(New Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath)
                     inrush_calc.CalcSpectrum(False, 1, True, scm_config_dataset, True)
 
                     ' Here SetDefaultValues runs before the start-up estimate, so the estimate

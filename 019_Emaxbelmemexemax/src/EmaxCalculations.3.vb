@@ -576,9 +576,8 @@ Partial Public Class EmaxCalculations
 
             active_test_data = New ZenroLin.belmemex.emax.ActiveTestData
 
-            ' CodeBase is a URI-form string. This value keeps that form, while the error-log paths
-            ' below convert theirs through Uri.LocalPath.
-            active_test_data.assemblyLocation = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase))
+            ' CodeBase is a URI-form string, converted to a local path through Uri.LocalPath.
+            active_test_data.assemblyLocation = Path.Combine(New Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath)
 
 
             active_test_data.com.m_TestTypeId = Convert.ToInt32(objMessageSource1.Item("captureData").Item("test_type_id"))
@@ -942,7 +941,7 @@ Partial Public Class EmaxCalculations
 
 
                 '10/03/2017
-                refObjects.Location = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase))
+                refObjects.Location = Path.Combine(New Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath)
                 emax_calculations_inrush.CalcSpectrum(False, 0, True, scm_config_dataset, True)
 
                 ' In every branch, defaults are applied after the calculation and before the save.

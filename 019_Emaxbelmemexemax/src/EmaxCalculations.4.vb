@@ -207,7 +207,7 @@ Partial Public Class EmaxCalculations
             cleanUpErrorLogArchiveFolder(asset_log_files_array, error_log_folder)
 
             'get the latest file name 
-            Dim file_nam_parts = asset_log_files_array(0).Replace(".txt", "").Split("_")
+            Dim file_nam_parts = IO.Path.GetFileName(asset_log_files_array(0)).Replace(".txt", "").Split("_")
             If file_nam_parts.Length = 3 Then
                 file_suffix = file_nam_parts(2)
             End If
@@ -278,12 +278,12 @@ Partial Public Class EmaxCalculations
         Dim suffix_1 As Integer = -1
         Dim suffix_2 As Integer = -1
 
-        Dim file_nam_parts = item_1.Replace(".txt", "").Split("_")
+        Dim file_nam_parts = IO.Path.GetFileName(item_1).Replace(".txt", "").Split("_")
         If file_nam_parts.Length = 3 Then
             suffix_1 = file_nam_parts(2)
         End If
 
-        file_nam_parts = item_2.Replace(".txt", "").Split("_")
+        file_nam_parts = IO.Path.GetFileName(item_2).Replace(".txt", "").Split("_")
         If file_nam_parts.Length = 3 Then
             suffix_2 = file_nam_parts(2)
         End If
@@ -354,7 +354,7 @@ Partial Public Class EmaxCalculations
                                       jobj_results As JObject, raw_data() As Integer, scm_config_dataset As DataSet)
 
         active_test_data.assemblyLocation =
-        Path.Combine({Path.GetDirectoryName([Assembly].GetExecutingAssembly().CodeBase)})
+        Path.Combine({New Uri(Path.GetDirectoryName([Assembly].GetExecutingAssembly().CodeBase)).LocalPath})
 
         active_test_data.com.m_TestTypeId = Convert.ToInt32(jobj_results("captureData")("test_type_id"))
 

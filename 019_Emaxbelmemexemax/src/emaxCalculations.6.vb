@@ -141,7 +141,7 @@ Partial Public Class EmaxCalculations
                 End If
                 Dim calculation As New calculations.InRush(ref_objs, active_test_data)
                 ' Set after the InRush object is built but before CalcSpectrum runs.
-                ref_objs.Location = Path.Combine(Path.GetDirectoryName([Assembly].GetExecutingAssembly().CodeBase))
+                ref_objs.Location = Path.Combine(New Uri(Path.GetDirectoryName([Assembly].GetExecutingAssembly().CodeBase)).LocalPath)
                 calculation.CalcSpectrum(False, 0, True, scm_config_dataset, True)
                 SetDefaultValues(active_test_data)
                 calculation.calcEstimateStartUp(active_test_data)
