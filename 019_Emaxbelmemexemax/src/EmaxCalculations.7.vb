@@ -7,7 +7,7 @@ Partial Public Class EmaxCalculations
         If IO.File.Exists(csv_file_path) = True Then
             Dim temp_array() As Integer = Nothing
             Dim temp_list As New List(Of Integer)
-            Dim FileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(csv_file_path)
+            Using FileReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(csv_file_path)
             FileReader.Delimiters = New String() {","}
             FileReader.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             ' The first line is read and discarded as a header so it is never converted to an
@@ -93,6 +93,7 @@ Partial Public Class EmaxCalculations
                     '// this will populate ActiveTestData
                     active_test_data.demod.rawData = temp_array
             End Select
+            End Using
         End If
     End Sub
     ''' <param name="active_test_data">The active_test_data object that is to be filled in</param>
@@ -277,10 +278,10 @@ Partial Public Class EmaxCalculations
         ' adjusted_raw_data is late bound, so it must be an array that UBound accepts and
         ' whose elements are numeric.
         For index = 0 To UBound(adjusted_raw_data)
-            If min_val < adjusted_raw_data(index) Then
+            If index = 0 Or min_val < adjusted_raw_data(index) Then
                 min_val = adjusted_raw_data(index)
             End If
-            If max_val > adjusted_raw_data(index) Then
+            If index = 0 Or max_val > adjusted_raw_data(index) Then
                 max_val = adjusted_raw_data(index)
             End If
             value_count = value_count + 1
@@ -505,7 +506,7 @@ Partial Public Class EmaxCalculations
         Loop
         ' After this clamp point is at most the upper bound minus one, which keeps the
         ' demod_data(point + 1) read below in range.
-        If point > total_num_samp Then
+        If point >= total_num_samp Then
             point = total_num_samp - 1
         End If
 
@@ -535,7 +536,7 @@ Partial Public Class EmaxCalculations
             End If
         Loop
         fp_noise_peak = start_amp
-        NoiseLvlAverage = noise_sum / num_points_added
+        If num_points_added > 0 Then NoiseLvlAverage = noise_sum / num_points_added
         LogCalculation("CalcNoiseLvlAverage", NoiseLvlAverage, active_test_data.com.m_Mode)
     End Function
 
