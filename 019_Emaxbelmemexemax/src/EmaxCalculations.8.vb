@@ -53,12 +53,12 @@ Partial Public Class EmaxCalculations
             ' gives np_speed. Loads outside that range extrapolate past either end. With sync
             ' 1800, np 1780 and 62.5 percent: 1800 - 37.5 * 20 / 75 = 1790.
             retVal = sync_speed - (pct_fla - 25.0F) * (sync_speed - np_speed) / 75.0F
+            LogCalculation("CalcModifiedSpeed", retVal, data_mode)
 
 
         Catch exc As Exception
             Debug.DisplayError(exc)                                 ' Centralized Error Handling
-            ' The calculation is logged only when an exception is raised, never on the normal
-            ' path.
+            ' The calculation is also logged when an exception is raised.
             LogCalculation("CalcModifiedSpeed", retVal, data_mode)
             Throw exc                                               ' mimic Raise method from VB 6
         End Try
@@ -232,8 +232,11 @@ Partial Public Class EmaxCalculations
                 active_test_data.com.defPotentialTransScale = active_test_data.power.PotentialTransformer
                 active_test_data.com.defProbeSetting = active_test_data.power.ProbeSetting
 
+            Case Else
+                Return False
         End Select
 
+        Return True
     End Function
 
     Public Shared Shadows Sub HACK_GetSampFreqFactor(active_test_data As ZenroLin.belmemex.emax.ActiveTestData)
