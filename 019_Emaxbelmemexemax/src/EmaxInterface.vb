@@ -698,6 +698,7 @@ Partial Public Class EmaxInterface
     End Function
 
     Friend Function RunDCAutoTest(ByRef test_select_controller As FormTestSelectController, ByRef selection As String, Optional ByVal is_scheduled As Integer = 0) As Boolean
+        Dim TestStatusForm As FormTestStatus = Nothing
         Try
             ' The names are compared in lower case, so differences in letter case do not matter.
             ' Only these two selections reload the asset's stored setup and may ask for probe
@@ -768,8 +769,9 @@ Partial Public Class EmaxInterface
             If Not rawDataFoundRemember Then
                 Return False
             End If
-            Dim TestStatusForm As New FormTestStatus
+            TestStatusForm = New FormTestStatus
             TestStatusForm.ShowInTaskbar = True
+            TestStatusForm.Show()
             TestStatusForm.BringToFront()
             Application.DoEvents()
             UI.Refresh()
@@ -953,6 +955,10 @@ Partial Public Class EmaxInterface
         Catch ex As Exception
             Debug.DisplayError(ex, "in EmaxInterface.RunCurrentTest")
             Throw ex
+        Finally
+            If TestStatusForm IsNot Nothing Then
+                TestStatusForm.Dispose()
+            End If
         End Try
     End Function
 
