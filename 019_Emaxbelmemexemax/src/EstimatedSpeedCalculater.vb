@@ -106,9 +106,9 @@ Public Class EstimatedSpeedCalculater
 		' 100 HP give 1800 - 50 * 0.5 = 1775.
 		active_test_data.power.EstimatedSpeed = syncSpeed - (syncSpeed - active_test_data.com.m_NPSpeed) * (outputHp / nPHp)
 
-		' Zero or negative output power, or a nameplate speed at or above sync, ends up here and
-		' reports 0.
-		If active_test_data.power.EstimatedSpeed >= syncSpeed Then
+		' Zero or negative output power, a nameplate speed at or above sync, or a nameplate
+		' horsepower of zero ends up here and reports 0.
+		If nPHp = 0 OrElse active_test_data.power.EstimatedSpeed >= syncSpeed Then
 			active_test_data.power.EstimatedSpeed = 0
 		End If
 

@@ -76,6 +76,22 @@ Public Class PowerTestTests
         Assert.Equal(100.0, r.HarmonicDeratingFactor_16, 1)
     End Sub
     <Fact>
+    Public Sub Motor_WithoutNameplateHorsepower_HasNoEstimatedSpeed()
+        Dim program As New ProgramComponents(ProgramComponents.EmaxRow)
+        Dim refs As Object = References.GetMethod("CreateReferenceObject").Invoke(Nothing, {program})
+        Dim atd = CapturedPowerTest()
+        atd.com.m_AssetTypeID = "1"
+        Dim calculation As Object = Activator.CreateInstance(PowerCalculation, refs, atd)
+        ' A motor's nameplate with its horsepower left empty (types 6 PF, 9 volts, 10 full load amps, 13 speed, 31 frequency).
+        For Each np In {"6|0.85", "9|460", "10|10", "13|1750", "31|60"}
+            atd.com.m_AssetSummary.Tables(0).Rows.Add("0000000000000000", "0", np.Split("|"c)(0), np.Split("|"c)(1))
+        Next
+
+        Assert.True(calculation.CalcPower(True, CShort(1)))
+        ' The slip speed scales with output over nameplate horsepower: with none, no estimate (0), not NaN or infinity.
+        Assert.Equal(0.0, CDbl(atd.power.EstimatedSpeed))
+    End Sub
+    <Fact>
     Public Sub PowerTest_CapturedOnThePSeriesBoard_IsCalculatedFromItsSamples()
         Dim refs As Object = ProgramComponents.WithPSeriesBoard().References()
 
