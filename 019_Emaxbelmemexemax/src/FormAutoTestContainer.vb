@@ -32,6 +32,7 @@ Public Class FormAutoTestContainer
     ''' </summary>
     Public Sub SetFormAsControlMenu(ByRef form As formAutoTestManager)
         splitContainer.Panel1.Controls.Clear()
+        form.TopLevel = False
         splitContainer.Panel1.Controls.Add(form)
         form.WindowState = FormWindowState.Normal
         form.Dock = DockStyle.Fill
