@@ -283,7 +283,7 @@ Public Class FormControlSharedMethods
 
         End Try
         'Set the currently saved state to avoid unnecessary calls to the DB if this function is called again.
-        setDataSaved(active_test_data, True)
+        If ok Then setDataSaved(active_test_data, True)
         getDBReg(active_test_data)
         Return ok
     End Function
@@ -655,7 +655,11 @@ Public Class FormControlSharedMethods
         Dim throw_exception As Boolean = True
         Dim drsCurrentlySavedTestData As New DataSet
 
-        drsCurrentlySavedTestData = active_test_data.com.m_TestDataDataSet
+        If Not active_test_data.com.m_IsTestSaved Then
+            drsCurrentlySavedTestData = active_test_data.com.m_TestDataTemplate
+        Else
+            drsCurrentlySavedTestData = active_test_data.com.m_TestDataDataSet
+        End If
 
         Try
             'Remove what is there if any
