@@ -357,7 +357,7 @@ Public Class FormCorrectionsDialog
 
         ' Channel is used directly as the combo index. For asset types other than 1 to 4 the list
         ' is empty and nothing is selected.
-        If Channel <= cboInRushPhase.Items.Count And cboInRushPhase.Items.Count > 0 Then
+        If Channel < cboInRushPhase.Items.Count And cboInRushPhase.Items.Count > 0 Then
             cboInRushPhase.SelectedIndex = Channel 'Channel start with index 1
         End If
     End Sub
@@ -812,10 +812,10 @@ Public Class FormCorrectionsDialog
 
 
             Case BelmemexTestTypes.demodulation '15
-                atd.RotEval.CurrentTransformer = atd.com.defCurrentTransScale
-                atd.RotEval.ProbeSetting = atd.com.defProbeSetting
+                atd.demod.CurrentTransformer = atd.com.defCurrentTransScale
+                atd.demod.ProbeSetting = atd.com.defProbeSetting
 
-                atd.RotEval.CurrentScaleFactorA = atd.com.defCSFactorA
+                atd.demod.CurrentScaleFactorA = atd.com.defCSFactorA
 
 
             Case BelmemexTestTypes.rotoreccen '11
