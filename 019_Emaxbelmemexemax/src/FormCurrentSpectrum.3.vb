@@ -42,15 +42,16 @@ Partial Public Class FormCurrentSpectrum
         ' selection group. Other code can then act on the form that was focused last.
         UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Emax.name
+        MyBase.OnGotFocus(e)
     End Sub
     Private Sub initMenu()
         Dim fileMenuItem As System.Windows.Forms.ToolStripMenuItem = _menuBar.Items.Add("&" & MultiLang.Translate("File"))  '<--Setup normal menu
 
 
         Dim ShowInClipboardMenu As New ToolStripMenuItem(MultiLang.Translate("Show In Clipboard"), Nothing, New System.EventHandler(AddressOf showInClipBoardMenu_Click))
-        Dim saveChartDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New System.EventHandler(AddressOf saveChartDataAsMenu_Click), Keys.Control Or Keys.S)
+        Dim saveChartDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New System.EventHandler(AddressOf saveChartDataAsMenu_Click), Keys.Control Or Keys.Shift Or Keys.S)
         _saveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, New System.EventHandler(AddressOf SaveTestDataMenu_Click), Keys.Control Or Keys.S)
-        _saveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New System.EventHandler(AddressOf SaveChangedDataMenu_Click), Keys.Control Or Keys.S)
+        _saveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New System.EventHandler(AddressOf SaveChangedDataMenu_Click), Keys.Control Or Keys.Alt Or Keys.S)
         Dim saveBitmapMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, New System.EventHandler(AddressOf saveBitmapMenu_Click))
         Dim printPreviewMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, New System.EventHandler(AddressOf printPreviewMenu_Click))
         Dim printMenu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, New System.EventHandler(AddressOf printMenu_Click))
@@ -60,7 +61,7 @@ Partial Public Class FormCurrentSpectrum
         Dim closeMenu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, New System.EventHandler(AddressOf closeMenu_Click), Keys.Control Or Keys.X)
 
         'Close all menu is always enabled to enable user to close all windows
-        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New System.EventHandler(AddressOf closeAllMenu_Click), Keys.Control Or Keys.X)
+        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New System.EventHandler(AddressOf closeAllMenu_Click), Keys.Control Or Keys.Shift Or Keys.X)
 
         fileMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {_saveTestDataMenu, _saveChangedDataMenu, saveChartDataAsMenu, _
                                            saveBitmapMenu, New ToolStripSeparator(), printPreviewMenu, printMenu, New ToolStripSeparator(), closeMenu, closeAllMenu})
@@ -175,7 +176,7 @@ Partial Public Class FormCurrentSpectrum
             SaveFileDialog1.InitialDirectory = UI.GetFileSaveLocation
             SaveFileDialog1.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             SaveFileDialog1.Title = MultiLang.Translate("Save Data")
-            SaveFileDialog1.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            SaveFileDialog1.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
                 ' The chosen path is passed back to UI, which supplies the initial directory for
@@ -326,6 +327,7 @@ Partial Public Class FormCurrentSpectrum
             ' The input form is shown modally with this form as its owner, and it also receives
             ' this form as its parent reference.
             input.ShowDialog(Me)
+            input.Dispose()
         Catch ex As Exception
             Throw ex
         End Try

@@ -96,15 +96,15 @@ Public Class FormEccenTD
         'File Menu
         Dim FileMenu As ToolStripMenuItem = CType(menuBar.Items.Add("&" & MultiLang.Translate("File")), ToolStripMenuItem)
         Dim showInClipBoard As New ToolStripMenuItem(MultiLang.Translate("Show In Clipboard"), Nothing, New EventHandler(AddressOf showInClipBoardMenu_Click))
-        Dim saveDataAs As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf Me.saveChartDataAsMenu_Click), Keys.Control Or Keys.S)
+        Dim saveDataAs As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf Me.saveChartDataAsMenu_Click), Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, New EventHandler(AddressOf Me.SaveTestDataMenu_Click), Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf Me.SaveChangedDataMenu_Click), Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf Me.SaveChangedDataMenu_Click), Keys.Control Or Keys.Alt Or Keys.S)
         Dim saveBitmap As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, New EventHandler(AddressOf Me.saveBitmapMenu_Click))
         Dim printPreview As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, New EventHandler(AddressOf Me.printPreviewMenu_Click))
         Dim print As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, New EventHandler(AddressOf Me.printMenu_Click))
         Dim saveAsExcel As New ToolStripMenuItem(MultiLang.Translate("Save Graph Data as Excel..."), Nothing, New EventHandler(AddressOf Me.saveAsExcelMenu_Click))
         Dim FileClose As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, New EventHandler(AddressOf Me.closeMenu_Click), Keys.Control Or Keys.X)
-        Dim FileCloseAll As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf Me.closeAllMenu_Click), Keys.Control Or Keys.X)
+        Dim FileCloseAll As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf Me.closeAllMenu_Click), Keys.Control Or Keys.Shift Or Keys.X)
         With FileMenu.DropDownItems
             .Add(SaveTestDataMenu)
             .Add(SaveChangedDataMenu)

@@ -81,13 +81,13 @@ Public Class FormPowerPhasor
 
         Dim saveDataAsItem As ToolStripMenuItem = New ToolStripMenuItem(
             MultiLang.Translate("Save Data As"), Nothing,
-                        New System.EventHandler(AddressOf Me.saveChartDataAsMenu_Click), Keys.Control Or Keys.S)
+                        New System.EventHandler(AddressOf Me.saveChartDataAsMenu_Click), Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(
             MultiLang.Translate("Save Test Data"), Nothing,
                         New System.EventHandler(AddressOf Me.SaveTestDataMenu_Click), Keys.Control Or Keys.S)
         SaveChangedDataMenu = New ToolStripMenuItem(
             MultiLang.Translate("Save Changed Data"), Nothing,
-                        New System.EventHandler(AddressOf Me.SaveChangedDataMenu_Click), Keys.Control Or Keys.S)
+                        New System.EventHandler(AddressOf Me.SaveChangedDataMenu_Click), Keys.Control Or Keys.Alt Or Keys.S)
 
         Dim saveBitmapItem As ToolStripMenuItem =
             New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing,
@@ -106,7 +106,7 @@ Public Class FormPowerPhasor
                                  New System.EventHandler(AddressOf Me.closeMenu_Click), Keys.Control Or Keys.X)
         Dim closeAllItem As ToolStripMenuItem =
             New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing,
-                                 New System.EventHandler(AddressOf Me.closeAllMenu_Click), Keys.Control Or Keys.X)
+                                 New System.EventHandler(AddressOf Me.closeAllMenu_Click), Keys.Control Or Keys.Shift Or Keys.X)
 
         With fileMenu.DropDownItems
             .Add(SaveTestDataMenu)

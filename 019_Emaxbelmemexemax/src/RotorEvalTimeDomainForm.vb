@@ -110,13 +110,13 @@ Public Class RotorEvalTimeDomainForm
 
 		' -- Add the Save SaveChartData Menu Item -------------------------------
 		Dim saveChartDataAsMenu As ToolStripMenuItem
-		saveChartDataAsMenu = New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf saveChartDataAsMenu_Click), Keys.Control Or Keys.S)
+		saveChartDataAsMenu = New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf saveChartDataAsMenu_Click), Keys.Control Or Keys.Shift Or Keys.S)
 
 		' -- Add the Save Test Data Menu Item -------------------------------
 		Me.SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, New EventHandler(AddressOf SaveTestDataMenu_Click), Keys.Control Or Keys.S)
 
 		' -- Add the Save Changed Data Menu Item -------------------------------
-		Me.SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf SaveChangedDataMenu_Click), Keys.Control Or Keys.S)
+		Me.SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf SaveChangedDataMenu_Click), Keys.Control Or Keys.Alt Or Keys.S)
 
 		' -- Add the Save Bitmap Menu Item -------------------------------------
 		Dim saveBitmapMenu As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, New EventHandler(AddressOf saveBitmapMenu_Click))
@@ -130,7 +130,7 @@ Public Class RotorEvalTimeDomainForm
 		'-- close menu item ------------------------------------------------------
 		Dim closeMenu As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, New EventHandler(AddressOf closeMenu_Click), Keys.Control Or Keys.X)
 		'-- closeAll menu item ------------------------------------------------------
-		Dim closeAllMenu As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf closeAllMenu_Click), Keys.Control Or Keys.X)
+		Dim closeAllMenu As ToolStripMenuItem = New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf closeAllMenu_Click), Keys.Control Or Keys.Shift Or Keys.X)
 
 		'-- Add File menu items to the file menu -----------------------------
 		With FileMenu.DropDownItems
@@ -546,7 +546,7 @@ Public Class RotorEvalTimeDomainForm
 		sd.InitialDirectory = UI.GetFileSaveLocation()
 		sd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
 		sd.Title = MultiLang.Translate("Save Data")
-		sd.FileName = "data_" & Format(Now(), "yyyyddmmhhmmss") & ".xls"
+		sd.FileName = "data_" & Format(Now(), "yyyyMMddHHmmss") & ".xls"
 
 
 		If sd.ShowDialog() = DialogResult.OK Then
