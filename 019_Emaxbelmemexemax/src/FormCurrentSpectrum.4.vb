@@ -75,7 +75,9 @@ Partial Public Class FormCurrentSpectrum
                 DisplayGridTestData(False)
                 Dim sl As New SaveRotorEvaluationData(atd)
                 sl.Update_RotEval_SpeedChanged()
-                FormControlSharedMethods.setDataSaved(atd, False)
+                If set_data_saved_changed = True Then
+                    FormControlSharedMethods.setDataSaved(atd, False)
+                End If
                 showHarmonics(True)
                 ShowFreqFP()
                 'the user has selected speed
@@ -154,6 +156,7 @@ Partial Public Class FormCurrentSpectrum
             form.StartPosition = FormStartPosition.CenterParent
             ' Modal, so this form waits until the correction dialog closes.
             form.ShowDialog(Me)
+            form.Dispose()
         End If
     End Sub
 
