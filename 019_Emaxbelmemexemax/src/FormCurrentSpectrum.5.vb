@@ -482,7 +482,7 @@ Partial Public Class FormCurrentSpectrum
             ' Display names come from row 0 of DataAnalysis_Header, so that table must have at
             ' least one row.
             dr("Display_Name") = dsTitle.Tables("DataAnalysis_Header").Rows(0)("Title")
-            dr("Value") = ReportTitle.Generate(Me.assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle") & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
+            dr("Value") = ReportTitle.Generate(Me.assemblyLocation, atd.RotEval.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle") & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dt.Rows.Add(dr)
 
             dr = dt.NewRow

@@ -975,7 +975,7 @@ Public Class RotorEvalSpectrumForm
             r = dt.NewRow
             r("Name") = "Title"
             r("Display_Name") = ds.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim reportInfoTitle As String = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
+            Dim reportInfoTitle As String = Global.Emax.belmemex.emax.ReportTitle.Generate(assemblyLocation, CInt(atd.RotEval.Spec.FormID(CInt(atd.com.m_TestTypeId))), "ShortTitle")
             r("Value") = reportInfoTitle + " (" + atd.com.m_AssetName + " - " + atd.com.m_GMTDisplayTestDateTime + ")"
             dt.Rows.Add(r)
 
