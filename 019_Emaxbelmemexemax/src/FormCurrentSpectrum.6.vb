@@ -147,6 +147,7 @@ Partial Public Class FormCurrentSpectrum
                         ' The header is written back only when the dialog returns OK.
                         .Cells(0, c).Text = _cursorName
                     End If
+                    oCursor.Dispose()
                     oCursor = Nothing
                 End With
             End If
