@@ -117,14 +117,14 @@ Partial Public Class FormCurrentTD
 
     Private Sub initMenu()
         Dim menuFile As ToolStripMenuItem = _menuBar.Items.Add("&" & MultiLang.Translate("File"))
-        Dim saveDataBitmap As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.S)
+        Dim saveDataBitmap As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.Alt Or Keys.S)
         Dim saveBitmap As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click)
         Dim prePrint As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
         Dim print As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
         Dim closeMenuItem As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.Control Or Keys.X)
-        Dim closeAll As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.X)
+        Dim closeAll As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.Shift Or Keys.X)
 
         With menuFile.DropDownItems
             .Add(SaveTestDataMenu)
@@ -372,7 +372,7 @@ Partial Public Class FormCurrentTD
         dr = dt.NewRow()
         dr.Item("Name") = "Title"
         dr.Item("Display_Name") = reportLabels.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-        Dim title As String = ReportTitle.Generate(assemblyLocation, Me.ActiveTestData.eccen.Spec.FormID(ActiveTestData.com.m_TestTypeId), "ShortTitle")
+        Dim title As String = ReportTitle.Generate(assemblyLocation, Me.ActiveTestData.RotEval.TD.FormID(ActiveTestData.com.m_TestTypeId), "ShortTitle")
         dr.Item("Value") = title & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
         dt.Rows.Add(dr)
 
@@ -669,6 +669,7 @@ Partial Public Class FormCurrentTD
                 .StartPosition = FormStartPosition.CenterParent
                 .ShowDialog(Me)
             End With
+            correctDataDialog.Dispose()
         End If
 
     End Sub

@@ -349,7 +349,7 @@ Public Class RotorEvalTimeDomainForm
 		drRow = targetTbl.NewRow()
 		drRow("Name") = "Title"
 		drRow("Display_Name") = labelDict.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-		drRow("Value") = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle") & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
+		drRow("Value") = ReportTitle.Generate(assemblyLocation, atd.RotEval.TD.FormID(atd.com.m_TestTypeId), "ShortTitle") & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
 		targetTbl.Rows.Add(drRow)
 
 		drRow = targetTbl.NewRow()
