@@ -141,15 +141,15 @@ Public Class FormDCCurrentSpectrum
 		Dim oFile As ToolStripMenuItem
         oFile = menuBar.Items.Add("&" & MultiLang.Translate("File"))
 		Dim showInClipBoardMenu As New ToolStripMenuItem(MultiLang.Translate("Show In Clipboard"), Nothing, AddressOf showInClipBoardMenu_Click)
-        Dim saveChartDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, CType(Keys.Control + Keys.S, Keys))
+        Dim saveChartDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, CType(Keys.Control + Keys.Shift + Keys.S, Keys))
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, CType(Keys.Control + Keys.S, Keys))
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, CType(Keys.Control + Keys.S, Keys))
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, CType(Keys.Control + Keys.Alt + Keys.S, Keys))
         Dim saveBitmapMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click)
 		Dim printPreviewMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
 		Dim printMenu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
 		Dim saveAsExcelMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Data as Excel..."), Nothing, AddressOf saveAsExcelMenu_Click)
 		Dim closeMenu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, CType(Keys.Control + Keys.X, Keys))
-		Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, CType(Keys.Control + Keys.X, Keys))
+		Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, CType(Keys.Control + Keys.Shift + Keys.X, Keys))
 		With oFile.DropDownItems
             .Add(SaveTestDataMenu)
             .Add(SaveChangedDataMenu)
@@ -270,7 +270,7 @@ Public Class FormDCCurrentSpectrum
             saver.InitialDirectory = UI.GetFileSaveLocation
             saver.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saver.Title = MultiLang.Translate("Save Data")
-            saver.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            saver.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             If saver.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(saver.FileName)
                 ExportToExcel.SaveChartDataToExcel(atd, Me.Text, xls, chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.SeriesList, 0, 3, Nothing, -1, 0)
@@ -470,6 +470,7 @@ Public Class FormDCCurrentSpectrum
             myForm.FormInitialize()
             myForm.StartPosition = FormStartPosition.CenterParent
             myForm.ShowDialog(Me)
+            myForm.Dispose()
         End If
 
     End Sub
@@ -503,13 +504,14 @@ Public Class FormDCCurrentSpectrum
         Dim objWF As ToolStripMenuItem
         ' Every sibling is read as a ToolStripMenuItem, so the Window Functions dropdown must hold
         ' nothing else, not even a separator.
-        For Each objWF In selection.Owner.Items
-            objWF.Checked = False
-        Next
-
-        selection.Checked = True
+        Dim prevWindowFunction As Integer = atd.RotEval.WindowsFunction
         atd.RotEval.WindowsFunction = windowfunction
         If WindowsFunctionChanged() Then
+            For Each objWF In selection.Owner.Items
+                objWF.Checked = False
+            Next
+
+            selection.Checked = True
 
             Dim SaveRotorEval As New SaveRotorEvaluationData(atd)
             SaveRotorEval.Update_RotEval_WinFunctions()
@@ -518,6 +520,8 @@ Public Class FormDCCurrentSpectrum
             ' labels are removed.
             HarmonicsMenu.Checked = False
             ClearTableLabel(True, True)
+        Else
+            atd.RotEval.WindowsFunction = prevWindowFunction
         End If
 
 
@@ -1020,6 +1024,7 @@ Public Class FormDCCurrentSpectrum
                             pointIndex = CLng(pointIndex * divResults)
                         End If
                     End If
+                    If pointIndex > xlen - 1 Then pointIndex = xlen - 1
 
                     xValues(0) = CSng(chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.Item(whichline).X(pointIndex))
                     yValues(0) = CSng(chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.Item(whichline).Y(pointIndex))
@@ -1327,6 +1332,7 @@ Public Class FormDCCurrentSpectrum
 				If md.DialogResult = Windows.Forms.DialogResult.OK Then
 					sh.Cells(0, selectedColumn).Text = CursorName
 				End If
+				md.Dispose()
 				md = Nothing
 			End If
 		Catch ex As Exception
