@@ -85,15 +85,15 @@ Public Class FormDCCurrentTD
         Dim editMenu As ToolStripMenuItem
         Dim fileMenu = DirectCast(menuBar.Items.Add("&" + MultiLang.Translate("File")), ToolStripMenuItem)
         Dim showInClipBoardMenu As New ToolStripMenuItem(MultiLang.Translate("Show In Clipboard"), Nothing, AddressOf showInClipBoardMenu_Click)
-        Dim saveChartDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.S)
+        Dim saveChartDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.Alt Or Keys.S)
         Dim saveBitmapMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click)
         Dim printPreviewMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
         Dim printMenu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
         Dim saveAsExcelMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Data as Excel..."), Nothing, AddressOf saveAsExcelMenu_Click)
         Dim closeMenu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.Control Or Keys.X)
-        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.X)
+        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.Shift Or Keys.X)
         With fileMenu.DropDownItems
             .Add(SaveTestDataMenu)
             .Add(SaveChangedDataMenu)
@@ -210,7 +210,8 @@ Public Class FormDCCurrentTD
             _chartingRef.saveChartToFileDialog(chart, fileext)
             chart.Header.Visible = False
         Catch ex As Exception
-
+            chart.Header.Visible = False
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     Private Sub printMenu_Click(sender As Object, e As EventArgs)
@@ -269,6 +270,7 @@ Public Class FormDCCurrentTD
         CF.FormInitialize()
         CF.StartPosition = FormStartPosition.CenterParent
         CF.ShowDialog(Me)
+        CF.Dispose()
     End Sub
 
     ''' <summary>
@@ -477,7 +479,7 @@ Public Class FormDCCurrentTD
             ' ones.
             _chartingRef.EditChartInfo(atd.RotEval.TD.dsChartXML, lblProbeSetting.Text, lblValProbeSetting.Text, "", True)
         Catch e As Exception
-
+            Debug.DisplayError(e, "")
         End Try
     End Sub
     ''' <summary>
@@ -515,7 +517,7 @@ Public Class FormDCCurrentTD
             ' Each label lookup needs at least one row in the label tables. Otherwise the
             ' exception is swallowed and the remaining report rows are skipped.
             row("Display_Name") = dsLabels.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim FullTitleShort As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim FullTitleShort As String = ReportTitle.Generate(assemblyLocation, atd.RotEval.TD.FormID(atd.com.m_TestTypeId), "ShortTitle")
             ' The value reads as short title, then asset name and display test date in brackets,
             ' for example "Title (Motor A - date)".
             row("Value") = FullTitleShort & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
