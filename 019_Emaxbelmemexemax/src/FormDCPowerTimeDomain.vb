@@ -93,15 +93,15 @@ Public Class FormDCPowerTimeDomain
     Private Sub initMenu()
         Dim menu As ToolStripMenuItem = menuBar.Items.Add("& " & MultiLang.Translate("File"))
         Dim showInClipBoardMenu As New ToolStripMenuItem(MultiLang.Translate("Show In Clipboard"), Nothing, New EventHandler(AddressOf Me.showInClipBoardMenu_Click))
-        Dim saveAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf Me.saveChartDataAsMenu_Click), Keys.Control Or Keys.S)
+        Dim saveAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf Me.saveChartDataAsMenu_Click), Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, New EventHandler(AddressOf Me.SaveTestDataMenu_Click), Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf Me.SaveChangedDataMenu_Click), Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf Me.SaveChangedDataMenu_Click), Keys.Control Or Keys.Alt Or Keys.S)
         Dim saveBitmapMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, New EventHandler(AddressOf Me.saveBitmapMenu_Click))
         Dim printPreviewMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, New EventHandler(AddressOf Me.printPreviewMenu_Click))
         Dim printMenu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, New EventHandler(AddressOf Me.printMenu_Click))
         Dim saveAsExcelMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Data as Excel..."), Nothing, New EventHandler(AddressOf Me.saveAsExcelMenu_Click))
         Dim closeMenu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, New EventHandler(AddressOf Me.closeMenu_Click), Keys.Control Or Keys.X)
-        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf Me.closeAllMenu_Click), Keys.Control Or Keys.X)
+        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf Me.closeAllMenu_Click), Keys.Control Or Keys.Shift Or Keys.X)
         Dim editMenu As ToolStripMenuItem
         Dim RequestAddCommentMenu As ToolStripMenuItem
         Dim optionsMenuItem As ToolStripMenuItem
@@ -219,14 +219,13 @@ Public Class FormDCPowerTimeDomain
             dlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             dlg.Title = MultiLang.Translate("Save Data")
             ' Example: a file named data_<stamp>.xls, opened in the last folder used for saving.
-            dlg.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            dlg.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             If dlg.ShowDialog() = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(dlg.FileName)
                 UI.activeSelection.testHistory.asset_org_site = atd.com.m_AssetOrgSite
                 UI.activeSelection.testHistory.asset_UUID = atd.com.m_AssetUUID
                 ' Fills newGrid from the primary series 0 to 2 and the secondary series 0 to 1.
-                ' Any failure in this call or in the save is swallowed by the empty Catch below,
-                ' so the user sees no message.
+                ' Any failure in this call or in the save is shown to the user by the Catch below.
                 ExportToExcel.SaveChartDataToExcel(Me.atd,
                                    Me.Text,
                                    newGrid,
@@ -242,7 +241,7 @@ Public Class FormDCPowerTimeDomain
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save to excel?") & vbCrLf & ex.Message)
         End Try
     End Sub
 
@@ -260,7 +259,7 @@ Public Class FormDCPowerTimeDomain
 
             _chartingRef.saveChartToFileDialog(chart, fileName)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Save Graph Image As..."), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -332,6 +331,7 @@ Public Class FormDCPowerTimeDomain
         formCorrection.FormInitialize()
         formCorrection.StartPosition = FormStartPosition.CenterParent
         formCorrection.ShowDialog(Me)
+        formCorrection.Dispose()
     End Sub
 
     ''' <summary>
@@ -951,7 +951,7 @@ Public Class FormDCPowerTimeDomain
                 ActualPanelControlsWidth = ActualPanelControlsWidth + PanelBottom.Controls(i).Width
             Next i
 
-            IdealPanelControlsWidth = PanelBottom.Width - PanelBottom.DockPadding.Top - PanelBottom.DockPadding.Bottom - 1
+            IdealPanelControlsWidth = PanelBottom.Width - PanelBottom.DockPadding.Left - PanelBottom.DockPadding.Right - 1
 
             'determines if a scrollbar is necessary on panel where ActualPanelControlsWidth is the actual controls width and (IdealPanelControlsWidth - 1) is the tested value for the right side of the panel controls.
             'setting PanelBottomVScrollOn toggles panels on and off.
@@ -990,7 +990,7 @@ Public Class FormDCPowerTimeDomain
             xmlRow = xml.NewRow
             xmlRow("Name") = "Title"
             xmlRow("Display_Name") = dsLabels.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            Dim title As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim title As String = ReportTitle.Generate(assemblyLocation, atd.power.TD.FormID(atd.com.m_TestTypeId), "ShortTitle")
             xmlRow("Value") = title & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             xml.Rows.Add(xmlRow)
 
