@@ -68,14 +68,14 @@ Partial Public Class FormDemodSpectrum
         FileMnu = _menuBar.Items.Add("&" & MultiLang.Translate("File"))
         ' build the main file menu of this form
         Dim fMnu As ToolStripMenuItem
-        fMnu = New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.S)
+        fMnu = New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.Alt Or Keys.S)
         Dim bFile As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click)
         Dim pLayoutFileMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
         Dim printFileMnu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
         Dim cFile As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.Control Or Keys.X)
-        Dim cfAll As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.X)
+        Dim cfAll As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.Shift Or Keys.X)
 
         ' add these sub menus to the main menu
         With FileMnu.DropDownItems
@@ -220,7 +220,7 @@ Partial Public Class FormDemodSpectrum
             End If
         End If
         With atd.demod.Spec
-            _reportObj.showDemodSpectrumReport(chart, tempLocGrid, tempAlarmGrid, tempCursorGrid, .dsChart, IsPreview)
+            _reportObj.showDemodSpectrumReport(tempChart, tempLocGrid, tempAlarmGrid, tempCursorGrid, .dsChart, IsPreview)
 
         End With
 
