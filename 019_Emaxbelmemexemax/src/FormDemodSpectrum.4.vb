@@ -178,6 +178,7 @@ Partial Public Class FormDemodSpectrum
                         Exit For
                     End If
                 Next
+                If i > _chartLineChart_Spectrum.Length - 1 Then i = _chartLineChart_Spectrum.Length - 1
                 .Cells(_grAmpAtVCursor, 1).Text = Format(_chartLineChart_Spectrum.Y(i), "0.####")
                 ' At a cursor of zero the speed cells are not rewritten and keep their earlier
                 ' text.
@@ -215,6 +216,9 @@ Partial Public Class FormDemodSpectrum
         GridCursor.Refresh()
     End Sub
 
+    Private ReadOnly _alarmBandFontBold As New Font("Arial", 10, FontStyle.Bold)
+    Private ReadOnly _alarmBandFontRegular As New Font("Arial", 10, FontStyle.Regular)
+
     Private Sub UpdateGridAlarms()
         ' looks through all peaks and band alarms; if in range, highlights that band
         With GridAlarms.ActiveSheet
@@ -229,9 +233,9 @@ Partial Public Class FormDemodSpectrum
 
                 ' compare band and alarm frequencies
                 If dblMin <= xValue And xValue <= dblMax And _chartLineChart_Spectrum.Display = C1.Win.C1Chart.SeriesDisplayEnum.Showing Then
-                    .Cells(0, i).Font = New Font("Arial", 10, FontStyle.Bold)
+                    .Cells(0, i).Font = _alarmBandFontBold
                 Else
-                    .Cells(0, i).Font = New Font("Arial", 10, FontStyle.Regular)
+                    .Cells(0, i).Font = _alarmBandFontRegular
                 End If
             Next
             GridAlarms.Refresh()
@@ -244,7 +248,7 @@ Partial Public Class FormDemodSpectrum
         If _gridAlarmsSelectedCol = 0 Then Exit Sub ' first column reserved for naming
         ' Chart label indexes line up with grid column indexes. A column with no matching label is
         ' ignored.
-        If chart.ChartLabels.LabelsCollection.Count < _gridAlarmsSelectedCol Then Exit Sub
+        If chart.ChartLabels.LabelsCollection.Count <= _gridAlarmsSelectedCol Then Exit Sub
         Dim alarmLabel As C1.Win.C1Chart.Label = chart.ChartLabels(_gridAlarmsSelectedCol)
         If alarmLabel IsNot Nothing Then
             With alarmLabel
