@@ -20,7 +20,7 @@ Partial Public Class FormDemodSpectrum
             row.Item("Name") = "Title"
             row.Item("Display_Name") = templateLabels.Tables("DataAnalysis_Header").Rows(0)("Title")
 
-            Dim title As String = ReportTitle.Generate(assemblyLocation, DirectCast(atd.eccen.Spec, ResultsBaseClass).FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim title As String = ReportTitle.Generate(assemblyLocation, DirectCast(atd.demod.Spec, ResultsBaseClass).FormID(atd.com.m_TestTypeId), "ShortTitle")
             row.Item("Value") = title & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
 
 
@@ -245,6 +245,7 @@ Partial Public Class FormDemodSpectrum
         BandAlarmForm.FormInitialize(action_type, atd.demod.Spec.PlotMode, atd.demod.Spec.Speed_CurrentMode, new_alarm_dataset, _ampSelected)
         BandAlarmForm.StartPosition = FormStartPosition.CenterParent
         BandAlarmForm.ShowDialog(Me)
+        BandAlarmForm.Dispose()
         BandAlarmForm = Nothing
 
         ' The save handlers may have moved _gridAlarmsSelectedCol while the dialog was open, so
