@@ -91,12 +91,12 @@ Partial Public Class FormDemodSpectrum
         Dim spr As New FpSpread
 
         Dim sfd As New SaveFileDialog
-        sfd.DefaultExt = "xml"
+        sfd.DefaultExt = "xls"
         sfd.CheckFileExists = False
         sfd.InitialDirectory = Application.StartupPath
         sfd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         sfd.Title = MultiLang.Translate("Save Data")
-        sfd.FileName = "data_" + Format(Now, "yyyyddmmhhmmss") + ".xls"
+        sfd.FileName = "data_" + Format(Now, "yyyyMMddHHmmss") + ".xls"
 
         If sfd.ShowDialog() = DialogResult.OK Then
             ' Only the series of the chart group indexed by atd.demod.Spec.chGroup_Prm are
