@@ -88,16 +88,16 @@ Public Class FormDemodTD
         With FileMenu.DropDownItems
             SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, Keys.Control Or Keys.S)
             .Add(SaveTestDataMenu)
-            SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.S)
+            SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.Alt Or Keys.S)
             .Add(SaveChangedDataMenu)
-            .Add(New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.S))
+            .Add(New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.Shift Or Keys.S))
             .Add(New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click))
             .Add(New ToolStripSeparator)
             .Add(New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click))
             .Add(New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click))
             .Add(New ToolStripSeparator)
             .Add(New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.Control Or Keys.X))
-            .Add(New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.X))
+            .Add(New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.Shift Or Keys.X))
         End With
         ' Runs after both save items are created and stored in the public fields, so they exist
         ' when the form is passed in.
@@ -292,8 +292,8 @@ Public Class FormDemodTD
         changeMenuButtonCheck(ShowPatternsMenu)
 
         ' Chart and legend are changed together so the legend matches the plotted series.
-        _chartingRef.SetPatternUse(chart, atd.eccen.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
-        _chartingRef.SetPatternUse(ChartLegend, atd.eccen.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
+        _chartingRef.SetPatternUse(chart, atd.demod.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
+        _chartingRef.SetPatternUse(ChartLegend, atd.demod.TD.chGroup_Prm, 0, 1, ShowPatternsMenu.Checked)
         chart.Refresh()
         ChartLegend.Refresh()
 
@@ -301,8 +301,8 @@ Public Class FormDemodTD
     Private Sub ShowMarkersMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         changeMenuButtonCheck(ShowMarkersMenu)
 
-        _chartingRef.SetMarkerUse(chart, atd.eccen.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
-        _chartingRef.SetMarkerUse(ChartLegend, atd.eccen.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
+        _chartingRef.SetMarkerUse(chart, atd.demod.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
+        _chartingRef.SetMarkerUse(ChartLegend, atd.demod.TD.chGroup_Prm, 0, 1, ShowMarkersMenu.Checked)
         chart.Refresh()
         ChartLegend.Refresh()
 
@@ -429,7 +429,7 @@ Public Class FormDemodTD
 
             '* Put the name on the display.
             Dim display As String
-            display = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
+            display = ReportTitle.Generate(assemblyLocation, CInt(atd.demod.TD.FormID(atd.com.m_TestTypeId)), "ShortTitle")
 
             ' Gives "ShortTitle (AssetName - test date)"; for example "S (A - D)" from title S,
             ' asset A and display date D.
