@@ -223,7 +223,7 @@ Partial Public Class FormEccenSpectrum
             thisSaveFileDialog.InitialDirectory = UI.GetFileSaveLocation
             thisSaveFileDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             thisSaveFileDialog.Title = MultiLang.Translate("Save Data")
-            thisSaveFileDialog.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            thisSaveFileDialog.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If (thisSaveFileDialog.ShowDialog() = DialogResult.OK) Then
                 ' The chosen folder is remembered before the export runs, so it is kept even when
@@ -260,9 +260,11 @@ Partial Public Class FormEccenSpectrum
             chart.Header.Visible = True
             _chartingRef.saveChartToFileDialog(chart, graphTitle)
 
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        Finally
             'set graph header visible to false
             chart.Header.Visible = False
-        Catch ex As Exception
         End Try
     End Sub
     Private Sub printMenu_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -176,7 +176,7 @@ Public Class FormEccenTD
             saveDialog.InitialDirectory = UI.GetFileSaveLocation
             saveDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveDialog.Title = MultiLang.Translate("Save Data")
-            saveDialog.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            saveDialog.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If (saveDialog.ShowDialog() = DialogResult.OK) Then
                 UI.UpdateDefaultSaveLocation(saveDialog.FileName)
