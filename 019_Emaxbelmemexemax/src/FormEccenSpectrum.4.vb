@@ -59,6 +59,7 @@ Partial Public Class FormEccenSpectrum
 			changeBarsDialog.FormInitialize("Bars")
 			changeBarsDialog.StartPosition = FormStartPosition.CenterParent
 			changeBarsDialog.ShowDialog(Me)
+			changeBarsDialog.Dispose()
 
 		Catch ex As Exception
 			Throw ex
