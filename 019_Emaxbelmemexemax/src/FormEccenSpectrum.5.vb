@@ -36,9 +36,7 @@ Partial Public Class FormEccenSpectrum
                 rightNeighbor_X = cLineChart_I1.X(currentIndex + 1)
                 rightNeighbor_Y = cLineChart_I1.Y(currentIndex + 1)
 
-                If leftNeighbor_Y < cLineChart_Alarm.MaxY Then
-                    LeftX = leftNeighbor_X
-                End If
+                LeftX = leftNeighbor_X
 
                 If y > MaxY Then
                     MidX = x
@@ -60,7 +58,7 @@ Partial Public Class FormEccenSpectrum
 
                     Dim cc As ChartDataSeriesCollection = chart.ChartGroups(atd.eccen.Spec.chGroup_Prm).ChartData.SeriesList
 
-                    ' Half the span between the two neighbours that fall below the alarm line,
+                    ' Half the span between the left and right neighbours of the peak point,
                     ' e.g. LeftX 118 and RightX 122 give 2. This is the search width for the peak
                     ' that the vertical line moves to.
                     Dim middleX As Double = (RightX - LeftX) / 2
