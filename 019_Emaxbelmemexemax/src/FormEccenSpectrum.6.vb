@@ -295,6 +295,7 @@ ExitCalcEccentricity:
                             ' (3100 × 0.99785 = 3093.3).
                             If freq >= 150 Then xh *= 0.99785
                         End If
+                        If xh >= chartIndex Then xh = chartIndex - 1
 
 
                         ' xh is used directly as an array index. Any exception in this loop jumps
