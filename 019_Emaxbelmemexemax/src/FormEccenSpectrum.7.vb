@@ -228,6 +228,7 @@ Partial Public Class FormEccenSpectrum
     End Sub
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveEccentricityData(atd))
+        Return True
     End Function
 
     Private Sub FormEccenSpectrum_Resize(sender As Object, e As EventArgs) Handles Me.Resize
