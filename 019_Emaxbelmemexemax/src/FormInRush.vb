@@ -107,13 +107,13 @@ Public Class FormInRush
         Dim FileMenu As ToolStripMenuItem = _menuBar.Items.Add("&" & MultiLang.Translate("File"))
 
         'Save Chart Data
-        Dim saveChartDataMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf saveChartDataAsMenu_Click), Keys.Control Or Keys.S)
+        Dim saveChartDataMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, New EventHandler(AddressOf saveChartDataAsMenu_Click), Keys.Control Or Keys.Shift Or Keys.S)
 
         '**Save Test Data function here
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, New EventHandler(AddressOf SaveTestDataMenu_Click), Keys.Control Or Keys.S)
 
         '**Save Changed Data function here
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf SaveChangedDataMenu_Click), Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, New EventHandler(AddressOf SaveChangedDataMenu_Click), Keys.Control Or Keys.Alt Or Keys.S)
 
         'Save Bitmap
         Dim saveBitmapMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, New EventHandler(AddressOf saveBitmapMenu_Click))
@@ -128,7 +128,7 @@ Public Class FormInRush
         Dim closeMenu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, New EventHandler(AddressOf closeMenu_Click), Keys.Control Or Keys.X)
 
         'close all
-        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf closeAllMenu_Click), Keys.Control Or Keys.X)
+        Dim closeAllMenu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, New EventHandler(AddressOf closeAllMenu_Click), Keys.Control Or Keys.Shift Or Keys.X)
 
         With FileMenu.DropDownItems
             .Add(SaveTestDataMenu)
@@ -231,7 +231,7 @@ Public Class FormInRush
             SFD.InitialDirectory = UI.GetFileSaveLocation
             SFD.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             SFD.Title = MultiLang.Translate("Save Data")
-            SFD.FileName = "data_" & Format((Now), "yyyyddmmhhmmss") & ".xls"
+            SFD.FileName = "data_" & Format((Now), "yyyyMMddHHmmss") & ".xls"
             Dim response As DialogResult
             response = SFD.ShowDialog()
             If response = DialogResult.OK Then
@@ -653,9 +653,9 @@ Public Class FormInRush
 
     Private Sub cmdFindPeak_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFindPeak.Click
         Dim LineData1 = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList
-        ' The tolerance list holds 3 to 21 at indexes 0 to 18, and SelectedIndex + 2 is passed as
-        ' the peak-search width. So the default index 3, shown as 6, passes 5.
-        Dim time As Double = _chartingRef.GetPeakAtX(LineData1(0), _cLineChartVLine.X(0), cboTolerance.SelectedIndex + 2)
+        ' The tolerance list holds 3 to 21 at indexes 0 to 18, and SelectedIndex + 3, the value
+        ' shown, is passed as the peak-search width. So the default index 3 passes 6.
+        Dim time As Double = _chartingRef.GetPeakAtX(LineData1(0), _cLineChartVLine.X(0), cboTolerance.SelectedIndex + 3)
         _chartingRef.MoveVerticle(_cLineChartVLine, time)
         UpdateGridSpectrumCursor()
 
@@ -982,10 +982,10 @@ Public Class FormInRush
                         .Cells(0, 1).Text = .Cells(2, 1).Text
                     End If
                 End If
-                ' Val reads the two-decimal text rather than the raw times, and always takes '.'
-                ' as the decimal point. For example, a start of 1.234 shown as "1.23" and an end
+                ' The two-decimal text is read rather than the raw times, using the current
+                ' culture's decimal separator. For example, a start of 1.234 shown as "1.23" and an end
                 ' shown as "2.50" give 1.27.
-                atd.inrush.Duration = Val(.Cells(2, 1).Text) - Val(.Cells(0, 1).Text)
+                atd.inrush.Duration = MultiLang.ParseNumberToInvariantCulture(.Cells(2, 1).Text) - MultiLang.ParseNumberToInvariantCulture(.Cells(0, 1).Text)
                 ' "0.##" drops trailing zeros, so 1.50 shows as "1.5" and 2 shows as "2".
                 .Cells(3, 1).Text = Format(atd.inrush.Duration, "0.##")
 

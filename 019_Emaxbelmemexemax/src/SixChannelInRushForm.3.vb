@@ -29,7 +29,7 @@ Partial Public Class SixChannelInRushForm
             sDialog.InitialDirectory = UI.GetFileSaveLocation()
             sDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             sDialog.Title = Global.belmemex.util.MultiLang.Translate("Save Data")
-            sDialog.FileName = "data_" + Format(Now, "yyyyddmmhhmmss") + ".xls"
+            sDialog.FileName = "data_" + Format(Now, "yyyyMMddHHmmss") + ".xls"
             If (sDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
                 UI.UpdateDefaultSaveLocation(sDialog.FileName)
 

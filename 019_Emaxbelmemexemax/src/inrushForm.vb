@@ -205,7 +205,7 @@ Partial Public Class InRushForm
             COMDLG.InitialDirectory = UI.GetFileSaveLocation
             COMDLG.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             COMDLG.Title = MultiLang.Translate("Save Data")
-            COMDLG.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            COMDLG.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If COMDLG.ShowDialog = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(COMDLG.FileName)
