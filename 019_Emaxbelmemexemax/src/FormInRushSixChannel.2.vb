@@ -189,7 +189,9 @@ Partial Public Class FormInRushSixChannel
             ToggleChannel(cbVoltage1)
             ToggleChannel(cbVoltage2)
             ToggleChannel(cbVoltage3)
-            InitGridDuration()
+            If atd.inrush.StartTime <> -1 Then
+                InitGridDuration()
+            End If
             RefreshRMSGridSpectrumPeakData()
             UpdateRMSCursorPointData()
             RefreshTimeDomainChannelAmplitudes()
