@@ -33,14 +33,14 @@ Partial Public Class FormInRushSixChannel
         Dim subMenu As Windows.Forms.ToolStripMenuItem
 
         jmenu = mainMenu.Items.Add("&" & MultiLang.Translate("File"))
-        Dim saveMenu = New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.S)
+        Dim saveMenu = New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.Shift Or Keys.S)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.Alt Or Keys.S)
         Dim saveImageAsMenu = New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click)
         Dim printPreviewMenu = New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
         Dim printMenu = New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
         Dim closeMenu = New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf Me.closeMenu_Click, Keys.Control Or Keys.X)
-        Dim closeAllMenu = New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf Me.closeAllMenu_Click, Keys.Control Or Keys.X)
+        Dim closeAllMenu = New System.Windows.Forms.ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf Me.closeAllMenu_Click, Keys.Control Or Keys.Shift Or Keys.X)
         With jmenu.DropDownItems
             .Add(SaveTestDataMenu)
             .Add(SaveChangedDataMenu)
@@ -191,9 +191,11 @@ Partial Public Class FormInRushSixChannel
 
             End If
 
+            Return True
 
         Catch ex As Exception
             Debug.DisplayError(ex, "")
+            Return False
         End Try
 
     End Function
@@ -207,16 +209,15 @@ Partial Public Class FormInRushSixChannel
         '*****************************************
         Try
 
-            Dim xlWriter As FarPoint.Win.Spread.FpSpread
-            xlWriter = New FpSpread
-            Dim saveFileDlg As New SaveFileDialog()
+            Using xlWriter As New FpSpread
+            Using saveFileDlg As New SaveFileDialog()
             saveFileDlg.DefaultExt = "xml"
             saveFileDlg.CheckFileExists = False
             saveFileDlg.InitialDirectory = UI.GetFileSaveLocation
             saveFileDlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveFileDlg.Title = MultiLang.Translate("Save Data")
 
-            saveFileDlg.FileName = "data_" + Format(Now, "yyyyddmmhhmmss") + ".xls"
+            saveFileDlg.FileName = "data_" + Format(Now, "yyyyddMMHHmmss") + ".xls"
             If saveFileDlg.ShowDialog() = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(saveFileDlg.FileName)
                 ' Exports the series of whichever chart is visible, RMS or time domain.
@@ -226,8 +227,8 @@ Partial Public Class FormInRushSixChannel
                     SaveChartDataToExcel(atd, Me.Text, xlWriter, _timeDomainHelper.PrimaryGroupSeriesCollection, 0, 3, _timeDomainHelper.SecondaryGroupSeriesCollection, 0, 3)
                 End If
 
-                ' SaveExcel returning False is reported to the user; exceptions are shown and then
-                ' rethrown to the caller.
+                ' SaveExcel returning False is reported to the user; exceptions are shown and the
+                ' handler then returns.
                 If Not xlWriter.SaveExcel(saveFileDlg.FileName) Then
 
                     MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save to excel"))
@@ -235,9 +236,10 @@ Partial Public Class FormInRushSixChannel
                 End If
 
             End If
+            End Using
+            End Using
         Catch ex As Exception
             Debug.DisplayError(ex, "")
-            Throw ex
         End Try
     End Sub
     Private Sub saveBitmapMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -392,6 +394,7 @@ Partial Public Class FormInRushSixChannel
         correctionDialog.StartPosition = FormStartPosition.CenterParent
         ' Modal with this form as owner, so the form waits until the dialog closes.
         correctionDialog.ShowDialog(Me)
+        correctionDialog.Dispose()
     End Sub
 
     Public Sub CorrectDisplayUpdated()
