@@ -81,7 +81,7 @@ Partial Public Class FormInRushSixChannel
         ' partway through leaves earlier rows rescaled and later ones not.
         Try
             With atd.inrush
-                For index As Integer = 0 To .SixChannelRmsData(0).Length - 2
+                For index As Integer = 0 To .SixChannelRmsData(0).Length - 1
                     ' Odd rows hold currents and even rows hold voltages.
                     .SixChannelRmsData(1)(index) = .SixChannelRmsData(1)(index) / idealCurrentScalingFactor * currentScalingFactor
                     .SixChannelRmsData(3)(index) = .SixChannelRmsData(3)(index) / idealCurrentScalingFactor * currentScalingFactor

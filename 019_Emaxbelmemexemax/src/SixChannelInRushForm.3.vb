@@ -265,9 +265,8 @@ Partial Public Class SixChannelInRushForm
         Try
             With atd.inrush
 
-                ' The bound comes from row 0, so every row must be at least as long. The final
-                ' element of each row is not rescaled.
-                For n = 0 To .SixChannelRmsData(0).Length - 2
+                ' The bound comes from row 0, so every row must be at least as long.
+                For n = 0 To .SixChannelRmsData(0).Length - 1
                     ' Odd rows (1, 3, 5) are current and use the current-transformer factor. Even
                     ' rows are voltage and use the potential-transformer factor.
                     .SixChannelRmsData(1)(n) = (.SixChannelRmsData(1)(n) / oldChannel_aScaleFactor) * selectedChannel_aScaleFactor
