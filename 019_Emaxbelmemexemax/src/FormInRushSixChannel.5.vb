@@ -113,7 +113,7 @@ Partial Public Class FormInRushSixChannel
                 UpdateRMSCursorPointData()
             End If
 
-            If (Control.ModifierKeys = Keys.Control) Or chart.ChartRegionFromCoord(e.X, e.Y) = ChartRegionEnum.PlotArea Then
+            If (Control.ModifierKeys = Keys.Control) Or chartRMS.ChartRegionFromCoord(e.X, e.Y) = ChartRegionEnum.PlotArea Then
                 FormControlSharedMethods.PerformChartDoDragDrop(atd, chartRMS, atd.inrush.Spec.FormID(atd.com.m_TestTypeId), atd.inrush.Spec.FormID(atd.com.m_TestTypeId), cboScale.SelectedIndex, Me)
             End If
         End If
@@ -151,8 +151,8 @@ Partial Public Class FormInRushSixChannel
     ''' </summary>
     Private Sub SetStartUpDuration(isStart As Boolean)
         Try
-            ' The index comes from m_xPointData and is used against the RMS series Y array.
-            _selectedXPoint = ChartDataPoints.FindPoint(atd.inrush.m_xPointData, _verticalCursorRMS.X(0), atd.com.m_Mode)
+            ' The index comes from the selected RMS series X array and is used against its Y array.
+            _selectedXPoint = ChartDataPoints.FindPoint(_rmsHelper.GetDataSeries(GetCorrectCurrentSelectedChannel).X, _verticalCursorRMS.X(0), atd.com.m_Mode)
             Dim gridSheet As FarPoint.Win.Spread.SheetView = gridDuration.ActiveSheet
             If isStart Then
                 atd.inrush.StartTime = _verticalCursorRMS.X(0)
@@ -173,7 +173,7 @@ Partial Public Class FormInRushSixChannel
 
             ' Duration is end minus start as shown in the grid. For example, start "1.25" and end
             ' "3.50" give 2.25. Both texts are rounded to two places first.
-            atd.inrush.Duration = CSng(Val(gridSheet.Cells(2, 1).Text) - Val(gridSheet.Cells(0, 1).Text))
+            atd.inrush.Duration = CSng(MultiLang.ParseNumberToInvariantCulture(gridSheet.Cells(2, 1).Text) - MultiLang.ParseNumberToInvariantCulture(gridSheet.Cells(0, 1).Text))
             gridSheet.Cells(3, 1).Text = Format(atd.inrush.Duration, "0.##")
 
             ' Written to storage at once, yet the form is still flagged as having unsaved data.
