@@ -27,7 +27,7 @@ Partial Public Class FormInRushSixChannel
         Else
             SaveTest(New SaveInRushData(atd))
         End If
-
+        Return True
     End Function
 
 #Region "Init"
