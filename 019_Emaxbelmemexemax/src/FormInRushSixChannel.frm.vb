@@ -133,7 +133,7 @@ Partial Public Class FormInRushSixChannel
             drow = dtbl.NewRow
             drow.Item("Name") = "Title"
             drow.Item("Display_Name") = reportInfo.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            Dim shortReportTitle As String = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
+            Dim shortReportTitle As String = ReportTitle.Generate(assemblyLocation, CInt(atd.inrush.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
             ' The value has the form "ShortTitle (AssetName - TestDateTime)".
             drow.Item("Value") = shortReportTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dtbl.Rows.Add(drow)

@@ -24,7 +24,7 @@ Partial Public Class SixChannelInRushForm
             reportInfoRow = dtReportInfo.NewRow
             reportInfoRow.Item("Name") = "Title"
             reportInfoRow.Item("Display_Name") = reportInfoTable.Tables("DataAnalysis_Header").Rows(0).Item("Title") 'Needs to be an index so that it can be reordered
-            Dim shortTitle = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim shortTitle = ReportTitle.Generate(assemblyLocation, atd.inrush.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
             ' For a short title "ST", asset "M1" and test time text "T", the value is "ST (M1 -
             ' T)".
             reportInfoRow.Item("Value") = shortTitle + " (" + atd.com.m_AssetName + " - " + atd.com.m_GMTDisplayTestDateTime + ")"
