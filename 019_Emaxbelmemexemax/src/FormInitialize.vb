@@ -16,7 +16,10 @@ Public Class FormInitializer
             'search for form in list
             For p = 0 To Temp.GetUpperBound(0)
                 If Temp(p, 0) IsNot Nothing Then
-                    If Temp(p, 0).ToLower = interfaceName.ToLower Then Exit For
+                    If Temp(p, 0).ToLower = interfaceName.ToLower Then
+                        formFound = True
+                        Exit For
+                    End If
                 End If
                 ' Leaving the loop at the last index keeps p inside the array when no name
                 ' matches. Without this exit, the For loop would end with p one past the upper
@@ -25,8 +28,7 @@ Public Class FormInitializer
             Next
             'If form not in list then create a new form and store the reference in the list
             '   otherwise, show the active form
-            If Temp(p, 1) Is Nothing Then
-                formFound = True
+            If Not formFound OrElse Temp(p, 1) Is Nothing Then
                 ' The factory is found by name, so interfaceName must match an InitForms method
                 ' name after the "initForm" prefix. If no method matches, the function returns
                 ' Nothing.
@@ -36,7 +38,7 @@ Public Class FormInitializer
                 'This happens in TestSelect
                 If atd.com.isAutoTest And atd.com.TreeNodeList IsNot Nothing Then
                     atd.com.CloseAll = False
-                    FormControlSharedMethods.AutoTestCheckMark(Temp(p, 0), False, atd.com.TreeNodeList)
+                    FormControlSharedMethods.AutoTestCheckMark(If(formFound, Temp(p, 0), interfaceName), False, atd.com.TreeNodeList)
                 End If
                 ' The result can be Nothing when the form's own FormInitialize fails.
                 Return (mi.Invoke(InitForms, Nothing))
