@@ -197,7 +197,7 @@ Partial Public Class FormInstantPower
             SaveDlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             SaveDlg.Title = MultiLang.Translate("Save Data")
 
-            SaveDlg.FileName = "data_" & Format$(Now, "yyyyddmmhhmmss") & ".xls"
+            SaveDlg.FileName = "data_" & Format$(Now, "yyyyMMddHHmmss") & ".xls"
 
             If SaveDlg.ShowDialog = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(SaveDlg.FileName)
@@ -225,6 +225,8 @@ Partial Public Class FormInstantPower
             _chartingRef.saveChartToFileDialog(Me.chart, graphName)
 
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
         End Try
     End Sub
     Private Sub printMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -300,6 +302,7 @@ Partial Public Class FormInstantPower
         data.FormInitialize()
         data.StartPosition = FormStartPosition.CenterParent
         data.ShowDialog(Me)
+        data.Dispose()
     End Sub
 
     Public Sub CorrectDisplayUpdated()
@@ -628,7 +631,7 @@ Partial Public Class FormInstantPower
             ' report label definitions.
             newRow("Display_Name") = dsHeader.Tables("DataAnalysis_Header").Rows(0).Item("Title")
             'Get the instant power concatenate with the value of name plate report (asset name, location, and test time)
-            Dim AssetNameLocationTestTime As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(CInt(atd.com.m_TestTypeId)), "ShortTitle")
+            Dim AssetNameLocationTestTime As String = ReportTitle.Generate(assemblyLocation, atd.power.Instant.FormID(atd.com.m_TestTypeId), "ShortTitle")
             ' The title joins the short title text with the asset name and the test time shown in
             ' GMT.
             newRow("Value") = AssetNameLocationTestTime & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"

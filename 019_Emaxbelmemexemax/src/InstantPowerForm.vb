@@ -360,7 +360,7 @@ Partial Public Class InstantPowerForm
 			drReportInfo = dtReportInfo.NewRow
 			drReportInfo("Name") = "Title"
 			drReportInfo("Display_Name") = dsReportInfoDef.Tables("DataAnalysis_Header").Rows(0)("Title")
-			shortTitle = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
+			shortTitle = ReportTitle.Generate(assemblyLocation, CInt(atd.power.Instant.FormID(atd.com.m_TestTypeId)), "ShortTitle")
 			' For example, a short title of "Spec" with asset "M1" and test time "t" gives "Spec
 			' (M1 - t)".
 			drReportInfo("Value") = shortTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
