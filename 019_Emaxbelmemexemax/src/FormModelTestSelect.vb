@@ -913,7 +913,11 @@ Public Class FormModelTestSelect
             ' Stores the default row for this rank in slot Rank_ID - 1; for example, rank 3 fills
             ' _startFormDR(2). _startFormDR must already hold six slots, and only test types 16
             ' and 18 allocate that many.
-            _startFormDR(Rank_ID - 1) = cbo.SelectedItem.Tag(0)
+            If selectedestIndex = 0 Then
+                _startFormDR(Rank_ID - 1) = Nothing
+            Else
+                _startFormDR(Rank_ID - 1) = cbo.SelectedItem.Tag(0)
+            End If
             autotestRows = Nothing
             Return True
         Catch ex As Exception
