@@ -228,7 +228,7 @@ Partial Public Class FormPowerFFT
             saveDialog.InitialDirectory = UI.GetFileSaveLocation
             saveDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveDialog.Title = MultiLang.Translate("Save Data")
-            saveDialog.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            saveDialog.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             If saveDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(saveDialog.FileName)
                 ExportToExcel.SaveChartDataToExcel(atd, Text, grid, chart.ChartGroups(atd.power.Pw_FFT.chGroup_Prm).ChartData.SeriesList, 0, 3, Nothing, -1, 0)
@@ -259,6 +259,9 @@ Partial Public Class FormPowerFFT
             chart.Header.Visible = False
 
         Catch ex As Exception
+            chart.Header.Visible = False
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
         End Try
     End Sub
     Private Sub printMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -817,7 +820,7 @@ Partial Public Class FormPowerFFT
             row = reportTable.NewRow
             row("Name") = "Title"
             row("Display_Name") = localDs.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim title As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim title As String = ReportTitle.Generate(assemblyLocation, atd.power.Pw_FFT.FormID(atd.com.m_TestTypeId), "ShortTitle")
             row("Value") = title & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             reportTable.Rows.Add(row)
             row = reportTable.NewRow
@@ -1027,7 +1030,7 @@ Partial Public Class FormPowerFFT
         chartDataSeries = chart.ChartGroups(atd.power.Pw_FFT.chGroup_Prm).ChartData.SeriesList
 
         ' Only the first series (phase 1) is searched for the peak, whatever phases are shown.
-        peak = _chartingRef.GetPeakAtX(chartDataSeries(0), cLineChart_VLine.X(0), cboTol.SelectedIndex + 2)
+        peak = _chartingRef.GetPeakAtX(chartDataSeries(0), cLineChart_VLine.X(0), cboTol.SelectedIndex + 3)
         _chartingRef.MoveVerticle(cLineChart_VLine, peak)
         UpdateCursorGrid()
 
@@ -1106,8 +1109,8 @@ Partial Public Class FormPowerFFT
             Dim frm As formCursorInterface
             Dim selectedIndex As Int16
 
-            ' Only columns past index 2 open the rename dialog.
-            If e.Button = Windows.Forms.MouseButtons.Left And e.Column > 2 Then
+            ' Only stored cursor columns, from index 2 on, open the rename dialog.
+            If e.Button = Windows.Forms.MouseButtons.Left And e.Column >= 2 Then
                 selectedIndex = e.Column
                 With GridCursor.ActiveSheet()
                     CursorName = .Cells(0, selectedIndex).Text
