@@ -102,15 +102,15 @@ Public Class FormPowerHarmonics
 
         Dim FileMenu As ToolStripMenuItem = menuBar.Items.Add("&" & MultiLang.Translate("File"))
         Dim PageSetupMenu As New ToolStripMenuItem(MultiLang.Translate("Show In Clipboard"), Nothing, AddressOf showInClipBoardMenu_Click)
-        Dim SaveGraphDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click, Keys.Control Or Keys.S)
+        Dim SaveGraphDataAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Data As"), Nothing, AddressOf saveChartDataAsMenu_Click)
         SaveTestDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Test Data"), Nothing, AddressOf SaveTestDataMenu_Click, Keys.Control Or Keys.S)
-        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click, Keys.Control Or Keys.S)
+        SaveChangedDataMenu = New ToolStripMenuItem(MultiLang.Translate("Save Changed Data"), Nothing, AddressOf SaveChangedDataMenu_Click)
         Dim SaveGraphBitmapAsMenu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Image As..."), Nothing, AddressOf saveBitmapMenu_Click)
         Dim PrintPreviewMenu As New ToolStripMenuItem(MultiLang.Translate("Print Preview"), Nothing, AddressOf printPreviewMenu_Click)
         Dim printMnu As New ToolStripMenuItem(MultiLang.Translate("Print..."), Nothing, AddressOf printMenu_Click)
         Dim saveAsExcelMnu As New ToolStripMenuItem(MultiLang.Translate("Save Graph Data as Excel..."), Nothing, AddressOf saveAsExcelMenu_Click)
         Dim CloseMnu As New ToolStripMenuItem(MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.Control Or Keys.X)
-        Dim CloseAllMnu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.X)
+        Dim CloseAllMnu As New ToolStripMenuItem(MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.Control Or Keys.Shift Or Keys.X)
 
         With FileMenu.DropDownItems
             .Add(SaveTestDataMenu)
@@ -186,7 +186,7 @@ Public Class FormPowerHarmonics
             SaveDialog.InitialDirectory = UI.GetFileSaveLocation
             SaveDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             SaveDialog.Title = MultiLang.Translate("Save Data")
-            SaveDialog.FileName = "data_" & Format(Now(), "yyyyddmmhhmmss") & ".xls"
+            SaveDialog.FileName = "data_" & Format(Now(), "yyyyMMddHHmmss") & ".xls"
             If SaveDialog.ShowDialog = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(SaveDialog.FileName)
                 ' Series 0 to 3 of the primary group are exported, which covers the three phases
@@ -222,7 +222,9 @@ Public Class FormPowerHarmonics
             chart.Header.Visible = False
 
         Catch ex As Exception
-
+            chart.Header.Visible = False
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
         End Try
     End Sub
     Private Sub printMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -239,6 +241,7 @@ Public Class FormPowerHarmonics
         AddChartInfo()
         AddReportInfo()
         AddGraphInfo()
+        UpdateGraphInfo()
         Dim c1ch As C1.Win.C1Chart.C1Chart = PrintingPreparation.PrepareChart(chart)
         Dim c1Ldch As C1.Win.C1Chart.C1Chart = PrintingPreparation.PrepareChart(ChartLegend)
         Dim fps As FarPoint.Win.Spread.FpSpread = PrintingPreparation.PrepareGrid(gridNamePlate, False, False)
@@ -278,6 +281,7 @@ Public Class FormPowerHarmonics
         dialog.StartPosition = FormStartPosition.CenterParent
 
         dialog.ShowDialog(Me)
+        dialog.Dispose()
 
     End Sub
     ''' <summary>
