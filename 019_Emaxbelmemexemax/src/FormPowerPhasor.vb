@@ -14,6 +14,7 @@ Public Class FormPowerPhasor
     Dim TestSelection
 
     Private _powerGraphs As PowerGraphs
+    Private _exportFailed As Boolean
     Friend assemblyLocation As String
     Friend gridNamePlate As FarPoint.Win.Spread.FpSpread
     ''' <summary>
@@ -263,7 +264,7 @@ ByVal e As System.EventArgs)
             .InitialDirectory = UI.GetFileSaveLocation()
             .Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             .Title = MultiLang.Translate("Save Data")
-            .FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            .FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                 UI.UpdateDefaultSaveLocation(.FileName)
@@ -271,8 +272,13 @@ ByVal e As System.EventArgs)
                 ' q_belmemex_as_sum, no sheet is added.
                 saveDataToExcel(newGrid)
 
+                If _exportFailed Then
+                    Exit Sub
+                End If
                 If Not newGrid.SaveExcel(saveFileDialog1.FileName) Then
                     System.Windows.Forms.MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save to excel"))
+                Else
+                    InformUser.Info(MultiLang.Translate("Excel file saved successfully."), MultiLang.Translate("File Saved"))
                 End If
             End If
         End With
@@ -281,6 +287,7 @@ ByVal e As System.EventArgs)
     Private Sub saveDataToExcel(ByVal newGrid As FarPoint.Win.Spread.FpSpread)
 
         Dim newSheet As New FarPoint.Win.Spread.SheetView()
+        _exportFailed = False
 
         newSheet.DefaultStyle.HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Center
         newSheet.DefaultStyle.VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
@@ -393,10 +400,9 @@ ByVal e As System.EventArgs)
 
                 newGrid.Sheets.Add(newSheet)
 
-                InformUser.Info(MultiLang.Translate("Excel file saved successfully."), MultiLang.Translate("File Saved"))
-
             End If
         Catch ex As Exception
+            _exportFailed = True
             Debug.DisplayError(ex, "")
         End Try
     End Sub
@@ -1016,7 +1022,7 @@ ByVal e As System.EventArgs)
             dataRow = dataTable.NewRow
             dataRow.Item("Name") = "Title"
             dataRow.Item("Display_Name") = lblCaptions.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            Dim title As String = ReportTitle.Generate(Me.assemblyLocation, Me.atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim title As String = ReportTitle.Generate(Me.assemblyLocation, Me.atd.power.Phasor.FormID(atd.com.m_TestTypeId), "ShortTitle")
             ' The title is built from the short title, the asset name and the test date, as "Title
             ' (Asset - date)".
             dataRow.Item("Value") = title & " (" & Me.atd.com.m_AssetName & " - " & Me.atd.com.m_GMTDisplayTestDateTime & ")"

@@ -251,7 +251,7 @@ Public Class PowerPhasorForm
         fd.InitialDirectory = UI.GetFileSaveLocation
         fd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         fd.Title = MultiLang.Translate("Save Data")
-        fd.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") + ".xls"
+        fd.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") + ".xls"
         If fd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' The chosen folder is stored as the default before the file is written, so it is
             ' kept even if the save fails.
@@ -997,7 +997,7 @@ Public Class PowerPhasorForm
             dr = dt.NewRow
             dr("Name") = "Title"
             dr("Display_Name") = dsRpt.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            refTitle = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
+            refTitle = ReportTitle.Generate(assemblyLocation, CInt(atd.power.Phasor.FormID(atd.com.m_TestTypeId)), "ShortTitle")
             ' The title value reads as "<short title> (<asset name> - <test date>)".
             dr("Value") = refTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dt.Rows.Add(dr)
