@@ -34,9 +34,9 @@ Partial Public Class FormPowerResults
             dr = dt.NewRow
             dr("Name") = "Title"
             dr("Display_Name") = _dsLabelDefs.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            ' The short title is looked up through atd.eccen.Spec.FormID. The full title below
-            ' uses atd.power.Results.FormID.
-            Dim shortTitle = ReportTitle.Generate(Me.assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            ' The short title is looked up through atd.power.Results.FormID, as is the full
+            ' title below.
+            Dim shortTitle = ReportTitle.Generate(Me.assemblyLocation, atd.power.Results.FormID(atd.com.m_TestTypeId), "ShortTitle")
             dr("Value") = shortTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dt.Rows.Add(dr)
 
@@ -146,6 +146,7 @@ Partial Public Class FormPowerResults
             FillPowerGrid()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 

@@ -289,7 +289,7 @@ Partial Public Class PowerResultsForm
             DRow("Display_Name") = ds.Tables("DataAnalysis_Header").Rows(0).Item("Title")
             ' The title joins the short title with asset name and test date, for example
             ' "Title (Pump 1 - test date)".
-            Dim titleData As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim titleData As String = ReportTitle.Generate(assemblyLocation, atd.power.Results.FormID(atd.com.m_TestTypeId), "ShortTitle")
             DRow("Value") = titleData & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             rData.Rows.Add(DRow)
 
