@@ -25,6 +25,7 @@ Partial Public Class FormPowerResults
     Private DialogInputResult As String
     Friend assemblyLocation As String
     Friend gridNamePlate As FarPoint.Win.Spread.FpSpread
+    Private _namePlatePanel As Panel
     Public SaveTestDataMenu As ToolStripMenuItem
     Public SaveChangedDataMenu As ToolStripMenuItem
     Public WithEvents ViewMenu As ToolStripMenuItem
@@ -71,6 +72,7 @@ Partial Public Class FormPowerResults
     End Property
 
     Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+        MyBase.OnGotFocus(e)
         ' The selected form is tracked by hash code, not by reference.
         UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Emax.name
@@ -102,7 +104,7 @@ Partial Public Class FormPowerResults
         submenuitem5 = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Save Graph Data as Excel..."), Nothing, AddressOf saveAsExcelMenu_Click)
 
         submenuitem6 = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Close"), Nothing, AddressOf closeMenu_Click, Keys.X Or Keys.Control)
-        submenuitem7 = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.X Or Keys.Control)
+        submenuitem7 = New ToolStripMenuItem(Global.belmemex.util.MultiLang.Translate("Close All"), Nothing, AddressOf closeAllMenu_Click, Keys.X Or Keys.Control Or Keys.Shift)
 
         With menu.DropDownItems
             .Add(SaveTestDataMenu)
@@ -254,10 +256,11 @@ Partial Public Class FormPowerResults
         End Try
     End Sub
     Private Sub CopyMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
-        ' Copy errors are swallowed with no message.
+        ' Copy errors are shown rather than thrown.
         Try
             getCondensedResultPage()
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
 
         End Try
     End Sub
@@ -428,9 +431,10 @@ Partial Public Class FormPowerResults
 
             Dim Update As Boolean = True
             ' Update is True, so the menus are not rebuilt; any exception during the refresh is
-            ' swallowed.
+            ' shown rather than thrown.
             If Not FormInitialize(Update) Then Exit Sub
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
 
         End Try
     End Sub
@@ -444,6 +448,11 @@ Partial Public Class FormPowerResults
             grid = DirectCast(panel.Controls.Item(0), FarPoint.Win.Spread.FpSpread)
             ' gridNamePlate points to the newest panel's grid, which is the one print uses.
             gridNamePlate = grid
+            If _namePlatePanel IsNot Nothing AndAlso _namePlatePanel IsNot panel Then
+                PanelNP.Controls.Remove(_namePlatePanel)
+                _namePlatePanel.Dispose()
+            End If
+            _namePlatePanel = panel
             PanelNP.Controls.Add(panel)
             ' Docking is set after the panel is added to PanelNP, so it fills that panel.
             panel.Dock = DockStyle.Fill
