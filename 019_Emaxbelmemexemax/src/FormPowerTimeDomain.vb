@@ -198,7 +198,7 @@ Public Class FormPowerTimeDomain
 			saveDialog.InitialDirectory = CStr(UI.GetFileSaveLocation())
 			saveDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
 			saveDialog.Title = MultiLang.Translate("Save Data")
-			saveDialog.FileName = "data_" + Format(Now, "yyyyddmmhhmmss") + ".xls"
+			saveDialog.FileName = "data_" + Format(Now, "yyyyMMddHHmmss") + ".xls"
 			If saveDialog.ShowDialog() = DialogResult.OK Then
 				UI.UpdateDefaultSaveLocation(saveDialog.FileName)
 				' Three current series come from the primary group and six voltage series from
@@ -227,6 +227,9 @@ Public Class FormPowerTimeDomain
 			_chartingRef.saveChartToFileDialog(chart, FileLabel)
 			chart.Header.Visible = False
 		Catch ex As Exception
+			chart.Header.Visible = False
+			Debug.DisplayError(ex, "")
+			MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
 		End Try
 
 
@@ -828,7 +831,7 @@ Public Class FormPowerTimeDomain
 		End Select
 
 		Select Case name
-			Case "chkI2", "chkV2", "chkV23", "chkI3", "chkV3", "chkV13"
+			Case "chkV1", "chkV12", "chkV2", "chkV23", "chkV3", "chkV13"
 
 				GetMinMaxY(chart.ChartGroups(atd.power.TD.chGroup_Sec).ChartData, vMax, vMin)
 				' GetMinMaxY leaves both values at 0 when no voltage series is shown, and in
@@ -995,7 +998,7 @@ Public Class FormPowerTimeDomain
 			Next cnt
 
 			'check width pf panel (available) and reduce by two border thicknesses
-			PanelWidth = PanelBottom.Width - CInt(PanelBottom.DockPadding.Top) - CInt(PanelBottom.DockPadding.Bottom)
+			PanelWidth = PanelBottom.Width - CInt(PanelBottom.DockPadding.Left) - CInt(PanelBottom.DockPadding.Right)
 
 			PanelWidth -= 1
 
@@ -1040,7 +1043,7 @@ Public Class FormPowerTimeDomain
 
 			newRow("Name") = "Title"
 			newRow("Display_Name") = ds.Tables("DataAnalysis_Header").Rows(0)("Title")
-			Dim titleHeader As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+			Dim titleHeader As String = ReportTitle.Generate(assemblyLocation, atd.power.TD.FormID(atd.com.m_TestTypeId), "ShortTitle")
 			newRow("Value") = titleHeader & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
 			reportInfoTable.Rows.Add(newRow)
 

@@ -202,7 +202,7 @@ Public Class PowerTimeDomainForm
       saveDlg.InitialDirectory = UI.GetFileSaveLocation
       saveDlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
       saveDlg.Title = MultiLang.Translate("Save Data")
-      saveDlg.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+      saveDlg.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
       If saveDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
         UI.UpdateDefaultSaveLocation(saveDlg.FileName)
         ' Exports the three series of chGroup_Prm and the six of chGroup_Sec into a new
@@ -1004,7 +1004,7 @@ Public Class PowerTimeDomainForm
       ' table, stops the rest without any message and leaves the earlier rows in place.
       infoRow("Name") = "Title"
       infoRow("Display_Name") = ds.Tables("DataAnalysis_Header").Rows(0)("Title")
-      ReportTitleStr = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+      ReportTitleStr = ReportTitle.Generate(assemblyLocation, atd.power.TD.FormID(atd.com.m_TestTypeId), "ShortTitle")
       infoRow("Value") = ReportTitleStr & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
       ReportInfoTable.Rows.Add(infoRow)
       'Add Report Name
