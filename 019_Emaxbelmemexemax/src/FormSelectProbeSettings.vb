@@ -28,8 +28,7 @@ Public Class FormSelectProbeSettings
 	End Sub
 
 	''' <summary>
-	''' Exceptions are caught and discarded, so _isLoaded stays False and the caller sees no
-	''' failure.
+	''' Exceptions are caught and shown in a message box, so _isLoaded stays False.
 	''' </summary>
 	Public Sub FormInitialize(ByRef dsTestSetup As DataSet)
 		Try
@@ -45,6 +44,7 @@ Public Class FormSelectProbeSettings
 			Call SelectDisplayInformation()
 			_isLoaded = True
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, MultiLang.Translate("Probe Selection"), MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End Try
 	End Sub
 
@@ -181,9 +181,9 @@ Public Class FormSelectProbeSettings
 					probeIndx = probeIndx + 1
 				End If
 			Next
-			' This needs at least one calibrated probe; with an empty list it throws. It also
-			' raises SelectedIndexChanged, which enables OK.
-			cbo.SelectedIndex = 0
+			' With no calibrated probe the selection stays empty. Selecting raises
+			' SelectedIndexChanged, which enables OK.
+			If cbo.Items.Count > 0 Then cbo.SelectedIndex = 0
 
 			' Clean up Memory
 			rows = Nothing
