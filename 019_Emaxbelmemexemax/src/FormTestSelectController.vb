@@ -788,6 +788,9 @@ Public Class FormTestSelectController
             ElseIf triggerLength = 5 And captureLength < 2 Then
                 captureLength = 2
             End If
+            If captureLength <> _formTestSelect.cboCaptureLength.SelectedIndex Then
+                _formTestSelect.cboCaptureLength.SelectedIndex = captureLength
+            End If
 
         End If
     End Sub
@@ -809,6 +812,9 @@ Public Class FormTestSelectController
                 triggerLength = 2
             ElseIf captureLength = 1 And triggerLength > 4 Then
                 triggerLength = 4
+            End If
+            If triggerLength <> _formTestSelect.cboTriggerLength.SelectedIndex Then
+                _formTestSelect.cboTriggerLength.SelectedIndex = triggerLength
             End If
 
         End If
@@ -1838,7 +1844,7 @@ Public Class FormTestSelectController
                     Next
                 End If
                 If Me._lineFrequencyChanged Then
-                    Dim carrier_frequency_dr() As DataRow = _testSetupDS.Tables("q_belmemex_ts_num_data_by_asset").Select("ts_nc_id='19' or ts_nc_id='24' and belmemex_as_sect_id=" & _belmemexAsSectID & " and belmemex_tech_class_id=2")
+                    Dim carrier_frequency_dr() As DataRow = _testSetupDS.Tables("q_belmemex_ts_num_data_by_asset").Select("(ts_nc_id='19' or ts_nc_id='24') and belmemex_as_sect_id=" & _belmemexAsSectID & " and belmemex_tech_class_id=2")
                     For Each cf_dr As DataRow In carrier_frequency_dr
                         cf_dr.Item("data_value") = _CarrierFreq_val
                     Next
