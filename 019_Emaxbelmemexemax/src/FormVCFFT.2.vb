@@ -181,7 +181,7 @@ Partial Public Class FormVCFFT
 
             fbd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             fbd.Title = MultiLang.Translate("Save Data")
-            fbd.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            fbd.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             ' The save folder is remembered only when the user confirms the dialog.
             If fbd.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(fbd.FileName)
@@ -212,7 +212,9 @@ Partial Public Class FormVCFFT
             _chartingRef.saveChartToFileDialog(chart, fileName)
             chart.Header.Visible = False
         Catch ex As Exception
-
+            chart.Header.Visible = False
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
         End Try
     End Sub
 
