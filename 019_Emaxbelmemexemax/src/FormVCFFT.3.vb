@@ -121,7 +121,7 @@ Partial Public Class FormVCFFT
 
     ''' <summary>
     ''' VCFFT rebuilds the chart, so every series reference is fetched again. Otherwise the
-    ''' checkboxes and cursor would act on the old series. Any exception here is swallowed and
+    ''' checkboxes and cursor would act on the old series. Any exception here is shown and
     ''' leaves the display partly updated.
     ''' </summary>
     Public Sub DisplayChanged()
@@ -178,7 +178,7 @@ Partial Public Class FormVCFFT
                 "", True)
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
 
     End Sub
