@@ -169,7 +169,7 @@ Partial Public Class FormVCFFT
             dtr = dt.NewRow()
             dtr("Name") = "Title"
             dtr("Display_Name") = dsRpt.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            Dim shortTitle As String = ReportTitle.Generate(assemblyLocation, atd.eccen.Spec.FormID(atd.com.m_TestTypeId), "ShortTitle")
+            Dim shortTitle As String = ReportTitle.Generate(assemblyLocation, atd.power.vc_FFT.FormID(atd.com.m_TestTypeId), "ShortTitle")
             dtr("Value") = shortTitle + " (" + atd.com.m_AssetName + " - " + atd.com.m_GMTDisplayTestDateTime + ")"
             dt.Rows.Add(dtr)
 

@@ -786,9 +786,9 @@ Partial Public Class VCFFTForm
             ' Each label comes from row 0 of DataAnalysis_Header, so that table must have at least
             ' one row.
             ReportInfoRow.Item("Display_Name") = dsLabels.Tables("DataAnalysis_Header").Rows(0).Item("Title")
-            chartTitle = ReportTitle.Generate(assemblyLocation, CType(atd.eccen.Spec.FormID(atd.com.m_TestTypeId), Integer), "ShortTitle")
-            ' Joined as "ShortTitle (AssetName - test time)". The short title comes from the eccen
-            ' spec form ID, and the full title below from the vc_FFT form ID.
+            chartTitle = ReportTitle.Generate(assemblyLocation, CType(atd.power.vc_FFT.FormID(atd.com.m_TestTypeId), Integer), "ShortTitle")
+            ' Joined as "ShortTitle (AssetName - test time)". Both titles come from the vc_FFT
+            ' form ID.
             ReportInfoRow.Item("Value") = chartTitle & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             ReportInfoTB.Rows.Add(ReportInfoRow)
             ReportInfoRow = ReportInfoTB.NewRow

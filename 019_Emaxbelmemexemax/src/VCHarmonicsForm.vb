@@ -593,7 +593,7 @@ Public Class VCHarmonicsForm
             R = dt.NewRow
             R("Name") = "Title"
             R("Display_Name") = rds.Tables("DataAnalysis_Header").Rows(0)("Title")
-            Dim title = ReportTitle.Generate(assemblyLocation, CInt(atd.eccen.Spec.FormID(atd.com.m_TestTypeId)), "ShortTitle")
+            Dim title = ReportTitle.Generate(assemblyLocation, CInt(atd.power.vc_Harm.FormID(atd.com.m_TestTypeId)), "ShortTitle")
             R("Value") = title & " (" & atd.com.m_AssetName & " - " & atd.com.m_GMTDisplayTestDateTime & ")"
             dt.Rows.Add(R)
 
