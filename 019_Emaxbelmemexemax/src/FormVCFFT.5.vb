@@ -45,9 +45,9 @@ Partial Public Class FormVCFFT
         Dim vline As Double
 
         ' The peak search runs on the first series of the group chosen by chGroup_Prm, starting
-        ' from the current cursor X. The tolerance is the combo index plus 2, so the first entry
-        ' gives 2, and no selection (index -1) gives 1.
-        vline = _chartingRef.GetPeakAtX(chart.ChartGroups(CType(atd.power.vc_FFT, ZenroLin.belmemex.emax.ResultsBaseClass).chGroup_Prm).ChartData.SeriesList(0), cLineChart_VLine.X(0), cboTol.SelectedIndex + 2)
+        ' from the current cursor X. The tolerance is the value shown, the combo index plus 3, so
+        ' the first entry gives 3.
+        vline = _chartingRef.GetPeakAtX(chart.ChartGroups(CType(atd.power.vc_FFT, ZenroLin.belmemex.emax.ResultsBaseClass).chGroup_Prm).ChartData.SeriesList(0), cLineChart_VLine.X(0), cboTol.SelectedIndex + 3)
 
         _chartingRef.MoveVerticle(cLineChart_VLine, vline)
         UpdateCursorGrid()
@@ -126,9 +126,9 @@ Partial Public Class FormVCFFT
 
         Try
 
-            ' Only a left double-click on a column past index 2 opens the cursor dialog. Row 0 of
-            ' that column holds the cursor name.
-            If e.Button = Windows.Forms.MouseButtons.Left And e.Column > 2 Then
+            ' Only a left double-click on a stored cursor column, from index 2 on, opens the cursor
+            ' dialog. Row 0 of that column holds the cursor name.
+            If e.Button = Windows.Forms.MouseButtons.Left And e.Column >= 2 Then
                 col = e.Column
 
 
@@ -141,6 +141,7 @@ Partial Public Class FormVCFFT
                 If fc.DialogResult = DialogResult.OK Then
                     sv.Cells(0, col).Text = CursorName
                 End If
+                fc.Dispose()
                 fc = Nothing
 
 
