@@ -204,7 +204,7 @@ Public Class FormVCHarmonics
       fd.InitialDirectory = UI.GetFileSaveLocation
       fd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
       fd.Title = MultiLang.Translate("Save Data")
-      fd.FileName = "data_" & Format(Now(), "yyyyddmmhhmmss") & ".xls"
+      fd.FileName = "data_" & Format(Now(), "yyyyMMddHHmmss") & ".xls"
       If fd.ShowDialog = Windows.Forms.DialogResult.OK Then
         ' The folder is remembered before the export, even if the save then fails.
         UI.UpdateDefaultSaveLocation(fd.FileName)
