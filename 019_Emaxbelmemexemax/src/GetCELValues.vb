@@ -200,6 +200,8 @@ Public Class PreModularCalValues
             Select Case isPSeries
                 Case False
                     If Not ModularCalValues.GetCurrentValues(UI, AssemblyLocation, IsPractice, ProbeSetting, CalValC1, CalValC2, CalValC3, Current_Offset, isInRushTest) Then
+                        InformUser.ProgramError(MultiLang.Translate("Check Tester Connection."), MultiLang.Translate("EMAX Calibration"))
+                        Return False
                     End If
                 Case success
                     Dim ds As New DataSet
@@ -220,8 +222,8 @@ Public Class PreModularCalValues
 
             End Select
 
-            ' Reached whenever nothing throws, so a False from GetCurrentValues still gives True
-            ' here. Only exceptions make this method return False.
+            ' Reached whenever nothing throws and the tester read did not fail. A False from
+            ' GetCurrentValues or an exception makes this method return False.
             getCurrentCalValue = True
         Catch ex As Exception
             InformUser.ProgramError(MultiLang.Translate("Invalid EMAX Calibration Information"), MultiLang.Translate("EMAX Calibration"))
