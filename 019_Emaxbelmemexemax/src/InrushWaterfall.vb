@@ -102,11 +102,11 @@ Public Class InrushWaterfall
     End Sub
 
     Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNext.Click
-        MoveToPreviousSeries()
+        MoveToNextSeries()
     End Sub
 
     Private Sub btnPrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrevious.Click
-        MoveToNextSeries()
+        MoveToPreviousSeries()
     End Sub
 
     Private Sub MoveToPreviousSeries()
