@@ -12,8 +12,8 @@ Public Class MfcLibrary
      Optional ByRef PowerType As Short = PowerCalcType.Rms,
      Optional ByVal DataMode As ZenroLin.belmemex.emax.Mode = ZenroLin.belmemex.emax.Mode.DEM) As Boolean
 
+        Dim restoreHybTypeId As Boolean = False
         Try
-            Dim restoreHybTypeId As Boolean = False
             ' The native module is given Rotor_AC in place of Rotor_Hybrid. The caller's value
             ' is put back once the call returns.
             If belmemexTechTypeId = belmemex.emax.TechTypes.Rotor_Hybrid Then
@@ -69,6 +69,9 @@ Public Class MfcLibrary
             End If
 
         Catch ex As Exception
+            If restoreHybTypeId Then
+                belmemexTechTypeId = belmemex.emax.TechTypes.Rotor_Hybrid
+            End If
             Debug.Warning("in the exception handler for calcPower")
             Debug.DisplayError(ex, "")
             Debug.Warning("==========================================")
@@ -102,6 +105,7 @@ Public Class MfcLibrary
         Try
             ReturnSuccess = modCalc.CalcCurrentTD(AdjustedRawData(0), ResultArray(0), NumSamples, PowerType)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
             ReturnSuccess = 0
         End Try
         EmaxCalculations.LogCalculation("CalcCurrentTimeDomain", ReturnSuccess, DataMode)
@@ -113,6 +117,7 @@ Public Class MfcLibrary
         Try
             ReturnSuccess = modCalc.CalculateFFT(SpectrumData(0), NumSamples, 0)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
             ReturnSuccess = 0
         End Try
         EmaxCalculations.LogCalculation("CalcFFT", ReturnSuccess, DataMode)
