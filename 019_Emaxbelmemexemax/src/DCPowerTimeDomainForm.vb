@@ -120,7 +120,7 @@ Public Class DCPowerTimeDomainForm
             fileDialog.InitialDirectory = UI.GetFileSaveLocation()
             fileDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             fileDialog.Title = MultiLang.Translate("Save Data")
-            fileDialog.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            fileDialog.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If (fileDialog.ShowDialog() = DialogResult.OK) Then
 

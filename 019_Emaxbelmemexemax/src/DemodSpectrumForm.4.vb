@@ -494,7 +494,7 @@ Partial Public Class DemodSpectrumForm
     Private Sub cmdSnaper_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles cmdSnaper.MouseDown
         Try
             Dim series As C1.Win.C1Chart.ChartDataSeries = chart.ChartGroups(atd.demod.Spec.chGroup_Prm).ChartData.SeriesList(0)
-            Dim x As Double = _chartingObj.GetPeakAtX(series, _chartLineChart_VLine.X(0), cboTol.SelectedIndex + 2)
+            Dim x As Double = _chartingObj.GetPeakAtX(series, _chartLineChart_VLine.X(0), cboTol.SelectedIndex + 3)
             _chartingObj.MoveVerticle(_chartLineChart_VLine, x)
             MoveCursor("")
         Catch ex As Exception

@@ -538,7 +538,7 @@ Partial Public Class FormCurrentSpectrum
     Public Sub FindPeak(Optional ByVal tolerance As Integer = 0, Optional ByVal show_message As Boolean = False)
         Try
             Dim dataSeries As ChartDataSeriesCollection = chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.SeriesList
-            If tolerance = 0 Then tolerance = Me.cboTolerance.SelectedIndex + 2
+            If tolerance = 0 Then tolerance = Me.cboTolerance.SelectedIndex + 3
             Dim fp As Double = _chartingRef.GetPeakAtX(dataSeries(0), _chartLineChart_VLine.X(0), tolerance)
             _chartingRef.MoveVerticle(_chartLineChart_VLine, fp)
             DisplayGridSpectrum(False)

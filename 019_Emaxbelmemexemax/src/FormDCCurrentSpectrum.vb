@@ -657,8 +657,8 @@ Public Class FormDCCurrentSpectrum
                     .Add(i)
 				End With
 			Next
-			' Items run from 3 to 21, so index 3 shows 6. Find Peak passes SelectedIndex + 2,
-			' which is 5 at this default.
+			' Items run from 3 to 21, so index 3 shows 6. Find Peak passes SelectedIndex + 3,
+			' which is 6 at this default.
 			Me.cboTolerance.SelectedIndex = 3
 
             InitializeNamePlateData()
@@ -956,7 +956,7 @@ Public Class FormDCCurrentSpectrum
         Dim series As ChartDataSeriesCollection = chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData.SeriesList
 
         ' Searches the I1 series around the cursor.
-        counter = _chartingRef.GetPeakAtX(series(0), cLineChart_VLine.X(0), cboTolerance.SelectedIndex + 2)
+        counter = _chartingRef.GetPeakAtX(series(0), cLineChart_VLine.X(0), cboTolerance.SelectedIndex + 3)
         _chartingRef.MoveVerticle(cLineChart_VLine, counter)
         DisplayGridSpectrum(Nothing)
     End Sub

@@ -173,7 +173,7 @@ Public Class FormDCCurrentTD
             sfd.InitialDirectory = UI.GetFileSaveLocation
             sfd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             sfd.Title = MultiLang.Translate("Save Data")
-            sfd.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            sfd.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If sfd.ShowDialog() = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(sfd.FileName)

@@ -155,7 +155,7 @@ Public Class FormDemodTD
             fileSaveDlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             fileSaveDlg.Title = MultiLang.Translate("Save Data")
 
-            fileSaveDlg.FileName = "data_" & Format(Now, "yyyyddMMhhmmss") & ".xls"
+            fileSaveDlg.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             If fileSaveDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(fileSaveDlg.FileName)
 

@@ -225,9 +225,9 @@ ExitCalcEccentricity:
         Dim _filteredPeaks As C1.Win.C1Chart.ChartDataSeriesCollection
         _filteredPeaks = Me.chart.ChartGroups(atd.eccen.Spec.chGroup_Prm).ChartData.SeriesList
 
-        ' Tolerance index 0 passes 2, and index 3 passes 5. The peak is searched on the first
+        ' Tolerance index 0 passes 3, and index 3 passes 6. The peak is searched on the first
         ' series of the group, whichever phases are visible.
-        newPoint = Me._chartingRef.GetPeakAtX(_filteredPeaks(0), Me.cLineChart_VLine.X(0), Me.cboTolerance.SelectedIndex + 2)
+        newPoint = Me._chartingRef.GetPeakAtX(_filteredPeaks(0), Me.cLineChart_VLine.X(0), Me.cboTolerance.SelectedIndex + 3)
         Me._chartingRef.MoveVerticle(Me.cLineChart_VLine, newPoint)
         Me.DisplayGridSpectrum(False)
     End Sub

@@ -217,7 +217,7 @@ Partial Public Class FormInRushSixChannel
             saveFileDlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveFileDlg.Title = MultiLang.Translate("Save Data")
 
-            saveFileDlg.FileName = "data_" + Format(Now, "yyyyddMMHHmmss") + ".xls"
+            saveFileDlg.FileName = "data_" + Format(Now, "yyyyMMddHHmmss") + ".xls"
             If saveFileDlg.ShowDialog() = DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(saveFileDlg.FileName)
                 ' Exports the series of whichever chart is visible, RMS or time domain.

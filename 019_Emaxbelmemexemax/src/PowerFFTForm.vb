@@ -172,7 +172,7 @@ Public Class PowerFFTForm
             dlg.InitialDirectory = UI.GetFileSaveLocation
             dlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             dlg.Title = MultiLang.Translate("Save Data") ' setting the CommonDialog1 dialog title.
-            dlg.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            dlg.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
             result = dlg.ShowDialog()
 
             If (result = DialogResult.OK) Then
@@ -805,6 +805,7 @@ Public Class PowerFFTForm
         End If
         PowerFFTChartPlotting.ConvertAndPlotDB(atd, chart, isFormInitialize)
         PlotMode = dBPlot
+        UpdateCursorGrid()
         Me.cboScale.SelectedIndex = 0
     End Sub
 
@@ -884,7 +885,7 @@ Public Class PowerFFTForm
 
             ' The peak is searched on series 0, the phase 1 line, near the cursor's current X.
             xCoord = _chartingRef.GetPeakAtX(.Item(0), cLineChart_VLine.X(0),
-                                              cboTol.SelectedIndex + 2)
+                                              cboTol.SelectedIndex + 3)
 
             _chartingRef.MoveVerticle(cLineChart_VLine, xCoord)
 
@@ -966,8 +967,8 @@ Public Class PowerFFTForm
         Dim col As Short
         Try
 
-            ' Only clicks past column 2 open the rename dialog.
-            If e.Button = System.Windows.Forms.MouseButtons.Left And e.Column > 2 Then 'clicked on cursor label
+            ' Only clicks from column 2 on open the rename dialog.
+            If e.Button = System.Windows.Forms.MouseButtons.Left And e.Column >= 2 Then 'clicked on cursor label
                 col = CShort(e.Column)
                 Sheet = GridCursor.ActiveSheet
                 CursorName = Sheet.Cells(0, col).Text

@@ -1010,8 +1010,8 @@ Partial Public Class VCFFTForm
         Dim SeriesCol As ChartDataSeriesCollection
         SeriesCol = chart.ChartGroups(atd.power.vc_FFT.chGroup_Prm).ChartData.SeriesList
 		' The peak search uses only series 0 of the primary group (I1), whichever lines are shown.
-		' The tolerance passed is SelectedIndex + 2, so the default index 3 passes 5.
-		X = _chartingRef.GetPeakAtX(SeriesCol(0), cLineChart_VLine.X(0), cboTol.SelectedIndex + 2)
+		' The tolerance passed is the value shown, SelectedIndex + 3, so the default index 3 passes 6.
+		X = _chartingRef.GetPeakAtX(SeriesCol(0), cLineChart_VLine.X(0), cboTol.SelectedIndex + 3)
 		_chartingRef.MoveVerticle(cLineChart_VLine, X)
         UpdateCursorGrid()
     End Sub

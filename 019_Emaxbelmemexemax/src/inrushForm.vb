@@ -570,9 +570,9 @@ Partial Public Class InRushForm
         Dim collection As C1.Win.C1Chart.ChartDataSeriesCollection
         collection = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList
 
-        ' cboTolerance holds 3 to 21 at indexes 0 to 18, so the width passed is the shown value
-        ' minus one. The default index 3 shows 6 and passes 5.
-        cursorValue = _chartingRef.GetPeakAtX(collection(0), cLineChart_VLine.X(0), cboTolerance.SelectedIndex + 2)
+        ' cboTolerance holds 3 to 21 at indexes 0 to 18, so the width passed is the shown value.
+        ' The default index 3 shows and passes 6.
+        cursorValue = _chartingRef.GetPeakAtX(collection(0), cLineChart_VLine.X(0), cboTolerance.SelectedIndex + 3)
 
         _chartingRef.MoveVerticle(cLineChart_VLine, cursorValue)
 
