@@ -162,12 +162,12 @@ Public Class PowerHarmonicsForm
         Try
             Dim lgrid As New FpSpread
             Dim saveFd As New SaveFileDialog()
-            saveFd.DefaultExt = "xml"
+            saveFd.DefaultExt = "xls"
             saveFd.CheckFileExists = False
             saveFd.InitialDirectory = UI.GetFileSaveLocation
             saveFd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveFd.Title = MultiLang.Translate("Save Data")
-            saveFd.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            saveFd.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             If saveFd.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 UI.UpdateDefaultSaveLocation(saveFd.FileName)
@@ -198,6 +198,9 @@ Public Class PowerHarmonicsForm
             _chartingRef.saveChartToFileDialog(chart, displayStr)
             chart.Header.Visible = False
         Catch ex As Exception
+            chart.Header.Visible = False
+            Debug.DisplayError(ex, "")
+            MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save the graph image"))
         End Try
     End Sub
 
@@ -213,6 +216,7 @@ Public Class PowerHarmonicsForm
         Dim printChart = PrintingPreparation.PrepareChart(chart)
         Dim printLegendChart = PrintingPreparation.PrepareChart(ChartLegend)
         Dim printGrid = PrintingPreparation.PrepareGrid(gridNamePlate, False, False)
+        UpdateGraphInfo()
 
         Report.showPowerHarmonicsReport(printChart, printLegendChart, printGrid, atd.power.pw_Harm.dsChartXML, IsPreview)
     End Sub
