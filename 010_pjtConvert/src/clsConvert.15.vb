@@ -159,8 +159,7 @@ Partial Public Class clsconvert
 			Dim sqlCmdBuilder As New SqlCommandBuilder(sqlDataAdapter)
 			'Update Database
 			
-			sqlAdapter.Update(sqlMeasEventDs, "InsMeasEvent")
-			sqlDataAdapter.Update(sqlMeasEventDataDs, "InsMeasEventData")
+			UpdateInOneTransaction(objSqlCmdBuilder, sqlMeasEventDs, "InsMeasEvent", sqlCmdBuilder, sqlMeasEventDataDs, "InsMeasEventData")
 			sqlMeasEventDataDs.Dispose()
 			sqlDataAdapter.Dispose()
 			sqlCmdBuilder.Dispose()
@@ -240,8 +239,7 @@ Partial Public Class clsconvert
 				
 				'Update Database
 				
-				sqlAdapter.Update(sqlMeasEventDs, "InsMeasEvent")
-				sqlAdapterSP.Update(sqlSPRawDataDs, "InsSPRawData")
+				UpdateInOneTransaction(objSqlCmdBuilder, sqlMeasEventDs, "InsMeasEvent", sqlCmdBuilderSP, sqlSPRawDataDs, "InsSPRawData")
 				sqlMeasEventDs.Dispose()
 				sqlAdapter.Dispose()
 				sqlSPRawDataDs.Dispose()

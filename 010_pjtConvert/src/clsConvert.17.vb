@@ -208,13 +208,12 @@ Partial Public Class clsconvert
                 ' Build a SqlCommand Builder.
                 Dim MeasEventCB As SqlCommandBuilder = New SqlCommandBuilder(daMeasEvent)
                 ' The builders must exist before Update so INSERT commands can be generated. Event
-                ' rows are saved before num data rows. The two updates share no transaction here,
-                ' so if the second fails the events stay saved and False is returned.
+                ' rows are saved before num data rows. The two updates share one transaction, so
+                ' if the second fails no events stay saved and False is returned.
                 Dim MeasEventDataCB As SqlCommandBuilder = New SqlCommandBuilder(daMeasEventData)
 
                 ' Commit the changes.
-                daMeasEvent.Update(dsMeasEvent, "InsMeasEvent")
-                daMeasEventData.Update(dsMeasEventData, "InsMeasEventData")
+                UpdateInOneTransaction(MeasEventCB, dsMeasEvent, "InsMeasEvent", MeasEventDataCB, dsMeasEventData, "InsMeasEventData")
 
                 ' Clean up.
                 dsMeasEvent.Dispose()

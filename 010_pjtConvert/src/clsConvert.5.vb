@@ -581,15 +581,14 @@ Partial Public Class clsconvert
 
                 ' The builders derive insert commands from the "0 = 1" select statements. Every
                 ' row here is in the Added state, so Update issues only inserts. Event rows are
-                ' saved before their measurement rows. If the second Update throws, the event rows
-                ' are already stored.
+                ' saved before their measurement rows, in one transaction: if the second Update
+                ' throws, no event rows stay stored.
                 CmdbuilderTestEvent = New SqlCommandBuilder(sdaTestEvent)
 
 
                 CmdbuilderTestEventNumData = New SqlCommandBuilder(sdaTestEventNumData)
 
-                sdaTestEvent.Update(dsTestEvent, "TestEvent")
-                sdaTestEventNumData.Update(dsTestEventNumData, "TestEventData")
+                UpdateInOneTransaction(CmdbuilderTestEvent, dsTestEvent, "TestEvent", CmdbuilderTestEventNumData, dsTestEventNumData, "TestEventData")
 
                 dsTestEventNumData.Dispose()
                 sdaTestEventNumData.Dispose()

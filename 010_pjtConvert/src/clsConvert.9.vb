@@ -398,11 +398,9 @@ Partial Public Class clsconvert
                 dbInsMeasEventDataCmdBuilder = New SqlClient.SqlCommandBuilder(daInsMeasEventData)
 
                 ' meas_event rows are written before the mevent_num_data rows that share their
-                ' Meas_Loc_Site, Meas_Loc_Id and gmt_event.
-                daInsMeasEvent.Update(dsInsMeasEvent, "InsMeasEvent")
-                ' The two Updates are separate calls. If this one throws, the meas_event rows
-                ' already saved stay, and the Catch returns False.
-                daInsMeasEventData.Update(dsInsMeasEventData, "InsMeasEventData")
+                ' Meas_Loc_Site, Meas_Loc_Id and gmt_event, in one transaction: if the second
+                ' Update throws, no meas_event rows stay, and the Catch returns False.
+                UpdateInOneTransaction(dbInsMeasEventCmdBuilder, dsInsMeasEvent, "InsMeasEvent", dbInsMeasEventDataCmdBuilder, dsInsMeasEventData, "InsMeasEventData")
 
                 dsInsMeasEvent.Dispose()
                 daInsMeasEvent.Dispose()

@@ -341,11 +341,9 @@ Partial Public Class clsconvert
                 SPRawDataBuilder = New SqlCommandBuilder(SPRawDataDA)
 
                 ' Events are written first, then the readings and raw data that share their
-                ' location and gmt_event. Each Update is a separate call, so a failure in a later
-                ' one leaves the earlier rows written.
-                MeasEventDA.Update(MeasEventDS, "InsMeasEvent")
-                MeasEventDataDA.Update(MeasEventDataDS, "InsMeasEventData")
-                SPRawDataDA.Update(SPRawDataDS, "InsSPRawData")
+                ' location and gmt_event, in one transaction, so a failure in a later Update
+                ' leaves none of the earlier rows written.
+                UpdateInOneTransaction(MeasEventBuilder, MeasEventDS, "InsMeasEvent", MeasEventDataBuilder, MeasEventDataDS, "InsMeasEventData", SPRawDataBuilder, SPRawDataDS, "InsSPRawData")
 
                 'Dispose of the data sets and data adapters.
                 MeasEventDS.Dispose()

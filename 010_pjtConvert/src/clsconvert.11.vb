@@ -632,9 +632,7 @@ Partial Public Class clsconvert
                 Dim spddcb = New SqlCommandBuilder(SPRawDataAdp)
 
                 'insert the new records
-                mevdm.Update(mevds, "InsMeasEvent")
-                mendm.Update(mends, "InsMeasEventData")
-                SPRawDataAdp.Update(SPRawDataDS, "InsSPRawData")
+                UpdateInOneTransaction(mevcb, mevds, "InsMeasEvent", mencb, mends, "InsMeasEventData", spddcb, SPRawDataDS, "InsSPRawData")
 
                 mevds.Dispose()
                 mevdm.Dispose()

@@ -476,9 +476,7 @@ Partial Public Class clsconvert
                     cmdbldr3 = New SqlClient.SqlCommandBuilder(mydataadapter4)
                     ' Event rows are written before the readings and waveforms that share their
                     ' location and gmt_event values.
-                    mydataadapter.Update(myds, "InsMeasEvent")
-                    mydataadapter2.Update(myds2, "InsMeasEventData")
-                    mydataadapter4.Update(myds4, "InsSPRawData")
+                    UpdateInOneTransaction(cmdbldr, myds, "InsMeasEvent", cmdbldr2, myds2, "InsMeasEventData", cmdbldr3, myds4, "InsSPRawData")
 
                     myds.Dispose()
                     mydataadapter.Dispose()

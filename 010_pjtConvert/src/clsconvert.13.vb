@@ -261,8 +261,7 @@ Partial Public Class clsconvert
 
                ' Event rows are written before the data rows that share their Meas_Loc_Site,
                ' Meas_Loc_Id and gmt_event values.
-               belmemexMeasLocDa.Update(belmemexMeasLocDs, "InsMeasEvent")
-               belmemexDynMeasDa.Update(belmemexDynMeasDs, "InsMeasEventData")
+               UpdateInOneTransaction(belmemexMeasLocCb, belmemexMeasLocDs, "InsMeasEvent", belmemexDynMeasCb, belmemexDynMeasDs, "InsMeasEventData")
                ' Only the data-value objects are disposed here. The meas_event adapter, dataset
                ' and builder are reused for the raw-data rows below.
                belmemexDynMeasDs.Dispose()
@@ -432,8 +431,7 @@ Partial Public Class clsconvert
                    ' Update accepts the changes on the rows it writes, so meas_event rows
                    ' inserted by the first Update are now Unchanged. This second Update inserts
                    ' only the raw-data location rows added since.
-                   belmemexMeasLocDa.Update(belmemexMeasLocDs, "InsMeasEvent")
-                   belmemexRawDataDa.Update(belmemexRawDataDs, "InsSPRawData")
+                   UpdateInOneTransaction(belmemexMeasLocCb, belmemexMeasLocDs, "InsMeasEvent", sqlCb2, belmemexRawDataDs, "InsSPRawData")
 
                    belmemexMeasLocDs.Dispose() : belmemexMeasLocDa.Dispose() : belmemexRawDataDs.Dispose() : belmemexRawDataDa.Dispose() : belmemexMeasLocCb.Dispose()
                    sqlCb2.Dispose()

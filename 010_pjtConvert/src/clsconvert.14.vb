@@ -180,8 +180,7 @@ Partial Public Class clsconvert
 
        ' Event rows are written before the data rows that share their location and gmt_event
        ' values.
-       GMEMEAdaptor.Update(GMEMEDS, "InsMeasEvent")
-       GMEMEDataAdaptor.Update(GMEMEDataDS, "InsMeasEventData")
+       UpdateInOneTransaction(GEMECmdBuilder, GMEMEDS, "InsMeasEvent", GMEMEDTACmdBuilder, GMEMEDataDS, "InsMeasEventData")
 
        GMEMEDataDS.Dispose()
        GMEMEDataAdaptor.Dispose()
@@ -272,8 +271,7 @@ Partial Public Class clsconvert
 
                ' The first Update accepted the scalar event rows, so they are now Unchanged. This
                ' call inserts only the raw-data events added since.
-               GMEMEAdaptor.Update(GMEMEDS, "InsMeasEvent")
-               SPRawDataAdapter.Update(SPRawDataDS, "InsSPRawData")
+               UpdateInOneTransaction(GEMECmdBuilder, GMEMEDS, "InsMeasEvent", SPRawDataCmdBuilder, SPRawDataDS, "InsSPRawData")
 
                GMEMEDS.Dispose()
                GMEMEAdaptor.Dispose()

@@ -269,10 +269,9 @@ Partial Public Class clsconvert
 			MeasEventSCB = New SqlCommandBuilder(MeasEventDA)
 			SPRawDataSCB = New SqlCommandBuilder(SPRawDataDA)
 
-			' Event rows are written before raw-data rows. No transaction spans the two calls, so
-			' if the second Update fails, the meas_event rows stay written.
-			MeasEventDA.Update(MeasEventDS, "InsMeasEvent")
-			SPRawDataDA.Update(SPRawDataDS, "InsSPRawData")
+			' Event rows are written before raw-data rows. One transaction spans the two calls, so
+			' if the second Update fails, no meas_event rows stay written.
+			UpdateInOneTransaction(MeasEventSCB, MeasEventDS, "InsMeasEvent", SPRawDataSCB, SPRawDataDS, "InsSPRawData")
 
 			MeasEventDS.Dispose()
 			MeasEventDA.Dispose()

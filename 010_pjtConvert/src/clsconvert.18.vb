@@ -264,8 +264,7 @@ Partial Public Class clsconvert
 
                 ' meas_event rows are saved before the mevent_num_data rows that carry the same
                 ' location and gmt_event values.
-                ExCommand.Update(ExDataSet, "InsMeasEvent")
-                InCommand.Update(InDataSet, "InsMeasEventData")
+                UpdateInOneTransaction(ExCB, ExDataSet, "InsMeasEvent", InCB, InDataSet, "InsMeasEventData")
 
                 ExDataSet.Dispose()
                 ExCommand.Dispose()

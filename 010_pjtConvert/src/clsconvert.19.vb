@@ -206,8 +206,7 @@ Partial Public Class clsconvert
                 CmdBuildr2 = New SqlClient.SqlCommandBuilder(InsMeasEventDataDataAdapter)
                 ' Events are written before their numeric values. Each value row carries the same
                 ' meas_loc_site, meas_loc_id and gmt_event as its event row.
-                InsMeasEventDataAdapter.Update(InsMeasEventData, "InsMeasEvent")
-                InsMeasEventDataDataAdapter.Update(InsMeasEventDataData, "InsMeasEventData")
+                UpdateInOneTransaction(CmdBuildr, InsMeasEventData, "InsMeasEvent", CmdBuildr2, InsMeasEventDataData, "InsMeasEventData")
                 InsMeasEventData.Dispose()
                 InsMeasEventDataAdapter.Dispose()
                 InsMeasEventDataData.Dispose()

@@ -299,10 +299,9 @@ Partial Public Class clsconvert
             Dim MeasCB2 As New SqlCommandBuilder(MeasEventDataAdapter2)
             Dim SPCB2 As New SqlCommandBuilder(SPDataAdapter2)
             ' Events are written before their raw-data rows, which share the same location and
-            ' gmt_event. No transaction spans the two updates, so if the second one throws, the
-            ' events already written remain.
-            MeasEventDataAdapter2.Update(MeasEventDataSet2, "InsMeasEvent")
-            SPDataAdapter2.Update(SPDataSet2, "InsSPRawData")
+            ' gmt_event. One transaction spans the two updates, so if the second one throws, no
+            ' events stay written.
+            UpdateInOneTransaction(MeasCB2, MeasEventDataSet2, "InsMeasEvent", SPCB2, SPDataSet2, "InsSPRawData")
 
             MeasEventDataSet2.Dispose()
             MeasEventDataAdapter2.Dispose()

@@ -367,11 +367,9 @@ Partial Public Class clsconvert
                 Dim scbmevtdata As New SqlCommandBuilder(saMeventData)
 
                 ' The event rows are written before the raw and numeric rows that repeat their
-                ' location and gmt_event values. Each Update runs on its own with no transaction,
-                ' so a failure in a later Update leaves the earlier rows stored.
-                saMevent.Update(dsMevent, "InsMeasEvent")
-                saSPData.Update(dsSPData, "InsSPRawData")
-                saMeventData.Update(dsMeventData, "InsMeasEventData")
+                ' location and gmt_event values. All three run in one transaction, so a failure
+                ' in a later Update leaves none of the earlier rows stored.
+                UpdateInOneTransaction(scbevent, dsMevent, "InsMeasEvent", scbsprd, dsSPData, "InsSPRawData", scbmevtdata, dsMeventData, "InsMeasEventData")
 
                 dsMevent.Dispose()
                 saMevent.Dispose()

@@ -361,11 +361,9 @@ Partial Public Class clsconvert
                 Dim MELDS As New SqlClient.SqlCommandBuilder(MELDadapter)
                 Dim MELSS As New SqlClient.SqlCommandBuilder(MELSpdadapter)
                 ' Event rows are written before the data and waveform rows that share their keys.
-                ' No transaction spans the three updates, so if a later one fails the earlier rows
+                ' One transaction spans the three updates, so if a later one fails none of the rows
                 ' stay written and the function returns False.
-                MELadapter.Update(MELDataset, "InsMeasEvent")
-                MELDadapter.Update(MELData, "InsMeasEventData")
-                MELSpdadapter.Update(Spds, "InsSPTimeData")
+                UpdateInOneTransaction(MELS, MELDataset, "InsMeasEvent", MELDS, MELData, "InsMeasEventData", MELSS, Spds, "InsSPTimeData")
                 MELS.Dispose()
                 MELDS.Dispose()
                 MELSS.Dispose()
@@ -408,5 +406,30 @@ Partial Public Class clsconvert
         End Try
     End Function
 
+    ''' <summary>
+    ''' Writes one test's new rows in one transaction. steps are (SqlCommandBuilder, DataSet, table
+    ''' name) in the order written, so if a later Update fails none of the earlier rows stay.
+    ''' </summary>
+    Private Sub UpdateInOneTransaction(ByVal ParamArray steps() As Object)
+        ' The INSERT commands are built first: building reads the table's schema outside the
+        ' transaction.
+        For i As Integer = 0 To steps.Length - 1 Step 3
+            CType(steps(i), SqlCommandBuilder).DataAdapter.InsertCommand = CType(steps(i), SqlCommandBuilder).GetInsertCommand()
+        Next
+        Dim sqlConn As SqlConnection = CType(steps(0), SqlCommandBuilder).DataAdapter.SelectCommand.Connection
+        Dim bOpenedHere As Boolean = (sqlConn.State = ConnectionState.Closed)
+        If bOpenedHere Then sqlConn.Open()
+        Try
+            Using sqlTrans As SqlTransaction = sqlConn.BeginTransaction()
+                For i As Integer = 0 To steps.Length - 1 Step 3
+                    CType(steps(i), SqlCommandBuilder).DataAdapter.InsertCommand.Transaction = sqlTrans
+                    CType(steps(i), SqlCommandBuilder).DataAdapter.Update(CType(steps(i + 1), DataSet), CStr(steps(i + 2)))
+                Next
+                sqlTrans.Commit()
+            End Using
+        Finally
+            If bOpenedHere Then sqlConn.Close()
+        End Try
+    End Sub
 
 End Class
