@@ -818,12 +818,16 @@ Public Class FormUpdate
 
                 End If
                 ' db_info is read again after any column change so the schema shows the added or
-                ' retyped db_version. This read passes False, so data_value is left as stored.
+                ' retyped db_version. This read passes False, so data_value is left as stored, and
+                ' its rows with version_id -1 or 0 are dropped again below.
                 _dsDBInfo = getDBInfo(sqlAlterDatabase, False)
                 sqlAlterDatabase.closeConnection()
                 sqlAlterDatabase = Nothing
 
                 If Not _dsDBInfo Is Nothing Then
+                    For Each rw As DataRow In _dsDBInfo.Tables("db_info").Select("version_id='-1' or version_id='0'")
+                        _dsDBInfo.Tables("db_info").Rows.Remove(rw)
+                    Next
                     current_log_error &= "NEW dsdbInfo = " & _dsDBInfo.GetXml & Environment.NewLine
                     If _dsDBInfo.Tables(0).Rows(0)("db_version") Is DBNull.Value Then
                         ' db_version must end up with three dot-separated parts, because
@@ -1060,7 +1064,7 @@ Public Class FormUpdate
         Dim message As String = ""
         Dim return_value As Boolean = False
         Dim bPrev32 As Boolean = False
-        ' This uses the same text comparison as compareDBVersions. Both versions need at least
+        ' This compares the parts as text, unlike compareDBVersions. Both versions need at least
         ' three parts or the indexing throws. A difference in the first part selects the reattach
         ' message below.
         If arrActiveDBVersion(0) <> arrCurrentDBVersion(0) Then
@@ -1109,19 +1113,18 @@ Public Class FormUpdate
         Dim return_value As Integer = 0
 
 
-        ' Parts are compared as text, so each part needs the same digit count in both versions.
-        ' "1004.002.001" and "1004.2.1" are not equal here.
-        If arrActiveDBVersion(0) = arrCurrentDBVersion(0) And arrActiveDBVersion(1) = arrCurrentDBVersion(1) And arrActiveDBVersion(2) = arrCurrentDBVersion(2) Then
+        ' Parts are compared as numbers, so "1004.002.001" and "1004.2.1" are equal here.
+        If Val(arrActiveDBVersion(0)) = Val(arrCurrentDBVersion(0)) And Val(arrActiveDBVersion(1)) = Val(arrCurrentDBVersion(1)) And Val(arrActiveDBVersion(2)) = Val(arrCurrentDBVersion(2)) Then
             return_value = 0
         Else
             Dim partIdx As Integer = 0
             ' The all-equal case is handled above, so the loop stops at the first differing part
             ' and never passes index 2. E.g. active "1038.001.000" against current "1038.000.005":
-            ' part 0 matches, part 1 "001" > "000", result 1.
-            While partIdx < 2 AndAlso arrActiveDBVersion(partIdx) = arrCurrentDBVersion(partIdx)
+            ' part 0 matches, part 1 1 > 0, result 1.
+            While partIdx < 2 AndAlso Val(arrActiveDBVersion(partIdx)) = Val(arrCurrentDBVersion(partIdx))
                 partIdx += 1
             End While
-            If arrActiveDBVersion(partIdx) > arrCurrentDBVersion(partIdx) Then
+            If Val(arrActiveDBVersion(partIdx)) > Val(arrCurrentDBVersion(partIdx)) Then
                 return_value = 1
 
             Else

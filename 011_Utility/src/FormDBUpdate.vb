@@ -93,6 +93,7 @@ Public Class FormDBUpdate
         closeBtn.Enabled = False
         detailStatusLabel.Text = "..."
         detailStatusLabel.Visible = True
+        _stopProcess = False
         _runningProcess = True
 
         statusLabel.Text = MultiLang.Translate("Status: Testing server")
@@ -115,11 +116,7 @@ Public Class FormDBUpdate
                 If result2 = Windows.Forms.DialogResult.No Then
                     statusLabel.Text = MultiLang.Translate("Status: Update cancelled")
                     Application.DoEvents()
-                    _runningProcess = False
-                    updateDBBtn.Visible = True
-                    ' This returns before the shared reset at the end, so the flag and button are
-                    ' restored here.
-                    Exit Sub
+                    GoTo 222
                 End If
 
             End If
@@ -154,11 +151,7 @@ Public Class FormDBUpdate
                     MessageBox.Show(MultiLang.Translate("Database is newer than this update version allows. Please contact Tech Support."), MultiLang.Translate("Status"),
                                     MessageBoxButtons.OK, MessageBoxIcon.Information)
                     statusLabel.Text = MultiLang.Translate("Status: Database newer than this version.")
-                    ' Exit Sub bypasses the shared reset at the end, so the button and flag are
-                    ' restored here.
-                    updateDBBtn.Visible = True
-                    _runningProcess = False
-                    Exit Sub
+                    GoTo 222
                 End If
 
                 'now do the update(s)
@@ -257,7 +250,7 @@ Public Class FormDBUpdate
         End If
 
         ' Shared reset, reached from label 222 and from a failed connection test. The Exit Sub
-        ' paths above skip it.
+        ' above (no db_info) skips it.
         _runningProcess = False
 
         'put the form back into initial state
@@ -313,26 +306,19 @@ Public Class FormDBUpdate
     End Function
 
     ''' <summary>
-    ''' Returns 0 when all three parts match, 1 when any target part is greater, otherwise -1. Parts
-    ''' compare as strings, not numbers, so "9" &gt; "10" is True. One greater part decides the
-    ''' result wherever it sits: target "1010.5.0" against current "1011.1.0" gives 1.
+    ''' Returns 0 when all three parts match, 1 when the target is greater, otherwise -1. Parts
+    ''' compare as numbers, and the first differing part decides: target "1010.5.0" against
+    ''' current "1011.1.0" gives -1.
     ''' </summary>
     Public Function compareDBVersions() As Integer
         Dim activeVerAry As String() = _activeDBVersion.Split(".")
         Dim currentVerAry As String() = _currentDBVersion.Split(".")
         Dim result As Integer = 0
-        If activeVerAry(0) = currentVerAry(0) And activeVerAry(1) = currentVerAry(1) _
-                And activeVerAry(2) = currentVerAry(2) Then
-            'databases are identical
-            result = 0
-        ElseIf activeVerAry(0) > currentVerAry(0) Or activeVerAry(1) > currentVerAry(1) _
-                Or activeVerAry(2) > currentVerAry(2) Then
-            'current db is older than target db version
-            result = 1
-        Else
-            'current db is newer than target db version
-            result = -1
-        End If
+        ' 1: current db is older than target db version, -1: newer, 0: identical
+        For i As Integer = 0 To 2
+            result = Math.Sign(Val(activeVerAry(i)) - Val(currentVerAry(i)))
+            If result <> 0 Then Exit For
+        Next
         Return result
     End Function
     Public Function getCurrentDBVersion(Optional ByVal log_error As Boolean = False) As Boolean
@@ -392,13 +378,16 @@ Public Class FormDBUpdate
                     updateNeeded = True
                 End If
             End If
-            ' This second read replaces the dataset, so rows dropped above by version_id are
-            ' present again and data_value is left as stored, not decoded.
+            ' This second read replaces the dataset, so rows with a version_id of -1 or 0 are
+            ' dropped again below. data_value is left as stored, not decoded.
             _dsDBInfo = getDBInfo(sqlSmo, False)
             sqlSmo.closeConnection()
             sqlSmo = Nothing
 
             If Not _dsDBInfo Is Nothing Then
+                For Each checkRow As DataRow In _dsDBInfo.Tables("db_info").Select("version_id='-1' or version_id='0'")
+                    _dsDBInfo.Tables("db_info").Rows.Remove(checkRow)
+                Next
                 logStr = logStr & "NEW dsdbInfo = " & _dsDBInfo.GetXml() & Environment.NewLine
                 'added the following 'if' and 'else' statements to ensure that the version number contains three 
                 '  parts (each separated by '.'). Not sure why these are omitted/different on some databases

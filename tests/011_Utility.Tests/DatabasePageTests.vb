@@ -122,4 +122,45 @@ Public Class DatabasePageTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheUpdateWindowOfANewerDatabaseCanBeClosedAfterItsMessage()
+        Dim database = "utilitynewer" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        _server.CreateDatabaseWithSchema(database)
+        Using c As New SqlConnection(_server.ConnectionString(database)), update As New SqlCommand("update db_info set version_id = 1041, db_version = '1041.0.0'", c)
+            c.Open()
+            update.ExecuteNonQuery()
+        End Using
+        Dim setup_isn = Path.Combine(Application.StartupPath, "Setup.isn")
+        File.Copy(Path.Combine(ProgramFolder, "Setup.isn"), setup_isn, True)
+        Dim shown As List(Of String), closeEnabled As Boolean
+        Try
+            shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                    Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                          page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormDataBase")), Form)
+                        CObj(main).dbcFullPath = Path.Combine(ProgramFolder, "..", "UI", "Req", "mcegold.dbc")
+                        page.GetType.GetField("MainForm").SetValue(page, main)
+                        CObj(page).formInitialize(New belmemex.util.ConnectionToken(belmemex.util.ConnectionToken.connectionType.sql, "sa", StandInFixture.Password,
+                                                                   "127.0.0.1," & _server.Port, database, True, "1433", "", belmemex.util.ConnectionToken.security_mode.None, Nothing, Nothing, 1, 15))
+                        page.Show()
+                        page.GetType.GetMethod("updateDBBtn_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(page, New Object() {page, EventArgs.Empty})
+                    End Using
+                End Sub,
+                Function(caption, text) DialogResult.Yes,
+                Sub(window)
+                    If window.GetType.Name <> "FormDBUpdate" Then Return
+                    CType(window.Controls.Find("updateDBBtn", True)(0), Button).PerformClick()
+                    Dim closeBtn = CType(window.Controls.Find("closeBtn", True)(0), Button)
+                    closeEnabled = closeBtn.Enabled
+                    closeBtn.PerformClick()
+                    If window.Visible Then window.Close()
+                End Sub)
+        Finally
+            File.Delete(setup_isn)
+        End Try
+        Assert.Contains("Status|Database is newer than this update version allows. Please contact Tech Support.", shown)
+        Assert.True(closeEnabled)
+    End Sub
+
 End Class
