@@ -616,7 +616,9 @@ Public Class FormControlSharedMethods
             End If
 
 
-        Catch
+        Catch ex As Exception
+            Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+            MessageBox.Show(ex.Message)
         End Try
         ' Reached only when the drag did not start. The function then returns False, its default.
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default

@@ -424,6 +424,8 @@ Partial Public Class FormPowerResults
                 Return True
             End If
         Catch ex As Exception
+            Windows.Forms.Cursor.Current = Cursors.Default
+            MessageBox.Show(ex.Message)
         End Try
         Windows.Forms.Cursor.Current = Cursors.Default
         Return False

@@ -596,7 +596,7 @@ Partial Public Class PowerResultsForm
             refType.DisplayEventType = "300000"
             refType.TestName = atd.com.m_TestName
             refType.SectionName = atd.com.m_BelmemexAssetSectionName
-            ' CInt needs ReportID to be a numeric string. A non-numeric ID throws, is swallowed
+            ' CInt needs ReportID to be a numeric string. A non-numeric ID throws, is reported
             ' below, and the function returns False without starting a drag.
             Dim ds = XmlReportCreator.CreateBasicInfoXMLForReport(atd, CInt(ReportID), ScaleIndex)
             ' The function returns True only when the event items were registered and the drag
@@ -609,6 +609,8 @@ Partial Public Class PowerResultsForm
                 Return True
             End If
         Catch ex As Exception
+            Cursor.Current = Cursors.Default
+            MessageBox.Show(ex.Message)
         End Try
         ' This is reached after any failure or refused registration. The function then returns its
         ' default value, False.
