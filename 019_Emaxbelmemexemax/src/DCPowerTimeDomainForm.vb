@@ -936,6 +936,7 @@ Public Class DCPowerTimeDomainForm
 #End Region
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
 
     End Function
 

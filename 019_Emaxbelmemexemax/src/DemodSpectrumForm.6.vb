@@ -437,6 +437,7 @@ Partial Public Class DemodSpectrumForm
         Else
             SaveNewDemodData()
         End If
+        Return True
     End Function
     Public Sub CloseFormStackable() Implements IFormStackable.CloseFormStackable
         Me.Close()

@@ -560,7 +560,7 @@ Public Class DemodTimeDomainForm
 
     Public Overloads Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveDemodData(atd))
-        Return Nothing
+        Return True
     End Function
 
     Public Sub CloseFormStackable() Implements Simplified.IFormStackable.CloseFormStackable

@@ -158,6 +158,7 @@ Partial Public Class EccentricitySpectrumForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveEccentricityData(atd))
+        Return True
     End Function
 
 #End Region

@@ -918,6 +918,7 @@ Public Class EccentricityTimeDomainForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveEccentricityData(atd))
+        Return True
     End Function
 #End Region
 

@@ -787,6 +787,7 @@ Partial Public Class FormCurrentTD
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         Dim savedata As New SaveRotorEvaluationData(Me.atd)           ' //--Start:  PWM:215 changes for multi threading
         SaveTest(savedata)                                            ' //--Start:  PWM:215 changes for multi threading
+        Return True
     End Function
 
     ' //--End:  PWM:122 save data function

@@ -1375,6 +1375,7 @@ Public Class FormDCCurrentSpectrum
 	End Sub
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveRotorEvaluationData(atd))
+        Return True
     End Function
     ''' <summary>
     ''' Starts as Minimized, so the first change to Normal does not restore values that were never

@@ -740,6 +740,7 @@ Public Class FormDCCurrentTD
 #End Region
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveRotorEvaluationData(atd))
+        Return True
     End Function
     Private LastWindowState As FormWindowState = FormWindowState.Minimized
     Private prevXMajor As Double

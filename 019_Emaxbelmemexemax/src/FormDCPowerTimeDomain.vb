@@ -1178,6 +1178,7 @@ Public Class FormDCPowerTimeDomain
 #Region "ctrlS Handler"
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 #End Region
 

@@ -208,6 +208,7 @@ Partial Public Class FormDemodSpectrum
         Else
             SaveNewDemodData()
         End If
+        Return True
     End Function
 
 #End Region

@@ -613,6 +613,7 @@ Public Class FormDemodTD
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveDemodData(atd))
+        Return True
 
     End Function
 

@@ -777,6 +777,7 @@ Public Class FormEccenTD
     ''' </summary>
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveEccentricityData(atd))
+        Return True
     End Function
 
 #Region "Resize Event"

@@ -1149,6 +1149,7 @@ Public Class FormInRush
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         Dim isave As New SaveInRushData(atd)
         SaveTest(isave)
+        Return True
     End Function
 
 

@@ -813,6 +813,7 @@ Partial Public Class FormInstantPower
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         ' The save goes through SavePowerData, which is built for this test's active data.
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
     Private Sub FormInstantPower_Resize(sender As Object, e As EventArgs) Handles Me.Resize

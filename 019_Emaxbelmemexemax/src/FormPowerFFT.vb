@@ -1183,6 +1183,7 @@ Partial Public Class FormPowerFFT
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
 
         SaveTest(New SavePowerData(atd))
+        Return True
 
     End Function
 

@@ -836,6 +836,7 @@ Public Class FormPowerHarmonics
     End Sub
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
     Dim LastWindowState As FormWindowState = FormWindowState.Minimized
     Private prevXMajor, prevXMinor, prevYMajor, prevYMinor, prevY2Major, prevY2Minor As Double

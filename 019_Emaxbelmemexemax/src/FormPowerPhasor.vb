@@ -1217,6 +1217,7 @@ ByVal e As System.EventArgs)
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
     Private Sub SetCurrentAndVoltageCheckValues()

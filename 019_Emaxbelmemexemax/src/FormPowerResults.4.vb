@@ -36,6 +36,7 @@ Partial Public Class FormPowerResults
     'Save data that is not in the datatable.
     Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
 #End Region

@@ -1251,6 +1251,7 @@ Public Class FormPowerTimeDomain
 
 	Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
 		SaveTest(New SavePowerData(atd))
+		Return True
 	End Function
 
 	Private Sub FormPowerTimeDomain_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize

@@ -200,6 +200,7 @@ Partial Public Class FormVCFFT
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
 

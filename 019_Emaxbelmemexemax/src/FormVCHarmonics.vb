@@ -988,6 +988,7 @@ Public Class FormVCHarmonics
   End Sub
   Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
     SaveTest(New SavePowerData(atd))
+    Return True
   End Function
 
   ''' <summary>

@@ -552,6 +552,7 @@ Partial Public Class InstantPowerForm
 
 	Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
 		SaveTest(New SavePowerData(atd))
+		Return True
 	End Function
 
 End Class

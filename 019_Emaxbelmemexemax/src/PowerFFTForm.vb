@@ -1039,6 +1039,7 @@ Public Class PowerFFTForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
     Public ReadOnly Property UI As Object

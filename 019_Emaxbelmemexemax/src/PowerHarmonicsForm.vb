@@ -800,6 +800,7 @@ Public Class PowerHarmonicsForm
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         ' Saves through SavePowerData, built from the current test data.
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
 #End Region

@@ -142,6 +142,7 @@ Partial Public Class PowerResultsForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 
 

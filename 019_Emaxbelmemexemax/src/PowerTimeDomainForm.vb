@@ -1216,6 +1216,7 @@ Public Class PowerTimeDomainForm
 
   Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
     SaveTest(New SavePowerData(atd))
+    Return True
   End Function
 
 

@@ -1344,6 +1344,7 @@ Public Class RotorEvalSpectrumForm
 #End Region
     Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveRotorEvaluationData(atd))
+        Return True
     End Function
 
     Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.CloseFormStackable

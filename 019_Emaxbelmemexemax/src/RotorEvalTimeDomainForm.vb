@@ -713,6 +713,7 @@ Public Class RotorEvalTimeDomainForm
 	End Sub
 	Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
 		SaveTest(New SaveRotorEvaluationData(atd))
+		Return True
 	End Function
 
 	Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.CloseFormStackable

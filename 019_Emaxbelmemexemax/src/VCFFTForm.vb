@@ -1163,6 +1163,7 @@ Partial Public Class VCFFTForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
 
     End Function
 

@@ -791,5 +791,6 @@ Public Class VCHarmonicsForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SavePowerData(atd))
+        Return True
     End Function
 End Class

@@ -1062,6 +1062,7 @@ Partial Public Class InRushForm
     ' save form data only
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         Call SaveTest(New SaveInRushData(atd))
+        Return True
     End Function
 
 #End Region
