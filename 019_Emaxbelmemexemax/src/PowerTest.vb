@@ -56,7 +56,7 @@ Public Class PowerTest
     ''' </summary>
     Public Function RunPreEmaxAutoPowerTest(useTestSetupDataset As Boolean, Optional ByVal dsTestSetup As DataSet = Nothing, Optional useMtapPTs As Boolean = True) As Boolean
         Try
-            Dim form As New FormQuickPower(_refs, Me)
+            Using form As New FormQuickPower(_refs, Me)
             ' With no dataset given, the stored setup for the selected asset is loaded, so the
             ' caller may pass Nothing.
             If dsTestSetup Is Nothing Then
@@ -81,6 +81,7 @@ Public Class PowerTest
                 End If
 
             End If
+            End Using
         Catch ex As Exception
             InformUser.ProgramError(ex.Message, MultiLang.Translate("Error"))
             Return False
@@ -132,7 +133,11 @@ Public Class PowerTest
         End If
 
         ATD = RunPowerTestInternal("PowerPhasor", "Power", dsTestSetup, useTestSetupDataset, 13, POWER, False)
-        ' ATD must be non-null here, because ATD.com is read without a check.
+        ' A missing capture gives False with a message; otherwise ATD.com is checked.
+        If ATD Is Nothing Then
+            outMessage = MultiLang.Translate("Invalid Data Capture")
+            Return False
+        End If
         Return PowerTestImbalanceCheck.IsPowerTestCaptureValid(ATD.com, outMessage)
 
     End Function
