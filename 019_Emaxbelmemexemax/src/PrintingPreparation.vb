@@ -96,6 +96,7 @@ Public Class PrintingPreparation
             p.BorderStyle = System.Windows.Forms.BorderStyle.None
             Return p
         Catch ex As Exception
+            System.Diagnostics.Trace.TraceError(ex.ToString())
             Return Nothing
         End Try
     End Function
