@@ -74,11 +74,11 @@ Public Class RawDataFormatter
             Case TestTypes.DCSweep
                 DSR.GetRawData(DataSetDataTypeId.CurrentA, CurrentA)
 
-                ReDim RawData(UBound(CurrentA) + 1 - 1)
-
                 If Not CurrentA Is Nothing Then
-                    For i As Integer = 0 To arraySizeUBound
-                        RawData(i + 1) = CInt(CurrentA(i))
+                    ReDim RawData(UBound(CurrentA) + 1 - 1)
+
+                    For i As Integer = 0 To UBound(CurrentA)
+                        RawData(i) = CInt(CurrentA(i))
                     Next
                 End If
                 Exit Sub

@@ -47,4 +47,17 @@ Public Class SignalRulesTests
         Assert.True(CBool(Invoke(Signals, "InvertSelectedSignals", invert_args)))
         Assert.Equal(New Integer() {-1, 3, 2, -11, 13, 12, -21, 23, 22}, CType(invert_args(1), Integer()))
     End Sub
+
+    <Fact>
+    Public Sub DcSweep_SavedCurrentSamples_AreReadBackInOrder()
+        ' The current channel (type 23) of a saved DC sweep (test type 203), as the saved test is reloaded.
+        Dim saved As New DataSet
+        Dim table = saved.Tables.Add("q_belmemex_test_raw_data")
+        table.Columns.Add("belmemex_mloc_type_id", GetType(Integer))
+        table.Columns.Add("raw_data", GetType(Object))
+        table.Rows.Add(23, New Single() {10, 20, 30})
+        Dim args As Object() = {saved, Nothing, 203}
+        ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.RawDataFormatter").GetMethod("FomatPowerRawData").Invoke(Nothing, args)
+        Assert.Equal(New Integer() {10, 20, 30}, CType(args(1), Integer()))
+    End Sub
 End Class
