@@ -55,6 +55,7 @@ Public Class RotEvalGraph
                         End If
                     End If
 
+                    If index_prev > index - 1 Then index_prev = index - 1
                     floatX(0) = CSng(c1_chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData(series_to_display_on).X(index_prev))
                     floatY(0) = CSng(c1_chart.ChartGroups(atd.RotEval.Spec.chGroup_Prm).ChartData(series_to_display_on).Y(index_prev))
                     ss.X.CopyDataIn(floatX)
@@ -95,7 +96,8 @@ Public Class RotEvalGraph
     End Sub
 
     Public Shared Sub RemoveSeriesWithTag(ByRef c1_chart As C1Chart, tag_name As String)
-        Dim ds_coll As ChartDataSeriesCollection = c1_chart.ChartGroups(0).ChartData.SeriesList
+        For g As Integer = 0 To 1
+        Dim ds_coll As ChartDataSeriesCollection = c1_chart.ChartGroups(g).ChartData.SeriesList
         Try
             Dim list_of_series_with_tag As New List(Of ChartDataSeries)
             ' Matches are collected first, because removing while indexing would shift the later
@@ -111,6 +113,7 @@ Public Class RotEvalGraph
         Catch ex As Exception
             Debug.DisplayError(ex, "")
         End Try
+        Next
     End Sub
 
     Public Shared Sub CenterOnPoint(ByRef c1_chart As C1Chart, ByRef charting_ref As Object, atd_ref As ActiveTestData, point As Integer)
