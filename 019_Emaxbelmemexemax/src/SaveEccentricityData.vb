@@ -179,14 +179,14 @@ Partial Public Class SaveEccentricityData
 
     'UPDATE DATA FUNCTIONS
     Public Function Update_Eccen_SpeedChanged() As Boolean
-        ' Each change_ function catches its own errors and returns False, and these results
-        ' are ignored. So this returns True even when the test is not saved or a step fails.
+        ' Each change_ function catches its own errors and returns False. Every step still
+        ' runs, and this returns False when the test is not saved or any step fails.
         Try
-            change_Eccen_Speed()
-            change_Eccen_EccenFreq()
-            change_Eccen_Peaks()
+            Dim ok As Boolean = change_Eccen_Speed()
+            ok = change_Eccen_EccenFreq() And ok
+            ok = change_Eccen_Peaks() And ok
 
-            Return True
+            Return ok
         Catch ex As Exception
             Return False
         End Try
@@ -210,15 +210,15 @@ Partial Public Class SaveEccentricityData
 
     Public Function Update_Eccen_WinFunctions() As Boolean
         Try
-            change_Eccen_SampNum()
-            change_Eccen_SampFreq()
-            change_Eccen_WinFunctions()
-            change_Eccen_EccenFreq()
-            change_Eccen_MaxAmpFreq()
-            change_Eccen_CurrentTotRMS()
-            change_Eccen_Peaks()
-            change_Eccen_Speed()
-            Return True
+            Dim ok As Boolean = change_Eccen_SampNum()
+            ok = change_Eccen_SampFreq() And ok
+            ok = change_Eccen_WinFunctions() And ok
+            ok = change_Eccen_EccenFreq() And ok
+            ok = change_Eccen_MaxAmpFreq() And ok
+            ok = change_Eccen_CurrentTotRMS() And ok
+            ok = change_Eccen_Peaks() And ok
+            ok = change_Eccen_Speed() And ok
+            Return ok
         Catch ex As Exception
             Return False
         End Try
@@ -226,10 +226,10 @@ Partial Public Class SaveEccentricityData
 
     Public Function Update_Eccen_Eccentricity() As Boolean
         Try
-            change_Eccen_EccenFreq()
-            change_Eccen_Peaks()
-            change_Eccen_Speed()
-            Return True
+            Dim ok As Boolean = change_Eccen_EccenFreq()
+            ok = change_Eccen_Peaks() And ok
+            ok = change_Eccen_Speed() And ok
+            Return ok
         Catch ex As Exception
             Return False
         End Try
@@ -241,19 +241,19 @@ Partial Public Class SaveEccentricityData
     ''' </summary>
     Public Function Update_Eccen_CorrectedDisplay() As Boolean
         Try
-            change_Eccen_SampNum()
-            change_Eccen_SampFreq()
-            change_Eccen_CurrentTransformer()
-            change_Eccen_ProbeSettings()
-            change_Eccen_CurrentScaleFactors()
-            change_Eccen_WinFunctions()
-            change_Eccen_EccenFreq()
-            change_Eccen_MaxAmpFreq()
-            change_Eccen_CurrentTotRMS()
-            change_Eccen_Peaks()
-            change_Eccen_RawData()
-            change_Eccen_PercentFLA()
-            Return True
+            Dim ok As Boolean = change_Eccen_SampNum()
+            ok = change_Eccen_SampFreq() And ok
+            ok = change_Eccen_CurrentTransformer() And ok
+            ok = change_Eccen_ProbeSettings() And ok
+            ok = change_Eccen_CurrentScaleFactors() And ok
+            ok = change_Eccen_WinFunctions() And ok
+            ok = change_Eccen_EccenFreq() And ok
+            ok = change_Eccen_MaxAmpFreq() And ok
+            ok = change_Eccen_CurrentTotRMS() And ok
+            ok = change_Eccen_Peaks() And ok
+            ok = change_Eccen_RawData() And ok
+            ok = change_Eccen_PercentFLA() And ok
+            Return ok
         Catch ex As Exception
             Return False
         End Try
