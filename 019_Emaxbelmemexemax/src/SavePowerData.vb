@@ -854,6 +854,7 @@ Public Class SavePowerData
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 147, ATD.com.vType.VoltLtNCrest2_23, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 148, ATD.com.vType.VoltLtNCrest3_27, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 80, ATD.com.vType.VoltLtNTHD1_20, 0, 0)
+            DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 205, ATD.com.vType.VoltLtNTHD1_20, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 151, ATD.com.vType.VoltLtNTHD2_24, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 152, ATD.com.vType.VoltLtNTHD3_28, 0, 0)
 
@@ -867,6 +868,8 @@ Public Class SavePowerData
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 125, ATD.com.vType.CurrentCrest2_37, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 126, ATD.com.vType.CurrentCrest3_41, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 17, ATD.com.vType.CurrentTHD1_34, 0, 0)
+            DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 200, ATD.com.vType.CurrentTHD2_38, 0, 0)
+            DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 201, ATD.com.vType.CurrentTHD1_34, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 123, ATD.com.vType.CurrentTHD2_38, 0, 0)
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 124, ATD.com.vType.CurrentTHD3_42, 0, 0)
 
@@ -926,6 +929,7 @@ Public Class SavePowerData
             If ATD.power.PercentFullLoadAmp <= 0.0 Then ret = 1
             ' ret starts at 0 and is set only by the If above, so no reset follows.
             DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 2, ATD.power.PercentFullLoadAmp, ret, intDefThresh)
+            DatasetValueSetter.SetDataValue(test_data_dataset, "q_belmemex_test_scalar_data", 111, ATD.com.vType.currentzero, 0, 0)
 
             '========================================================================================================================
             'set the value for reference type.
