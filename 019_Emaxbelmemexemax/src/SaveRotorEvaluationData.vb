@@ -538,7 +538,7 @@ Public Class SaveRotorEvaluationData
             SetDataValue(test_dataset, "q_belmemex_test_scalar_data", 57, ATD.com.vType.CurrentTotRMS1_32)
             SetDataValue(test_dataset, "q_belmemex_test_scalar_data", 145, ATD.com.vType.CurrentTotRMS2_36)
             SetDataValue(test_dataset, "q_belmemex_test_scalar_data", 146, ATD.com.vType.CurrentTotRMS3_40)
-            SetDataValue(test_dataset, "q_belmemex_test_scalar_data", 1, ATD.com.vType.CurrentTotRMSImbal_106)
+            SetDataValue(test_dataset, "q_belmemex_test_scalar_data", 19, ATD.com.vType.CurrentTotRMSImbal_106)
             Return True
         Catch ex As Exception
             Return False
