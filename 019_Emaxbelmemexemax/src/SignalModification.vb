@@ -250,9 +250,8 @@ Public Class SignalModification
             Const ARRELEMSIZE = 3
 
             Dim stepNum As Short
-            ' DynamicEccentricity is not in this check, so it steps by 3 here, unlike in
-            ' Swap2Signals.
-            If TestType = TestTypes.Startup Or TestType = TestTypes.UnbalancedVoltage Then
+            ' These test types use six-value groups, matching Swap2Signals.
+            If TestType = TestTypes.Startup Or TestType = TestTypes.UnbalancedVoltage Or TestType = TestTypes.DynamicEccentricity Then
                 stepNum = 6  'six measurements for each test point
                 ' Signal is ByVal, so doubling it does not change the caller's value.
                 Signal *= 2  'increment the start point

@@ -6,6 +6,7 @@ Public Class SignalRulesTests
     Private Shared ReadOnly Adjustment As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.RawDataAdjustment")
     Private Shared ReadOnly Signals As Type = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.SignalModification")
     Private Const RotorEvaluation As Integer = 14
+    Private Const DynamicEccentricity As Integer = 110
 
     Private Shared Function Invoke(type As Type, method As String, args As Object()) As Object
         Dim candidates = type.GetMethods().Where(Function(m) m.Name = method AndAlso m.GetParameters().Length >= args.Length).ToList()
@@ -46,6 +47,15 @@ Public Class SignalRulesTests
         Dim invert_args As Object() = {RotorEvaluation, swap_args(2), 1}
         Assert.True(CBool(Invoke(Signals, "InvertSelectedSignals", invert_args)))
         Assert.Equal(New Integer() {-1, 3, 2, -11, 13, 12, -21, 23, 22}, CType(invert_args(1), Integer()))
+    End Sub
+
+    <Fact>
+    Public Sub Correction_OnADynamicEccentricityCapture_InvertsTheChosenCurrentOnly()
+        ' Two samples of V1, Ia, V2, Ib, V3, Ic, the layout the formatter gives this test type.
+        Dim data As Array = New Integer() {100, 1, 200, 2, 300, 3, 110, 11, 210, 12, 310, 13}
+        Dim invert_args As Object() = {DynamicEccentricity, data, 1}
+        Assert.True(CBool(Invoke(Signals, "InvertSelectedSignals", invert_args)))
+        Assert.Equal(New Integer() {100, -1, 200, 2, 300, 3, 110, -11, 210, 12, 310, 13}, CType(invert_args(1), Integer()))
     End Sub
 
     <Fact>
