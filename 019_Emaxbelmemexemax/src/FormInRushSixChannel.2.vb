@@ -121,7 +121,7 @@ Partial Public Class FormInRushSixChannel
 
             ' The handler is attached only after setup, so tab changes made during initialisation
             ' do not reach it.
-            AddHandler TabControl.TabIndexChanged, AddressOf TabControl_TabIndexChanged
+            AddHandler TabControl.SelectedIndexChanged, AddressOf TabControl_TabIndexChanged
 
             Return True
         Catch ex As Exception

@@ -106,7 +106,7 @@ Partial Public Class SixChannelInRushForm
             topTdPNL.Dock = DockStyle.Fill
             bottomTdPNL.Visible = False
             bottomPNL.Visible = False
-            AddHandler TabControl1.TabIndexChanged, AddressOf TabControl_TabIndexChanged
+            AddHandler TabControl1.SelectedIndexChanged, AddressOf TabControl_TabIndexChanged
             Return True
         Catch ex As Exception
             Debug.DisplayError(ex, "")
@@ -464,6 +464,9 @@ Partial Public Class SixChannelInRushForm
             ' are left untouched.
             If atd.inrush.CaptureType = eInRushCaptureType.SixChannel Then
                 atd.inrush.UserSelectedData_DataPoints = ExtractRawDataBetweenBounds(atd.inrush.SixChannelRawData, xMin, xMax, atd.inrush.SampFreq, resolution)
+                If atd.inrush.UserSelectedData_DataPoints Is Nothing Then
+                    Return False
+                End If
                 ' The offset and max units keep the time bounds exactly as they were passed in,
                 ' not as sample indexes.
                 atd.inrush.UserSelectedData_Offset = xMin
@@ -472,8 +475,10 @@ Partial Public Class SixChannelInRushForm
                 ' channel has the same length.
                 atd.inrush.UserSelectedData_SampleNumber = CType(atd.inrush.UserSelectedData_DataPoints, Object())(0).length
             End If
+            Return True
         Catch ex As Exception
             Debug.DisplayError(ex, "")
+            Return False
         End Try
     End Function
 
