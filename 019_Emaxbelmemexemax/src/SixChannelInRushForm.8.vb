@@ -107,6 +107,7 @@ Partial Class SixChannelInRushForm
 
     Public Function SaveTestData() As Boolean Implements ISaveTestData.SaveTestData
         SaveTest(New SaveInRushData(atd))
+        Return True
     End Function
 
     Public Sub CloseFormStackable() Implements ZenroLin.Simplified.IFormStackable.CloseFormStackable
