@@ -110,7 +110,7 @@ Partial Public Class SixChannelInRushForm
             End If
 
             'if ctrl key is pressed, then those draggable time select boxes will allow to open when left clicked and held
-            If Control.ModifierKeys = Keys.Control And chart.ChartRegionFromCoord(e.X, e.Y) = ChartRegionEnum.PlotArea Then
+            If Control.ModifierKeys = Keys.Control And chartRMS.ChartRegionFromCoord(e.X, e.Y) = ChartRegionEnum.PlotArea Then
                 FormControlSharedMethods.PerformChartDoDragDrop(atd, chartRMS, atd.inrush.Spec.FormID(atd.com.m_TestTypeId), atd.inrush.Spec.FormID(atd.com.m_TestTypeId), cboScale.SelectedIndex, Me)
             End If
         End If
@@ -181,9 +181,9 @@ Partial Public Class SixChannelInRushForm
                 End If
 
                 'get and display the duration
-                atd.inrush.Duration = CSng(Val(.Cells(2, 1).Text) - Val(.Cells(0, 1).Text))
-                ' Val reads the grid text. For example, a start of "1.25" and an end of "3.50"
-                ' give a duration of 2.25. An empty start cell reads as 0.
+                atd.inrush.Duration = CSng(MultiLang.ParseNumberToInvariantCulture(.Cells(2, 1).Text) - MultiLang.ParseNumberToInvariantCulture(.Cells(0, 1).Text))
+                ' The grid text is parsed as a number. For example, a start of "1.25" and an end of
+                ' "3.50" give a duration of 2.25.
                 .Cells(3, 1).Text = CStr(Format(atd.inrush.Duration, "0.##"))
 
                 ' The new duration is written through SaveInRushData, and the test is then flagged
