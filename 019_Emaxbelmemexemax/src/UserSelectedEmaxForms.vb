@@ -9,9 +9,9 @@ Public Class UserSelectedEmaxForms
     Public Shared Sub Save(ByRef uiRef As Object, formArrayLayout As DataRow())
         Try
             Dim pp As AgentPreferences = uiRef.AgentPreferences
-            ' Clearing first makes each save replace the stored layouts instead of adding to
-            ' them.
-            pp.EmaxAutoTestResultsFormLayout.Rows.Clear()
+            ' New rows are built first and the table is cleared afterwards, so each save
+            ' replaces the stored layouts instead of adding to them.
+            Dim newRows As New List(Of AgentPreferences.EmaxAutoTestResultsFormLayoutRow)
             ' Always reads six slots, so formArrayLayout needs at least six elements; a
             ' shorter array throws, and the catch then skips saving.
             For i = 0 To 5
@@ -30,10 +30,14 @@ Public Class UserSelectedEmaxForms
                         ._Interface = formArrayLayout(i)("Interface")
                         .ReportTypeId = formArrayLayout(i)("ReportTypeId")
                     End With
-                    pp.EmaxAutoTestResultsFormLayout.Rows.Add(nr)
+                    newRows.Add(nr)
                 Else
 
                 End If
+            Next
+            pp.EmaxAutoTestResultsFormLayout.Rows.Clear()
+            For Each r In newRows
+                pp.EmaxAutoTestResultsFormLayout.Rows.Add(r)
             Next
             pp.AcceptChanges()
             uiRef.SavePreferences()
