@@ -60,11 +60,13 @@ Public Class WaterfallFormInitializer
 
     Private Function GenerateATDListForSelectedDates(dateList As List(Of String)) As List(Of ActiveTestData)
         Dim atdList As New List(Of ActiveTestData)
-        ' Keeps one entry per date in the given order. A date whose retrieval fails still adds
-        ' Nothing, so the list length always matches the date count.
+        ' Keeps one entry per date in the given order. A date whose retrieval fails adds
+        ' no entry, so the list length can be less than the date count.
         For Each d As String In dateList
             Dim atd As ActiveTestData = InitActiveTestDataForDate(d)
-            atdList.Add(atd)
+            If atd IsNot Nothing Then
+                atdList.Add(atd)
+            End If
         Next
         Return atdList
     End Function
