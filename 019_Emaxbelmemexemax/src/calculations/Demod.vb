@@ -465,6 +465,8 @@ Public Class Demod
             'replace original rows collection with the visible "actualTable" only
             rows = dsBandAlarms.Tables(0).Select("centerFreq<=" & atd.demod.Range, "LCOrderSeq ASC")
         Catch ex As System.Exception
+            Debug.DisplayError(ex)
+            Return False
         End Try
 
         For i = 0 To rows.GetUpperBound(0)
@@ -601,7 +603,7 @@ Public Class Demod
                         ' Stepping down from the free slot moves each row up into a slot that has
                         ' already been vacated. Moved rows skip the row given as new_row, and the
                         ' saved alarm register is kept in step.
-                        For iv = iii + 1 To i Step -1
+                        For iv = iii - 1 To i Step -1
                             rows = atd.demod.dsBandAlarms.Tables("BandAlarms").Select("LCOrderSeq='" & iv & "' AND Ordering_Seq<>'" & OrderingSeq & "'", "LCOrderSeq Desc")
                             Dim rows_saved() As DataRow = dsDD.Tables("q_belmemex_spa_alarm_reg").Select("lc_display_ordering_seq='" & iv & "' AND Ordering_Seq<>'" & OrderingSeq & "' AND rstat_type_code<>'0'", "lc_display_ordering_seq Desc")
                             If rows.Length > 0 Then
