@@ -50,8 +50,8 @@ Public Class Eccen
     End Sub
 
     Public Function RecalculateCalcSpectrum(probe_changed As Boolean, is_form_initialized As Boolean) As Boolean
-        If atd.power.BelmemexTechTypeId = 9 Then  'EAM Impulse
-            RawDataFormatter.FomatCurrentRawData(atd.com.m_TestDataDataSet, atd.power.RawData)
+        If References.UI.activeSelection.testHistory.tech_type_id = 9 Then  'EAM Impulse
+            RawDataFormatter.FomatCurrentRawData(atd.com.m_TestDataDataSet, atd.eccen.rawData)
             ' On this path only the adjustment result is returned. The time domain, FFT and
             ' spectrum values are not recomputed here.
             Return RawDataAdjustment.EAMAdjustCurrentDataSCM(CType(atd.eccen.rawData.Clone(), Int32()), atd.eccen.m_AdjustedRawData, CSng(atd.eccen.CurrentScaleFactorA), CSng(atd.eccen.CurrentScaleFactorB), CSng(atd.eccen.CurrentScaleFactorC), atd.eccen.CurrentTransformer, 2, References.UI.activeselection.test.test_setup, CStr(atd.com.m_BelmemexAssetSectionId), CStr(atd.com.m_TestTypeId), 1, atd.com.m_Mode)
@@ -333,7 +333,7 @@ Public Class Eccen
                 Return False
             End If
         Else
-            If RawDataAdjustment.AdjustCurrentData(CType(atd.eccen.rawData, Int32()), atd.eccen.m_AdjustedRawData, CSng(atd.eccen.CurrentScaleFactorA), CSng(atd.eccen.CurrentScaleFactorB), CSng(atd.eccen.CurrentScaleFactorC), atd.eccen.CurrentTransformer, 1, 1, atd.com.m_Mode) = False Then
+            If RawDataAdjustment.AdjustCurrentData(CType(atd.eccen.rawData, Int32()), atd.eccen.m_AdjustedRawData, CSng(atd.eccen.CurrentScaleFactorA), CSng(atd.eccen.CurrentScaleFactorB), CSng(atd.eccen.CurrentScaleFactorC), atd.eccen.CurrentTransformer, atd.com.m_Mode, 1, ZenroLin.belmemex.emax.Mode.MODE_INITIALIZED) = False Then
                 Return False
             End If
         End If

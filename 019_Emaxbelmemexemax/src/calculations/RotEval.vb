@@ -49,10 +49,10 @@ Public Class RotEval
     End Sub
 
     Function RecalculateCalcSpectrum(ProbeChanged As Boolean, isFormInitialized As Boolean, Optional powertype As Int16 = 1) As Boolean
-        ' Tech type 9 formats into atd.power.RawData and adjusts a clone of rotor rawData with
+        ' Tech type 9 formats into rotor rawData and adjusts a clone of it with
         ' power type 1. It returns without recalculating the spectrum or speed.
-        If atd.power.BelmemexTechTypeId = 9 Then
-            RawDataFormatter.FomatCurrentRawData(atd.com.m_TestDataDataSet, atd.power.RawData)
+        If References.UI.activeSelection.testHistory.tech_type_id = 9 Then
+            RawDataFormatter.FomatCurrentRawData(atd.com.m_TestDataDataSet, atd.RotEval.rawData)
             If Not RawDataAdjustment.EAMAdjustCurrentDataSCM(atd.RotEval.rawData.Clone, atd.RotEval.m_AdjustedRawData, _
                                               CSng(atd.RotEval.CurrentScaleFactorA), CSng(atd.RotEval.CurrentScaleFactorB), CSng(atd.RotEval.CurrentScaleFactorC), _
                                               atd.RotEval.CurrentTransformer, atd.RotEval.Current_OffSet, _
