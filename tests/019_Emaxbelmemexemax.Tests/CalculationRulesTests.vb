@@ -175,4 +175,21 @@ Public Class CalculationRulesTests
         Dim find = ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.ChartDataPoints").GetMethods().First(Function(m) m.Name = "FindPoint" AndAlso m.GetParameters()(0).ParameterType Is GetType(Double(,)))
         Assert.Equal(3L, CLng(find.Invoke(Nothing, Reflection.BindingFlags.OptionalParamBinding, Nothing, {x, 2.5, Type.Missing}, Nothing)))
     End Sub
+
+    <Fact>
+    Public Sub InRushStartUp_EndsWhereTheCurrentSettles_NotAtAOneSampleDip()
+        ' An RMS trace sampled at 10 Hz: the start at 0.2 s, a one-sample dip at 0.5 s, then the
+        ' current falls back and settles from 1.2 s.
+        Dim rms As Single() = {1, 1, 10, 9, 8, 1, 7, 6, 5, 4, 3, 2, 1, 1, 1, 1, 1, 1}
+        Dim atd As Object = Activator.CreateInstance(TestData)
+        atd.inrush.RMSData = rms
+        atd.inrush.SampNum = rms.Length
+        atd.inrush.SampFreqFactor = 1
+        atd.inrush.SampFreq = 10
+        Dim inrush As Object = Activator.CreateInstance(ProgramComponents.LibraryType("Emax.belmemex.emax", "Emax.belmemex.emax.calculations.InRush"), Nothing, atd)
+        Assert.True(CBool(inrush.calcEstimateStartUp(atd)))
+        Assert.Equal(0.2, CDbl(atd.inrush.StartTime), 3)
+        ' The end is the first point whose next six samples average below the settled level plus 5 %.
+        Assert.Equal(1.0, CDbl(atd.inrush.Duration), 3)
+    End Sub
 End Class

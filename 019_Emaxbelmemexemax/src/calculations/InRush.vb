@@ -99,12 +99,14 @@ Public Class InRush
                 ' the unscaled samples.
                 RawDataAdjustment.EAMAdjustCurrentDataSCM(CType(atd.inrush.RawData.Clone(), Int32()), atd.inrush.m_AdjustedRawData, atd.inrush.CurrentScaleFactorA, atd.inrush.CurrentScaleFactorB, atd.inrush.CurrentScaleFactorC, atd.inrush.CurrentTransformer, atd.inrush.Current_OffSet, scm_config_dataset, atd.com.m_BelmemexAssetSectionId, CStr(atd.com.m_TestTypeId), 1, Mode.Normal)
             Catch ex As Exception
+               Debug.DisplayError(ex, "")
+               Return False
             End Try
          End If
          Dim rms_calculated As Boolean = CalculateRMSData(atd, power_type, eam_test)
          Dim peaks_found As Boolean = FindMaxPeaksFromAdjustedData(atd, probe_changed)
-         ' Both steps have already run before this line. The result is True if either succeeded.
-         Return rms_calculated Or peaks_found
+         ' Both steps have already run before this line. The result follows the RMS step.
+         Return rms_calculated
       Else
          ' Other capture types are treated as succeeding with no processing.
          Return True
@@ -313,7 +315,7 @@ Public Class InRush
                         Dim new_val As Double = .AdjustedRawDataSixChannel(channel)(j)
                         If Math.Abs(new_val) > Math.Abs(.AdjustedChannelPeaks(channel).Value) Then
                            .AdjustedChannelPeaks(channel).Value = Math.Abs(new_val)
-                           .AdjustedChannelPeaks(channel).Time = j * (.SampFreqFactor / .SampFreq) * (.SampFreqFactor / .SampFreq)
+                           .AdjustedChannelPeaks(channel).Time = j * (.SampFreqFactor / .SampFreq)
                         End If
                      Next
                   Next
@@ -339,7 +341,7 @@ Public Class InRush
                   start_time = temp_max_peak_index(1) * (1 / incoming_atd.inrush.SampFreq) + incoming_atd.inrush.UserSelectedData_Offset
 
                   For channel = 0 To .AdjustedChannelPeaks.Length - 1
-                     .AdjustedChannelPeaks(channel).Time = temp_max_peak_index(channel) * (incoming_atd.inrush.SampFreqFactor / incoming_atd.inrush.SampFreq) * (incoming_atd.inrush.SampFreqFactor / incoming_atd.inrush.SampFreq)
+                     .AdjustedChannelPeaks(channel).Time = temp_max_peak_index(channel) * (incoming_atd.inrush.SampFreqFactor / incoming_atd.inrush.SampFreq)
                      ' CanSetPeak gets the stored peak, not the new one. A stored phase peak is
                      ' kept unless the probe changed or the stored value is unset, while times are
                      ' always replaced.
@@ -926,9 +928,11 @@ Public Class InRush
             'calulate Start up parameters
             'Find Overcurrent.
             start_inrush = GetInrushStartPoint(chart_data_series)
-            avgamp1 = chart_data_series.X(start_inrush)
-            start_amp = chart_data_series.Y(start_inrush)
-            duration = chart_data_series.X(start_inrush)
+            If Not (start_inrush = -1) Then
+               avgamp1 = chart_data_series.X(start_inrush)
+               start_amp = chart_data_series.Y(start_inrush)
+               duration = chart_data_series.X(start_inrush)
+            End If
             'Look for the start of InRush (NOT THE DETECTED VALUE)
             startpnt = start_inrush
             smooth = 5
@@ -949,7 +953,7 @@ Public Class InRush
                   If dur > chart_data_series.Y.Length - 1 Then dur = chart_data_series.Y.Length - 1
                   For x = i To dur
                      j = j + 1
-                     ave = ave + chart_data_series.Y(i)
+                     ave = ave + chart_data_series.Y(x)
                   Next x
                   avg = ave / j
                   ' The duration ends at the first point after the start that tests below the
@@ -1074,9 +1078,11 @@ Public Class InRush
             'calulate Start up parameters
             'Find Overcurrent.
             start_inrush = GetInrushStartPoint(y_coordinates, endpnt)
-            avgamp1 = x_coordinates(start_inrush)
-            start_amp = y_coordinates(start_inrush)
-            duration = x_coordinates(start_inrush)
+            If Not (start_inrush = -1) Then
+               avgamp1 = x_coordinates(start_inrush)
+               start_amp = y_coordinates(start_inrush)
+               duration = x_coordinates(start_inrush)
+            End If
             'Look for the start of InRush (NOT THE DETECTED VALUE)
             startpnt = start_inrush
             negdiff = 0.05
@@ -1096,7 +1102,7 @@ Public Class InRush
                   If dur > incoming_atd.inrush.RMSData.Length - 1 Then dur = incoming_atd.inrush.RMSData.Length - 1
                   For x = i To dur
                      j = j + 1
-                     ave = ave + y_coordinates(i)
+                     ave = ave + y_coordinates(x)
                   Next x
                   avg = ave / j
                   If avg < min + (min * negdiff) Then
