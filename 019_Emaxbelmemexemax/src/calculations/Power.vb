@@ -307,7 +307,11 @@ Namespace calculations
                 Dim DifferentialCurrent As Single
                 ' This is the percent by which channel 2 total RMS current falls below channel 1;
                 ' 10 A and 9.5 A give 5.
-                DifferentialCurrent = (ATD.com.vType.CurrentTotRMS1_32 - ATD.com.vType.CurrentTotRMS2_36) / ATD.com.vType.CurrentTotRMS1_32 * 100
+                If ATD.com.vType.CurrentTotRMS1_32 <> 0 Then
+                    DifferentialCurrent = (ATD.com.vType.CurrentTotRMS1_32 - ATD.com.vType.CurrentTotRMS2_36) / ATD.com.vType.CurrentTotRMS1_32 * 100
+                Else
+                    DifferentialCurrent = 0
+                End If
                 ATD.power.DifferentialCurrent = DifferentialCurrent
             Catch ex As Exception
                 Debug.DisplayError(ex, "Empty Exception Handler")
