@@ -135,7 +135,7 @@ Namespace calibration
                         If Not success Then Return False
                     End If
                 Else
-                    LoadChangedInrushCalValues(inrush_atd, common_atd)
+                    If Not LoadChangedInrushCalValues(inrush_atd, common_atd) Then Return False
                 End If
             End If
             Return True
@@ -198,10 +198,10 @@ Namespace calibration
                 ' Loads voltage and current scale factors for all three channels plus both
                 ' offsets.
                 If Not PreModularCalValues.getPowerCalValue(_refs.UI, _refs.Location, power_atd.ProbeSetting, power_atd.VoltageScaleFactorA, power_atd.VoltageScaleFactorB, power_atd.VoltageScaleFactorC, power_atd.CurrentScaleFactorA, power_atd.CurrentScaleFactorB, power_atd.CurrentScaleFactorC, power_atd.Current_OffSet, power_atd.Voltage_OffSet, included_in_cal) Then Return False
+                SignalModification.SwapTwoPowerCalibrationValues(common_atd.PhaseSwapSignalIndex, power_atd)
             Else
                 If Not LoadChangedPowerCalValuesIntoAtd(power_atd, common_atd) Then Return False
             End If
-            SignalModification.SwapTwoPowerCalibrationValues(common_atd.PhaseSwapSignalIndex, power_atd)
             Return True
         End Function
         ''' <summary>
