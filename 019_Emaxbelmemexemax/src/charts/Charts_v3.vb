@@ -134,12 +134,12 @@ Public Class DemodCharts
                     .Tables(0).Rows(i)("LCOrderSeq") = i + 1
 
                 Next
-                ' If any step above throws, the exception is swallowed and rowsLabel stays
-                ' Nothing, so the GetUpperBound call below throws instead.
+                ' If any step above throws, the error is shown and the function returns False.
                 rowsLabel = .Tables(0).Select("centerFreq<=" & atd.demod.Range, "LCOrderSeq ASC") 'default order
 
             Catch ex As Exception
-
+                Debug.DisplayError(ex, "An error occurred while loading the band alarm peaks")
+                Return False
             End Try
 
         End With
@@ -464,10 +464,10 @@ Public Class ExportToExcel
                 EndRowname += 1
             Next I
 
-            ' The second set's first column comes from the series indices. For example,
+            ' The second set's first column comes from the first set's series count. For example,
             ' StartSeries 0 and NumOfSeries 3 put the first set in columns 1-3 and start the
             ' second set at column 4.
-            StartColumn = IntEndseries + 1
+            StartColumn = NumOfSeries + 1
             IntEndseries = StartColumn + NumOfSeries2
 
             If seriesTwo IsNot Nothing Then
