@@ -294,7 +294,7 @@ Public Class clsEmaxSpreads
         Dim bgWhite As Boolean
         If Val(belmemex_mloc_type_id) >= 0 Then
             Dim vals() As DataRow = dsAATemplateData.Tables("AABatchData").Select("belmemex_mloc_type_id='" & belmemex_mloc_type_id & "'")
-            If vals.Length > 0 And IsDBNull(vals(0).Item("data_status")) = False Then
+            If vals.Length > 0 AndAlso IsDBNull(vals(0).Item("data_status")) = False Then
                 ' Status 0 shows the numeric value with the row's Precision decimals. Status 1
                 ' shows display_label as text. Any other status blanks the cell but still takes
                 ' the row's colour.
