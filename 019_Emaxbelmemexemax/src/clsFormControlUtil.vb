@@ -410,7 +410,8 @@ Partial Public Class ClsFormControlUtil
                 If (_promptToSaveData) Then
                     result = RunTestSave(form_obj, atd_obj)
                 End If
-                If atd_obj.com.CloseAll Then
+                If result = DialogResult.Cancel Then
+                ElseIf atd_obj.com.CloseAll Then
                     ReleaseChildren(atd_obj)
                 Else
                     RemoveFormFromAll(form_obj, atd_obj)
@@ -823,7 +824,7 @@ Partial Public Class ClsFormControlUtil
             current_eac_ds = pdo_ref.getEAMOnSegment(UI.activeSelection.Segment.segment_uuid)
 
             ' No task is queued when the segment has no EAM. Every failure in this method,
-            ' including an empty EAC list, is swallowed without a message.
+            ' including an empty EAC list, is logged and reported to the user.
             If current_eac_ds.Tables(0).Rows.Count > 0 Then
                 eam_uuid = current_eac_ds.Tables(0).Rows(0).Item("eam_uuid").ToString()
 
@@ -882,7 +883,8 @@ Partial Public Class ClsFormControlUtil
             End If
 
         Catch ex As Exception
-
+            Debug.DisplayError(ex)
+            InformUser.ProgramError(MultiLang.Translate("An error occurred while attempting to queue the baseline for sync."), MultiLang.Translate("Error"))
         End Try
 
     End Sub
