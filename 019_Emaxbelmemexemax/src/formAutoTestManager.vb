@@ -92,8 +92,8 @@ Public Class formAutoTestManager
         Dim RootNode As TreeNode
         Dim ix As Short
 
-        ' Any exception during setup is caught here and goes no further. The tree keeps
-        ' whatever nodes were added before the failure.
+        ' Any exception during setup is caught and logged here, so the auto test windows still
+        ' open. The tree keeps whatever nodes were added before the failure.
         Try
             _ui = ui
 
@@ -137,7 +137,7 @@ Public Class formAutoTestManager
 
 
         Catch exp As System.Exception
-
+            Debug.DisplayError(exp, "")
         End Try
     End Sub
     '---------------------------------------------------------------------------------
@@ -585,8 +585,7 @@ Public Class formAutoTestManager
                             End If
                         End If
                     Else
-                        EnableCloseForm(False)
-                        EnableCmdOpen(True)
+                        EnableCmdbuttons(treAvailableTestView.SelectedNode)
                     End If
 
                 End If
