@@ -286,10 +286,12 @@ Public Class formBandAlarms
     Private Sub cmdApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdApply.Click
 
         If Not VerifyAlarmData() Then Exit Sub
-        ' LoadBandAlarm runs even when the edit fails, and Apply then stays disabled because of
+        ' LoadBandAlarm runs only when the edit succeeds, and Apply then stays disabled because of
         ' the reload.
-        If _parentForm.EditBandAlarm(_alarmDS) = True Then cmdApply.Enabled = False
-        LoadBandAlarm()
+        If _parentForm.EditBandAlarm(_alarmDS) = True Then
+            cmdApply.Enabled = False
+            LoadBandAlarm()
+        End If
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
@@ -313,7 +315,7 @@ Public Class formBandAlarms
         End If
 
         'if this is for delete action, we need to start with the defined bands and then go to user defined ones
-        If _actionType = emax.AlarmFormType.Delete And _selectedItem < (_ATD.demod.defaultBandAlarmCount) Then
+        If _actionType = emax.AlarmFormType.Delete And _selectedItem <= (_ATD.demod.defaultBandAlarmCount) Then
             _selectedItem = _totalBandsCnt
         End If
 
@@ -560,8 +562,8 @@ Public Class formBandAlarms
         Try
 
             ' Range is a half-width. For example, center 100 and range 10 search from 90 to 110.
-            CenterMinusRange = CSng(MultiLang.TVal(Me.txtCenter.Text) - MultiLang.TVal(Me.txtRange.Text))
-            CenterPlusRange = CSng(MultiLang.TVal(Me.txtCenter.Text) + MultiLang.TVal(Me.txtRange.Text))
+            CenterMinusRange = CSng((MultiLang.TVal(Me.txtCenter.Text) - MultiLang.TVal(Me.txtRange.Text)) / _speedMultiplier)
+            CenterPlusRange = CSng((MultiLang.TVal(Me.txtCenter.Text) + MultiLang.TVal(Me.txtRange.Text)) / _speedMultiplier)
 
             BandAlarmCalculations.getDataWithHighestRange(Data, dB, Max, _ATD.demod.dsDemodSpectrumData)
             ' The linear plot searches the amplitude data, and any other plot mode searches the dB
@@ -578,7 +580,7 @@ Public Class formBandAlarms
 
             ' "#.####" renders 0 as an empty string, matching the blank shown for zero peaks on
             ' load.
-            Me.lblPeakFreqVal.Text = Double.Parse(PeakFreq, Threading.Thread.CurrentThread.CurrentCulture).ToString("#.####", Threading.Thread.CurrentThread.CurrentCulture)
+            Me.lblPeakFreqVal.Text = Double.Parse((PeakFreq * _speedMultiplier), Threading.Thread.CurrentThread.CurrentCulture).ToString("#.####", Threading.Thread.CurrentThread.CurrentCulture)
             Me.lblPeakLevelVal.Text = Double.Parse(PeakLevel, Threading.Thread.CurrentThread.CurrentCulture).ToString("#.####", Threading.Thread.CurrentThread.CurrentCulture)
 
         Catch ex As Exception
