@@ -162,7 +162,7 @@ Partial Public Class ModularHardwareCapture
         Dim RetryCntr As Integer
         Dim statusValue As eCaptureStatus
 
-        DisplayDebugInfo(powerATD, MultiCapture, IsProgressOn, 1)
+        DisplayDebugInfo(powerATD, MultiCapture, IsProgressOn, powerType)
         ' Up to three attempts, stopping on success or cancel. Unlike the other captures, RawData
         ' is not converted to Integer on this path.
         For RetryCntr = 1 To 3
@@ -192,7 +192,7 @@ Partial Public Class ModularHardwareCapture
         Dim MultiCapture As Boolean = False
         Dim IsProgressOn As Boolean = True
 
-        DisplayDebugInfo(powerATD, MultiCapture, IsProgressOn, 1)
+        DisplayDebugInfo(powerATD, MultiCapture, IsProgressOn, powerType)
 
         Debug.WriteLine($"Using MTAP PT: {_onlineObj.UsingMTapPT}")
         ' The M-Series path makes a single attempt with no retry, and it passes the owner window
@@ -216,6 +216,7 @@ Partial Public Class ModularHardwareCapture
             If f.DialogResult = Windows.Forms.DialogResult.Cancel Then
                 statusValue = eCaptureStatus.CancelCapture
             End If
+            f.Dispose()
         End If
 
         Return statusValue
