@@ -56,7 +56,12 @@ Public Class TesterFinder
                         ' Up to three reads are tried; a nonzero usBCDVersion means the unit
                         ' answered.
                         For count = 1 To 3
-                            MCICommand.HardwareData(hwinfo)
+                            Try
+                                MCICommand.HardwareData(hwinfo)
+                            Catch
+                                _online.DisableTesterUSB(serial)
+                                Throw
+                            End Try
                             If hwinfo.usBCDVersion <> 0 Then
                                 usbStatus = _online.DisableTesterUSB(serial)
                                 Return True
