@@ -505,7 +505,7 @@ Public Class MCEGoldRibbon
     'insert an image into the word documer
     Private Sub insertImgBtn_Click(sender As Object, e As RibbonControlEventArgs) Handles insertImgBtn.Click
         'make sure we only let the user proceed if the set level is good to go.
-        If _selectedChartType.id <> 2 Then
+        If _selectedChartType Is Nothing OrElse _selectedChartType.id <> 2 Then
             ' Any chart type other than the spreadsheet (id 2) needs a real selection.
             If availableSelectionDropDown.SelectedItemIndex < 1 Then
                 MsgBox("No valid data exists for this test type", vbInformation, "No Data")
@@ -1315,7 +1315,8 @@ Public Class MCEGoldRibbon
 
         Try
             'run through controls
-            For Each _control As Word.ContentControl In _activeDoc.ContentControls
+            For _i As Integer = _activeDoc.ContentControls.Count To 1 Step -1
+                Dim _control As Word.ContentControl = _activeDoc.ContentControls(_i)
                 If _control.Title = _MCEGoldTag Then
                     ' Passing True deletes the control together with its contents.
                     _control.Delete(True)
@@ -1375,6 +1376,11 @@ Public Class MCEGoldRibbon
         Catch ex As Exception
             ' On failure the caller receives Nothing instead of a partly drawn bitmap.
             _newBM = Nothing
+        Finally
+            _g.Dispose()
+            _theFont.Dispose()
+            _theTextColor.Dispose()
+            _theBgColor.Dispose()
         End Try
 
         'return the new image
@@ -1405,16 +1411,22 @@ Public Class MCEGoldRibbon
 
                 'create the bitmap
                 _newBM = New Bitmap(200, 200)
-                Dim _g As Graphics = Graphics.FromImage(_newBM)
+                Using _g As Graphics = Graphics.FromImage(_newBM)
 
-                'fill in the background
-                _g.DrawImage(_bgImageBM.Clone, 0, 0, 200, 200)
+                    'fill in the background
+                    Using _bgClone As Image = CType(_bgImageBM.Clone, Image)
+                        _g.DrawImage(_bgClone, 0, 0, 200, 200)
+                    End Using
 
-                'add the text
-                _g.DrawString(text, _theFont, _theTextColor, rect, _theString)
+                    'add the text
+                    _g.DrawString(text, _theFont, _theTextColor, rect, _theString)
+                End Using
 
             Catch ex As Exception
                 _newBM = Nothing
+            Finally
+                _theFont.Dispose()
+                _theTextColor.Dispose()
             End Try
         Else
             ' Without a background image this produces a light gray image of the same size.

@@ -91,6 +91,9 @@ namespace Microsoft.Office.Interop.Word
 
         public int Count => All.Count();
 
+        /// <summary>The control at a 1-based position in the document, as Word's Item.</summary>
+        public ContentControl this[object Index] => All.ElementAt(System.Convert.ToInt32(Index) - 1);
+
         /// <summary>A new, empty control of the type at the selection.</summary>
         public ContentControl Add(WdContentControlType Type = WdContentControlType.wdContentControlRichText, object Range = null)
         {

@@ -71,4 +71,14 @@ Public Class AddInTests
         Assert.Equal({"No Data|No valid data exists for this test type"}, shown)
         Assert.Empty(addIn.Controls)
     End Sub
+
+    ''' <summary>The image insert button clicked before any chart type is picked says there is no data and inserts nothing.</summary>
+    <Fact>
+    Public Sub ImageInsertBeforeAChartTypeIsPickedIsRefused()
+        Dim addIn As New WordAddIn()
+        addIn.Pick("motorTypeDropDown", "Induction Motor")
+        Dim shown = MessageBoxAnswerer.Run(Sub() addIn.Click("insertImgBtn"), Function(caption, text) DialogResult.OK)
+        Assert.Equal({"No Data|No valid data exists for this test type"}, shown)
+        Assert.Empty(addIn.Controls)
+    End Sub
 End Class
