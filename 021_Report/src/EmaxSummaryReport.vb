@@ -324,21 +324,26 @@ Partial Public Class EmaxSummaryReport
                 addLabelClone(Me.Sections(1), voltageimbal, getDisplayValueUsingMloc(testds.Tables("AABatchData"), VoltLtLFundRMSImbal_13_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), VoltLtLFundRMSImbal_13_MLOC), VoltLtLFundRMSImbal_13_MLOC)
                 addLabelClone(Me.Sections(1), currentavg, getDisplayValueUsingMloc(testds.Tables("AABatchData"), AvgCurrent_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), AvgCurrent_MLOC), AvgCurrent_MLOC)
                 'Voltage CF
+                Try
                 decVoltLtNCrest1_19_MLOC = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest1_19_MLOC) 'phase A
                 decVoltLtNCrest2_23_MLOC = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest2_23_MLOC) 'phase B
                 decVoltLtNCrest3_27_MLOC = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest3_27_MLOC) 'phase C
                 ' The crest factor shown is the plain mean of the three phase values, for example
-                ' (1.40 + 1.42 + 1.44) / 3 = 1.42. A non-numeric value from a phase throws here.
-                ' The catch then shows a message, and the remaining labels for this test are
-                ' skipped.
+                ' (1.40 + 1.42 + 1.44) / 3 = 1.42. A non-numeric value from a phase throws here,
+                ' and the crest factor label is then left out.
                 decVoltLtNCrestAvg_19_MLOC = (decVoltLtNCrest1_19_MLOC + decVoltLtNCrest2_23_MLOC + decVoltLtNCrest3_27_MLOC) / 3
                 addLabelClone(Me.Sections(1), voltagecf, setToDecimalFormat(decVoltLtNCrestAvg_19_MLOC, 2))
+                Catch ex As InvalidCastException
+                End Try
                 'Voltage THD
+                Try
                 decVoltLtNTHD1_20_MLOC = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD1_20_MLOC) 'Phase A
                 decVoltLtNTHD2_24_MLOC = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD2_24_MLOC) 'Phase B
                 decVoltLtNTHD3_28_MLOC = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD3_28_MLOC) 'Phase C
                 decVoltLtNTHDAvg_20_MLOC = (decVoltLtNTHD1_20_MLOC + decVoltLtNTHD2_24_MLOC + decVoltLtNTHD3_28_MLOC) / 3
                 addLabelClone(Me.Sections(1), voltagethd, setToDecimalFormat(decVoltLtNTHDAvg_20_MLOC, 2))
+                Catch ex As InvalidCastException
+                End Try
                 addLabelClone(Me.Sections(1), currentFLA, getDisplayValueUsingMloc(testds.Tables("AABatchData"), PercentFullLoadAmp_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), PercentFullLoadAmp_MLOC), PercentFullLoadAmp_MLOC)
                 addLabelClone(Me.Sections(1), currentimbal, getDisplayValueUsingMloc(testds.Tables("AABatchData"), CurrentFundRMSImbal_47_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), CurrentFundRMSImbal_47_MLOC), CurrentFundRMSImbal_47_MLOC)
                 addLabelClone(Me.Sections(1), pf, getDisplayValueUsingMloc(testds.Tables("AABatchData"), PF_PhaseAverage_72_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), PF_PhaseAverage_72_MLOC), PF_PhaseAverage_72_MLOC)
@@ -397,11 +402,12 @@ Partial Public Class EmaxSummaryReport
                         ' the current one. Only the first baseline test found is used.
                         If parms(0)("gmt_event") <> dataRow("gmt_event") Then
                             Dim dr() As DataRow = dsBaseLineTests.Tables("q_belmemex_last_test_scalar_data").Select("asset_org_site = '" & asset_org_site & "' and asset_UUID = '" & asset_UUID & "' and belmemex_mloc_type_id = '" & dataRow("belmemex_mloc_type_id") & "' and gmt_event = '" & parms(0)("gmt_event") & "'")
-                            ' With no matching baseline row this throws, and the whole method
-                            ' returns Nothing.
+                            ' With no matching baseline row the baseline columns stay empty.
+                            If dr.Length > 0 Then
                             drNew("baseline_value") = dr(0)("data_value")
                             drNew("baseline_status") = dr(0)("lc_status")
                             drNew("baseline_display_label") = dr(0)("data_value")
+                            End If
                         End If
                     End If
                     drNew("gmt_event") = dataRow("gmt_event")

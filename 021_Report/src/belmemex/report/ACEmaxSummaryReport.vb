@@ -1276,11 +1276,13 @@ Public Class ACEmaxSummaryReport
                     If drBaseLineTest.Length > 0 Then
                         If drBaseLineTest(0)("gmt_event") <> drCellData("gmt_event") Then
                             Dim drBaseline = dsBaseLineTests.Tables("q_belmemex_last_test_scalar_data").Select("asset_org_site = '" & asset_org_site & "' and asset_UUID = '" & asset_UUID & "' and belmemex_mloc_type_id = '" & drCellData("belmemex_mloc_type_id") & "' and gmt_event = '" & drBaseLineTest(0)("gmt_event") & "'")
-                            ' If the baseline test has no row for this MLOC type, indexing (0)
-                            ' throws and the whole method returns Nothing.
+                            ' If the baseline test has no row for this MLOC type, the baseline
+                            ' columns stay empty.
+                            If drBaseline.Length > 0 Then
                             drCell("baseline_value") = drBaseline(0)("data_value")
                             drCell("baseline_status") = drBaseline(0)("lc_status")
                             drCell("baseline_display_label") = drBaseline(0)("data_value")
+                            End If
                         End If
                     End If
                     drCell("gmt_event") = drCellData("gmt_event") 'gmt_event
