@@ -346,13 +346,14 @@ Public Class FaultZoneReport
     Public Function getMaxPrintableRows(ByRef fps As FarPoint.Win.Spread.FpSpread) As Integer
         Dim img As System.Drawing.Image = Me.Spread2.Image
         Dim gph As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img)
-        Dim rcDisplay As New System.Drawing.Rectangle(0, 0, img.Width * img.HorizontalResolution, img.Height * img.VerticalResolution)
+        Dim rcDisplay As New System.Drawing.Rectangle(0, 0, Me.Spread2.Width * img.HorizontalResolution, Me.Spread2.Height * img.VerticalResolution)
 
         Dim iMaxRow As Integer = fps.ActiveSheet.RowCount - 1
         Dim iMaxPrintableRows As Integer
         Dim lRowVisible As New ArrayList '辅助行可见数组
 
         If (iMaxRow < 0) Then
+            gph.Dispose()
             Return 0
         End If
 
@@ -373,19 +374,21 @@ Public Class FaultZoneReport
             fps.ActiveSheet.Rows(iMaxRow - i).Visible = lRowVisible(i)
 
         Next
+        gph.Dispose()
         Return iMaxPrintableRows
     End Function
 
     Public Function getMaxPrintableColumns(ByRef fps As FarPoint.Win.Spread.FpSpread) As Integer
         Dim img As System.Drawing.Image = Me.Spread2.Image
         Dim gph As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(img)
-        Dim rcDisplay As New System.Drawing.Rectangle(0, 0, img.Width * img.HorizontalResolution, img.Height * img.VerticalResolution)
+        Dim rcDisplay As New System.Drawing.Rectangle(0, 0, Me.Spread2.Width * img.HorizontalResolution, Me.Spread2.Height * img.VerticalResolution)
 
         Dim iMaxCol As Integer = fps.ActiveSheet.ColumnCount - 1
         Dim iMaxPrintableColumns As Integer
         Dim lColVisible As New ArrayList '辅助列可见数组
 
         If (iMaxCol < 0) Then
+            gph.Dispose()
             Return 0
         End If
 
@@ -406,6 +409,7 @@ Public Class FaultZoneReport
             fps.ActiveSheet.Columns(iMaxCol - i).Visible = lColVisible(i)
 
         Next
+        gph.Dispose()
         Return iMaxPrintableColumns
     End Function
     Private Sub PageHeader_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles PageHeader.Format
