@@ -504,10 +504,10 @@ Public Class HistoryChartReport
     End Sub
     Public Function getMaxPrintableRows(ByRef fp_spread As FarPoint.Win.Spread.FpSpread) As Integer
         Dim m_bitmap As Image = Spread2.Image
-        Dim m_drawingArea As Graphics = Graphics.FromImage(m_bitmap)
+        Using m_drawingArea As Graphics = Graphics.FromImage(m_bitmap)
         ' Spread2.Image must be set first, for example by reportinitialize; Graphics.FromImage
-        ' fails on Nothing. The target area is the picture's pixel size times its resolution.
-        Dim m_rectangleArea As New Rectangle(0, 0, CInt(m_bitmap.Width * m_bitmap.HorizontalResolution), CInt(m_bitmap.Height * m_bitmap.VerticalResolution))
+        ' fails on Nothing. The target area is the picture's size in inches times its resolution.
+        Dim m_rectangleArea As New Rectangle(0, 0, CInt(Spread2.Width * m_bitmap.HorizontalResolution), CInt(Spread2.Height * m_bitmap.VerticalResolution))
         Dim LastRow As Integer = fp_spread.ActiveSheet.RowCount - 1
 
         If LastRow < 0 Then
@@ -542,11 +542,12 @@ Public Class HistoryChartReport
 
         ' This is 0 both for an empty sheet and when not even row 0 fits on one page.
         Return lastPrintableRows
+        End Using
     End Function
     Public Function getMaxPrintableColumns(ByRef fp_spread As FarPoint.Win.Spread.FpSpread) As Integer
         Dim m_bitmap As Image = Spread2.Image
-        Dim m_drawingArea As Graphics = Graphics.FromImage(m_bitmap)
-        Dim m_rectangleArea As New Rectangle(0, 0, CInt(m_bitmap.Width * m_bitmap.HorizontalResolution), CInt(m_bitmap.Height * m_bitmap.VerticalResolution))
+        Using m_drawingArea As Graphics = Graphics.FromImage(m_bitmap)
+        Dim m_rectangleArea As New Rectangle(0, 0, CInt(Spread2.Width * m_bitmap.HorizontalResolution), CInt(Spread2.Height * m_bitmap.VerticalResolution))
         Dim LastColumn As Integer = fp_spread.ActiveSheet.ColumnCount - 1
 
         If LastColumn < 0 Then
@@ -576,6 +577,7 @@ Public Class HistoryChartReport
 
 
         Return lastPrintableColumns
+        End Using
     End Function
 
     Public Sub setNumberofTest(ByVal num_test As String)
