@@ -67,10 +67,12 @@ Public Class MicrosoftWordTemplate
                             Dim tagItem As String = retrieveTagElement(x.Ancestors, "tag", searchFound).Attribute(W + "val").Value
                             ' The drawing must sit inside the control content. Controls without
                             ' one are passed over.
+                            searchFound = False
                             Dim drawingWrap As XElement = retrieveTagElement(x.Descendants, "drawing", searchFound)
                             If drawingWrap IsNot Nothing Then
                                 Dim searchFound2 As Boolean = False
                                 Dim blip As XElement = retrieveTagAElement(drawingWrap.Descendants, "blip", searchFound2)
+                                searchFound2 = False
                                 Dim imagePicExtents As XElement = retrieveTagWPElement(drawingWrap.Descendants, "extent", searchFound2)
 
                                 ' The r:embed relationship ID is the key that
@@ -275,7 +277,7 @@ Public Class MicrosoftWordTemplate
                                 ' the template's size.
                                 Dim imagePart As DocumentFormat.OpenXml.Packaging.ImagePart = wDoc.MainDocumentPart.GetPartById(imageObj.ID)
 
-                                Dim writer As New System.IO.BinaryWriter(imagePart.GetStream())
+                                Dim writer As New System.IO.BinaryWriter(imagePart.GetStream(IO.FileMode.Create))
                                 writer.Write(imageObj.imageInBytes)
                                 writer.Close()
 
@@ -332,15 +334,15 @@ Public Class MicrosoftWordTemplate
                                             Dim newT As XElement = txtVal.Parent
                                             txtVal.Remove()
                                             For i As Integer = 0 To splitTextPara.Length - 1
-                                                newT.Add(<w:t><%= splitTextPara(i) %></w:t>)
+                                                newT.Add(<w:t><%= UnescapeXmlText(splitTextPara(i)) %></w:t>)
                                                 newT.Add(<w:br/>)
                                             Next i
                                         Else
                                             ' XElement.Value escapes again when serialized, so the
-                                            ' angle-bracket entities produced by Escape are turned
-                                            ' back here to avoid writing them twice.
-                                            newTextValue = newTextValue.Replace("&lt;", "<").Replace("&gt;", ">")
-                                            txtVal.Value = newTextValue
+                                            ' entities produced by Escape are turned back here to
+                                            ' avoid writing them twice.
+                                            Dim plainTextValue As String = UnescapeXmlText(newTextValue)
+                                            txtVal.Value = plainTextValue
                                         End If
                                     Catch ex As Exception
                                         Throw ex
@@ -429,7 +431,7 @@ Public Class MicrosoftWordTemplate
                                 Try
                                     Dim searchFound2 As Boolean = False
                                     Dim tVal As XElement = retrieveTagElement(tagContent.Descendants, "t", searchFound2)
-                                    tVal.Value = newTextValue
+                                    tVal.Value = UnescapeXmlText(newTextValue)
 
                                 Catch ex As Exception
                                     Throw ex
@@ -492,7 +494,7 @@ Public Class MicrosoftWordTemplate
                         Try
                             Dim imagePart As DocumentFormat.OpenXml.Packaging.ImagePart = wDoc.MainDocumentPart.GetPartById(imageObj.ID)
 
-                            Dim writer As New System.IO.BinaryWriter(imagePart.GetStream())
+                            Dim writer As New System.IO.BinaryWriter(imagePart.GetStream(IO.FileMode.Create))
                             writer.Write(imageObj.imageInBytes)
                             writer.Close()
 
@@ -621,7 +623,7 @@ Public Class MicrosoftWordTemplate
         For Each element1 As Object In elementList
             Dim element11 As XElement = element1
             If element11.Descendants(WP + elementName).Count = 0 Then
-                retrieveElement = retrieveTagAElement(element1.Descendants, elementName, elementFound)
+                retrieveElement = retrieveTagWPElement(element1.Descendants, elementName, elementFound)
             Else
                 elementFound = True
                 retrieveElement = element11.Descendants(WP + elementName).First
@@ -631,6 +633,13 @@ Public Class MicrosoftWordTemplate
             End If
         Next
         Return retrieveElement
+    End Function
+
+    Private Function UnescapeXmlText(ByVal escapedText As String) As String
+        If escapedText Is Nothing Then
+            Return Nothing
+        End If
+        Return escapedText.Replace("&lt;", "<").Replace("&gt;", ">").Replace("&quot;", """").Replace("&apos;", "'").Replace("&amp;", "&")
     End Function
 
     ''' <summary>
