@@ -117,6 +117,8 @@ Public Class RICTestReport: Inherits belmemex.report.BaseReport
                    Me.Chart1.Width += Me.Chart2.Width
                    Me.Chart2.Width = 0
                    Me.Chart2.Visible = False
+                   Me.Label46.Visible = False
+                   Me.Label47.Visible = False
                End If
            End If
 
@@ -139,6 +141,7 @@ Public Class RICTestReport: Inherits belmemex.report.BaseReport
            If (ratio = 1.0) Then
                Return Me.Chart2.Width
            End If
+           If Not (Me.Chart1.Visible And Me.Chart2.Visible) Then Return Me.Chart2.Width
            Dim width As Single = Me.Chart1.Width + Me.Chart2.Width
            Dim width2 As Single = CSng(width / (ratio + 1.0))
            Dim width1 As Single = width2 * ratio
