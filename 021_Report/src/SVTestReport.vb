@@ -718,6 +718,8 @@ Public Class SVTestReport
             Chart1.Width += Chart2.Width
             Chart2.Width = 0
             Chart2.Visible = False
+            Label46.Visible = False
+            Label47.Visible = False
         End If
 
         ' These 1×1 bitmaps give the Size properties a resolution to read before the real images
@@ -735,7 +737,7 @@ Public Class SVTestReport
     ''' after Chart1.
     ''' </summary>
     Private Function setChartRatio(ratio As Single) As Single
-        If ratio = 1 Then Return Chart2.Width
+        If ratio = 1 Or Not (Chart1.Visible And Chart2.Visible) Then Return Chart2.Width
         Dim total As Single = (Chart1.Width + Chart2.Width)
         Dim tmp As Single = total / (ratio + 1.0)
         Dim total1 As Single = tmp * ratio
