@@ -969,7 +969,9 @@ Public Class ACEmaxSummaryReport
                 newDSArray(newDSArrayIndex).Tables(0).ImportRow(preSplitDS.Tables(0).Rows(i))
             Next
             For i = 0 To loadCount
-                newDSArray(i).AcceptChanges()
+                If newDSArray(i) IsNot Nothing Then
+                    newDSArray(i).AcceptChanges()
+                End If
             Next
         Catch ex As Exception
             ' Any failure inside the loops returns Nothing rather than a partial array.
@@ -1136,11 +1138,11 @@ Public Class ACEmaxSummaryReport
     End Function
 
     Private Function getAverageLabelValue(cf1 As String, cf2 As String, cf3 As String) As String
-        Dim cVoltAvg As Double = 0
+        Dim cVoltAvg As String = ""
 
         If getVoltageAverage(cf1, cf2, cf3, cVoltAvg) = True Then
-            ' The text is converted back to Double and printed again, which drops trailing zeros:
-            ' an average formatted as "2.20" shows as "2.2".
+            ' The formatted text is returned as it is, so an average formatted as "2.20" keeps
+            ' its trailing zero.
             Return cVoltAvg.ToString
         Else
             ' If any of the three values is not numeric, such as a blank or a status label, the
@@ -1218,8 +1220,10 @@ Public Class ACEmaxSummaryReport
                 Me.addLabelClone(Me.Sections.Item(1), Me.impedimbal, getDisplayValueUsingMloc(testds.Tables("AABatchData"), ImpSelMag_Pos_93_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), ImpSelMag_Pos_93_MLOC), ImpSelMag_Pos_93_MLOC) ' Impedance Imbalance
                 Me.addLabelClone(Me.Sections.Item(1), Me.powerdate, dtStr)
                 ' dateFormat is always "" here, so a power test leaves a blank grey cell in the
-                ' current-date column.
-                Me.addLabelCloneWithBackGroundColor(Me.Sections.Item(1), Me.currentdate, dateFormat)
+                ' current-date column when no current-date cell is already in that row.
+                If Not rowHasClone(Me.Sections.Item(1), Me.currentdate) Then
+                    Me.addLabelCloneWithBackGroundColor(Me.Sections.Item(1), Me.currentdate, dateFormat)
+                End If
                 is_empty = False
             ElseIf delta_db_rows.Length <> 0 Then
                 Current_Phase_1_Value = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_1_MLOC)
@@ -1243,6 +1247,16 @@ Public Class ACEmaxSummaryReport
         End Try
 
     End Sub
+    Private Function rowHasClone(ByVal section As GrapeCity.ActiveReports.SectionReportModel.Section, ByVal somelabel As GrapeCity.ActiveReports.SectionReportModel.Label) As Boolean
+        Dim yPos As Single = CSng(somelabel.Location.Y + lastrowpos)
+        For Each ctl As GrapeCity.ActiveReports.SectionReportModel.ARControl In section.Controls
+            If ctl.Name.StartsWith(somelabel.Name & "BelmeMex") AndAlso ctl.Top = yPos Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
     Private Function BuildAADataset(ds As DataSet, dsBaseLineTests As DataSet, asset_org_site As String, asset_UUID As String) As DataSet
         Try
             Dim dsAA As DataSet = BelmemexDataset.GetAlarmDataset
