@@ -290,9 +290,9 @@ Namespace belmemex.report
             Dim res As String
 
             res = "<template>" + vbCrLf
-            res = res + " <asset_type>" + asset_type + "</asset_type>" + vbCrLf
-            res = res + " <name>" + dispname + "</name>" + vbCrLf
-            res = res + " <filename>" + fname + "</filename>" + vbCrLf
+            res = res + " <asset_type>" + System.Security.SecurityElement.Escape(asset_type) + "</asset_type>" + vbCrLf
+            res = res + " <name>" + System.Security.SecurityElement.Escape(dispname) + "</name>" + vbCrLf
+            res = res + " <filename>" + System.Security.SecurityElement.Escape(fname) + "</filename>" + vbCrLf
             ' Default is written as 1 or 0, for example <default>1</default> for a default
             ' template.
             res = res + " <default>"
