@@ -59,8 +59,8 @@ Inherits SectionReport
 
 
     Protected Sub populateChartInfo(ByRef chart_info_table As DataTable, ByRef field_info() As Reflection.FieldInfo, ByRef index As Integer)
-        Try
             For Each row As DataRow In chart_info_table.Rows
+                Try
                 Call setFieldText(field_info(index), row("Name") & ":")
                 Call appendFieldStyle(field_info(index), bold)
                 Call setFieldText(field_info(index + 1), row("Value") & " " & row("Display_EU_Type"))
@@ -74,11 +74,11 @@ Inherits SectionReport
                     Call setFieldBackColor(field_info(index + 1), mycol)
                 End If
 
+                Catch ae As Exception
+
+                End Try
                 index += 2
             Next
-        Catch ae As Exception
-
-        End Try
     End Sub
 
     Protected Sub populateGraphInfo(ByRef graph_info_table As DataTable, ByRef field_info() As Reflection.FieldInfo, ByRef index As Integer)
@@ -86,13 +86,13 @@ Inherits SectionReport
             For Each row As DataRow In graph_info_table.Rows
                 ' An empty Scale still takes two fields, with a blank caption, so later fields
                 ' stay aligned.
-                If Not row("Scale") = "" Then
+                If Not IsDBNull(row("Scale")) AndAlso Not row("Scale") = "" Then
                     Call setFieldText(field_info(index), row("Scale_Display_Name"))
                 Else
                     Call setFieldText(field_info(index), "")
                 End If
                 Call appendFieldStyle(field_info(index), bold)
-                Call setFieldText(field_info(index + 1), row("Scale"))
+                Call setFieldText(field_info(index + 1), row("Scale").ToString())
 
                 index += 2
             Next
@@ -181,9 +181,10 @@ Inherits SectionReport
                 Throw New System.IO.IOException("Compression is not supported at this time.")
             End If
 
-            Dim fileStream As New FileStream(file_name, FileMode.Open)
-            return_doc = Me.loadTemplateFromFile(fileStream, is_compressed)
-            fileStream.Close()
+            Using fileStream As New FileStream(file_name, FileMode.Open, FileAccess.Read)
+                return_doc = Me.loadTemplateFromFile(fileStream, is_compressed)
+                fileStream.Close()
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
