@@ -222,7 +222,7 @@ Namespace belmemex.report
                 ' At most eleven parts are accepted. TestName and SectionName are read only when
                 ' all eleven are present. With fewer parts they keep their current values, so a
                 ' round trip through the getter leaves them untouched.
-                If s.Length > 7 And s.Length < 12 Then
+                If s.Length > 8 And s.Length < 12 Then
                     SiteID = s(0)
                     AssetUUID = s(1)
                     GMTEvent = s(2)
