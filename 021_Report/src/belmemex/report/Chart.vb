@@ -77,7 +77,11 @@ Partial Public Class Chart
 	End Function
 	
 	Public Function GetImage() As System.Drawing.Image
-		Return cy.GetImage()
+		If cy IsNot Nothing Then
+			Return cy.GetImage()
+		Else
+			Return myPictureImage
+		End If
 	End Function
 End Class
 End Namespace
