@@ -70,10 +70,10 @@ Partial Public Class DesignerForm
                 ComboBoxHeaderComboSelection.SelectedItem = ComboBoxHeaderComboSelection.Items(0)
             End If
 
-            _isLoadingHeaderCombo = False
-
         Catch ex As Exception
 
+        Finally
+            _isLoadingHeaderCombo = False
         End Try
     End Sub
 
@@ -236,7 +236,7 @@ Partial Public Class DesignerForm
             If _currentSelection.CurrentSelection = clsCurrentSelection.currentSelectionType.SingleSelect Then
                 Dim _dataSetAsset As DataSet = _pdo.getAssetsList(_currentSelection.s_assetOrgSite, _currentSelection.s_assetUUID)
                 TextBoxEditHeaderCaption.Text = radio_button_arc.Text
-                TextBoxEditHeaderValue.Text = _dataSetAsset.Tables("asset").Rows(0)("belmemex_health_name")
+                TextBoxEditHeaderValue.Text = _dataSetAsset.Tables("asset").Rows(0)("belmemex_health_name").ToString
                 TextBoxEditHeaderCaption.Enabled = True
                 TextBoxEditHeaderValue.Enabled = True
             End If
@@ -331,9 +331,9 @@ Partial Public Class DesignerForm
 
                                     Case TAG_NOTHING.ToLower
 
-                                        ' Both checked branches re-tag the shape as
-                                        ' TAG_IMAGE_WITH_NOTE. A later selection of the same shape
-                                        ' therefore takes the image-with-note case instead of this
+                                        ' The image branch re-tags the shape as TAG_IMAGE_WITH_NOTE
+                                        ' and the text branches as TAG_TEXT or TAG_MESSAGE. A later selection of the
+                                        ' same shape therefore takes that tag's case instead of this
                                         ' one.
                                         If RadioButtonType2.Checked Then
                                             'Image and text selected
@@ -341,8 +341,12 @@ Partial Public Class DesignerForm
                                             _selectedARCShape.Tag = TAG_IMAGE_WITH_NOTE
                                         ElseIf RadioButtonType4.Checked Or RadioButtonType5.Checked Then
                                             'selected text to not display an image
-                                            target_panel_type = editPanelTypes.PanelEditImageWithText
-                                            _selectedARCShape.Tag = TAG_IMAGE_WITH_NOTE
+                                            target_panel_type = editPanelTypes.PanelEditTextNoImage
+                                            If RadioButtonType5.Checked Then
+                                                _selectedARCShape.Tag = TAG_MESSAGE
+                                            Else
+                                                _selectedARCShape.Tag = TAG_TEXT
+                                            End If
                                         Else
                                             'Do not display an image
                                             target_panel_type = editPanelTypes.PanelEditNothing
