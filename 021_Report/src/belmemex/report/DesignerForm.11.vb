@@ -162,6 +162,7 @@ Partial Public Class DesignerForm
         Dim height As Int32 = (picture_object.Height * g.DpiY)
         Dim my_bitmap As New Bitmap(width, height)
         Dim drawing As Graphics = Graphics.FromImage(my_bitmap)
+        g.Dispose()
         Dim font As New Font("Times New Roman", 12)
         Dim text_width As Integer = CInt(Math.Ceiling(drawing.MeasureString(ref_message, font).Width))
         Dim text_height As Integer = CInt(Math.Ceiling(drawing.MeasureString(ref_message, font).Height))
@@ -170,6 +171,8 @@ Partial Public Class DesignerForm
         ' transparent edge pixels, and text past the bitmap edge is clipped, not wrapped.
         drawing.TextRenderingHint = System.Drawing.Text.TextRenderingHint.SingleBitPerPixelGridFit
         drawing.DrawString(ref_message, font, Brushes.Black, 1, 1)
+        drawing.Dispose()
+        font.Dispose()
         picture_object.Image = my_bitmap
         Return picture_object
     End Function
@@ -281,7 +284,7 @@ Partial Public Class DesignerForm
             If _selectedARCRtf Is Nothing Then
                 Exit Sub
             End If
-            Dim work_rich_text_box As New System.Windows.Forms.RichTextBox
+            Using work_rich_text_box As New System.Windows.Forms.RichTextBox
             Dim findThis As String = ""
             setRTFFont(_selectedARCRtf)
             ' The report text box tag holds a label such as the translated "Remarks:". The text
@@ -290,16 +293,22 @@ Partial Public Class DesignerForm
             If Not _selectedARCRtf.Tag Is Nothing Then findThis = _selectedARCRtf.Tag.ToString
             If findThis <> "" Then
                 work_rich_text_box.Rtf = _selectedARCRtf.RTF
+                Dim label_position As Integer = InStr(work_rich_text_box.Text, findThis, CompareMethod.Binary)
+                If label_position > 0 Then
                 ' For text "Remarks: old" with an 8-character label found at InStr 1, the start is
                 ' 1 - 1 + 8 = 8, just after the colon.
-                work_rich_text_box.SelectionStart = InStr(work_rich_text_box.Text, findThis, CompareMethod.Binary) - 1 + findThis.Length
-                work_rich_text_box.SelectionLength = work_rich_text_box.Text.Length - InStr(work_rich_text_box.Text, findThis, CompareMethod.Binary)
+                work_rich_text_box.SelectionStart = label_position - 1 + findThis.Length
+                work_rich_text_box.SelectionLength = work_rich_text_box.Text.Length - label_position
                 work_rich_text_box.SelectedRtf = input_rich_text_box.Rtf
+                Else
+                    work_rich_text_box.Rtf = input_rich_text_box.Rtf
+                End If
                 _selectedARCRtf.RTF = work_rich_text_box.Rtf
             Else
                 work_rich_text_box.Rtf = input_rich_text_box.Rtf
                 _selectedARCRtf.RTF = work_rich_text_box.Rtf
             End If
+            End Using
 
             ' Re-selects the border shape so the designer selection stays on the edited item.
             CurrentDesigner.Selection.Clear()
@@ -314,6 +323,12 @@ Partial Public Class DesignerForm
             ' Suppresses RichTextBoxShared_TextChanged while the shared box is filled from the
             ' report.
             _isLoadingRichTextBox = True
+            If _selectedARCRtf Is Nothing Then
+                RichTextBoxShared.Enabled = False
+                RichTextBoxShared.Rtf = ""
+                _isLoadingRichTextBox = False
+                Exit Sub
+            End If
             If Not _selectedARCRtf.Tag Is Nothing Then
                 If _selectedARCRtf.Tag.ToString.ToLower = TAG_LAST_DIAGNOSTIC_MESSAGE.ToLower Then
                     ' Last-diagnostic-message text is shown read-only, and that tag is kept at the
@@ -362,13 +377,19 @@ Partial Public Class DesignerForm
             Dim findThis As String = ""
             If Not _selectedARCRtf.Tag Is Nothing Then findThis = _selectedARCRtf.Tag.ToString
             If findThis <> "" Then
-                Dim rtb = New System.Windows.Forms.RichTextBox
+                Using rtb As New System.Windows.Forms.RichTextBox
                 rtb.Rtf = _selectedARCRtf.RTF
+                Dim label_position As Integer = InStr(rtb.Text, findThis)
+                If label_position > 0 Then
                 ' For "Comment: abc" with the label at InStr 1, the start is 1 + 8 - 1 = 8, so the
                 ' shared box gets only " abc".
-                rtb.SelectionStart = InStr(rtb.Text, findThis) + findThis.Length - 1
-                rtb.SelectionLength = rtb.Text.Length - InStr(rtb.Text, findThis) + 1
+                rtb.SelectionStart = label_position + findThis.Length - 1
+                rtb.SelectionLength = rtb.Text.Length - label_position + 1
                 RichTextBoxShared.Rtf = rtb.SelectedRtf
+                Else
+                    RichTextBoxShared.Rtf = _selectedARCRtf.RTF
+                End If
+                End Using
             Else
                 RichTextBoxShared.Rtf = _selectedARCRtf.RTF
             End If
