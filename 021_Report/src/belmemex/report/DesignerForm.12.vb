@@ -97,8 +97,8 @@ Partial Public Class DesignerForm
             For i = 0 To CShort(tmpDesigner.GetUpperBound(0))
                 If tmpDesigner(i) IsNot Nothing Then
                     DesignerCollection(newIndex) = tmpDesigner(i)
-                    TabControlDesignerPages.TabPages(newIndex).Title = MultiLang.TranslateFormat("Page {0}", i + 1)
-                    TabControlDesignerPages.TabPages(newIndex).ToolTip = MultiLang.TranslateFormat("Page {0}", i + 1)
+                    TabControlDesignerPages.TabPages(newIndex).Title = MultiLang.TranslateFormat("Page {0}", newIndex + 1)
+                    TabControlDesignerPages.TabPages(newIndex).ToolTip = MultiLang.TranslateFormat("Page {0}", newIndex + 1)
                     newIndex += 1
                 End If
             Next
@@ -211,6 +211,7 @@ Partial Public Class DesignerForm
                 End If
             End If
         Catch ex As Exception
+            _dsTestEventsByAssetList = Nothing
 
         End Try
 
