@@ -192,17 +192,19 @@ Partial Public Class DesignerForm
                             For Each eventRow As DataRow In eventRows
                                 Dim caption As String
                                 scalarData = CType(_pdo.getBelmeMexTestScalarDataDataSet(eventRow("asset_org_site"), eventRow("asset_UUID").ToString(), eventRow("belmemex_as_sect_id"), eventRow("test_type_id"), eventRow("gmt_event"), eventRow("gmt_event")), DataSet)
-                                ' If the scalar data has fewer than five rows, this throws and the
-                                ' outer Catch ends the whole load, so later rows are not added and
-                                ' no index is selected.
-                                caption = CStr(scalarData.Tables("q_belmemex_test_event_num_data").Rows(4)("ts_caption"))
-                                If caption = "Six Channels" Then
-                                    item = New ComboBox
-                                    item.Text = row(display_field).ToString()
-                                    item.Tag = row
-                                    combo_box.Items.Add(item)
-                                    Exit For
-                                End If
+                                ' An event whose scalar data has fewer than five rows is skipped,
+                                ' and the load goes on with the next event.
+                                Try
+                                    caption = CStr(scalarData.Tables("q_belmemex_test_event_num_data").Rows(4)("ts_caption"))
+                                    If caption = "Six Channels" Then
+                                        item = New ComboBox
+                                        item.Text = row(display_field).ToString()
+                                        item.Tag = row
+                                        combo_box.Items.Add(item)
+                                        Exit For
+                                    End If
+                                Catch
+                                End Try
                             Next
                         End If
                     Else
