@@ -85,7 +85,7 @@ Partial Public Class DesignerForm
                     If object_id = "NP01" Then
                         ComboBoxType.SelectedIndex = 0
                         return_exit_setup = True
-                        Exit Select
+                        Exit Sub
                     ElseIf object_id = "-1" Then
                         ComboBoxType.SelectedIndex = 0
                     Else
@@ -219,6 +219,7 @@ Partial Public Class DesignerForm
                 CurrentDesigner.SaveOnClose = True
             End If
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message)
 
         End Try
     End Sub
@@ -226,7 +227,7 @@ Partial Public Class DesignerForm
     Private Function buildRefKey(Optional ByRef key_array As String() = Nothing, Optional ByRef return_belmemex_ref_type_object As Global.belmemex.util.methodInterfaceObjects.BelmemexRefType = Nothing) As Boolean
         'get valid object_id and test_type_id and section(template_key) to use as parameters in selecting the images
         'select each of the combo box options.
-        buildRefKey = True
+        buildRefKey = False
         Dim return_value As New Global.belmemex.util.methodInterfaceObjects.BelmemexRefType
         Try
             With Me
@@ -254,7 +255,7 @@ Partial Public Class DesignerForm
                         asset_uuid = _currentSelection.s_assetUUID
                     End If
                     return_value.SiteID = asset_org_site
-                    return_value.AssetUUID = _currentSelection.s_assetUUID
+                    return_value.AssetUUID = asset_uuid
 
                     With CType(.ComboBoxTest.SelectedItem, ComboBox)
                         If .Tag.GetType().ToString() = GetType(DataRow).ToString() Then
@@ -272,7 +273,7 @@ Partial Public Class DesignerForm
                             If selected_belmemex_template_id.Length > 0 Then
                                 return_value.SectionID = selected_belmemex_template_id(0)("belmemex_as_sect_id")
                             Else
-                                buildRefKey = False
+                                Return False
                             End If
                         End If
                     End With
@@ -417,6 +418,9 @@ Partial Public Class DesignerForm
                 LoadrtfCurrentSelection()
             End If
         Catch ex As Exception
+            _dsTestEventsByAssetList = Nothing
+            _dsDistinctSectionTypeIDs = Nothing
+            System.Windows.Forms.MessageBox.Show(ex.Message)
 
         End Try
     End Sub
@@ -426,9 +430,11 @@ Partial Public Class DesignerForm
     ''' Without a call to MyBase.OnClosed, handlers of the Closed event are not raised.
     ''' </summary>
     Protected Overrides Sub OnClosed(e As EventArgs)
+        MyBase.OnClosed(e)
     End Sub
 
     Protected Overrides Sub OnClosing(e As CancelEventArgs)
+        MyBase.OnClosing(e)
         Try
             If Not _reportDetails.isPrintOnly And CurrentDesigner.SaveOnClose Then
                 If MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Would you like to save this report layout?"), Global.belmemex.util.MultiLang.Translate("Save Report"), MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Yes Then
@@ -437,6 +443,7 @@ Partial Public Class DesignerForm
                     ' step returns False nothing is saved.
                     If Not _reportDetails.rptSaved Then
                         If Not setSaveAsProperties() Then
+                            e.Cancel = True
                             Exit Sub
                         End If
                     End If
