@@ -47,14 +47,16 @@ Partial Public Class DesignerForm
 
     Public Delegate Sub updateUIProgressBar(ByVal text As String, ByVal increment As Integer, ByVal maxCount As Integer)
 
+    Private _showingSelectionMessage As Boolean = False
+
 #Region "Load Update Sub Elements of Designer"
     ''' <summary>
     ''' Builds the text in an off-screen box and copies its Rtf in one assignment. If building
     ''' fails, the visible box keeps its old text.
     ''' </summary>
     Private Sub LoadrtfCurrentSelection()
+        Dim rtfHoldingArea As New System.Windows.Forms.RichTextBox
         Try
-            Dim rtfHoldingArea As New System.Windows.Forms.RichTextBox
             Dim valuestr As String
             Dim lblstr As String
 
@@ -116,6 +118,7 @@ Partial Public Class DesignerForm
         Catch ex As Exception
 
         Finally
+            rtfHoldingArea.Dispose()
             rtfCurrentSelection.ReadOnly = True
         End Try
     End Sub
@@ -125,8 +128,8 @@ Partial Public Class DesignerForm
     ''' name and location, taken from the report details rather than the current selection.
     ''' </summary>
     Private Sub LoadrtfReportDetails()
+        Dim rtfHoldingArea As New System.Windows.Forms.RichTextBox
         Try
-            Dim rtfHoldingArea As New System.Windows.Forms.RichTextBox
             Dim valuestr As String
             Dim lblstr As String
 
@@ -184,6 +187,7 @@ Partial Public Class DesignerForm
             rtfRepDetails.Rtf = rtfHoldingArea.Rtf
         Catch ex As Exception
         Finally
+            rtfHoldingArea.Dispose()
             rtfRepDetails.ReadOnly = True
         End Try
     End Sub
@@ -275,6 +279,9 @@ Partial Public Class DesignerForm
         End If
 
         'special case, need to handle here
+        If _showingSelectionMessage Then Return
+        _showingSelectionMessage = True
+        Try
         If _reportDetails.isSingleMotor And Not _uiRef.activeselection.asset.asset_UUID = _currentSelection.s_assetUUID Then
 
             MessageBox.Show(MultiLang.Translate("Can not change asset for single asset report."),
@@ -283,6 +290,9 @@ Partial Public Class DesignerForm
         ElseIf _uiRef.activeselection.isMultiSelectMode Then
             MessageBox.Show(MultiLang.Translate("Please select a single asset only."), MultiLang.Translate("Asset Selection Unchanged"), MessageBoxButtons.OK)
         End If
+        Finally
+            _showingSelectionMessage = False
+        End Try
     End Sub
 #Region "double click link labels"
 
