@@ -434,19 +434,19 @@ Partial Public Class DesignerForm
                         If cmbFontSize.Text.Length > 0 Then
                             ' Single.Parse allows leading white space, so a list entry such as "
                             ' 8" parses to 8.
-                            DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.TextBox).Font = New System.Drawing.Font(cmbFonts.Text, Single.Parse(cmbFontSize.Text,System.Globalization.CultureInfo.CurrentCulture))
+                            DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.TextBox).Font = New System.Drawing.Font(If(cmbFonts.Text.Length > 0, cmbFonts.Text, DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.TextBox).Font.Name), Single.Parse(cmbFontSize.Text,System.Globalization.CultureInfo.CurrentCulture))
                         Else
                             DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.TextBox).Font = New System.Drawing.Font(cmbFonts.Text, Single.Parse(DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.TextBox).Font.Size.ToString(System.Globalization.CultureInfo.CurrentCulture),System.Globalization.CultureInfo.CurrentCulture))
                         End If
                     Case "GrapeCity.ActiveReports.SectionReportModel.Label"
                         If cmbFontSize.Text.Length > 0 Then
-                            DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.Label).Font = New System.Drawing.Font(cmbFonts.Text, Single.Parse(cmbFontSize.Text,System.Globalization.CultureInfo.CurrentCulture))
+                            DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.Label).Font = New System.Drawing.Font(If(cmbFonts.Text.Length > 0, cmbFonts.Text, DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.Label).Font.Name), Single.Parse(cmbFontSize.Text,System.Globalization.CultureInfo.CurrentCulture))
                         Else
                             DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.Label).Font = New System.Drawing.Font(cmbFonts.Text, Single.Parse(DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.Label).Font.Size.ToString(System.Globalization.CultureInfo.CurrentCulture),System.Globalization.CultureInfo.CurrentCulture))
                         End If
                     Case "GrapeCity.ActiveReports.SectionReportModel.CheckBox"
                         If cmbFontSize.Text.Length > 0 Then
-                            DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.CheckBox).Font = New System.Drawing.Font(cmbFonts.Text, Single.Parse(cmbFontSize.Text,System.Globalization.CultureInfo.CurrentCulture))
+                            DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.CheckBox).Font = New System.Drawing.Font(If(cmbFonts.Text.Length > 0, cmbFonts.Text, DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.CheckBox).Font.Name), Single.Parse(cmbFontSize.Text,System.Globalization.CultureInfo.CurrentCulture))
                         Else
                             DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.CheckBox).Font = New System.Drawing.Font(cmbFonts.Text, Single.Parse(DirectCast(CurrentDesigner.Selection(glb_int), GrapeCity.ActiveReports.SectionReportModel.CheckBox).Font.Size.ToString(System.Globalization.CultureInfo.CurrentCulture),System.Globalization.CultureInfo.CurrentCulture))
                         End If
