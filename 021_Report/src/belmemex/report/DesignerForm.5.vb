@@ -108,7 +108,7 @@ Partial Public Class DesignerForm
                         End If
                         _uiRef.setupprogressbar(2)
                         ' If no selected row matches, assetDataSet(0) throws, and the Catch ends
-                        ' the method with no preview and no message.
+                        ' the method with no preview and shows the error message.
                         _uiRef.UpdatelblStatus(MultiLang.TranslateFormat("Loading Detailed Report {0} for asset {1}", _reportDetails.rptName, assetDataSet(0).Item("Name")))
                         _uiRef.incrementprogressbar()
 
@@ -122,7 +122,7 @@ Partial Public Class DesignerForm
 
 
                         '--- load template for multiple asset print preview
-                        LoadTemplate(_templateLoadPath & _reportDetails.rptFileName, _reportDetails.asset_org_site, _reportDetails.asset_UUID, False, Nothing)
+                        LoadTemplate(_templateLoadPath & _reportDetails.rptFileName, CStr(assetDataSet(fss).Item("asset_org_site")), CStr(assetDataSet(fss).Item("asset_UUID").ToString), False, Nothing)
 
                         ms = New MemoryStream
                         CurrentDesigner.Report.SaveLayout(ms)
@@ -285,7 +285,10 @@ Partial Public Class DesignerForm
 
         Catch ex As Exception
 
-            '--- do nothing
+            '--- report the error and clear the progress bar
+            _uiRef.cleanupprogressbar()
+            _formReportSelection.Invoke(New updateUIProgressBar(AddressOf _formReportSelection.updateUIProgressBar), New Object() {"", -1, 1})
+            MessageBox.Show(ex.Message, MultiLang.Translate("Print Preview"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
