@@ -121,7 +121,7 @@ Namespace belmemex.report
                             _uiRef.UpdatelblStatus(MultiLang.TranslateFormat("Loading Detailed Report {0} for Multi-Asset Report", _reportDetails.rptName))
                             _uiRef.incrementprogressbar()
                         Else
-                            args(0) = MultiLang.TranslateFormat("Loading Detailed Report {0} for Mulri-Asset Report", _reportDetails.rptName)
+                            args(0) = MultiLang.TranslateFormat("Loading Detailed Report {0} for Multi-Asset Report", _reportDetails.rptName)
                             args(1) = -3
                             _formReportSelection.Invoke(updateProgressBar, args)
                         End If
@@ -291,7 +291,7 @@ Namespace belmemex.report
                                     totalstodo = _currentSelection.m_dsSelection.Tables("item").Rows.Count * 6
 
                                     If updateProgressBar Is Nothing Then
-                                        _uiRef.setupprogressbar(countsofarsingle)
+                                        _uiRef.setupprogressbar(totalstodo)
                                         _uiRef.UpdatelblStatus(MultiLang.Translate("Gathering Printer Information"))
                                         _uiRef.incrementprogressbar()
                                     Else
@@ -310,10 +310,8 @@ Namespace belmemex.report
                                         Dim tmpReport2 As New BaseReport
                                         Dim ptrow As DataRow = Nothing
                                         Dim noarray(6) As String
-                                        ' In Invoke mode countsofar is 1 or more after the first
-                                        ' row, so the print dialog appears once. In direct mode
-                                        ' countsofar stays 0, so the dialog appears for every
-                                        ' asset.
+                                        ' countsofar is 1 or more after the first row, so the
+                                        ' print dialog appears once.
                                         If countsofar = 0 Then
 
                                             tmpdialogresult = tmpprintdialog.ShowDialog()
@@ -338,6 +336,7 @@ Namespace belmemex.report
                                         If updateProgressBar Is Nothing Then
                                             _uiRef.UpdatelblStatus(MultiLang.TranslateFormat("Detailed Report {0} for asset {1} sent to printer", _reportDetails.rptName, tmprow.Item("name")))
                                             _uiRef.incrementprogressbar()
+                                            countsofar += 1
                                         Else
                                             countsofar += 1
 
@@ -351,8 +350,8 @@ Namespace belmemex.report
                                         ' text are skipped, so the comparison only works if the
                                         ' placeholder was written with the same translation.
                                         ' Column 12 is split on "|", and field 5 must exist. With
-                                        ' fewer than six fields the index throws, and the empty
-                                        ' Catch ends the whole run.
+                                        ' fewer than six fields the index throws, and the Catch
+                                        ' ends the whole run.
                                         For Each row As FarPoint.Win.Spread.Row In _formReportSelection.fps2TemplateSelection.ActiveSheet.Rows
                                             ' Tag is read late bound, so a row whose Tag is not a
                                             ' DataRow fails here at run time.
@@ -580,7 +579,7 @@ Namespace belmemex.report
                             End If
 
                             If updateProgressBar Is Nothing Then
-                                If _reportDetails.isSingleMotor Then
+                                If updateProgressBar Is Nothing Then
                                     If _reportDetails.isSingleMotor Then
                                         _uiRef.UpdatelblStatus(MultiLang.TranslateFormat("Detailed Report {0} for asset {1} sent to printer", _reportDetails.rptName, _reportDetails.asset_name))
                                     Else
@@ -606,7 +605,7 @@ Namespace belmemex.report
 
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, String.Empty, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 ' In Invoke mode the reset is sent through the progress delegate with -1 and an
                 ' empty message. In direct mode the buttons and flags are reset here on the
