@@ -131,6 +131,7 @@ Partial Public Class DesignerForm
     ''' </summary>
     Public Function SaveSystemTemplate() As Boolean
         'Save the current as temporarytemplate.xml and save as a system template
+        Dim xmlWriter As XmlTextWriter = Nothing
         Try
             ' Refresh the current selection before its asset fields are copied into the row.
             _currentSelection.UpdateCurrentSelectionType(_uiRef, _pdo)
@@ -181,7 +182,6 @@ Partial Public Class DesignerForm
             ' Save the file
             _reportDetails.rptFileName = "temporarytemplate.xml"
             _reportDetails.rptName = "temporarytemplate"
-            Dim xmlWriter As XmlTextWriter
             Dim report_index As Short
             Dim controlName As String
             ' A failure to create the folder is ignored here, and the write that follows fails
@@ -210,8 +210,12 @@ Partial Public Class DesignerForm
             Next
             If Not xmlWriter Is Nothing Then CurrentDesigner.TemplateToFileClose(xmlWriter)
 
-            Return False
+            Return True
         Catch ex As Exception
+            Try
+                If xmlWriter IsNot Nothing Then CurrentDesigner.TemplateToFileClose(xmlWriter)
+            Catch
+            End Try
             Return False
         End Try
     End Function
@@ -271,7 +275,7 @@ Partial Public Class DesignerForm
                 End With
 
                 'If the name exists in UserDefinedTemplate, delete it
-                Dim arr() As DataRow = _templateDefDS.Tables("UserDefinedTemplates").Select("name='" & f.newFileName & "' AND isBatch='" & dtrNew("isBatch") & "'")
+                Dim arr() As DataRow = _templateDefDS.Tables("UserDefinedTemplates").Select("name='" & f.newFileName.Replace("'", "''") & "' AND isBatch='" & dtrNew("isBatch") & "'")
                 ' The old batch row with the chosen name is replaced, not duplicated.
                 If arr.Length > 0 Then arr(0).Delete()
 
@@ -436,7 +440,6 @@ Partial Public Class DesignerForm
         End With
         Controls.Add(_menuBar)
         MainMenuStrip = _menuBar
-        MainMenuStrip = New MenuStrip
 
     End Sub
     Private Sub Setup_AddHandlers()
