@@ -95,10 +95,9 @@ Partial Public Class DesignerForm
             If Me.ContextMenu IsNot Nothing Then Me.ContextMenu.MenuItems.Clear()
 
 
-            ' Or evaluates both sides, so _formReportSelection must already be set here even for a
-            ' multiple selection. If it is Nothing, the exception skips the rest of the setup and
-            ' only the Finally block runs.
-            If _currentSelection.CurrentSelection = clsCurrentSelection.currentSelectionType.MultipleSelect Or _formReportSelection.RadioButtonTypeSingle.Checked = False Then
+            ' OrElse stops at a multiple selection, and the radio button is only read when
+            ' _formReportSelection has been set.
+            If _currentSelection.CurrentSelection = clsCurrentSelection.currentSelectionType.MultipleSelect OrElse (_formReportSelection IsNot Nothing AndAlso _formReportSelection.RadioButtonTypeSingle.Checked = False) Then
                 mnuPrintPreview.Text = MultiLang.Translate("Print")
 
             End If
@@ -124,6 +123,7 @@ Partial Public Class DesignerForm
             dsTemplateDef_WriteTo()
 
         Catch ex As System.Exception
+            MessageBox.Show(ex.Message)
         Finally
             ' Modes and handlers are set up in Finally so they are applied even when a loading
             ' step above failed.
@@ -554,7 +554,7 @@ Partial Public Class DesignerForm
 
     Public Function dropChart(ByVal screen_pt As Point, ByVal key_object As methodInterfaceObjects.BelmemexRefType) As Boolean
 
-        Dim shape_obj As GrapeCity.ActiveReports.SectionReportModel.Picture = CType(CurrentDesigner.controlAt(screen_pt), GrapeCity.ActiveReports.SectionReportModel.Picture)
+        Dim shape_obj As GrapeCity.ActiveReports.SectionReportModel.Picture = TryCast(CurrentDesigner.controlAt(screen_pt), GrapeCity.ActiveReports.SectionReportModel.Picture)
 
         If shape_obj Is Nothing Then Return False
 
