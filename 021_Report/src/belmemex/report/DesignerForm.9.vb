@@ -83,6 +83,7 @@ Partial Public Class DesignerForm
 				End Select
 
 			End If
+			isLoaded = True
 			Return True
 		Catch ex As Exception
 		Finally
@@ -204,7 +205,7 @@ Partial Public Class DesignerForm
 		' The system default is tried only when no user default exists for the asset type.
 		If fName.Length = 0 Then
 			'2nd try system default template
-			fName = Me.getDefaultTemplateNameFromSDT(-1, Me._reportDetails.rptName)
+			fName = Me.getDefaultTemplateNameFromSDT(asset_type, Me._reportDetails.rptName)
 		End If
 
 		If fName.Length > 0 Then
@@ -350,9 +351,9 @@ Partial Public Class DesignerForm
 				Dim rtb As RichTextBox = cd.Report.Sections(Document.Section.SectionType.PageFooter).Controls("RichTextBox_PageNumber")
 
 				' For three pages, the second page reads "Page 2 of 3".
+				rtb.Clear()
 				rtb.Text = MultiLang.Translate("Page ") & ii & MultiLang.Translate(" of ") & DesignerCollection.Length
 				rtb.Visible = showPageNumber
-				rtb.Clear()
 				cd.Selection.Clear()
 				ii += 1
 			Next
