@@ -1174,10 +1174,9 @@ Public Class ACEmaxSummaryReport
             Return
         End If
 
-        Dim Current_Phase_1_Value As Double = 0
-        Dim Current_Phase_2_Value As Double = 0
-        Dim Current_Phase_3_Value As Double = 0
-        Dim deltadb As Double = 0
+        Dim Current_Phase_1_Value As String = ""
+        Dim Current_Phase_2_Value As String = ""
+        Dim Current_Phase_3_Value As String = ""
 
         Dim dtStr As String
 
@@ -1232,10 +1231,9 @@ Public Class ACEmaxSummaryReport
 
                 ' Delta DB is the plain mean of the three phase values after two-decimal
                 ' formatting. For example, 1.2, 1.5 and 1.8 give 4.5 / 3 = 1.5, shown as "1.50". A
-                ' blank or non-numeric phase value fails the Double conversion and ends in the
-                ' "Add Test Data Failed" message.
-                deltadb = (Current_Phase_1_Value + Current_Phase_2_Value + Current_Phase_3_Value) / 3
-                Me.addLabelClone(Me.Sections.Item(1), Me.currentdeltadb, setToDecimalFormat(deltadb, 2), Nothing, Nothing)
+                ' blank or non-numeric phase value shows the phase-1 text instead, as for the
+                ' crest factor and THD averages.
+                Me.addLabelClone(Me.Sections.Item(1), Me.currentdeltadb, getAverageLabelValue(Current_Phase_1_Value, Current_Phase_2_Value, Current_Phase_3_Value), Nothing, Nothing)
 
                 Me.addLabelCloneWithBackGroundColor(Me.Sections.Item(1), Me.currentdate, dtStr)
                 is_empty = False

@@ -542,19 +542,6 @@ Namespace belmemex.report
                 Return
             End If
 
-            Dim voltageAvgc1 As Double = 0
-            Dim voltageAvgc2 As Double = 0
-            Dim voltageAvgc3 As Double = 0
-            Dim powerVoltageAvg As Double = 0
-            Dim pvThdc1 As Double = 0
-            Dim pvThdc2 As Double = 0
-            Dim pvThdc3 As Double = 0
-            Dim pvThd As Double = 0
-            Dim rcA1 As Double = 0
-            Dim rcA2 As Double = 0
-            Dim rcA3 As Double = 0
-            Dim rcA As Double = 0
-
             testpower = testds.Tables("AABatchData").Select("belmemex_mloc_type_id = '" & VoltLtLFundRMSavg_12_MLOC & "'")
             testrotor = testds.Tables("AABatchData").Select("belmemex_mloc_type_id = '" & Current_Phase_1_MLOC & "'")
 
@@ -595,23 +582,15 @@ Namespace belmemex.report
                     addLabelClone(Sections(1), currentavg, getDisplayValueUsingMloc(testds.Tables("AABatchData"), AvgCurrent_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), AvgCurrent_MLOC), AvgCurrent_MLOC)
 
                     'the voltage used for cf
-                    voltageAvgc1 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest1_19_MLOC)
-                    voltageAvgc2 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest2_23_MLOC)
-                    voltageAvgc3 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest3_27_MLOC)
                     ' Mean of the three crest factors, for example (1.40 + 1.42 + 1.44) / 3 =
-                    ' 1.42. It is passed without a colour or MLOC, so no alarm marking applies to
-                    ' it.
-                    powerVoltageAvg = (voltageAvgc1 + voltageAvgc2 + voltageAvgc3) / 3
-                    addLabelClone(Sections(1), voltagecf, setToDecimalFormat(powerVoltageAvg, 2))
+                    ' 1.42; a blank or non-numeric phase shows the phase-1 text instead. It is passed
+                    ' without a colour or MLOC, so no alarm marking applies to it.
+                    addLabelClone(Sections(1), voltagecf, averageOrFirst(getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest1_19_MLOC), getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest2_23_MLOC), getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNCrest3_27_MLOC)))
 
                     'the voltage used for thd
-                    pvThdc1 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD1_20_MLOC)
-                    pvThdc2 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD2_24_MLOC)
-                    pvThdc3 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD3_28_MLOC)
                     ' Mean of the three THD readings, for example (2.10 + 2.40 + 2.70) / 3 = 2.40,
-                    ' displayed as "2.40".
-                    pvThd = (pvThdc1 + pvThdc2 + pvThdc3) / 3
-                    addLabelClone(Sections(1), voltagethd, setToDecimalFormat(pvThd, 2))
+                    ' displayed as "2.40"; a blank or non-numeric phase shows the phase-1 text instead.
+                    addLabelClone(Sections(1), voltagethd, averageOrFirst(getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD1_20_MLOC), getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD2_24_MLOC), getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), VoltLtNTHD3_28_MLOC)))
 
                     addLabelClone(Sections(1), currentFLA, getDisplayValueUsingMloc(testds.Tables("AABatchData"), PercentFullLoadAmp_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), PercentFullLoadAmp_MLOC), PercentFullLoadAmp_MLOC)
                     addLabelClone(Sections(1), currentimbal, getDisplayValueUsingMloc(testds.Tables("AABatchData"), CurrentFundRMSImbal_47_MLOC), getDisplayColorUsingMloc(testds.Tables("AABatchData"), CurrentFundRMSImbal_47_MLOC), CurrentFundRMSImbal_47_MLOC)
@@ -629,13 +608,9 @@ Namespace belmemex.report
                 ' does have a phase 1 current row.
                 If testrotor.Length Then
 
-                    rcA1 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_1_MLOC)
-                    rcA2 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_2_MLOC)
-                    rcA3 = getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_3_MLOC)
                     ' Mean of the three phase currents, for example (10.2 + 10.5 + 10.0) / 3 =
-                    ' 10.2333, displayed as "10.23".
-                    rcA = (rcA1 + rcA2 + rcA3) / 3
-                    addLabelClone(Sections(1), currentdeltadb, setToDecimalFormat(rcA, 2))
+                    ' 10.2333, displayed as "10.23"; a blank or non-numeric phase shows the phase-1 text instead.
+                    addLabelClone(Sections(1), currentdeltadb, averageOrFirst(getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_1_MLOC), getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_2_MLOC), getDisplayValueUsingMlocwithoutlabel(testds.Tables("AABatchData"), Current_Phase_3_MLOC)))
 
                     addLabelClone(Sections(1), currentdate, strEventDisplayDateTime)
                     printtest = True
@@ -778,6 +753,14 @@ Namespace belmemex.report
             Catch ex As Exception
                 Return data_value
             End Try
+        End Function
+
+        Private Function averageOrFirst(ByVal text1 As String, ByVal text2 As String, ByVal text3 As String) As String
+            Dim value1, value2, value3 As Double
+            If Double.TryParse(text1, value1) AndAlso Double.TryParse(text2, value2) AndAlso Double.TryParse(text3, value3) Then
+                Return setToDecimalFormat((value1 + value2 + value3) / 3, 2)
+            End If
+            Return text1
         End Function
         Public Function getDisplayColorUsingMloc(ByRef dt As DataTable, ByVal belmemex_mloc_type_id As Integer) As String
             Dim testrow As DataRow()
