@@ -69,8 +69,6 @@ Public Class FormDeleteTemplate
                 rtr = New ReportTemplateRef(r)
                 itemlb.Items.Add(rtr)
             Next
-            pg.Controls.Add(itemlb)
-            TabControl1.TabPages.Add(pg)
         Catch ex As Exception
             MsgBox("Unable to load template master file (templatedef.xml)")
         End Try
