@@ -130,10 +130,11 @@ Public Class FormDetailReportPreview
     End Sub
 
     Private Sub remarks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles remarks.Click
-        Dim fr As New RemarksDialog
-        ' The dialog is prepared before it is shown modally with this form as owner.
-        fr.forminitialize()
-        fr.ShowDialog(Me)
+        Using fr As New RemarksDialog
+            ' The dialog is prepared before it is shown modally with this form as owner.
+            fr.forminitialize()
+            fr.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub closeMI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles closeMI.Click

@@ -148,6 +148,7 @@ Public Class FormMultiPageReportPreview : Inherits System.Windows.Forms.Form
             _myReportWatch.Run()
             Viewer1.Report = _myReportWatch
         End If
+        d.Dispose()
     End Sub
 
     Private Sub closeMI_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles closeMI.Click

@@ -111,6 +111,7 @@ Public Class FormReportPreview
             'canceled
 
         End If
+        d.Dispose()
     End Sub
 
     Private Sub closeMI_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles closeMI.Click
