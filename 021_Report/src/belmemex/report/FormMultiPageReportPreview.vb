@@ -57,7 +57,7 @@ Public Class FormMultiPageReportPreview : Inherits System.Windows.Forms.Form
     End Property
     Public Property ReportWatchList() As WatchListReport
         Get
-            Return CType(_myReport, WatchListReport)
+            Return _myReportWatch
         End Get
         Set(ByVal value As WatchListReport)
             _myReportWatch = value
@@ -156,10 +156,10 @@ Public Class FormMultiPageReportPreview : Inherits System.Windows.Forms.Form
     End Sub
 
     Sub ButtonPrintOnly_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonPrint.Click
-        ' Any exception in this handler is swallowed with no message.
+        ' Any exception in this handler is shown as its message.
         Try
 
-            If e.ToString = 99 Then '<"e" is the case when printing from PrintReport dialog, instead of print preview dialog.  If you print from print preview dialog, double-time delay happens.  To eliminate this delay, don't use this function.
+            If Viewer1.Report IsNot Nothing Then '<printing from PrintReport dialog, instead of print preview dialog.  If you print from print preview dialog, double-time delay happens.  To eliminate this delay, don't use this function.
                 Dim printdlg As New PrintDialog
                 Dim dr As DialogResult
                 dr = printdlg.ShowDialog
@@ -172,8 +172,9 @@ Public Class FormMultiPageReportPreview : Inherits System.Windows.Forms.Form
                 End If
             End If
 
-        Catch
-            ' this comes here on an "OK" click, the normal process
+        Catch ex As Exception
+            ' any failure from the dialog or the printing is shown to the user
+            MsgBox(ex.Message)
         End Try
     End Sub
 
