@@ -89,9 +89,9 @@ Public Class FormSaveTemplate
                 nameBox.Text.Trim(e.KeyChar)
             End If
 
-            ' This accepts any non-empty name without / \ < >. It is a separate rule from the
-            ' stringSanitizer check in okB_Click, so changing one does not change the other.
-            If nameBox.Text.Length > 0 And Not (nameBox.Text.Contains("/") Or nameBox.Text.Contains("\") Or nameBox.Text.Contains(">") Or nameBox.Text.Contains("<")) Then
+            ' This accepts any non-empty name without / \ < >. It also applies the same
+            ' stringSanitizer check as okB_Click.
+            If nameBox.Text.Length > 0 And Not (nameBox.Text.Contains("/") Or nameBox.Text.Contains("\") Or nameBox.Text.Contains(">") Or nameBox.Text.Contains("<")) And stringSanitizer.IsValidString(nameBox.Text) Then
                 _fname = nameBox.Text
 
                 ' The path is plain concatenation. For example, save path C:\T and name A give
@@ -128,6 +128,8 @@ Public Class FormSaveTemplate
 
                 If nameBox.Text.Contains("/") Or nameBox.Text.Contains("\") Or nameBox.Text.Contains(">") Or nameBox.Text.Contains("<") Then
                     System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Template names can not contain '/' or '\' or '<' or '>'"), Global.belmemex.util.MultiLang.Translate("Name Error"), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                ElseIf nameBox.Text.Length > 0 Then
+                    System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Name entry is invalid"), Global.belmemex.util.MultiLang.Translate("Invalid entry"), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 Else
                     System.Windows.Forms.MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Please enter a template name."), "", System.Windows.Forms.MessageBoxButtons.OK)
                 End If
