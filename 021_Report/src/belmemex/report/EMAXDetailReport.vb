@@ -673,12 +673,13 @@ Namespace belmemex.report
                             ' null.
                             If RowsData_baseline(0).Item("gmt_event") <> Row_Last("gmt_event") Then
                                 RowsData_baseline_value = dsBaseLineTests.Tables("q_belmemex_last_test_scalar_data").Select("asset_org_site = '" & asset_org_site & "' and asset_UUID = '" & asset_UUID & "' and belmemex_mloc_type_id = '" & Row_Last("belmemex_mloc_type_id") & "' and gmt_event = '" & RowsData_baseline(0).Item("gmt_event") & "'")
-                                ' This expects a baseline scalar row for the same MLOC type. If
-                                ' there is none, the index fails and the whole method returns
-                                ' Nothing.
-                                Row.Item("baseline_value") = RowsData_baseline_value(0).Item("data_value")
-                                Row.Item("baseline_status") = RowsData_baseline_value(0).Item("lc_status")
-                                Row.Item("baseline_display_label") = RowsData_baseline_value(0).Item("data_value")
+                                ' Without a baseline scalar row for the same MLOC type the
+                                ' baseline columns stay null.
+                                If (RowsData_baseline_value.Length > 0) Then
+                                    Row.Item("baseline_value") = RowsData_baseline_value(0).Item("data_value")
+                                    Row.Item("baseline_status") = RowsData_baseline_value(0).Item("lc_status")
+                                    Row.Item("baseline_display_label") = RowsData_baseline_value(0).Item("data_value")
+                                End If
                             End If
                         End If
 

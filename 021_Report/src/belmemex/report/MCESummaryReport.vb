@@ -763,6 +763,7 @@ Public Class MCESummaryReport
                 Windows.Forms.MessageBox.Show(MultiLang.Translate("No PI Test Data"), MultiLang.Translate("PIDA Summary Report"),
       MessageBoxButtons.OK,
       MessageBoxIcon.Exclamation)
+                ReportSelection.ShowStatus = False
                 Exit Sub
               End If
             Else
@@ -819,7 +820,11 @@ Public Class MCESummaryReport
             ds.Merge(pdo.getreporttestscalardata(splitSelection(idx), Sync_ID, mloclist))
             ds.Merge(pdo.getreporttestscalardata(splitSelection(idx), ResistorBank_ID, mloclist))
 
-            yearEnd = pdo.getlasttestevent(splitSelection(idx), AC_STANDARD_ID, True)
+            If yearEnd Is Nothing Then
+              yearEnd = pdo.getlasttestevent(splitSelection(idx), AC_STANDARD_ID, True)
+            Else
+              yearEnd.Merge(pdo.getlasttestevent(splitSelection(idx), AC_STANDARD_ID, True))
+            End If
             yearEnd.Merge(pdo.getlasttestevent(splitSelection(idx), DC_STANDARD_ID, True))
             yearEnd.Merge(pdo.getlasttestevent(splitSelection(idx), Sync_ID, True))
             yearEnd.Merge(pdo.getlasttestevent(splitSelection(idx), ResistorBank_ID, True))
@@ -919,7 +924,8 @@ Public Class MCESummaryReport
         End If
         SplitDSs(SplitDSIdx).Tables(0).ImportRow(preSplitDS.Tables(0).Rows(x))
       Next
-      For idx = 0 To splitSize
+      ReDim Preserve SplitDSs(SplitDSIdx)
+      For idx = 0 To SplitDSIdx
         SplitDSs(idx).AcceptChanges()
       Next
     Catch ex As Exception
@@ -930,9 +936,8 @@ Public Class MCESummaryReport
   End Function
 
   ''' <summary>
-  ''' Builds one AABatchData row per scalar row of each last test event of the asset. Any failure,
-  ''' including a baseline event with no scalar row of the same type, returns Nothing for the whole
-  ''' asset.
+  ''' Builds one AABatchData row per scalar row of each last test event of the asset. Any failure
+  ''' returns Nothing for the whole asset.
   ''' </summary>
   Private Function BuildAADataset(ds As DataSet, dsBaseLineTests As DataSet, asset_org_site As String, asset_UUID As String) As DataSet
     Try
@@ -962,9 +967,11 @@ Public Class MCESummaryReport
             ' test. Otherwise they are left unset.
             If baserow(0)("gmt_event") <> scalarrow("gmt_event") Then ' a new baseline
               Dim baseds As DataRow() = dsBaseLineTests.Tables("q_belmemex_last_test_scalar_data").Select("asset_org_site = '" & asset_org_site & "' and asset_UUID = '" & asset_UUID & "' and belmemex_mloc_type_id = '" & scalarrow("belmemex_mloc_type_id") & "' and gmt_event = '" & baserow(0)("gmt_event") & "'")
-              aanewrow("baseline_value") = baseds(0)("data_value")
-              aanewrow("baseline_status") = baseds(0)("lc_status")
-              aanewrow("baseline_display_label") = baseds(0)("data_value")
+              If baseds.Length > 0 Then
+                aanewrow("baseline_value") = baseds(0)("data_value")
+                aanewrow("baseline_status") = baseds(0)("lc_status")
+                aanewrow("baseline_display_label") = baseds(0)("data_value")
+              End If
             End If
           End If
           aanewrow("gmt_event") = scalarrow("gmt_event")

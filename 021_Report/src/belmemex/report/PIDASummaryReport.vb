@@ -719,7 +719,9 @@ Public Class PIDASummaryReport
             Next
             Dim dsloop As Integer
             For dsloop = 0 To nextrowcount
-                returnds(dsloop).AcceptChanges()
+                If returnds(dsloop) IsNot Nothing Then
+                    returnds(dsloop).AcceptChanges()
+                End If
             Next
         Catch ex As Exception
             Dim Lerror As String = "a"
@@ -766,13 +768,15 @@ Public Class PIDASummaryReport
                     If one_row.Length > 0 Then
 
                         ' Baseline columns are filled only when the baseline event differs from
-                        ' this value's event. Otherwise they stay unset. A missing baseline scalar
-                        ' row throws and the whole method returns Nothing.
+                        ' this value's event and the baseline has a scalar row of the same type.
+                        ' Otherwise they stay unset.
                         If one_row(0)("gmt_event") <> dr_prev("gmt_event") Then
                             Dim baselinetests As DataRow() = dsBaseLineTests.Tables("q_belmemex_last_test_scalar_data").Select("asset_org_site = '" & asset_org_site & "' and asset_UUID = '" & asset_UUID & "' and belmemex_mloc_type_id = '" & dr_prev("belmemex_mloc_type_id") & "' and gmt_event = '" & one_row(0)("gmt_event") & "'")
-                            atr("baseline_value") = baselinetests(0)("data_value")
-                            atr("baseline_status") = baselinetests(0)("lc_status")
-                            atr("baseline_display_label") = baselinetests(0)("data_value")
+                            If baselinetests.Length > 0 Then
+                                atr("baseline_value") = baselinetests(0)("data_value")
+                                atr("baseline_status") = baselinetests(0)("lc_status")
+                                atr("baseline_display_label") = baselinetests(0)("data_value")
+                            End If
                         End If
                     End If
                     atr("gmt_event") = dr_prev("gmt_event")
