@@ -80,8 +80,8 @@ Public Class MicrosoftWordTemplateLoader
         selection_dataset = _refObjects.UI.activeselection.uimultiselectiondataset
         For Each row As DataRow In selection_dataset.Tables("item").Rows
           asset = fillAssetInfoFromDataRow(row)
-          ' Paths differ only by asset name and a time with one-second resolution. Two rows with
-          ' the same name inside one second map to the same path.
+          ' Paths differ by asset name and a time with one-second resolution. Two rows with the
+          ' same name inside one second get a numbered path, so neither report is overwritten.
           Dim saveFilePath As String = buildSavePath(asset.name, folderDialog.SelectedPath)
           fillWordTemplateObjects(file_name_or_id, saveFilePath, asset, is_local)
         Next
@@ -125,6 +125,11 @@ Public Class MicrosoftWordTemplateLoader
 
       fileName = $"{Now.ToString("yyyyMMdd")}_{Now.ToString("hhmmss")}"
       saveFilePath = Path.Combine(selected_folder_path, $"{asset_name} {fileName}{".docx"}")
+      Dim copyIndex As Integer = 1
+      While File.Exists(saveFilePath)
+        copyIndex += 1
+        saveFilePath = Path.Combine(selected_folder_path, $"{asset_name} {fileName} ({copyIndex}){".docx"}")
+      End While
 
     Catch ex As Exception
       Throw
@@ -390,8 +395,9 @@ Public Class MicrosoftWordTemplateLoader
       ' The fallback logo is read from the Req folder under the Report component's location. If it
       ' is missing, Image.FromFile throws.
       Dim ReqAssemblyLocation As String = IO.Path.Combine(_refObjects.UI.getComponentAssemblyLocation("Report"), "Req")
-      Dim defaulted_no_tested_image As Image = Image.FromFile(Path.Combine(ReqAssemblyLocation, "belmemex-logo-no-text.png"))
-      word_temp_image_obj.imageInBytes = convertImageToByteArray(defaulted_no_tested_image)
+      Using defaulted_no_tested_image As Image = Image.FromFile(Path.Combine(ReqAssemblyLocation, "belmemex-logo-no-text.png"))
+        word_temp_image_obj.imageInBytes = convertImageToByteArray(defaulted_no_tested_image)
+      End Using
 
       Debug.Danger("Tag image item did not load properly---fillWordImageObjects in MicrosoftWordTemplateLoader")
     Catch ex As Exception
@@ -403,8 +409,9 @@ Public Class MicrosoftWordTemplateLoader
   Private Sub validateAndConvertImageTobyteArray(ByVal report_img As Image, ByRef word_temp_image_obj As MicrosoftWordImageObject)
     If report_img Is Nothing Then
       Dim ReqAssemblyLocation As String = IO.Path.Combine(_refObjects.UI.getComponentAssemblyLocation("Report"), "Req")
-      Dim defaulted_no_tested_image As Image = Image.FromFile(Path.Combine(ReqAssemblyLocation, "belmemex-logo-no-text.png"))
-      word_temp_image_obj.imageInBytes = convertImageToByteArray(defaulted_no_tested_image)
+      Using defaulted_no_tested_image As Image = Image.FromFile(Path.Combine(ReqAssemblyLocation, "belmemex-logo-no-text.png"))
+        word_temp_image_obj.imageInBytes = convertImageToByteArray(defaulted_no_tested_image)
+      End Using
       Debug.Danger("Tag image item did not load properly---fillWordImageObjects in MicrosoftWordTemplateLoader")
 
     Else
@@ -438,8 +445,10 @@ Public Class MicrosoftWordTemplateLoader
 
     Try
       test_date_object = dateList.Find(Function(x) x.id = word_tmp_object_list.ID)
-      word_img_tag.gmt_event = test_date_object.gmt_event
-      word_img_tag.use_last_test_date = 2
+      If test_date_object IsNot Nothing Then
+        word_img_tag.gmt_event = test_date_object.gmt_event
+        word_img_tag.use_last_test_date = 2
+      End If
     Catch ex As Exception
       Throw ex
     End Try
