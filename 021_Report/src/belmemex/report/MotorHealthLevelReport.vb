@@ -653,8 +653,8 @@ Namespace belmemex.report
                         Dim i As Integer = 0
                         Dim tempds As DataSet = Nothing
                         For index = 0 To splitSelection.GetUpperBound(0)
-                            tempds = pdo.getReportAssetInventory(splitSelection(i))
-                            If pdmads_asset_inventory Is Nothing Then
+                            tempds = pdo.getReportAssetInventory(splitSelection(index))
+                            If pdmads_asset_inventory.Tables.Count = 0 Then
                                 pdmads_asset_inventory = tempds.Clone()
                             End If
 
@@ -687,8 +687,8 @@ Namespace belmemex.report
         ''' exception returns Nothing.
         ''' </summary>
         Private Function splitDS(ByRef preSplitDS As DataSet) As DataSet()
-            Dim arr_length As Integer = Math.Floor(preSplitDS.Tables(0).Rows.Count / pdoSplitSize) + 1
-            Dim newAssetIDs(arr_length) As DataSet
+            Dim arr_length As Integer = Math.Ceiling(preSplitDS.Tables(0).Rows.Count / pdoSplitSize)
+            Dim newAssetIDs(arr_length - 1) As DataSet
             Dim arr_index As Integer = 0
 
             Try
@@ -702,7 +702,7 @@ Namespace belmemex.report
                     newAssetIDs(arr_index).Tables(0).ImportRow(preSplitDS.Tables(0).Rows(index))
                 Next
 
-                For index = 0 To arr_length
+                For index = 0 To arr_length - 1
                     newAssetIDs(index).AcceptChanges()
                 Next
             Catch e As Exception
@@ -822,16 +822,16 @@ Namespace belmemex.report
                                             addLabelClone(Me.Sections(1), Me.speed, setToDecimalFormat(assetinfoval("Speed"), assetinfoval("Speed_default_decimal")))
                                         End If
 
-                                        lastrowpos += 0.25
-                                        addHorizLineClone(Me.Sections(1), Me.testLine, lastrowpos)
-
-                                        ' Marks the asset as printed, so outer loops skip its
-                                        ' level and location on later rows. The change is
-                                        ' committed by AcceptChanges further down.
-                                        assetinfoval.Item("location_use") = 0
                                     Catch ex As Exception
-
                                     End Try
+
+                                    lastrowpos += 0.25
+                                    addHorizLineClone(Me.Sections(1), Me.testLine, lastrowpos)
+
+                                    ' Marks the asset as printed, so outer loops skip its
+                                    ' level and location on later rows. The change is
+                                    ' committed by AcceptChanges further down.
+                                    assetinfoval.Item("location_use") = 0
 
                                     ' Progress counts each asset even when building its row threw
                                     ' part way through.
@@ -876,7 +876,7 @@ Namespace belmemex.report
                 Next
 
             Catch ex As Exception
-
+                Throw
             End Try
 
         End Sub
@@ -1052,6 +1052,7 @@ Namespace belmemex.report
                     End Try
                 Next
             Catch ex As Exception
+                Throw
             End Try
 
             tmpds = asset_inventory_dataset.Copy

@@ -642,6 +642,7 @@ Namespace belmemex.report
                     Me.is_empty = False
                 Next
             Catch ex As Exception
+                Throw
             End Try
 
         End Sub
@@ -822,6 +823,7 @@ Namespace belmemex.report
 
                 Next
             Catch ex As Exception
+                Throw
             End Try
 
 
