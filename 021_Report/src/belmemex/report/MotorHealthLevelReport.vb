@@ -1037,6 +1037,7 @@ Namespace belmemex.report
                 For Each tmpdrowval In asset_inventory_dataset.Tables("q_belmemex_asset_inventory").Rows
                     tmpUUID = tmpdrowval("asset_UUID").ToString
                     tmpsite_code = tmpdrowval("segment_site")
+                    agent_name = ""
                     ' All dates display on the correct asset(agent) no matter what user is running the report:
                     ' finds the selected asset(agent) that is on the same site as the selected segment location.
                     For Each tmpDR_logon_site_children_list In tmpds_logon_site_children_list.Tables("q_belmemex_agent_on_site_list").Select("site_code = '" & tmpsite_code & "'")

@@ -519,7 +519,8 @@ Namespace belmemex.report
                     If q Mod pdoSplitSize = 0 Then splitSets(splitcounter) = preSplitDS.Clone
                     splitSets(splitcounter).Tables(0).ImportRow(preSplitDS.Tables(0).Rows(q))
                 Next
-                For b As Integer = 0 To splitsize
+                ReDim Preserve splitSets(splitcounter)
+                For b As Integer = 0 To splitcounter
                     splitSets(b).AcceptChanges()
                 Next
             Catch ex As Exception
@@ -602,15 +603,14 @@ Namespace belmemex.report
 
                                 'addlabel responsible for writing data to report
 
-                                lastrowpos += 0.25
-                                addHorizLineClone(Sections(1), testLine, lastrowpos)
-                                ' Marks every row of this location as done. The outer loop sees
-                                ' the same row objects, so later rows with this location_info skip
-                                ' the block and the location heading prints only once.
-                                row("location_use") = 0
-
                             Catch ex As Exception
                             End Try
+                            lastrowpos += 0.25
+                            addHorizLineClone(Sections(1), testLine, lastrowpos)
+                            ' Marks every row of this location as done. The outer loop sees
+                            ' the same row objects, so later rows with this location_info skip
+                            ' the block and the location heading prints only once.
+                            row("location_use") = 0
                             ' Counted even when the row above threw, so the progress bar still
                             ' reaches the maximum set from the row count.
                             count += 1
@@ -808,7 +808,8 @@ Namespace belmemex.report
                     asset_uuid = first_row_asset_inventory_this_tag("asset_UUID").ToString
                     segment_site = first_row_asset_inventory_this_tag("segment_site")
                     ' If several agent rows match, the last one wins. If none match,
-                    ' user_tag_ident keeps the value from the previous asset.
+                    ' user_tag_ident is empty.
+                    user_tag_ident = ""
                     For Each row_belmemex_agent_on_site In belmemex_agent_on_site_dataset.Tables("q_belmemex_agent_on_site_list").Select("site_code = '" & segment_site.Replace("'", "''") & "'")
                         user_tag_ident = row_belmemex_agent_on_site("user_tag_ident")
                     Next
