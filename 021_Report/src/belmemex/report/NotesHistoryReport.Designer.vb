@@ -103,7 +103,7 @@ Partial Public Class NotesHistoryReport
         'Detail
         '
         Me.Detail.Controls.AddRange(New GrapeCity.ActiveReports.SectionReportModel.ARControl() {Me.Line3, Me.AssetNamelbl, Me.LocationNamelbl, Me.LocationName, Me.CreateDatelbl, Me.user, Me.AssetName, Me.CreateDate, Me.Noteslbl, Me.LocationLine, Me.Userlbl, Me.AssetConditionlbl, Me.AssetCondition, Me.Titlelbl, Me.lblSubject, Me.Notes})
-        Me.Detail.Height = 8.0!
+        Me.Detail.Height = 1.1!
         Me.Detail.Name = "Detail"
         '
         'PageHeader
