@@ -52,9 +52,12 @@ Partial Public Class NotesHistoryReport
         _pdoSplitSize = ui.activeselection.pdoDSCallSize
 
         If ReportSelection.seldatesRB.checked = True Then
+            ' Each end is widened to the whole local day before the range is converted to GMT.
+            fromDTP = fromDTP.Date
+            toDTP = toDTP.Date.AddDays(1).AddSeconds(-1)
             If ui.TimeZone.UseLocal = False Then
-                ' The chosen zone is converted to GMT before the time is cut off below. A midnight
-                ' start in a zone ahead of GMT therefore becomes the previous GMT day.
+                ' The chosen zone is converted to GMT after the days are widened above, so the
+                ' GMT range keeps the selected local days.
                 fromDTP = util.BelmemexTimeZoneInformation.convertDateTime(fromDTP, util.BelmemexTimeZoneInformation.GetTimeZoneByName(ui.TimeZone.tzName), util.BelmemexTimeZoneInformation.GetTimeZoneByName("GMT Standard Time"))
                 toDTP = util.BelmemexTimeZoneInformation.convertDateTime(toDTP, util.BelmemexTimeZoneInformation.GetTimeZoneByName(ui.TimeZone.tzName), util.BelmemexTimeZoneInformation.GetTimeZoneByName("GMT Standard Time"))
             Else
@@ -64,9 +67,9 @@ Partial Public Class NotesHistoryReport
                 toDTP = util.BelmemexTimeZoneInformation.convertDateTime(toDTP, util.BelmemexTimeZoneInformation.CurrentTimeZone, util.BelmemexTimeZoneInformation.GetTimeZoneByName("GMT Standard Time"))
             End If
 
-            ' Only the date part survives, and each end is widened to the whole day.
-            _gmtFormatFromDTP = String.Concat(Me.formatdate(fromDTP), "T00:00:00-000000000")
-            _gmtFormatToDTP = String.Concat(Me.formatdate(toDTP), "T23:59:59-000000000")
+            ' Both the date and the GMT time of each end are kept.
+            _gmtFormatFromDTP = String.Concat(Me.formatdate(fromDTP), "T", fromDTP.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), "-000000000")
+            _gmtFormatToDTP = String.Concat(Me.formatdate(toDTP), "T", toDTP.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), "-000000000")
         End If
 
         'set the dialog back
@@ -115,8 +118,8 @@ Partial Public Class NotesHistoryReport
     Private Function splitDS(ByRef preSplitDS As DataSet) As DataSet()
         Dim newDS As DataSet()
         ' _pdoSplitSize must be above zero, since this line sits outside the Try. With 250 rows
-        ' and a size of 100, dsBound is 3, so the array gets slots 0 to 3.
-        Dim dsBound As Integer = CInt(Math.Floor(preSplitDS.Tables(0).Rows.Count / _pdoSplitSize) + 1)
+        ' and a size of 100, dsBound is 2, so the array gets slots 0 to 2.
+        Dim dsBound As Integer = CInt(Math.Ceiling(preSplitDS.Tables(0).Rows.Count / _pdoSplitSize)) - 1
         ReDim newDS(dsBound)
         Dim dsInt As Integer = 0
 
