@@ -1059,7 +1059,7 @@ Public Class PIDASummaryReport
         datestr = getdisplaygmteventUsingMloc(getbaselineinfo.Tables("q_belmemex_test_event_num_data"), TEST_VOLT_MLOC)
         ' "None" appears only when the baseline table is invalid, and it is printed literally
         ' instead of being parsed as a date.
-        If Not datestr = "None" Then
+        If Not datestr = "None" AndAlso datestr <> "" Then
             datedatastr = BelmemexTimeZoneInformation.FormatDisplayDateTime(CType(datestr, Date), ui.DateTimeFormat)
             addLabelClone(Me.Sections(1), baselinedate, datedatastr)
         Else
