@@ -274,7 +274,7 @@ Partial Public Class ReportSelection
                 End If
                 If _ui.activeselection.asset.lc_user_as_tag <> "" Then
                     item = New ComboBox()
-                    item.Text = "User Asset ID"
+                    item.Text = MultiLang.Translate("User Asset ID")
                     item.Tag = "lc_user_as_tag"
                     nameCB.Items.Add(item)
                 End If
