@@ -53,7 +53,7 @@ Partial Public Class ReportSelection
             ' This remembers the previously active row so that the same template can be made
             ' active again after the rebuild.
             If fpsTemplateSelection.ActiveSheet.ActiveRow IsNot Nothing Then
-                objarow = fps2TemplateSelection.ActiveSheet.ActiveRow
+                objarow = fpsTemplateSelection.ActiveSheet.ActiveRow
             End If
 
             If _ssTemplateSelection.Rows.Count > 0 Then
