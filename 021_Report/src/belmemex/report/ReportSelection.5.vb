@@ -51,8 +51,10 @@ Partial Public Class ReportSelection
                         fpsTemplateSelection.Visible = False
                         _menuBar.Enabled = True
                         _menuBar.Visible = True
-                        _menuBar.Items(0).Enabled = True
-                        _menuBar.Items(0).Visible = True
+                        If _menuBar.Items.Count > 0 Then
+                            _menuBar.Items(0).Enabled = True
+                            _menuBar.Items(0).Visible = True
+                        End If
                         ' The reports-list mode always forces Single over Batch.
                         RadioButtonTypeBatch.Checked = False
                         RadioButtonTypeSingle.Checked = True
@@ -99,6 +101,7 @@ Partial Public Class ReportSelection
     Private Sub LoadSelectedReport()
         Try
             If PanelDefaultReports.Visible Then
+                _action = actionToTake.ShowPreview
                 LoadDefaultReports(actionToTake.ShowPreview)
             Else
                 LoadDesignerDetailReports(actionToTake.OpenDesigner)
@@ -122,10 +125,14 @@ Partial Public Class ReportSelection
                 Case MultiLang.Translate("Detailed")
                     Try
                         ' _ui is late-bound, so a missing active selection fails here at run time.
-                        ' Any exception from this check or from the panel load ends up in the
-                        ' catch below, which asks the user to pick an asset.
+                        ' Any exception from this check ends up in the catch below, which asks the
+                        ' user to pick an asset. A failing panel load shows its own error.
                         If _ui.activeselection.isSingleSelectMode Or _ui.activeselection.isMultiSelectMode Then
-                            LoadPanelDesignerDetailedReportItems()
+                            Try
+                                LoadPanelDesignerDetailedReportItems()
+                            Catch exception2 As Exception
+                                MessageBox.Show(exception2.ToString())
+                            End Try
                         End If
                     Catch exception1 As Exception
                         InformUser.Info(MultiLang.Translate("Please select an asset before designing or previewing a detailed report."), "")
@@ -228,11 +235,12 @@ Partial Public Class ReportSelection
     End Sub
 
     ''' <summary>
-    ''' Returns early only in single-select mode when the asset type is the one cached in
-    ''' _fps2SingleSelectAssetType. Multi-select mode and a changed asset type always fall through
-    ''' to a reload.
+    ''' Returns early when there is no active selection, or in single-select mode when the asset
+    ''' type is the one cached in _fps2SingleSelectAssetType. Multi-select mode and a changed asset
+    ''' type fall through to a reload unless a print run is active.
     ''' </summary>
     Protected Overloads Sub OnFocusRefresh(sender As Object, e As EventArgs) Handles Me.Activated
+        If _ui.activeselection Is Nothing Then Return
         If _ui.activeselection.isSingleSelectMode Then
             If _fps2SingleSelectAssetType = _ui.activeselection.asset.as_type_code Then
                 Return
@@ -241,8 +249,8 @@ Partial Public Class ReportSelection
         ElseIf _ui.activeselection.isMultiSelectMode Then
         End If
         ' Only the Detailed list entry tries to keep the user's template row across the reload.
-        ' Every other path just resets to Single and reloads both sheets.
-        If Not _printInProgress And reportLB.Text.ToString().ToLower = MultiLang.Translate("detailed") Then
+        ' Every other path, except during a print run, just resets to Single and reloads both sheets.
+        If Not _printInProgress And reportLB.Text.ToString().ToLower = MultiLang.Translate("detailed").ToLower Then
             If Not (_ssTemplateSelection.ActiveRow Is Nothing) Then
                 If Not (_ssTemplateSelection.ActiveRow.Tag Is Nothing) Then
                     ' The tag is read before the reload because the reload rebuilds the rows.
@@ -285,7 +293,7 @@ Partial Public Class ReportSelection
                 loadfps2TemplateSelection(Nothing)
                 loadfpsTemplateSelection("", False)
             End If
-        Else
+        ElseIf Not _printInProgress Then
             RadioButtonTypeBatch.Checked = False
             RadioButtonTypeSingle.Checked = True
             _initialLoad = True
@@ -307,13 +315,15 @@ Partial Public Class ReportSelection
                 For Each r In t.Tables("item").Rows
                     If r("belmemex_health_name") Is DBNull.Value Then
                         Dim ds As DataSet = _pdo.getAssetsList("", r("asset_UUID").ToString)
-                        ' Takes the first returned asset row. An empty result throws, and the
-                        ' catch then silently stops filling the remaining rows.
-                        r("belmemex_health_name") = ds.Tables("asset").Rows(0)("belmemex_health_name")
-                        r("lc_color_code") = ds.Tables("asset").Rows(0)("lc_color_code")
-                        r("lc_aa_local_as") = ds.Tables("asset").Rows(0)("lc_aa_local_as")
-                        r("lc_aa_tmp_id") = ds.Tables("asset").Rows(0)("lc_aa_tmp_id")
-                        r("belmemex_as_type_id") = ds.Tables("asset").Rows(0)("belmemex_as_type_id")
+                        ' Takes the first returned asset row. An empty result leaves this row
+                        ' unfilled and the remaining rows are still filled.
+                        If ds.Tables("asset").Rows.Count > 0 Then
+                            r("belmemex_health_name") = ds.Tables("asset").Rows(0)("belmemex_health_name")
+                            r("lc_color_code") = ds.Tables("asset").Rows(0)("lc_color_code")
+                            r("lc_aa_local_as") = ds.Tables("asset").Rows(0)("lc_aa_local_as")
+                            r("lc_aa_tmp_id") = ds.Tables("asset").Rows(0)("lc_aa_tmp_id")
+                            r("belmemex_as_type_id") = ds.Tables("asset").Rows(0)("belmemex_as_type_id")
+                        End If
                     End If
                 Next
                 ' AcceptChanges marks the filled-in values as unchanged, so they do not show up as
@@ -543,7 +553,7 @@ Partial Public Class ReportSelection
             System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 
         Catch exc As Exception
-
+            MessageBox.Show(exc.ToString())
         End Try
     End Sub
 End Class
