@@ -74,6 +74,7 @@ Partial Public Class ReportSelection
                                 ' has no chosen template.
                                 If selectedDataRow("selected") = "0" Then
                                     InformUser.Info(MultiLang.Translate("Please select an asset type that has a selected template."), "")
+                                    continue_process = False
                                     Return
                                 End If
                             End If
@@ -82,6 +83,7 @@ Partial Public Class ReportSelection
                                 selectedDataRow = _ssTemplateSelection2.ActiveRow.Tag
                                 If selectedDataRow("selected") = "0" Then
                                     InformUser.Info(MultiLang.Translate("Please select an asset type that has a selected template."), "")
+                                    continue_process = False
                                     Return
                                 End If
                             End If
@@ -97,6 +99,7 @@ Partial Public Class ReportSelection
                                 selectedDataRow = _ssTemplateSelection2.ActiveRow.Tag
                                 If selectedDataRow("selected") = "0" Then
                                     InformUser.Info(MultiLang.Translate("Please select an asset type that has a selected template."), "")
+                                    continue_process = False
                                     Return
                                 End If
                             End If
@@ -105,6 +108,7 @@ Partial Public Class ReportSelection
                                 selectedDataRow = _ssTemplateSelection2.ActiveRow.Tag
                                 If selectedDataRow("selected") = "0" Then
                                     InformUser.Info(MultiLang.Translate("Please select an asset type that has a selected template."), "")
+                                    continue_process = False
                                     Return
                                 End If
                             End If
@@ -267,6 +271,7 @@ Partial Public Class ReportSelection
 
 
                     Case clsReportDetails.TemplateTypes.none
+                        continue_process = False
                         Return
                 End Select
 
@@ -359,6 +364,7 @@ Partial Public Class ReportSelection
 
             Catch ex As Exception
                 continue_process = False
+                MessageBox.Show(ex.Message)
 
             Finally
                 If Not continue_process Then
