@@ -108,7 +108,7 @@ Partial Public Class ReportSelection
                 defaultText = "System Templates"
                 If General.isValidDatatable(_dsTemplateDef, reportName) Then
                     ' Last fallback. No asset type filter applies here.
-                    foundDefaultRows = _dsTemplateDef.Tables(reportName).Select("ID=T12")
+                    foundDefaultRows = _dsTemplateDef.Tables(reportName).Select("ID='T12'")
                     If foundDefaultRows.Length > 0 Then
                         foundDefault = True
                     End If
@@ -289,7 +289,9 @@ Partial Public Class ReportSelection
             newDefault(0).Item("default") = "1"
 
             _dsTemplateDefSelect.AcceptChanges()
-            dsTemplateDefSelect_WriteTo()
+            If Not dsTemplateDefSelect_WriteTo() Then
+                Return False
+            End If
             loadfpsTemplateSelection(CStr(sneakyrow("asset_type")), True)
 
             Return True
@@ -328,7 +330,7 @@ Partial Public Class ReportSelection
                 row.BackColor = Color.White
             Next
             ''highlight selected
-            _ssTemplateSelection.ActiveRow.BackColor = Color.LightSteelBlue
+            _ssTemplateSelection2.ActiveRow.BackColor = Color.LightSteelBlue
 
             _initialLoad = False
 
@@ -356,7 +358,7 @@ Partial Public Class ReportSelection
         Catch exError As Exception
         End Try
         ' Outside the Try, so the cursor is reset even after an exception.
-        Cursor.Current = Cursors.AppStarting
+        Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub initMenu()
