@@ -160,8 +160,10 @@ Public Class WatchListReport
 
                 Dim assetHealthchangeUpdate As String
                 ' This reads assetInfoRow(0) outside any inner Try. An asset with no health-change
-                ' row throws here, and the outer Catch then drops that asset and every later one,
-                ' leaving is_empty True.
+                ' row has nothing to show here, so it is skipped and the loop goes on to the next.
+                If assetInfoRow.Length = 0 Then
+                    Continue For
+                End If
                 If Not (assetInfoRow(0).Item("lc_gmt_last_health_level_chg") Is System.DBNull.Value) Then
                     assetHealthchangeUpdate = assetInfoRow(0).Item("lc_gmt_last_health_level_chg").Substring(0, 19)
                     assetHealthchangeUpdate = BelmemexTimeZoneInformation.ConvertAndFormatDisplayDateTime(CDate(assetHealthchangeUpdate))
