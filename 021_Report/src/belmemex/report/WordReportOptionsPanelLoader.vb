@@ -118,9 +118,10 @@ Public Class WordReportOptionsPanelLoader
 
                 s_asset_type = msWordTemplate.getDocumentAssetType(fri.FullName)
 
-                ' A template whose asset type is not a number throws here. The error is shown and
-                ' rethrown, so one bad file stops the whole list from loading.
-                If asset_type = Convert.ToInt32(s_asset_type) Then
+                ' A template whose asset type is not a number is skipped. Other errors are shown and
+                ' rethrown, so they stop the whole list from loading.
+                Dim parsed_asset_type As Integer
+                If Integer.TryParse(s_asset_type, parsed_asset_type) AndAlso asset_type = parsed_asset_type Then
                     Dim lvi As New ListViewItem(fri.Name)
                     lvi.SubItems.Add("AC Motor")
                     ' Local items carry the full file path as Tag. Network items carry
@@ -203,7 +204,7 @@ Public Class WordReportOptionsPanelLoader
 
         Dim word_loader As New MicrosoftWordTemplateLoader(_refObjects)
 
-        If Me.selectTestDateRB.Checked Then
+        If Me.selectTestDateRB.Checked AndAlso Me.activeTestTypeLV.SelectedItems.Count > 0 Then
             hasCancelled = loadSelectedDatesForm(word_loader)
         End If
 
@@ -233,6 +234,7 @@ Public Class WordReportOptionsPanelLoader
             return_value = True
         End If
 
+        date_selector_form.Dispose()
         Return return_value
     End Function
 
@@ -378,7 +380,7 @@ Public Class WordReportOptionsPanelLoader
 
     Private Sub removeTemplateBT_Click(sender As Object, e As EventArgs) Handles removeTemplateBT.Click
         Try
-            Dim is_stand_alone As Boolean = isStandAlone()
+            Dim is_stand_alone As Boolean = _isLocal
 
             If Me.activeTestTypeLV.SelectedItems.Count > 0 Then
                 For Each selected_item As ListViewItem In Me.activeTestTypeLV.SelectedItems
