@@ -72,7 +72,7 @@ Partial Public Class belmemexDesigner
         If Not arc_rich_textbox Is Nothing Then
             If _repDetails.rptFileName = "" Or _repDetails.rptFileName = "temporarytemplate.xml" Then
                 If arc_rich_textbox.Text.Contains(MultiLang.Translate("Comment:")) Then
-                    Dim commentString As String = arc_rich_textbox.Text.Remove(0, arc_rich_textbox.Text.LastIndexOf(MultiLang.Translate("Comment:")) + 8)
+                    Dim commentString As String = arc_rich_textbox.Text.Remove(0, arc_rich_textbox.Text.LastIndexOf(MultiLang.Translate("Comment:")) + MultiLang.Translate("Comment:").Length)
                     xml_text.WriteElementString("Comment", commentString)
                 End If
 
@@ -223,6 +223,7 @@ Partial Public Class belmemexDesigner
         shpDest = DragOverHighLightedShape
         Dim c2img As Graphics = MyBase.CreateGraphics()
         Dim img2Size As Size = New Size(CInt(shpDest.Width * c2img.DpiX), CInt(shpDest.Height * c2img.DpiY))
+        c2img.Dispose()
 
         If (MyBase.DesignerUnits = MeasurementUnits.Centimeters) Then
             img2Size.Width = CInt(SectionReport.InchToCm(img2Size.Width))
@@ -431,36 +432,42 @@ Partial Public Class belmemexDesigner
                 End If
 
                 Dim work_rtf As New GrapeCity.ActiveReports.SectionReportModel.RichTextBox
+                Dim batch_html As String = ""
+                Dim comment_html As String = ""
                 If _repDetails.isBatch And
             (_repDetails.rptActionTaken = clsReportDetails.rptActionType.Designer Or _repDetails.rptActionTaken = clsReportDetails.rptActionType.Designer_wNewData) Then
                     If _repDetails.rptFileName = "" Or _repDetails.rptFileName = "temporarytemplate.xml" Then
                         Dim commentString As String
                         If arc_rich_textbox.Text <> "" And arc_rich_textbox.Text.Contains(MultiLang.Translate("Comment:")) Then
-                            commentString = arc_rich_textbox.Text.Remove(0, arc_rich_textbox.Text.LastIndexOf(MultiLang.Translate("Comment:")) + 8)
+                            commentString = arc_rich_textbox.Text.Remove(0, arc_rich_textbox.Text.LastIndexOf(MultiLang.Translate("Comment:")) + MultiLang.Translate("Comment:").Length)
                         Else
                             commentString = ""
                         End If
-                        FormatTextboxWithHtmlString(work_rtf, FormatTextWithBoldedHtml(commentString, MultiLang.Translate("Comment: "), 0))
+                        comment_html = FormatTextWithBoldedHtml(commentString, MultiLang.Translate("Comment: "), 0)
                     Else
-                        FormatTextboxWithHtmlString(work_rtf, BoldTextAsHtml(MultiLang.Translate("Comment: ")))
+                        comment_html = BoldTextAsHtml(MultiLang.Translate("Comment: "))
                     End If
-                    FormatTextboxWithHtmlString(work_rtf, FormatTextWithBoldedHtml(report_date, BoldTextAsHtml(MultiLang.Translate("Date: ")), 0))
-                    FormatTextboxWithHtmlString(work_rtf, FormatTextWithBoldedHtml(report_name, MultiLang.Translate(" Test: "), 0))
+                    batch_html = FormatTextWithBoldedHtml(report_date, BoldTextAsHtml(MultiLang.Translate("Date: ")), 0)
+                    batch_html &= FormatTextWithBoldedHtml(report_name, MultiLang.Translate(" Test: "), 0)
                     If (_repDetails.isSingleMotor = False) Or _repDetails.isPrintOnly Then
-                        FormatTextboxWithHtmlString(work_rtf, "<br/>" & FormatTextWithBoldedHtml(motor_name, MultiLang.Translate(" Asset Name: "), 0))
+                        batch_html &= "<br/>" & FormatTextWithBoldedHtml(motor_name, MultiLang.Translate(" Asset Name: "), 0)
                     End If
+                    ' The comment goes last: the designer and the template save take everything
+                    ' after "Comment:" as the comment.
+                    If comment_html <> "" Then batch_html &= "<br/>" & comment_html
+                    FormatTextboxWithHtmlString(work_rtf, batch_html)
                 Else
                     If _repDetails.rptActionTaken = clsReportDetails.rptActionType.Designer Or _repDetails.rptActionTaken = clsReportDetails.rptActionType.Designer_wNewData Then
-                        FormatTextboxWithHtmlString(work_rtf, BoldTextAsHtml(MultiLang.Translate("Comment: ")))
+                        comment_html = BoldTextAsHtml(MultiLang.Translate("Comment: "))
                     Else
                         If _repDetails.rptFileName = "" Or _repDetails.rptFileName = "temporarytemplate.xml" Or _repDetails.previewFromDesigner Then
                             Dim commentString As String
                             If arc_rich_textbox.Text <> "" And arc_rich_textbox.Text.Contains(MultiLang.Translate("Comment:")) Then
-                                commentString = arc_rich_textbox.Text.Remove(0, arc_rich_textbox.Text.LastIndexOf(MultiLang.Translate("Comment:")) + 8)
+                                commentString = arc_rich_textbox.Text.Remove(0, arc_rich_textbox.Text.LastIndexOf(MultiLang.Translate("Comment:")) + MultiLang.Translate("Comment:").Length)
                             Else
                                 commentString = ""
                             End If
-                            FormatTextboxWithHtmlString(work_rtf, FormatTextWithBoldedHtml(commentString, MultiLang.Translate("Comment: "), 0))
+                            comment_html = FormatTextWithBoldedHtml(commentString, MultiLang.Translate("Comment: "), 0)
                         Else
                             Dim htmlString As String
                             If arc_rich_textbox.Text <> "" And arc_rich_textbox.Text.Contains(MultiLang.Translate("Comment:")) Then
@@ -474,13 +481,16 @@ Partial Public Class belmemexDesigner
                             End If
                         End If
                     End If
+                    ' The comment goes last: the designer and the template save take everything
+                    ' after "Comment:" as the comment.
+                    If comment_html <> "" Then comment_html = "<br/>" & comment_html
                     Dim report_date_working As String = FormatTextWithBoldedHtml(report_date, MultiLang.Translate(" Date: "), 0)
                     Dim report_name_working As String = FormatTextWithBoldedHtml(report_name, MultiLang.Translate(" Test: "), 0)
                     If (_repDetails.isSingleMotor = False) Or _repDetails.isPrintOnly Then
                         Dim motor_name_working As String = FormatTextWithBoldedHtml(_assetName, MultiLang.Translate("Asset Name: ") & "<br/>", 0)
-                        FormatTextboxWithHtmlStrings(work_rtf, {report_date_working, report_name_working, motor_name_working})
+                        FormatTextboxWithHtmlStrings(work_rtf, {report_date_working, report_name_working, motor_name_working, comment_html})
                     Else
-                        FormatTextboxWithHtmlStrings(work_rtf, {report_date_working, report_name_working})
+                        FormatTextboxWithHtmlStrings(work_rtf, {report_date_working, report_name_working, comment_html})
                     End If
                 End If
                 arc_rich_textbox.RTF = work_rtf.RTF
