@@ -312,7 +312,7 @@ Partial Public Class DesignerForm
 			setPageNumbers()
 
 			If Not noErr Then
-				MessageBox.Show("")	'blank message for testing
+				MessageBox.Show(MultiLang.Translate("Error loading ") & file_name)
 			End If
 
 			If add_new_page Then

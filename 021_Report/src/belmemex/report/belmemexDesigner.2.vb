@@ -182,16 +182,20 @@ Partial Public Class belmemexDesigner
             If _repDetails.rptActionTaken = clsReportDetails.rptActionType.Designer And _repDetails.isBatch Then
                 If TemplateFromFile_LoadARCs(xml_layout, any_control_loaded, control_load_attempt) = False Then
                     If control_load_attempt = True And any_control_loaded = False Then
+                        Return False
                     End If
                 End If
             ElseIf _repDetails.rptActionTaken = clsReportDetails.rptActionType.Designer Then
                 If TemplateFromFile_LoadARCs_NoDataRefresh(xml_layout, any_control_loaded, control_load_attempt) = False Then
                     If control_load_attempt = True And any_control_loaded = False Then
+                        Return False
                     End If
                 End If
             Else
-                TemplateFromFile_LoadARCs(xml_layout, any_control_loaded, control_load_attempt)
-                If control_load_attempt = True And any_control_loaded = False Then
+                If TemplateFromFile_LoadARCs(xml_layout, any_control_loaded, control_load_attempt) = False Then
+                    If control_load_attempt = True And any_control_loaded = False Then
+                        Return False
+                    End If
                 End If
             End If
 
