@@ -148,8 +148,8 @@ Namespace belmemex.report
                         str.Seek(0, SeekOrigin.Begin)
                         Me.Report.LoadLayout(str)
                         Dim myARC3, myARC4 As GrapeCity.ActiveReports.SectionReportModel.ARControl
-                        myARC3 = CType(Me.Report.Sections("PageHeader").Controls("ShapeBorder_LeftHeader_3"), GrapeCity.ActiveReports.SectionReportModel.ARControl)
-                        myARC4 = CType(Me.Report.Sections("PageHeader").Controls("ShapeBorder_LeftHeader_4"), GrapeCity.ActiveReports.SectionReportModel.ARControl)
+                        myARC3 = CType(Me.Report.Sections("PageHeader")?.Controls("ShapeBorder_LeftHeader_3"), GrapeCity.ActiveReports.SectionReportModel.ARControl)
+                        myARC4 = CType(Me.Report.Sections("PageHeader")?.Controls("ShapeBorder_LeftHeader_4"), GrapeCity.ActiveReports.SectionReportModel.ARControl)
                     End If
                     If Not rtnval.HasChildNodes Then
                         rtnval = Nothing
@@ -218,7 +218,7 @@ Namespace belmemex.report
                         'store tag content as store compression type
                         arc_picture.Tag = Convert.FromBase64String(xml_element.GetElementsByTagName("Source").Item(0).InnerXml)
                         Dim _stream As New MemoryStream(CType(arc_picture.Tag, Byte()))
-                        arc_picture.Image = System.Drawing.Image.FromStream(_stream)
+                        arc_picture.Image = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(_stream))
                         _stream.Close()
                         Return True
                     Case "ref"
