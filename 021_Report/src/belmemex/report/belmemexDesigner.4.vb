@@ -129,6 +129,7 @@ Partial Public Class belmemexDesigner
                                     Select Case chart_obj.getReturnObjectID
                                         Case Is = "0"  '   Chart
                                             tmp_chart.cy = chart_obj.ReturnObject
+                                            tmp_chart.StateDataSet = chart_obj.ReturnDataSet
                                             arc_picture.Image = tmp_chart.GetImage(pixelSize(arc_picture))
                                             LoadChartFromKeyReference = True
 
@@ -241,7 +242,9 @@ Partial Public Class belmemexDesigner
 
             If source_type = "ref" Then
                 Dim tmp_key_string As String = xml_element.GetElementsByTagName("Source")(0).InnerXml
-                Dim tmp_keyObject As methodInterfaceObjects.BelmemexRefType = New methodInterfaceObjects.BelmemexRefType
+                Dim tmp_key_chart As Chart = New Chart()
+                tmp_key_chart.KeyString = tmp_key_string
+                Dim tmp_keyObject As methodInterfaceObjects.BelmemexRefType = tmp_key_chart.keyObject
                 LoadChartFromKeyRefernence_BatchDesigner(arc_picture, arc_rich_textbox, tmp_keyObject)
             End If
 
