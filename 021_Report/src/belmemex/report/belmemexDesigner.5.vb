@@ -153,7 +153,9 @@ Partial Public Class belmemexDesigner
                     ' byte.
                     arc_picture.Tag = Convert.FromBase64String(xml_element.GetElementsByTagName("Source")(0).InnerXml)
                     Dim ms As New IO.MemoryStream(CType(arc_picture.Tag, Byte()))
-                    arc_picture.Image = Image.FromStream(ms)
+                    Using stream_image As Image = Image.FromStream(ms)
+                        arc_picture.Image = New Bitmap(stream_image)
+                    End Using
                     ms.Close()
                     Return True
                 Case Else
@@ -242,6 +244,7 @@ Partial Public Class belmemexDesigner
             ' Section pixels divided by DPI give inches, which is the unit GetBounds uses unless
             ' the designer is metric. For example, 192 px at 96 DPI is 2 inches, or 5.08 cm.
             Dim ptF As New PointF(section_pt.X / g.DpiX, section_pt.Y / g.DpiY)
+            g.Dispose()
 
             ' Convert the point to userUnits for measuring control location
             If Me.DesignerUnits = GrapeCity.ActiveReports.Design.MeasurementUnits.Metric Then
@@ -288,6 +291,7 @@ Partial Public Class belmemexDesigner
                 sz.Width = arc_picture.Width * g.DpiX
                 sz.Height = arc_picture.Height * g.DpiY
             End If
+            g.Dispose()
             Return sz
         End If
 
