@@ -19,7 +19,7 @@ Partial Public Class belmemexDesigner
                 ' control named BigChart. The type check ignores case and the ID check does not.
                 If (belmemex_drag.ObjectType.ToLower() = "spread") And (belmemex_drag.ObjectID = "1314") Then
                     Dim shape_control As ARControl = Me.controlAt(New Point(e.X, e.Y))
-                    If shape_control.Name <> "BigChart" Then
+                    If shape_control Is Nothing OrElse shape_control.Name <> "BigChart" Then
                         rc = DragDropEffects.None
                     End If
                 End If
@@ -38,7 +38,7 @@ Partial Public Class belmemexDesigner
                 Dim belmemex_drag As BelmemexRefType = _ui.activeselection.reportitems_dragdrop.dragitemslist
                 If (belmemex_drag.ObjectType.ToLower() = "spread") And (belmemex_drag.ObjectID = "1314") Then
                     Dim shape_control As ARControl = Me.controlAt(New Point(e.X, e.Y))
-                    If shape_control.Name <> "BigChart" Then
+                    If shape_control Is Nothing OrElse shape_control.Name <> "BigChart" Then
                         rc = DragDropEffects.None
                         ' A refused position also skips the drag-over highlight.
                         bValidate = False
@@ -110,6 +110,7 @@ Partial Public Class belmemexDesigner
                     ' show only MINothing.
                     Case "header_logo"
                         inhibitContextMenu = True
+                        MINothing.Visible = False
                         MIInsert.Visible = True
                         MICPicture.Visible = True
                         MICSpread.Visible = False
@@ -140,8 +141,8 @@ Partial Public Class belmemexDesigner
     End Sub
 
     Private Sub belmemexDesigner_DragLeave(sender As Object, e As System.EventArgs) Handles Me.DragLeave
-        ' Leaving the designer clears the click highlight through HighlightShape.
-        HighlightShape(Nothing)
+        ' Leaving the designer clears the drag-over highlight through HighlightDragOverShape.
+        HighlightDragOverShape(Nothing)
     End Sub
 
     Protected Overrides Sub OnClick(e As System.EventArgs)
@@ -171,8 +172,8 @@ Partial Public Class belmemexDesigner
                         If InStr(selected_control.Name.ToLower, "logo") = 0 Then
                             If InStr(selected_control.Name.ToLower, "right") > 0 Then
                                 Dim newControlName As String = Replace(selected_control.Name, "Right", "Left")
-                                Dim tmpShapeL As Shape = selected_control.Parent.Controls(newControlName)
-                                If tmpShapeL.Width = 8 Then
+                                Dim tmpShapeL As Shape = TryCast(selected_control.Parent.Controls(newControlName), Shape)
+                                If tmpShapeL IsNot Nothing AndAlso tmpShapeL.Width = 8 Then
                                     selected_control = tmpShapeL
                                 End If
                                 tmpShapeL = Nothing
@@ -187,7 +188,7 @@ Partial Public Class belmemexDesigner
             ' updated again.
             If currentHighLightedShape Is selected_control Then Return
 
-            HighlightShape(selected_control)
+            HighlightShape(TryCast(selected_control, Shape))
 
             Dim designer_form As DesignerForm = Me.ParentForm
             ' The parent form receives the control that ends up selected, which may be the Left
@@ -265,6 +266,7 @@ Partial Public Class belmemexDesigner
 
 
     Protected Overrides Sub OnDragOver(drg_event As System.Windows.Forms.DragEventArgs)
+        MyBase.OnDragOver(drg_event)
         ValidateDraggedOverControl(drg_event.X, drg_event.Y)
     End Sub
 
