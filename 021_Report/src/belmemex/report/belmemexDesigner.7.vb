@@ -43,7 +43,7 @@ Partial Public Class belmemexDesigner
             ' as the event itself.
             Select Case test_spread.GMTEvent.ToString
 
-                Case 0
+                Case "0"
 
                     Dim assetListDS As DataSet = CType(_pdo.getTestEventsByAssetList(test_spread.SiteID, test_spread.AssetUUID, "", "", "", test_spread.TestTypeID), DataSet)
                     ' The rows are sorted by gmt_event descending, so row 0 is the most recent
@@ -54,7 +54,7 @@ Partial Public Class belmemexDesigner
                         test_spread.GMTEvent = bl_rows(0).Item("gmt_event")
                     End If
 
-                Case 1
+                Case "1"
 
                     test_spread.GMTEvent = _pdo.getlasttesteventstring(test_spread.SiteID, test_spread.AssetUUID, test_spread.TestTypeID)
 
@@ -260,6 +260,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
             Dim callback_string(1) As String
             retval = _ui.getComponentRef("AssetManager")
             retval.methodInterface("editNamePlate", callback_string)
+            Return True
 
         Catch ex As Exception
 
@@ -375,6 +376,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
             ' shown.
             If Not user_controls Is Nothing Then
                 user_controls.methodinterface("showTestHistoryByTestTypeAndSectionInterface", test_interface_object)
+                Return True
             End If
 
         Catch ex As Exception
@@ -411,6 +413,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
 
 
             arc_picture.Image = belmemex_spread.getImage(pixelSize(arc_picture), False)
+            assetImage.Dispose()
             ' Clip draws the image at its own size and crops it to the control instead of scaling
             ' it.
             arc_picture.SizeMode = SectionReportModel.SizeModes.Clip
@@ -421,7 +424,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
         Catch ex As Exception
 
 
-            Return True
+            Return False
 
             arc_picture.Tag = belmemex_spread
         End Try
@@ -449,6 +452,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
 
 
             arc_picture.Image = belmemex_spread.getImage(pixelSize(arc_picture), False)
+            assetImage.Dispose()
             arc_picture.SizeMode = SectionReportModel.SizeModes.Clip
             arc_picture.Tag = belmemex_spread
 
