@@ -37,7 +37,7 @@ Partial Public Class belmemexDesigner
 
                 IMarc = CreateGraphics()
 
-                ' Any exception up to the end of this block ends the paste silently, and
+                ' Any exception up to the end of this block ends the paste with a message, and
                 ' SaveOnClose is then left unchanged.
                 Try
                     ARControl = Selection(0)
@@ -46,11 +46,6 @@ Partial Public Class belmemexDesigner
                     ' checks below fall at about 3.1 inches.
                     IMSize = New Size(ARControl.Width * IMarc.DpiX, ARControl.Height * IMarc.DpiY)
                     rtb_name = Mid(ARControl.Name, selectedName.Length)
-
-                    If Me.DesignerUnits = MeasurementUnits.Cm Then
-                        IMSize.Width = SectionReport.InchToCm(IMSize.Width)
-                        IMSize.Height = SectionReport.InchToCm(IMSize.Height)
-                    End If
 
                     IMShape = ARControl.Parent.Controls(rtb_name)
 
@@ -149,7 +144,9 @@ Partial Public Class belmemexDesigner
                     SaveOnClose = True
 
                 Catch ex As Exception
-
+                    MsgBox(ex.Message)
+                Finally
+                    IMarc.Dispose()
                 End Try
 
             Else
@@ -165,7 +162,7 @@ Partial Public Class belmemexDesigner
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -292,6 +289,8 @@ Partial Public Class belmemexDesigner
             copyColIndex += 1
         Loop
 
+        newSheet.ColumnCount = copyColIndex
+
         Return newSpread
     End Function
 
@@ -415,7 +414,7 @@ Partial Public Class belmemexDesigner
                 colIndex += 1
             Loop
 
-            If desiredAmountOfRows > 11 Then MessageBox.Show(MultiLang.Translate("Reduced the number of rows to 11 to fit in selected template."), MultiLang.Translate("Row Overload"), MessageBoxButtons.OK)
+            If incomingSheet.RowCount > 11 Then MessageBox.Show(MultiLang.Translate("Reduced the number of rows to 11 to fit in selected template."), MultiLang.Translate("Row Overload"), MessageBoxButtons.OK)
 
             Return newSpread
         Catch ex As Exception
