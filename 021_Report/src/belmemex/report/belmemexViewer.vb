@@ -44,6 +44,7 @@ Partial Public Class belmemexViewer
         Dim clntg As Graphics = Me.CreateGraphics()
         ' Client pixels divided by DPI give report inches, e.g. 192 px at 96 DPI is 2 inches.
         Dim rptpt As New PointF(clntpt.X / clntg.DpiX, clntpt.Y / clntg.DpiY)
+        clntg.Dispose()
 
         ' Sections and controls are searched in order and the first hit wins. Fails if no report
         ' is set.
@@ -63,6 +64,7 @@ Partial Public Class belmemexViewer
         ' Report inches times DPI give pixels, e.g. 1.5 inches at 96 DPI is 144 px.
         s.Width = CInt(arc.Width * g.DpiX)
         s.Height = CInt(arc.Height * g.DpiY)
+        g.Dispose()
         Return s
     End Function
     Public Function pixelSize(ByVal arcname As String) As Size
