@@ -81,7 +81,7 @@ Partial Class FormLoadTemplate
         'okB
         '
         Me.okB.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.okB.Location = New System.Drawing.Point(0, 0)
+        Me.okB.Location = New System.Drawing.Point(116, 229)
         Me.okB.Name = "okB"
         Me.okB.Size = New System.Drawing.Size(75, 23)
         Me.okB.TabIndex = 1
@@ -89,7 +89,7 @@ Partial Class FormLoadTemplate
         'cancelB
         '
         Me.cancelB.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.cancelB.Location = New System.Drawing.Point(0, 0)
+        Me.cancelB.Location = New System.Drawing.Point(197, 229)
         Me.cancelB.Name = "cancelB"
         Me.cancelB.Size = New System.Drawing.Size(75, 23)
         Me.cancelB.TabIndex = 0
