@@ -36,7 +36,7 @@ Public Class FormLoadTemplate
         ' okB_Click reads this list, so it has to be filled before the dialog is shown.
         listboxes = New ArrayList
         enumerateLBs(Me)
-        asset_type = asset_type
+        Me.asset_type = asset_type
         typeSpecificPage.Text = asset_type_name
         Try
             ds.ReadXml(fpath + System.IO.Path.DirectorySeparatorChar + "TemplateDef.xml")
