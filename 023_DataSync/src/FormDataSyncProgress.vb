@@ -357,10 +357,11 @@ Public Class FormDataSyncProgress
                 End If
             End If
         Catch ex As Exception
-            ' Execution continues past the Catch, so a failed sync also ends with the completion
-            ' message and Hide.
+            ' A failed sync ends the dialog here, without the completion message.
             MessageBox.Show(MultiLang.Translate("An error occurred while DataSyncing!"), MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Call DisplayError(ex, "")
+            Me.DialogResult = DialogResult.Abort
+            Exit Sub
         End Try
         endTime = Now
         ' The label is cleared and repainted before the modal message box blocks the UI.

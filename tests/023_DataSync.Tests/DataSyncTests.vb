@@ -216,9 +216,9 @@ Public Class DataSyncTests
                 End Sub,
                 Function(caption, text) DialogResult.OK)
 
-            ' The sync stops at the first table it cannot read from the network, with the program's messages; no
-            ' down-sync is recorded and the local database is as it was.
-            Assert.Equal({"Error|An error occurred while DataSyncing!", "Sync Complete|DataSync complete."}, boxes)
+            ' The sync stops at the first table it cannot read from the network, with the program's error message and
+            ' no word of completion; no down-sync is recorded and the local database is as it was.
+            Assert.Equal({"Error|An error occurred while DataSyncing!"}, boxes)
             Assert.Equal(shipped_record, record_after)
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from asset")))
             Assert.Equal(0L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from site")))
