@@ -47,19 +47,26 @@ Public Class FormDeleteSiteProgress
 
   Private Sub DeleteSite()
     Dim ds_asset As New DataSet
-    ' Late-bound call on an Object; this and the Select below sit outside any Try, so a failure
-    ' here escapes the tick handler.
-    ds_asset = _PDO.getSiteAssetAndSegment(_siteCode)
+    ' Late-bound call on an Object; a failure here or in the Select below is reported and the
+    ' deletion stops.
+    Dim asset_rows As DataRow() = Nothing
+    Try
+      ds_asset = _PDO.getSiteAssetAndSegment(_siteCode)
 
-    Dim asset_rows As DataRow() = ds_asset.Tables(0).Select("type = 'A'")
+      asset_rows = ds_asset.Tables(0).Select("type = 'A'")
+    Catch ex As Exception
+      System.Windows.Forms.MessageBox.Show(ex.Message)
+      Me.Close()
+      Return
+    End Try
 
     'delete asset if there is any
     If asset_rows.Length > 0 Then
       'set maximum progress bar to number of assets + sg + site
       DeleteProgressBar.Maximum = (asset_rows.Length) + 3
 
-      ' Each asset has its own Try, so a failed asset is skipped without advancing the bar and the
-      ' loop goes on.
+      ' Each asset has its own Try; a failed asset is reported and the deletion stops before the
+      ' site is purged.
       For Each data_row As DataRow In asset_rows
         Try
           'progress bar message
@@ -73,7 +80,9 @@ Public Class FormDeleteSiteProgress
           DeleteProgressBar.Value += 1
           System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
-
+          System.Windows.Forms.MessageBox.Show(ex.Message)
+          Me.Close()
+          Return
         End Try
       Next
     End If
@@ -95,7 +104,9 @@ Public Class FormDeleteSiteProgress
       End If
 
     Catch ex As Exception
-
+      System.Windows.Forms.MessageBox.Show(ex.Message)
+      Me.Close()
+      Return
     End Try
 
     Try
@@ -116,7 +127,9 @@ Public Class FormDeleteSiteProgress
       Next
       'end AGENT GROUP ON SITE
     Catch ex As Exception
-
+      System.Windows.Forms.MessageBox.Show(ex.Message)
+      Me.Close()
+      Return
     End Try
 
     Try
@@ -126,12 +139,12 @@ Public Class FormDeleteSiteProgress
 
       'change site status to mark it as logically deleted
       Dim ds_site As DataSet = _PDO.getSitesList(_siteCode)
-      ' Takes the first row of the result; if none comes back, the error is swallowed and the site
+      ' Takes the first row of the result; if none comes back, the error is reported and the site
       ' stays unmarked.
       ds_site.Tables("site").Rows(0).Item("rstat_type_code") = 3
       _PDO.editSite(ds_site, _siteCode)
     Catch ex As Exception
-
+      System.Windows.Forms.MessageBox.Show(ex.Message)
     End Try
 
     ' Closing ends the dialog; the caller disposes the form.
