@@ -259,7 +259,7 @@ Public Class FormPDPExportSettings
             Dim newRow As DataRow = newTable.NewRow
             ' Every option in the default row is "-1", which means off or unfiltered. All columns
             ' hold strings.
-            Dim test_types As String = "-1"
+            Dim test_types As String = "-1,"
             Try
                 For i As Integer = 0 To _testTypesDS.Tables(0).Rows.Count - 1
                     test_types &= _testTypesDS.Tables(0).Rows(i).Item("test_type_id").ToString
@@ -341,6 +341,7 @@ Public Class FormPDPExportSettings
 
             ' WriteXml overwrites the whole file with every table in the DataSet.
             _syncOptionsDS.WriteXml(_syncOptionsXMLLocation)
+            _changesMadeToForm = False
 
             MessageBox.Show(MultiLang.Translate("Export settings saved successfully"), MultiLang.Translate("Save Status"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
@@ -372,7 +373,6 @@ Public Class FormPDPExportSettings
             End If
         End If
         SaveExportSettings()
-        _changesMadeToForm = False
     End Sub
 
     Private Sub maxDataUsageLimitCB_CheckedChanged(sender As Object, e As EventArgs) Handles maxDataUsageLimitCB.CheckedChanged
@@ -395,9 +395,9 @@ Public Class FormPDPExportSettings
         If Asc(e.KeyChar) <> 8 Then
             If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
                 e.Handled = True
-                _changesMadeToForm = True
             End If
         End If
+        If Not e.Handled Then _changesMadeToForm = True
     End Sub
 
     Private Sub testTypeCLB_SelectedIndexChanged(sender As Object, e As EventArgs) Handles testTypeCLB.SelectedIndexChanged
@@ -408,7 +408,7 @@ Public Class FormPDPExportSettings
     End Sub
 
     Private Sub changePriorityBtn_Click(sender As Object, e As EventArgs) Handles changePriorityBtn.Click
-        If testPriorityCB.SelectedIndex <> testTypeCLB.selectedIndex Then
+        If testPriorityCB.SelectedIndex <> testTypeCLB.selectedIndex AndAlso testTypeCLB.SelectedIndex > -1 Then
             ' Removing the item drops its check state, so the state is read first and restored
             ' after the insert. CBool maps Unchecked to False, and Checked or Indeterminate to
             ' True.

@@ -230,6 +230,56 @@ Public Class AssetPackageTests
         Return menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = caption)
     End Function
 
+    <Fact>
+    Public Sub TheAssetExportSettingsOpenWithEveryTestTypeCheckedAndTakeAPriorityPickedWithNoTestTypeSelected()
+        Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.EditInvestigation)
+            program.Form.ConstructUIMenus()
+            Dim item = DataSyncMenu(program, "Asset Export Settings...")
+            Dim listed As String() = Nothing, unchecked As String() = Nothing, order_after As String() = Nothing
+            Dim failure As Exception = Nothing
+            ' The window from the menu with the options as shipped (no export settings saved yet); priority 2 picked in
+            ' the priority box while no test type is selected, then Change; the window closed without saving.
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim timer As New Timer With {.Interval = 100}
+                    AddHandler timer.Tick,
+                        Sub()
+                            Dim window = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "FormPDPExportSettings" AndAlso f.Visible)
+                            If window Is Nothing Then Return
+                            timer.Stop()
+                            Dim list = CType(ProgramBehindTheCheck.Member(window, "testTypeCLB"), CheckedListBox)
+                            listed = list.Items.Cast(Of Object)().Select(Function(i) i.ToString).ToArray()
+                            unchecked = Enumerable.Range(0, list.Items.Count).Where(Function(i) Not list.GetItemChecked(i)).Select(Function(i) list.Items(i).ToString).ToArray()
+                            CType(ProgramBehindTheCheck.Member(window, "testPriorityCB"), ComboBox).SelectedIndex = 1
+                            Try
+                                CType(ProgramBehindTheCheck.Member(window, "changePriorityBtn"), Button).PerformClick()
+                            Catch ex As Exception
+                                failure = ex
+                            End Try
+                            order_after = list.Items.Cast(Of Object)().Select(Function(i) i.ToString).ToArray()
+                            window.Close()
+                        End Sub
+                    timer.Start()
+                    Try
+                        program.Form.Show()
+                        item.PerformClick()
+                    Finally
+                        timer.Dispose()
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.Yes)
+
+            ' With no saved settings every test type is exported, so every one is checked.
+            Assert.True(listed.Length > 1)
+            Assert.Empty(unchecked)
+            ' No test type to move: nothing happens.
+            Assert.Null(failure)
+            Assert.Equal(listed, order_after)
+            Assert.True(program.Form.Enabled, "the main window stayed disabled")
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Runs the action on a UI thread, over the program's main window shown, that answers the file dialog with file_name and every message box with Yes/OK;
     ''' gives the message boxes shown, once the main window is usable again; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has
