@@ -158,8 +158,8 @@ Public Class FrmMissingNamePlateInfo
         Dim Table = "asset_num_data"
         searchDataRowArray = assetData.Tables(Table).Select(searchString)
 
-        ' Non-key columns of a new row are copied from Rows(0) when not null, so the table must
-        ' already hold at least one row.
+        ' Non-key columns of a new row are copied from Rows(0) when the table has a row and the
+        ' value is not null.
         If searchDataRowArray.Length = 0 Then
             Dim newDataRow As DataRow = assetData.Tables(Table).NewRow()
 
@@ -178,7 +178,7 @@ Public Class FrmMissingNamePlateInfo
                     Case "eu_type_code"
                         newDataRow.Item("eu_type_code") = num_char_entry.eu_type_code
                     Case Else
-                        If assetData.Tables(Table).Rows(0).Item(col.ColumnName) IsNot DBNull.Value Then
+                        If assetData.Tables(Table).Rows.Count > 0 AndAlso assetData.Tables(Table).Rows(0).Item(col.ColumnName) IsNot DBNull.Value Then
                             newDataRow.Item(col.ColumnName) = assetData.Tables(Table).Rows(0).Item(col.ColumnName)
                         End If
                 End Select
@@ -241,7 +241,7 @@ Public Class FrmMissingNamePlateInfo
                     Case "eu_type_code"
                         newDataRow.Item("eu_type_code") = num_char_entry.eu_type_code
                     Case Else
-                        If assetData.Tables(Table).Rows(0).Item(col.ColumnName) IsNot DBNull.Value Then
+                        If assetData.Tables(Table).Rows.Count > 0 AndAlso assetData.Tables(Table).Rows(0).Item(col.ColumnName) IsNot DBNull.Value Then
                             newDataRow.Item(col.ColumnName) = assetData.Tables(Table).Rows(0).Item(col.ColumnName)
                         End If
                 End Select
@@ -280,9 +280,13 @@ Public Class FrmMissingNamePlateInfo
         Dim np_value_list As DataRow() = Me._assetTempDS.Tables("np_value_list").Select("belmemex_np_ref_id=" & belmemex_np_ref_id)
         For Each data_row As DataRow In np_value_list
             Dim combo_item As ComboBox = New ComboBox()
-            ' Display text is np_value passed through ParseNumberToInvariantCulture, for both
-            ' numeric and character lists.
-            combo_item.Text = MultiLang.ParseNumberToInvariantCulture(data_row.Item("np_value")).ToString()
+            ' Display text is np_value passed through ParseNumberToInvariantCulture for numeric
+            ' lists, and np_value as is for character lists.
+            If is_char_data Then
+                combo_item.Text = data_row.Item("np_value").ToString()
+            Else
+                combo_item.Text = MultiLang.ParseNumberToInvariantCulture(data_row.Item("np_value")).ToString()
+            End If
 
             'Use data_row as tag to retrieve the value
             combo_item.Tag = data_row
