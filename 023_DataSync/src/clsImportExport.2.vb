@@ -179,6 +179,7 @@ Partial Public Class clsImportExport
                         Else
                             continue_with_merge = True
                         End If
+                        missingFieldsDialog.Dispose()
                     Else
                         Dim fields As String = Environment.NewLine
                         For Each f As missingNumCharEntry In missing_fields

@@ -210,6 +210,7 @@ Namespace belmemex.datasync
                     ' closes, so the timer must be enabled before it is called.
                     exporter.TimerStart.Enabled = True
                     exporter.ShowDialog()
+                    exporter.Dispose()
                 End If
             Else
                 Dim asset_uuid As String = selection.asset.asset_UUID
@@ -251,6 +252,7 @@ Namespace belmemex.datasync
                     exporter.appMode = FormImportExportProgress.runType.Export
                     exporter.TimerStart.Enabled = True
                     exporter.ShowDialog()
+                    exporter.Dispose()
                 End If
 
             End If
@@ -272,6 +274,7 @@ Namespace belmemex.datasync
             exporter.setLocation = assemblyLocation
             exporter.formInitialize()
             exporter.ShowDialog()
+            exporter.Dispose()
 
             selection = Nothing
         End Sub
@@ -302,6 +305,7 @@ Namespace belmemex.datasync
                     importer.appMode = FormImportExportProgress.runType.Import
                     importer.TimerStart.Enabled = True
                     importer.ShowDialog()
+                    importer.Dispose()
                 End If
             End If
             selection = Nothing
@@ -330,6 +334,7 @@ Namespace belmemex.datasync
                     importer.appMode = FormImportExportProgress.runType.ImportFromFolder
                     importer.TimerStart.Enabled = True
                     importer.ShowDialog()
+                    importer.Dispose()
                 End If
 
             End If
@@ -367,6 +372,7 @@ Namespace belmemex.datasync
                 importer.appMode = FormImportExportProgress.runType.MultiImport
                 importer.TimerStart.Enabled = True
                 importer.ShowDialog()
+                importer.Dispose()
             End If
 
 
@@ -402,6 +408,7 @@ Namespace belmemex.datasync
                     importer.appMode = FormImportExportProgress.runType.ImportMerge
                     importer.TimerStart.Enabled = True
                     importer.ShowDialog()
+                    importer.Dispose()
                 End If
             End If
             selection = Nothing
@@ -445,6 +452,7 @@ Namespace belmemex.datasync
             importer.appMode = FormImportExportProgress.runType.Merge
             importer.TimerStart.Enabled = True
             importer.ShowDialog()
+            importer.Dispose()
         End Sub
 
         Friend Sub initUpdateServerProbes(ByRef local_probes_dataset As DataSet)
@@ -611,6 +619,7 @@ Namespace belmemex.datasync
                     importer.appMode = FormImportExportProgress.runType.MIT1020Import
                     importer.TimerStart.Enabled = True
                     importer.ShowDialog()
+                    importer.Dispose()
                 End If
             End If
             selection = Nothing
@@ -659,6 +668,7 @@ Namespace belmemex.datasync
                     importer.appMode = FormImportExportProgress.runType.ImportXML
                     importer.TimerStart.Enabled = True
                     importer.ShowDialog()
+                    importer.Dispose()
                 End If
 
             End If
