@@ -268,6 +268,7 @@ Public Class FrmDataSyncNew
         End Set
     End Property
     Private _initializedDataSyncOptions As Integer = 0
+    Private _localCleared As Boolean = False
 
     Private Sub FrmDataSyncNew_DoubleClick(sender As Object, e As EventArgs) Handles Me.DoubleClick
     End Sub
@@ -381,6 +382,8 @@ Public Class FrmDataSyncNew
             Me.Cursor = Cursors.Default
             DisplayAssetCountReadyToSync()
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, Global.belmemex.util.MultiLang.Translate("Paste Selection Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -563,10 +566,12 @@ Public Class FrmDataSyncNew
             sb.Text = Global.belmemex.util.MultiLang.Translate("Clearing application data...")
             Application.DoEvents()
             clearOutLocal()
-            ' The current GMT time is recorded as the clear time in the history file.
-            synchHistory.setSyncHistory(_syncHistoryFileXMLLocation, "", "", Global.belmemex.util.General.getCurrentGMTFormat())
-            _dataSyncAssetList.Clear()
-            InformUser.Info(Global.belmemex.util.MultiLang.Translate("Local Database has been cleared. Please restart the DataSync."), Global.belmemex.util.MultiLang.Translate("Database Cleared"))
+            If _localCleared Then
+                ' The current GMT time is recorded as the clear time in the history file.
+                synchHistory.setSyncHistory(_syncHistoryFileXMLLocation, "", "", Global.belmemex.util.General.getCurrentGMTFormat())
+                _dataSyncAssetList.Clear()
+                InformUser.Info(Global.belmemex.util.MultiLang.Translate("Local Database has been cleared. Please restart the DataSync."), Global.belmemex.util.MultiLang.Translate("Database Cleared"))
+            End If
         End If
         Me.Cursor = Cursors.Default
         ' The form closes after clearing, and the user is told to restart.
@@ -633,7 +638,8 @@ Public Class FrmDataSyncNew
                 _localAssetListDS = _localPDO.getSiteAssetAndSegment
                 _remoteSitesDS = _networkPDO.getsiteslist
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, Global.belmemex.util.MultiLang.Translate("Data Sync Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
             End Try
             getSyncOptionsFromXML()
 
@@ -765,7 +771,9 @@ Public Class FrmDataSyncNew
                     image_path = _UI.returnDefaultIcon
                 End If
 
-                img = Image.FromFile(image_path)
+                Using file_img As System.Drawing.Image = Image.FromFile(image_path)
+                    img = New System.Drawing.Bitmap(file_img)
+                End Using
                 ImageList1.Images.Add(CStr(index), img)
             Catch ex As Exception
             End Try
@@ -1007,7 +1015,7 @@ Public Class FrmDataSyncNew
                     End If
                     If add_node Then
                         Dim asset_tag_data As New NodeTagData
-                        asset_tag_data = createAssetNodeTagData(local_node("child_site"), local_node("child_id"), local_node("user_tag_ident"), local_node("as_db_site"), local_node("as_db_id"), local_node("as_type_code"), local_node("parent_site"), local_node("lc_health_level_id"))
+                        asset_tag_data = createAssetNodeTagData(local_node("child_site"), local_node("child_id"), local_node("user_tag_ident"), local_node("as_db_site"), local_node("as_db_id"), local_node("as_type_code"), local_node("parent_site"), local_node("lc_health_level_id").ToString)
                         asset_tag_data.Populated = True
                         _dataSyncAssetList.Add(asset_tag_data)
                     End If
@@ -1300,6 +1308,7 @@ Public Class FrmDataSyncNew
         'Delete from local database
         Dim results As Boolean
         Dim attached As Boolean
+        _localCleared = False
         Dim smo_interface As New SQLSMO_Interface
         Dim db_name As String = _localPDO.connectToken.Database
         smo_interface.initialize(_localPDO.connectToken, False, "-1")
@@ -1351,6 +1360,7 @@ Public Class FrmDataSyncNew
             End If
 
             smo_interface.SMOScriptExecute(db_name, "delete from site", Nothing, True, Nothing)
+            _localCleared = True
         Catch ex As Exception
             Dim msg As String = Global.belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to clear the local database - {0} EX - {1}", Environment.NewLine, ex.Message)
             Dim title As String = Global.belmemex.util.MultiLang.Translate("Clear Local DB Failed")
@@ -1511,7 +1521,7 @@ Public Class FrmDataSyncNew
 
 
                             Dim asset_tag_data As New NodeTagData
-                            asset_tag_data = createAssetNodeTagData(dr("asset_org_site"), dr("asset_uuid").ToString, dr("name"), dr("as_db_site"), dr("as_db_id"), dr("as_type_code"), dr("asset_segmentsite"), dr("lc_health_level_id"))
+                            asset_tag_data = createAssetNodeTagData(dr("asset_org_site"), dr("asset_uuid").ToString, dr("name"), dr("as_db_site"), dr("as_db_id"), dr("as_type_code"), dr("asset_segmentsite"), dr("lc_health_level_id").ToString)
                             _dataSyncAssetList.Add(asset_tag_data)
 
 
@@ -1731,7 +1741,7 @@ Public Class FrmDataSyncNew
             asset_tag_data.as_db_site = as_db_site
             asset_tag_data.as_db_id = as_db_id
             asset_tag_data.as_type_code = as_type_code
-            If CObj(lc_health_level_id) Is DBNull.Value Then
+            If CObj(lc_health_level_id) Is DBNull.Value Or String.IsNullOrEmpty(lc_health_level_id) Then
                 asset_tag_data.lc_health_level_ID = 0
                 asset_tag_data.belmemex_health_name = "Un-Assigned"
                 asset_tag_data.lc_color_code = "255,255,255"
@@ -1774,6 +1784,7 @@ Public Class FrmDataSyncNew
                 Dim db_name As String = _localPDO.connectToken.Database
                 smo_interface.initialize(_localPDO.connectToken, False, "-1")
                 smo_interface.SMOScriptExecute(db_name, "delete from site", Nothing, True, Nothing)
+                smo_interface.closeConnection()
             End If
         End If
 
