@@ -276,6 +276,7 @@ Namespace belmemex.datasync
 
 
             Catch ex As Exception
+                Throw
             End Try
 
         End Sub
@@ -445,7 +446,7 @@ Namespace belmemex.datasync
 
 
             Catch ex As Exception
-
+                Throw
             End Try
 
         End Sub
