@@ -306,10 +306,10 @@ Partial Public Class NewSync
         _sitesDS = _networkPDO.getSitesList
 
         Try
-            form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Gathering DB Info ...")
+            If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Gathering DB Info ...")
             Application.DoEvents()
             transferTableDataWithFilter(_networkPDO, _localPDO, "db_info", "")
-            form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Gathering Site Data...")
+            If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Gathering Site Data...")
             Application.DoEvents()
             appendSiteFilterViaTests(begin_test_gmt, end_test_gmt, baseline_only)
             createDownSyncFilters(form_dataSync_progress)
@@ -320,25 +320,25 @@ Partial Public Class NewSync
             If _formSyncprogress.isCancelled Then
                 Exit Try
             End If
-            form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing Enterprise Data...")
+            If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing Enterprise Data...")
             Application.DoEvents()
             downSyncSiteDataTables(_siteFilterStr, _segmentFilter, form_dataSync_progress) 'get site data for only the sites we're interested in.
             If _formSyncprogress.isCancelled Then
                 Exit Try
             End If
-            form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing Reference Data...")
+            If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing Reference Data...")
             Application.DoEvents()
             downySyncDataTablesViaXML(_referenceDefXMLLocation, MultiLang.Translate("Reference"), form_dataSync_progress)
             If _formSyncprogress.isCancelled Then
                 Exit Try
             End If
-            form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Clearing User Data...")
+            If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Clearing User Data...")
             Application.DoEvents()
             clearLocalAgentAssignment()
             If _formSyncprogress.isCancelled Then
                 Exit Try
             End If
-            form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing User Data...")
+            If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing User Data...")
             Application.DoEvents()
             appendTestEventMissingUsers(form_dataSync_progress)
             If _formSyncprogress.isCancelled Then
@@ -349,7 +349,7 @@ Partial Public Class NewSync
                 If _formSyncprogress.isCancelled Then
                     Exit Try
                 End If
-                form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing Asset Data...")
+                If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("Synchronizing Asset Data...")
                 Application.DoEvents()
                 downSyncAssets(errorAssets, True, begin_test_gmt, end_test_gmt, baseline_only, form_dataSync_progress, is_single_asset, selected_node, get_test_event_raw_data)
                 ' Any asset that failed keeps the sync record from being written, so the next sync
@@ -372,7 +372,7 @@ Partial Public Class NewSync
                     synchHistory.setSyncHistory(local_sync_file, sync_active_id, last_date_sync, last_udf_version)
                 End If
             Else
-                form_dataSync_progress.LabelTask.Text = MultiLang.Translate("An error occurred while Synchronizing User Data...")
+                If form_dataSync_progress IsNot Nothing Then form_dataSync_progress.LabelTask.Text = MultiLang.Translate("An error occurred while Synchronizing User Data...")
                 Application.DoEvents()
                 MessageBox.Show(MultiLang.Translate("An error occurred while Synchronizing User Data."), MultiLang.Translate("Datasync"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
@@ -423,7 +423,7 @@ Partial Public Class NewSync
                 For cnt As Integer = 0 To downSyncSiteList.Count - 1
                     Application.DoEvents()
                     Dim foundRows() As DataRow
-                    foundRows = local_site_ds.Tables(0).Select("site_code='" & downSyncSiteList(cnt) & "'")
+                    foundRows = local_site_ds.Tables(0).Select("site_code='" & downSyncSiteList(cnt).Replace("'", "''") & "'")
                     If foundRows.Length = 0 Then 'didn't find the site
                         appendToStringWithComma(downSyncSiteStr, "'" & downSyncSiteList(cnt) & "'")
                     End If
