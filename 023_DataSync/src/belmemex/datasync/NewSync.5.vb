@@ -35,6 +35,7 @@ Partial Public Class NewSync
         Dim repeat_loop As Boolean = False
 
         Dim node_skip_increment As Boolean = False
+        Dim retry_same_index As Boolean = False
         Dim site_code As String = ""
         Dim asset_uuid As String = ""
         Dim asset_name As String = ""
@@ -95,9 +96,10 @@ Partial Public Class NewSync
                     ' the _dataSyncAssetList will contain all nodes from the treeview, not just the selected node.
                     ' Therefore we need to find the nodetagdata record that corresponds to the selected node in the treeview.
 
-                    While _dataSyncAssetList.Item(h).name <> selected_node.Text
+                    While Not retry_same_index AndAlso _dataSyncAssetList.Item(h).name <> selected_node.Text
                         h = h + 1
                     End While
+                    retry_same_index = False
 
                 End If
 
@@ -134,9 +136,11 @@ Partial Public Class NewSync
                     asset_error = True
                     node_tag_data.errorAsset = True
                     If err_site_list.Contains(node_tag_data.currentSite) = False Then err_site_list.Add(node_tag_data.currentSite)
-                    form_datasync_progress.AssetProgressBar.Value += 1
-                    form_datasync_progress.TaskProgressBar.Value = 0
-                    form_datasync_progress.LabelTask.Text = ""
+                    If form_datasync_progress IsNot Nothing Then
+                        form_datasync_progress.AssetProgressBar.Value += 1
+                        form_datasync_progress.TaskProgressBar.Value = 0
+                        form_datasync_progress.LabelTask.Text = ""
+                    End If
                     Application.DoEvents()
 
                     ' the asset may not have any data so only
@@ -294,13 +298,11 @@ Partial Public Class NewSync
 
                                         Application.DoEvents()
 
+                                        ' Getting here without an exception counts as repaired
+                                        ' and nothing is reported.
+                                        primary_key_error = False
+
                                     End If
-
-
-                                    ' Getting here without an exception counts as repaired and
-                                    ' nothing is reported, whether or not copyAndMerge returned
-                                    ' True.
-                                    primary_key_error = False
 
 
                                 Catch ex2 As Exception
@@ -387,8 +389,16 @@ Partial Public Class NewSync
                     ' set the error flag to on if there is an error with the asset
                     If asset_error = False Then
                         node_tag_data.errorAsset = False
-                        asset_error = False
                     End If
+                    asset_error = False
+                End If
+
+                ' A retry asked for on this pass steps h back here, so Next lands on the
+                ' same index even when it is the last one.
+                If repeat_loop Then
+                    h = h - 1
+                    repeat_loop = False
+                    retry_same_index = True
                 End If
 
             Next
@@ -496,7 +506,9 @@ Partial Public Class NewSync
 
             For Each table_element As XmlElement In table_nodes
 
-                form_datasync_progress.LabelTask.Text = MultiLang.TranslateFormat("Synchronizing {0} Data... {1} of {2}", xml_section_name, n, table_nodes.Count)
+                If form_datasync_progress IsNot Nothing Then
+                    form_datasync_progress.LabelTask.Text = MultiLang.TranslateFormat("Synchronizing {0} Data... {1} of {2}", xml_section_name, n, table_nodes.Count)
+                End If
                 Application.DoEvents()
 
                 ' get the table name from the xml element
