@@ -323,7 +323,7 @@ Public Class PowerPhasorForm
                 sht.Cells(1, 0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Right
                 sht.Cells(1, 1).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.Right
 
-                addrow = 1
+                addrow = 2
                 ' Writes one row per summary record, with the point abbreviation in column 0
                 ' and its value in column 1.
                 For Each dr As DataRow In dstmp.Tables("q_belmemex_as_sum").Rows
