@@ -198,6 +198,7 @@ Public Class DCPowerTimeDomainForm
             CorrectionsDialog.FormInitialize()
             CorrectionsDialog.StartPosition = FormStartPosition.CenterParent
             CorrectionsDialog.ShowDialog(Me)
+            CorrectionsDialog.Dispose()
         End If
     End Sub
     Public Sub CorrectDisplayUpdated()

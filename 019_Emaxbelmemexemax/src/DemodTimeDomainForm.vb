@@ -244,6 +244,7 @@ Public Class DemodTimeDomainForm
             formCorrect.FormInitialize()
             formCorrect.StartPosition = FormStartPosition.CenterParent
             formCorrect.ShowDialog(Me)
+            formCorrect.Dispose()
         End If
 
     End Sub

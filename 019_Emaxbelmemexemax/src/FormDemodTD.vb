@@ -267,6 +267,7 @@ Public Class FormDemodTD
             aFormAutomaticCorrectionDialog.FormInitialize()
             aFormAutomaticCorrectionDialog.StartPosition = FormStartPosition.CenterParent
             aFormAutomaticCorrectionDialog.ShowDialog(Me)
+            aFormAutomaticCorrectionDialog.Dispose()
         End If
     End Sub
 

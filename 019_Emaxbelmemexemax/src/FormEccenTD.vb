@@ -277,6 +277,7 @@ Public Class FormEccenTD
         CorrectionsForm.FormInitialize()
         CorrectionsForm.StartPosition = FormStartPosition.CenterParent
         CorrectionsForm.ShowDialog(Me)
+        CorrectionsForm.Dispose()
     End Sub
     Public Sub CorrectDisplayUpdated()
         DisplayUpdater.UpdateEccen(atd, isFormInitialize)

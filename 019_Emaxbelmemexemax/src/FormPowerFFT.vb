@@ -321,6 +321,7 @@ Partial Public Class FormPowerFFT
         frmCorrectionsDialog.FormInitialize()
         frmCorrectionsDialog.StartPosition = FormStartPosition.CenterParent
         frmCorrectionsDialog.ShowDialog(Me)
+        frmCorrectionsDialog.Dispose()
     End Sub
     Public Sub CorrectDisplayUpdated()
         ' The display is updated first, and then the data is marked unsaved so a save is offered.

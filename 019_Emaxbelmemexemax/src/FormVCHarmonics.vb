@@ -292,6 +292,7 @@ Public Class FormVCHarmonics
     displayCorrectionform.FormInitialize()
     displayCorrectionform.StartPosition = FormStartPosition.CenterParent
     displayCorrectionform.ShowDialog(Me)
+    displayCorrectionform.Dispose()
 
   End Sub
 

@@ -256,6 +256,7 @@ Public Class PowerHarmonicsForm
             _FormCorrectionsDialog.StartPosition = FormStartPosition.CenterParent
 
             _FormCorrectionsDialog.ShowDialog(Me)
+            _FormCorrectionsDialog.Dispose()
         End If
 
     End Sub

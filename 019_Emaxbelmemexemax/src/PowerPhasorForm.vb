@@ -497,6 +497,7 @@ Public Class PowerPhasorForm
             .FormInitialize()
             .StartPosition = FormStartPosition.CenterParent
             .ShowDialog(Me)
+            .Dispose()
         End With
     End Sub
     ''' <summary>

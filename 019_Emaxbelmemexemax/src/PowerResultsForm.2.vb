@@ -138,6 +138,7 @@ Partial Public Class PowerResultsForm
 
         ' Modal, so this form waits until corrections are finished.
         DlgCorrectionsForm.ShowDialog(Me)
+        DlgCorrectionsForm.Dispose()
     End Sub
     Private Sub RecalculateMenu_click(sender As Object, e As EventArgs)
         With atd.com

@@ -304,6 +304,7 @@ Public Class PowerTimeDomainForm
       .FormInitialize()
       .StartPosition = FormStartPosition.CenterParent
       .ShowDialog(Me)
+      .Dispose()
     End With
   End Sub
 

@@ -616,6 +616,7 @@ Public Class RotorEvalTimeDomainForm
 			dialog.FormInitialize()
 			dialog.StartPosition = FormStartPosition.CenterParent
 			dialog.ShowDialog(Me)
+			dialog.Dispose()
 		End If
 	End Sub
 

@@ -303,6 +303,7 @@ Partial Public Class InRushForm
 
             childFormDialog.StartPosition = FormStartPosition.CenterParent
             childFormDialog.ShowDialog(Me)
+            childFormDialog.Dispose()
         End If
 
     End Sub
