@@ -216,6 +216,7 @@ Public Class DCCurrentSpectrumForm
             chart.Header.Visible = False
 
         Catch es As Exception
+            chart.Header.Visible = False
             MessageBox.Show(MultiLang.Translate("The following error occurred:") & Environment.NewLine & es.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 

@@ -812,7 +812,7 @@ Public Class DCPowerTimeDomainForm
             For I = 0 To NumCtl - 1
                 TotControlWidth = TotControlWidth + PanelBottom.Controls(I).Width
             Next I
-            CurrWidth = PanelBottom.Width - PanelBottom.DockPadding.Top - PanelBottom.DockPadding.Bottom - 1
+            CurrWidth = PanelBottom.Width - PanelBottom.DockPadding.Left - PanelBottom.DockPadding.Right - 1
             ' No branch matches until FormInitialize moves the state from 2 to 0; after that, 1
             ' means scrolling is on. For example, with controls totalling 600, a width of 600
             ' turns scrolling on and 601 turns it off.

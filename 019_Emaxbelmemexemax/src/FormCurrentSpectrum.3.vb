@@ -213,6 +213,7 @@ Partial Public Class FormCurrentSpectrum
 
             chart.Header.Visible = False
         Catch ex As Exception
+            chart.Header.Visible = False
             Debug.DisplayError(ex, "")
         End Try
 

@@ -298,6 +298,7 @@ Public Class FormDCCurrentSpectrum
             _chartingRef.saveChartToFileDialog(chart, filename)
             chart.Header.Visible = False
         Catch ex As Exception
+            chart.Header.Visible = False
 
             MessageBox.Show(MultiLang.Translate("The following error occurred:") & Environment.NewLine & ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -269,6 +269,7 @@ Public Class FormInRush
             _chartingRef.saveChartToFileDialog(chart, strBitmapFilename)
             Me.chart.Header.Visible = False
         Catch ex As Exception
+            Me.chart.Header.Visible = False
             Debug.DisplayError(ex, "")
         End Try
 

@@ -423,6 +423,7 @@ ByVal e As System.EventArgs)
             _chartingRef.saveChartToFileDialog(Me.chart, titleString)
             Me.chart.Header.Visible = False
         Catch ex As Exception
+            Me.chart.Header.Visible = False
             Debug.DisplayError(ex, "")
         End Try
 

@@ -233,6 +233,7 @@ Public Class FormVCHarmonics
       _chartingRef.saveChartToFileDialog(chart, FileName)
       chart.Header.Visible = False
     Catch ex As Exception
+      chart.Header.Visible = False
 
     End Try
   End Sub

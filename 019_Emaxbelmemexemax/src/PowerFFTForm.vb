@@ -218,6 +218,7 @@ Public Class PowerFFTForm
             _chartingRef.saveChartToFileDialog(chart, defaultGraphFileName)
             chart.Header.Visible = False
         Catch ex As Exception
+            chart.Header.Visible = False
             'User cancelled
         End Try
 

@@ -389,6 +389,7 @@ Public Class PowerPhasorForm
             _chartingRef.saveChartToFileDialog(chart, fTitle)
             chart.Header.Visible = False
         Catch ex As Exception
+            chart.Header.Visible = False
             Debug.DisplayError(ex, "")
         End Try
     End Sub

@@ -235,7 +235,8 @@ Public Class PowerTimeDomainForm
       _chartingRef.saveChartToFileDialog(Me.chart, DefaultImageName)
       Me.chart.Header.Visible = False
     Catch ex As Exception
-
+      Me.chart.Header.Visible = False
+      Debug.DisplayError(ex, "")
     End Try
 
   End Sub
@@ -497,6 +498,9 @@ Public Class PowerTimeDomainForm
       atd.power.TD.dsChartXML = New DataSet("powerSpectrum")
       'Create the dataset which will be used by chart report
       Call _chartingRef.CreateChartDataSet(atd.power.TD.dsChartXML)
+      AddReportInfo()
+      AddChartInfo()
+      AddGraphInfo()
 
       ' Set only after cboScale.SelectedIndex = 0 and the explicit SetSlider call. This lets the
       ' scale and scroll handlers ignore the events raised during setup.
@@ -861,7 +865,7 @@ Public Class PowerTimeDomainForm
     ' Only these names lead to a new AxisY2 range. The range is taken from whichever series of
     ' chGroup_Sec are shown at that moment.
     Select Case name
-      Case "chkI2", "chkV2", "chkV23", "chkI3", "chkV3", "chkV13"
+      Case "chkV1", "chkV12", "chkI2", "chkV2", "chkV23", "chkI3", "chkV3", "chkV13"
         Dim cd = chart.ChartGroups(atd.power.TD.chGroup_Sec).ChartData
         Dim max As Single
         Dim min As Single
@@ -961,7 +965,7 @@ Public Class PowerTimeDomainForm
       For I = 0 To Count - 1
         RightValue = RightValue + PanelBottom.Controls(I).Width
       Next
-      RightMax = PanelBottom.Width - PanelBottom.DockPadding.Top - PanelBottom.DockPadding.Bottom - 1
+      RightMax = PanelBottom.Width - PanelBottom.DockPadding.Left - PanelBottom.DockPadding.Right - 1
       ' Adds room for a scrollbar once the summed child widths exceed the panel, and takes it back
       ' when they fit again. For example, panel width 800 with no padding gives RightMax 799, and
       ' children totalling 850 wide switch scrolling on and grow the height from 120 to 138. The

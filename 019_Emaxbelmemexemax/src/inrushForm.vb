@@ -242,6 +242,7 @@ Partial Public Class InRushForm
             chart.Header.Visible = False
 
         Catch ex As Exception
+            chart.Header.Visible = False
             Call Debug.DisplayError(ex, "")
         End Try
     End Sub
