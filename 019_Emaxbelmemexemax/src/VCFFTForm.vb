@@ -1091,7 +1091,7 @@ Partial Public Class VCFFTForm
         Dim cSheet As FarPoint.Win.Spread.SheetView
         Dim cInterface As formCursorInterface
         Try
-            If e.Button = System.Windows.Forms.MouseButtons.Left And e.Column > 2 Then
+            If e.Button = System.Windows.Forms.MouseButtons.Left And e.Column >= 2 Then
                 selectedCol = e.Column
                 cSheet = GridCursor.ActiveSheet
                 ' Row 0 of an added column holds its cursor name. It is written back only when the
