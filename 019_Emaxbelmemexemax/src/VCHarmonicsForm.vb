@@ -222,8 +222,8 @@ Public Class VCHarmonicsForm
         End Get
     End Property
     Public Sub DisplayChanged()
-        ' Every exception is swallowed here. A failure part way through leaves the chart only
-        ' partly refreshed, and the caller is not told.
+        ' A failure part way through leaves the chart only partly refreshed; the error is shown
+        ' to the user, and DisplayUpdater goes on refreshing the other open windows.
         Try
 
             _powerGraphs.VCHarmonics(chart, ChartLegend, atd)
@@ -270,6 +270,7 @@ Public Class VCHarmonicsForm
             _chartingRef.EditChartInfo(atd.power.vc_Harm.dsChartXML, lblProbeSetting.Text, lblValProbeSetting.Text, "", True)
 
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     ''' <summary>
