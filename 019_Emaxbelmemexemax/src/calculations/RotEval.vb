@@ -225,7 +225,7 @@ Public Class RotEval
                     atd.GetUIRef.activeSelection.test.isToolbarAutoTest = False
                     ' Chart data holds three values per point. Only every third value, starting at
                     ' index 0, is paired with row 0 of m_xPointData for the peak search.
-                    Dim xValueArrayCount As Double = atd.RotEval.m_chartRawData.GetUpperBound(0) / 3 - 1
+                    Dim xValueArrayCount As Double = (atd.RotEval.m_chartRawData.GetUpperBound(0) - 1) \ 3
 
                     Dim xValues() As Double = New Double(xValueArrayCount) {}
 
