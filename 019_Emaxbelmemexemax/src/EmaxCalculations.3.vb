@@ -706,7 +706,7 @@ Partial Public Class EmaxCalculations
 
 
             ' get the sampling frequency
-            Dim SampFreq As Single = Convert.ToInt32(objMessageSource1.Item("captureData").Item("captureEventData").Item("actual_samp_freq"))
+            Dim SampFreq As Single = Convert.ToSingle(objMessageSource1.Item("captureData").Item("captureEventData").Item("actual_samp_freq"))
 
             ' call the sub to handle the test data,Get number of samples
             If m_test_type_id = "12" Or m_test_type_id = "24" Or m_test_type_id = "22" Then

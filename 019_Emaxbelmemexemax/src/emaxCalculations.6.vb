@@ -21,7 +21,7 @@ Partial Public Class EmaxCalculations
                                          ByVal carrier_freq As Integer, ByVal create_csv As Boolean, ByRef channel_items_datatable As DataTable, ByVal scm_config_dataset As DataSet, ByVal asset_uuid As String, ByVal belmemex_section_id As Integer, ByRef csv_raw_data_array() As Integer, ByVal diagnostic_mode As Boolean,
                                          ByVal charting_obj As Object, ByVal cost_analysis_object As Object)
         Dim num_samples As Integer = Convert.ToInt32(jobj_results("captureData")("num_sample"))
-        Dim samp_freq As Single = Convert.ToInt32(jobj_results("captureData")("captureEventData")("actual_samp_freq"))
+        Dim samp_freq As Single = Convert.ToSingle(jobj_results("captureData")("captureEventData")("actual_samp_freq"))
         Dim ref_objs As New ReferenceObjects()
         active_test_data.setpdoRef(pdo_obj)
         Dim c_directory As String
