@@ -448,8 +448,7 @@ Public Class FormInRush
 
             'Get Increment Chart Data Line
             _cLineChartI1 = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList(0)
-            ' Here series 1 is always taken as the cursor line. DisplayChanged instead chooses it
-            ' by capture type.
+            ' Series 1 is the cursor line, as in DisplayChanged.
             _cLineChartVLine = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList(1)
 
             'Setup Scale and Scroll
@@ -552,16 +551,7 @@ Public Class FormInRush
             _cLineChartI1 = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList(0)
 
             'Get Vline Chart Data Line.
-            'INRUSH started by gate -> second series
-            'INRUSH started by magnitude -> 7th series
-            If atd.inrush.CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.Gate Then
-                _cLineChartVLine = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList(1)
-            Else
-                ' Every later read of _cLineChartVLine.X(0) uses the series chosen here as the
-                ' cursor time, including peak search, start/end marking and the spectrum cursor
-                ' cells.
-                _cLineChartVLine = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList(6)
-            End If
+            _cLineChartVLine = chart.ChartGroups(atd.inrush.Spec.chGroup_Prm).ChartData.SeriesList(1)
 
             ' After initialization this raises SelectedIndexChanged, which zooms back to full and
             ' recentres on the cursor.

@@ -399,7 +399,6 @@ Partial Public Class InRushForm
             If Not _inrushGraphs.InRush(chart, ChartLegend, atd) Then Return False
 
             ' Series 0 is the I1 current trace and series 1 is the vertical cursor line.
-            ' DisplayChanged uses series 6 as the cursor for capture types other than StartUp.
             cLineChart_I1 = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList(0)
             cLineChart_VLine = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList(1)
 
@@ -452,7 +451,9 @@ Partial Public Class InRushForm
             ' UpdateGraphInfo all read from it.
             atd.inrush.Spec.dsChartXML = New DataSet("InRushStartUp")
             Call _chartingRef.CreateChartDataSet(atd.inrush.Spec.dsChartXML)
+            Call AddReportInfo()
             Call AddChartInfo()
+            Call AddGraphInfo()
 
             ' This is set only after every control is filled, so the scale and scroll handlers
             ' stay inactive until now.
@@ -480,11 +481,7 @@ Partial Public Class InRushForm
                 If _inrushGraphs.InRush(chart, ChartLegend, atd) Then
                     cLineChart_I1 = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList(0)
 
-                    If atd.inrush.CaptureType = eInRushCaptureType.StartUp Then
-                        cLineChart_VLine = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList(1)
-                    Else
-                        cLineChart_VLine = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList(6)
-                    End If
+                    cLineChart_VLine = chart.ChartGroups(CInt(atd.inrush.Spec.chGroup_Prm)).ChartData.SeriesList(1)
 
                     ' Nothing zooms here if the index is already 0. Otherwise the change handler
                     ' runs, because the form is initialized by now.
@@ -867,9 +864,9 @@ Partial Public Class InRushForm
                 End If
                 ' Duration is worked out from the two-decimal texts in the grid, not from the raw
                 ' cursor values. For example, a start of 1.234 shows as "1.23" and an end of 2.5
-                ' shows as "2.50", so the duration is 1.27. Val reads the text with a period as
-                ' the decimal point.
-                atd.inrush.Duration = CSng(Val(.Cells(2, 1).Text) - Val(.Cells(0, 1).Text))
+                ' shows as "2.50", so the duration is 1.27. The texts are parsed in the same
+                ' culture they were formatted in.
+                atd.inrush.Duration = CSng(MultiLang.ParseNumberToInvariantCulture(.Cells(2, 1).Text) - MultiLang.ParseNumberToInvariantCulture(.Cells(0, 1).Text))
                 .Cells(3, 1).Text = Format(atd.inrush.Duration, "0.##")
 
                 ' The new start or end is written back straight away, and the test is marked
