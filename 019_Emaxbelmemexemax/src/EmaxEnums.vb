@@ -159,11 +159,11 @@ Public Enum DataTypes
     einrushstaticcapture = 6
 End Enum
 
-''' <summary>The band alarm dialog's modes (formBandAlarms).</summary>
+''' <summary>The band alarm dialog's modes (formBandAlarms), as the spectrum windows' LoadFrmBandAlarms numbers them.</summary>
 Public Enum AlarmFormType
     Add = 0
-    Edit = 1
-    Delete = 2
+    Delete = 1
+    Edit = 2
 End Enum
 
 ''' <summary>Sensor codes: the tech type and lookup status values the rotor evaluation spectrum tests.</summary>
