@@ -268,7 +268,6 @@ Public Class FrmDataSyncNew
         End Set
     End Property
     Private _initializedDataSyncOptions As Integer = 0
-    Private _localCleared As Boolean = False
 
     Private Sub FrmDataSyncNew_DoubleClick(sender As Object, e As EventArgs) Handles Me.DoubleClick
     End Sub
@@ -565,8 +564,7 @@ Public Class FrmDataSyncNew
             Me.Cursor = Cursors.WaitCursor
             sb.Text = Global.belmemex.util.MultiLang.Translate("Clearing application data...")
             Application.DoEvents()
-            clearOutLocal()
-            If _localCleared Then
+            If clearOutLocal() Then
                 ' The current GMT time is recorded as the clear time in the history file.
                 synchHistory.setSyncHistory(_syncHistoryFileXMLLocation, "", "", Global.belmemex.util.General.getCurrentGMTFormat())
                 _dataSyncAssetList.Clear()
@@ -1304,11 +1302,12 @@ Public Class FrmDataSyncNew
     ''' Cancels the Current Database which will clear out the database.
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub clearOutLocal()
+    ''' <returns>True once the local database is cleared.</returns>
+    Private Function clearOutLocal() As Boolean
         'Delete from local database
         Dim results As Boolean
         Dim attached As Boolean
-        _localCleared = False
+        Dim cleared As Boolean = False
         Dim smo_interface As New SQLSMO_Interface
         Dim db_name As String = _localPDO.connectToken.Database
         smo_interface.initialize(_localPDO.connectToken, False, "-1")
@@ -1325,7 +1324,7 @@ Public Class FrmDataSyncNew
             If results = False Then
                 Me.Cursor = Cursors.Default
                 smo_interface.closeConnection()
-                Return
+                Return False
             End If
         End If
 
@@ -1356,11 +1355,11 @@ Public Class FrmDataSyncNew
             If results = False Then
                 Me.Cursor = Cursors.Default
                 smo_interface.closeConnection()
-                Return
+                Return False
             End If
 
             smo_interface.SMOScriptExecute(db_name, "delete from site", Nothing, True, Nothing)
-            _localCleared = True
+            cleared = True
         Catch ex As Exception
             Dim msg As String = Global.belmemex.util.MultiLang.TranslateFormat("An error occurred while trying to clear the local database - {0} EX - {1}", Environment.NewLine, ex.Message)
             Dim title As String = Global.belmemex.util.MultiLang.Translate("Clear Local DB Failed")
@@ -1377,7 +1376,8 @@ Public Class FrmDataSyncNew
             System.IO.File.Delete(_syncErrorFileXMLLocation)
         End If
 
-    End Sub
+        Return cleared
+    End Function
     Public Sub expandAllNodes(ByRef tree_node As TreeNode)
         Dim pdo_to_use As Object = _networkPDO
         If tree_node.TreeView Is visibleSyncTreeView Then pdo_to_use = _localPDO
