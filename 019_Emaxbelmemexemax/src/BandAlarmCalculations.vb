@@ -71,7 +71,8 @@ Public Class BandAlarmCalculations
     ''' <summary>
     ''' A new band at the cursor: centred on center_freq (Hz), as wide as two lines of the spectrum on
     ''' each side (the x step of atd.demod.m_xPointData), with its alarm and alert levels at the amplitude
-    ''' the horizontal cursor marks (0 when it is not shown), in the units the spectrum is plotted in.
+    ''' the horizontal cursor marks (0 when it is not shown), in the units the spectrum is plotted in,
+    ''' and the band's peak in the spectrum of the range shown, as the band alarm dialog shows them.
     ''' </summary>
     Public Shared Sub CalcNewBandAlarm(ByVal band_row As DataRow, ByVal center_freq As Single, ByVal atd As ActiveTestData, ByVal amplitude As Single)
         Dim step_hz As Single = 0
@@ -79,7 +80,17 @@ Public Class BandAlarmCalculations
         If x_points IsNot Nothing AndAlso x_points.GetLength(1) > 1 Then step_hz = x_points(0, 1) - x_points(0, 0)
         band_row("centerFreq") = center_freq
         band_row("freqRange") = step_hz * 2
-        band_row("alarmLevel") = amplitude
-        band_row("alertLevel") = amplitude
+        For Each level As String In {"alarmLevel", "alertLevel", "dBalarmLevel", "dBalertLevel"}
+            band_row(level) = amplitude
+        Next
+        Dim data() As Single = Nothing, db_data() As Single = Nothing, data_size As Integer
+        Dim peak_freq, peak_level, db_peak_freq, db_peak_level As Double
+        getDataForRange(data, db_data, data_size, atd.demod.RangeRefID, atd.demod.dsDemodSpectrumData)
+        FindPeak(data, data_size, center_freq - step_hz * 2, center_freq + step_hz * 2, peak_freq, peak_level, atd.demod.SampFreq, atd.demod.SampFreqFactor)
+        FindPeak(db_data, data_size, center_freq - step_hz * 2, center_freq + step_hz * 2, db_peak_freq, db_peak_level, atd.demod.SampFreq, atd.demod.SampFreqFactor)
+        band_row("PeakFreq") = peak_freq
+        band_row("PeakLevel") = peak_level
+        band_row("dBPeakFreq") = db_peak_freq
+        band_row("dBPeakLevel") = db_peak_level
     End Sub
 End Class

@@ -32,7 +32,7 @@ Partial Public Class FormDemodSpectrum
     ''' OverflowException under Visual Basic's default overflow checking.
     ''' </summary>
     Private _gridAlarmsSelectedCol As Short
-    Private _speedmultiplier As Short
+    Private _speedmultiplier As Short = 1
     Private _grNum_Poles As Short
     Private _grFLA As Short
     Private _grLoadVar As Short

@@ -67,6 +67,22 @@ Public Class DemodTestTests
             Dim cursor As Object = CType(spectrum.Controls.Find("GridCursor", True).Single, Object).ActiveSheet
             Dim shown = {"V Cursor Hz", "V Cursor RPM", "V Cursor Amp", "Pole Pass", "Mechanical", "Reflected"}.Select(Function(name) Enumerable.Range(0, CInt(cursor.RowCount)).Single(Function(r) CStr(cursor.Cells(r, 0).Text) = name))
             Assert.All(shown, Sub(r) Assert.NotEqual("", CStr(cursor.Cells(r, 1).Text)))
+            ' Add band: the band alarm dialog opens on a band centred at the cursor with the spectrum's peak there (was a
+            ' center of Infinity and empty boxes, and OK added nothing); named and given its levels, it joins the bands.
+            Dim cursor_hz As String = CStr(cursor.Cells(shown.First, 1).Text), center As String = "", peak_freq As String = ""
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() ProgramBehindTheCheck.Invoke(spectrum, "cmdAddband_Click", Nothing, EventArgs.Empty),
+                Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name <> "formBandAlarms" Then Return
+                    center = dialog.Controls.Find("txtCenter", True).Single.Text
+                    peak_freq = dialog.Controls.Find("lblPeakFreqVal", True).Single.Text
+                    dialog.Controls.Find("txtName", True).Single.Text = "My band"
+                    dialog.Controls.Find("txtAlarm", True).Single.Text = "0.5"
+                    dialog.Controls.Find("txtAlert", True).Single.Text = "0.3"
+                    CType(dialog.Controls.Find("cmdOK", True).Single, Button).PerformClick()
+                End Sub))
+            Assert.Equal(CDbl(cursor_hz), CDbl(center), 1)
+            Assert.InRange(CDbl(peak_freq), CDbl(center) - 0.1, CDbl(center) + 0.1)
             ' The capture the spectrum was demodulated from (Req\EmaxDef.xml: 262144 samples, 64 a line cycle).
             Assert.Equal(262144, CInt(atd.demod.SampNum))
             Assert.Equal(3840.0F, CSng(atd.demod.SampFreq))
@@ -93,7 +109,7 @@ Public Class DemodTestTests
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_test_event where asset_UUID = @asset and test_type_id = 15", "@asset", New Guid(uuid))))
             Assert.Equal(CDbl(atd.demod.LoadVar), CDbl(program.Scalar("select d.data_value from mevent_num_data d inner join meas_location l on d.meas_loc_UUID = l.UUID where l.asset_UUID = @asset and l.lc_belmemex_mloc_id = 95", "@asset", New Guid(uuid))), 4)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_sp_raw_data r inner join meas_location l on r.meas_loc_UUID = l.UUID where l.asset_UUID = @asset and l.lc_belmemex_mloc_id = 23 and r.raw_data is not null", "@asset", New Guid(uuid))))
-            ' The motor's default bands (Speed, Pole Pass) are stored with their search ranges and a peak each.
+            ' The motor's default bands (Speed, Pole Pass) and the added one are stored with their search ranges and a peak each.
             Dim bands As DataTable = CType(atd.demod.dsBandAlarms, DataSet).Tables("actualTable")
             For Each band As DataRow In bands.Rows
                 Dim seq As Integer = CInt(band("Ordering_Seq"))
@@ -101,7 +117,7 @@ Public Class DemodTestTests
                 Assert.Equal(CDbl(band("maxFreq")), CDbl(program.Scalar("select max_in_hz_or_ord from spa_alarm_reg where ordering_seq = @seq", "@seq", seq)), 2)
                 Assert.Equal(1, CInt(program.Scalar("select count(*) from belmemex_spa_peak where ordering_seq = @seq and rstat_type_code = 1 and peak_freq is not null", "@seq", seq)))
             Next
-            Assert.Equal({"Speed", "Pole Pass"}, bands.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("BandName"))).ToArray)
+            Assert.Equal({"Speed", "Pole Pass", "My band"}, bands.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("BandName"))).ToArray)
             For Each form As Form In Application.OpenForms.Cast(Of Form).ToList
                 form.Close()
             Next
