@@ -177,6 +177,64 @@ Public Class DataSyncTests
     End Sub
 
     <Fact>
+    Public Sub DownSyncOfTwoAssetsOfASiteMakesOneLocalAssetsFolderForBoth()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            Dim fan = program.NewAsset("Fan 7")
+            Dim pump = program.NewAsset("Pump 9")
+            program.Form.ConstructUIMenus()
+            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
+            Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "Req", "sync_record.xml")
+            Dim shipped_record = File.ReadAllText(sync_record)
+            ' Both assets pasted into the sync list, one after the other, then Down Sync.
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    item.PerformClick()
+                    Application.DoEvents()
+                    Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FrmDataSyncNew")
+                    SelectAsset(program, fan, "Fan 7")
+                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                    SelectAsset(program, pump, "Pump 9")
+                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                    Try
+                        CType(window.Controls.Find("BtnDownSync", True).Single(), Button).PerformClick()
+                    Finally
+                        window.Close()
+                        File.WriteAllText(sync_record, shipped_record)
+                    End Try
+                End Sub,
+                Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Sync Complete|DataSync complete."}, boxes)
+            Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from segment where name = 'Local Assets'")))
+            Assert.Equal(2L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from asset")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DownSyncAfterAnAssetTheNetworkLacksStillBringsDownTheNextAsset()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
+            Dim fan = program.NewAsset("Fan 7")
+            SelectAsset(program, fan, "Fan 7")
+            Assert.Equal({"Sync Complete|DataSync complete."}, SyncThroughTheWindow(program, "BtnDownSync", True))
+
+            ' Off the network the tester adds an asset the network lacks; on the network the fan is renamed.
+            Dim local_pdo = ProgramBehindTheCheck.GetField(program.Form, "_localPDO")
+            Dim offline = program.Pdl.Clone()
+            offline.inititializePDO(Global.belmemex.util.AppMode.FieldTesterLocal, program.Form.Licensing, Nothing, ProgramBehindTheCheck.ProgramFolder, ProgramBehindTheCheck.GetField(local_pdo, "_connectToken"))
+            NewAsset(program, offline, "Aux 1")
+            program.Exec(ProgramBehindTheCheck.NetworkDatabase, "update asset set user_tag_ident = 'Fan 7 north', gmt_last_updated = @now where UUID = @a", "@now", DateTime.UtcNow, "@a", fan)
+
+            ' Down Sync of the window's list of local assets: the new one is skipped, the fan comes down.
+            Assert.Equal({"Sync Complete|DataSync complete."}, SyncThroughTheWindow(program, "BtnDownSync", False))
+            Assert.Equal("Fan 7 north", program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select user_tag_ident from asset where UUID = @a", "@a", fan))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ADownSyncStartedWhenTheNetworkDatabaseCannotBeReachedEndsWithTheProgramsMessageAndCopiesNothing()
         Using program As New ProgramBehindTheCheck()
             program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)

@@ -36,7 +36,6 @@ Partial Public Class NewSync
         Dim asset_has_error As Boolean = False
         Me._currentSyncMode = syncMode.downsync
         If form_datasync_progress Is Nothing = False Then
-            form_datasync_progress.Close()
             If is_single_asset Then
                 form_datasync_progress.AssetProgressBar.Maximum = 1
             Else
@@ -60,11 +59,12 @@ Partial Public Class NewSync
             ' the progress bar still moves.
             If Me._networkAssetAndSegmentListDS.Tables(0).Select(String.Format("asset_UUID='{0}'", sda.Id)).Length = 0 Then
                 Dim j As Integer = i + 1
-                form_datasync_progress.LabelAsset.Text = MultiLang.TranslateFormat("Skipping Asset - {0} ...", Me._dataSyncAssetList.Item(i).name)
-                form_datasync_progress.statusLabel.Text = MultiLang.TranslateFormat("Down syncing asset {0} of {1}", j, Me._dataSyncAssetList.Count)
-                If j <= form_datasync_progress.AssetProgressBar.Maximum Then
-                    form_datasync_progress.AssetProgressBar.Value = j
-                    i += 1
+                If form_datasync_progress Is Nothing = False Then
+                    form_datasync_progress.LabelAsset.Text = MultiLang.TranslateFormat("Skipping Asset - {0} ...", Me._dataSyncAssetList.Item(i).name)
+                    form_datasync_progress.statusLabel.Text = MultiLang.TranslateFormat("Down syncing asset {0} of {1}", j, Me._dataSyncAssetList.Count)
+                    If j <= form_datasync_progress.AssetProgressBar.Maximum Then
+                        form_datasync_progress.AssetProgressBar.Value = j
+                    End If
                 End If
                 Application.DoEvents()
             Else
@@ -74,6 +74,8 @@ Partial Public Class NewSync
                     While Not Me._dataSyncAssetList.Item(i).Id = selected_node.Tag.id
                         If i + 1 <= Me._dataSyncAssetList.Count - 1 Then
                             i += 1
+                        Else
+                            Exit For
                         End If
                     End While
                 End If
@@ -132,6 +134,7 @@ Partial Public Class NewSync
                         ' createSegment returns the new segment's id as the first row of the
                         ' "keys" table.
                         seg_virtual_uuid = ds_new_segment.Tables("keys").Rows(0)("value")
+                        Me._localAssetAndSegmentListDS.Tables("segment").Rows.Add(org_site_code, seg_virtual_uuid)
 
                     Else
                         ' segment_uuid_path is backslash-separated and its first element is taken
@@ -144,7 +147,9 @@ Partial Public Class NewSync
 
                     If asset_db_id <> "" Then
                         Try
-                            form_datasync_progress.LabelAsset.Text = MultiLang.TranslateFormat("Synchronizing Asset - {0} ...", asset_name)
+                            If form_datasync_progress Is Nothing = False Then
+                                form_datasync_progress.LabelAsset.Text = MultiLang.TranslateFormat("Synchronizing Asset - {0} ...", asset_name)
+                            End If
                             Application.DoEvents()
 
                             ' Web-service connections take a separate transfer path with the same
@@ -181,9 +186,11 @@ Partial Public Class NewSync
                             End If
                             ' Asset progress moves only after all stages for the asset have
                             ' finished.
-                            form_datasync_progress.AssetProgressBar.Value = form_datasync_progress.AssetProgressBar.Value + 1
-                            form_datasync_progress.TaskProgressBar.Value = 0
-                            form_datasync_progress.LabelTask.Text = ""
+                            If form_datasync_progress Is Nothing = False Then
+                                form_datasync_progress.AssetProgressBar.Value = form_datasync_progress.AssetProgressBar.Value + 1
+                                form_datasync_progress.TaskProgressBar.Value = 0
+                                form_datasync_progress.LabelTask.Text = ""
+                            End If
                             Application.DoEvents()
 
                             ' Populated is set only after every stage has finished without a
@@ -219,7 +226,7 @@ Partial Public Class NewSync
                 ' asset_has_error False, so their error flag and log entry are cleared as well.
                 If Not asset_has_error Then
                     sda.errorAsset = False
-                    removeErrorFromLog(asset_db_id)
+                    removeErrorFromLog(sda.Id)
                 End If
                 ' The flag is declared outside the loop, so it must be reset for each asset.
                 asset_has_error = False
@@ -320,14 +327,14 @@ Partial Public Class NewSync
             End If
 
             Dim rows() As DataRow
-            ' When the destination already has schedules, only source rows whose id is already
+            ' When the destination already has schedules, only source rows whose id is not yet
             ' there are copied; when it has none, every source row is copied.
             If dest_ds.Tables("as_schedule").Rows.Count > 0 Then
                 For Each row As DataRow In src_ds.Tables("as_schedule").Rows
                     ' This assumes table 0 is as_schedule; the id is put into the filter unquoted,
                     ' so as_schedule_id must be numeric.
                     rows = dest_ds.Tables(0).Select("as_schedule_id = " & row("as_schedule_id"))
-                    If rows.Length > 0 Then
+                    If rows.Length = 0 Then
                         Dim new_row As DataRow
                         new_row = ds_for_insert.Tables("as_schedule").NewRow()
                         Dim column As String
@@ -343,7 +350,7 @@ Partial Public Class NewSync
                         ds_for_insert.Tables("as_schedule").Rows.Add(new_row)
                         ' The guard keeps Value within Maximum, because a ProgressBar throws when
                         ' Value goes past it.
-                        If form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
+                        If Not form_datasync_progress Is Nothing AndAlso form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
                         Application.DoEvents()
                     End If
                 Next
@@ -360,7 +367,7 @@ Partial Public Class NewSync
                         Application.DoEvents()
                     Next
                     ds_for_insert.Tables("as_schedule").Rows.Add(new_row)
-                    If form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
+                    If Not form_datasync_progress Is Nothing AndAlso form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
                     Application.DoEvents()
                 Next
             End If
@@ -369,7 +376,7 @@ Partial Public Class NewSync
             If dest_ds.Tables("as_schedule_audit").Rows.Count > 0 Then
                 For Each row As DataRow In src_ds.Tables("as_schedule_audit").Rows
                     rows = dest_ds.Tables("as_schedule_audit").Select("msg_UUID = '" & row("msg_UUID").ToString & "'")
-                    If rows.Length > 0 Then
+                    If rows.Length = 0 Then
                         Dim new_row As DataRow = ds_for_insert.Tables("as_schedule_audit").NewRow()
                         Dim column As String
                         For j As Integer = 0 To ds_for_insert.Tables("as_schedule_audit").Columns.Count - 1
@@ -380,7 +387,7 @@ Partial Public Class NewSync
                             Application.DoEvents()
                         Next
                         ds_for_insert.Tables("as_schedule_audit").Rows.Add(new_row)
-                        If form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
+                        If Not form_datasync_progress Is Nothing AndAlso form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
                         Application.DoEvents()
                     End If
                 Next
@@ -396,7 +403,7 @@ Partial Public Class NewSync
                         Application.DoEvents()
                     Next
                     ds_for_insert.Tables("as_schedule_audit").Rows.Add(new_row)
-                    If form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
+                    If Not form_datasync_progress Is Nothing AndAlso form_datasync_progress.TaskProgressBar.Value < form_datasync_progress.TaskProgressBar.Maximum Then form_datasync_progress.TaskProgressBar.Value += 1
                     Application.DoEvents()
                 Next
             End If
@@ -411,9 +418,10 @@ Partial Public Class NewSync
                 transferScheduleAndAuditMessages(ds_for_insert, dest_pdo)
             End If
             ' On upsync, a source schedule that is not pending but is missing from the destination
-            ' is removed from the source. dest_ds was read before the transfer, so it holds the
-            ' destination as it was before this run.
+            ' is removed from the source. dest_ds is read again after the transfer, so it holds the
+            ' destination as it is after this run.
             If is_upsync Then
+                dest_ds = dest_pdo.getAsScheduleAndAuditDataset(asset_org_site, asset_uuid)
 
                 For Each row As DataRow In src_ds.Tables("as_schedule").Rows
                     If Not row("lc_IsPending") Is DBNull.Value Then
