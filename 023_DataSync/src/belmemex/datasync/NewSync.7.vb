@@ -55,7 +55,7 @@ Partial Public Class NewSync
                     ' The id goes into the filter unquoted, so it must be numeric for the
                     ' expression to parse.
                     srcRows_schedule = dest_dataset.Tables("as_schedule").Select("as_schedule_id = " & row("as_schedule_id"))
-                    If srcRows_schedule.Length = 0 Then
+                    If srcRows_schedule.Length > 0 Then
                         recordFound = False
                     End If
                 End If
@@ -88,7 +88,7 @@ Partial Public Class NewSync
                     ' The UUID is wrapped in single quotes as a string literal in the filter
                     ' expression.
                     srcRows_audit = dest_dataset.Tables("as_schedule_audit").Select("msg_UUID = '" & row("msg_UUID").ToString & "'")
-                    If srcRows_audit.Length = 0 Then
+                    If srcRows_audit.Length > 0 Then
                         recordFound = False
                     End If
                 End If
@@ -123,6 +123,7 @@ Partial Public Class NewSync
             End If
 
             If is_upSync = True Then
+                dest_dataset = dest_pdo.getAsScheduleAndAuditDataset(asset_org_site, asset_uuid)
                 ' Remove the schedules that are no longer pending and not found on the destination.
                 For Each row As DataRow In src_dataset.Tables("as_schedule").Rows
                     ' The DBNull check must come first, because comparing DBNull with 0 fails at
@@ -130,8 +131,8 @@ Partial Public Class NewSync
                     If Not (row("lc_IsPending") Is System.DBNull.Value) Then
                         If (row("lc_IsPending") = 0) Then
 
-                            ' dest_dataset is the snapshot read before the transfer, so rows
-                            ' inserted by this call do not count as present here.
+                            ' dest_dataset is read again after the transfer, so rows inserted by
+                            ' this call count as present here.
                             srcRows_schedule = dest_dataset.Tables("as_schedule").Select("as_schedule_id = " & row("as_schedule_id"))
                             If srcRows_schedule.Length = 0 Then
                                 src_pdo.removeAsScheduleBySchedID(row("as_schedule_id"))
@@ -152,7 +153,7 @@ Partial Public Class NewSync
     ' Insert into DB the schedule table
     Private Function transferScheduleAndAuditMessages(ByRef insert_schedule_dataset As DataSet, ByRef dest_pdo As Object) As Boolean
         Dim success = False
-        If insert_schedule_dataset.Tables(0).Rows.Count > 0 Then
+        If insert_schedule_dataset.Tables(0).Rows.Count > 0 OrElse (insert_schedule_dataset.Tables.Count > 1 AndAlso insert_schedule_dataset.Tables(1).Rows.Count > 0) Then
             insert_schedule_dataset.DataSetName = "insert_schedule_and_audit_msgs"
             success = dest_pdo.transferAsScheduleAndAuditMsg(insert_schedule_dataset)
         End If

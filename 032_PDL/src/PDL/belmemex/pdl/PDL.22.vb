@@ -390,7 +390,7 @@ Partial Public Class PDL
                 ' The dataset is renamed before the table check, so the caller's dataset is
                 ' renamed even when nothing is sent.
                 as_schedule_dataset.DataSetName = "insert_schedule_and_audit_msgs"
-                If Global.belmemex.util.General.isValidDatatable(as_schedule_dataset, "as_schedule") Then
+                If Global.belmemex.util.General.isValidDatatable(as_schedule_dataset, "as_schedule") OrElse Global.belmemex.util.General.isValidDatatable(as_schedule_dataset, "as_schedule_audit") Then
                     With as_schedule_dataset
                         .Tables("as_schedule").Columns.Add("schedule_detail_temp")
                     End With
