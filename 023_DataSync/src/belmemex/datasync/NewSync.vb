@@ -272,6 +272,8 @@ Namespace belmemex.datasync
                 dsData = src_pdo.getMsgBlobData(msg_blob_id)
                 dest_pdo.transferAssetMsgBlobData(dsData)
             Catch exp As System.Exception
+                Debug.DisplayError(exp, "EXCEPTION")
+                Throw
             End Try
 
             Return
