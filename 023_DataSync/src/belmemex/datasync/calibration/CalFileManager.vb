@@ -26,7 +26,7 @@ Public Class CalFileManager
             _form.PopulateListOfTesters(GenerateTesterList(_summaryDS))
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
