@@ -79,8 +79,8 @@ Public Class frmdatasyncnewoptions
             downsyncTestRawDataCB.Enabled = True
             Me.endTestGMTPicker.Enabled = True
             Me.beginTestGMTPicker.Enabled = True
-            Me.endTestGMTPicker.Enabled = False
-            Me.beginTestGMTPicker.Enabled = False
+            Me.endTestGMTPicker.Enabled = dlTestOptionDateRange.Checked
+            Me.beginTestGMTPicker.Enabled = dlTestOptionDateRange.Checked
         End If
     End Sub
 
@@ -130,8 +130,8 @@ Public Class frmdatasyncnewoptions
         ' The options file is Req\sync_options.xml under the location given by setLocation.
         Me._XMLOptionsFile = Path.Combine(_assemblyLocation, "Req", "sync_options.xml")
 
-        ' The end default is GMT now plus one day, minus the local clock's hour, minute and second
-        ' plus one second. If both clocks read 14:30:20 on day D, end is D 23:59:59 and begin, 31
+        ' The end default is GMT now plus one day, minus GMT now's hour, minute and second
+        ' plus one second. If GMT now is 14:30:20 on day D, end is D 23:59:59 and begin, 31
         ' days earlier plus one second, is D-30 00:00:00.
         rightNow = Now()
         datestring = Global.belmemex.util.General.getCurrentGMTFormat()
@@ -142,6 +142,7 @@ Public Class frmdatasyncnewoptions
         End If
 
         nowGMT = CDate(datestring)
+        rightNow = nowGMT
         nowGMT = nowGMT.Add(TimeSpan.FromDays(1))
         nowGMT = nowGMT.Subtract(TimeSpan.FromHours(rightNow.Hour))
         nowGMT = nowGMT.Subtract(TimeSpan.FromMinutes(rightNow.Minute))
@@ -285,13 +286,15 @@ Public Class frmdatasyncnewoptions
     End Sub
     ''' <summary>
     ''' The file is deleted and rebuilt by the main window before filling row 0, so only the columns
-    ''' its template creates are saved. Failures here are ignored, so the error dialog in
-    ''' okButtonClick never shows for them.
+    ''' its template creates are saved. On failure the earlier file is put back and the error is
+    ''' passed on, so okButtonClick shows its error dialog.
     ''' </summary>
     Private Sub saveOptionsXML()
         Dim opds As New DataSet()
+        Dim oldContents As Byte() = Nothing
         Try
             If File.Exists(Me._XMLOptionsFile) Then
+                oldContents = File.ReadAllBytes(_XMLOptionsFile)
                 File.Delete(_XMLOptionsFile)
             End If
             _datasyncRef.createOptionsXML()
@@ -314,6 +317,10 @@ Public Class frmdatasyncnewoptions
             End With
             opds.WriteXml(Me._XMLOptionsFile)
         Catch ex As System.Exception
+            If oldContents IsNot Nothing Then
+                File.WriteAllBytes(Me._XMLOptionsFile, oldContents)
+            End If
+            Throw
         End Try
     End Sub
 
