@@ -169,8 +169,10 @@ Partial Public Class clsImportExport
 
                         meas_loc_rows = from_data_temp.Tables("meas_event").Select("(meas_loc_site = '" & meas_loc_site & "') " & _
                                                                                    "AND (meas_loc_UUID = '" & meas_loc_uuid & "')")
-                        meas_loc_rows(0)("meas_loc_site") = mloc_site
-                        meas_loc_rows(0)("meas_loc_UUID") = mloc_uuid
+                        If meas_loc_rows.Length > 0 Then
+                            meas_loc_rows(0)("meas_loc_site") = mloc_site
+                            meas_loc_rows(0)("meas_loc_UUID") = mloc_uuid
+                        End If
                     Next
                 End If
                 ' This drops the peaks marked deleted at 128 before the data set is handed to
