@@ -101,8 +101,7 @@ Partial Public Class clsImportExport
     ''' a message for the first failure and returns False.
     ''' </summary>
     Public Function allXMLEntriesAreWithinMinMaxLimit(xml_template_dataset As DataSet) As Boolean
-        ' Any exception falls through to this False, so a failed check reads the same as a value
-        ' that is out of range.
+        ' Any exception is reported and then falls through to this False.
         allXMLEntriesAreWithinMinMaxLimit = False
         Try
 
@@ -142,6 +141,9 @@ Partial Public Class clsImportExport
             Return True
 
         Catch ex As Exception
+
+            Debug.DisplayError(ex, "XML Entry Check Error")
+            MessageBox.Show(MultiLang.Translate("An unexpected problem occurred. Please try again."), MultiLang.Translate("Missing XML Entry"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
         End Try
     End Function
@@ -221,6 +223,8 @@ Partial Public Class clsImportExport
                     Dim last_test_rep_type_id As String = ""
 
                     For x = 0 To details_rows.Length - 1
+                        Dim prev_test_date As DateTime = last_test_date
+                        Dim prev_test_rep_type_id As String = last_test_rep_type_id
                         Try
                             If Not details_rows(x).Item("TestDate") = "" Then
                                 ' Keeps the latest TestDate across the zone's detail rows. Because
@@ -239,7 +243,8 @@ Partial Public Class clsImportExport
                                 End If
                             End If
                         Catch ex As Exception
-                            last_test_date = Nothing
+                            last_test_date = prev_test_date
+                            last_test_rep_type_id = prev_test_rep_type_id
                         End Try
                     Next
 
@@ -307,7 +312,7 @@ Partial Public Class clsImportExport
             xml_namespace_manager.AddNamespace("msb", namespace_url)
             ' Entries are matched by assetKey, so exporting the same asset again updates its
             ' health entry instead of duplicating it.
-            Dim xmlpath As String = "/msb:GetAlertListResponse/msb:GetAlertListResult/msb:alertList/msb:healthList/msb:assetHealth[msb:assetKey='" & user_asset_id & "']"
+            Dim xmlpath As String = "/msb:GetAlertListResponse/msb:GetAlertListResult/msb:alertList/msb:healthList/msb:assetHealth[msb:assetKey=" & toXPathLiteral(user_asset_id) & "]"
             Dim healthindex_node_list As XmlNodeList = plant_hierarchy_xml.SelectNodes(xmlpath, xml_namespace_manager)
 
             If healthindex_node_list.Count = 0 Then
@@ -335,7 +340,11 @@ Partial Public Class clsImportExport
                 Dim healthindex_node As XmlNodeList = healthindex_node_list(0).SelectNodes("msb:healthIndex", xml_namespace_manager)
                 ' An assetHealth entry already exists for this assetKey, so its index is
                 ' overwritten and no second entry is added for the same asset.
-                healthindex_node.Item(0).InnerXml = (100 - (10 * max_severity_rank))
+                If max_severity_rank < 0 Then
+                    healthindex_node.Item(0).InnerXml = ""
+                Else
+                    healthindex_node.Item(0).InnerXml = (100 - (10 * max_severity_rank))
+                End If
             End If
 
             asset_alert_lst_comment = plant_hierarchy_xml.CreateComment("Active alerts for " & "assetKey=" & user_asset_id)
@@ -383,7 +392,7 @@ Partial Public Class clsImportExport
 
                 Dim asset_key As String = CStr(new_asset_entry_dataset.Tables(0).Rows(0).Item("lc_user_as_tag"))
                 Dim collected_asset_uuid As String = new_asset_entry_dataset.Tables(0).Rows(0).Item("asset_UUID").ToString
-                Dim xmlpath As String = "/msb:GetPlantHierarchyResponse/msb:GetPlantHierarchyResult/msb:plantHierarchyList/msb:plantHierarchy[@plantName='" & site_name & "']"
+                Dim xmlpath As String = "/msb:GetPlantHierarchyResponse/msb:GetPlantHierarchyResult/msb:plantHierarchyList/msb:plantHierarchy[@plantName=" & toXPathLiteral(site_name) & "]"
                 Dim check_for_existing_folder As Boolean = True
                 Dim current_xml_entry_node As XmlNode = Nothing
 
@@ -418,6 +427,8 @@ Partial Public Class clsImportExport
                     plant_node.AppendChild(new_plant_hierarchy)
                     current_xml_entry_node = new_plant_hierarchy
 
+                Else
+                    current_xml_entry_node = healthindex_node_list(0)
                 End If
 
                 For folder_count = 0 To asset_folder_dataset.Tables(0).Rows.Count - 1
@@ -427,7 +438,7 @@ Partial Public Class clsImportExport
                     ' The path grows by one folder step per row, so the rows must run from the
                     ' outermost folder down to the asset's direct parent. A row out of order would
                     ' never match and would start a new branch.
-                    xmlpath = xmlpath & "/msb:folder[@name='" & asset_folder_dataset.Tables(0).Rows(folder_count).Item("user_tag_ident") & "']"
+                    xmlpath = xmlpath & "/msb:folder[@name=" & toXPathLiteral(asset_folder_dataset.Tables(0).Rows(folder_count).Item("user_tag_ident").ToString) & "]"
                     healthindex_node_list = plant_hierarchy_xml.SelectNodes(xmlpath, xml_namespace_manager)
 
                     If healthindex_node_list.Count = 0 Then
@@ -458,7 +469,7 @@ Partial Public Class clsImportExport
 
                 End If
 
-                xmlpath = xmlpath & "/msb:asset[msb:key='" & asset_key & "']"
+                xmlpath = xmlpath & "/msb:asset[msb:key=" & toXPathLiteral(asset_key) & "]"
                 healthindex_node_list = plant_hierarchy_xml.SelectNodes(xmlpath, xml_namespace_manager)
 
                 With new_asset_entry_dataset.Tables(0).Rows(0)
@@ -471,7 +482,12 @@ Partial Public Class clsImportExport
                     Else
                         Try
                             Dim healthindex_node As XmlNodeList = healthindex_node_list(0).SelectNodes("msb:healthIndex", xml_namespace_manager)
-                            healthindex_node.Item(0).InnerXml = .Item("lc_health_level_id")
+                            Dim current_severity_rank As Integer = (100 - (10 * CInt(.Item("lc_health_level_id"))))
+                            If current_severity_rank < 0 Then
+                                healthindex_node.Item(0).InnerXml = ""
+                            Else
+                                healthindex_node.Item(0).InnerXml = current_severity_rank
+                            End If
                         Catch ex As Exception
                             ' ignore this error. it indicates that this part of the health index is not present
                         End Try
@@ -645,6 +661,12 @@ Partial Public Class clsImportExport
         current_node.AppendChild(asset_node)
 
     End Sub
+
+    Private Function toXPathLiteral(value As String) As String
+        If Not value.Contains("'") Then Return "'" & value & "'"
+        If Not value.Contains("""") Then Return """" & value & """"
+        Return "concat('" & value.Replace("'", "',""'"",'") & "')"
+    End Function
 
     ''' <summary>
     ''' Returns a new random GUID in its default hyphenated string form.
