@@ -252,6 +252,7 @@ Partial Public Class clsImportExport
         Dim imported_measlocid_updated_ts As String = General.convertTestDateTime(Now.ToUniversalTime()) & ".000000000"
 
         Dim override_last_data_tstmp As Boolean = False
+        Dim temp_asset_created As Boolean = False
 
         Dim import_eus_datatable As New DataTable
 
@@ -348,6 +349,8 @@ Partial Public Class clsImportExport
                 asset_type_mismatch_msg = MultiLang.TranslateFormat("Cannot import {0} data into {1}", import_asset_type_name, _ui.activeSelection.asset.belmemex_as_type_name)
                 test_type_mismatch_title = MultiLang.Translate("Asset Type Mismatch")
                 MessageBox.Show(asset_type_mismatch_msg, test_type_mismatch_title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                FilesControl.ClearFolder(TempDir())
+                progress_bar_container.Hide()
                 Return False
             End If
 
@@ -372,6 +375,8 @@ Partial Public Class clsImportExport
                     override_last_data_tstmp = True
                 Else
                     MessageBox.Show(MultiLang.TranslateFormat("Importing data already exists in an existing asset - {0}.{1}Test data cannot be merged.", source_tag, System.Environment.NewLine), MultiLang.Translate("Single Asset Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    FilesControl.ClearFolder(TempDir())
+                    progress_bar_container.Hide()
                     Return False
                 End If
 
@@ -408,6 +413,7 @@ Partial Public Class clsImportExport
                 ' Builds a temporary asset from the package, loads alarms and tests into it, then
                 ' MergeTest moves the test data into the target. The temporary asset is removed
                 ' afterwards.
+                temp_asset_created = True
                 ImportAsset(source_uuid, import_eus_datatable, progress_bar_container, asset_loc_update_ref, True, Nothing)
                 ImportAlarmReg(source_org_site, source_uuid, imported_measlocid_updated_ts, import_eus_datatable, progress_bar_container, Nothing)
                 ImportTest(source_org_site, source_uuid, imported_measlocid_updated_ts, test_files, import_eus_datatable, progress_bar_container, import_logging, asset_loc_update_ref)
@@ -446,7 +452,7 @@ Partial Public Class clsImportExport
             import_logging.add("Import and Merge Error", clsLogging.logType.EXCEPTION, ex)
 
             'cleanup the bogus asset if an error occurs
-            If Not override_last_data_tstmp And source_org_site <> "" And source_uuid <> "" Then
+            If Not override_last_data_tstmp And temp_asset_created And source_org_site <> "" And source_uuid <> "" Then
                 _pdo.removeAsset(source_org_site, source_uuid)
             End If
 
