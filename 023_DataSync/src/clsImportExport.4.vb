@@ -29,7 +29,7 @@ Partial Public Class clsImportExport
         Dim flagShowImportProgress As Integer = -1
 
         Try
-            progress_bar_container.setupDisplayImportForm()
+            If progress_bar_container IsNot Nothing Then progress_bar_container.setupDisplayImportForm()
 
 
             With asset_merge_dataset.Tables("Merge").Rows(0)
@@ -101,7 +101,7 @@ Partial Public Class clsImportExport
         Catch ex As Exception
             MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Unexpected problems, Please try again."), Global.belmemex.util.MultiLang.Translate("Single Asset Merge"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
-            progress_bar_container.Hide()
+            If progress_bar_container IsNot Nothing Then progress_bar_container.Hide()
             Return False
         End Try
 
@@ -243,7 +243,9 @@ Partial Public Class clsImportExport
         Dim getTestResultStr As String = ""
 
         If Not BuildMIT1020TestResult(testResult, csv_data_dataset, test_completed, charge_voltage, getTestResultStr) Then
-            MessageBox.Show(getTestResultStr, util.MultiLang.Translate("Megger MIT1020 Import"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If getTestResultStr <> "" Then
+                MessageBox.Show(getTestResultStr, util.MultiLang.Translate("Megger MIT1020 Import"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             Exit Sub
         End If
 
@@ -262,8 +264,12 @@ Partial Public Class clsImportExport
         ' The filter compares quoted text, so a charge voltage of 500 becomes ref_value = '500'.
         ' tech_class 1 used for the save matches the class in this filter.
         Dim overRangeValue = over_range_dataset.Tables("overrange_list").Select("belmemex_tech_class_id = '1' And belmemex_tech_type_id = '6' And belmemex_mloc_type_id = '56' And ref_value = '" & charge_voltage & "'")
-        ' Expects at least one over-range row for this charge voltage. The first match supplies
-        ' all four values.
+        ' Without an over-range row for this charge voltage the import stops. The first match
+        ' supplies all four values.
+        If overRangeValue.Length = 0 Then
+            MessageBox.Show(util.MultiLang.Translate("Invalid import file."), util.MultiLang.Translate("PI Data Import"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
         Dim ovr_value As Integer = overRangeValue(0)("ovr_value" & "")
         Dim plot_value As Integer = overRangeValue(0)("plot_value" & "")
         Dim belmemex_mloc_ovr_id As Integer = overRangeValue(0)("belmemex_mloc_ovr_id" & "")

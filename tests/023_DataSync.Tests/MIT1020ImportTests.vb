@@ -54,4 +54,44 @@ Public Class MIT1020ImportTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ACsvAtAVoltageWithNoOverRangeRowIsRefusedWithAMessage()
+        ' A P.I. test at 10 kV: the over-range list has no row for that charge voltage.
+        Dim csv_file = Path.Combine(Path.GetTempPath(), "mit1020-" & Guid.NewGuid.ToString("N") & ".csv")
+        File.WriteAllText(csv_file, "TESTTYPE,INITIALVOLTAGE,ELAPSEDT,OHMS" & vbCrLf &
+                                    "P.I.,10000,00:00:05,1500" & vbCrLf & "P.I.,10000,00:00:10,2200" & vbCrLf & "P.I.,10000,00:00:15,2600" & vbCrLf)
+        Try
+            Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+                program.Form.ConstructUIMenus()
+                program.Form.activeSelection.agent.agent_name = "Administrator"
+                Dim asset = program.NewAsset("Motor 2")
+                Dim db = ProgramBehindTheCheck.NetworkDatabase
+                program.Exec(db, "insert into ts_test_location (UUID, asset_UUID, asset_org_site, test_type_id, belmemex_as_sect_id, belmemex_tech_class_id, test_loc_item_id, rstat_type_code) values (newid(), @asset, @site, 2, 1, 1, 1, 1)",
+                             "@asset", New Guid(asset), "@site", ProgramBehindTheCheck.SiteCode)
+                program.Form.activeSelection.NodeType = "asset"
+                program.Form.activeSelection.setSingleSelectMode()
+                With program.Form.activeSelection.asset
+                    .asset_UUID = asset
+                    .asset_org_site = ProgramBehindTheCheck.SiteCode
+                    .name = "Motor 2"
+                    .as_db_site = "BELMEMEX"
+                    .as_db_id = "1"
+                    .as_type_code = "1"
+                    .asset_segmentsite = ProgramBehindTheCheck.SiteCode
+                    .asset_segment_uuid = program.VirtualSegment.ToString
+                    .belmemex_as_type_id = "1"
+                End With
+                Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
+                Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Import MIT1020 PI/DA...")
+
+                Dim boxes = AssetPackageTests.WithFileDialog(program, csv_file, Sub() item.PerformClick(), "FormDataImportSettings", "ButtonOK")
+
+                Assert.Equal({"Megger MIT1020 Import|Do you want to Import MIT1020 Data into this Asset - Motor 2", "PI Data Import|Invalid import file."}, boxes)
+                Assert.Equal(0L, CLng(program.Scalar(db, "select count(*) from belmemex_test_event where asset_UUID = @a", "@a", New Guid(asset))))
+            End Using
+        Finally
+            File.Delete(csv_file)
+        End Try
+    End Sub
+
 End Class
