@@ -98,7 +98,10 @@ Partial Public Class clsImportExport
                 End If
                 If password_protected_agent_dataset.Tables("belmemex_agent").Columns.Contains("agent_id") Then
                     If Not String.IsNullOrEmpty(dRow("agent_id").ToString) Then
-                        agent_id_list = agent_id_list & dRow("agent_id").ToString & ","
+                        Dim agent_id_value As Long
+                        If Long.TryParse(dRow("agent_id").ToString, agent_id_value) Then
+                            agent_id_list = agent_id_list & agent_id_value.ToString(System.Globalization.CultureInfo.InvariantCulture) & ","
+                        End If
                     End If
                 End If
 
