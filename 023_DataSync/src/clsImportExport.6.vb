@@ -37,7 +37,7 @@ Partial Public Class clsImportExport
                         End If
                     End If
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
 
@@ -199,7 +199,8 @@ Partial Public Class clsImportExport
             ' An existing FaultZone.xsd beside the file is kept and not rewritten.
             If Not File.Exists(target_filename) Then faultzonesDatasetnoFK.WriteXmlSchema(target_filename)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Faultzones Export"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
 
         MessageBox.Show(MultiLang.Translate("Faultzone Export Complete."), MultiLang.Translate("Faultzones Export"), MessageBoxButtons.OK, MessageBoxIcon.Information)
