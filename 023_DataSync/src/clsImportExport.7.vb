@@ -1,4 +1,5 @@
 Imports System.Data
+Imports System.Globalization
 Imports System.Linq
 Imports belmemex.services
 Imports System.IO
@@ -120,8 +121,8 @@ Partial Public Class clsImportExport
             drow.Item("TestTypeLabel") = sdrow.Item("TestTypeLabel")
             ' Numeric values are written with two decimals, for example "3.14159" becomes "3.14"
             ' and "7" becomes "7.00". Text such as "N/A" is copied unchanged.
-            If (Double.TryParse(sdrow.Item("Value"), sValue)) Then
-                drow.Item("Value") = Format(Val(sdrow.Item("Value")), "0.00")
+            If (Double.TryParse(sdrow.Item("Value").ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, sValue)) Then
+                drow.Item("Value") = Format(sValue, "0.00")
             Else
                 drow.Item("Value") = sdrow.Item("Value")
             End If
@@ -342,7 +343,7 @@ Partial Public Class clsImportExport
                                         import_logging.add("old_test_loc_id ( " & old_test_loc_id.Trim() & " ) changed to " & test_loc_row("test_loc_item_id"))
                                     End If
                                     frow("test_loc_item_id") = test_loc_row("test_loc_item_id")
-                                    consolidated_new_import_test_loc_item_id = False
+                                    consolidated_new_import_test_loc_item_id = True
                                     Exit For
                                 End If
                             Next
