@@ -290,7 +290,7 @@ Partial Public Class clsImportExport
                     Dim agentuuid = getAgentUUIDFromGlobalAgentDataSet(ng("agent_id").ToString)
                     ng("agent_uuid") = agentuuid
                     If import_agent_dataset.Tables.Contains("belmemex_agent") Then
-                        gmtluph = import_agent_dataset.Tables("belmemex_agent").Select("agent_id='" & ng("agent_id").ToString & "'")
+                        gmtluph = import_agent_dataset.Tables("belmemex_agent").Select("agent_id='" & Replace(ng("agent_id").ToString, "'", "''") & "'")
                         ' Only the first matching belmemex_agent row is updated. With no match, a
                         ' row is built from the agent name, copied into every name field.
                         If gmtluph.Length > 0 Then
@@ -323,7 +323,7 @@ Partial Public Class clsImportExport
 
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
     Public Sub updateBELMEMEXTestEventWithAgentUUID(ByRef import_test_dataset As DataSet)
@@ -364,7 +364,7 @@ Partial Public Class clsImportExport
         Try
 
             initGlobalAgentDS()
-            Dim lcdsr() As DataRow = _agentGUIDDS.Tables(0).Select("agent_id='" & agent_id & "'")
+            Dim lcdsr() As DataRow = _agentGUIDDS.Tables(0).Select("agent_id='" & Replace(agent_id, "'", "''") & "'")
             If lcdsr.Length > 0 Then
                 'found the one to return
                 getAgentUUIDFromGlobalAgentDataSet = lcdsr(0)("agent_uuid").ToString
@@ -466,7 +466,7 @@ Partial Public Class clsImportExport
                 ' agent_id. Messages with no match stay null until the blank-UUID pass at the end.
                 For i = 0 To import_agent_dataset.Tables("agent").Rows.Count - 1
                     Dim mra As DataRow() = message_dataset.Tables("messages").Select("agent_id='" &
-                                                                                      import_agent_dataset.Tables("agent").Rows(i)("agent_id").ToString & "'")
+                                                                                      Replace(import_agent_dataset.Tables("agent").Rows(i)("agent_id").ToString, "'", "''") & "'")
                     For Each mrl In mra
                         mrl("agent_uuid") = import_agent_dataset.Tables("agent").Rows(i)("agent_uuid").ToString
                     Next
@@ -487,7 +487,7 @@ Partial Public Class clsImportExport
                 ' Builds one exclusion term per import agent joined by "and". For agents A and B
                 ' it gives "not (agent_id='A')  and not (agent_id='B') ". With no agent rows the
                 ' filter stays "" and Select returns every message.
-                filter = filter & "not (" & in_colname & "='" & lcstr & "') "
+                filter = filter & "not (" & in_colname & "='" & Replace(lcstr, "'", "''") & "') "
                 If c < import_agent_dataset.Tables("agent").Rows.Count - 1 Then
                     filter = filter & " and "
                 End If
@@ -499,17 +499,22 @@ Partial Public Class clsImportExport
                     ' A new agent pair is created only when no agent row has the message's key
                     ' value.
                     Dim got_mr As DataRow() = import_agent_dataset.Tables("agent").Select(in_colname &
-                                                                                           "='" & mra_new(i)(in_colname).ToString & "' ")
+                                                                                           "='" & Replace(mra_new(i)(in_colname).ToString, "'", "''") & "' ")
                     If got_mr.Length = 0 Then
                         '//create a new agent
                         'create a new UUID key for this agent
                         Dim uuid = getNewGuidAsString()
+                        If in_colname = "agent_uuid" AndAlso mra_new(i)(in_colname).ToString <> "" Then
+                            uuid = mra_new(i)(in_colname).ToString
+                        End If
 
                         Dim nr As DataRow = import_agent_dataset.Tables("agent").NewRow
 
                         nr("org_agent_site") = mra_new(i)("org_agent_site")
 
                         nr("agent_uuid") = uuid
+                        If in_colname <> "agent_uuid" Then nr(in_colname) = mra_new(i)(in_colname)
+                        If mra_new(i)(in_colname).ToString <> "" Then mra_new(i)("agent_uuid") = uuid
                         nr("agent_db_site") = "0000000000000000"
                         nr("agent_db_id") = "1"
                         ' agent_type_code 3 is what the fallback at the end selects, so a created
@@ -546,6 +551,8 @@ Partial Public Class clsImportExport
 
                         import_agent_dataset.AcceptChanges()
 
+                    ElseIf mra_new(i)("agent_uuid").ToString = "" Then
+                        mra_new(i)("agent_uuid") = got_mr(0)("agent_uuid")
                     End If
 
                 Next
@@ -557,7 +564,8 @@ Partial Public Class clsImportExport
             'first since they are having to fake a uuid (and could be going into an older PDM) use the first record uuid and use the
             'administrator agent record if one exists.
             '/////////////////////////////////////////////////////////////////////////////////////////////////////////////////////////
-            agentuuid = import_agent_dataset.Tables(0).Rows(0)("agent_uuid").ToString
+            agentuuid = ""
+            If import_agent_dataset.Tables(0).Rows.Count > 0 Then agentuuid = import_agent_dataset.Tables(0).Rows(0)("agent_uuid").ToString
             Dim got_admin_agent() As DataRow = import_agent_dataset.Tables(0).Select("agent_type_code=3")
             If got_admin_agent.Length > 0 Then
                 agentuuid = got_admin_agent(0)("agent_uuid").ToString
@@ -570,7 +578,7 @@ Partial Public Class clsImportExport
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
