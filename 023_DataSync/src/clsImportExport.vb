@@ -173,6 +173,7 @@ Partial Public Class clsImportExport
 
         importAssetFromDirectory(segment_site, segment_uuid, file_path, progress_bar_container, True, l)
         l.createLog(_assemblyLocation, True)
+        belmemexSingleAssetImport = l.completed
     End Function
 
     Public Function belmemexMultipleAssetImport(ByVal segment_site As String, ByVal segment_uuid As String, ByVal file_paths() As String, ByRef progress_bar_container As FormImportExportProgress) As Boolean
@@ -191,6 +192,7 @@ Partial Public Class clsImportExport
         progress_bar_container.assetsDGV.Columns("log").Visible = False
 
         ' Files are processed one at a time, and each gets its own row and logger.
+        belmemexMultipleAssetImport = True
         For i As Integer = 0 To file_paths.Length - 1
             unzip = False
 
@@ -205,7 +207,13 @@ Partial Public Class clsImportExport
                 assetsList.Rows.Add(row)
                 Application.DoEvents()
             Catch ex As Exception
-
+                If l Is Nothing Then
+                    l = New clsLogging(String.Join("_", file_paths(i).Split(Path.GetInvalidPathChars())))
+                End If
+                If row.RowState = DataRowState.Detached Then
+                    row("asset_name") = file_paths(i)
+                    assetsList.Rows.Add(row)
+                End If
             End Try
 
             progress_bar_container.setupDisplayImportForm()
@@ -245,6 +253,7 @@ Partial Public Class clsImportExport
             ' styling error from stopping the batch.
             Try
                 If (l.completed = False) Then
+                    belmemexMultipleAssetImport = False
                     row("status") = "FAILED"
                     progress_bar_container.assetsDGV.Rows(i).DefaultCellStyle.BackColor = Color.Red
                 Else
