@@ -105,6 +105,7 @@ Module ModMCERun
             Loop Until ret Or (DateTime.Now >= Strt)
 
             If ret = False Then
+                ModCloseCommPort()
                 Throw New Exception
             End If
 
@@ -562,7 +563,7 @@ SkipCommStuff:
 
                     ' Ask the user to discharge the circuit
                     ' if volt > tolerance then wait for the user to discharge the circuit.
-                    If MsgBox(l_message, MsgBoxStyle.OkCancel + MsgBoxStyle.Critical + MsgBoxStyle.Question, l_Title) = MsgBoxResult.Ok Then
+                    If MsgBox(l_message, MsgBoxStyle.OkCancel + MsgBoxStyle.Critical, l_Title) = MsgBoxResult.Ok Then
 
                         Message(0) = " >>> ModDeEnergizedCheck (motor engergized - continuing to discharge voltage)" & vbCrLf
                         Message(1) = " >>> " & "" & MLocName & " >>> HVDeEnergizedMotorCheck" & vbCrLf
@@ -1100,9 +1101,9 @@ SkipCommStuff:
                 End If
             Loop
 
-            ' The user is asked to discharge by hand until a reading is at or below
-            ' VoltageTolerance. Readings here always use the STATUS? parsing, whatever the mode.
-            Do While DisVolt > VoltageTolerance
+            ' The user is asked to discharge by hand until a reading is inside the tolerance
+            ' window. Readings here always use the STATUS? parsing, whatever the mode.
+            Do While DisVolt > VoltageTolerance Or DisVolt <= -VoltageTolerance
                 UserResponse = MsgBox(util.MultiLang.TranslateFormat("{0} Volts still exists on the motor circuit.", Int(DisVolt)) & vbCr & vbCrLf &
                                       util.MultiLang.Translate("Manually discharge the motor circuit before continuing.") & vbCr & vbCrLf &
                                       util.MultiLang.Translate("1. Click 'OK' after you've discharged the circuit.") & MyCRLF,
