@@ -26,6 +26,7 @@ Module ModLogFile
 	Declare Function CreateFile Lib "kernel32"  Alias "CreateFileA"(ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByRef lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
 	Declare Function CloseHandle Lib "kernel32"  (ByVal hObject As Integer) As Integer
 	Declare Function FindFirstFile Lib "kernel32"  Alias "FindFirstFileA"(ByVal lpFileName As String, ByRef lpFindFileData As WIN32_FIND_DATA) As Integer
+	Declare Function FindClose Lib "kernel32"  (ByVal hFindFile As Integer) As Integer
 
 
 	''' <summary>
@@ -162,6 +163,8 @@ ErrHandler:
         FileHandle = FindFirstFile(FileName, lpFileData)
         If FileHandle = -1 Then
             FileExist = False
+        Else
+            Call FindClose(FileHandle)
         End If
     End Function
 
