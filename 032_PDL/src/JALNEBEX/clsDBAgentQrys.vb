@@ -72,9 +72,10 @@ Public Class clsDBAgentQrys
             q_belmemex_logon_agent = return_dataset.Tables("q_belmemex_logon_agent").Rows.Count
 
         Catch ex As Exception
-            ' Any failure, including a Nothing dataset or a bad statement, lands here, and the
-            ' function returns its default of 0.
+            ' Any failure, including a Nothing dataset or a bad statement, lands here and is
+            ' passed on to the caller.
             l_sql_execption = ex.Message
+            Throw
         End Try
 
     End Function
@@ -1107,12 +1108,8 @@ Public Class clsDBAgentQrys
             ' on that table.
             l_sql_command = "SELECT " & l_select_columns & " FROM agent_on_group where 1 = 2"
         Else
-            If l_get_count_only Then
-                ' Unlike the row query, the count is taken without DISTINCT.
-                l_sql_command = "SELECT count(*) "
-            Else
-                l_sql_command = "SELECT DISTINCT " & l_select_columns
-            End If
+            ' The count is taken over the same DISTINCT rows as the listing.
+            l_sql_command = "SELECT DISTINCT " & l_select_columns
             ' The right outer join keeps agents that have no agent_on_group row, which the NOT IN
             ' filter then selects. Without a filter, an agent appears once per membership, and
             ' DISTINCT collapses identical rows.
