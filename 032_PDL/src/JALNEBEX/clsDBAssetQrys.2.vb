@@ -565,7 +565,7 @@ Partial Public Class clsDBAssetQrys
     End Function
 
     ''' <summary>
-    ''' AS_DB_SITE, AS_DB_ID and AS_TYPE_CODE are aimed at ref_belmemex_asset_type, UUID at
+    ''' AS_DB_SITE, AS_DB_ID and AS_TYPE_CODE are aimed at asset, UUID at
     ''' asset_chr_data.asset_UUID, and any other name at an asset_chr_data column. Outside count
     ''' mode, return_dataset must be supplied.
     ''' </summary>
@@ -604,11 +604,11 @@ Partial Public Class clsDBAssetQrys
                             bCount = True
                         End If
 
-                    ' The asset type info is on ref_BelmeMex_asset_type
+                    ' The asset type info is on asset
                     Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
                         ' add the field to the where clause
                         sWhere = sWhere &
-                            "ref_belmemex_asset_type." &
+                            "asset." &
                             QuoteColumnName(sql_parameters(i, 0)) & " ='" & Replace(sql_parameters(i, 1) & "", "'", "''") & "' and "
 
                     ' The caller's key UUID is mapped to asset_UUID, so the caller does not need
@@ -630,12 +630,12 @@ Partial Public Class clsDBAssetQrys
 
         ' now that the dynamic part of the where is built, build the sql string
         If bCount = True Then
-            ' The count query reads asset_chr_data on its own, without the reference joins used by
-            ' the full select.
-            sSql = "Select count(*) " &
-                "from asset_chr_data"
+            sSql = "Select count(*) "
         Else
-            sSql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns) &
+            sSql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns)
+        End If
+        ' The count query uses the same reference joins as the full select.
+        sSql = sSql &
                 " from ref_belmemex_grp_as_nc_type INNER JOIN asset_chr_data " &
                 " LEFT JOIN as_chr_dat_type ON asset_chr_data.ac_type_code = as_chr_dat_type.ac_type_code AND " &
                 "asset_chr_data.ac_db_id = as_chr_dat_type.ac_db_id AND asset_chr_data.ac_db_site= as_chr_dat_type.ac_db_site  " &
@@ -651,7 +651,6 @@ Partial Public Class clsDBAssetQrys
                 "     ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code AND " &
                 "ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id" &
             " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id "
-        End If
 
         '----------------------------------------------------------------------------------------
         ' the order of columns here must exactly match the order of columns in clsDBGlobals
