@@ -49,11 +49,11 @@ Partial Public Class clsDBAssetQrys
                             return_count_only = True
                         End If
 
-                    ' The key itself becomes the column name under ref_belmemex_asset_type.
+                    ' The key itself becomes the column name under asset.
                     Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
                         'UPGRADE_WARNING: Couldn't resolve default property of object sql_parameters(). Click for more: 'ms-help://MS.VSCC.v80/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                         'UPGRADE_WARNING: Couldn't resolve default property of object sql_parameters(). Click for more: 'ms-help://MS.VSCC.v80/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                        where_list = where_list & "ref_belmemex_asset_type." & SqlColumnName(sql_parameters(I, 0)) & " =" & SqlLiteral(sql_parameters(I, 1)) & " and "
+                        where_list = where_list & "asset." & SqlColumnName(sql_parameters(I, 0)) & " =" & SqlLiteral(sql_parameters(I, 1)) & " and "
 
                     ' UUID is matched against asset_num_data.asset_UUID, not against a column
                     ' called UUID.
@@ -71,12 +71,14 @@ Partial Public Class clsDBAssetQrys
         Next
 
         If return_count_only = True Then
-            sql_str = "Select count(*) from asset_num_data "
+            sql_str = "Select count(*) "
         Else
-            ' The first INNER JOIN's ON clause sits after the nested chain, so that chain is bound
-            ' to asset_num_data before ref_belmemex_grp_as_nc_type is matched to it. Moving that ON
-            ' clause or reordering these fragments changes which tables each join can see.
-            sql_str = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " from ref_belmemex_grp_as_nc_type INNER JOIN asset_num_data  " & _
+            sql_str = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " "
+        End If
+        ' The first INNER JOIN's ON clause sits after the nested chain, so that chain is bound
+        ' to asset_num_data before ref_belmemex_grp_as_nc_type is matched to it. Moving that ON
+        ' clause or reordering these fragments changes which tables each join can see.
+        sql_str = sql_str & "from ref_belmemex_grp_as_nc_type INNER JOIN asset_num_data  " & _
                 "    LEFT JOIN as_num_dat_type ON asset_num_data.an_type_code = as_num_dat_type.an_type_code AND asset_num_data.an_db_id =as_num_dat_type.an_db_id AND asset_num_data.an_db_site = as_num_dat_type.an_db_site  " & _
                 "     LEFT JOIN eng_unit_type ON asset_num_data.eu_type_code = eng_unit_type.eu_type_code AND asset_num_data.eu_db_id =eng_unit_type.eu_db_id AND asset_num_data.eu_db_site = eng_unit_type.eu_db_site  " & _
                 "     LEFT JOIN eng_unit_enum ON eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code AND eng_unit_type.eu_db_id =eng_unit_enum.eu_db_id AND eng_unit_type.eu_db_site = eng_unit_enum.eu_db_site  " & _
@@ -84,8 +86,6 @@ Partial Public Class clsDBAssetQrys
                 "    INNER JOIN ref_belmemex_as_nc_type ON asset_num_data.an_type_code = ref_belmemex_as_nc_type.anc_type_code AND asset_num_data.an_db_id =ref_belmemex_as_nc_type.anc_db_id AND asset_num_data.an_db_site = ref_belmemex_as_nc_type.anc_db_site  " & _
                 "     INNER JOIN asset ON asset_num_data.asset_UUID =asset.UUID  ON ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site AND ref_belmemex_grp_as_nc_type.as_db_id =asset.as_db_id AND  " & _
                 "     ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code AND ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id "
-
-        End If
 
         If where_list <> "" Then
             where_list = " and " & ClsUtil.removeLastAndORInString(where_list) & " "
@@ -374,6 +374,7 @@ Partial Public Class clsDBAssetQrys
     End Function
     Function q_belmemex_asset_count_by_class(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
         Dim where_list As String = ""
+        Dim segment_where As String = ""
         Dim sql_str As String
         Dim I As Integer
         Dim sql_command As New SqlCommand
@@ -403,7 +404,7 @@ Partial Public Class clsDBAssetQrys
                     Case Else
                         'UPGRADE_WARNING: Couldn't resolve default property of object sql_parameters(). Click for more: 'ms-help://MS.VSCC.v80/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                         'UPGRADE_WARNING: Couldn't resolve default property of object sql_parameters(). Click for more: 'ms-help://MS.VSCC.v80/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                        where_list = where_list & "asset_on_segment." & SqlColumnName(sql_parameters(I, 0)) & " = " & SqlLiteral(sql_parameters(I, 1)) & " and "
+                        segment_where = segment_where & "asset_on_segment." & SqlColumnName(sql_parameters(I, 0)) & " = " & SqlLiteral(sql_parameters(I, 1)) & " and "
                 End Select
             End If
         Next
@@ -414,8 +415,11 @@ Partial Public Class clsDBAssetQrys
         sql_str = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & ", COUNT(asset.UUID) AS COUNT " & _
         "FROM ref_BelmeMex_asset_type INNER JOIN ref_BelmeMex_asset_class ON ref_BelmeMex_asset_type.belmemex_as_class_id = ref_BelmeMex_asset_class.belmemex_as_class_id " & _
         "INNER JOIN asset ON ref_BelmeMex_asset_type.as_db_site = asset.as_db_site AND ref_BelmeMex_asset_type.as_db_id = asset.as_db_id AND ref_BelmeMex_asset_type.as_type_code = asset.as_type_code " & _
-        "INNER JOIN asset_on_segment ON asset.UUID = asset_on_segment.asset_UUID left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID left join eam_on_segment on  eam_on_segment.segment_UUID= segment_on_site.segment_UUID " & _
-        "GROUP BY asset.asset_org_site, ref_BelmeMex_asset_class.belmemex_as_class_id, ref_BelmeMex_asset_class.belmemex_as_class_name,  ref_BelmeMex_asset_type.belmemex_as_type_id, ref_BelmeMex_asset_type.belmemex_as_type_name, ref_BelmeMex_asset_type.as_db_site, ref_BelmeMex_asset_type.as_db_id, ref_BelmeMex_asset_type.as_type_code, segment_on_site.site_code, ref_BelmeMex_asset_class.gmt_last_updated, ref_BelmeMex_asset_class.last_upd_db_site, ref_BelmeMex_asset_class.last_upd_db_id, eam_on_segment.segment_UUID  "
+        "INNER JOIN asset_on_segment ON asset.UUID = asset_on_segment.asset_UUID left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID left join eam_on_segment on  eam_on_segment.segment_UUID= segment_on_site.segment_UUID "
+        If segment_where <> "" Then
+            sql_str = sql_str & "WHERE " & ClsUtil.removeLastAndORInString(segment_where) & " "
+        End If
+        sql_str = sql_str & "GROUP BY asset.asset_org_site, ref_BelmeMex_asset_class.belmemex_as_class_id, ref_BelmeMex_asset_class.belmemex_as_class_name,  ref_BelmeMex_asset_type.belmemex_as_type_id, ref_BelmeMex_asset_type.belmemex_as_type_name, ref_BelmeMex_asset_type.as_db_site, ref_BelmeMex_asset_type.as_db_id, ref_BelmeMex_asset_type.as_type_code, segment_on_site.site_code, ref_BelmeMex_asset_class.gmt_last_updated, ref_BelmeMex_asset_class.last_upd_db_site, ref_BelmeMex_asset_class.last_upd_db_id, eam_on_segment.segment_UUID  "
 
         ' The filters are applied in HAVING. BELMEMEX_AS_CLASS_ID, SEGMENT_SITE and
         ' EAM_LINKED_ASSETS map to columns that appear in the GROUP BY list.
@@ -483,10 +487,10 @@ Partial Public Class clsDBAssetQrys
         Next
 
         ' With ISASSETLIST = 1, assets_list_dataset must be passed and its first table must have
-        ' an asset_UUID column. For example, two rows give two parenthesised equality tests joined
-        ' by " or ", all inside one outer pair of parentheses.
+        ' an asset_UUID column. For example, two rows give an always-false (1 = 0) test and two
+        ' parenthesised equality tests joined by " or ", all inside one outer pair of parentheses.
         If isAssetList Then
-            assetList = "("
+            assetList = "((1 = 0) or "
             For I = 0 To assets_list_dataset.Tables(0).Rows.Count - 1
                 assetList = assetList & "(asset_on_segment.asset_UUID = " & SqlLiteral(assets_list_dataset.Tables(0).Rows(I).Item("asset_UUID").ToString) & ") or "
             Next
