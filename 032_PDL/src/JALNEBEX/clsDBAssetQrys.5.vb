@@ -72,13 +72,19 @@ Partial Public Class clsDBAssetQrys
 
             'this is for the count version
             If count_only Then
-                sql_qstring = "Select count(*) from asset "
+                sql_qstring = "Select count(*) "
             Else
 
                 'count_only = False BEGIN
 
                 sql_qstring = "SELECT " &
-                _clsDBGlobs.BuildSelectColumns(return_columns, "") &
+                _clsDBGlobs.BuildSelectColumns(return_columns, "")
+
+                'count_only = False END
+
+            End If 'count_only = True
+
+            sql_qstring = sql_qstring &
                 " FROM model INNER JOIN asset_model ON model.model_db_site = asset_model.model_db_site AND model.model_db_id = asset_model.model_db_id AND model.model_id = asset_model.model_id " &
             "RIGHT OUTER JOIN health_level_type " &
             "     INNER JOIN  asset ON health_level_type.health_lev_type_code=asset.lc_health_level_id " &
@@ -89,10 +95,6 @@ Partial Public Class clsDBAssetQrys
             "     INNER JOIN ref_BelmeMex_asset_class ON ref_BelmeMex_asset_type.belmemex_as_class_id = ref_BelmeMex_asset_class.belmemex_as_class_id ON asset_model.asset_UUID = asset.UUID " &
             "LEFT OUTER JOIN manufacturer ON asset.lc_manu_id = manufacturer.lc_manu_id " &
             "left join ref_asset_type_options on ref_asset_type_options.belmemex_as_type_id=ref_BelmeMex_asset_type.belmemex_as_type_id "
-
-                'count_only = False END
-
-            End If 'count_only = True
 
             ' STRUCTURE_ONLY takes precedence over any filters.
             If structure_only Then
@@ -118,9 +120,8 @@ Partial Public Class clsDBAssetQrys
                 ' A DataSet must be passed whenever COUNT_ONLY is off.
                 sql_adapter.Fill(return_dataset, "asset")
 
-                ' This counts the first table in the DataSet. That is the "asset" table filled
-                ' above only when the DataSet arrives with no tables.
-                Return return_dataset.Tables(0).Rows.Count
+                ' This counts the "asset" table filled above, read by name.
+                Return return_dataset.Tables("asset").Rows.Count
 
             End If
 
@@ -210,7 +211,7 @@ Partial Public Class clsDBAssetQrys
                 sql_adapter.SelectCommand = sql_cmd
                 sql_adapter.Fill(return_dataset, "asset_num_data")
 
-                ' As above, this assumes the DataSet held no tables before the fill.
+                ' This assumes the DataSet held no tables before the fill.
                 Return return_dataset.Tables(0).Rows.Count
 
             End If
@@ -298,7 +299,7 @@ Partial Public Class clsDBAssetQrys
                 ' other queries.
                 sql_adapter.Fill(return_dataset, "q_belmemex_asset_list_by_mtap_id")
 
-                Return return_dataset.Tables(0).Rows.Count
+                Return return_dataset.Tables("q_belmemex_asset_list_by_mtap_id").Rows.Count
 
             End If
 
