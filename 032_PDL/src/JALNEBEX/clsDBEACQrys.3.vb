@@ -46,7 +46,7 @@ Namespace PDL
             For l = 0 To UBound(sql_parameters, 1)
                 ' A row whose value is empty or Nothing is skipped entirely, so a filter can never
                 ' test for an empty string.
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     ' Control keys match regardless of case and trailing spaces.
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
@@ -102,7 +102,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
@@ -150,7 +150,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
@@ -209,7 +209,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
@@ -260,7 +260,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
@@ -308,7 +308,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
@@ -356,7 +356,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
@@ -402,7 +402,7 @@ Namespace PDL
             Dim sql_command As New SqlCommand
             Dim sql_data_adapter As New SqlDataAdapter
             For l = 0 To UBound(sql_parameters, 1)
-                If sql_parameters(l, 1) <> "" Then
+                If Convert.ToString(sql_parameters(l, 1)) <> "" Then
                     Select Case UCase(RTrim(CStr(sql_parameters(l, 0))))
                         Case "COUNT_ONLY"
                             If (sql_parameters(l, 1) = 1) Then count_only = True
