@@ -24,6 +24,7 @@ Partial Public Class clsDBEACQrys
         Dim idx_param As Integer
         Dim bCountOnly As Boolean = False
         Dim bStructureOnly As Boolean = False
+        Dim state_flag As Integer
         ' --------------------------------------------
         ' So we can add and bury columns in the future.
         ' --------------------------------------------
@@ -61,13 +62,9 @@ Partial Public Class clsDBEACQrys
             End If
         Next
 
-        If bCountOnly Then
-            sql_select = "SELECT count(*) "
-        Else
-            ' distinct collapses the repeated rows that the join produces when a serial has
-            ' several eam links.
-            sql_select = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
-        End If
+        ' distinct collapses the repeated rows that the join produces when a serial has
+        ' several eam links. The count is taken over these same rows.
+        sql_select = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
 
         ' Left joins keep every scm row, even one with no eam or eac link; the joined columns are
         ' then null. tbl_occur makes the number of eam links for each serial available as
@@ -82,6 +79,10 @@ Partial Public Class clsDBEACQrys
             If where_clause <> "" Then
                 sql_select = sql_select & " where " & ClsUtil.removeLastAndORInString(where_clause)
             End If
+        End If
+
+        If bCountOnly Then
+            Return _clsDBGlobs.GetCountOnly(sql_connection, sql_select, True, state_flag)
         End If
 
         sqlcmd.CommandText = sql_select
