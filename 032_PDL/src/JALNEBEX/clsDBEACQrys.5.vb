@@ -26,10 +26,10 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            ' Blank values are skipped, and the late-bound compare treats Nothing as "", so such
+            ' Blank values are skipped, and Convert.ToString turns Nothing into "", so such
             ' an entry adds no filter and sets no flag. A filter for an empty string cannot be
             ' expressed.
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 ' Keys match without regard to case, and trailing spaces are ignored, so "eac_uuid
                 ' " takes the EAC_UUID branch.
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
@@ -129,7 +129,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
@@ -187,7 +187,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
@@ -246,7 +246,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
@@ -309,7 +309,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
@@ -375,7 +375,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
@@ -432,7 +432,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
@@ -491,7 +491,7 @@ Partial Public Class clsDBEACQrys
         'SANITIZE INPUT
         '*****************************************
         For x = 0 To UBound(sql_parameters)
-            If sql_parameters(x, 1) <> "" Then
+            If Convert.ToString(sql_parameters(x, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(x, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(x, 1) = 1 Then count_only = True
