@@ -299,11 +299,11 @@ Partial Public Class clsDBEACQrys
                     Case "STRUCTURE_ONLY"
                         If sql_parameters(i, 1) = 1 Then is_structure_only = True
                     Case "EAM_SERIAL"
-                        If sql_parameters(i, 1) = 1 Then
+                        If sql_parameters(i, 1) <> "" Then
                             sql_where_clause = sql_where_clause & "eam.serial='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                         End If
                     Case "EAC_USER_SERIAL"
-                        If sql_parameters(i, 1) = 1 Then
+                        If sql_parameters(i, 1) <> "" Then
                             sql_where_clause = sql_where_clause & "eac.user_serial='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                         End If
                     Case Else
