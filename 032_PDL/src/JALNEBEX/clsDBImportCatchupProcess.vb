@@ -371,9 +371,10 @@ Public Class clsDBImportCatchupProcess
             returned_dataset.Merge(tempDS)
             Application.DoEvents()
             tempDS = New DataSet
-            ' meas_event rows are matched on gmt_event and test_type_id only.
-            sql_query = "SELECT * from meas_event where gmt_event='" & gmt_event & "' and test_type_id='" & test_type_id & "'"
-            fillQry(sql_connection, sql_query, tempDS, "meas_event")
+            ' meas_event rows are matched on gmt_event, limited to this asset's meas locations in
+            ' the section.
+            sql_query = "SELECT * from meas_event where gmt_event='" & gmt_event & "' and meas_loc_uuid in (select uuid from meas_location where asset_uuid=@asset_uuid and lc_belmemex_as_sect_id='" & belmemex_as_sect_id & "')"
+            fillQry(sql_connection, sql_query, tempDS, "meas_event", textParameter("@asset_uuid", asset_uuid))
             returned_dataset.Merge(tempDS)
             Application.DoEvents()
             ' tempDS still holds the meas_event rows at this point, so it must not be reset before
@@ -556,9 +557,9 @@ Public Class clsDBImportCatchupProcess
             sql_retrieval_Qry = "SELECT count(*) from drive_on_asset where asset_UUID=@asset_uuid"
             fillQry(sql_connection, sql_retrieval_Qry, asset_data_ds, "drive_on_asset", textParameter("@asset_uuid", asset_uuid))
 
-            ' This is a count of drive rows, and it is compared as text with has_drive. For
-            ' example, a count of 2 only matches a stored has_drive of 2.
-            has_drive_value = asset_data_ds.Tables(0).Rows(0)(0)
+            ' This is a count of drive rows, reduced to a 0 or 1 flag that is compared as text
+            ' with has_drive. For example, a count of 2 matches a stored has_drive of 1.
+            has_drive_value = If(CInt(asset_data_ds.Tables(0).Rows(0)(0)) > 0, 1, 0)
 
             asset_data_ds = New DataSet
             ' ac_type_code 14 supplies the excitation type matched against excite_type. When it is
@@ -668,8 +669,8 @@ Public Class clsDBImportCatchupProcess
             sql_retrieval_Qry = "select * from ts_belmemex_global_num_data where ts_id not in(select ts_id from ts_asset_num_data where asset_UUID = @asset_uuid) and belmemex_g_ts_id=" & belmemex_as_type_id
             fillQry(sql_connection, sql_retrieval_Qry, asset_data_ds, "ts_belmemex_global_num_data", textParameter("@asset_uuid", asset_uuid))
             For Each currentrow As DataRow In asset_data_ds.Tables(0).Rows
-                ' data_value is concatenated unquoted. A NULL gives an empty value, execNonQry
-                ' hides the failure, and that ts_id is not added.
+                ' data_value is concatenated unquoted. A NULL gives an empty value, and execNonQry
+                ' passes the failure on.
                 sql_insertion_Qry = sql_insertion_start & "@asset_org_site," & currentrow("ts_id").ToString & "," & currentrow("data_value").ToString & ",'" & _GMTUpdatedStr & "','" & _BELMEMEX_SITE & "',0,1,0,@asset_uuid,'" & Guid.NewGuid.ToString & "')"
                 execNonQry(sql_connection, sql_insertion_Qry, textParameter("@asset_org_site", asset_org_site), textParameter("@asset_uuid", asset_uuid))
             Next
@@ -682,7 +683,7 @@ Public Class clsDBImportCatchupProcess
     ''' Adds a pretest note (msg_type_id 8) for each test type of the asset's sections that has
     ''' none. Each note is a messages row, an asset_msgs link and a msg_chr_data row holding the
     ''' test type id. The asset must already have at least one type 8 message, because its
-    ''' agent_uuid and gmt_created are reused. Without one, Rows(0) throws.
+    ''' agent_uuid and gmt_created are reused. Without one, no notes are added.
     ''' </summary>
     Private Sub pretestNotesCatchupOnAsset(sql_connection As SqlConnection, ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal belmemex_as_type_id As String, Optional ByRef log_string As String = "")
         Dim uuid As Guid
@@ -703,6 +704,9 @@ Public Class clsDBImportCatchupProcess
             'getting agent uuid and gmt created
             sql_retrieval_Qry = "select top 1 agent_uuid,gmt_created from messages where msg_type_id=8 and UUID in(select msg_UUID as UUID from asset_msgs where asset_UUID = @asset_uuid)"
             fillQry(sql_connection, sql_retrieval_Qry, messages, "messages", textParameter("@asset_uuid", asset_uuid))
+            If messages.Tables(0).Rows.Count = 0 Then
+                Return
+            End If
 
             'select test_type_id for which pre test msgs are not present
             sql_retrieval_Qry = "select distinct test_type_id  from ref_BelmeMex_sect_test_type where belmemex_as_sect_id in (select belmemex_as_sect_id from ref_BelmeMex_as_sect_type where belmemex_as_type_id=" & belmemex_as_type_id & ")and test_type_id not in (select  msg_chr_data.data_value as test_type_id from asset_msgs left join messages  on (asset_msgs.msg_UUID=messages.UUID) left join msg_chr_data on (msg_chr_data.msg_UUID=messages.UUID) where msg_type_id=8 and  asset_UUID = @asset_uuid)"
@@ -723,14 +727,14 @@ Public Class clsDBImportCatchupProcess
                                                               "messages",
                                                               New String() {"msg_class_id", "msg_type_id", "agent_uuid", "title", "gmt_created", "data_value", "gmt_last_updated", "last_upd_db_site", "last_upd_db_id", "rstat_type_code", "lc_IsPending", "UUID"},
                                                               New String() {"numeric", "numeric", "character", "character", "character", "image", "character", "character", "numeric", "numeric", "numeric", "guid"},
-                                                              New Object() {1, 8, messages.Tables(0).Rows(0)("agent_uuid").ToString, "Pretest Note", _BELMEMEX_SITE, data_value, messages.Tables(0).Rows(0)("gmt_created").ToString, _BELMEMEX_SITE, 0, 1, 0, uuid.ToString})
+                                                              New Object() {1, 8, messages.Tables(0).Rows(0)("agent_uuid").ToString, "Pretest Note", messages.Tables(0).Rows(0)("gmt_created").ToString, data_value, _GMTUpdatedStr, _BELMEMEX_SITE, 0, 1, 0, uuid.ToString})
 
-                    sql_insertion_Qry = sql_insertion_start_asset_msgs & "'" & System.Guid.NewGuid.ToString() & "','" & uuid.ToString & "',@asset_org_site,@asset_uuid,'" & messages.Tables(0).Rows(0)("gmt_created").ToString & "','" & _BELMEMEX_SITE & "',0,1,0)"
+                    sql_insertion_Qry = sql_insertion_start_asset_msgs & "'" & System.Guid.NewGuid.ToString() & "','" & uuid.ToString & "',@asset_org_site,@asset_uuid,'" & _GMTUpdatedStr & "','" & _BELMEMEX_SITE & "',0,1,0)"
                     execNonQry(sql_connection, sql_insertion_Qry, textParameter("@asset_org_site", asset_org_site), textParameter("@asset_uuid", asset_uuid))
 
                     ' This statement is the one that ties the new message to the test type,
                     ' through data_value.
-                    sql_insertion_Qry = sql_insertion_start_msg_chr_data & "2,'0000000000000000',0,241," & newrow("test_type_id").ToString & ",'" & messages.Tables(0).Rows(0)("gmt_created").ToString & "','" & _BELMEMEX_SITE & "',0,1,0,'" & uuid.ToString & "','" & Guid.NewGuid.ToString & "')"
+                    sql_insertion_Qry = sql_insertion_start_msg_chr_data & "2,'0000000000000000',0,241," & newrow("test_type_id").ToString & ",'" & _GMTUpdatedStr & "','" & _BELMEMEX_SITE & "',0,1,0,'" & uuid.ToString & "','" & Guid.NewGuid.ToString & "')"
                     execNonQry(sql_connection, sql_insertion_Qry)
                 End If
             Next
@@ -1100,7 +1104,7 @@ Public Class clsDBImportCatchupProcess
                                     End If
                                 Case "image", "varbinary"
                                     ' Use byte array to save image to sql db
-                                    Dim message As Byte()
+                                    Dim message As Byte() = Nothing
                                     If TypeOf dr(Col.ColumnName) Is Byte() Then
                                         message = dr(Col.ColumnName)
                                     ElseIf TypeOf dr(Col.ColumnName) Is String Then
@@ -1113,7 +1117,11 @@ Public Class clsDBImportCatchupProcess
                                                 message = System.Text.Encoding.Unicode.GetBytes(msg_str)
                                         End Select
                                     End If
-                                    sql_command.Parameters.Add("@" & Col.ColumnName, SqlDbType.Image, message.Length).Value = message
+                                    If message Is Nothing Then
+                                        sql_command.Parameters.Add("@" & Col.ColumnName, SqlDbType.Image).Value = DBNull.Value
+                                    Else
+                                        sql_command.Parameters.Add("@" & Col.ColumnName, SqlDbType.Image, message.Length).Value = message
+                                    End If
                                 Case Else
                                     sql_command.Parameters.Add("@" & Col.ColumnName, SqlDbType.NVarChar, 2048).Value = dr(Col.ColumnName)
                             End Select
@@ -1195,8 +1203,7 @@ Public Class clsDBImportCatchupProcess
     End Sub
 
     ''' <summary>
-    ''' Failures are not reported, so a failed statement simply has no effect and the caller carries
-    ''' on.
+    ''' Failures are passed on to the caller.
     ''' </summary>
     Private Sub execNonQry(sql_connection As SqlConnection, non_query_command As String, ParamArray query_parameters() As SqlParameter)
         Try
@@ -1207,6 +1214,7 @@ Public Class clsDBImportCatchupProcess
             sql_non_qry_command.ExecuteNonQuery()
         Catch ex As Exception
             ' An error means that the command didn't run properly
+            Throw ex
         End Try
     End Sub
 
