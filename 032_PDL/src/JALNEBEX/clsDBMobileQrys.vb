@@ -54,7 +54,7 @@ Public Class clsDBMobileQrys
 
             ' Here the flags are read before the empty-value check, so an empty filter value drops
             ' only that filter.
-            If sql_parameters(prm, 1) <> "" Then
+            If CStr(sql_parameters(prm, 1)) <> "" Then
                 ' Values are inlined as quoted literals with single quotes doubled, so O'Neil
                 ' becomes 'O''Neil'. Each clause ends in " and ", so a non-empty sql_where always
                 ' carries a trailing connector.
@@ -123,7 +123,7 @@ Public Class clsDBMobileQrys
 
         For prm = 0 To sql_parameters.GetUpperBound(0)
             ' The empty check wraps the flag test, so ("COUNT_ONLY", "") is ignored entirely.
-            If sql_parameters(prm, 1) <> "" Then
+            If CStr(sql_parameters(prm, 1)) <> "" Then
                 Dim wparm As String
                 wparm = UCase(RTrim(sql_parameters(prm, 0)))
                 Select Case wparm
@@ -163,9 +163,8 @@ Public Class clsDBMobileQrys
         sql_command.Connection = sql_connection
         sql_data_adapter.SelectCommand = sql_command
         sql_data_adapter.Fill(return_dataset, "mobile_session_tokens") ' table name that you want to refer to the filled table in code
-        ' The count comes from the first table, which is the filled one only when the dataset held
-        ' no other table beforehand.
-        cnt = return_dataset.Tables(0).Rows.Count
+        ' The count comes from the table filled above, looked up by name.
+        cnt = return_dataset.Tables("mobile_session_tokens").Rows.Count
 
         Return cnt
 
@@ -189,7 +188,7 @@ Public Class clsDBMobileQrys
         Dim sql_data_adapter As New SqlClient.SqlDataAdapter
 
         For prm = 0 To sql_parameters.GetUpperBound(0)
-            If sql_parameters(prm, 1) <> "" Then
+            If CStr(sql_parameters(prm, 1)) <> "" Then
                 Dim wparm As String
                 wparm = UCase(RTrim(sql_parameters(prm, 0)))
                 Select Case wparm
@@ -227,7 +226,7 @@ Public Class clsDBMobileQrys
         sql_command.Connection = sql_connection
         sql_data_adapter.SelectCommand = sql_command
         sql_data_adapter.Fill(return_dataset, "mobile_fcm_tokens") ' table name that you want to refer to the filled table in code
-        cnt = return_dataset.Tables(0).Rows.Count
+        cnt = return_dataset.Tables("mobile_fcm_tokens").Rows.Count
 
         Return cnt
 
@@ -251,7 +250,7 @@ Public Class clsDBMobileQrys
         Dim sql_data_adapter As New SqlClient.SqlDataAdapter
 
         For prm = 0 To sql_parameters.GetUpperBound(0)
-            If sql_parameters(prm, 1) <> "" Then
+            If CStr(sql_parameters(prm, 1)) <> "" Then
                 Dim wparm As String
                 wparm = UCase(RTrim(sql_parameters(prm, 0)))
                 Select Case wparm
@@ -289,7 +288,7 @@ Public Class clsDBMobileQrys
         sql_command.Connection = sql_connection
         sql_data_adapter.SelectCommand = sql_command
         sql_data_adapter.Fill(return_dataset, "mobile_api_keys") ' table name that you want to refer to the filled table in code
-        cnt = return_dataset.Tables(0).Rows.Count
+        cnt = return_dataset.Tables("mobile_api_keys").Rows.Count
 
         Return cnt
 
