@@ -19,7 +19,7 @@ Public Class clsDBMsgQrys
        "ref_BelmeMex_grp_msg_nc_type ON ref_BelmeMex_msg_nc_type.belmemex_msg_nc_type_id = ref_BelmeMex_grp_msg_nc_type.belmemex_msg_nc_type_id INNER JOIN " & _
        "ref_BelmeMex_msg_group  INNER JOIN ref_BelmeMex_msg_type ON ref_BelmeMex_msg_group.msg_type_id =ref_BelmeMex_msg_type.msg_type_id  ON ref_BelmeMex_grp_msg_nc_type." & _
        "msg_type_id = ref_BelmeMex_msg_group.msg_type_id INNER JOIN ref_BelmeMex_msg_class ON ref_BelmeMex_msg_group.msg_class_id = ref_BelmeMex_msg_class.msg_class_id where " & _
-       "ref_BelmeMex_msg_nc_type.num_or_chr = 'N' and " & ClsUtil.removeLastAndORInString(sWhere_clause) & " Order by ref_BelmeMex_msg_group.msg_type_id"
+       ClsUtil.removeLastAndORInString("ref_BelmeMex_msg_nc_type.num_or_chr = 'N' and " & sWhere_clause) & " Order by ref_BelmeMex_msg_group.msg_type_id"
 
 
         sqlCommand.CommandText = sSql
@@ -48,7 +48,7 @@ Public Class clsDBMsgQrys
        "ref_BelmeMex_grp_msg_nc_type ON ref_BelmeMex_msg_nc_type.belmemex_msg_nc_type_id = ref_BelmeMex_grp_msg_nc_type.belmemex_msg_nc_type_id INNER JOIN " & _
        "ref_BelmeMex_msg_group      INNER JOIN ref_BelmeMex_msg_type ON ref_BelmeMex_msg_group.msg_type_id = ref_BelmeMex_msg_type.msg_type_id ON ref_BelmeMex_grp_msg_nc_type." & _
        "msg_type_id = ref_BelmeMex_msg_group.msg_type_id INNER JOIN ref_BelmeMex_msg_class ON ref_BelmeMex_msg_group.msg_class_id = ref_BelmeMex_msg_class.msg_class_id where " & _
-       "ref_BelmeMex_msg_nc_type.num_or_chr = 'C' and " & ClsUtil.removeLastAndORInString(sWhere_clause) & " Order by ref_BelmeMex_msg_group.msg_type_id"
+       ClsUtil.removeLastAndORInString("ref_BelmeMex_msg_nc_type.num_or_chr = 'C' and " & sWhere_clause) & " Order by ref_BelmeMex_msg_group.msg_type_id"
 
 
         sqlCommand.CommandText = sSql
@@ -299,7 +299,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 sParseInputList = (sql_parameters(iParameterIdx, 1).ToString).Split(";")
                 If sParseInputList.Length > 0 Then
-                    sWhere_Clause = "messages." & sql_parameters(iParameterIdx, 0) & " in ("
+                    If sWhere_Clause <> "" Then sWhere_Clause = sWhere_Clause & " and "
+                    sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " in ("
                     For i = 0 To sParseInputList.Length - 1
                         If sParseInputList(i) <> "" Then
                             sWhere_Clause = sWhere_Clause & "'" & sParseInputList(i) & "'"
@@ -706,6 +707,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             q_belmemex_last_as_msg_list_by_asset = iResult
         Catch ex As Exception
             fieldValue = ex.Message
+            Throw
         End Try
 
     End Function
@@ -972,7 +974,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             End If
         Next
         If bCountOnly = True Then
-            sSql = "Select count(*) from msg_blob_data "
+            sSql = "Select count(*) from msg_blob_data INNER JOIN asset_msgs ON msg_blob_data.msg_UUID = asset_msgs.msg_UUID "
         Else
             sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM msg_blob_data " & _
             "INNER JOIN asset_msgs ON msg_blob_data.msg_UUID = asset_msgs.msg_UUID "
@@ -1015,7 +1017,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         Next
         sWhere_Clause = ClsUtil.removeLastAndORInString(sWhere_Clause)
         If bCountOnly = True Then
-            sSql = "Select count(*) from msg_blob_data "
+            sSql = "Select count(*) from msg_blob_data INNER JOIN segment_msgs ON msg_blob_data.msg_UUID = segment_msgs.msg_UUID "
         Else
             sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM msg_blob_data " & _
             "INNER JOIN segment_msgs ON msg_blob_data.msg_UUID = segment_msgs.msg_UUID "
@@ -1058,7 +1060,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         Next
 
         If bCountOnly = True Then
-            sSql = "Select count(*) from msg_blob_data "
+            sSql = "Select count(*) FROM messages INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID INNER JOIN as_schedule ON messages.UUID = as_schedule.msg_UUID "
         Else
             sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM messages " & _
                 "INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID "
@@ -1102,7 +1104,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         Next
 
         If bCountOnly = True Then
-            sSql = "Select count(*) from msg_blob_data "
+            sSql = "Select count(*) FROM messages INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID INNER JOIN sg_schedule ON messages.UUID = sg_schedule.msg_UUID "
         Else
             sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM messages " & _
                 " INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID "
@@ -1146,7 +1148,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         Next
 
         If bCountOnly = True Then
-            sSql = "Select count(*) from msg_blob_data "
+            sSql = "Select count(*) FROM messages INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID INNER JOIN as_schedule_audit ON messages.UUID = as_schedule_audit.msg_UUID "
         Else
             sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM messages " & _
                 " INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID "
@@ -1190,7 +1192,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         Next
 
         If bCountOnly = True Then
-            sSql = "Select count(*) from msg_blob_data  "
+            sSql = "Select count(*) FROM messages INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID INNER JOIN sg_schedule_audit ON messages.UUID = sg_schedule_audit.msg_UUID "
         Else
             sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM messages " & _
                 " INNER JOIN msg_blob_data ON messages.UUID = msg_blob_data.msg_UUID "
@@ -1226,6 +1228,10 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If UCase(RTrim(sql_parameters(iParameterIdx, 0))) <> "COUNT_ONLY" Then
                 If sql_parameters(iParameterIdx, 1) <> "" Then
                     sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_values." & sql_parameters(iParameterIdx, 0) & "='" & sql_parameters(iParameterIdx, 1) & "' and "
+                End If
+            ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
+                If sql_parameters(iParameterIdx, 1) = 1 Then
+                    bCounting_Only = True
                 End If
             End If
         Next
@@ -1496,7 +1502,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             End If
         Next
         sSql = "SELECT * from user_mloc_base_type_desc where 1 = 2"
-        If sWhere_Clause <> "" Then sSql = sSql & "where " & ClsUtil.removeLastAndORInString(sWhere_Clause)
+        If sWhere_Clause <> "" Then sSql = sSql & " and " & ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         sqlCommand.CommandText = sSql
         sqlCommand.Connection = sql_connection
@@ -1628,8 +1634,15 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             oCommand.CommandText = sDelete_SQL
             oCommand.Transaction = oTransaction
 
-            oCommand.ExecuteNonQuery()
-            oTransaction.Commit()
+            Try
+                oCommand.ExecuteNonQuery()
+                oTransaction.Commit()
+            Catch
+                oTransaction.Rollback()
+                Throw
+            Finally
+                oTransaction.Dispose()
+            End Try
 
         End If
 
@@ -1710,6 +1723,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             q_belmemex_as_msg_with_sg_info_list = return_dataset.Tables("q_belmemex_as_msg_with_sg_info_list").Rows.Count
         Catch ex As Exception
             sErrText = ex.Message
+            Throw
         End Try
 
     End Function
@@ -1729,9 +1743,9 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Msg_Date = sWhere_Msg_Date & "(messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
                     Case "MAX_GMT_CREATED"
-                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "')) and "
+                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
                     Case "MSG_TYPE_ID"
                         If sql_parameters(iParameterIdx, 1) = "8" Then
                             sWhere_Msg_Type = sWhere_Msg_Type & " (messages." & sql_parameters(iParameterIdx, 0) & " = " & sql_parameters(iParameterIdx, 1)
@@ -1750,12 +1764,12 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         ' date range logic
         If sWhere_Msg_Type <> "" Then
             If sWhere_Msg_Date <> "" Then
-                sWhere_Asset = sWhere_Asset & sWhere_Msg_Type & " or " & sWhere_Msg_Date
+                sWhere_Asset = sWhere_Asset & sWhere_Msg_Type & " or (" & ClsUtil.removeLastAndORInString(sWhere_Msg_Date) & ")) and "
             Else
                 sWhere_Asset = sWhere_Asset & sWhere_Msg_Type & ") "
             End If
         ElseIf sWhere_Msg_Date <> "" Then
-            sWhere_Asset = sWhere_Asset & sWhere_Msg_Date.Replace("))", ")")
+            sWhere_Asset = sWhere_Asset & "(" & ClsUtil.removeLastAndORInString(sWhere_Msg_Date) & ") and "
         End If
 
         sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM messages " & _
@@ -1949,8 +1963,15 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         oCommand.CommandText = sDelete_SQL
         oCommand.Transaction = oTransaction
 
-        oCommand.ExecuteNonQuery()
-        oTransaction.Commit()
+        Try
+            oCommand.ExecuteNonQuery()
+            oTransaction.Commit()
+        Catch
+            oTransaction.Rollback()
+            Throw
+        Finally
+            oTransaction.Dispose()
+        End Try
 
     End Function
 
@@ -1995,7 +2016,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                             bCounting_Only = True
                         End If
                     Case "UUID_LIST"
-                        sWhere_Clause = sWhere_Clause & "event_message.uuid in (" & sql_parameters(i_idx, 1) & ") "
+                        sWhere_Clause = sWhere_Clause & "event_message.uuid in (" & sql_parameters(i_idx, 1) & ") and "
                     Case "MAX_RETURN_RESULTS"
                         sSelectTopN = " top " & sql_parameters(i_idx, 1) & " "
                     Case "STARTING_ROW_INDEX"
