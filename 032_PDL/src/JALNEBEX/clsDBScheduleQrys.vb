@@ -575,9 +575,9 @@ Public Class clsDBScheduleQrys
                         sWhere &= "as_on_as_schedule_config.gmt_start <= " & SqlLiteral(sql_parameters(lIndex, 1)) & " and " & "as_on_as_schedule_config.gmt_end >= " & SqlLiteral(sql_parameters(lIndex, 1)) & " and "
                     Case "GMT_INACTIVE"
                         ' The OR is wrapped in parentheses so it does not bind across the other
-                        ' ANDed filters. Boundaries are inclusive here as well, so with start 10
-                        ' and end 20, a value of 10 matches both GMT_ACTIVE and GMT_INACTIVE.
-                        sWhere &= "(as_on_as_schedule_config.gmt_start >= " & SqlLiteral(sql_parameters(lIndex, 1)) & " or " & "as_on_as_schedule_config.gmt_end <= " & SqlLiteral(sql_parameters(lIndex, 1)) & ") and "
+                        ' ANDed filters. Boundaries are exclusive here, so with start 10
+                        ' and end 20, a value of 10 or 20 matches only GMT_ACTIVE.
+                        sWhere &= "(as_on_as_schedule_config.gmt_start > " & SqlLiteral(sql_parameters(lIndex, 1)) & " or " & "as_on_as_schedule_config.gmt_end < " & SqlLiteral(sql_parameters(lIndex, 1)) & ") and "
 
                     Case Else
                         sWhere &= "as_on_as_schedule_config." & SqlName(sql_parameters(lIndex, 0)) & " =" & SqlLiteral(sql_parameters(lIndex, 1)) & " and "
@@ -1049,27 +1049,24 @@ Public Class clsDBScheduleQrys
             sSelect = "Select * FROM as_sched_config_items_on_as_sched_config where 1 = 2"
         Else
 
-            ' In the list branch below, asset_on_segment is an inner join, so assets on no segment
+            ' asset_on_segment is an inner join, so assets on no segment
             ' drop out. segment_on_site is a left join, so assets on a segment with no site stay,
             ' with a null site_code. An asset on several sites gives one row per site.
-            If count_only_request = True Then
-                sSelect = "Select count(*) FROM as_sched_config_items_on_as_sched_config "
-            Else
-                'were taking the chain from as_schedule_config down to as_schedule
+            ' Count mode counts the rows of this same list.
+            'were taking the chain from as_schedule_config down to as_schedule
 
-                sSelect = "Select distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") _
-                    & " FROM as_sched_config_items_on_as_sched_config " _
-                    & " INNER JOIN as_on_as_schedule_config ON as_sched_config_items_on_as_sched_config.as_sched_config_id = as_on_as_schedule_config.as_sched_config_id " _
-                    & " INNER JOIN  asset_on_segment on as_on_as_schedule_config.asset_UUID = asset_on_segment.asset_UUID " _
-                    & " left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID "
+            sSelect = "Select distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") _
+                & " FROM as_sched_config_items_on_as_sched_config " _
+                & " INNER JOIN as_on_as_schedule_config ON as_sched_config_items_on_as_sched_config.as_sched_config_id = as_on_as_schedule_config.as_sched_config_id " _
+                & " INNER JOIN  asset_on_segment on as_on_as_schedule_config.asset_UUID = asset_on_segment.asset_UUID " _
+                & " left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID "
 
-            End If
             If sWhere <> "" Then
                 sSelect = sSelect & " WHERE " & ClsUtil.removeLastAndORInString(sWhere)
             End If
         End If
         If count_only_request = True Then
-            lReturn_Value = _clsDBGlobs.GetCountOnly(sql_connection, sSelect, False, 0L)
+            lReturn_Value = _clsDBGlobs.GetCountOnly(sql_connection, "Select count(*) FROM (" & sSelect & ") AS next_sched", False, 0L)
             q_belmemex_as_next_sched_by_site = lReturn_Value
         Else
             '
@@ -1130,7 +1127,7 @@ Public Class clsDBScheduleQrys
             sSelect = "Select * FROM as_schedule_config where 1 = 2"
         Else
             If count_only_request = True Then
-                sSelect = "Select count(*) FROM as_schedule_config "
+                sSelect = "Select count(*) FROM as_schedule_config INNER JOIN as_on_as_schedule_config ON as_schedule_config.as_sched_config_id = as_on_as_schedule_config.as_sched_config_id "
             Else
                 sSelect = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") _
                 & " FROM as_schedule_config INNER JOIN as_on_as_schedule_config ON as_schedule_config.as_sched_config_id = as_on_as_schedule_config.as_sched_config_id "
@@ -1308,8 +1305,8 @@ Public Class clsDBScheduleQrys
         ' Clear empties every table already in the dataset, not only this one. return_dataset must
         ' not be Nothing; this line is outside the Try, so that error reaches the caller.
         return_dataset.Clear()
-        ' On any exception the message is kept only in sError and the function returns 0, the same
-        ' value as an empty result.
+        ' On any exception the message is kept in sError and the exception is passed on to the
+        ' caller.
         Try
             ' Always Use SqlDataAdapter to get the information frm the Query into a DataSet
             sqlDataAdapter.Fill(return_dataset, "sp_last_as_sched_audits")
@@ -1318,6 +1315,7 @@ Public Class clsDBScheduleQrys
             q_belmemex_last_as_sched_audit_list = return_dataset.Tables(0).Rows.Count
         Catch ex As Exception
             sError = ex.Message
+            Throw
         End Try
 
     End Function
@@ -1395,12 +1393,12 @@ Public Class clsDBScheduleQrys
             q_belmemex_as_schedule_summary_list = return_dataset.Tables("q_belmemex_as_schedule_summary_list").Rows.Count
         Catch ex As Exception
             sError = ex.Message
+            Throw
         End Try
 
     End Function
     ''' <summary>
-    ''' Schedule name list with configuration and site. Errors are caught, and the function then
-    ''' returns 0.
+    ''' Schedule name list with configuration and site. Errors are passed on to the caller.
     ''' </summary>
     Public Function q_belmemex_as_schedule_name_list(ByVal sql_connection As SqlConnection, ByVal sql_parameters(,) As Object, ByVal return_columns(,) As Object, Optional ByVal return_dataset As DataSet = Nothing) As Integer
         Dim lReturn_Value As Integer
@@ -1413,7 +1411,7 @@ Public Class clsDBScheduleQrys
         Dim sqlDataAdapter As New SqlDataAdapter
         Dim count_only_request As Boolean
         Dim sError As String
-        Dim all_request As Boolean = True
+        Dim all_request As Boolean = False
         Dim structure_only_request As Boolean = False
 
         For lIndex = 0 To UBound(sql_parameters)
@@ -1477,6 +1475,7 @@ Public Class clsDBScheduleQrys
             q_belmemex_as_schedule_name_list = return_dataset.Tables("q_belmemex_as_schedule_name_list").Rows.Count
         Catch ex As Exception
             sError = ex.Message
+            Throw
 
         End Try
 
@@ -1647,12 +1646,19 @@ Public Class clsDBScheduleQrys
         ' BeginTransaction needs sql_connection to be open. While this transaction is open, other
         ' commands on the same connection must be given it.
         Dim transaction As SqlTransaction = sql_connection.BeginTransaction()
-        Dim cmd As SqlCommand = New SqlCommand(sSql, sql_connection)
-        cmd.CommandText = sSql
-        cmd.Parameters.AddRange(delete_parameters.ToArray())
-        cmd.Transaction = transaction
-        cmd.ExecuteNonQuery()
-        transaction.Commit()
+        Try
+            Dim cmd As SqlCommand = New SqlCommand(sSql, sql_connection)
+            cmd.CommandText = sSql
+            cmd.Parameters.AddRange(delete_parameters.ToArray())
+            cmd.Transaction = transaction
+            cmd.ExecuteNonQuery()
+            transaction.Commit()
+        Catch
+            transaction.Rollback()
+            Throw
+        Finally
+            transaction.Dispose()
+        End Try
 
 
     End Function
