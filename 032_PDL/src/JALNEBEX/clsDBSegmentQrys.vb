@@ -3,6 +3,14 @@ Public Class clsDBSegmentQrys
 
     Private _clsDBGlobs As New clsDBGlobals
 
+    Private Function QuotedSqlList(ByVal list_str As String) As String
+        Dim items() As String = list_str.Split(","c)
+        For i As Integer = 0 To items.Length - 1
+            items(i) = "'" & items(i).Trim().Trim("'"c).Replace("'", "''") & "'"
+        Next
+        Return String.Join(",", items)
+    End Function
+
 
     '*******************************************************************************************
     '*  SEGMENT QUERIES
@@ -34,7 +42,7 @@ Public Class clsDBSegmentQrys
                         Case "SEGMENT_SITE", "SITE_CODE"
                             where_clause = where_clause & "segment_on_site.site_code = '" & sql_parameters(idx, 1) & "' and "
                         Case Else
-                            where_clause = where_clause & "segment." & sql_parameters(idx, 0) & " = '" & sql_parameters(idx, 1) & "' and "
+                            where_clause = where_clause & "segment.[" & Trim(CStr(sql_parameters(idx, 0))).Replace("]", "]]") & "] = '" & CStr(sql_parameters(idx, 1)).Replace("'", "''") & "' and "
                     End Select
 
                 End If
@@ -42,7 +50,7 @@ Public Class clsDBSegmentQrys
             Next
 
             If count_only = True Then
-                sql_str = "Select count(*) from segment"
+                sql_str = "Select count(*) FROM segment LEFT OUTER JOIN segment_type ON segment.sg_db_id = segment_type.sg_db_id AND segment.sg_db_site = segment_type.sg_db_site AND segment.sg_type_code = segment_type.sg_type_code LEFT JOIN eam_on_segment on segment.segment_UUID = eam_on_segment.segment_UUID left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID left join drive_on_segment on segment.segment_UUID= drive_on_segment.segment_UUID "
             Else
                 sql_str = "SELECT " + _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM segment LEFT OUTER JOIN segment_type ON segment.sg_db_id = segment_type.sg_db_id AND segment.sg_db_site = segment_type.sg_db_site AND segment.sg_type_code = segment_type.sg_type_code LEFT JOIN eam_on_segment on segment.segment_UUID = eam_on_segment.segment_UUID left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID left join drive_on_segment on segment.segment_UUID= drive_on_segment.segment_UUID "
             End If
@@ -72,7 +80,7 @@ Public Class clsDBSegmentQrys
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
     '*******************************************************************************************
@@ -106,7 +114,7 @@ Public Class clsDBSegmentQrys
                         Case "SEGMENT_SITE", "SITE_CODE"
                             where_clause = where_clause & "segment_on_site.site_code = '" & sql_parameters(idx, 1) & "' and "
                         Case "SITE_CODE_LIST"
-                            where_clause = where_clause & "segment_on_site.site_code in (" & sql_parameters(idx, 1) & ") and "
+                            where_clause = where_clause & "segment_on_site.site_code in (" & QuotedSqlList(CStr(sql_parameters(idx, 1))) & ") and "
                         Case "SEGMENT_UUID_LIST"
                             where_clause = where_clause & "segment_on_site.segment_uuid in ('" & sql_parameters(idx, 1) & "') and "
                         Case "IS_VIRTUAL"
@@ -197,7 +205,7 @@ Public Class clsDBSegmentQrys
         Next
 
         If count_only = True Then
-            sql_str = "Select count(*) from segment_chr_data "
+            sql_str = "Select count(*) FROM segment_chr_data LEFT JOIN sg_chr_dat_type ON  segment_chr_data.sc_db_id=sg_chr_dat_type.sc_db_id  AND  segment_chr_data.sc_db_site=sg_chr_dat_type.sc_db_site  AND  segment_chr_data.sc_type_code=sg_chr_dat_type.sc_type_code   LEFT JOIN eng_unit_type ON  segment_chr_data.eu_db_id=eng_unit_type.eu_db_id  AND  segment_chr_data.eu_db_site=eng_unit_type.eu_db_site  AND  segment_chr_data.eu_type_code=eng_unit_type.eu_type_code   LEFT JOIN eng_unit_enum ON  eng_unit_type.eu_db_id=eng_unit_enum.eu_db_id  AND  eng_unit_type.eu_db_site=eng_unit_enum.eu_db_site  AND  eng_unit_type.eu_type_code=eng_unit_enum.eu_type_code   LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code=ref_unit_type.ru_type_code LEFT JOIN segment_on_site on segment_chr_data.segment_UUID= segment_on_site.segment_UUID  "
         Else
             sql_str = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM segment_chr_data LEFT JOIN sg_chr_dat_type ON  segment_chr_data.sc_db_id=sg_chr_dat_type.sc_db_id  AND  segment_chr_data.sc_db_site=sg_chr_dat_type.sc_db_site  AND  segment_chr_data.sc_type_code=sg_chr_dat_type.sc_type_code   LEFT JOIN eng_unit_type ON  segment_chr_data.eu_db_id=eng_unit_type.eu_db_id  AND  segment_chr_data.eu_db_site=eng_unit_type.eu_db_site  AND  segment_chr_data.eu_type_code=eng_unit_type.eu_type_code   LEFT JOIN eng_unit_enum ON  eng_unit_type.eu_db_id=eng_unit_enum.eu_db_id  AND  eng_unit_type.eu_db_site=eng_unit_enum.eu_db_site  AND  eng_unit_type.eu_type_code=eng_unit_enum.eu_type_code   LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code=ref_unit_type.ru_type_code LEFT JOIN segment_on_site on segment_chr_data.segment_UUID= segment_on_site.segment_UUID  "
 
@@ -264,7 +272,7 @@ Public Class clsDBSegmentQrys
         Next
 
         If count_only = True Then
-            sql_str = "Select count(*) from segment_num_data "
+            sql_str = "Select count(*) FROM segment_num_data  LEFT JOIN sg_num_dat_type ON segment_num_data.sn_db_id=sg_num_dat_type.sn_db_id AND segment_num_data.sn_db_site=sg_num_dat_type.sn_db_site AND segment_num_data.sn_type_code=sg_num_dat_type.sn_type_code  LEFT JOIN eng_unit_type ON segment_num_data.eu_db_id=eng_unit_type.eu_db_id AND segment_num_data.eu_db_site=eng_unit_type.eu_db_site AND segment_num_data.eu_type_code=eng_unit_type.eu_type_code  LEFT JOIN eng_unit_enum ON eng_unit_type.eu_db_id=eng_unit_enum.eu_db_id AND eng_unit_type.eu_db_site=eng_unit_enum.eu_db_site AND eng_unit_type.eu_type_code=eng_unit_enum.eu_type_code  LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code=ref_unit_type.ru_type_code  LEFT JOIN segment_on_site on segment_num_data.segment_UUID= segment_on_site.segment_UUID  "
         Else
             sql_str = "SELECT " + _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM segment_num_data  LEFT JOIN sg_num_dat_type ON segment_num_data.sn_db_id=sg_num_dat_type.sn_db_id AND segment_num_data.sn_db_site=sg_num_dat_type.sn_db_site AND segment_num_data.sn_type_code=sg_num_dat_type.sn_type_code  LEFT JOIN eng_unit_type ON segment_num_data.eu_db_id=eng_unit_type.eu_db_id AND segment_num_data.eu_db_site=eng_unit_type.eu_db_site AND segment_num_data.eu_type_code=eng_unit_type.eu_type_code  LEFT JOIN eng_unit_enum ON eng_unit_type.eu_db_id=eng_unit_enum.eu_db_id AND eng_unit_type.eu_db_site=eng_unit_enum.eu_db_site AND eng_unit_type.eu_type_code=eng_unit_enum.eu_type_code  LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code=ref_unit_type.ru_type_code  LEFT JOIN segment_on_site on segment_num_data.segment_UUID= segment_on_site.segment_UUID  "
         End If
@@ -574,7 +582,7 @@ Public Class clsDBSegmentQrys
 
             For counter = 0 To return_dataset.Tables(0).Rows.Count - 1
 
-                where_clause = where_clause & return_dataset.Tables(0).Rows(counter).Item("child_segment_uuid")
+                where_clause = where_clause & "'" & return_dataset.Tables(0).Rows(counter).Item("child_segment_uuid").ToString() & "'"
 
                 If counter < return_dataset.Tables(0).Rows.Count - 1 Then
                     where_clause = where_clause + ","
@@ -1028,6 +1036,7 @@ Public Class clsDBSegmentQrys
         End If
 
 
+        Return return_dataset.Tables(0).Rows.Count()
     End Function
     Public Function q_belmemex_segment_count(sql_connection As System.Data.SqlClient.SqlConnection, _
                      sql_parameters(,) As Object, return_columns(,) As Object, _
@@ -1065,7 +1074,7 @@ Public Class clsDBSegmentQrys
 
             Next
 
-            sql_str = "SELECT count(segment_uuid) FROM segment left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID "
+            sql_str = "SELECT count(segment.segment_uuid) FROM segment left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID "
 
             If where_clause <> "" Then
                 sql_str += " where " + ClsUtil.removeLastAndORInString(where_clause)
@@ -1473,7 +1482,7 @@ Public Class clsDBSegmentQrys
                                 count_only = True
                             End If
                         Case "SEGMENT_NAME"
-                            where_clause = where_clause & "segment.user_tag_ident LIKE '%" & sql_parameters(idx, 1) & "%' and "
+                            where_clause = where_clause & "segment.user_tag_ident LIKE '%" & CStr(sql_parameters(idx, 1)).Replace("'", "''") & "%' and "
 
                         Case "RESULTS_LIMIT"
                             If sql_parameters(idx, 1) > 0 Then
@@ -2042,7 +2051,7 @@ Public Class clsDBSegmentQrys
         Next
 
         If count_only = True Then
-            sql_str = "SELECT count(*) FROM belmemex_sg_model "
+            sql_str = "SELECT count(*) FROM belmemex_sg_model INNER JOIN belmemex_sg_network_model_connect ON belmemex_sg_model.sg_model_site = belmemex_sg_network_model_connect.sg_model_site AND belmemex_sg_model.sg_model_id = belmemex_sg_network_model_connect.sg_model_id INNER JOIN ref_belmemex_segment_type ON belmemex_sg_model.sg_db_site = ref_belmemex_segment_type.sg_db_site AND belmemex_sg_model.sg_db_id = ref_belmemex_segment_type.sg_db_id AND belmemex_sg_model.sg_type_code = ref_belmemex_segment_type.sg_type_code "
         Else
             sql_str = "SELECT " + _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM belmemex_sg_model " + _
             "INNER JOIN belmemex_sg_network_model_connect " + _
@@ -2279,6 +2288,7 @@ Public Class clsDBSegmentQrys
             Next
 
 
+        Return return_dataset.Tables(0).Rows.Count()
     End Function
 
     Public Function query_sg_by_sg_type(sql_connection As System.Data.SqlClient.SqlConnection, _
@@ -2351,7 +2361,7 @@ Public Class clsDBSegmentQrys
 
 
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -2624,7 +2634,7 @@ Public Class clsDBSegmentQrys
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
