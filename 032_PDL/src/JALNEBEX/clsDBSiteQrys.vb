@@ -581,7 +581,11 @@ Public Class clsDBSiteQrys
                 End If
             End If
         Next i
-        sql_string = sql_string & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM  site_event "
+        If bCountOnly Then
+            sql_string = sql_string & "COUNT(*) FROM  site_event "
+        Else
+            sql_string = sql_string & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM  site_event "
+        End If
         ' STRUCTURE_ONLY wins over every filter. The adapter still builds the table's columns from
         ' the result schema, so the caller gets an empty table with the right shape.
         If bStructureOnly Then
@@ -590,6 +594,9 @@ Public Class clsDBSiteQrys
             If comman_string <> "" Then
                 sql_string = sql_string & " where " & ClsUtil.removeLastAndORInString(comman_string)
             End If
+        End If
+        If bCountOnly Then
+            Return _clsDBGlobs.GetCountOnly(sql_connection, sql_string, False, 0L)
         End If
         ' The sort goes after the WHERE clause. It is empty unless GET_LAST_EVENT was given.
         sql_string = sql_string & " " & sort
