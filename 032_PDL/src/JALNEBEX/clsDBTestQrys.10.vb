@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Globalization
 
 Namespace PDL
 Partial Public Class clsDBTestQrys
@@ -45,7 +46,7 @@ Partial Public Class clsDBTestQrys
                         include_test_query = True
                         test_type_id = sql_parameters(i, 1)
                     Case "SITE_CODE"
-                        site_code &= " site_code='" & sql_parameters(i, 1) & "' and "
+                        site_code &= " site_code='" & sqlText(sql_parameters(i, 1)) & "' and "
                     Case "MATCH_ALL"
                         If sql_parameters(i, 1) = "0" Then
                             match_all = False
@@ -58,7 +59,7 @@ Partial Public Class clsDBTestQrys
                     Case "DATESEARCHTYPE"
                         date_search_type = sql_parameters(i, 1)
                     Case "BELMEMEX_AS_TYPE_ID"
-                        site_code &= " belmemex_as_type_id=" & sql_parameters(i, 1) & " and "
+                        site_code &= " belmemex_as_type_id='" & sqlText(sql_parameters(i, 1)) & "' and "
                     Case "LAST_N_DATA"
                         start_num = sql_parameters(i, 1)
                 End Select
@@ -159,15 +160,15 @@ Partial Public Class clsDBTestQrys
                 meas_asset_by_asset_num_np += " and "
                 With asset_nameplate_criteria_dataset.Tables(0).Rows(i)
                     If RTrim(.Item(0)).ToUpper.StartsWith("DRIVE_") = True Then
-                        meas_asset_by_asset_num_np &= .Item(0).ToString.Replace("drive_", "drive_on_asset.") + "='" & .Item(1) & "' "
+                        meas_asset_by_asset_num_np &= .Item(0).ToString.Replace("drive_", "drive_on_asset.") + "='" & sqlText(.Item(1)) & "' "
                     Else
                         Select Case UCase(RTrim(.Item(0)))
                             Case "LC_CRITICALITY"
                                 meas_asset_by_asset_num_np &= " ( " & .Item(0) & " " & .Item(1) & " and lc_criticality is not null and lc_criticality < 'zzzzz') "
                             Case "BELMEMEX_AS_TYPE_ID"
-                                meas_asset_by_asset_num_np &= " belmemex_as_type_id='" & .Item(1) & "' "
+                                meas_asset_by_asset_num_np &= " belmemex_as_type_id='" & sqlText(.Item(1)) & "' "
                             Case Else
-                                meas_asset_by_asset_num_np &= .Item(0) & "=N'" & .Item(1) & "' "
+                                meas_asset_by_asset_num_np &= .Item(0) & "=N'" & sqlText(.Item(1)) & "' "
                         End Select
                     End If
                 End With
@@ -206,20 +207,20 @@ Partial Public Class clsDBTestQrys
 
                         Select Case np_num_dataset.Tables(0).Rows(x)(0).ToString
                             Case "9" 'VOLTAGE
-                                nc_query &= " (an_type_code=98 and convert(float,data_value) " & np_num_dataset.Tables(0).Rows(x)(2) & " " & np_num_dataset.Tables(0).Rows(x)(1) & ") "
+                                nc_query &= " (an_type_code=98 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "13" 'KVA
-                                nc_query &= " (an_type_code=123 and convert(float,data_value) " & np_num_dataset.Tables(0).Rows(x)(2) & " " & np_num_dataset.Tables(0).Rows(x)(1) & ") "
+                                nc_query &= " (an_type_code=123 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "34" 'HP
-                                nc_query &= " (an_type_code=16 and convert(float,data_value) " & np_num_dataset.Tables(0).Rows(x)(2) & " " & np_num_dataset.Tables(0).Rows(x)(1) & ") "
+                                nc_query &= " (an_type_code=16 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "10" 'FLA
-                                nc_query &= " (an_type_code=115 and convert(float,data_value) " & np_num_dataset.Tables(0).Rows(x)(2) & " " & np_num_dataset.Tables(0).Rows(x)(1) & ") "
+                                nc_query &= " (an_type_code=115 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "8" 'Power/KW
-                                nc_query &= " (an_type_code=96 and convert(float,data_value) " & np_num_dataset.Tables(0).Rows(x)(2) & " " & np_num_dataset.Tables(0).Rows(x)(1) & ") "
+                                nc_query &= " (an_type_code=96 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "7" 'Speed
-                                nc_query &= " (an_type_code=61 and convert(float,data_value) " & np_num_dataset.Tables(0).Rows(x)(2) & " " & np_num_dataset.Tables(0).Rows(x)(1) & ") "
+                                nc_query &= " (an_type_code=61 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case Else
-                                nc_query &= " (num_or_chr ='N' and belmemex_as_nc_type_id =" & np_num_dataset.Tables(0).Rows(x)(0) & " and " &
-                                "data_value " & np_num_dataset.Tables(0).Rows(x)(2) & "N'" & np_num_dataset.Tables(0).Rows(x)(1) & "') "
+                                nc_query &= " (num_or_chr ='N' and belmemex_as_nc_type_id =" & Long.Parse(np_num_dataset.Tables(0).Rows(x)(0).ToString, CultureInfo.InvariantCulture) & " and " &
+                                "data_value " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & "N'" & sqlText(np_num_dataset.Tables(0).Rows(x)(1)) & "') "
                         End Select
                         'check to see if the '=' for the current select
                         If x < np_num_dataset.Tables(0).Rows.Count - 1 Then
@@ -245,10 +246,10 @@ Partial Public Class clsDBTestQrys
                     "left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID where " + meas_asset_by_asset_num_np
 
                 For x As Integer = 0 To np_chr_dataset.Tables(0).Rows.Count - 1
-                    ac_query = ac_query + " and "
                     Select Case np_chr_dataset.Tables(0).Rows(x)(0).ToString
                         Case "1"  ' building code
-                            ac_query &= " (ac_type_code =3 and data_value='" & np_chr_dataset.Tables(0).Rows(x)(1) & "') "
+                            ac_query = ac_query + " and "
+                            ac_query &= " (ac_type_code =3 and data_value='" & sqlText(np_chr_dataset.Tables(0).Rows(x)(1)) & "') "
                         Case Else
                     End Select
                 Next
@@ -274,6 +275,24 @@ Partial Public Class clsDBTestQrys
         Else
             Return Nothing
         End If
+    End Function
+
+    Private Function sqlText(ByVal value As Object) As String
+        If value Is Nothing Then Return ""
+        Return value.ToString.Replace("'", "''")
+    End Function
+
+    Private Function sqlNumber(ByVal value As Object) As String
+        Return Double.Parse(value.ToString, NumberStyles.Float, CultureInfo.InvariantCulture).ToString("R", CultureInfo.InvariantCulture)
+    End Function
+
+    Private Function sqlCompareOp(ByVal op As Object) As String
+        Dim s As String = Trim(op.ToString)
+        Select Case s.ToUpper
+            Case "=", "<", ">", "<=", ">=", "<>", "!=", "LIKE", "NOT LIKE"
+                Return s
+        End Select
+        Throw New ArgumentException("Unsupported comparison operator.")
     End Function
 End Class
 

@@ -1,0 +1,53 @@
+''' <summary>
+''' Queries of the test data layer (clsDBTestQrys) through the facade as the desktop parts call it:
+''' the advanced motor search (getAssetListByAdvancedSearch, as 005's FormAdvancedSearch sends it),
+''' by an asset field and by the date of the last test.
+''' </summary>
+<Collection("pdl")>
+Public Class TestQueryTests
+    Private ReadOnly _f As PdlFixture
+
+    Public Sub New(ByVal f As PdlFixture)
+        _f = f
+    End Sub
+
+    ''' <summary>An asset with horsepower 250 on a folder of site <paramref name="site_code"/>.</summary>
+    Private Function NewMotor(ByVal site_code As String, ByVal serial_number As String) As String
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim segment_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO asset (UUID, asset_org_site, user_tag_ident, serial_number) VALUES ('" & asset_uuid & "', '" & site_code & "', 'Motor', '" & serial_number.Replace("'", "''") & "')")
+        _f.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, data_value) VALUES ('" & Guid.NewGuid().ToString() & "', '" & asset_uuid & "', 96, 250)")
+        _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed) VALUES ('" & asset_uuid & "', '" & segment_uuid & "', '2024-01-01')")
+        _f.Exec("INSERT INTO segment_on_site (site_code, segment_UUID) VALUES ('" & site_code & "', '" & segment_uuid & "')")
+        Return asset_uuid
+    End Function
+
+    Private Shared Function FoundAssets(ByVal result As DataSet) As String()
+        Return result.Tables("q_belmemex_motor_search").Rows.Cast(Of DataRow).Select(Function(r) r("asset_UUID").ToString.ToUpper).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub AdvancedSearch_BySerialNumberWithAnApostrophe_FindsTheMotor()
+        Dim motor As String = NewMotor("S731", "O'Neil 7")
+        NewMotor("S731", "Other 7")
+        Dim template As DataSet = _f.Pdl.getAdvancedAssetSearchTemplate()
+        template.Tables("dsAssetData").Rows.Add("serial_number", "O'Neil 7", "=")
+
+        Dim result As DataSet = _f.Pdl.getAssetListByAdvancedSearch("", "", "", 0, False, True, template, "S731")
+
+        Assert.Equal({motor}, FoundAssets(result))
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedSearch_TestedSinceADateWithATestType_FindsTheTestedMotor()
+        Dim tested As String = NewMotor("S732", "A1")
+        NewMotor("S732", "A2")
+        _f.Exec("INSERT INTO BelmeMex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id) VALUES ('" & tested & "', '2024-05-02 10:00:00', 14, 1)")
+        Dim template As DataSet = _f.Pdl.getAdvancedAssetSearchTemplate()
+
+        ' Date search type 2 (a test after the date) with a test type chosen.
+        Dim result As DataSet = _f.Pdl.getAssetListByAdvancedSearch("", "14", "2024-05-01 00:00:00", 2, False, True, template, "S732")
+
+        Assert.Equal({tested}, FoundAssets(result))
+    End Sub
+End Class
