@@ -56,24 +56,24 @@ Partial Public Class clsDBTestQrys
 
                         Case 0
 
-                            criteria_test_event = " where " & criteria_test_event & " and BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")"
+                            criteria_test_event = " where BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")" & If(criteria_test_event = "", "", " and " & criteria_test_event)
 
                         Case 1
 
-                            criteria_test_event = criteria_test_event & " where asset.uuid not in ( " & _
+                            criteria_test_event = " where asset.uuid not in ( " & _
                             "  select distinct BelmeMex_test_event.asset_UUID " & _
                             "   from BelmeMex_test_event " & _
                             "   where gmt_event > @gmt_filter and BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")" & _
-                            "   ) "
+                            "   ) " & If(criteria_test_event = "", "", " and " & criteria_test_event)
 
                         Case 2
 
-                            criteria_test_event = criteria_test_event & " where  BelmeMex_test_event.gmt_event > @gmt_filter and BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")"
+                            criteria_test_event = " where  BelmeMex_test_event.gmt_event > @gmt_filter and BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")" & If(criteria_test_event = "", "", " and " & criteria_test_event)
 
                     End Select
                 Else
 
-                    criteria_test_event = " where " & criteria_test_event & " and BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")"
+                    criteria_test_event = " where BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")" & If(criteria_test_event = "", "", " and " & criteria_test_event)
 
 
                 End If
@@ -113,7 +113,7 @@ Partial Public Class clsDBTestQrys
 
                         Case 1   'Data acquired since a specified date
 
-                            meas_event_num_data_sql_test_event = meas_event_num_data_sql_test_event & " and asset.uuid not in ( " & _
+                            meas_event_num_data_sql_test_event = meas_event_num_data_sql_test_event & " and BelmeMex_test_event.asset_UUID not in ( " & _
                                  "  select distinct BelmeMex_test_event.asset_UUID " & _
                                   "   from BelmeMex_test_event " & _
                                    "   where gmt_event > @gmt_filter and BelmeMex_test_event.asset_UUID in (" & asset_np_query & ")" & _
