@@ -78,42 +78,44 @@ Partial Public Class clsDBTestQrys
                 End Select
             End If
         Next
-        ' The count reads BelmeMex_test_event alone, without the joins of the full select, so it
-        ' counts test-event rows, not joined rows.
+        ' The count counts the rows of the full select: same joins, same filters.
         If count_only = True Then
-            sql_statement = "Select count(*) from BelmeMex_test_event "
+            sql_statement = "Select count(*) "
         Else
-            ' BelmeMex_test_event and the four tables joined to it form one nested group whose ON
-            ' clause comes after them. That group is matched to asset_on_segment through
-            ' as_test_event_on_sg on both asset and segment UUID. The left joins keep events with
-            ' no test location item and segments with no site, but a SEGMENT_SITE filter in the
-            ' WHERE drops rows whose site is null.
-            sql_statement = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
-            " FROM segment " &
-            " INNER JOIN asset_on_segment ON segment.segment_uuid = asset_on_segment.segment_uuid " &
-            " INNER JOIN BelmeMex_test_event " &
-            "       INNER JOIN ref_BelmeMex_tech_class ON BelmeMex_test_event.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id " &
-            "       INNER JOIN agent ON BelmeMex_test_event.agent_uuid = agent.agent_uuid " &
-            "       INNER JOIN BelmeMex_agent ON BelmeMex_test_event.agent_uuid = BelmeMex_agent.agent_uuid AND agent.agent_uuid = BelmeMex_agent.agent_uuid " &
-            "       INNER JOIN as_test_event_on_sg ON BelmeMex_test_event.test_type_id = as_test_event_on_sg.test_type_id AND BelmeMex_test_event.asset_UUID = as_test_event_on_sg.asset_UUID AND " &
-            "                                         BelmeMex_test_event.belmemex_as_sect_id = as_test_event_on_sg.belmemex_as_sect_id AND BelmeMex_test_event.gmt_event = as_test_event_on_sg.gmt_event " &
-            "       ON asset_on_segment.asset_UUID = as_test_event_on_sg.asset_UUID AND " &
-            "          asset_on_segment.segment_uuid =  as_test_event_on_sg.segment_uuid " &
-            " LEFT OUTER JOIN BelmeMex_test_loc_items ON BelmeMex_test_event.test_loc_item_id = BelmeMex_test_loc_items.Test_Loc_Item_ID " &
-            " LEFT OUTER JOIN ref_BelmeMex_test_loc_type ON BelmeMex_test_loc_items.Test_Loc_Type_ID = ref_BelmeMex_test_loc_type.test_loc_type_id " &
-             " left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID "
+            sql_statement = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
         End If
-        ' The baseline restriction and the ORDER BY are added only inside this branch, so with no
-        ' filter row the full select is neither restricted to baselines nor ordered.
+        ' BelmeMex_test_event and the four tables joined to it form one nested group whose ON
+        ' clause comes after them. That group is matched to asset_on_segment through
+        ' as_test_event_on_sg on both asset and segment UUID. The left joins keep events with
+        ' no test location item and segments with no site, but a SEGMENT_SITE filter in the
+        ' WHERE drops rows whose site is null.
+        sql_statement = sql_statement &
+        " FROM segment " &
+        " INNER JOIN asset_on_segment ON segment.segment_uuid = asset_on_segment.segment_uuid " &
+        " INNER JOIN BelmeMex_test_event " &
+        "       INNER JOIN ref_BelmeMex_tech_class ON BelmeMex_test_event.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id " &
+        "       INNER JOIN agent ON BelmeMex_test_event.agent_uuid = agent.agent_uuid " &
+        "       INNER JOIN BelmeMex_agent ON BelmeMex_test_event.agent_uuid = BelmeMex_agent.agent_uuid AND agent.agent_uuid = BelmeMex_agent.agent_uuid " &
+        "       INNER JOIN as_test_event_on_sg ON BelmeMex_test_event.test_type_id = as_test_event_on_sg.test_type_id AND BelmeMex_test_event.asset_UUID = as_test_event_on_sg.asset_UUID AND " &
+        "                                         BelmeMex_test_event.belmemex_as_sect_id = as_test_event_on_sg.belmemex_as_sect_id AND BelmeMex_test_event.gmt_event = as_test_event_on_sg.gmt_event " &
+        "       ON asset_on_segment.asset_UUID = as_test_event_on_sg.asset_UUID AND " &
+        "          asset_on_segment.segment_uuid =  as_test_event_on_sg.segment_uuid " &
+        " LEFT OUTER JOIN BelmeMex_test_loc_items ON BelmeMex_test_event.test_loc_item_id = BelmeMex_test_loc_items.Test_Loc_Item_ID " &
+        " LEFT OUTER JOIN ref_BelmeMex_test_loc_type ON BelmeMex_test_loc_items.Test_Loc_Type_ID = ref_BelmeMex_test_loc_type.test_loc_type_id " &
+         " left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID "
+        ' The ORDER BY is added only inside this branch, so with no filter row the full select is
+        ' not ordered.
         If where_clause <> "" Then
             sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(where_clause)
+            If baseline_only = True Then
+                sql_statement = sql_statement & " and BelmeMex_test_event.baseline = 1 "
+            End If
             If count_only = False Then
-                If baseline_only = True Then
-                    sql_statement = sql_statement & " and BelmeMex_test_event.baseline = 1 "
-                End If
                 ' Newest event first within each tech class, section and test type.
                 sql_statement = sql_statement & " ORDER BY BelmeMex_test_event.belmemex_tech_class_id, BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event DESC"
             End If
+        ElseIf baseline_only = True Then
+            sql_statement = sql_statement & " where BelmeMex_test_event.baseline = 1 "
         End If
         cm.CommandText = sql_statement
         cm.Connection = sql_connection
@@ -319,7 +321,10 @@ Partial Public Class clsDBTestQrys
             End If
             If where_clause <> "" Then
                 ' ORDER BY test_type_id is added only when there is at least one filter.
-                sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(where_clause) & " order by test_type_id"
+                sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(where_clause)
+                If count_only = False Then
+                    sql_statement = sql_statement & " order by test_type_id"
+                End If
             End If
         End If
         cm.CommandText = sql_statement
@@ -373,7 +378,10 @@ Partial Public Class clsDBTestQrys
                " FROM ts_user_test_location "
             If where_clause <> "" Then
                 ' As in q_belmemex_ts_user_probe, ordering is added only when there is a filter.
-                sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(where_clause) & " order by test_type_id"
+                sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(where_clause)
+                If count_only = False Then
+                    sql_statement = sql_statement & " order by test_type_id"
+                End If
             End If
         End If
         cm.CommandText = sql_statement
@@ -485,7 +493,7 @@ Partial Public Class clsDBTestQrys
         sql_statement = "SELECT " & ret_cols &
                " FROM ts_user_probe " &
                       "INNER JOIN model ON ts_user_probe.user_g_ts_id = model.lc_ts_tmp_id " &
-                      "INNER JOIN ref_belmemex_probes ON ts_user_probe.test_type_id = ref_belmemex_probes.probe_id "
+                      "INNER JOIN ref_belmemex_probes ON ts_user_probe.probe_id = ref_belmemex_probes.probe_id "
 
         ' Here STRUCTURE_ONLY keeps the chosen columns (or the count) and the joins and only adds
         ' 1 = 2. The empty table therefore has the shape of a normal result, unlike the other
