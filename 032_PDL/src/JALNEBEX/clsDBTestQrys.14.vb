@@ -62,7 +62,9 @@ Partial Public Class clsDBTestQrys
             sql_string = "Select * FROM BelmeMex_test_location where 1 = 2 "
         Else
             If only_count Then
-                sql_string = "Select count(*) " & "FROM BelmeMex_test_location  "
+                sql_string = "Select count(*) FROM model" & _
+                " INNER JOIN ref_BelmeMex_asset_type ON ref_BelmeMex_asset_type.as_type_code = model.as_type_code" & _
+               " INNER JOIN BelmeMex_test_location ON BelmeMex_test_location.belmemex_as_type_id = ref_BelmeMex_asset_type.belmemex_as_type_id "
             Else
                 sql_string = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM model" & _
                 " INNER JOIN ref_BelmeMex_asset_type ON ref_BelmeMex_asset_type.as_type_code = model.as_type_code" & _
@@ -141,7 +143,7 @@ Partial Public Class clsDBTestQrys
                 sql_string = sql_string & " where " & ClsUtil.removeLastAndORInString(sql_where_string)
             End If
 
-            sql_string = sql_string & " order by Test_Loc_ID asc"
+            If Not only_count Then sql_string = sql_string & " order by Test_Loc_ID asc"
         End If
 
 
