@@ -262,11 +262,9 @@ Partial Public Class clsDBTestQrys
         Next
 
         'FIRST build the command test, THEN add the return columns(this is to get the correct order of the parameters)
-        If (count_records_only) Then
-            command_text = "Select count(*) from BelmeMex_test_event "
-        Else
-            command_text =
-               "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
+        ' A count counts the rows of this select (see below).
+        command_text =
+           "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
             " FROM asset " &
                "INNER JOIN meas_location ON asset.UUID = " &
             "meas_location.asset_UUID INNER JOIN ref_BelmeMex_meas_loc ON meas_location.lc_belmemex_as_sect_id = ref_BelmeMex_meas_loc.belmemex_as_sect_id AND " &
@@ -277,12 +275,15 @@ Partial Public Class clsDBTestQrys
             " INNER JOIN BelmeMex_test_event ON BelmeMex_test_event.belmemex_as_sect_id = ref_BelmeMex_test_mloc.belmemex_as_sect_id AND BelmeMex_test_event.test_type_id = ref_BelmeMex_test_mloc.test_type_id " &
                    "AND ref_BelmeMex_test_mloc.belmemex_as_sect_id = BelmeMex_test_event.belmemex_as_sect_id AND meas_location.asset_UUID = BelmeMex_test_event.asset_UUID " &
             "INNER JOIN mevent_num_data ON meas_location.UUID = mevent_num_data.meas_loc_UUID AND BelmeMex_test_event.gmt_event = mevent_num_data.gmt_event "
-        End If
         If sql_command_filter <> "" Then
             command_text = command_text & " where " & sql_command_filter & " ref_belmemex_test_mloc.mim_tech_id = 8 "
+        Else
+            command_text = command_text & " where ref_belmemex_test_mloc.mim_tech_id = 8 "
         End If
         If (Not count_records_only) Then
             command_text = command_text & " ORDER BY BelmeMex_test_event.gmt_event ASC"
+        Else
+            command_text = "Select count(*) FROM (" & command_text & ") counted_plot_points"
         End If
 
         sql_command.CommandText = command_text
@@ -466,7 +467,7 @@ Partial Public Class clsDBTestQrys
 
                     Case "BELMEMEX_AS_SECT_ID", "BELMEMEX_TECH_CLASS_ID"
                         sql_command.Parameters.AddWithValue("@p" & i, CStr(sql_parameters(i, 1)))
-                        sql_command_filter = sql_command_filter & "ref_belmemex_sect_test_type." & sql_parameters(i, 0) & " = @p" & i & " and "
+                        sql_command_filter = sql_command_filter & "ref_BelmeMex_channel_sect_test_type." & sql_parameters(i, 0) & " = @p" & i & " and "
                     Case Else
                         sql_command.Parameters.AddWithValue("@p" & i, CStr(sql_parameters(i, 1)))
                         sql_command_filter = sql_command_filter & "ref_belmemex_asset_type." & sql_parameters(i, 0) & " = @p" & i & " and "
@@ -475,7 +476,12 @@ Partial Public Class clsDBTestQrys
             End If
         Next
         'FIRST build the command test, THEN add the return columns(this is to get the correct order of the parameters)
-        command_text = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_BelmeMex_as_sect_type " & _
+        If (count_records_only) Then
+            command_text = "SELECT count(*) "
+        Else
+            command_text = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
+        End If
+        command_text = command_text & " FROM ref_BelmeMex_as_sect_type " & _
         "left JOIN ref_BelmeMex_channel_sect_test_type ON ref_BelmeMex_as_sect_type.belmemex_as_sect_id = ref_BelmeMex_channel_sect_test_type.belmemex_as_sect_id " & _
         "INNER JOIN ref_BelmeMex_test_type ON " & _
         "ref_BelmeMex_channel_sect_test_type.test_type_id = ref_BelmeMex_test_type.test_type_id INNER JOIN " & _
@@ -488,7 +494,9 @@ Partial Public Class clsDBTestQrys
             command_text = command_text & " where " & ClsUtil.removeLastAndORInString(sql_command_filter)
         End If
 
-        command_text = command_text & " ORDER BY  ref_BelmeMex_channel_sect_test_type.section_ordering_seq, ref_BelmeMex_channel_sect_test_type.test_ordering_seq"
+        If (Not count_records_only) Then
+            command_text = command_text & " ORDER BY  ref_BelmeMex_channel_sect_test_type.section_ordering_seq, ref_BelmeMex_channel_sect_test_type.test_ordering_seq"
+        End If
         sql_command.CommandText = command_text
         sql_command.Connection = sql_connection
         sql_adapter.SelectCommand = sql_command
