@@ -86,7 +86,7 @@ Partial Public Class clsDBTestQrys
         ' "where 1 = 2" returns no rows, but Fill still creates the named table with the query's
         ' columns.
         If structure_only Then
-            sql_string = "Select * from ts_asset_num_data where 1 = 2"
+            sql_string = "Select * from ts_channel_num_data where 1 = 2"
         Else
             ' DISTINCT collapses rows repeated by the segment and asset joins. Those joins are
             ' left joins, but a WHERE filter on one of their columns still drops rows where no
@@ -257,11 +257,13 @@ Partial Public Class clsDBTestQrys
             sql_string = "Select * FROM BelmeMex_test_location where 1 = 2 "
         Else
             If count_only Then
-                sql_string = "Select count(*) FROM BelmeMex_test_location  "
+                sql_string = "Select count(*) "
             Else
-                ' The segment and site joins are left joins, so channels without a segment are
-                ' kept unless a segment or site filter is given.
-                sql_string = "Select distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " from ts_channel_test_location" & _
+                sql_string = "Select distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " "
+            End If
+            ' The segment and site joins are left joins, so channels without a segment are
+            ' kept unless a segment or site filter is given.
+            sql_string &= " from ts_channel_test_location" & _
                     " inner join channel on channel.UUID=ts_channel_test_location.channel_UUID" & _
                     " inner join BelmeMex_test_location on  BelmeMex_test_location.belmemex_as_type_id=channel.belmemex_as_type_id and ts_channel_test_location.belmemex_tech_class_id=BelmeMex_test_location.belmemex_tech_class_id" & _
                     "     and ts_channel_test_location.belmemex_as_sect_id=BelmeMex_test_location.belmemex_as_sect_id" & _
@@ -269,7 +271,6 @@ Partial Public Class clsDBTestQrys
                     " left join channel_on_segment on channel.UUID=channel_on_segment.channel_uuid" & _
                     " left join segment_on_site on channel_on_segment.segment_UUID= segment_on_site.segment_UUID "
 
-            End If
             If sql_where_string <> "" Then
                 sql_string &= " where " & clsUtil.removeLastAndORInString(sql_where_string)
             End If
