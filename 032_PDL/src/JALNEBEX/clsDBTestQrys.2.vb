@@ -39,11 +39,11 @@ Partial Public Class clsDBTestQrys
 
         ' Each row p is one (name, value) pair, and p also numbers its SQL placeholder (@p0, @p1,
         ' ...). A name given twice therefore adds two independent conditions, both ANDed.
-        For p = 0 To UBound(sql_parameters)
+        For p = 0 To If(sql_parameters Is Nothing, -1, UBound(sql_parameters))
 
             ' A pair whose value is an empty string is skipped entirely, so it adds no condition
             ' and no placeholder.
-            If sql_parameters(p, 1) <> "" Then
+            If CStr(sql_parameters(p, 1)) <> "" Then
                 ' Names match case-insensitively with trailing spaces ignored. Leading spaces are
                 ' not trimmed, so " MIN_GMT_EVENT" falls through to Case Else.
                 Select Case UCase(RTrim(sql_parameters(p, 0)))
@@ -98,22 +98,23 @@ Partial Public Class clsDBTestQrys
 
 
         If sql_where <> "" Then
-            ' ORDER BY is appended only when at least one filter was added. Without filters, row
-            ' order is not defined, so LAST_N_DATA caps an arbitrary set of rows.
-            sql_select &= " where " & ClsUtil.removeLastAndORInString(sql_where) &
-                             "ORDER BY BelmeMex_test_event.belmemex_tech_class_id, " &
-                             "BelmeMex_test_event.belmemex_as_sect_id, " &
-                             "BelmeMex_test_event.test_type_id, " &
-                             "BelmeMex_test_event.gmt_event DESC"
+            sql_select &= " where " & ClsUtil.removeLastAndORInString(sql_where)
         End If
+        ' ORDER BY is appended whether or not a filter was added, so LAST_N_DATA caps an ordered
+        ' set of rows.
+        sql_select &= " ORDER BY BelmeMex_test_event.belmemex_tech_class_id, " &
+                         "BelmeMex_test_event.belmemex_as_sect_id, " &
+                         "BelmeMex_test_event.test_type_id, " &
+                         "BelmeMex_test_event.gmt_event DESC"
 
         sql_command.CommandText = sql_select
         sql_command.Connection = sql_connection
         sql_adapter.SelectCommand = sql_command
 
-        ' A dataset must be supplied, because Fill throws on Nothing. A maxRecords of 0, which
+        ' A new dataset is used when none is supplied. A maxRecords of 0, which
         ' applies when LAST_N_DATA is absent, means no row limit. Otherwise the server still runs
         ' the full query and the adapter stops after N rows.
+        If return_dataset Is Nothing Then return_dataset = New DataSet
         Call sql_adapter.Fill(return_dataset, 0, max_events, "q_belmemex_test_event_by_segment")
         ' If the dataset already holds a table of this name, Fill adds rows to it, and this count
         ' includes those earlier rows.
@@ -148,9 +149,9 @@ Partial Public Class clsDBTestQrys
         Dim sql_command As New SqlCommand
         Dim sql_adapter As New SqlDataAdapter
         Dim p As Integer
-        For p = 0 To UBound(sql_parameters)
+        For p = 0 To If(sql_parameters Is Nothing, -1, UBound(sql_parameters))
 
-            If sql_parameters(p, 1) <> "" Then
+            If CStr(sql_parameters(p, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(p, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(p, 1) = 1 Then
@@ -182,6 +183,7 @@ Partial Public Class clsDBTestQrys
         sql_adapter.SelectCommand = sql_command
 
         ' limit_clause is never assigned, so it stays 0 and Fill reads every row.
+        If return_dataset Is Nothing Then return_dataset = New DataSet
         Call sql_adapter.Fill(return_dataset, 0, limit_clause, "q_belmemex_test_event_chr_data_tmp")
         Return return_dataset.Tables("q_belmemex_test_event_chr_data_tmp").Rows.Count
     End Function
@@ -211,9 +213,9 @@ Partial Public Class clsDBTestQrys
         Dim sql_command As New SqlCommand
         Dim sql_adapter As New SqlDataAdapter
         Dim p As Integer
-        For p = 0 To UBound(sql_parameters)
+        For p = 0 To If(sql_parameters Is Nothing, -1, UBound(sql_parameters))
 
-            If sql_parameters(p, 1) <> "" Then
+            If CStr(sql_parameters(p, 1)) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(p, 0)))
                     Case "COUNT_ONLY"
                         If sql_parameters(p, 1) = 1 Then
@@ -291,18 +293,15 @@ Partial Public Class clsDBTestQrys
             End If
         Next
 
-        If count_only Then
-            sql_select = "Select count(*) from BelmeMex_test_event_num_data"
-        Else
-            ' DISTINCT collapses duplicate rows produced by the joins. The ts_setup / nc_type /
-            ' list_values chain is right-outer-joined to the nested num_data join, so a value with
-            ' no matching list entry still appears, with NULLs in those columns.
-            sql_select = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
-                          " FROM ref_BelmeMex_ts_setup INNER JOIN ref_BelmeMex_ts_nc_type ON ref_BelmeMex_ts_setup.ts_nc_id = ref_BelmeMex_ts_nc_type.ts_nc_id INNER JOIN ref_BelmeMex_ts_list_values ON ref_BelmeMex_ts_setup.ts_list_id = ref_BelmeMex_ts_list_values.ts_list_id RIGHT OUTER JOIN BelmeMex_test_event_num_data " &
-                                     "     INNER JOIN ref_BelmeMex_meas_loc ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_BelmeMex_meas_loc.belmemex_mloc_id AND BelmeMex_test_event_num_data.belmemex_as_sect_id = ref_BelmeMex_meas_loc.belmemex_as_sect_id       INNER JOIN ref_BelmeMex_meas_loc_type ON ref_BelmeMex_meas_loc.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id ON ref_BelmeMex_ts_list_values.ts_list_value = BelmeMex_test_event_num_data.data_value And ref_BelmeMex_ts_setup.test_type_id = BelmeMex_test_event_num_data.test_type_id And " &
-                                     "   ref_BelmeMex_ts_setup.belmemex_as_sect_id = BelmeMex_test_event_num_data.belmemex_as_sect_id AND ref_BelmeMex_ts_nc_type.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id INNER JOIN ref_BelmeMex_test_event_num_prop ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_BelmeMex_test_event_num_prop.belmemex_mloc_id AND     BelmeMex_test_event_num_data.test_type_id = ref_BelmeMex_test_event_num_prop.test_type_id And BelmeMex_test_event_num_data.belmemex_as_sect_id = ref_BelmeMex_test_event_num_prop.belmemex_as_sect_id " &
-                                     " INNER JOIN eng_unit_type ON BelmeMex_test_event_num_data.eu_db_site = eng_unit_type.eu_db_site AND BelmeMex_test_event_num_data.eu_db_id = eng_unit_type.eu_db_id AND BelmeMex_test_event_num_data.eu_type_code = eng_unit_type.eu_type_code left join BelmeMex_test_event on  BelmeMex_test_event_num_data.gmt_event= BelmeMex_test_event.gmt_event and BelmeMex_test_event_num_data.test_type_id= BelmeMex_test_event.test_type_id  and BelmeMex_test_event_num_data.belmemex_as_sect_id= BelmeMex_test_event.belmemex_as_sect_id and       BelmeMex_test_event_num_data.asset_uuid= BelmeMex_test_event.asset_uuid "
-        End If
+        ' A count counts the rows of this same select (see below).
+        ' DISTINCT collapses duplicate rows produced by the joins. The ts_setup / nc_type /
+        ' list_values chain is right-outer-joined to the nested num_data join, so a value with
+        ' no matching list entry still appears, with NULLs in those columns.
+        sql_select = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
+                      " FROM ref_BelmeMex_ts_setup INNER JOIN ref_BelmeMex_ts_nc_type ON ref_BelmeMex_ts_setup.ts_nc_id = ref_BelmeMex_ts_nc_type.ts_nc_id INNER JOIN ref_BelmeMex_ts_list_values ON ref_BelmeMex_ts_setup.ts_list_id = ref_BelmeMex_ts_list_values.ts_list_id RIGHT OUTER JOIN BelmeMex_test_event_num_data " &
+                                 "     INNER JOIN ref_BelmeMex_meas_loc ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_BelmeMex_meas_loc.belmemex_mloc_id AND BelmeMex_test_event_num_data.belmemex_as_sect_id = ref_BelmeMex_meas_loc.belmemex_as_sect_id       INNER JOIN ref_BelmeMex_meas_loc_type ON ref_BelmeMex_meas_loc.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id ON ref_BelmeMex_ts_list_values.ts_list_value = BelmeMex_test_event_num_data.data_value And ref_BelmeMex_ts_setup.test_type_id = BelmeMex_test_event_num_data.test_type_id And " &
+                                 "   ref_BelmeMex_ts_setup.belmemex_as_sect_id = BelmeMex_test_event_num_data.belmemex_as_sect_id AND ref_BelmeMex_ts_nc_type.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id INNER JOIN ref_BelmeMex_test_event_num_prop ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_BelmeMex_test_event_num_prop.belmemex_mloc_id AND     BelmeMex_test_event_num_data.test_type_id = ref_BelmeMex_test_event_num_prop.test_type_id And BelmeMex_test_event_num_data.belmemex_as_sect_id = ref_BelmeMex_test_event_num_prop.belmemex_as_sect_id " &
+                                 " INNER JOIN eng_unit_type ON BelmeMex_test_event_num_data.eu_db_site = eng_unit_type.eu_db_site AND BelmeMex_test_event_num_data.eu_db_id = eng_unit_type.eu_db_id AND BelmeMex_test_event_num_data.eu_type_code = eng_unit_type.eu_type_code left join BelmeMex_test_event on  BelmeMex_test_event_num_data.gmt_event= BelmeMex_test_event.gmt_event and BelmeMex_test_event_num_data.test_type_id= BelmeMex_test_event.test_type_id  and BelmeMex_test_event_num_data.belmemex_as_sect_id= BelmeMex_test_event.belmemex_as_sect_id and       BelmeMex_test_event_num_data.asset_uuid= BelmeMex_test_event.asset_uuid "
 
         If sql_where <> "" Then
             sql_select &= (" where " & ClsUtil.removeLastAndORInString(sql_where))
@@ -319,10 +318,15 @@ Partial Public Class clsDBTestQrys
             sql_select &= " ref_BelmeMex_test_event_num_prop.ordering_seq > 0 "
         End If
 
-        sql_select = sql_select & " ORDER BY BelmeMex_test_event_num_data.gmt_event DESC, ref_belmemex_test_event_num_prop.ordering_seq"
+        If Not count_only Then
+            sql_select = sql_select & " ORDER BY BelmeMex_test_event_num_data.gmt_event DESC, ref_belmemex_test_event_num_prop.ordering_seq"
+        Else
+            sql_select = "Select count(*) FROM (" & sql_select & ") counted_num_data"
+        End If
         sql_command.CommandText = sql_select
         sql_command.Connection = sql_connection
         sql_adapter.SelectCommand = sql_command
+        If return_dataset Is Nothing Then return_dataset = New DataSet
         sql_adapter.Fill(return_dataset, "q_belmemex_test_event_num_data")
         Return return_dataset.Tables("q_belmemex_test_event_num_data").Rows.Count
     End Function
