@@ -352,7 +352,7 @@ Partial Public Class clsDBTestQrys
 
             ' Newest events come first. The ordering is only appended when at least one filter
             ' produced a where clause.
-            If Not count_only Or last_n_data Then
+            If Not count_only Then
                 q_string += " order by gmt_event desc"
             End If
 
