@@ -225,6 +225,10 @@ Partial Public Class clsDBTestQrys
                 sql_command.Parameters.AddWithValue("@u" & tmp_int, asset_list_dataset.Tables(0).Rows(tmp_int).Item("asset_UUID").ToString)
             Next
             qry_where_asset_uuids = ClsUtil.removeLastAndORInString(qry_where_asset_uuids) & ")"
+            ' An empty first table matches no asset.
+            If asset_list_dataset.Tables(0).Rows.Count = 0 Then
+                qry_where_asset_uuids = "(1 = 2)"
+            End If
         End If
 
         ' There is no DISTINCT here, unlike the other queries, so duplicate rows are kept.
