@@ -145,8 +145,8 @@ Partial Public Class clsDBTestQrys
             sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM BelmeMex_sp_raw_data " &
             "LEFT OUTER JOIN eng_unit_type ON BelmeMex_sp_raw_data.eu_db_site = eng_unit_type.eu_db_site AND " &
             "BelmeMex_sp_raw_data.eu_db_id = eng_unit_type.eu_db_id AND BelmeMex_sp_raw_data.eu_type_code = eng_unit_type.eu_type_code  " &
-            "LEFT OUTER JOIN eng_unit_type eng_unit_type_1 ON BelmeMex_sp_raw_data.x_eu_db_site = eng_unit_type.eu_db_site AND       " & _
-            "BelmeMex_sp_raw_data.x_eu_db_site = eng_unit_type.eu_db_site AND BelmeMex_sp_raw_data.x_eu_type_code = eng_unit_type.eu_type_code  " &
+            "LEFT OUTER JOIN eng_unit_type eng_unit_type_1 ON BelmeMex_sp_raw_data.x_eu_db_site = eng_unit_type_1.eu_db_site AND       " & _
+            "BelmeMex_sp_raw_data.x_eu_type_code = eng_unit_type_1.eu_type_code  " &
             "LEFT OUTER JOIN eng_unit_enum ON eng_unit_type.eu_db_site = eng_unit_enum.eu_db_site AND " &
             "      eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id And eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code "
         End If
@@ -464,20 +464,20 @@ Partial Public Class clsDBTestQrys
         'Add the where clases selected above
         '*************************8
         'Select Command
+        ' The count has the joins and filters of the full select, so it counts the rows it lists.
         If count_only_Flag Then
-            ' The count query has no joins, unlike the full select below.
-            sql = "Select count(*) from BelmeMex_test_event_num_data"
+            sql = "Select count(*)"
         Else
-
-            sql = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & _
-            " FROM BelmeMex_test_event_num_data " & _
-                "INNER JOIN eng_unit_type ON BelmeMex_test_event_num_data.eu_db_site = eng_unit_type.eu_db_site AND  " & _
-                "    BelmeMex_test_event_num_data.eu_db_id = eng_unit_type.eu_db_id AND BelmeMex_test_event_num_data.eu_type_code = eng_unit_type.eu_type_code " & _
-                "INNER JOIN ref_belmemex_meas_loc ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_belmemex_meas_loc.belmemex_mloc_id " & _
-                "INNER JOIN ref_belmemex_test_event_num_prop ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_belmemex_test_event_num_prop.belmemex_mloc_id " & _
-                "AND      BelmeMex_test_event_num_data.test_type_id = ref_belmemex_test_event_num_prop.test_type_id " & _
-                "AND BelmeMex_test_event_num_data.belmemex_as_sect_id = ref_belmemex_test_event_num_prop.belmemex_as_sect_id "
+            sql = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
         End If
+        sql = sql & _
+        " FROM BelmeMex_test_event_num_data " & _
+            "INNER JOIN eng_unit_type ON BelmeMex_test_event_num_data.eu_db_site = eng_unit_type.eu_db_site AND  " & _
+            "    BelmeMex_test_event_num_data.eu_db_id = eng_unit_type.eu_db_id AND BelmeMex_test_event_num_data.eu_type_code = eng_unit_type.eu_type_code " & _
+            "INNER JOIN ref_belmemex_meas_loc ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_belmemex_meas_loc.belmemex_mloc_id " & _
+            "INNER JOIN ref_belmemex_test_event_num_prop ON BelmeMex_test_event_num_data.belmemex_mloc_id = ref_belmemex_test_event_num_prop.belmemex_mloc_id " & _
+            "AND      BelmeMex_test_event_num_data.test_type_id = ref_belmemex_test_event_num_prop.test_type_id " & _
+            "AND BelmeMex_test_event_num_data.belmemex_as_sect_id = ref_belmemex_test_event_num_prop.belmemex_as_sect_id "
 
         'append the wheres to the sql
         If sql_where <> "" Then
@@ -498,7 +498,9 @@ Partial Public Class clsDBTestQrys
         End If
         ' The newest events come first. Rows with the same gmt_event follow the property's
         ' ordering_seq.
-        sql = sql & " ORDER BY BelmeMex_test_event_num_data.gmt_event DESC, ref_belmemex_test_event_num_prop.ordering_seq"
+        If Not count_only_Flag Then
+            sql = sql & " ORDER BY BelmeMex_test_event_num_data.gmt_event DESC, ref_belmemex_test_event_num_prop.ordering_seq"
+        End If
 
         sql_command.CommandText = sql
         sql_command.Connection = sql_connection
