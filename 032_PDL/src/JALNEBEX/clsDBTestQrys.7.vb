@@ -79,13 +79,6 @@ Partial Public Class clsDBTestQrys
             ' "1 = 2" matches nothing, so Fill creates only the table's columns. The where clause
             ' built above is not appended in this mode.
             sql = "Select * FROM spa_alarm_reg where 1 = 2"
-        ElseIf (count_only = True) Then
-            sql = "Select count(*)  " + "FROM spa_alarm_reg INNER JOIN meas_location " _
-                + "ON spa_alarm_reg.meas_loc_site = meas_location.meas_loc_site AND " _
-                + "spa_alarm_reg.meas_loc_UUID = meas_location.UUID INNER JOIN " _
-                + "BelmeMex_test_event ON meas_location.asset_UUID = BelmeMex_test_event.asset_UUID " _
-                 + "INNER JOIN eng_unit_type ON spa_alarm_reg.eu_db_site = eng_unit_type.eu_db_site AND " _
-                 + "     spa_alarm_reg.eu_db_id = eng_unit_type.eu_db_id And spa_alarm_reg.eu_type_code = eng_unit_type.eu_type_code "
         Else
             sql = "SELECT distinct " + _clsDBGlobs.BuildSelectColumns(return_columns, "") + " FROM spa_alarm_reg INNER JOIN meas_location " _
                 + "ON spa_alarm_reg.meas_loc_site = meas_location.meas_loc_site AND " _
@@ -97,6 +90,7 @@ Partial Public Class clsDBTestQrys
                  + "INNER JOIN severity_type ON alarm_type.al_severity_rank = severity_type.severity_rank " _
                  + "INNER JOIN ref_BelmeMex_test_mloc ON meas_location.lc_belmemex_mloc_id = ref_BelmeMex_test_mloc.belmemex_mloc_id AND " _
                   + "meas_location.lc_belmemex_as_sect_id = ref_BelmeMex_test_mloc.belmemex_as_sect_id " _
+                  + "LEFT OUTER JOIN BelmeMex_test_event ON meas_location.asset_UUID = BelmeMex_test_event.asset_UUID " _
                   + "LEFT OUTER JOIN severity_type severity_type_1 " _
                   + "     INNER JOIN alarm_type alarm_type_1 ON severity_type_1.severity_rank= alarm_type_1.al_severity_rank " _
                + " ON spa_alarm_reg.lc_alert_db_site = alarm_type_1.al_db_site AND " _
@@ -106,8 +100,8 @@ Partial Public Class clsDBTestQrys
 
 
         If structure_only = False Then
-            sql = sql + " where " + ClsUtil.removeLastAndORInString(sql_where)
-            If (count_only = False) Then sql = sql + " order by spa_alarm_reg.lc_display_ordering_seq "
+            If sql_where <> "" Then sql = sql + " where " + ClsUtil.removeLastAndORInString(sql_where)
+            If (count_only = False) Then sql = sql + " order by spa_alarm_reg.lc_display_ordering_seq " Else sql = "Select count(*) FROM (" + sql + ") counted_alarm_regs"
         End If
 
         If count_only = True Then
@@ -369,7 +363,7 @@ Partial Public Class clsDBTestQrys
             sql = "Select * FROM BelmeMex_test_location where 1 = 2 "
         Else
             If count_only = True Then
-                sql = "Select count(*) " + "FROM BelmeMex_test_location  "
+                sql = "Select count(*) " + " from asset left join ref_BelmeMex_asset_type  on asset.as_db_site=ref_BelmeMex_asset_type.as_db_site and asset.as_db_id=ref_BelmeMex_asset_type.as_db_id and asset.as_type_code=ref_BelmeMex_asset_type.as_type_code left join BelmeMex_test_location on BelmeMex_test_location.belmemex_as_type_id=ref_BelmeMex_asset_type.belmemex_as_type_id  "
             Else
                 ' Both joins are left joins, so an asset with no mapped type or no locations still
                 ' yields one row, with null location columns.
