@@ -361,20 +361,25 @@ Partial Public Class clsDBTestQrys
                             count_only = True
                         End If
                     Case Else
-                        sql_select_indices = sql_select_indices & "ref_BelmeMex_sect_test_type" & "." & sql_parameters(i_col, 0) & " = '" & sql_parameters(i_col, 1) & "' and "
+                        sql_select_indices = sql_select_indices & "ref_BelmeMex_sect_test_type" & "." & sql_parameters(i_col, 0) & " = @p" & i_col & " and "
+                        cmd.Parameters.AddWithValue("@p" & i_col, CStr(sql_parameters(i_col, 1)))
                 End Select
             End If
         Next
 
 
+        If sql_select_indices <> "" Then
+            sql_select_indices = " where " & ClsUtil.removeLastAndORInString(sql_select_indices)
+        End If
+
         If count_only = True Then
             ' The count covers the link table alone, without the joins, so it need not equal the
             ' row count of the full query.
-            sql = "Select count(*) FROM ref_BelmeMex_sect_test_type"
+            sql = "Select count(*) FROM ref_BelmeMex_sect_test_type" & sql_select_indices
         Else
             ' Inner joins drop any section/test-type link that has no match in one of the joined
             ' tables.
-            sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_BelmeMex_as_sect_type INNER JOIN ref_BelmeMex_sect_test_type ON ref_BelmeMex_as_sect_type.belmemex_as_sect_id = ref_BelmeMex_sect_test_type.belmemex_as_sect_id INNER JOIN ref_BelmeMex_test_type ON ref_BelmeMex_sect_test_type.test_type_id = ref_BelmeMex_test_type.test_type_id INNER JOIN ref_BelmeMex_section ON ref_BelmeMex_as_sect_type.ref_belmemex_as_sect_id = ref_BelmeMex_section.ref_belmemex_as_sect_id INNER JOIN ref_BelmeMex_tech_class ON ref_BelmeMex_sect_test_type.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id ORDER BY ref_BelmeMex_as_sect_type.belmemex_as_type_id, ref_BelmeMex_as_sect_type.belmemex_as_sect_id, ref_BelmeMex_sect_test_type.test_type_id"
+            sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_BelmeMex_as_sect_type INNER JOIN ref_BelmeMex_sect_test_type ON ref_BelmeMex_as_sect_type.belmemex_as_sect_id = ref_BelmeMex_sect_test_type.belmemex_as_sect_id INNER JOIN ref_BelmeMex_test_type ON ref_BelmeMex_sect_test_type.test_type_id = ref_BelmeMex_test_type.test_type_id INNER JOIN ref_BelmeMex_section ON ref_BelmeMex_as_sect_type.ref_belmemex_as_sect_id = ref_BelmeMex_section.ref_belmemex_as_sect_id INNER JOIN ref_BelmeMex_tech_class ON ref_BelmeMex_sect_test_type.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id" & sql_select_indices & " ORDER BY ref_BelmeMex_as_sect_type.belmemex_as_type_id, ref_BelmeMex_as_sect_type.belmemex_as_sect_id, ref_BelmeMex_sect_test_type.test_type_id"
         End If
 
         cmd.CommandText = sql
