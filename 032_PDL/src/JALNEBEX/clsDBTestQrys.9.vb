@@ -136,7 +136,7 @@ Partial Public Class clsDBTestQrys
                     Case "BELMEMEX_AS_TYPE_ID"
 
                         whereClauseAssetTag = "SELECT asset.asset_org_site, asset.UUID FROM ref_BelmeMex_asset_type INNER JOIN asset ON ref_BelmeMex_asset_type.as_db_site = asset.as_db_site AND " &
-                        "ref_BelmeMex_asset_type.as_db_id =asset.as_db_id AND ref_BelmeMex_asset_type.as_type_code = asset.as_type_code  WHERE ref_BelmeMex_asset_type.belmemex_as_type_id = " & sql_parameters(i, 1)
+                        "ref_BelmeMex_asset_type.as_db_id =asset.as_db_id AND ref_BelmeMex_asset_type.as_type_code = asset.as_type_code  WHERE ref_BelmeMex_asset_type.belmemex_as_type_id = " & CLng(sql_parameters(i, 1))
                         as_type = True
 
                     Case "LAST_N_DATA"
@@ -162,9 +162,9 @@ Partial Public Class clsDBTestQrys
                 For i = 0 To asset_list_dataset.Tables(0).Rows.Count - 1
                     Select Case UCase(RTrim(asset_list_dataset.Tables(0).Rows(i)(0)))
                         Case "BELMEMEX_AS_TYPE_ID"
-                            whereClauseAsset = whereClauseAsset & "ref_BelmeMex_asset_type." & asset_list_dataset.Tables(0).Rows(i)(0) & "=" & asset_list_dataset.Tables(0).Rows(i)(1) & "  and "
+                            whereClauseAsset = whereClauseAsset & "ref_BelmeMex_asset_type." & asset_list_dataset.Tables(0).Rows(i)(0) & "=" & CLng(asset_list_dataset.Tables(0).Rows(i)(1)) & "  and "
                         Case "LC_MANU_ID"
-                            whereClauseAsset = whereClauseAsset & "asset." & asset_list_dataset.Tables(0).Rows(i)(0) & "=" & asset_list_dataset.Tables(0).Rows(i)(1) & "  and "
+                            whereClauseAsset = whereClauseAsset & "asset." & asset_list_dataset.Tables(0).Rows(i)(0) & "=" & CLng(asset_list_dataset.Tables(0).Rows(i)(1)) & "  and "
                         Case "LC_CRITICALITY"
                             whereClauseAsset = whereClauseAsset & "(asset." & asset_list_dataset.Tables(0).Rows(i)(0) & " " & asset_list_dataset.Tables(0).Rows(i)(1) & " and asset.lc_criticality is not null and asset.lc_criticality < 'zzzzz') and "
                         Case Else
@@ -195,16 +195,16 @@ Partial Public Class clsDBTestQrys
                     Select Case searchstring
                         Case 7
                             If np_num_dataset.Tables(0).Rows(i)(2) & np_num_dataset.Tables(0).Rows(i)(1) > "" Then
-                                whereClauseKW = whereClauseKW & " and (asset_num_data.data_value " & np_num_dataset.Tables(0).Rows(i)(2) & np_num_dataset.Tables(0).Rows(i)(1) & ")"
+                                whereClauseKW = whereClauseKW & " and (asset_num_data.data_value " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(i)(2), np_num_dataset.Tables(0).Rows(i)(1)) & ")"
                             End If
                         Case 8
-                            whereClauseHP = whereClauseHP & " and (asset_num_data.data_value " & np_num_dataset.Tables(0).Rows(i)(2) & np_num_dataset.Tables(0).Rows(i)(1) & ")"
+                            whereClauseHP = whereClauseHP & " and (asset_num_data.data_value " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(i)(2), np_num_dataset.Tables(0).Rows(i)(1)) & ")"
                         Case 9
-                            whereClauseVoltage = whereClauseVoltage & " and (asset_num_data.data_value " & np_num_dataset.Tables(0).Rows(i)(2) & np_num_dataset.Tables(0).Rows(i)(1) & ")"
+                            whereClauseVoltage = whereClauseVoltage & " and (asset_num_data.data_value " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(i)(2), np_num_dataset.Tables(0).Rows(i)(1)) & ")"
                         Case 10
-                            whereClauseFLA = whereClauseFLA & " and (asset_num_data.data_value " & np_num_dataset.Tables(0).Rows(i)(2) & np_num_dataset.Tables(0).Rows(i)(1) & ")"
+                            whereClauseFLA = whereClauseFLA & " and (asset_num_data.data_value " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(i)(2), np_num_dataset.Tables(0).Rows(i)(1)) & ")"
                         Case 13
-                            whereClauseSpeed = whereClauseSpeed & " and (asset_num_data.data_value " & np_num_dataset.Tables(0).Rows(i)(2) & np_num_dataset.Tables(0).Rows(i)(1) & ")"
+                            whereClauseSpeed = whereClauseSpeed & " and (asset_num_data.data_value " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(i)(2), np_num_dataset.Tables(0).Rows(i)(1)) & ")"
                     End Select
                 Next
             End If
@@ -327,8 +327,8 @@ Partial Public Class clsDBTestQrys
                                                             "= meas_location.UUID INNER JOIN ref_BelmeMex_meas_loc ON meas_location.lc_belmemex_mloc_id = ref_BelmeMex_meas_loc.belmemex_mloc_id AND " &
                                                             "meas_location.lc_belmemex_as_sect_id = ref_BelmeMex_meas_loc.belmemex_as_sect_id INNER JOIN ref_BelmeMex_meas_loc_type " &
                                                             "ON ref_BelmeMex_meas_loc.belmemex_mloc_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id " &
-                                                            "WHERE (mevent_num_data.lc_status = 0 and ref_BelmeMex_meas_loc_type.belmemex_mloc_base_type_id =" & .Item(0) & " and " &
-                                                            "mevent_num_data.data_value " & .Item(2) & " " & .Item(1) & ") " & ")"
+                                                            "WHERE (mevent_num_data.lc_status = 0 and ref_BelmeMex_meas_loc_type.belmemex_mloc_base_type_id =" & CLng(.Item(0)) & " and " &
+                                                            "mevent_num_data.data_value " & SafeNumCriteria(.Item(2), .Item(1)) & ") " & ")"
                             If intTmp < num_data_dataset.Tables(0).Rows.Count - 1 Then
                                 LastCriteria = LastCriteria & " AND "
                             End If
@@ -483,9 +483,20 @@ Partial Public Class clsDBTestQrys
 
         pcmdSearch.CommandTimeout = 100000
 
+        If return_dataset Is Nothing Then return_dataset = New DataSet
         DaMotors.Fill(return_dataset, "q_belmemex_motor_search")
         Return return_dataset.Tables(0).Rows.Count
 
+    End Function
+
+    Private Function SafeNumCriteria(ByVal op As Object, ByVal value As Object) As String
+        Dim strOp As String = Trim(CStr(op))
+        Select Case strOp
+            Case "=", "<", ">", "<=", ">=", "<>", "!="
+            Case Else
+                Throw New ArgumentException("Invalid comparison operator.")
+        End Select
+        Return strOp & " " & Double.Parse(CStr(value), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
 End Class
