@@ -220,33 +220,33 @@ Partial Public Class clsDBTestQrys
             sql_command.CommandText = latestBaselineGMT
             sql_command.Connection = sql_connection
             sql_adapter.SelectCommand = sql_command
-            sql_adapter.Fill(return_dataset, 0, last_n_data_count, "q_belmemex_asset_test_event")
+            sql_adapter.Fill(return_dataset, 0, last_n_data_count, "q_belmemex_asset_test_event_baseline")
 
             ' A NULL max means no baseline matched, and then no lower time bound is added.
-            If (Not return_dataset.Tables(0).Rows(0)(0).GetType().ToString().Equals("System.DBNull")) Then
-                latestBaselineGMT = return_dataset.Tables(0).Rows(0)(0)
+            If (Not return_dataset.Tables("q_belmemex_asset_test_event_baseline").Rows(0)(0).GetType().ToString().Equals("System.DBNull")) Then
+                latestBaselineGMT = return_dataset.Tables("q_belmemex_asset_test_event_baseline").Rows(0)(0)
                 itemNull = False
             Else
                 itemNull = True
             End If
+            return_dataset.Tables.Remove("q_belmemex_asset_test_event_baseline")
         End If
 
-        ' The count query has no joins, so session and column filters are checked against
-        ' BelmeMex_test_event alone.
+        ' The count has the joins of the full select, so it counts the rows it lists.
         If count_only Then
-            sql_str = "Select count(*) from BelmeMex_test_event "
+            sql_str = "Select count(*) FROM "
         Else
-            sql_str = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM " _
-            & "BelmeMex_test_event INNER Join ref_BelmeMex_tech_class ON BelmeMex_test_event.belmemex_tech_class_id =ref_BelmeMex_tech_class.belmemex_tech_class_id" _
-            & " INNER JOIN asset_on_segment ON BelmeMex_test_event.asset_UUID = asset_on_segment.asset_UUID" _
-            & " And belmemex_test_event.session_id = asset_on_segment.lc_session_id" _
-            & " INNER Join segment ON asset_on_segment.segment_uuid = segment.segment_uuid" _
-            & " LEFT Join segment_on_site ON asset_on_segment.segment_uuid = segment_on_site.segment_uuid" _
-            & " INNER Join asset ON BelmeMex_test_event.asset_UUID = asset.UUID AND asset_on_segment.asset_UUID = asset.UUID "
-            If isSession Then
-                sql_str = sql_str + " AND BelmeMex_test_event.session_id = asset.lc_active_session_id "
-            End If
-
+            sql_str = "SELECT distinct " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM "
+        End If
+        sql_str = sql_str _
+        & "BelmeMex_test_event INNER Join ref_BelmeMex_tech_class ON BelmeMex_test_event.belmemex_tech_class_id =ref_BelmeMex_tech_class.belmemex_tech_class_id" _
+        & " INNER JOIN asset_on_segment ON BelmeMex_test_event.asset_UUID = asset_on_segment.asset_UUID" _
+        & " And belmemex_test_event.session_id = asset_on_segment.lc_session_id" _
+        & " INNER Join segment ON asset_on_segment.segment_uuid = segment.segment_uuid" _
+        & " LEFT Join segment_on_site ON asset_on_segment.segment_uuid = segment_on_site.segment_uuid" _
+        & " INNER Join asset ON BelmeMex_test_event.asset_UUID = asset.UUID AND asset_on_segment.asset_UUID = asset.UUID "
+        If isSession Then
+            sql_str = sql_str + " AND BelmeMex_test_event.session_id = asset.lc_active_session_id "
         End If
 
 
@@ -267,7 +267,7 @@ Partial Public Class clsDBTestQrys
 
             End If
             sql_str = sql_str & " where " & parameter_str
-            If Not count_only Or last_n_data Then
+            If Not count_only Then
                 sql_str = sql_str & " ORDER BY BelmeMex_test_event.belmemex_tech_class_id," & _
                 " BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event DESC"
             End If
@@ -355,12 +355,17 @@ Partial Public Class clsDBTestQrys
 
                     Case Else
                         parameter_str = parameter_str & "BelmeMex_test_event." & QuoteColumnName(sql_parameters(counter, 0)) & " = " & AddSqlValueParameter(sql_command, sql_parameters(counter, 1)) & " and "
+                        If upperCase = "ASSET_ORG_SITE" Then
+                            typeStr = sql_parameters(counter, 1)
+                        ElseIf upperCase = "ASSET_UUID" Then
+                            assetStr = sql_parameters(counter, 1)
+                        End If
                 End Select
             End If
         Next
 
         If (isBaseLine) Then
-            latestBaselineGMT = "Select max(gmt_event) from belmemex_test_event where baseline = 1 and asset_org_site = " + typeStr + " and asset_UUID = '" + assetStr + "' "
+            latestBaselineGMT = "Select max(gmt_event) from belmemex_test_event where baseline = 1 and asset_org_site = " + AddSqlValueParameter(sql_command, typeStr) + " and asset_UUID = " + AddSqlValueParameter(sql_command, assetStr) + " "
             sql_command.CommandText = latestBaselineGMT
             sql_command.Connection = sql_connection
             sql_adapter.SelectCommand = sql_command
@@ -410,7 +415,7 @@ Partial Public Class clsDBTestQrys
             End If
 
             sql_str = sql_str & " where " & parameter_str
-            If Not count_only Or last_n_data Then
+            If Not count_only Then
                 sql_str = sql_str & " ORDER BY BelmeMex_test_event.belmemex_tech_class_id," & _
                 " BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event DESC"
             End If
@@ -511,7 +516,7 @@ Partial Public Class clsDBTestQrys
 
             End If
             sql_str = sql_str & " where " & parameter_str
-            If Not count_only Or last_n_data Then
+            If Not count_only Then
                 sql_str = sql_str & " ORDER BY BelmeMex_test_event.belmemex_tech_class_id," & _
                 " BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event DESC"
             End If
