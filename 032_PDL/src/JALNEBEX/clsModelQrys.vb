@@ -37,10 +37,10 @@ Public Class clsModelQrys
                     Case "COUNT_ONLY"
                         ' Only a value equal to 1 turns on count mode.
                         If sql_parameters(j, 1) = 1 Then count_only = True
-                    ' These asset type keys are qualified with ref_belmemex_asset_type. Every other
+                    ' These asset type keys are qualified with model. Every other
                     ' key is taken as a model_chr_data column.
                     Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
-                        where_clause = where_clause & "ref_belmemex_asset_type." &
+                        where_clause = where_clause & "model." &
                                             ColumnName(sql_parameters(j, 0)) & " =" & TextLiteral(sql_parameters(j, 1)) & " and "
                     Case Else
                         where_clause = where_clause & "model_chr_data." &
@@ -74,12 +74,12 @@ Public Class clsModelQrys
             ' The same text is then reused by the second half, so both halves filter on
             ' model_chr_data.rstat_type_code = 1.
             where_clause = where_clause & " and model_chr_data.rstat_type_code = 1"
-            ' In count mode this replaces only the first SELECT head with a count over
-            ' model_chr_data, and the joined text built above is discarded. The first half keeps
+            ' Count mode counts the rows of the whole UNION further down. The first half keeps
             ' only 'C' attributes with a null list_style.
-            sql = IIf(count_only = False, sql,
-                "Select count(*) from model_chr_data") & " where " & where_clause & " And ref_belmemex_as_nc_type.num_or_chr = 'C' " &
+            sql = sql & " where " & where_clause & " And ref_belmemex_as_nc_type.num_or_chr = 'C' " &
                     " and ref_BelmeMex_as_nc_type.list_style is null)"
+        Else
+            sql = sql & ")"
         End If
         ' This half returns list-picked values: model_chr_data.data_value is looked up as an
         ' np_value_id in the list named by the group's belmemex_np_ref_id. The result is labelled
@@ -105,16 +105,20 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
         If where_clause <> "" Then
             ' This half keeps list_style = 2, where the first half kept list_style null, so a
             ' given attribute type comes from only one half. The ORDER BY is appended only when
-            ' filters exist, and it sorts the combined UNION result. With UNION, SQL Server
+            ' filters exist and count mode is off, and it sorts the combined UNION result. With UNION, SQL Server
             ' accepts only ORDER BY items that appear in the select list, so return_columns must
             ' supply group_id and ordering_seq.
-            sql = IIf(count_only = False, sql,
-                "Select count(*) from model_chr_data") & " where " & where_clause & " And ref_belmemex_as_nc_type.num_or_chr = 'C' " &
-            " AND ref_BelmeMex_as_nc_type.list_style = 2) ORDER BY " &
+            sql = sql & " where " & where_clause & " And ref_belmemex_as_nc_type.num_or_chr = 'C' " &
+            " AND ref_BelmeMex_as_nc_type.list_style = 2)"
+            If Not count_only Then
+                sql = sql & " ORDER BY " &
          "ref_belmemex_grp_as_nc_type.group_id, ref_belmemex_grp_as_nc_type.ordering_seq"
+            End If
+        Else
+            sql = sql & ")"
         End If
         If count_only Then
-            Return _clsDBGlobs.GetCountOnly(sql_connection, sql, False, 0)
+            Return _clsDBGlobs.GetCountOnly(sql_connection, "SELECT count(*) FROM (" & sql & ") AS model_chr_count", False, 0)
         Else
             sql_comm.CommandText = sql
             sql_comm.Connection = sql_connection
@@ -499,9 +503,12 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
             ' Each asset row adds one UUID test, with " or " placed between rows. An empty table
             ' adds nothing.
             For j = 0 To asset_list_dataset.Tables(0).Rows.Count - 1
+                If j = 0 Then where_clause = where_clause & "("
                 where_clause = where_clause & " (asset_model.asset_UUID =" & TextLiteral(asset_list_dataset.Tables(0).Rows(j)("asset_UUID").ToString()) & ") "
                 If j < asset_list_dataset.Tables(0).Rows.Count - 1 Then
                     where_clause = where_clause & " or "
+                Else
+                    where_clause = where_clause & ") "
                 End If
             Next
         End If
@@ -640,11 +647,12 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
 
         If Not asset_list_dataset Is Nothing Then
             For j = 0 To asset_list_dataset.Tables(0).Rows.Count - 1
+                If j = 0 Then where_clause = where_clause & "("
                 where_clause = where_clause & " (asset.UUID =" & TextLiteral(asset_list_dataset.Tables(0).Rows(j)("asset_UUID").ToString()) & ") "
                 If j < asset_list_dataset.Tables(0).Rows.Count - 1 Then
                     where_clause = where_clause & " or "
                 Else
-                    where_clause = where_clause & " "
+                    where_clause = where_clause & ") "
                 End If
             Next
         End If
@@ -715,7 +723,7 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
                     Case "COUNT_ONLY"
                         If sql_parameters(j, 1) = 1 Then count_only = True
                     Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
-                        where_clause = where_clause & "ref_belmemex_asset_type." &
+                        where_clause = where_clause & "model." &
                              ColumnName(sql_parameters(j, 0)) & " =" & TextLiteral(sql_parameters(j, 1)) & " and "
                     Case Else
                         where_clause = where_clause & "model_num_data." &
@@ -725,12 +733,14 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
         Next
 
         If count_only Then
-            sql = "Select count(*) from model_num_data "
+            sql = "Select count(*) "
         Else
-            ' Nested joins: the chain from model_num_data through model is built first. The ON at
-            ' the end then matches that chain to ref_belmemex_grp_as_nc_type by asset type and by
-            ' attribute type id, and groups is joined after that.
-            sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
+            sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
+        End If
+        ' Nested joins: the chain from model_num_data through model is built first. The ON at
+        ' the end then matches that chain to ref_belmemex_grp_as_nc_type by asset type and by
+        ' attribute type id, and groups is joined after that.
+        sql = sql &
 "  from ref_belmemex_grp_as_nc_type " &
 " INNER JOIN model_num_data " &
 "     LEFT JOIN as_num_dat_type ON model_num_data.an_type_code = as_num_dat_type.an_type_code AND model_num_data.an_db_id = as_num_dat_type.an_db_id AND model_num_data.an_db_site = as_num_dat_type.an_db_site " &
@@ -742,7 +752,6 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
 "     INNER JOIN model ON model_num_data.model_db_site = model.model_db_site AND model_num_data.model_id =model.model_id " &
 " ON ref_belmemex_grp_as_nc_type.as_db_site = model.as_db_site AND ref_belmemex_grp_as_nc_type.as_db_id =model.as_db_id AND ref_belmemex_grp_as_nc_type.as_type_code = model.as_type_code AND " &
 "      ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id "
-        End If
 
         If where_clause <> "" Then
             sql = sql & " where " & removeLastAndORInString(where_clause) & " and model_num_data.rstat_type_code = 1 " &
@@ -792,7 +801,7 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
                     Case "COUNT_ONLY"
                         If sql_parameters(j, 1) = 1 Then count_only = True
                     Case "AS_DB_SITE", "AS_DB_ID", "AS_TYPE_CODE"
-                        where_clause = where_clause & "ref_belmemex_asset_type." &
+                        where_clause = where_clause & "model." &
                              ColumnName(sql_parameters(j, 0)) & " =" & TextLiteral(sql_parameters(j, 1)) & " and "
                     Case Else
                         where_clause = where_clause & "model_chr_data." &
@@ -802,9 +811,11 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
         Next
 
         If count_only Then
-            sql = "Select count(*) from model_chr_data"
+            sql = "Select count(*) "
         Else
-            sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") &
+            sql = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
+        End If
+        sql = sql &
  " from ref_belmemex_grp_as_nc_type INNER JOIN model_chr_data " &
 "     LEFT JOIN as_chr_dat_type ON model_chr_data.ac_type_code = as_chr_dat_type.ac_type_code AND model_chr_data.ac_db_id = as_chr_dat_type.ac_db_id AND model_chr_data.ac_db_site= as_chr_dat_type.ac_db_site    " &
 "    LEFT JOIN eng_unit_type ON model_chr_data.eu_type_code = eng_unit_type.eu_type_code AND model_chr_data.eu_db_id = eng_unit_type.eu_db_id AND model_chr_data.eu_db_site = eng_unit_type.eu_db_site  " &
@@ -815,7 +826,6 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
 "ON ref_belmemex_grp_as_nc_type.as_db_site = model.as_db_site AND ref_belmemex_grp_as_nc_type.as_db_id = model.as_db_id AND " &
 "  ref_belmemex_grp_as_nc_type.as_type_code = model.as_type_code AND ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id " &
 "INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id "
-        End If
 
         If where_clause <> "" Then
             sql = sql & " where " & removeLastAndORInString(where_clause) & " and model_chr_data.rstat_type_code = 1" &
@@ -871,7 +881,7 @@ select_portion & " FROM ref_unit_type  RIGHT OUTER JOIN ref_BelmeMex_as_nc_type 
             End If
         Next
 
-        where_pieces = "("
+        where_pieces = "(1 = 2 or "
 
         ' model_filter_dataset must be supplied. Its first table needs model_db_site and model_id
         ' columns. Each row adds one site-and-id test, and all tests are joined with or.
