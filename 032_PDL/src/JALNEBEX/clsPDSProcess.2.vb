@@ -200,9 +200,9 @@ Partial Public Class clsPDSProcess
 
             Dim lcl_dataset_da As New DataSet
             _clsDBGlobals.GetTableData(lcl_connection, "drive_on_asset", lcl_dataset_da, row_count, "WHERE asset_UUID='" & Replace(asset_UUID, "'", "''") & "'")
-            ' has_drive is compared with this row count, not with a yes/no flag, so an asset with
-            ' two drive_on_asset rows only matches reference items whose has_drive is 2.
-            drive_test_flag = row_count
+            ' has_drive is a 0 or 1 flag, so the row count is reduced to one: an asset with two
+            ' drive_on_asset rows matches reference items whose has_drive is 1.
+            drive_test_flag = If(row_count > 0, 1, 0)
 
             incoming_params(0, 0) = ""
             incoming_params(0, 1) = ""
@@ -316,15 +316,17 @@ Partial Public Class clsPDSProcess
             meas_loc_uuid = source_datatable.Rows(0)("meas_loc_UUID")
             dynamic_sql = "SELECT " & table_name & ".* FROM " & table_name & " WHERE (alarm_db_site = @alarm_db_site) AND (meas_loc_UUID = @meas_loc_UUID)"
 
-            ' Peak rows are also narrowed by every gmt_event in the source, one parameter per row.
-            ' For 3 rows this is ( gmt_event=@gmt_event0 or gmt_event=@gmt_event1 or
-            ' gmt_event=@gmt_event2 ).
+            ' Peak rows are also narrowed by every gmt_event in the source, one parameter per
+            ' distinct value. For 3 distinct values this is ( gmt_event=@gmt_event0 or
+            ' gmt_event=@gmt_event1 or gmt_event=@gmt_event2 ).
+            Dim gmt_event_table As DataTable = Nothing
             If table_name.ToLower = "belmemex_spa_peak" Then
+                gmt_event_table = New DataView(source_datatable).ToTable(True, "gmt_event")
                 dynamic_sql = dynamic_sql & " and ("
                 'Peak file can contain data for multiple time stamps so add them to the query too
-                For x = 0 To source_datatable.Rows.Count - 1
+                For x = 0 To gmt_event_table.Rows.Count - 1
                     dynamic_sql = dynamic_sql & " gmt_event=@gmt_event" & x & " "
-                    If x < source_datatable.Rows.Count - 1 Then dynamic_sql = dynamic_sql & " or "
+                    If x < gmt_event_table.Rows.Count - 1 Then dynamic_sql = dynamic_sql & " or "
                 Next
 
                 dynamic_sql = dynamic_sql & ")"
@@ -334,8 +336,8 @@ Partial Public Class clsPDSProcess
             data_adapter.SelectCommand.Parameters.AddWithValue("@alarm_db_site", alarm_site)
             data_adapter.SelectCommand.Parameters.AddWithValue("@meas_loc_UUID", meas_loc_uuid)
             If table_name.ToLower = "belmemex_spa_peak" Then
-                For x = 0 To source_datatable.Rows.Count - 1
-                    data_adapter.SelectCommand.Parameters.AddWithValue("@gmt_event" & x, source_datatable.Rows(x)("gmt_event"))
+                For x = 0 To gmt_event_table.Rows.Count - 1
+                    data_adapter.SelectCommand.Parameters.AddWithValue("@gmt_event" & x, gmt_event_table.Rows(x)("gmt_event"))
                 Next
             End If
             command_builder = New SqlClient.SqlCommandBuilder(data_adapter)
@@ -366,7 +368,9 @@ Partial Public Class clsPDSProcess
             'Add/update records in dataset (if not found add one, if found already, update it)
             For Each current_unique_set In source_datatable.Rows
                 'Check for record in main table
-                query_filter = ds_sql_dataset.Select("alarm_db_site = '" & current_unique_set.Item("alarm_db_site") & "'" & " AND meas_loc_UUID = '" & current_unique_set.Item("meas_loc_UUID").ToString() & "' and ordering_seq='" & current_unique_set.Item("ordering_seq") & "'")
+                Dim peak_filter As String = ""
+                If table_name.ToLower = "belmemex_spa_peak" Then peak_filter = " and gmt_event='" & current_unique_set.Item("gmt_event").ToString() & "'"
+                query_filter = ds_sql_dataset.Select("alarm_db_site = '" & current_unique_set.Item("alarm_db_site") & "'" & " AND meas_loc_UUID = '" & current_unique_set.Item("meas_loc_UUID").ToString() & "' and ordering_seq='" & current_unique_set.Item("ordering_seq") & "'" & peak_filter)
 
                 ' Only columns present in both tables are copied. Database-only columns keep their
                 ' stored values on update and defaults on insert.
