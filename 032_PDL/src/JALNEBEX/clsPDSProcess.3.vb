@@ -212,7 +212,7 @@ Partial Public Class clsPDSProcess
                     If UCase(RTrim(incoming_params(i, 0))) = "INCLUDE_DATA" Then
                         If incoming_params(i, 1) = 0 Then
                             include_data_value = False
-                            Exit For
+                            Continue For
                         End If
                     End If
                     If UCase(RTrim(incoming_params(i, 0))) = "RETURN_UUID_ONLY" Then
