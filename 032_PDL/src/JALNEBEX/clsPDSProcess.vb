@@ -395,8 +395,7 @@ Partial Public Class clsPDSProcess
     End Sub
 
     ''' <summary>
-    ''' Failures are swallowed: the caller gets whatever tables were merged before the error,
-    ''' possibly an empty dataset.
+    ''' Failures are rethrown wrapped, with Source set.
     ''' </summary>
     Protected Function getTestSetupBelmeMexGlobal(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
 
@@ -417,6 +416,9 @@ Partial Public Class clsPDSProcess
             dsUnion.Merge(dTmp)
             dTmp.Clear()
         Catch ex As Exception
+            Dim serr As New Exception("Error getting test setup", ex)
+            serr.Source = "PDS::getTestSetupBelmeMexGlobal"
+            Throw serr
         End Try
 
         Return dsUnion
