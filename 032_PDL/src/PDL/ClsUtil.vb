@@ -23,7 +23,7 @@ Public Class ClsUtil
         Dim bytBytes(3) As Byte
 
         ' Get array max (4 bytes in each array entry)
-        intLoop = (UBound(raw_array) + 1) / 4
+        intLoop = (UBound(raw_array) + 1) \ 4
 
         ' Make result array correct size
         ReDim number_array(intLoop - 1)
@@ -91,12 +91,12 @@ Public Class ClsUtil
             dblYield = 0
         ElseIf dblExponent > 0 And dblExponent < 255 Then
             dblYield = CSng(intSign * (1 + dblMantissa) * (2 ^ (dblExponent - 127)))
-        ElseIf dblExponent = 0 And dblMantissa <> 0 Then ' overflow condition 
-            dblYield = Double.PositiveInfinity
+        ElseIf dblExponent = 0 And dblMantissa <> 0 Then ' denormal value
+            dblYield = CSng(intSign * dblMantissa * (2 ^ -126))
         ElseIf dblExponent = 255 And dblMantissa = 0 Then ' overflow condition 
-            dblYield = Double.PositiveInfinity
-        ElseIf dblExponent = 255 And dblMantissa <> 0 Then ' overflow condition 
-            dblYield = Double.PositiveInfinity
+            dblYield = intSign * Double.PositiveInfinity
+        ElseIf dblExponent = 255 And dblMantissa <> 0 Then ' not a number
+            dblYield = Double.NaN
         End If
 
         Return dblYield
@@ -149,6 +149,10 @@ Public Class ClsUtil
 
         If raw_single = 0 Then
             strHex = "00000000"
+        ElseIf Single.IsNaN(raw_single) Then
+            strHex = "7FC00000"
+        ElseIf Single.IsInfinity(raw_single) Then
+            strHex = If(raw_single > 0, "7F800000", "FF800000")
         Else
             ' Get value of raw_single and check sign
             lngAccumulator = raw_single
