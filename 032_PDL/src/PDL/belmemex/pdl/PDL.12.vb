@@ -194,8 +194,9 @@ Partial Public Class PDL
             If Not mloc_type_list Is Nothing Then
 
                 ' The type table is added to the caller's dataset itself, so it is still there
-                ' after the call. If the dataset already holds a table of this name, the add
-                ' throws, the error is swallowed, and the existing table is sent unchanged.
+                ' after the call. If the dataset already holds a table of this name, that table
+                ' is replaced, so the current list is sent.
+                If asset_list_dataset.Tables.Contains("mloc_type_list") Then asset_list_dataset.Tables.Remove("mloc_type_list")
                 asset_list_dataset.Tables.Add("mloc_type_list")
                 asset_list_dataset.Tables("mloc_type_list").Columns.Add("belmemex_mloc_type_id")
 
@@ -281,8 +282,9 @@ Partial Public Class PDL
         Try
             If Not belmemex_nc_type_list Is Nothing Then
 
-                ' Adding this table again to the same dataset throws. The empty Catch swallows
-                ' that, and whatever table is already there is sent.
+                ' A table of this name already in the dataset is replaced, so the current list
+                ' is sent.
+                If asset_list_dataset.Tables.Contains("belmemex_nc_type_list") Then asset_list_dataset.Tables.Remove("belmemex_nc_type_list")
                 asset_list_dataset.Tables.Add("belmemex_nc_type_list")
                 asset_list_dataset.Tables("belmemex_nc_type_list").Columns.Add("belmemex_nc_type_id")
 
@@ -333,8 +335,9 @@ Partial Public Class PDL
         Try
             If Not belmemex_nc_type_list Is Nothing Then
 
-                ' Adding this table again to the same dataset throws. The empty Catch swallows
-                ' that, and whatever table is already there is sent.
+                ' A table of this name already in the dataset is replaced, so the current list
+                ' is sent.
+                If asset_list_dataset.Tables.Contains("belmemex_nc_type_list") Then asset_list_dataset.Tables.Remove("belmemex_nc_type_list")
                 asset_list_dataset.Tables.Add("belmemex_nc_type_list")
                 asset_list_dataset.Tables("belmemex_nc_type_list").Columns.Add("belmemex_nc_type_id")
 
@@ -384,7 +387,7 @@ Partial Public Class PDL
                              "GMT_SCHED_MIN", "GMT_SCHED_MAX", "GMT_sched_created_min", "GMT_sched_created_max",
                              "assigned_agent_site", "assigned_agent_uuid", "by_agent_site", "by_agent_uuid",
                              "structure_only", "count_only"}
-            Dim p_values() = {_connectToken.GetSqlAuthenticationConnectionString, as_schedule_id, "", asset_UUID, as_sched_config_id,
+            Dim p_values() = {_connectToken.GetSqlAuthenticationConnectionString, as_schedule_id, asset_org_site, asset_UUID, as_sched_config_id,
                               GMT_sched_min, GMT_sched_max, GMT_sched_created_min, GMT_sched_created_max,
                               assigned_agent_site, assigned_agent_uuid, by_agent_site, by_agent_uuid,
                               convertCountOnly(structure_only), convertCountOnly(count_only)}
