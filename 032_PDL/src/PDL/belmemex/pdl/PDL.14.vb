@@ -17,6 +17,7 @@ Namespace PDL.belmemex.pdl
 
             Try
                 Dim update_dataset As DataSet
+                Dim post_error As Exception = Nothing
                 Dim last_upd_gmt As String = ""
                 Dim last_upd_db_site As String = ""
                 Dim last_upd_db_id As String = ""
@@ -75,7 +76,7 @@ Namespace PDL.belmemex.pdl
                         If changed_datatable.Rows.Count > 0 Then
                             update_dataset = copyTableToNewDataset(changed_datatable, "insert_" & changed_datatable.TableName)
                             ' A failure on one table is caught so the remaining tables are still
-                            ' inserted. The error does not reach the caller.
+                            ' inserted. The first error is raised to the caller once the rest are sent.
                             Try
                                 If changed_datatable.TableName = "q_belmemex_spa_alarm_reg" Or changed_datatable.TableName = "q_belmemex_spa_peak" Then 'Future we want to remove the delete when the peaks are set to use ordering sequence as key again.  IT hasn't been tested.
                                     If bypass_spa_alarm_tables = False Then
@@ -85,6 +86,7 @@ Namespace PDL.belmemex.pdl
                                     insertIntoDB("insert_" & changed_datatable.TableName, update_dataset, Nothing, "", "", update_gmt_last_updated, 1, selected_site)
                                 End If
                             Catch ex As Exception
+                                If post_error Is Nothing Then post_error = ex
                             End Try
                         End If
                     Next
@@ -152,10 +154,12 @@ Namespace PDL.belmemex.pdl
                                     End If
                                 End If
                             Catch ex As Exception
+                                If post_error Is Nothing Then post_error = ex
                             End Try
                         End If
                     Next
                 End If
+                If post_error IsNot Nothing Then Throw post_error
             Catch ex As Exception
                 Throw ex
             End Try
@@ -399,7 +403,8 @@ Namespace PDL.belmemex.pdl
                 ' removed.
                 If agent_on_group_list Is Nothing = False Then
                     If agent_on_group_list.Tables("q_belmemex_agent_on_group").Rows.Count > 0 Then
-                        removeAgentGroup = removeAgentGroup And removeAgentOnGroup(agent_on_group_list) 'If there are associated agents on group we will remove those records.
+                        removeAgentGroup = removeAgentOnGroup(agent_on_group_list) 'If there are associated agents on group we will remove those records.
+                        If Not removeAgentGroup Then Exit Function
                     End If
                 End If
             Catch ex As Exception
@@ -410,7 +415,8 @@ Namespace PDL.belmemex.pdl
             Try
                 If agent_group_on_site_list Is Nothing = False Then
                     If agent_group_on_site_list.Tables("q_belmemex_agent_group_on_site").Rows.Count > 0 Then
-                        removeAgentGroup = removeAgentGroup And removeAgentGroupOnSite(agent_group_on_site_list) 'If there are associated sites on group we will remove those records.
+                        removeAgentGroup = removeAgentGroupOnSite(agent_group_on_site_list) 'If there are associated sites on group we will remove those records.
+                        If Not removeAgentGroup Then Exit Function
                     End If
                 End If
             Catch ex As Exception
