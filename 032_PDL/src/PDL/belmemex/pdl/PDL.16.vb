@@ -233,6 +233,7 @@ Partial Public Class PDL
         Catch ex As Exception
             Throw ex
         End Try
+        Return True
     End Function
 
     Public Function insertRawSegment(ByRef insert_data_dataset As DataSet) As Boolean
@@ -257,6 +258,7 @@ Partial Public Class PDL
         Catch ex As Exception
             Throw ex
         End Try
+        Return True
     End Function
 
     Public Function createAgent(ByRef incoming_dataset As DataSet, Optional ByRef return_dataset As DataSet = Nothing, Optional ByVal is_imported_agent As Boolean = False, Optional ByVal selected_site As String = "", Optional ByVal r_stat_type_code As Integer = 1) As Boolean
@@ -351,6 +353,7 @@ Partial Public Class PDL
                 returnString = _PDS.createAsset(reqXML).InnerXml
             End If
             checkForWebServicesReturnValues(returnString)
+            checkReturnStatus(returnString)
             If return_dataset IsNot Nothing Then
                 return_dataset = buildReturnDataset(returnString, Nothing)
             End If
