@@ -364,7 +364,7 @@ Partial Public Class PDL
         removeAgentOnSite = False
         Try
             If isValidDataset(agent_on_site_dataset) = True Then
-                removeFromDB("removeAgentOnSite", agent_on_site_dataset)
+                removeAgentOnSite = removeFromDB("removeAgentOnSite", agent_on_site_dataset)
             End If
         Catch ex As Exception
             ' Errors are reported through DisplayError and are not passed on to the caller.
