@@ -32,7 +32,7 @@ Partial Public Class PDL
             result = removeFromDB("removeUserAA", user_aa_edits)
 
         Catch ex As Exception
-            result = False
+            Throw
         End Try
 
         Return result
@@ -583,8 +583,9 @@ Partial Public Class PDL
                                     ByRef incoming_dataset As DataSet)
         ' Templates are read from _pdoLocation\<interface_name>.XML and merged into the passed
         ' DataSet.
-        Dim xmlStreamReader As New XmlTextReader(Path.Combine(Me._pdoLocation, interface_name & ".XML"))
-        incoming_dataset.ReadXml(xmlStreamReader)
+        Using xmlStreamReader As New XmlTextReader(Path.Combine(Me._pdoLocation, interface_name & ".XML"))
+            incoming_dataset.ReadXml(xmlStreamReader)
+        End Using
     End Sub
 
     '*****************************************************************************************************
