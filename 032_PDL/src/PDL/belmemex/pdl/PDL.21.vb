@@ -134,11 +134,11 @@ Namespace PDL.belmemex.pdl
                         If asset_model_created = False Then
                             device_asset_dataset.Tables("asset").Rows(0)("lc_aa_tmp_id") = 1 'Set to 1 if asset model is from "user assigned".
                         End If
+                        ' Runs only when the lookup found the asset; an asset that was not found
+                        ' is skipped.
+                        device_asset_dataset.Tables("asset").Rows(0)("lc_aa_local_as") = 1
+                        updateDB("update_asset", General.copyTableChangesToNewDataset(device_asset_dataset.Tables("asset"), "update_asset"), True, True, selected_site, True)
                     End If
-                    ' Also runs when the lookup found no asset; Rows(0) then throws and the loop
-                    ' stops, with earlier assets already updated.
-                    device_asset_dataset.Tables("asset").Rows(0)("lc_aa_local_as") = 1
-                    updateDB("update_asset", General.copyTableChangesToNewDataset(device_asset_dataset.Tables("asset"), "update_asset"), True, True, selected_site, True)
                 Next
                 r = True
             Catch ex As Exception
@@ -369,8 +369,8 @@ Namespace PDL.belmemex.pdl
         ''' </summary>
         Public Sub editDriveOnSegment(ByVal segment_UUID As String, ByRef incoming_dataset As DataSet)
             Dim current_drive_on_segment_dataset As New DataSet
-            ' Every exception, including a failed delete, update or insert, is swallowed by the
-            ' catch below, so callers cannot tell from this Sub whether the write happened.
+            ' Every exception, including a failed delete, update or insert, is passed on by the
+            ' catch below, so callers can tell from this Sub whether the write happened.
             Try
                 current_drive_on_segment_dataset = getDriveOnSegment(segment_UUID)
                 If incoming_dataset.Tables.Count = 0 Then
@@ -398,6 +398,7 @@ Namespace PDL.belmemex.pdl
                     End If
                 End If
             Catch ex As Exception
+                Throw ex
             End Try
         End Sub
 
