@@ -20,7 +20,7 @@ Partial Public Class clsDBEACQrys
                     Case "STRUCTURE_ONLY"
                         If sql_parameters(i, 1) = 1 Then structure_only = True
                     Case Else
-                        where_clause = where_clause & "eac_on_site." & sql_parameters(i, 0) & " ='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac_on_site." & sql_parameters(i, 0) & " ='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                 End Select
             End If
         Next
@@ -72,7 +72,7 @@ Partial Public Class clsDBEACQrys
                     Case "STRUCTURE_ONLY"
                         If sql_parameters(i, 1) = 1 Then structure_only = True
                     Case Else
-                        where_clause = where_clause & "eam_history." & sql_parameters(i, 0) & " ='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eam_history." & sql_parameters(i, 0) & " ='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                 End Select
             End If
         Next
@@ -132,26 +132,26 @@ Partial Public Class clsDBEACQrys
                         Dim task_uuid_list As String() = sql_parameters(i, 1).ToString.Split(",")
                         Dim task_uuid_list_str As String = ""
                         For x = 0 To task_uuid_list.Length - 1
-                            task_uuid_list_str = task_uuid_list_str & "'" & Replace(task_uuid_list(x), "'", "''") & "',"
+                            task_uuid_list_str = task_uuid_list_str & "'" & EscapeSqlLiteral(task_uuid_list(x)) & "',"
                         Next
                         where_clause = where_clause & "eac_task_queue.task_uuid not in (" & ClsUtil.removeLastComma(task_uuid_list_str) & ") and "
                     Case "INCLUDE_TASK_UUID_LIST"
                         Dim task_uuid_list As String() = sql_parameters(i, 1).ToString.Split(",")
                         Dim task_uuid_list_str As String = ""
                         For x = 0 To task_uuid_list.Length - 1
-                            task_uuid_list_str = task_uuid_list_str & "'" & Replace(task_uuid_list(x), "'", "''") & "',"
+                            task_uuid_list_str = task_uuid_list_str & "'" & EscapeSqlLiteral(task_uuid_list(x)) & "',"
                         Next
                         where_clause = where_clause & "eac_task_queue.task_uuid in (" & ClsUtil.removeLastComma(task_uuid_list_str) & ") and "
                     Case "USER_EAC_SERIAL_ID"
-                        where_clause = where_clause & "eac.user_serial='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac.user_serial='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "REQUEST_MINIMUM_DATE"
-                        where_clause = where_clause & "eac_task_queue.gmt_request_time >='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac_task_queue.gmt_request_time >='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "REQUEST_MAXIMUM_DATE"
-                        where_clause = where_clause & "eac_task_queue.gmt_request_time <='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac_task_queue.gmt_request_time <='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "REQUEST_GREATER_THAN_DATE"
-                        where_clause = where_clause & "eac_task_queue.gmt_request_time >'" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac_task_queue.gmt_request_time >'" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "REQUEST_LESS_THAN_DATE"
-                        where_clause = where_clause & "eac_task_queue.gmt_request_time <'" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac_task_queue.gmt_request_time <'" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "GET_TOP_RESULT"
                         Try
                             Dim dummy As Integer
@@ -185,9 +185,9 @@ Partial Public Class clsDBEACQrys
                             where_clause = where_clause & "eac_task_queue.lc_IsPending in (1,2) and "
                         End If
                     Case "EAM_ACTION_TYPE"
-                        where_clause = where_clause & "eac_task_queue.eam_action_type in (" & QuoteSqlList(sql_parameters(i, 1)) & ") and "
+                        where_clause = where_clause & "eac_task_queue.eam_action_type in (" & QuoteValueList(sql_parameters(i, 1)) & ") and "
                     Case Else
-                        where_clause = where_clause & "eac_task_queue.[" & Replace(Trim(CStr(sql_parameters(i, 0))), "]", "]]") & "] = '" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eac_task_queue." & QuoteColumnName(sql_parameters(i, 0)) & " = '" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                 End Select
             End If
         Next
@@ -251,24 +251,24 @@ Partial Public Class clsDBEACQrys
                             Case System.Guid.Empty.ToString
                                 where_clause = where_clause & "(eam_test_queue.SCHED_CONFIG_UUID IS NOT NULL) and "
                             Case Else
-                                where_clause = where_clause & "eam_test_queue.SCHED_CONFIG_UUID ='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                                where_clause = where_clause & "eam_test_queue.SCHED_CONFIG_UUID ='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                         End Select
                     Case "INCLUDE_TASK_UUID_LIST"
                         Dim task_uuid_list As String() = sql_parameters(i, 1).ToString.Split(",")
                         Dim task_uuid_list_str As String = ""
                         For x = 0 To task_uuid_list.Length - 1
-                            task_uuid_list_str = task_uuid_list_str & "'" & Replace(task_uuid_list(x), "'", "''") & "'"
+                            task_uuid_list_str = task_uuid_list_str & "'" & EscapeSqlLiteral(task_uuid_list(x)) & "'"
                             If x < task_uuid_list.Length - 1 Then task_uuid_list_str = task_uuid_list_str & ","
                         Next
                         where_clause = where_clause & "eam_test_queue.task_uuid in (" & task_uuid_list_str & ") and "
                     Case "MINIMUM_EVENT_DATE"
-                        where_clause = where_clause & "eam_test_queue.event_test_date >='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eam_test_queue.event_test_date >='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "MAXIMUM_EVENT_DATE"
-                        where_clause = where_clause & "eam_test_queue.event_test_date <='" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eam_test_queue.event_test_date <='" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                     Case "EAM_TEST_QUEUE_TYPE_LIST"
-                        where_clause = where_clause & "eam_test_queue.eam_test_queue_type in (" & QuoteSqlList(sql_parameters(i, 1)) & ") and "
+                        where_clause = where_clause & "eam_test_queue.eam_test_queue_type in (" & QuoteValueList(sql_parameters(i, 1)) & ") and "
                     Case Else
-                        where_clause = where_clause & "eam_test_queue.[" & Replace(Trim(CStr(sql_parameters(i, 0))), "]", "]]") & "] = '" & Replace(CStr(sql_parameters(i, 1)), "'", "''") & "' and "
+                        where_clause = where_clause & "eam_test_queue." & QuoteColumnName(sql_parameters(i, 0)) & " = '" & EscapeSqlLiteral(sql_parameters(i, 1)) & "' and "
                 End Select
             End If
         Next
@@ -299,14 +299,6 @@ Partial Public Class clsDBEACQrys
             q_belmemex_eam_test_queue = return_dataset.Tables("q_belmemex_eam_test_queue").Rows.Count
         End If
 
-    End Function
-
-    Private Function QuoteSqlList(ByVal value As Object) As String
-        Dim items As String() = CStr(value).Split(","c)
-        For x As Integer = 0 To items.Length - 1
-            items(x) = "'" & items(x).Trim().Replace("'", "''") & "'"
-        Next
-        Return String.Join(",", items)
     End Function
 
 End Class

@@ -207,20 +207,20 @@ Partial Public Class clsDBTestQrys
 
                         Select Case np_num_dataset.Tables(0).Rows(x)(0).ToString
                             Case "9" 'VOLTAGE
-                                nc_query &= " (an_type_code=98 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
+                                nc_query &= " (an_type_code=98 and convert(float,data_value) " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(x)(2), np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "13" 'KVA
-                                nc_query &= " (an_type_code=123 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
+                                nc_query &= " (an_type_code=123 and convert(float,data_value) " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(x)(2), np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "34" 'HP
-                                nc_query &= " (an_type_code=16 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
+                                nc_query &= " (an_type_code=16 and convert(float,data_value) " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(x)(2), np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "10" 'FLA
-                                nc_query &= " (an_type_code=115 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
+                                nc_query &= " (an_type_code=115 and convert(float,data_value) " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(x)(2), np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "8" 'Power/KW
-                                nc_query &= " (an_type_code=96 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
+                                nc_query &= " (an_type_code=96 and convert(float,data_value) " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(x)(2), np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case "7" 'Speed
-                                nc_query &= " (an_type_code=61 and convert(float,data_value) " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & " " & sqlNumber(np_num_dataset.Tables(0).Rows(x)(1)) & ") "
+                                nc_query &= " (an_type_code=61 and convert(float,data_value) " & SafeNumCriteria(np_num_dataset.Tables(0).Rows(x)(2), np_num_dataset.Tables(0).Rows(x)(1)) & ") "
                             Case Else
                                 nc_query &= " (num_or_chr ='N' and belmemex_as_nc_type_id =" & Long.Parse(np_num_dataset.Tables(0).Rows(x)(0).ToString, CultureInfo.InvariantCulture) & " and " &
-                                "data_value " & sqlCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & "N'" & sqlText(np_num_dataset.Tables(0).Rows(x)(1)) & "') "
+                                "data_value " & SafeCompareOp(np_num_dataset.Tables(0).Rows(x)(2)) & "N'" & sqlText(np_num_dataset.Tables(0).Rows(x)(1)) & "') "
                         End Select
                         'check to see if the '=' for the current select
                         If x < np_num_dataset.Tables(0).Rows.Count - 1 Then
@@ -282,18 +282,6 @@ Partial Public Class clsDBTestQrys
         Return value.ToString.Replace("'", "''")
     End Function
 
-    Private Function sqlNumber(ByVal value As Object) As String
-        Return Double.Parse(value.ToString, NumberStyles.Float, CultureInfo.InvariantCulture).ToString("R", CultureInfo.InvariantCulture)
-    End Function
-
-    Private Function sqlCompareOp(ByVal op As Object) As String
-        Dim s As String = Trim(op.ToString)
-        Select Case s.ToUpper
-            Case "=", "<", ">", "<=", ">=", "<>", "!=", "LIKE", "NOT LIKE"
-                Return s
-        End Select
-        Throw New ArgumentException("Unsupported comparison operator.")
-    End Function
 End Class
 
 End Namespace

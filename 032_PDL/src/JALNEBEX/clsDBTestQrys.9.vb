@@ -490,13 +490,17 @@ Partial Public Class clsDBTestQrys
     End Function
 
     Private Function SafeNumCriteria(ByVal op As Object, ByVal value As Object) As String
+        Return SafeCompareOp(op) & " " & Double.Parse(CStr(value), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    Private Function SafeCompareOp(ByVal op As Object) As String
         Dim strOp As String = Trim(CStr(op))
         Select Case strOp
             Case "=", "<", ">", "<=", ">=", "<>", "!="
             Case Else
                 Throw New ArgumentException("Invalid comparison operator.")
         End Select
-        Return strOp & " " & Double.Parse(CStr(value), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture)
+        Return strOp
     End Function
 
 End Class
