@@ -182,32 +182,9 @@ Public Class DataSyncTests
             program.GrantRights(Global.belmemex.util.agentRightsEnum.AgentComponent)
             Dim fan = program.NewAsset("Fan 7")
             Dim pump = program.NewAsset("Pump 9")
-            program.Form.ConstructUIMenus()
-            Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
-            Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
-            Dim sync_record = Path.Combine(ProgramBehindTheCheck.ProgramFolder, "..", "DataSync", "Req", "sync_record.xml")
-            Dim shipped_record = File.ReadAllText(sync_record)
             ' Both assets pasted into the sync list, one after the other, then Down Sync.
-            Dim boxes = MessageBoxAnswerer.Run(
-                Sub()
-                    program.Form.Show()
-                    item.PerformClick()
-                    Application.DoEvents()
-                    Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FrmDataSyncNew")
-                    SelectAsset(program, fan, "Fan 7")
-                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
-                    SelectAsset(program, pump, "Pump 9")
-                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
-                    Try
-                        CType(window.Controls.Find("BtnDownSync", True).Single(), Button).PerformClick()
-                    Finally
-                        window.Close()
-                        File.WriteAllText(sync_record, shipped_record)
-                    End Try
-                End Sub,
-                Function(caption, text) DialogResult.OK)
-
-            Assert.Equal({"Sync Complete|DataSync complete."}, boxes)
+            SelectAsset(program, fan, "Fan 7")
+            Assert.Equal({"Sync Complete|DataSync complete."}, SyncThroughTheWindow(program, "BtnDownSync", True, Sub() SelectAsset(program, pump, "Pump 9")))
             Assert.Equal(1L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from segment where name = 'Local Assets'")))
             Assert.Equal(2L, CLng(program.Scalar(ProgramBehindTheCheck.LocalDatabase, "select count(*) from asset")))
         End Using
@@ -321,10 +298,11 @@ Public Class DataSyncTests
     End Sub
 
     ''' <summary>
-    ''' Opens the DataSync window from the main program's menu, pastes the selected asset where asked, clicks the sync
-    ''' button and closes the window, keeping the shipped sync record; returns the message boxes shown.
+    ''' Opens the DataSync window from the main program's menu, pastes the selected asset where asked (and, after
+    ''' select_next selects another, that one too), clicks the sync button and closes the window, keeping the shipped sync
+    ''' record; returns the message boxes shown.
     ''' </summary>
-    Private Shared Function SyncThroughTheWindow(program As ProgramBehindTheCheck, button As String, paste As Boolean) As List(Of String)
+    Private Shared Function SyncThroughTheWindow(program As ProgramBehindTheCheck, button As String, paste As Boolean, Optional select_next As Action = Nothing) As List(Of String)
         If program.Form.Menu Is Nothing OrElse Not program.Form.Menu.MenuItems.Cast(Of MenuItem)().Any(Function(m) m.Text = "DataSync") Then program.Form.ConstructUIMenus()
         Dim menu = program.Form.Menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync")
         Dim item = menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "DataSync...")
@@ -337,6 +315,10 @@ Public Class DataSyncTests
                 Application.DoEvents()
                 Dim window = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FrmDataSyncNew")
                 If paste Then CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                If select_next IsNot Nothing Then
+                    select_next()
+                    CType(window.Controls.Find("MSPaste", True).Single(), Button).PerformClick()
+                End If
                 Try
                     CType(window.Controls.Find(button, True).Single(), Button).PerformClick()
                 Finally
