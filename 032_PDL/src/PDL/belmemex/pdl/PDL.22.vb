@@ -305,6 +305,9 @@ Partial Public Class PDL
                     End If
                 End If
             Catch ex As Exception
+                If Not asset_message_dataset Is Nothing AndAlso .Tables.Contains(table_name) AndAlso .Tables(table_name).Columns.Contains("data_value_temp") Then
+                    .Tables(table_name).Columns.Remove("data_value_temp")
+                End If
             End Try
         End With
     End Function
@@ -440,6 +443,8 @@ Partial Public Class PDL
             Else
                 return_string = _PDS.clearAgentAssignmentTables(return_XML).InnerXml
             End If
+            checkForWebServicesReturnValues(return_string)
+            checkReturnStatus(return_string)
         Catch ex As Exception
             Throw ex
         End Try

@@ -2742,7 +2742,9 @@ Public Class PDS
 
 
         Try
-            Dim get_xml_node As XmlNode = incoming_xml_document.GetElementsByTagName("clearAgentAssignmentTables_req").Item(0)
+            interface_name = "clearAgentAssignmentTables"
+
+            Dim get_xml_node As XmlNode = incoming_xml_document.GetElementsByTagName(interface_name & "_req").Item(0)
 
             Dim my_connect_token As String = get_xml_node("param").Attributes("sConnectToken").Value
             Dim table_list As String = get_xml_node("param").Attributes("table_list").Value
