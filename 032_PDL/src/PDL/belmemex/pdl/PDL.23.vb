@@ -395,7 +395,7 @@ Optional ByRef row_count As String = "") As DataSet
             ' All three lists must be non-empty strings, not Nothing, because Split on Nothing
             ' throws. Splitting "" gives one empty item, so three empty lists pass this check. If
             ' the counts differ, the method returns Nothing rather than throwing.
-            If test_type_indv.Length <> belmemex_as_sect_id_indv.Length Or test_type_indv.Length <> min_gmt_event_indv.Length Or belmemex_as_sect_id_indv.Length <> min_gmt_event_indv.Length Then
+            If test_type_indv.Length <> belmemex_as_sect_id_indv.Length Or test_type_indv.Length <> min_gmt_event_indv.Length Or belmemex_as_sect_id_indv.Length <> min_gmt_event_indv.Length OrElse (max_gmt_event_indv IsNot Nothing AndAlso max_gmt_event_indv.Length < belmemex_as_sect_id_indv.Length) Then
                 Return Nothing
             Else
                 ' If either the type list or the section list is empty, no entries are built and
