@@ -494,10 +494,10 @@ Partial Public Class PDL
         Dim s_values As String() = {_connectToken.GetSqlAuthenticationConnectionString(), convertCountOnly(count_only)}
         Dim odsData As New DataSet
         Try
-            ' On failure the empty DataSet created above is returned, not Nothing, so an error
-            ' looks like an empty result.
+            ' Failures reach the caller, as in getMSRptTemplate.
             odsData = getList("getMSRptTemplateList", s_params, s_values, row_count, Nothing, "")
         Catch ex As Exception
+            Throw
         End Try
         Return odsData
     End Function
@@ -507,9 +507,10 @@ Partial Public Class PDL
         Dim s_values As String() = {_connectToken.GetSqlAuthenticationConnectionString(), belmemex_as_type_id, convertCountOnly(count_only)}
         Dim odsData As New DataSet
         Try
-            ' As in getMSRptTemplateList, a failure returns an empty DataSet.
+            ' As in getMSRptTemplateList, failures reach the caller.
             odsData = getList("getMSRptTemplateListByAsType", s_params, s_values, row_count, Nothing, "")
         Catch ex As Exception
+            Throw
         End Try
 
         Return odsData
@@ -529,9 +530,10 @@ Partial Public Class PDL
         Dim s_values As String() = {_connectToken.GetSqlAuthenticationConnectionString(), belmemex_agent_uuid, belmemex_as_type_id, convertCountOnly(count_only)}
         Dim odsData As New DataSet
         Try
-            ' As in getMSRptTemplateList, a failure returns an empty DataSet.
+            ' As in getMSRptTemplateList, failures reach the caller.
             odsData = getList("getMSRptTemplateListByBelmeMexAgent", s_params, s_values, row_count, Nothing, "")
         Catch ex As Exception
+            Throw
         End Try
 
         Return odsData
@@ -543,9 +545,10 @@ Partial Public Class PDL
         Dim s_values As String() = {_connectToken.GetSqlAuthenticationConnectionString(),"1"}
         Dim odsData As New DataSet
         Try
-            ' A failure returns the empty DataSet created above.
+            ' Failures reach the caller.
             odsData = getList("getMSRptTemplateTemp", s_params, s_values, "", Nothing, "")
         Catch ex As Exception
+            Throw
         End Try
 
         Return odsData
@@ -616,8 +619,8 @@ Partial Public Class PDL
     Public Sub copySegmentDriveToAssetDrive(ByVal segment_uuid As String, ByVal asset_uuid As String)
         Dim objSegmentDriveDataset As New DataSet
         Dim objAssetDriveDataset As New DataSet
-        ' Any failure, including one from getDriveOnSegment or getDriveOnAsset, is swallowed.
-        ' Callers get no signal that the copy or the removal did not happen.
+        ' Any failure, including one from getDriveOnSegment or getDriveOnAsset, reaches the
+        ' caller, so a copy or removal that did not happen is not reported as done.
         Try
             'Get the segment record
             objSegmentDriveDataset = getDriveOnSegment(segment_uuid)
@@ -640,8 +643,8 @@ Partial Public Class PDL
                     objDR("asset_uuid") = asset_uuid
                 End If
                 ' Columns not copied below keep the values already on the asset row. Each named
-                ' column must exist in both tables. A missing one throws, the catch below swallows
-                ' it, and editDriveOnAsset is not reached.
+                ' column must exist in both tables. A missing one throws to the caller, and
+                ' editDriveOnAsset is not reached.
                 Dim objDataRow As DataRow = objAssetDriveDataset.Tables(0).Rows(0)
                 objDataRow("manufacturer") = objSegmentDriveDataset.Tables(0).Rows(0)("manufacturer")
                 objDataRow("model") = objSegmentDriveDataset.Tables(0).Rows(0)("model")
@@ -672,6 +675,7 @@ Partial Public Class PDL
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
