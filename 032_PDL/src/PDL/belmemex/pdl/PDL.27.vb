@@ -64,10 +64,15 @@ Namespace PDL.belmemex.pdl
                             End If
 
                             For Each temp_row In incoming_dataset.Tables(table_name).Rows
-                                base_64_string = CStr(temp_row.Item(column_name))
-                                return_bytes = System.Convert.FromBase64String(base_64_string)
-                                General.BinarytoIEEE(return_bytes, value_array)
-                                temp_row.Item(binary_column) = value_array
+                                ' A null or invalid cell leaves only its own row DBNull.
+                                Try
+                                    base_64_string = CStr(temp_row.Item(column_name))
+                                    return_bytes = System.Convert.FromBase64String(base_64_string)
+                                    General.BinarytoIEEE(return_bytes, value_array)
+                                    temp_row.Item(binary_column) = value_array
+                                Catch ex As Exception
+                                    Debug.DisplayError(ex, "Error pdo 19209")
+                                End Try
                             Next
 
                         End If
@@ -77,9 +82,8 @@ Namespace PDL.belmemex.pdl
             Catch ex As Exception
                 Debug.DisplayError(ex, "Error pdo 19209")
             Finally
-                ' This runs even when decoding stops partway, for example when CStr meets a DBNull
-                ' cell. The base-64 column is dropped and the _int column takes its name, so rows
-                ' after the failing one end up DBNull and their text is gone.
+                ' A row whose cell could not be decoded is DBNull here; the other rows keep
+                ' their arrays.
                 If General.isValidDataset(incoming_dataset) Then
                     If incoming_dataset.Tables.Contains(table_name) Then
                         If incoming_dataset.Tables(table_name).Columns.Contains(column_name) Then
@@ -346,6 +350,7 @@ Namespace PDL.belmemex.pdl
                 End If
 
             Catch ex As Exception
+                return_val = False
                 Debug.DisplayError(ex, "Error pdo 18791")
             End Try
             Return return_val
@@ -364,6 +369,7 @@ Namespace PDL.belmemex.pdl
                 End If
 
             Catch ex As Exception
+                return_val = False
                 Debug.DisplayError(ex, "Error pdo 18791")
             End Try
             Return return_val
