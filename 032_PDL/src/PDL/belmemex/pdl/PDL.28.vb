@@ -126,6 +126,7 @@ Partial Public Class PDL
 
         Catch ex As Exception
             Debug.DisplayError(ex, "Error pdo 20034")
+            return_value = False
         End Try
 
         Return return_value
@@ -146,6 +147,7 @@ Partial Public Class PDL
             End If
         Catch ex As Exception
             Debug.DisplayError(ex, "Error pdo 20059")
+            return_value = False
         End Try
 
         Return return_value
