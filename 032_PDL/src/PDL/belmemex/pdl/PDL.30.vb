@@ -219,6 +219,7 @@ Namespace PDL.belmemex.pdl
                     End If
                 End If
             Catch ex As Exception
+                Debug.DisplayError(ex, "Error pdo createEAMHistory")
             End Try
             Return result
         End Function
@@ -409,6 +410,7 @@ Namespace PDL.belmemex.pdl
                     End If
                 End If
             Catch ex As Exception
+                Debug.DisplayError(ex, "Error pdo createEACTaskQueue")
             End Try
             Return result
         End Function
@@ -444,6 +446,7 @@ Namespace PDL.belmemex.pdl
                     End If
                 End If
             Catch ex As Exception
+                Debug.DisplayError(ex, "Error pdo transferEACTaskQueue")
             End Try
             Return success
         End Function
