@@ -139,8 +139,8 @@ Namespace PDL.belmemex.pdl
                 status = insertIntoDB("createAssetEvent", incoming_dataset, return_dataset, , , True, , site_code)
 
             Catch ex As Exception
-                ' Create methods turn any exception into False, while the matching remove methods
-                ' rethrow. Callers need to handle both styles.
+                ' Most create methods turn any exception into False, while the matching remove
+                ' methods rethrow. Callers need to handle both styles.
                 status = False
             End Try
 
@@ -434,12 +434,13 @@ Namespace PDL.belmemex.pdl
                 If isValidDatatable(ds, primaryTableName) = True Then
                     ds.DataSetName = "transfer_event_message"
                     unicodeEncodeDataColumn(ds, "data_value")
-                    ' Status stays False when the table check fails or any step throws. The empty
-                    ' Catch below means the caller gets only False, with no reason.
+                    ' Status stays False when the table check fails. An exception from any step
+                    ' is passed on to the caller.
                     status = insertIntoDB("transferEventMsg", ds)
                 End If
 
             Catch ex As Exception
+                Throw
             End Try
             Return status
 
@@ -458,8 +459,8 @@ Namespace PDL.belmemex.pdl
                     Dim siteInfo As New DataSet
                     siteInfo = getSitesList(site_code)
                     ' When the site lookup returns no rows, nothing is inserted and the result is
-                    ' False. A result with no tables, or a failed lookup, throws and is swallowed
-                    ' below, which also gives False.
+                    ' False. A result with no tables, or a failed lookup, throws, and the
+                    ' exception is passed on to the caller.
                     If siteInfo.Tables(0).Rows.Count > 0 Then
                         Dim rowInfo As DataRow = siteInfo.Tables(0).Rows(0)
                         ' The fourth positional argument is the licence serial number when a local
@@ -480,6 +481,7 @@ Namespace PDL.belmemex.pdl
                 End If
 
             Catch ex As Exception
+                Throw
             End Try
             Return status
         End Function
