@@ -98,7 +98,7 @@ Partial Public Class PDL
 
     ''' <summary>
     ''' Returns True only when the table check passes and the insert reports success. Exceptions are
-    ''' swallowed and give False.
+    ''' logged and give False.
     ''' </summary>
     Function createTimeSeriesUploadQueue(ByRef incoming_dataset As DataSet) As Boolean
         Dim success As Boolean = False
@@ -111,6 +111,7 @@ Partial Public Class PDL
                 success = insertIntoDB("createTimeSeriesUploadQueue", ds)
             End If
         Catch ex As Exception
+            Debug.DisplayError(ex, "Error pdo createTimeSeriesUploadQueue")
         End Try
         Return success
     End Function
@@ -624,7 +625,7 @@ Partial Public Class PDL
         argList(6) = "belmemex_as_sect_id"
         argList(7) = "test_type_id"
         argList(8) = "TIMEZONE_OFFSET_IN_MINUTES"
-        argList(9) = "last_gmt_event"
+        argList(9) = "start_gmt_event"
         argList(10) = "interval_type"
         argList(11) = "interval_value"
         argList(12) = "aggregate_function"
