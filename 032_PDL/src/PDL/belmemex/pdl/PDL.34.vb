@@ -40,7 +40,7 @@ Namespace PDL.belmemex.pdl
            ByVal belmemex_mloc_type_id As String, ByVal hours As Integer,
            Optional ByVal timezone_offset_in_minutes As String = "0", Optional ByVal count_only As Boolean = False, Optional ByRef row_count As String = "") As DataSet
             Dim returnVal As DataSet = Nothing
-            Dim sNames() As String = New String() {"sConnectToken", "function_interface", "function_interface_val", "asset_uuid", "segment_uuid", "belmemex_mloc_type_id", "belmemex_as_sect_id", "test_type_id", "TIMEZONE_OFFSET_IN_MINUTES", "use_last_gmt_event", "use_greater_than_gmt__event_condition", "count_only"}
+            Dim sNames() As String = New String() {"sConnectToken", "function_interface", "function_interface_val", "asset_uuid", "segment_uuid", "belmemex_mloc_type_id", "belmemex_as_sect_id", "test_type_id", "TIMEZONE_OFFSET_IN_MINUTES", "use_last_gmt_event", "use_greater_than_gmt_event_condition", "count_only"}
             ' Function interface "2" takes hours as function_interface_val. No boundary event name
             ' is in sNames here, unlike the previous/newer variants, so only use_last_gmt_event
             ' "0" and the greater-than flag "1" shape the query.
@@ -155,11 +155,12 @@ Namespace PDL.belmemex.pdl
             Dim alert_ds As DataSet = incoming_dataset
             Try
                 ' False is returned both when validation rejects the dataset and when the insert
-                ' throws. The exception is swallowed, so the caller cannot see the cause.
+                ' throws. The exception is logged rather than passed to the caller.
                 If isValidDatatable(alert_ds, "q_time_series_faultzone_alerts_upload_queue") Then
                     successful = insertIntoDB("createTimeSeriesFaultZoneAlertsUploadQueue", alert_ds)
                 End If
             Catch ex As Exception
+                Debug.DisplayError(ex, "Error createTimeSeriesFaultZoneUploadQueue")
 
             End Try
             Return successful
@@ -226,7 +227,7 @@ Namespace PDL.belmemex.pdl
 
         Public Function getMissingTestEventAgents() As DataSet
             ' This starts as an empty DataSet, so a failed request returns an empty DataSet rather
-            ' than Nothing. The exception is dropped without logging.
+            ' than Nothing. The exception is logged and not rethrown.
             Dim returnVal As DataSet = New DataSet
             Dim sNames() As String = New String() {"sConnectToken"}
             Dim sValues() As String = New String() {_connectToken.GetSqlAuthenticationConnectionString}
@@ -234,6 +235,7 @@ Namespace PDL.belmemex.pdl
             Try
                 returnVal = processGetObjectRequest("getMissingTestEventAgents", sNames, sValues, row_count, Nothing)
             Catch ex As Exception
+                Debug.DisplayError(ex, "Error getMissingTestEventAgents")
 
             End Try
             Return returnVal
