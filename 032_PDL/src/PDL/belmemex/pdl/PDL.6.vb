@@ -59,8 +59,8 @@ Namespace PDL.belmemex.pdl
             Try
                 Dim pnames() = New String() {"sConnectToken", "count_only"}
                 Dim pvals() = New String() {_connectToken.GetSqlAuthenticationConnectionString(), convertCountOnly(count_only)}
-                ' Goes through getList; the data_definition_dataset argument is not forwarded.
-                Return getList("getUserAATemplate", pnames, pvals, row_count)
+                ' Goes through getList and passes the caller's data definition dataset along.
+                Return getList("getUserAATemplate", pnames, pvals, row_count, data_definition_dataset)
             Catch ex As Exception
                 Throw ex
             End Try
