@@ -191,7 +191,7 @@ Partial Public Class PDL
     Public Function getBelmeMexAgentListByGroupType(ByVal belmemex_agent_group_id As String, Optional ByVal belmemex_agent_uuid As String = "",
                                                 Optional ByVal count_only As Boolean = False, Optional ByRef row_count As String = "") As DataSet
         Try
-            Return getBelmeMexAgentList(belmemex_agent_group_id, belmemex_agent_uuid, decypt_results:=False, structure_only:=False, count_only:=False)
+            Return getBelmeMexAgentList(belmemex_agent_uuid, decypt_results:=False, structure_only:=False, count_only:=count_only, row_count:=row_count)
 
         Catch ex As Exception
             Debug.DisplayError(ex, "Error pdo 5461")
