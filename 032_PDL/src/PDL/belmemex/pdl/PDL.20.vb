@@ -182,13 +182,13 @@ Partial Public Class PDL
                         checkForWebServicesReturnValues(inner_xml)
                         checkReturnStatus(inner_xml)
                         tmp_ds = buildReturnDataset(inner_xml, Nothing)
-                        ' The batch rows are cleared only when a valid dataset comes back.
-                        ' Otherwise they stay and are sent again with the next batch.
                         If General.isValidDataset(tmp_ds) Then
                             complete_ds.Merge(tmp_ds) 'add rows to the dataset which we will run the finishing touches on
-                            asset_assigment_ds.Tables(0).Clear() 'clear out the current assignment dataset
                             tmp_ds.Tables(0).Clear()
                         End If
+                        ' The batch rows are cleared even when no valid dataset comes back, so
+                        ' they are not sent again with the next batch.
+                        asset_assigment_ds.Tables(0).Clear() 'clear out the current assignment dataset
                     Catch ex As Exception
                         Throw ex
                     End Try

@@ -397,12 +397,12 @@ Namespace PDL.belmemex.pdl
                             Call checkForWebServicesReturnValues(s)
                             Call checkReturnStatus(s)
                             chunkds = buildReturnDataset(s, Nothing)
-                            ' Only a valid reply is merged and clears the pending batch rows.
+                            ' Only a valid reply is merged; the sent batch rows are cleared either way.
                             If General.isValidDataset(chunkds) Then
                                 retds.Merge(chunkds)
-                                newds1.Tables(0).Clear()
                                 chunkds.Tables(0).Clear()
                             End If
+                            newds1.Tables(0).Clear()
                         Catch ex As Exception
                             Throw ex
                         End Try

@@ -199,11 +199,11 @@ Namespace PDL.belmemex.pdl
                             ' decoded text.
                             unicodeDecodeDataColumn(asset_on_segment, "data_value", "q_belmemex_as_msg_list_by_asset_list")
                             rows_queryds.Merge(asset_on_segment)
-                            select_as_ds.Tables(0).Clear()
                             ' Merge copies the rows into rows_queryds, so clearing the source
                             ' afterward does not remove the merged rows.
                             asset_on_segment.Tables(0).Clear()
                         End If
+                        select_as_ds.Tables(0).Clear()
                     Catch ex As Exception
                         Throw ex
                     End Try
@@ -384,9 +384,9 @@ Namespace PDL.belmemex.pdl
                                 asset_last_msg_ds.AcceptChanges()
                             End If
                             rows_queryds.Merge(asset_last_msg_ds)
-                            select_as_ds.Tables(0).Clear()
                             asset_last_msg_ds.Tables(0).Clear()
                         End If
+                        select_as_ds.Tables(0).Clear()
                     Catch ex As Exception
                         Throw ex
                     End Try
