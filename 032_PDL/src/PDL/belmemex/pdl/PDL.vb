@@ -234,7 +234,7 @@ Partial Public Class PDL
             Me._PDS.initializePds(pdl_location)
         End If
 
-        If Not timezone_info = -1 Then
+        If TypeOf timezone_info Is TimeZoneInfo OrElse Not timezone_info = -1 Then
             Me._pdoTimezone = timezone_info
         End If
 
