@@ -403,13 +403,15 @@ Optional ByRef row_count As String = "") As DataSet
                             If General.isValidDataset(working_ds) Then
                                 'merge datasets 
                                 return_ds.Merge(working_ds)
-                                'clear outdataset, working_ds for next iteration
-                                outdataset.Tables(0).Clear()
+                                'clear working_ds for next iteration
                                 working_ds.Tables(0).Clear()
                             End If
+                            'clear outdataset for next iteration
+                            outdataset.Tables(0).Clear()
 
                         Catch ex As Exception
                             If _connectToken.isWebServices Then
+                                Throw ex
                             Else
                                 Throw ex
                             End If
@@ -631,7 +633,7 @@ Optional ByRef row_count As String = "") As DataSet
 
                 Dim my_cols() As String = New String() {"sConnectToken", "mf_db_site", "mf_db_id", "mf_duns_code", "count_only"}
                 Dim my_vals() As String = New String() {_connectToken.GetSqlAuthenticationConnectionString, mf_db_site, mf_db_id, mf_duns_code, convertCountOnly(count_only)}
-                Return getList("getManufList", my_cols, my_vals, "", Nothing, "")
+                Return getList("getManufList", my_cols, my_vals, row_count, Nothing, "")
             Catch ex As Exception
                 Throw ex
             End Try
