@@ -53,7 +53,6 @@ Partial Public Class clsDBAssetQrys
         sql_string = "SELECT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM " & "health_level_type"
 
         If blnpdmaonly = True Then
-            If sql_condition <> "" Then sql_condition = sql_condition & " and "
             sql_condition = sql_condition & " lc_color_code is not null"
         End If
 
@@ -456,7 +455,7 @@ Partial Public Class clsDBAssetQrys
             sql_trans_asset_on_segment.Commit()
 
         Catch ex As Exception
-            sql_trans_asset_on_segment.Rollback()
+            If sql_trans_asset_on_segment IsNot Nothing Then sql_trans_asset_on_segment.Rollback()
             Throw ex
         End Try
 	End Function
