@@ -139,8 +139,7 @@ Partial Public Class clsDBAssetQrys
     ''' <summary>
     ''' Fetches numeric readings for every asset in asset_list_dataset. When nc_type_dataset has
     ''' rows, the readings are also limited to those nc types. Both datasets must be supplied with
-    ''' at least one table. Any exception is caught, and count is returned; it stays 0 unless a step
-    ''' below sets it.
+    ''' at least one table. Any exception is passed on to the caller.
     ''' </summary>
     Public Function q_belmemex_as_asset_num_data(ByVal sql_connection As System.Data.SqlClient.SqlConnection, _
                               ByVal sql_parameters(,) As Object, _
@@ -218,15 +217,18 @@ Partial Public Class clsDBAssetQrys
             ' site, so a reading appears once for each group its nc type belongs to.
             If count_only = True Then
 
-                sql = "Select count(*) from asset_num_data"
+                sql = "Select count(*) FROM "
 
 
             Else 'If count_only = True
 
                 'Start Filling declaration
 
-                sql = "SELECT asset_num_data.data_value as display_value, " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM " & _
-"ref_belmemex_grp_as_nc_type INNER JOIN asset_num_data " & _
+                sql = "SELECT asset_num_data.data_value as display_value, " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM "
+
+            End If
+
+            sql = sql & "ref_belmemex_grp_as_nc_type INNER JOIN asset_num_data " & _
     " LEFT JOIN as_num_dat_type ON asset_num_data.an_db_site = as_num_dat_type.an_db_site " & _
     "AND asset_num_data.an_db_id =as_num_dat_type.an_db_id " & _
     "AND asset_num_data.an_type_code = as_num_dat_type.an_type_code " & _
@@ -244,8 +246,6 @@ Partial Public Class clsDBAssetQrys
     "AND ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code AND ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id " & _
     "AND ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site INNER JOIN" & _
    " ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id "
-
-            End If
 
             ' Only nc types flagged 'N' are kept here; the character-data query keeps 'C'. The
             ' trailing space lets ORDER BY be appended directly.
@@ -275,6 +275,8 @@ Partial Public Class clsDBAssetQrys
                 count = return_dataset.Tables("as_num_data").Rows.Count
             End If
         Catch ex As Exception
+
+            Throw
 
         End Try
         Return count
@@ -356,13 +358,17 @@ Partial Public Class clsDBAssetQrys
 
             If count_only = True Then
 
-                sql = "Select count(*) from asset_chr_data"
+                sql = "Select count(*) FROM "
 
             Else 'If count_only = True
 
                 'Start Filling declaration
 
-                sql = "SELECT asset_chr_data.data_value as display_value, " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_belmemex_grp_as_nc_type JOIN" & _
+                sql = "SELECT asset_chr_data.data_value as display_value, " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM "
+
+            End If
+
+            sql = sql & "ref_belmemex_grp_as_nc_type JOIN" & _
                     " asset_chr_data  LEFT JOIN as_chr_dat_type ON  asset_chr_data.ac_db_site = as_chr_dat_type.ac_db_site " & _
                      " AND  asset_chr_data.ac_db_id =as_chr_dat_type.ac_db_id " & _
                      " AND  asset_chr_data.ac_type_code = as_chr_dat_type.ac_type_code " & _
@@ -381,8 +387,6 @@ Partial Public Class clsDBAssetQrys
                      " AND  ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id " & _
                      " AND  ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site" & _
                     " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id "
-
-            End If
 
             ' The where clause begins with the bracketed asset terms, so the 'C' test applies to
             ' every asset term together.
@@ -411,6 +415,8 @@ Partial Public Class clsDBAssetQrys
                 count = return_dataset.Tables("as_chr_data").Rows.Count
             End If
         Catch ex As Exception
+
+            Throw
 
         End Try
         Return count
