@@ -164,7 +164,7 @@ Partial Public Class clsDBAssetQrys
                         Case "COUNT_ONLY"
                             If sql_parameters(idx, 1) = 1 Then count_only = True
                         Case "RESULTS_LIMIT"
-                            If sql_parameters(idx, 1) > 0 Then topSql = " TOP " & CLng(sql_parameters(idx, 2))
+                            If sql_parameters(idx, 1) > 0 Then topSql = " TOP " & CLng(sql_parameters(idx, 1))
                         Case Else
                             whereSql = whereSql & "asset_on_segment." & QuoteSqlIdentifier(sql_parameters(idx, 0)) & " = '" & QuoteSqlValue(sql_parameters(idx, 1)) & "' and "
                     End Select
@@ -226,6 +226,7 @@ Partial Public Class clsDBAssetQrys
         Dim sql_str As String
         Dim countSql As String = ""
         Dim asSql As String = ""
+        Dim siteSql As String = ""
         Dim idx As Integer
         Dim parameter_count As Integer
         Dim RowCount As Integer
@@ -242,12 +243,11 @@ Partial Public Class clsDBAssetQrys
                         Case "SEGMENT_SITE"
                             ' "-1" means any site, so no site filter is added.
                             If Not sql_parameters(idx, 1) = "-1" Then
-                                asSql = asSql + "segment_on_site.site_code = '" & QuoteSqlValue(sql_parameters(idx, 1)) & "' and "
+                                siteSql = siteSql + "segment_on_site.site_code = '" & QuoteSqlValue(sql_parameters(idx, 1)) & "' and "
                             End If
                         Case "ASSET_NAME"
-                            ' Fragments join in parameter order with no parentheses, and SQL binds
-                            ' AND before OR. A site filter, then ASSET_NAME, then LC_USER_AS_TAG
-                            ' reads as (site and name) or tag.
+                            ' Name fragments are OR'd together and wrapped in parentheses, so a
+                            ' site filter applies to every name match: site and (name or tag).
                             asSql = asSql + "asset.user_tag_ident LIKE '%" & QuoteSqlValue(sql_parameters(idx, 1)) & "%' or "
                         Case "LC_USER_AS_TAG"
                             asSql = asSql + "asset.lc_user_as_tag LIKE '%" & QuoteSqlValue(sql_parameters(idx, 1)) & "%' or "
@@ -280,7 +280,9 @@ Partial Public Class clsDBAssetQrys
                 If Not asSql.EndsWith("'") Then
                     asSql = asSql.Remove(asSql.LastIndexOf("'") + 1, asSql.Length - asSql.LastIndexOf("'") - 1)
                 End If
-                countSql = countSql & " where " & ClsUtil.removeLastAndORInString(asSql)
+                countSql = countSql & " where " & siteSql & "(" & ClsUtil.removeLastAndORInString(asSql) & ")"
+            ElseIf siteSql <> "" Then
+                countSql = countSql & " where " & ClsUtil.removeLastAndORInString(siteSql)
             End If
 
             If count_only Then
@@ -537,6 +539,7 @@ Partial Public Class clsDBAssetQrys
                 Return return_dataset.Tables("q_belmemex_all_tech_type_last_test_event").Rows.Count
             End If
         Catch e As Exception
+            Throw e
         End Try
     End Function
 End Class
