@@ -256,7 +256,7 @@ Partial Public Class clsDBEACQrys
                                                         Optional ByVal return_dataset As DataSet = Nothing) As Integer
 
         Dim sql_str As String = ""
-        Dim where_str As String = " "
+        Dim where_str As String = ""
         Dim i As Integer
         Dim j As Integer
         Dim count_only_flag As Boolean
@@ -318,7 +318,7 @@ Partial Public Class clsDBEACQrys
                                                              Optional ByVal return_dataset As DataSet = Nothing) As Integer
 
         Dim sql_str As String = ""
-        Dim where_str As String = " "
+        Dim where_str As String = ""
         Dim i As Integer
         Dim j As Integer
         Dim count_only_flag As Boolean
@@ -387,7 +387,7 @@ Partial Public Class clsDBEACQrys
                                           Optional ByVal return_dataset As DataSet = Nothing) As Integer
 
         Dim sql_str As String = ""
-        Dim where_str As String = " "
+        Dim where_str As String = ""
         Dim i As Integer
         Dim j As Integer
         Dim count_only_flag As Boolean
