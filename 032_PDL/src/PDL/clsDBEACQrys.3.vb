@@ -77,7 +77,7 @@ Partial Public Class clsDBEACQrys
 					Case "CHANNEL_UUID"
 						l_ts_channel_test_location_where_clause = l_ts_channel_test_location_where_clause & "ts_channel_test_location.channel_uuid='" & SqlQuoteValue(sql_parameters(l_loop_index, 1)) & "' and "
 					Case "SEGMENT_SITE"
-						l_where_clause = l_where_clause & "segment_on_site.site_code ='" & SqlQuoteValue(sql_parameters(l_loop_index, 1)) & "' and "
+						l_ts_channel_test_location_where_clause = l_ts_channel_test_location_where_clause & "segment_on_site.site_code ='" & SqlQuoteValue(sql_parameters(l_loop_index, 1)) & "' and "
 					Case "SEGMENT_UUID"
 						' The key itself becomes the column name here, giving
 						' channel_on_segment.[SEGMENT_UUID].
@@ -110,7 +110,7 @@ Partial Public Class clsDBEACQrys
 			If l_where_clause <> "" Then
 				l_sql = l_sql & " where " & ClsUtil.removeLastAndORInString(l_where_clause)
 			End If
-			l_sql = l_sql & " order by Test_Loc_ID"
+			If Not l_count_flag Then l_sql = l_sql & " order by Test_Loc_ID"
 		End If
 
 		l_comm.CommandText = l_sql
@@ -164,7 +164,7 @@ Partial Public Class clsDBEACQrys
 			If l_where_clause <> "" Then
 				l_sql = l_sql & " where " & ClsUtil.removeLastAndORInString(l_where_clause)
 			End If
-			l_sql = l_sql & " order by scm_physical_type"
+			If Not l_count_flag Then l_sql = l_sql & " order by scm_physical_type"
 		End If
 		l_comm.CommandText = l_sql
 		l_comm.Connection = sql_connection
