@@ -390,7 +390,7 @@ Partial Public Class clsDBEACQrys
                         ' cannot be parsed throws FormatException here.
                         Dim converted_gmt_event As Date = Convert.ToDateTime(sql_parameters(x, 1).ToString)
                         where_clause = where_clause & "time_series_faultzone_alerts_upload_queue.gmt_event = '" &
-                                       converted_gmt_event & "' and "
+                                       converted_gmt_event.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", Globalization.CultureInfo.InvariantCulture) & "' and "
                     Case Else ' will build logic building the where clause
                         where_clause = where_clause & "time_series_faultzone_alerts_upload_queue." & FormatQueryColumnName(sql_parameters(x, 0)) & " = " &
                                        "'" & Replace(sql_parameters(x, 1), "'", "''") & "' and "
