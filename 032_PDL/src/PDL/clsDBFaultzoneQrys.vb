@@ -96,10 +96,13 @@ Public Class clsDBFaultzoneQrys
             cmd.CommandText = sql_query
             cmd.Connection = sql_connection
             da.SelectCommand = cmd
+            If return_dataset Is Nothing Then
+                return_dataset = New DataSet
+            End If
             da.Fill(return_dataset, "q_faultzone_report_template")
 
-            ' The count is read from the dataset's first table, not by name.
-            Return return_dataset.Tables(0).Rows.Count
+            ' The count is read from the filled table by name.
+            Return return_dataset.Tables("q_faultzone_report_template").Rows.Count
         End If
 
     End Function
