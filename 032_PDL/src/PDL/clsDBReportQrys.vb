@@ -42,10 +42,13 @@ Public Class clsDBReportQrys
             End Select
         Next
 
-        ' COUNT_ONLY wins over STRUCTURE_ONLY. The count query has no where clause, so it counts
-        ' every row in the table.
+        ' COUNT_ONLY wins over STRUCTURE_ONLY. The count query applies the same filters, so it counts
+        ' only the matching rows.
         If count_only Then
             sql_statement = "Select count(*) FROM belmemex_ms_templates "
+            If sql_where_clause <> "" Then
+                sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(sql_where_clause)
+            End If
         Else
             sql_statement = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM belmemex_ms_templates "
             If structure_only Then
@@ -114,6 +117,9 @@ Public Class clsDBReportQrys
 
         If count_only Then
             sql_statement = "Select count(*) FROM belmemex_ms_templates "
+            If sql_where_clause <> "" Then
+                sql_statement = sql_statement & " where " & ClsUtil.removeLastAndORInString(sql_where_clause)
+            End If
         Else
             sql_statement = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM belmemex_ms_templates "
             If structure_only Then
