@@ -73,7 +73,8 @@ Namespace PDL
                     sql_text = sql_text & " where " & where_clause & " order by ordering_seq"
                 Else
                     ' In count mode the filled table holds a single row carrying the count.
-                    sql_text = "Select count(*) from ref_belmemex_test_mloc where " & where_clause
+                    sql_text = "Select count(*) from ref_belmemex_meas_loc inner join ref_belmemex_test_mloc on ref_belmemex_meas_loc.belmemex_mloc_id = " &
+                        "ref_belmemex_test_mloc.belmemex_mloc_id where " & where_clause
                 End If
             End If
 
@@ -264,7 +265,7 @@ Namespace PDL
                         Case "MAX_GMT_ALARM"
                             where_clause = where_clause & "BelmeMex_test_event.gmt_event <= '" & Replace(sql_parameters(i, 1) & "", "'", "''") & "' and "
                         Case "NOT_IN_EAC_TASK_QUEUE"
-                            where_clause = where_clause & "BelmeMex_test_event.UUID not in (select test_event_uuid as UUID from eac_task_queue where test_event_uuid != null) and "
+                            If sql_parameters(i, 1) = 1 Then where_clause = where_clause & "BelmeMex_test_event.UUID not in (select test_event_uuid as UUID from eac_task_queue where test_event_uuid is not null) and "
                         Case "LAST_N_DATA"
                             return_all_data = True
                             top_count = sql_parameters(i, 1)
