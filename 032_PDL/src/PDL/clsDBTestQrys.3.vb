@@ -58,7 +58,7 @@ Partial Public Class clsDBTestQrys
                         End If
                     Case "LAST_N_DATA"
                         search_for_baseline = True
-                        ' This also caps every Fill below. When LAST_N_DATA is absent the value
+                        ' This also caps each per-asset Fill below. When LAST_N_DATA is absent the value
                         ' stays 0, and a maxRecords of 0 lets Fill return all rows.
                         return_recs = sql_parameters(i, 1)
                         'Search for baseline
@@ -100,7 +100,7 @@ Partial Public Class clsDBTestQrys
         adapter.SelectCommand = sql_command
         ' The asset list is filled first, and the loop below reads Tables(0), so return_dataset is
         ' expected to hold no table before the call. Column 1 of each row is asset_UUID.
-        adapter.Fill(return_dataset, 0, return_recs, "q_belmemex_test_event_by_asset_segment")
+        adapter.Fill(return_dataset, 0, 0, "q_belmemex_test_event_by_asset_segment")
 
         ' After the loop, where_sql ends in " and ". It needs at least one condition, because the
         ' per-asset clause below starts with "and".
@@ -156,6 +156,7 @@ Partial Public Class clsDBTestQrys
                         " INNER JOIN asset_on_segment ON " &
                         " BelmeMex_test_event.asset_UUID = asset_on_segment.asset_UUID" &
                         " INNER Join segment ON asset_on_segment.segment_uuid = segment.segment_uuid " &
+                        "left join segment_on_site on segment.segment_UUID = segment_on_site.segment_UUID " &
                   " where " & where_sql & query_str_last_baseline & " ORDER BY BelmeMex_test_event.belmemex_tech_class_id, BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event" &
                   " DESC"
 
@@ -176,6 +177,11 @@ Partial Public Class clsDBTestQrys
             adapter.Fill(return_dataset, 0, return_recs, "q_belmemex_segment_test_event_by_all_assets")
 
         Next
+
+        If return_dataset.Tables.Contains("q_belmemex_segment_test_event_by_all_assets") Then
+            Return return_dataset.Tables("q_belmemex_segment_test_event_by_all_assets").Rows.Count
+        End If
+        Return 0
 
 
     End Function
@@ -247,7 +253,11 @@ Partial Public Class clsDBTestQrys
 
         If return_no_recs Then
             'Generate the sql query for database search
-            query_str = "Select count(*) from BelmeMex_test_event "
+            query_str = "Select count(*) from BelmeMex_test_event INNER Join ref_BelmeMex_tech_class ON " &
+                        "BelmeMex_test_event.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id" &
+                        " INNER JOIN asset_on_segment ON BelmeMex_test_event.asset_UUID = asset_on_segment.asset_UUID" &
+                        " INNER Join segment ON asset_on_segment.segment_uuid = segment.segment_uuid " &
+                        "left join segment_on_site on segment.segment_UUID = segment_on_site.segment_UUID "
         Else
             'Generate the sql query for database search
             query_str = "SELECT distinct " &
@@ -260,8 +270,11 @@ Partial Public Class clsDBTestQrys
                         "left join segment_on_site on segment.segment_UUID= segment_on_site.segment_UUID "
         End If
 
-        ' Date bounds are added only inside this block, so they take effect only when some other
-        ' filter is present.
+        ' Date bounds are added only inside this block, so with no other filter a neutral
+        ' condition is put in first.
+        If where_sql = "" And select_gmt_range Then
+            where_sql = "1 = 1 and "
+        End If
         If where_sql <> "" Then
             where_sql = removeLastAndORInString(where_sql)
             If select_gmt_range Then
@@ -279,7 +292,7 @@ Partial Public Class clsDBTestQrys
 
             ' only add the order by clause when the count_only parameters is not present
             ' when return_no_records is present there is no select clause only a count action
-            If Not (return_no_recs) Or (return_first) Then
+            If Not (return_no_recs) Then
                 query_str &= " ORDER BY BelmeMex_test_event.belmemex_tech_class_id, BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event" &
                " DESC"
             End If
@@ -368,7 +381,7 @@ Partial Public Class clsDBTestQrys
                         End If
                     Case "SEGMENT_SITE"
                         segment_site = sql_parameters(i, 1)
-                        where_sql = where_sql & "segment_on_site.site_code = @p" & i & " and "
+                        where_sql = where_sql & "exists (select 1 from segment_on_site where segment_on_site.segment_UUID = asset_on_segment.segment_uuid and segment_on_site.site_code = @p" & i & ") and "
                         sql_command.Parameters.AddWithValue("@p" & i, sql_parameters(i, 1).ToString())
                     ' Stored for the baseline lookup below, which needs one of these keys.
                     Case "SEGMENT_ID", "SEGMENT_UUID"
@@ -403,17 +416,27 @@ Partial Public Class clsDBTestQrys
             sql_command.Connection = sql_connection
             adapter.SelectCommand = sql_command
             ' This fills the first table of return_dataset, and that table stays there next to the
-            ' results. If the segment has no baseline event, the query returns no rows and Rows(0)
-            ' throws.
+            ' results. If the segment has no baseline event, the query returns no rows and no
+            ' baseline bound is applied.
             adapter.Fill(return_dataset, 0, return_recs, "q_belmemex_test_event_by_asset_session")
 
-            baseline_gmt_event = return_dataset.Tables(0).Rows(0).Item(0)
+            If return_dataset.Tables(0).Rows.Count > 0 Then
+                baseline_gmt_event = return_dataset.Tables(0).Rows(0).Item(0)
+            Else
+                select_last_baseline_only = False
+            End If
 
         End If
 
         If return_no_recs Then
             'Generate the sql query for database search
-            query_str = "Select count(*) from BelmeMex_test_event "
+            query_str = "Select count(*) from BelmeMex_test_event INNER Join ref_BelmeMex_tech_class ON " &
+                        "BelmeMex_test_event.belmemex_tech_class_id = ref_BelmeMex_tech_class.belmemex_tech_class_id" &
+                        " INNER JOIN asset_on_segment ON BelmeMex_test_event.asset_UUID = asset_on_segment.asset_UUID And " &
+                        "belmemex_test_event.session_id = asset_on_segment.lc_session_id" &
+                        " INNER Join segment ON asset_on_segment.segment_uuid = segment.segment_uuid " &
+                        If(all_assets, "", " INNER Join asset ON BelmeMex_test_event.asset_UUID = asset.UUID AND " &
+                        " asset_on_segment.asset_UUID = asset.UUID AND BelmeMex_test_event.session_id = asset.lc_active_session_id ")
         Else
             'Generate the sql query for database search
             query_str = "SELECT " &
@@ -436,7 +459,11 @@ Partial Public Class clsDBTestQrys
             End If
 
         End If
-        ' As in the date-range query, bounds are added only when another filter is present.
+        ' As in the date-range query, a neutral condition is put in first when no other filter is
+        ' present.
+        If where_sql = "" And (select_gmt_range Or select_last_baseline_only) Then
+            where_sql = "1 = 1 and "
+        End If
         If where_sql <> "" Then
             where_sql = removeLastAndORInString(where_sql)
             If select_gmt_range Then
@@ -463,7 +490,7 @@ Partial Public Class clsDBTestQrys
 
             ' only add the order by clause when the count_only parameters is not present
             ' when return_no_records is present there is no select clause only a count action
-            If Not (return_no_recs) Or (return_first) Then
+            If Not (return_no_recs) Then
                 query_str &= " ORDER BY BelmeMex_test_event.belmemex_tech_class_id, BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.test_type_id, BelmeMex_test_event.gmt_event" &
                " DESC"
             End If
