@@ -183,7 +183,7 @@ Public Class clsDBGlobals
                 ' asked).
                 Dim inner_filter As String = "i.asset_UUID = BelmeMex_test_event.asset_UUID"
                 If test_type_id > 0 Then inner_filter &= " AND i.test_type_id = " & test_type_id
-                If baseline_only Then inner_filter &= " AND i.lc_baseline = 1"
+                If baseline_only Then inner_filter &= " AND i.baseline = 1"
                 conditions.Add("BelmeMex_test_event.asset_UUID IN (" & LiteralList(param_table, "asset_UUID", "UUID") & ")" &
                                " AND BelmeMex_test_event.gmt_event = (SELECT MAX(i.gmt_event) FROM BelmeMex_test_event i WHERE " & inner_filter & ")")
             Case "healthlevel"

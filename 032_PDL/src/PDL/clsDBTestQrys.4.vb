@@ -108,12 +108,14 @@ Optional ByVal return_dataset As System.Data.DataSet = Nothing) As Integer
             ' Every filter fragment ends in " and ". The trailing one is removed here, before any
             ' further clause is appended.
             filter_str = ClsUtil.removeLastAndORInString(filter_str)
-            If asset_param_list <> "" Then filter_str = filter_str & " and " & asset_param_list
-            If ml_type_param_list <> "" Then filter_str = filter_str & " and " & ml_type_param_list
-            filter_str = filter_str & " and (ref_belmemex_test_mloc.mim_tech_id = 8) "
-            If show_all_ranges = False Then
-                filter_str = filter_str & " and (ref_belmemex_test_mloc.ordering_seq > 0)"
-            End If
+        Else
+            filter_str = "(1 = 1)"
+        End If
+        If asset_param_list <> "" Then filter_str = filter_str & " and " & asset_param_list
+        If ml_type_param_list <> "" Then filter_str = filter_str & " and " & ml_type_param_list
+        filter_str = filter_str & " and (ref_belmemex_test_mloc.mim_tech_id = 8) "
+        If show_all_ranges = False Then
+            filter_str = filter_str & " and (ref_belmemex_test_mloc.ordering_seq > 0)"
         End If
 
         ' The event-time list from BuildParamList is always appended after the caller's filters.
@@ -229,30 +231,32 @@ Optional ByVal return_dataset As System.Data.DataSet = Nothing) As Integer
 
         If filter_str <> "" Then
             filter_str = ClsUtil.removeLastAndORInString(filter_str)
-            filter_str_tmp = filter_str
-            If asset_param_list <> "" Then filter_str = filter_str & " and " & asset_param_list
-            If ml_type_param_list <> "" Then filter_str = filter_str & " and " & ml_type_param_list
-            If show_all_ranges = False Then
-                filter_str = filter_str & " and (ref_BelmeMex_test_event_num_prop.ordering_seq > 0)"
-            End If
+        Else
+            filter_str = "(1 = 1)"
+        End If
+        filter_str_tmp = filter_str
+        If asset_param_list <> "" Then filter_str = filter_str & " and " & asset_param_list
+        If ml_type_param_list <> "" Then filter_str = filter_str & " and " & ml_type_param_list
+        If show_all_ranges = False Then
+            filter_str = filter_str & " and (ref_BelmeMex_test_event_num_prop.ordering_seq > 0)"
         End If
         If entire_site = False Then
-            str_sql = str_sql & " and " & all_gmt_event_param_list & " and " & filter_str
+            str_sql = str_sql & " where " & all_gmt_event_param_list & If(filter_str <> "", " and " & filter_str, "")
         Else
             ' For an entire site, only each group's latest gmt_event is kept. A group is one
-            ' asset, org site, site code, test type and section, and the caller's filters are
-            ' applied to the grouped rows through HAVING.
+            ' asset, org site, site code, test type and section; the event-time list and the
+            ' caller's filters are applied to the outer rows.
             str_sql = str_sql & " where " & "BelmeMex_test_event_num_data.gmt_event in (" &
                 "SELECT MAX(BelmeMex_test_event.gmt_event) " &
                 "FROM asset_on_segment " &
                 "INNER JOIN BelmeMex_test_event ON asset_on_segment.asset_UUID = BelmeMex_test_event.asset_UUID " &
                 "left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID " &
                 "GROUP BY BelmeMex_test_event.asset_UUID, BelmeMex_test_event.asset_org_site, segment_on_site.site_code, BelmeMex_test_event.test_type_id, BelmeMex_test_event.belmemex_as_sect_id " &
-                "HAVING " & filter_str & ")"
+                ") and " & all_gmt_event_param_list & If(filter_str <> "", " and " & filter_str, "")
         End If
         If count_only = False Then
             If entire_site = True Then
-                str_sql = "Select * from (" & str_sql & ")"
+                str_sql = "Select * from (" & str_sql
             Else
                 str_sql = "Select * from (" & str_sql
             End If
@@ -261,7 +265,7 @@ Optional ByVal return_dataset As System.Data.DataSet = Nothing) As Integer
             "WHERE (BelmeMex_test_event_num_data.gmt_event IN (SELECT MAX(BelmeMex_test_event.gmt_event)      FROM asset_on_segment      " &
             "INNER JOIN BelmeMex_test_event ON asset_on_segment.asset_UUID = BelmeMex_test_event.asset_UUID       " &
             "left join segment_on_site on asset_on_segment.segment_UUID= segment_on_site.segment_UUID      " &
-            "GROUP BY BelmeMex_test_event.asset_UUID, BelmeMex_test_event.asset_org_site, segment_on_site.site_code, BelmeMex_test_event.test_type_id, BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.baseline, BelmeMex_test_event.gmt_last_updated, BelmeMex_test_event.last_upd_db_site, BelmeMex_test_event.last_upd_db_id HAVING (belmemex_test_event.asset_org_site = 74852789) AND (BelmeMex_test_event.test_type_id = 15) AND (BelmeMex_test_event.baseline = 1)))) baseline ON asset.UUID = baseline.asset_UUID2 AND asset.belmemex_mloc_id = baseline.belmemex_mloc_id2"
+            "GROUP BY BelmeMex_test_event.asset_UUID, BelmeMex_test_event.asset_org_site, segment_on_site.site_code, BelmeMex_test_event.test_type_id, BelmeMex_test_event.belmemex_as_sect_id, BelmeMex_test_event.baseline, BelmeMex_test_event.gmt_last_updated, BelmeMex_test_event.last_upd_db_site, BelmeMex_test_event.last_upd_db_id HAVING (BelmeMex_test_event.baseline = 1))) AND (" & baseline_gmt_event_param_list & ")) baseline ON asset.UUID = baseline.asset_UUID2 AND asset.belmemex_mloc_id = baseline.belmemex_mloc_id2"
             str_sql = str_sql & " order by asset.UUID, asset.data_value_gmt desc, asset.ordering_seq"
         End If
         sql_cmd.CommandText = str_sql
