@@ -31,6 +31,7 @@ Partial Public Class clsDBTestQrys
 		Dim ctr As Integer
 		Dim sql_command As New SqlClient.SqlCommand
 		Dim SQLDataAdapter As New SqlClient.SqlDataAdapter
+		Dim count_option As Integer
 
 
 		For ctr = 0 To UBound(sql_parameters)
@@ -54,8 +55,7 @@ Partial Public Class clsDBTestQrys
 			End If
 		Next
 
-		' In count mode the count still goes through Fill, so the number of rows in the table is
-		' returned rather than the counted value.
+		' In count mode the counted value is read with GetCountOnly rather than through Fill.
 		If count_only Then
 			sql_text = "Select count(*) from BelmeMex_sp_raw_data"
 		Else
@@ -98,6 +98,10 @@ Partial Public Class clsDBTestQrys
 			' Each clause ends in " and ", and the rstat_type_code test closes the last one, so
 			' that condition is added only when some filter was given.
 			sql_text = sql_text & " where " & sql_filter & " BelmeMex_sp_raw_data.rstat_type_code = 1"
+		End If
+
+		If count_only Then
+			Return _clsDBGlobs.GetCountOnly(sql_connection, sql_text, False, count_option)
 		End If
 
 		If Not count_only Then
@@ -213,6 +217,7 @@ Partial Public Class clsDBTestQrys
 						sql_filter = sql_filter & "ref_belmemex_meas_loc." & sql_parameters(ctr, 0) & " = '" & EscapeTestQrySqlValue(sql_parameters(ctr, 1)) & "' and "
 					Case "TEST_TYPE_ID"
 						sql_filter = sql_filter & "ref_BelmeMex_test_mloc." & sql_parameters(ctr, 0) & " = '" & EscapeTestQrySqlValue(sql_parameters(ctr, 1)) & "' and "
+						join_test_mloc = True
 					Case Else
 						sql_filter = sql_filter & "ref_BelmeMex_tech_mloc_range." & QuoteTestQryColumn(sql_parameters(ctr, 0)) & " = '" & EscapeTestQrySqlValue(sql_parameters(ctr, 1)) & "' and "
 				End Select
@@ -280,9 +285,9 @@ Partial Public Class clsDBTestQrys
 
 		For ctr = 0 To UBound(sql_parameters)
 			' Only COUNT_ONLY is read here; all other parameters are ignored, and an empty value
-			' is not skipped before the comparison with 1.
+			' is skipped before the comparison with 1.
 			If UCase(RTrim(sql_parameters(ctr, 0))) = "COUNT_ONLY" Then
-				If sql_parameters(ctr, 1) = 1 Then
+				If sql_parameters(ctr, 1) <> "" AndAlso sql_parameters(ctr, 1) = 1 Then
 					count_only = True
 				End If
 			End If
@@ -320,9 +325,9 @@ Partial Public Class clsDBTestQrys
 
 		For ctr = 0 To UBound(sql_parameters)
 			' Only COUNT_ONLY is read here; all other parameters are ignored, and an empty value
-			' is not skipped before the comparison with 1.
+			' is skipped before the comparison with 1.
 			If UCase(RTrim(sql_parameters(ctr, 0))) = "COUNT_ONLY" Then
-				If sql_parameters(ctr, 1) = 1 Then
+				If sql_parameters(ctr, 1) <> "" AndAlso sql_parameters(ctr, 1) = 1 Then
 					count_only = True
 				End If
 			End If
