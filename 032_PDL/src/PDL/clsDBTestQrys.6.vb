@@ -140,7 +140,8 @@ Partial Public Class clsDBTestQrys
                             get_struct_only = True
                         End If
                     Case Else
-                        sql_pred = sql_pred & "aa_user_global." & sql_parameters(par_idx, 0) & " = '" & sql_parameters(par_idx, 1) & "' and "
+                        sql_pred = sql_pred & "aa_user_global." & sql_parameters(par_idx, 0) & "=@p" & par_idx & " and "
+                        sql_command.Parameters.AddWithValue("@p" & par_idx, Convert.ToString(sql_parameters(par_idx, 1)))
                 End Select
             End If
             par_idx = par_idx + 1
@@ -155,12 +156,19 @@ Partial Public Class clsDBTestQrys
                 id_list_pred = id_list_pred & "(aa_user_global.user_g_aa_id =@id" & par_idx & ") or "
                 sql_command.Parameters.AddWithValue("@id" & par_idx, user_g_aa_id_list_dataset.Tables(0).Rows(par_idx)("user_g_aa_id"))
             Next
-            id_list_pred = clsUtil.removeLastAndORInString(id_list_pred) + ")"
+            If user_g_aa_id_list_dataset.Tables(0).Rows.Count = 0 Then
+                id_list_pred = "(1 = 2)"
+            Else
+                id_list_pred = clsUtil.removeLastAndORInString(id_list_pred) + ")"
+            End If
+            sql_pred = sql_pred & id_list_pred & " and "
         End If
         If get_struct_only Then
             sql_str = sql_str & " where 1 = 2"
+        ElseIf sql_pred <> "" Then
+            sql_str = sql_str & " where " & clsUtil.removeLastAndORInString(sql_pred) & " order by tmp_name asc"
         Else
-            sql_str = sql_str & " where " & id_list_pred & " order by tmp_name asc"
+            sql_str = sql_str & " order by tmp_name asc"
         End If
 
 
