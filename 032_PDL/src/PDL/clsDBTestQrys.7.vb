@@ -142,9 +142,8 @@ Partial Public Class clsDBTestQrys
 				Select Case UCase(RTrim(sql_parameters(i, 0)))
 					Case "COUNT_ONLY"
 						If sql_parameters(i, 1) = 1 Then count_only = True
-					' TEST_TYPE_ID is qualified with ref_BelmeMex_ts_setup, but that table is not
-					' in this FROM clause, so the filter only works if the SQL can resolve that
-					' name.
+					' TEST_TYPE_ID is qualified with ref_BelmeMex_ts_setup, which is joined (through
+					' the set-up's values) into the FROM clause only when this criterion is given.
 					Case "TEST_TYPE_ID"
 						where_str = where_str & "ref_BelmeMex_ts_setup." & ColumnIdentifier(sql_parameters(i, 0)) & "=@p" & i & " and "
 						sql_cmd.Parameters.AddWithValue("@p" & i, CStr(sql_parameters(i, 1)))
@@ -157,6 +156,9 @@ Partial Public Class clsDBTestQrys
 
 		sql_command_str = "SELECT DISTINCT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " from ts_user_global " _
 												& " INNER JOIN agent ON ts_user_global.by_agent_uuid = agent.agent_uuid "
+		If where_str.Contains("ref_BelmeMex_ts_setup.") Then
+			sql_command_str = sql_command_str & " INNER JOIN ts_user_global_num_data ON ts_user_global.user_g_ts_id = ts_user_global_num_data.user_g_ts_id INNER JOIN ref_BelmeMex_ts_setup ON ts_user_global_num_data.ts_id = ref_BelmeMex_ts_setup.ts_id "
+		End If
 
 		If where_str <> "" Then
 			sql_command_str = sql_command_str & " where " & ClsUtil.removeLastAndORInString(where_str)
@@ -206,6 +208,9 @@ Partial Public Class clsDBTestQrys
 
 		sql_command_str = "SELECT DISTINCT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " from ts_belmemex_global " _
 												 & " INNER JOIN agent ON ts_belmemex_global.by_agent_uuid = agent.agent_uuid "
+		If where_str.Contains("ref_BelmeMex_ts_setup.") Then
+			sql_command_str = sql_command_str & " INNER JOIN ts_belmemex_global_num_data ON ts_belmemex_global.belmemex_g_ts_id = ts_belmemex_global_num_data.belmemex_g_ts_id INNER JOIN ref_BelmeMex_ts_setup ON ts_belmemex_global_num_data.ts_id = ref_BelmeMex_ts_setup.ts_id "
+		End If
 
 
 		If where_str <> "" Then
