@@ -128,7 +128,7 @@ Partial Public Class clsDBTestQrys
                             "left join drive_on_asset on asset.UUID = drive_on_asset.asset_UUID " & _
                             "left join segment_on_site on segment_on_site.segment_uuid = asset_on_segment.segment_uuid " & _
                 " )) as A " & _
-                "PIVOT ( max(data_value) for anc_type_code in ([61],[96],[98],[115],[16],[3]) ) as p " & _
+                "PIVOT ( max(data_value) for anc_type_code in ([61],[96],[98],[115],[16],[3],[123]) ) as p " & _
                 "where  "
 
 
@@ -214,6 +214,7 @@ Partial Public Class clsDBTestQrys
             End Try
         End If
 
+        If param_qry.Trim = "" Then param_qry = " 1=1 "
         rtn_qry += param_qry
 
         If Not num_data_dataset Is Nothing Or belmemex_as_type = True Or use_date_range = True And gmt_offset > 0 Then
@@ -381,9 +382,10 @@ Partial Public Class clsDBTestQrys
 
 
         q_belmemex_motor_search_error = return_data_set.Tables(0).Rows.Count
+        If count_only = True Then q_belmemex_motor_search_error = CInt(return_data_set.Tables(0).Rows(0)(0))
 
         'Now select return data for each asset 
-        If count_only = False Then
+        If count_only = False AndAlso Not return_dataset Is Nothing Then
             count_qry = "select  " & _
                     "as_db_site, as_db_id, as_type_code, asset_on_segment.asset_org_site, asset_on_segment.asset_UUID," & _
                     "user_tag_ident, lc_health_level_id,lc_criticality,lc_circuit, lc_user_as_tag, " & _
