@@ -227,7 +227,7 @@ Public Class clsDBTimeSeriesQrys
         Dim data_adapater As New SqlDataAdapter
         Dim time_unit As String = ""
         Dim time_value As String = ""
-        Dim var_timezone_hour_offset = 0
+        Dim var_timezone_hour_offset As Double = 0
         Dim var_timezone_minute_offset = 0
         Dim aggregate_function As String = "avg"
         Dim interval_offset As String = "0"
@@ -253,16 +253,16 @@ Public Class clsDBTimeSeriesQrys
                         where_clause = where_clause & "gmt_event >= '" & SqlValue(sql_parameters(di, 1)) & "' and "
                     Case "INTERVAL_TYPE"
                         time_unit = SqlToken(CStr(sql_parameters(di, 1)))
-                        ' The comparison is case sensitive, so only lower-case week gets the -1
+                        ' Week in any letter case gets the -1
                         ' base. Day -1 is the Sunday before 1900-01-01, so week buckets start on
                         ' Sundays.
-                        If time_unit = "week" Then
+                        If LCase(time_unit) = "week" Then
                             interval_offset = "-1"
                         End If
                     Case "INTERVAL_VALUE"
                         time_value = SqlToken(CStr(sql_parameters(di, 1)))
                     Case "TIMEZONE_OFFSET_IN_HOURS"
-                        var_timezone_hour_offset = sql_parameters(di, 1)
+                        var_timezone_hour_offset = Val(sql_parameters(di, 1))
                     Case "TIMEZONE_OFFSET_IN_MINUTES"
                         ' Val reads the leading number and Str adds a sign space that Trim
                         ' removes. For example, 90min gives 90 and abc gives 0.
@@ -298,7 +298,15 @@ Public Class clsDBTimeSeriesQrys
         End If
 
         'Set time interval
-        Dim time_interval As String = "dateadd(" & time_unit & ", datediff(" & time_unit & ",0,dateadd(minute, " & var_timezone_minute_offset & ", gmt_event)) / " & time_value & " * " & time_value & ", " & interval_offset & ") "
+        Dim event_time As String = "dateadd(minute, " & Trim(Str(Val(var_timezone_minute_offset) + var_timezone_hour_offset * 60)) & ", gmt_event)"
+        Dim interval_base As String = "0"
+        Select Case LCase(time_unit)
+            Case "second", "ss", "s", "millisecond", "ms"
+                ' Counting from the start of the day keeps datediff within int
+                interval_base = "dateadd(day, datediff(day, 0, " & event_time & "), 0)"
+                interval_offset = interval_base
+        End Select
+        Dim time_interval As String = "dateadd(" & time_unit & ", datediff(" & time_unit & "," & interval_base & "," & event_time & ") / " & time_value & " * " & time_value & ", " & interval_offset & ") "
 
         ' GROUP BY repeats the whole expression because SQL Server cannot group by the select
         ' alias, although ORDER BY can use it. The trailing space in time_interval separates it
@@ -436,8 +444,8 @@ Public Class clsDBTimeSeriesQrys
                     Case "GMT_EVENT"
                         ' Text that cannot be parsed throws a FormatException here before any
                         ' query runs.
-                        Dim givendate As Date = Convert.ToDateTime(sql_parameters(di, 1).ToString)
-                        where_clause = where_clause & "faultzone_alerts.gmt_event = '" & givendate & "' and "
+                        Dim givendate As Date = If(TypeOf sql_parameters(di, 1) Is Date, CDate(sql_parameters(di, 1)), Convert.ToDateTime(sql_parameters(di, 1).ToString))
+                        where_clause = where_clause & "faultzone_alerts.gmt_event = '" & givendate.ToString("yyyy-MM-dd'T'HH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & "' and "
 
                     Case Else
                         where_clause = where_clause & "faultzone_alerts." & SqlToken(CStr(sql_parameters(di, 0))) & " = '" & SqlValue(sql_parameters(di, 1)) & "' and "
