@@ -69,7 +69,6 @@ Partial Public Class clsPDSProcess
                             ' literal; the same applies to every quoted value below.
                             _clsDBGlobals.GetTableData(conn, "asset", tmp_asset_list, 0, "where UUID='" & Replace(asset_UUID, "'", "''") & "'")
                             For Each dr_row In tmp_asset_list.Tables(0).Rows
-                                run_asset_by_assetCatchUp = True
                                 If (dr_row("as_type_code") = "509" Or dr_row("as_type_code") = "483") Then
                                     sect_type = 22 ' sub_segment
                                     where_cond_ts_asst_num_data = " and ref_BelmeMex_ts_setup.ts_nc_id='27'"  '' bearing temp
@@ -177,20 +176,15 @@ Partial Public Class clsPDSProcess
                                                 Dim ts_id_row() As DataRow
                                                 Dim ts_id_index As Integer = 0
                                                 For ts_id_index = 0 To dt_test_setup.Tables(0).Rows.Count - 1
-                                                    ' Assumes rows with the same ts_id sit next to each
-                                                    ' other. For a group of n rows, the first n-1
-                                                    ' indexes are marked and the counter is moved past
-                                                    ' them, so the last row of each group is the one
-                                                    ' kept. For example, ts_ids 5,5,5,7 mark indexes 0
-                                                    ' and 1 and keep rows 2 and 3.
+                                                    ' Every row of a ts_id group is marked except the
+                                                    ' last row Select returns for that ts_id, so one
+                                                    ' row per ts_id is kept wherever the rows sit. For
+                                                    ' example, ts_ids 5,5,5,7 mark indexes 0 and 1 and
+                                                    ' keep rows 2 and 3.
                                                     ts_id_row = dt_test_setup.Tables(0).Select("ts_id=" & dt_test_setup.Tables(0).Rows(ts_id_index)("ts_id"))
 
-                                                    If ts_id_row.Length > 1 Then
-                                                        For rindex = 1 To ts_id_row.Length - 1
-                                                            ts_id_deletes.Add(ts_id_index)
-                                                            ts_id_index += 1
-                                                        Next
-
+                                                    If ts_id_row.Length > 1 AndAlso ts_id_row(ts_id_row.Length - 1) IsNot dt_test_setup.Tables(0).Rows(ts_id_index) Then
+                                                        ts_id_deletes.Add(ts_id_index)
                                                     End If
                                                 Next
                                                 If (ts_id_deletes.Count > 0) Then
@@ -296,11 +290,8 @@ Partial Public Class clsPDSProcess
                                                 insertIntoDB(connection_string, returned_data_set, "", "", "1")
                                             End If
 
-                                            ' A later successful insert sets the flag back to
-                                            ' True, and each asset row does the same. So the
-                                            ' returned value reflects the latest outcome, not
-                                            ' every one.
-                                            run_asset_by_assetCatchUp = True
+                                            ' Once a failure sets the flag to False, it stays
+                                            ' False for the rest of the run.
                                         Catch ex As Exception
                                             run_asset_by_assetCatchUp = False
                                         End Try
