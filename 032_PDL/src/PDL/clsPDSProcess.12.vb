@@ -220,6 +220,8 @@ Partial Public Class clsPDSProcess
             rtn = True
         Catch ex As Exception
             rtn = False
+        Finally
+            If con IsNot Nothing Then con.Close()
         End Try
 
         Return rtn
@@ -277,6 +279,8 @@ Partial Public Class clsPDSProcess
             Dim new_ex As New Exception("Error getting getAgentAssignedSitesAndGroups", ex)
             new_ex.Source = "PDS::getAgentAssignedSitesAndGroups"
             Throw new_ex
+        Finally
+            con.Close()
         End Try
 
     End Function
@@ -355,6 +359,8 @@ Partial Public Class clsPDSProcess
             rtn = True
         Catch ex As Exception
             Throw ex
+        Finally
+            If con IsNot Nothing Then con.Close()
         End Try
         Return rtn
     End Function
@@ -374,6 +380,8 @@ Partial Public Class clsPDSProcess
 
         Catch ex As Exception
             Throw ex
+        Finally
+            con.Close()
         End Try
     End Function
 
@@ -392,6 +400,8 @@ Partial Public Class clsPDSProcess
             Return dsData
         Catch ex As Exception
             Throw ex
+        Finally
+            con.Close()
         End Try
     End Function
 
@@ -440,6 +450,8 @@ Partial Public Class clsPDSProcess
             Return dsData
         Catch ex As Exception
             Throw ex
+        Finally
+            con.Close()
         End Try
     End Function
 
@@ -457,6 +469,8 @@ Partial Public Class clsPDSProcess
             Return dsData
         Catch ex As Exception
             Throw ex
+        Finally
+            con.Close()
         End Try
     End Function
 
@@ -653,8 +667,8 @@ Partial Public Class clsPDSProcess
             test_loc_params(0, 0) = "test_loc_id_list"
             test_loc_params(0, 1) = test_loc_ids_string
 
-            test_loc_params(0, 0) = "test_loc_type_id"
-            test_loc_params(0, 1) = "0"
+            test_loc_params(1, 0) = "test_loc_type_id"
+            test_loc_params(1, 1) = "0"
             General.getQueryInfoFromXML("q_belmemex_test_loc_items_by_location", level_2_qry_xml, queries_array)
             _clsDBTest.q_belmemex_test_loc_items_by_location(con, test_loc_params, queries_array, temp_ds)
             dsData.Merge(temp_ds)
@@ -673,6 +687,8 @@ Partial Public Class clsPDSProcess
             temp_ds.Clear()
 
         Catch ex As Exception
+        Finally
+            con.Close()
         End Try
 
         ' Because exceptions are swallowed above, a failure returns whatever tables were merged up
