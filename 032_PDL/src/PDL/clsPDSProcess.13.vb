@@ -48,6 +48,8 @@ Partial Public Class clsPDSProcess
             scm_ds.Clear()
 
         Catch ex As Exception
+        Finally
+            conn.Close()
         End Try
 
         Return ds
@@ -174,6 +176,7 @@ Partial Public Class clsPDSProcess
             General.getQueryInfoFromXML("q_belmemex_ts_list_values", level_2_qry_xml, level_3_qry_xml)
             _clsDBTest.q_belmemex_ts_list_values(conn, {}, level_3_qry_xml, ds_temp)
             ds.Merge(ds_temp)
+            ds_temp = New DataSet
 
             General.getQueryInfoFromXML("q_belmemex_scm_config_drop_list_by_channel", level_2_qry_xml, level_3_qry_xml)
             _clsDBEACQrys.q_belmemex_scm_config_drop_list_by_channel(conn, incoming_params, level_3_qry_xml, ds)
@@ -625,7 +628,7 @@ Partial Public Class clsPDSProcess
             ds_temp.Merge(ds_results)
 
             ds_results = New DataSet
-            General.getQueryInfoFromXML("q_belmemex_ts_list_values", level_2_qry_xml, level_3_qry_xml)
+            General.getQueryInfoFromXML("q_belmemex_scm_corrections_setup_list_values", level_2_qry_xml, level_3_qry_xml)
             _clsDBEACQrys.q_belmemex_scm_corrections_setup_list_values(conn, scm_params, level_3_qry_xml, ds_results)
             ds_temp.Merge(ds_results)
 
@@ -680,6 +683,8 @@ Partial Public Class clsPDSProcess
             Dim outer_ex As New Exception("Error getting channel msg template", ex)
             outer_ex.Source = "PDS::getChannelMsgTemplate"
             Throw outer_ex
+        Finally
+            conn.Close()
         End Try
     End Function
 
@@ -697,6 +702,8 @@ Partial Public Class clsPDSProcess
             Dim outer_ex As New Exception("Error removing msg by asset", ex)
             outer_ex.Source = "PDS::getMsg"
             Throw outer_ex
+        Finally
+            conn.Close()
         End Try
     End Function
 
@@ -709,8 +716,8 @@ Partial Public Class clsPDSProcess
         Dim ds As New DataSet
         Dim level_3_qry_xml As Object(,) = Nothing
 
+        Dim conn As New SqlClient.SqlConnection()
         Try
-            Dim conn As SqlConnection
             conn = General.initializeConnection(connection_string)
 
 
@@ -746,6 +753,8 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getBelmeMexTestEventDateList"
             Throw (ex)
+        Finally
+            conn.Close()
         End Try
     End Function
 End Class
