@@ -212,9 +212,8 @@ Partial Public Class clsPDSProcess
                             ' that matches no case leaves the start at the Date default value.
                             Select Case interval_type.ToLower
                                 Case "week"
-                                    ' A "week" interval always moves the start by one day,
-                                    ' whatever interval_value holds.
-                                    dtStartGMTTimestamp = start_gmt_event_date.AddDays(1)
+                                    ' A "week" interval moves the start by interval_value weeks.
+                                    dtStartGMTTimestamp = start_gmt_event_date.AddDays(interval_value * 7)
                                 Case "day"
                                     dtStartGMTTimestamp = start_gmt_event_date.AddDays(interval_value)
                                 Case "hour"
