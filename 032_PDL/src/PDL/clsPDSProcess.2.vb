@@ -182,6 +182,8 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getAssetTemplateByAsset"
             Throw ex
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
 
@@ -234,6 +236,8 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getSegmentTemplateBySegment"
             Throw ex
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
 
@@ -287,6 +291,8 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getAssetTemplateByAsType"
             Throw ex
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
 
@@ -338,6 +344,8 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getSegmentTemplateBySgType"
             Throw ex
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
 
@@ -638,6 +646,8 @@ Partial Public Class clsPDSProcess
             ex.Source = "getModelTemplate"
             Throw ex
 
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
         Return data_set
@@ -798,6 +808,8 @@ Partial Public Class clsPDSProcess
             ex.Source = "getModelTemplate"
             Throw ex
 
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
         Return data_set
@@ -883,6 +895,8 @@ Partial Public Class clsPDSProcess
         Catch
 
             Return Nothing
+        Finally
+            If sql_conn IsNot Nothing Then sql_conn.Close()
         End Try
 
     End Function
