@@ -14,7 +14,7 @@ Partial Public Class clsPDSProcess
 	''' asset_model audit fields.
 	''' </summary>
 	Friend Function createAssetByModel(ByVal connection_string As String, ByRef insert_dataset As DataSet, ByVal meas_loc_site As String, ByVal model_db_site As String, ByVal model_db_id As String, ByVal model_id As String)
-		Dim cnDB As SqlConnection
+		Dim cnDB As SqlConnection = Nothing
 		Dim insert_result As Object
 
 		Dim xml_def_doc As New Xml.XmlDocument
@@ -67,6 +67,8 @@ Partial Public Class clsPDSProcess
 			insert_result = _clsDBGlobals.InsertAssetByModel(cnDB, insert_dataset, ds_def, remove_keys, remove_cols, meas_loc_site, True)
 		Catch ex As Exception
 			insert_result = Nothing
+		Finally
+			If cnDB IsNot Nothing Then cnDB.Close()
 		End Try
 		Return insert_result
 	End Function
@@ -147,10 +149,10 @@ Partial Public Class clsPDSProcess
 					Global.belmemex.util.General.convertBinarytoBase64(ds_results, "raw_data")
 				End If
 				'load raw_data if it in a file
-				If ds_results.Tables("belmemex_test_event").Rows.Count > 0 Then
-					If ds_results.Tables("belmemex_test_event").Columns.Contains("raw_data_file_location") Then
-						If Not (ds_results.Tables("belmemex_test_event").Rows(0).Item("raw_data_file_location") Is DBNull.Value) Then
-							loadRawDataFromFile(ds_results.Tables("belmemex_test_event").Rows(0).Item("raw_data_file_location").ToString, ds_results, "q_belmemex_test_raw_data", "raw_data")
+				If ds_results.Tables("q_belmemex_test_event_by_asset").Rows.Count > 0 Then
+					If ds_results.Tables("q_belmemex_test_event_by_asset").Columns.Contains("raw_data_file_location") Then
+						If Not (ds_results.Tables("q_belmemex_test_event_by_asset").Rows(0).Item("raw_data_file_location") Is DBNull.Value) Then
+							loadRawDataFromFile(ds_results.Tables("q_belmemex_test_event_by_asset").Rows(0).Item("raw_data_file_location").ToString, ds_results, "q_belmemex_test_raw_data", "raw_data")
 						End If
 					End If
 				End If
@@ -482,6 +484,8 @@ Partial Public Class clsPDSProcess
 		Catch ex As Exception
 			ex.Source = "getBELMEMEXTestScalarDataDataSet"
 			Throw ex
+		Finally
+			cnDB.Close()
 		End Try
 
 	End Function
