@@ -40,7 +40,7 @@ Partial Public Class clsPDSProcess
         If pending_only Then
             filter_expression = "lc_ispending IN (1,2,3)"
         ElseIf gmt_last_updated.Length <> 0 Then
-            filter_expression = "gmt_last_updated = '" & gmt_last_updated & "'"
+            filter_expression = "gmt_last_updated > '" & gmt_last_updated & "'"
         End If
 
         Try
@@ -170,7 +170,7 @@ Partial Public Class clsPDSProcess
                 "WHERE (meas_location.asset_UUID = @asset_UUID) " &
                 "AND (ref_BelmeMex_test_mloc.belmemex_as_sect_id = @belmemex_as_sect_id) " &
                 "AND (ref_BelmeMex_test_mloc.test_type_id = @test_type_id)"
-            Dim cn As SqlConnection = initializeConnection(connection_string)
+            Using cn As SqlConnection = initializeConnection(connection_string)
             Dim da As New SqlDataAdapter(sqlString, cn)
             ' Nothing is replaced so that every parameter carries a value. SqlClient treats a
             ' parameter whose Value is Nothing as not supplied.
@@ -178,6 +178,7 @@ Partial Public Class clsPDSProcess
             da.SelectCommand.Parameters.AddWithValue("@belmemex_as_sect_id", If(belmemex_as_sect_id, ""))
             da.SelectCommand.Parameters.AddWithValue("@test_type_id", If(test_type_id, ""))
             da.Fill(loadedDataSet, "meas_location")
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -193,13 +194,14 @@ Partial Public Class clsPDSProcess
             sqlString = "SELECT meas_event.* FROM meas_event WHERE (meas_loc_UUID = @meas_loc_UUID) " &
                 "AND (gmt_event = @gmt_event) " &
                 "AND (gmt_last_updated > @gmt_last_updated)"
-            Dim cn As SqlConnection = initializeConnection(connection_string)
+            Using cn As SqlConnection = initializeConnection(connection_string)
             Dim da As New SqlDataAdapter(sqlString, cn)
             da.SelectCommand.Parameters.AddWithValue("@meas_loc_UUID", If(meas_loc_UUID, ""))
             da.SelectCommand.Parameters.AddWithValue("@gmt_event", If(gmt_event, ""))
             da.SelectCommand.Parameters.AddWithValue("@gmt_last_updated", If(gmt_last_updated, ""))
             da.Fill(measEventDS, "meas_event")
             cn.Close()
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
@@ -214,13 +216,14 @@ Partial Public Class clsPDSProcess
             sqlString = "SELECT mevent_num_data.* FROM mevent_num_data WHERE (meas_loc_UUID = @meas_loc_UUID) " &
                 "AND (gmt_event = @gmt_event) " &
                 "AND (gmt_last_updated > @gmt_last_updated)"
-            Dim cn As SqlConnection = initializeConnection(connection_string)
+            Using cn As SqlConnection = initializeConnection(connection_string)
             Dim da As New SqlDataAdapter(sqlString, cn)
             da.SelectCommand.Parameters.AddWithValue("@meas_loc_UUID", If(meas_loc_UUID, ""))
             da.SelectCommand.Parameters.AddWithValue("@gmt_event", If(gmt_event, ""))
             da.SelectCommand.Parameters.AddWithValue("@gmt_last_updated", If(gmt_last_updated, ""))
             da.Fill(measEventDS, "mevent_num_data")
             cn.Close()
+            End Using
         Catch ex As Exception
             Throw ex
         End Try
