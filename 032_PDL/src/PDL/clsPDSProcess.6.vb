@@ -150,6 +150,9 @@ Partial Public Class clsPDSProcess
 
         Catch ex As Exception
             Throw ex
+        Finally
+            If conn IsNot Nothing Then conn.Close()
+            conn = Nothing
         End Try
         Return dsTmpAll
     End Function
@@ -174,6 +177,9 @@ Partial Public Class clsPDSProcess
             dsTmp.Clear()
         Catch ex As Exception
             Throw ex
+        Finally
+            If conn IsNot Nothing Then conn.Close()
+            conn = Nothing
         End Try
         Return dsTmpAll
     End Function
@@ -431,6 +437,9 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getBelmeMexAssetSummaryList"
             Throw ex
+        Finally
+            conn.Close()
+            conn = Nothing
         End Try
     End Function
 
@@ -472,6 +481,9 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getBelmeMexModelSummaryList"
             Throw ex
+        Finally
+            conn.Close()
+            conn = Nothing
         End Try
     End Function
 
@@ -512,6 +524,9 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getBelmeMexSegmentSummaryList"
             Throw ex
+        Finally
+            conn.Close()
+            conn = Nothing
         End Try
     End Function
     '=====================================================================================================
@@ -550,6 +565,9 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getBelmeMexAssetSummaryList"
             Throw ex
+        Finally
+            conn.Close()
+            conn = Nothing
         End Try
     End Function
 
