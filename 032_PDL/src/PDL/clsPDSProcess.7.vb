@@ -129,6 +129,8 @@ Partial Public Class clsPDSProcess
 		Catch ex As Exception
 			ex.Source = "getAssetTemplate"
 			Throw ex
+		Finally
+			conn.Close()
 		End Try
 
 		Return returnDataSet
@@ -177,8 +179,7 @@ Partial Public Class clsPDSProcess
 		For x = 0 To TableArrayList.Count - 1 Step 1
 			tableStruct = TableArrayList.Item(x)
 			returnArray(x, 0) = tableStruct.tablename
-			returnArray(x, 1) = numberOfType.ToString
-			x = x + 1
+			returnArray(x, 1) = tableStruct.numberOfKey
 		Next
 		Return returnArray
 	End Function
@@ -594,7 +595,7 @@ Partial Public Class clsPDSProcess
 
 	Function getUserAAByModel(ByVal connection_string As String, ByVal incoming_params(,) As Object, ByVal level_2_qry_xml As XmlDocument, ByRef return_dataset As DataSet) As Integer
 		Dim level_2_param_array(,) As Object = Nothing
-		Dim conn As SqlConnection
+		Dim conn As SqlConnection = Nothing
 		Try
 			' The query info is read before the connection is created, so a failed XML lookup
 			' never reaches initializeConnection.
@@ -602,7 +603,10 @@ Partial Public Class clsPDSProcess
 			conn = initializeConnection(connection_string)
 			Return _clsDBTest.q_belmemex_aa_user_by_model(conn, incoming_params, level_2_param_array, return_dataset)
 		Catch ex As Exception
-
+			ex.Source = "getUserAAByModel"
+			Throw
+		Finally
+			If conn IsNot Nothing Then conn.Close()
 		End Try
 	End Function
 
@@ -612,7 +616,7 @@ Partial Public Class clsPDSProcess
 	''' </summary>
 	Function getUserTSByModel(ByVal connection_string As String, ByVal incoming_params(,) As Object, ByVal level_2_qry_xml As XmlDocument, ByRef return_dataset As DataSet) As Integer
 		Dim level_2_param_array(,) As Object = Nothing
-		Dim conn As SqlConnection
+		Dim conn As SqlConnection = Nothing
 		Dim local_dataset As DataSet = New DataSet
 		Try
 
@@ -647,7 +651,10 @@ Partial Public Class clsPDSProcess
 			local_dataset.Clear()
 
 		Catch ex As Exception
-
+			ex.Source = "getUserTSByModel"
+			Throw
+		Finally
+			If conn IsNot Nothing Then conn.Close()
 		End Try
 	End Function
 
