@@ -248,6 +248,8 @@ Partial Public Class clsPDSProcess
             Dim sql_conn As SqlConnection = initializeConnection(connection_string)
             return_value = _clsDBAsset.q_belmemex_as_list_assign_summary_list(sql_conn, incoming_params, query_xml_nodes, asset_list_dataset, return_dataset)
         Catch ex As Exception
+            ex.Source = "getAssetAssignmentSummaryList"
+            Throw ex
         End Try
         Return return_value
     End Function
@@ -274,6 +276,8 @@ Partial Public Class clsPDSProcess
             sql_conn = initializeConnection(connection_string)
             return_value = _clsDBTest.q_belmemex_cal_val_list(sql_conn, incoming_params, query_xml_nodes, return_dataset)
         Catch ex As Exception
+            ex.Source = "getCalibrationValuesList"
+            Throw ex
         End Try
         Return return_value
     End Function
@@ -300,6 +304,8 @@ Partial Public Class clsPDSProcess
             sql_conn = initializeConnection(connection_string)
             return_value = _clsDBEACQrys.q_belmemex_eam_configuration_history(sql_conn, incoming_params, query_xml_nodes, return_dataset)
         Catch ex As Exception
+            ex.Source = "getEAMConfigurationHistory"
+            Throw ex
         End Try
         Return return_value
     End Function
@@ -312,6 +318,8 @@ Partial Public Class clsPDSProcess
             Dim sql_conn As SqlConnection = initializeConnection(connection_string)
             return_value = _clsDBTest.q_belmemex_aa_user_global_by_asset(sql_conn, incoming_params, query_xml_nodes, asset_filter_dataset, return_dataset)
         Catch ex As Exception
+            ex.Source = "getAssetUserAA"
+            Throw ex
         End Try
         Return return_value
     End Function
@@ -320,10 +328,12 @@ Partial Public Class clsPDSProcess
         Dim return_value As Integer
         Dim query_xml_nodes As Object(,) = Nothing
         Try
-            Call getQueryInfoFromXML("q_belmemex_aa_user_global_by_asset", level_2_qry_xml, query_xml_nodes)
+            Call getQueryInfoFromXML("q_belmemex_aa_user_global_by_model", level_2_qry_xml, query_xml_nodes)
             Dim sql_conn As SqlConnection = initializeConnection(connection_string)
             return_value = _clsDBModel.q_belmemex_aa_user_global_by_model(sql_conn, incoming_params, query_xml_nodes, model_filter_dataset, return_dataset)
         Catch ex As Exception
+            ex.Source = "getModelUserAA"
+            Throw ex
         End Try
         Return return_value
     End Function
@@ -405,7 +415,7 @@ Partial Public Class clsPDSProcess
             Exit Sub
         End If
 
-        Dim sql_conn As SqlConnection
+        Dim sql_conn As SqlConnection = Nothing
         Try
             sql_conn = initializeConnection(connection_string)
             sql_trans = sql_conn.BeginTransaction
@@ -419,6 +429,10 @@ Partial Public Class clsPDSProcess
                 sql_trans.Rollback()
             End If
             Throw ex
+        Finally
+            If sql_conn IsNot Nothing Then
+                sql_conn.Close()
+            End If
         End Try
     End Sub
 
@@ -469,6 +483,9 @@ Partial Public Class clsPDSProcess
                         End If
                     Catch ex As Exception
                     End Try
+                    If incoming_datatable.PrimaryKey.Length = 0 AndAlso table_data.Tables.Count > 0 AndAlso table_data.Tables(0).Rows.Count > 0 Then
+                        Throw New Exception("No key columns available for table " & table_name)
+                    End If
                     temp_table = New DataTable(incoming_datatable.TableName)
                     Dim quoted_table_name As String = New SqlCommandBuilder().QuoteIdentifier(table_name)
                     data_adapter = New SqlDataAdapter("select * from " + quoted_table_name + " " + where_clause, sql_conn)
