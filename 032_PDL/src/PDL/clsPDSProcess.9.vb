@@ -32,6 +32,8 @@ Partial Public Class clsPDSProcess
             Dim ex2 As New Exception("Error getting asset msg list", ex)
             ex2.Source = "PDS::getAssetSceduleMessageIDList"
             Throw ex2
+        Finally
+            If db_conn IsNot Nothing Then db_conn.Close()
         End Try
     End Function
     ''' <summary>
@@ -80,6 +82,8 @@ Partial Public Class clsPDSProcess
             Dim ex2 As New Exception("Error getting asset msg list", ex)
             ex2.Source = "PDS::getAssetSceduleMessageIDList"
             Throw ex2
+        Finally
+            If db_conn IsNot Nothing Then db_conn.Close()
         End Try
     End Function
 
@@ -131,6 +135,8 @@ Partial Public Class clsPDSProcess
             Dim ex2 As New Exception("Error getting asset sched msg list", ex)
             ex2.Source = "PDS::getAsScheduleAndAuditDataset"
             Throw ex2
+        Finally
+            If db_conn IsNot Nothing Then db_conn.Close()
         End Try
     End Function
 
@@ -191,6 +197,8 @@ Partial Public Class clsPDSProcess
             Dim ex2 As New Exception("Error getting asset_msg_dataset list", ex)
             ex2.Source = "PDS::getMessageDatasetByMsgList"
             Throw ex2
+        Finally
+            If db_conn IsNot Nothing Then db_conn.Close()
         End Try
     End Function
 
@@ -244,6 +252,8 @@ Partial Public Class clsPDSProcess
             Dim ex2 As New Exception("Error getting asset_msg_dataset list", ex)
             ex2.Source = "PDS::getMessageDatasetByMsgList"
             Throw ex2
+        Finally
+            If db_conn IsNot Nothing Then db_conn.Close()
         End Try
     End Function
 
@@ -297,6 +307,7 @@ Partial Public Class clsPDSProcess
         Dim queryinfo(,) As Object = Nothing
         Dim dbConnection As SqlConnection
         Dim paramsNames() As String
+        Dim dbCnn As New SqlConnection
 
         ' incoming_params must have exactly three columns. Length counts every element, so 7 rows
         ' × 3 = 21, 21 / 3 − 1 = 6, giving seven names.
@@ -349,7 +360,6 @@ Partial Public Class clsPDSProcess
                 testpackageDataset.Tables(tableName).ImportRow(row)
             Next
 
-            Dim dbCnn As New SqlConnection
             ' This connection is also used for the spectral peak query further down, so it has to
             ' be opened before that step.
             dbCnn = General.initializeConnection(connection_string)
@@ -377,7 +387,7 @@ Partial Public Class clsPDSProcess
                 If testpackageDataset.Tables("belmemex_test_event").Columns.Contains("raw_data_file_location") AndAlso
                             testpackageDataset.Tables("belmemex_test_event").Rows(0).Item("raw_data_file_location") IsNot DBNull.Value AndAlso
                             testpackageDataset.Tables("belmemex_test_event").Rows(0).Item("raw_data_file_location").ToString.Length > 0 Then
-                    loadRawDataFromFile(testpackageDataset.Tables("belmemex_test_event").Rows(0).Item("raw_data_file_location").ToString, testpackageDataset, "q_belmemex_test_raw_data", "raw_data")
+                    loadRawDataFromFile(testpackageDataset.Tables("belmemex_test_event").Rows(0).Item("raw_data_file_location").ToString, testpackageDataset, "belmemex_sp_raw_data", "raw_data")
                 End If
 
             End If
@@ -440,6 +450,8 @@ Partial Public Class clsPDSProcess
             End If
         Catch ex As Exception
             Throw ex
+        Finally
+            If dbCnn IsNot Nothing Then dbCnn.Close()
         End Try
 
         Return testpackageDataset
@@ -471,6 +483,8 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
 
             clearTables = False
+        Finally
+            If dbConnection IsNot Nothing Then dbConnection.Close()
         End Try
     End Function
 
@@ -496,6 +510,8 @@ Partial Public Class clsPDSProcess
 
         Catch ex As Exception
             retDS = Nothing
+        Finally
+            If dbConnection IsNot Nothing Then dbConnection.Close()
         End Try
         Return retDS
     End Function
