@@ -90,6 +90,7 @@ Partial Public Class clsPDSProcess
         ' Exceptions thrown by the target reach the caller wrapped in TargetInvocationException,
         ' so the Source set inside it is on InnerException.
         vck_ds = CType(get_list_info.Invoke(Me, params), DataSet)
+        row_count = DirectCast(params(3), String)
 
         Return vck_ds
 
@@ -139,6 +140,7 @@ Partial Public Class clsPDSProcess
         Dim group_site_params(,) As String = changeParams(incoming_params, _
                                                                        {"as_db_site", "as_db_id", "as_type_code"})
 
+        Dim sql_conn As SqlConnection = Nothing
         Try
             ' The list queries filter on asset_UUID, while select_params keeps the name UUID for
             ' the data queries.
@@ -148,7 +150,7 @@ Partial Public Class clsPDSProcess
             ds.Merge(getListFromDBUsingLookupXML("getAssetChrData", connection_string, select_params, level_2_qry_xml, row_count))
             ds.Merge(getListFromDBUsingLookupXML("getAssetNumData", connection_string, select_params, level_2_qry_xml, row_count))
             ds.Merge(getListFromDBUsingLookupXML("getDriveOnAsset", connection_string, group_params, level_2_qry_xml, row_count))
-            Dim sql_conn As SqlConnection = General.initializeConnection(connection_string)
+            sql_conn = General.initializeConnection(connection_string)
             Dim quriesData(,) As Object = Nothing
             General.getQueryInfoFromXML("q_belmemex_mf_list", level_2_qry_xml, quriesData)
             _clsDBModel.q_belmemex_mf_list(sql_conn, New String(,) {}, quriesData, mfds)
@@ -171,6 +173,10 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             ex.Source = "getAssetDataSet"
             Throw ex
+        Finally
+            If Not sql_conn Is Nothing AndAlso sql_conn.State <> ConnectionState.Closed Then
+                sql_conn.Close()
+            End If
         End Try
 
     End Function
@@ -345,8 +351,8 @@ Partial Public Class clsPDSProcess
 
         Try
             Dim table_list() As String = getTableListFromXML(syncApplicationLocation, "segment")
-            ' If the sync file cannot be read, table_list is Nothing, and For Each over Nothing
-            ' throws NullReferenceException.
+            ' If the sync file cannot be read, getTableListFromXML throws and the error reaches the
+            ' caller.
             For Each t In table_list
                 ' uuid_column is never reset. Tables listed after segment_child in the sync file
                 ' also receive child_segment_uuid, and tables before it receive an empty string,
@@ -428,8 +434,8 @@ Partial Public Class clsPDSProcess
 
         Catch ex As Exception
             ' Any failure, such as a missing file or a source_table without table_name, is
-            ' reported as Nothing rather than thrown.
-            table_list = Nothing
+            ' passed on to the caller.
+            Throw
         End Try
 
         Return table_list
@@ -520,8 +526,9 @@ Partial Public Class clsPDSProcess
         If Not General.isValidDataset(incoming_dataset) Then Exit Sub
         If Not General.isValidDatatable(incoming_dataset.Tables(0)) Then Exit Sub
 
+        Dim sql_conn As SqlConnection = Nothing
         Try
-            Dim sql_conn As SqlConnection = General.initializeConnection(connection_string)
+            sql_conn = General.initializeConnection(connection_string)
             sql_trans = sql_conn.BeginTransaction
 
             ' All tables share one transaction, so a failure in any of them rolls back the others.
@@ -534,8 +541,12 @@ Partial Public Class clsPDSProcess
 
             sql_conn.Close()
         Catch ex As Exception
-            sql_trans.Rollback()
+            If Not sql_trans Is Nothing Then sql_trans.Rollback()
             Throw ex
+        Finally
+            If Not sql_conn Is Nothing AndAlso sql_conn.State <> ConnectionState.Closed Then
+                sql_conn.Close()
+            End If
         End Try
 
     End Sub
@@ -547,8 +558,9 @@ Partial Public Class clsPDSProcess
         If Not General.isValidDataset(incoming_dataset) Then Exit Sub
         If Not General.isValidDatatable(incoming_dataset.Tables(0)) Then Exit Sub
 
+        Dim sql_conn As SqlConnection = Nothing
         Try
-            Dim sql_conn As SqlConnection = General.initializeConnection(connection_string)
+            sql_conn = General.initializeConnection(connection_string)
             sql_trans = sql_conn.BeginTransaction
 
             ' One transaction covers every segment table, so the set is written whole or not at
@@ -563,6 +575,10 @@ Partial Public Class clsPDSProcess
         Catch ex As Exception
             sql_trans.Rollback()
             Throw ex
+        Finally
+            If Not sql_conn Is Nothing AndAlso sql_conn.State <> ConnectionState.Closed Then
+                sql_conn.Close()
+            End If
         End Try
 
     End Sub
@@ -643,23 +659,28 @@ Partial Public Class clsPDSProcess
                 'adding the ability to read base64 banary fields and convert back to bit array
                 If new_datatable.Columns(base_64_field).DataType.FullName = "System.Byte[]" Then
                     If incoming_datatable.Rows.Count > 0 Then
+                        Dim base64_dt As DataTable = new_datatable.Clone
                         For Each sel_r As DataRow In incoming_datatable.Rows
-                            Dim new_r As DataRow = new_datatable.NewRow
+                            Dim new_r As DataRow = base64_dt.NewRow
                             Try
                                 For Each dc As DataColumn In incoming_datatable.Columns
                                     If dc.ColumnName = base_64_field Then
-                                        base64_s = sel_r.Item(base_64_field)
-                                        base64_b = Convert.FromBase64String(base64_s)
-                                        new_r.Item(base_64_field) = base64_b
+                                        If Not sel_r.IsNull(base_64_field) Then
+                                            base64_s = sel_r.Item(base_64_field)
+                                            base64_b = Convert.FromBase64String(base64_s)
+                                            new_r.Item(base_64_field) = base64_b
+                                        End If
                                     Else
                                         new_r.Item(dc.ColumnName) = sel_r.Item(dc.ColumnName)
                                     End If
                                 Next
                             Catch ex As Exception
-                                'there was no data or some other data error
+                                'the value is not valid base64 or some other data error
+                                Throw
                             End Try
-                            new_datatable.Rows.Add(new_r)
+                            base64_dt.Rows.Add(new_r)
                         Next
+                        General.myMerge(new_datatable, base64_dt, False)
 
                     End If
 
@@ -752,9 +773,8 @@ Partial Public Class clsPDSProcess
             If Not General.isValidDatatable(changes_dt) Then
                 insertRawSegmentTable = 0
             Else
-                ' The write follows incoming_datatable's own row states; new_datatable only
-                ' decides whether anything is sent.
-                insertRawSegmentTable = sql_adap.Update(incoming_datatable)
+                ' The write follows the merged new_datatable's row states.
+                insertRawSegmentTable = sql_adap.Update(new_datatable)
             End If
 
 
