@@ -59,12 +59,17 @@ Public Class ConnectionToken
     Public Function GenerateConnectionString() As String
         Dim connStr As String = ""
         If Me.IsSqlAuth Then
-            connStr = "data source=" & Me.Server & ";initial catalog=" & Me.Database & ";uid=" & Me.Login & ";password=" & Me.Password & ";Trusted_Connection=False"
+            connStr = "data source=" & Me.Server & ";initial catalog=" & Me.Database & ";uid=" & QuoteValue(Me.Login) & ";password=" & QuoteValue(Me.Password) & ";Trusted_Connection=False"
         Else
             connStr = "data source=" & Me.Server & ";initial catalog=" & Me.Database & ";Integrated Security=TRUE"
         End If
 
         Return connStr
+    End Function
+
+    Private Shared Function QuoteValue(ByVal value As String) As String
+        If value Is Nothing Then value = ""
+        Return """" & value.Replace("""", """""") & """"
     End Function
 
     Public Function GenerateDataTableWithInfo() As DataTable
