@@ -11,7 +11,7 @@ Namespace BelmeMex.Diagnostic.Connection
 
         Public Function testConnectionRights(ByVal sConnectToken As ConnectionToken, ByRef outputMessage As String) As Boolean
 
-            Dim conn As SqlConnection
+            Dim conn As SqlConnection = Nothing
             Dim ds As DataSet
             Dim errorstr As String = ""
             Dim successBool As Boolean = False
@@ -77,6 +77,7 @@ Namespace BelmeMex.Diagnostic.Connection
             Catch ex As Exception
                 outputMessage = "The following error occurred while connecting to the server" & System.Environment.NewLine & " - " & ex.Message
                 successBool = False
+                If conn IsNot Nothing Then conn.Close()
             End Try
 
             Return successBool
@@ -110,7 +111,9 @@ Namespace BelmeMex.Diagnostic.Connection
                 ds = New DataSet
                 dR("Select") = runSelectRightsTest(conn, ds, "")
                 dR("Delete") = runDeleteRightsTest(conn, "")
-                dR("Insert") = runInsertRightsTest(conn, "")
+                If CBool(dR("Delete")) Then
+                    dR("Insert") = runInsertRightsTest(conn, "")
+                End If
                 dR("Update") = runUpdateRightsTest(conn, "")
                 dR("Delete") = runDeleteRightsTest(conn, "")
                 dR("Execute") = runExecRightsTest(conn, "")
@@ -118,6 +121,7 @@ Namespace BelmeMex.Diagnostic.Connection
                 conn.Close()
             Catch ex As Exception
                 dR("Select") = ex.Message
+                conn.Close()
             End Try
 
             dT.Rows.Add(dR)
