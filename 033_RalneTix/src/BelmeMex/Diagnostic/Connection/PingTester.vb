@@ -14,10 +14,11 @@ Namespace BelmeMex.Diagnostic.Connection
         ''' <returns>The ipstatus from the ping attempt</returns>
         Public Function Ping(ByVal hostName As String) As IPStatus
             Try
-                Dim oPing As New Ping
                 Dim oPingReply As PingReply
 
-                oPingReply = oPing.Send(hostName)
+                Using oPing As New Ping
+                    oPingReply = oPing.Send(hostName)
+                End Using
                 Ping = oPingReply.Status
             Catch ex As Exception
                 Ping = IPStatus.Unknown
@@ -31,10 +32,11 @@ Namespace BelmeMex.Diagnostic.Connection
         ''' <returns>The pingreply object with full information about the round trip</returns>
         Public Function FullPing(ByVal hostName As String) As PingReply
 
-            Dim oPing As New Ping
             Dim oPingReply As PingReply
 
-            oPingReply = oPing.Send(hostName)
+            Using oPing As New Ping
+                oPingReply = oPing.Send(hostName)
+            End Using
 
             Return oPingReply
         End Function
