@@ -409,7 +409,7 @@ Partial Class Main
         '
         'SaveFileDialog
         '
-        Me.SaveFileDialog.CheckFileExists = True
+        Me.SaveFileDialog.CheckFileExists = False
         Me.SaveFileDialog.DefaultExt = "diag"
         Me.SaveFileDialog.Title = "Save Diagnostic Test As..."
         '
