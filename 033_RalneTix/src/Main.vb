@@ -52,11 +52,19 @@ Public Class Main
 	End Sub
 
 	Private Sub portTestBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles portTestBtn.Click
+		Dim port As Integer
+		Try
+			port = CInt(portTB.Text.Trim)
+		Catch ex As Exception
+			MessageBox.Show("Please enter a valid port number.", "Invalid Port", MessageBoxButtons.OK, MessageBoxIcon.Error)
+			Exit Sub
+		End Try
+
 		SetStatus("Attempting to connect...")
 		DisableAllFields()
 
 		Dim errMsg As String = ""
-		If _connManager.IsPortOpen(portHostTB.Text.Trim, CInt(portTB.Text.Trim), errMsg) Then
+		If _connManager.IsPortOpen(portHostTB.Text.Trim, port, errMsg) Then
 			MessageBox.Show("Port is open", "Success!", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		Else
 			MessageBox.Show(errMsg, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
