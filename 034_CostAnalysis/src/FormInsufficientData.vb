@@ -118,8 +118,8 @@ Public Class FormInsufficientData
             For y = 0 To (num_belmemex_as_id.Length / 2) - 1
                 Dim row As System.Data.DataRow = Nothing
                 Try
-                    ' With no matching row, row stays Nothing. The access below then throws into
-                    ' the outer handler and the remaining controls are skipped.
+                    ' With no matching row, row stays Nothing. The matching control is then only
+                    ' enabled and keeps its id string Tag.
                     row = as_num_data.Select("belmemex_as_nc_type_id = '" & num_belmemex_as_id(y, 0) & "'")(0)
                     num_belmemex_as_id(y, 1) = row
                 Catch ex As Exception
@@ -129,6 +129,10 @@ Public Class FormInsufficientData
                 For Each c As Windows.Forms.Control In gboxInputs.Controls
                     'set control's tag = row if the tag matches
                     If c.Tag.Equals(num_belmemex_as_id(y, 0).ToString) Then
+                        If row Is Nothing Then
+                            c.Enabled = True
+                            Continue For
+                        End If
                         c.Tag = row
                         ' Equals on a boxed value also compares its type, so the zero test matches
                         ' only when data_value holds a Double. DBNull or zero counts as missing.
@@ -275,14 +279,14 @@ Public Class FormInsufficientData
         Try
             Dim value As Double = MultiLang.ParseNumberToInvariantCulture(sender.Text)
             Dim success As Boolean = False
-            ' Values above 1 up to 100 are divided by 10 until below 1. For example, 85 becomes
-            ' 8.5 and then 0.85.
+            ' Values above 1 up to 100 are read as percentages and divided by 100. For example,
+            ' 85 becomes 0.85.
             If value <= 1 And value > 0 Then
                 success = True
             ElseIf value <= 100 And value > 1 Then
-                Do While value >= 1
+                Do While value > 1
                     If value > 0 Then
-                        value /= 10
+                        value /= 100
                     End If
                     success = True
                 Loop
