@@ -175,8 +175,8 @@ Public Class AssetValues
     End Function
 
     ''' <summary>
-    ''' Values go through the validating setters. Frequency must already be 50 or 60,
-    ''' SynchronousSpeed within 0..3600 and PowerFactor within -1..1, or Clone throws.
+    ''' Values go through the validating setters. Frequency is copied only once it has been set,
+    ''' and SynchronousSpeed must be within 0..3600 and PowerFactor within -1..1, or Clone throws.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim measuredout As New AssetValues
@@ -194,7 +194,9 @@ Public Class AssetValues
             .PercentFullLoad = PercentFullLoad
             .Torque = Torque
             .SynchronousSpeed = SynchronousSpeed
-            .Frequency = Frequency
+            If _frequency <> 0 Then
+                .Frequency = Frequency
+            End If
         End With
         Return measuredout
     End Function
