@@ -98,8 +98,8 @@ Public Class CostAnalysis
     End Function
 
     ''' <summary>
-    ''' Returns -1 when ui_ref is Nothing. Nameplate data is read for the asset selected in ui_ref,
-    ''' and setpdoRef must have been called first.
+    ''' Returns -1 when ui_ref is Nothing. Nameplate data is read for the asset given by
+    ''' original_asset_org_site and asset_uuid, and setpdoRef must have been called first.
     ''' </summary>
     Public Function CalculateEfficiency(ByVal original_asset_org_site As String, ByVal asset_uuid As String, ByVal actual_rpm As Single, ByVal actual_voltage As Single, ByVal ui_ref As Object) As Double
         If (ui_ref Is Nothing) Then Return -1
@@ -108,7 +108,7 @@ Public Class CostAnalysis
         Try
             ' A code with no row makes the (0) index throw, and the exception goes back to the
             ' caller.
-            Dim ds As DataSet = _pdo.getAssetNumData(ui_ref.activeSelection.asset.asset_org_site, ui_ref.activeSelection.asset.asset_UUID, "16,118,98,4")
+            Dim ds As DataSet = _pdo.getAssetNumData(original_asset_org_site, asset_uuid, "16,118,98,4")
             nameplate_speed = ds.Tables("as_num_data").Select("an_type_code = '16'")(0)("data_value")
             nameplate_efficiency = ds.Tables("as_num_data").Select("an_type_code = '118'")(0)("data_value")
             nameplate_voltage = ds.Tables("as_num_data").Select("an_type_code = '98'")(0)("data_value")
