@@ -38,7 +38,7 @@ Public Class CostAnalysisObject
             ' costs 2000 more.
             AccountingInfo.CostDifference = ReplacementAsset.Accounting.TotalCost - ExistingAsset.Accounting.TotalCost
         Catch e As Exception
-
+            System.Diagnostics.Trace.TraceError("CostDifference could not be calculated: " & e.ToString())
         End Try
 
     End Sub
