@@ -112,7 +112,8 @@ Partial Public Class FormCostAnalysis
             ' The colour is reset even when the text didn't parse and was left as typed.
             sender.tag.backcolor = Color.White
         Catch ex As Exception
-            handleTextBoxError(CType(sender, TextBox), True)
+            Dim rangeBox As TextBox = TryCast(sender.Tag, TextBox)
+            If rangeBox IsNot Nothing Then handleTextBoxError(rangeBox, True)
         End Try
     End Sub
 
@@ -132,7 +133,8 @@ Partial Public Class FormCostAnalysis
             End If
             sender.tag.backcolor = Color.White
         Catch ex As Exception
-            handleTextBoxError(CType(sender, TextBox), True)
+            Dim rangeBox As TextBox = TryCast(sender.Tag, TextBox)
+            If rangeBox IsNot Nothing Then handleTextBoxError(rangeBox, True)
         End Try
     End Sub
 
