@@ -23,9 +23,9 @@ Partial Public Class FormCostAnalysis
 
     <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Globalization", "CA1305:SpecifyIFormatProvider", MessageId:="System.Collections.ObjectModel.Collection`1.Add(System.String)")> _
     Public Sub formInitialize()
+        Dim fiWaitCursor As New WaitCursor 'SET CURSOR TO WAIT
         Try
 
-            Dim fiWaitCursor As New WaitCursor 'SET CURSOR TO WAIT
 
             SetuBelmeMexReferences()
             SetupNecessaryDataset()
@@ -52,10 +52,10 @@ Partial Public Class FormCostAnalysis
 
             CenterToParent()
 
-            fiWaitCursor.Dispose() 'Restores Cursor
-
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
+        Finally
+            fiWaitCursor.Dispose() 'Restores Cursor
         End Try
 
     End Sub
