@@ -20,8 +20,7 @@ Partial Public Class FormCostAnalysis
                     rString = MultiLang.Translate("Un-Assigned")
                     lbl_condition_status.ForeColor = Color.Black
                     lbl_condition_status.BackColor = SystemColors.Window
-                Case 1
-                Case 2
+                Case 1, 2
                     rString = MultiLang.Translate("Severe")
                     lbl_condition_status.ForeColor = Color.White
                     lbl_condition_status.BackColor = Color.Red
