@@ -137,13 +137,13 @@ Namespace belmemex.costanalysis
                         values = _EAsset.Asset.NameplateValues
                     Case "existingMeasured"
                         asset = _EAsset
-                        values = _EAsset.Asset.NameplateValues
+                        values = _EAsset.Asset.MeasuredValues
                     Case "replacementNameplate"
                         asset = _RAsset
-                        values = _EAsset.Asset.NameplateValues
+                        values = _RAsset.Asset.NameplateValues
                     Case "replacementEstimated"
                         asset = _RAsset
-                        values = _EAsset.Asset.NameplateValues
+                        values = _RAsset.Asset.MeasuredValues
                     ' An unknown table gives False rather than Nothing. Callers that test the
                     ' result have to allow for both kinds of failure value.
                     Case Else
