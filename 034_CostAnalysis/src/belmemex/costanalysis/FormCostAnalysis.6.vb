@@ -238,6 +238,11 @@ Partial Public Class FormCostAnalysis
             ra_cost_analysis_asset.Asset.NameplateIdentification = CType(ea_cost_analysis_asset.Asset.NameplateIdentification.[Clone](), NameplateIdentification)
             ra_cost_analysis_asset.Asset.NameplateValues = CType(ea_cost_analysis_asset.Asset.NameplateValues.[Clone](), AssetValues)
             ra_cost_analysis_asset.Asset.MeasuredValues = CType(ea_cost_analysis_asset.Asset.MeasuredValues.[Clone](), AssetValues)
+            ra_cost_analysis_asset.EnergyProfile.HoursDay = ea_cost_analysis_asset.EnergyProfile.HoursDay
+            ra_cost_analysis_asset.EnergyProfile.DaysYear = ea_cost_analysis_asset.EnergyProfile.DaysYear
+            ra_cost_analysis_asset.EnergyProfile.EnergyPrice = ea_cost_analysis_asset.EnergyProfile.EnergyPrice
+            ra_cost_analysis_asset.EnergyProfile.MonthlyDemand = ea_cost_analysis_asset.EnergyProfile.MonthlyDemand
+            ra_cost_analysis_asset.EnergyProfile.PeakDemandMonths = ea_cost_analysis_asset.EnergyProfile.PeakDemandMonths
 
             ' A measured value of exactly zero is taken as not measured, so the replacement gets
             ' the existing nameplate value instead. The test reads the existing asset, not the
