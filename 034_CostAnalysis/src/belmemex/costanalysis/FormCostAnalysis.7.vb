@@ -120,7 +120,7 @@ Namespace belmemex.costanalysis
 
                                 'ACCOUNTING'
                             Case "repair_replace"
-                                ctrl.Text = FormatCurrency(cost_analysis_asset.Accounting.RepairReplace.ToString(), _roundingHash.Item("peak_demand_months"))
+                                ctrl.Text = FormatCurrency(cost_analysis_asset.Accounting.RepairReplace.ToString(), _roundingHash.Item("repair_replace"))
                             Case "final_cost_motor"
                                 ctrl.Text = FormatCurrency(cost_analysis_asset.Accounting.FinalCostMotor.ToString(), _roundingHash.Item("final_cost_motor"))
                             Case "discount"
@@ -191,6 +191,7 @@ Namespace belmemex.costanalysis
             ' The wait cursor is held while the tab refreshes and is disposed at the end of the
             ' handler.
             Dim WC As New WaitCursor
+            Try
 
             ' Tabs are matched by their Name strings, so renaming a tab page makes its refresh
             ' silently stop running.
@@ -223,7 +224,9 @@ Namespace belmemex.costanalysis
 
             End Select
 
+            Finally
             WC.Dispose()
+            End Try
         End Sub
 
         ''' <summary>
