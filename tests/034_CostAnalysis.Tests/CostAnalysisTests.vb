@@ -193,6 +193,47 @@ Public Class CostAnalysisTests
     End Sub
 
     <Fact>
+    Public Sub ReplacementSearch_ListsAMotorWhoseNameplateLacksKwAndFla()
+        Using w As New MainWindow
+            Dim spare = w.SelectNewAsset("Spare motor 55 HP")
+            Nameplate(w, spare, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 55}, {13, 1780}})
+            Dim motor = w.SelectNewAsset("Pump motor 50 HP")
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {7, 37.3}, {10, 60}, {13, 1750}, {11, 0.936}, {12, 1.15}, {6, 0.85}, {31, 60}})
+            Dim form = OpenCostAnalysis(w, New FormsOnScreen)
+            MainWindow.Member(form, "tbox_RepMtr_horsePower").Text = "50"
+            MainWindow.Member(form, "tbox_HPRange").Text = "15"
+            Assert.Empty(MessageBoxAnswerer.Run(Sub() MainWindow.Invoke(form, "btnFindAsset_Click", Nothing, EventArgs.Empty), Function(c, t) DialogResult.OK))
+            Dim results = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "FormSearchResults")
+            Dim sheet = MainWindow.GetField(results, "ssAssetList")
+            Dim names As New List(Of String)
+            For r = 0 To sheet.Rows.Count - 1
+                names.Add(CStr(sheet.Cells(r, 0).Text))
+            Next
+            Assert.Contains("Spare motor 55 HP", names)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MeasuredLoad_AboveFullLoadTimesServiceFactor_IsFlagged()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Pump motor 50 HP")
+            Nameplate(w, motor, New Dictionary(Of Integer, Double) From {{9, 460}, {8, 50}, {10, 60}, {13, 1750}, {11, 0.936}, {12, 1.15}, {6, 0.85}, {31, 60}})
+            Dim form = OpenCostAnalysis(w, New FormsOnScreen)
+            Dim measured = MainWindow.GetField(form, "CAO").ExistingAsset.Asset.MeasuredValues
+            Dim load As Object = MainWindow.Member(form, "tboxMeasured_PercentFullLoad")
+            ' Service factor 1.15: 100 % is within the rating, 110 % within the service factor, 120 % beyond it.
+            Dim colours As New List(Of String)
+            For Each fraction In {1.0F, 1.1F, 1.2F}
+                measured.PercentFullLoad = fraction
+                CObj(form).refreshAssetInformationTab(False)
+                colours.Add(CStr(load.BackColor.Name))
+            Next
+            Assert.DoesNotContain(colours(0), {"OrangeRed", "Yellow"})
+            Assert.Equal({"Yellow", "OrangeRed"}, colours.Skip(1))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PrintReport_ShowsTheCostAnalysisReportsPreview()
         Using w As New MainWindow
             Dim motor = w.SelectNewAsset("Pump motor 50 HP")

@@ -145,7 +145,8 @@ Partial Class FormCostAnalysis
                                 cItem.BackColor = c
                             End If
                         Case "perc_full_load"
-                            nameplate_val = ce_asset.Asset.MeasuredValues.PercentFullLoad * serviceFactor
+                            ' The rating here is full load itself, 1 (100 %): the nameplate's own percent stays 0.
+                            nameplate_val = 1 * serviceFactor
                             Dim low_val As Double = ce_asset.Asset.NameplateValues.PercentFullLoad
                             est_val = ce_asset.Asset.MeasuredValues.PercentFullLoad
                             If est_val > nameplate_val Then
@@ -299,10 +300,11 @@ Partial Class FormCostAnalysis
             ' Attempt to find row with 'default' Asset type energy prices.  If one does not exist then we add a new one wihtout Accepting Changes
             ' We do not update values for 'default' with this dialog.  We only keep the 'default' row to keep data compatibility with legacy code
             energyProf = prefs.EnergyProfile.Select("AssetTypeStatus ='default'")
-            ' The 'default' row is added with no values set. It still counts toward the three-row
+            ' The 'default' row is added with only its status set. It still counts toward the three-row
             ' minimum that LoadEnergyPrices checks before loading anything.
             If energyProf.Length = 0 Then
                 er_en_prof = prefs.EnergyProfile.NewRow()
+                er_en_prof.AssetTypeStatus = "default"
                 prefs.EnergyProfile.Rows.Add(er_en_prof)
             End If
 
@@ -557,12 +559,13 @@ Partial Class FormCostAnalysis
     End Sub
 
     Private Sub btnPrintReport_Click(sender As Object, e As EventArgs) Handles btnPrintReport.Click
+        Dim wc As New WaitCursor
         Try
-            Dim wc As New WaitCursor
             print(True)
-            wc.Dispose()
         Catch ex As Exception
             MessageBox.Show(MultiLang.Translate("There was an error in displaying the print preview."), MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            wc.Dispose()
         End Try
     End Sub
 
