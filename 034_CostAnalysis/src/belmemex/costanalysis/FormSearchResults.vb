@@ -271,14 +271,13 @@ Public Class FormSearchResults
 
 
 
-                ' A Voltage, HP, KW or FLA value that is null or not numeric throws here. The
-                ' outer catch then ends the loop: rows already added are kept, and this row and
-                ' the rest are dropped.
-                newrow("Voltage_DBL") = CType(cur_row("Voltage"), Double)
-                newrow("HP_DBL") = CType(cur_row("HP"), Double)
-                newrow("KW_DBL") = CType(cur_row("KW"), Double)
-                newrow("FLA_DBL") = CType(cur_row("FLA"), Double)
-                ' Speed alone may fail without stopping the fill. Its row is still added, with
+                ' A Voltage, HP, KW or FLA value that is null or not numeric leaves its _DBL
+                ' column null. The row is still added.
+                newrow("Voltage_DBL") = ToDoubleOrNull(cur_row("Voltage"))
+                newrow("HP_DBL") = ToDoubleOrNull(cur_row("HP"))
+                newrow("KW_DBL") = ToDoubleOrNull(cur_row("KW"))
+                newrow("FLA_DBL") = ToDoubleOrNull(cur_row("FLA"))
+                ' Speed may also fail without stopping the fill. Its row is still added, with
                 ' Speed_DBL left null.
                 Try
                     newrow("Speed_DBL") = CType(cur_row("Speed"), Double)
@@ -292,6 +291,13 @@ Public Class FormSearchResults
 
         Catch ex As Exception
 
+        End Try
+    End Function
+    Private Function ToDoubleOrNull(ByVal value As Object) As Object
+        Try
+            Return CType(value, Double)
+        Catch ex As Exception
+            Return DBNull.Value
         End Try
     End Function
     ''' <summary>
@@ -556,7 +562,7 @@ Public Class FormSearchResults
             MessageBox.Show(MultiLang.Translate("Select All has Failed!"), MultiLang.Translate("Cannot do that!"), MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         ' This runs after the catch as well, so the wait cursor is reset on failure too.
-        Cursor.Current = Cursors.AppStarting
+        Cursor.Current = Cursors.Default
     End Sub
 
     ''-------------------- MODS 3/31/15
