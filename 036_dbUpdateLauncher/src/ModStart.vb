@@ -42,7 +42,7 @@ Module ModStart
             Loop
             runExe = myProcess.ExitCode
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
