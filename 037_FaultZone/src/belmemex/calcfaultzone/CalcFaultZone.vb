@@ -261,7 +261,7 @@ Partial Public Class CalcFaultZone
         Try
             calcFaultZone(return_faultzone_dataset, asset_org_site, asset_uuid, use_for_xml_export, gmt_event, tracking_string)
             return_faultzone_dataset = createTimeSeriesFZDataset(tracking_string)
-            is_ok = True
+            is_ok = Not return_faultzone_dataset Is Nothing
         Catch ex As Exception
             is_ok = False
         End Try
@@ -1564,10 +1564,10 @@ Partial Public Class CalcFaultZone
                             ' The distance is the absolute gap between the negated amplitude and
                             ' the negated noise level. Example: "25.0" against "45.0" gives 20.
                             average_amps = Math.Abs(CDbl(noise_diff_value) - CDbl(_ECCEN_NoiseLevel))
-                            ' Both operands are Strings, so this is a text comparison. With "45.0"
+                            ' Both operands are converted to numbers for this comparison. With "45.0"
                             ' as noise level, "62.0" sorts above it and becomes -17, while "25.0"
                             ' stays +20.
-                            If noise_diff_value > _ECCEN_NoiseLevel Then
+                            If CDbl(noise_diff_value) > CDbl(_ECCEN_NoiseLevel) Then
                                 average_amps = -average_amps
                             End If
 
@@ -1950,7 +1950,7 @@ Partial Public Class CalcFaultZone
 
         'ComFault
         sel = faultzones_dataset.Tables("Details").Select("belmemex_mloc_base_type_id = '64'")
-        If sel.Length > 0 Then
+        If sel.Length > 0 AndAlso Not sel(0)("value").ToString = _NOT_TESTED Then
             Select Case sel(0)("value").ToString
                 Case Is <= 0
                     sel(0)("value") = MultiLang.Translate("Not Saved")
@@ -2008,7 +2008,7 @@ Partial Public Class CalcFaultZone
             temp_corrected_resist = corrected_resist / non_corrected_resist
 
             If _STANDARD_FieldTemp = 40 Then
-                temp_neg_corrected_resist = _STANDARD_FieldTemp
+                temp_neg_corrected_resist = temp_corrected_resist
             Else
                 ' 1.1704 equals 1 + 0.00426 × 40, so this rescales the corrected/non-corrected
                 ' ratio from _STANDARD_FieldTemp to 40. Example: ratio 1.0 at 25 gives 1.1704 /
