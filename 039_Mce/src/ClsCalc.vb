@@ -15,10 +15,10 @@ Public Class ClsCalc
         stdfigure = -99999
         For r = 0 To NumSeries - 1
             For c = 0 To UBound(RawData, 2)
-                If SmlSeries < RawData(r, c) Then
+                If CountSeries = 0 OrElse SmlSeries < RawData(r, c) Then
                     SmlSeries = RawData(r, c)
                 End If
-                If BigSeries > RawData(r, c) Then
+                If CountSeries = 0 OrElse BigSeries > RawData(r, c) Then
                     BigSeries = RawData(r, c)
                 End If
                 CountSeries += 1
@@ -61,10 +61,10 @@ Public Class ClsCalc
                 ' Entries equal to -1 are skipped entirely, so they affect neither the count, the
                 ' mean nor the extremes.
                 If RawData(r, c) <> -1 Then
-                    If SmlSeries < RawData(r, c) Then
+                    If CountSeries = 0 OrElse SmlSeries < RawData(r, c) Then
                         SmlSeries = RawData(r, c)
                     End If
-                    If BigSeries > RawData(r, c) Then
+                    If CountSeries = 0 OrElse BigSeries > RawData(r, c) Then
                         BigSeries = RawData(r, c)
                     End If
                     CountSeries += 1
