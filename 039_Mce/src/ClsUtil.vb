@@ -258,7 +258,7 @@ Public Class ClsUtil
             ' Date and Time of test record
             myRow("DATE_TIME") = Global.belmemex.util.General.convertTestDateTime(CStr(Now.ToUniversalTime), 0) 'UTC time
             ' CalValue needs at least 21 entries. Any failure here or in reading or writing is
-            ' caught silently, and then no row is saved.
+            ' caught and reported, and then no row is saved.
             For N As Integer = 0 To 20
                 myRow("Cal_Val_" & N) = CalValue(N)
             Next
@@ -266,7 +266,7 @@ Public Class ClsUtil
             ' WriteXml rewrites the whole file with the added row, so earlier records are kept.
             myDataSet.WriteXml(myFile)
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "An error occurred when saving the Cal values, therefore, the new calibration was not saved")
         End Try
     End Sub
 #End Region
