@@ -96,8 +96,6 @@ Public Class FormTestSelect
                 PanelLowLim.Visible = True
         End Select
 
-        Me.Controls.Clear()
-
         Dim i, yAxis, max_length As Integer
         Dim value As Single
         Dim label_name, units As String
@@ -773,6 +771,8 @@ Public Class FormTestSelect
                 _inInitialize = False
             ElseIf new_val <> foundRows(0)("data_value") Then
                 foundRows(0)("data_value") = new_val
+                _lowLimitChanged = True
+                _lowLimitValue = new_val
             End If
 
         End If
