@@ -35,6 +35,7 @@ Partial Public Class BarToBarData
     Protected Overrides Sub OnGotFocus(e As EventArgs)
         ' Focusing this form records its hash code as the selected form and its name as the active
         ' selection group.
+        MyBase.OnGotFocus(e)
         UI.openFormData.selectedForm(MyBase.GetHashCode)
         UI.activeFormSelectionGroup = name
     End Sub
@@ -227,8 +228,6 @@ Partial Public Class BarToBarData
         Me.Controls.Add(menuBar)
         Me.MainMenuStrip = menuBar
 
-        Me.MainMenuStrip = New System.Windows.Forms.MenuStrip
-
     End Sub
     Private Sub showInClipBoardMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
@@ -276,14 +275,15 @@ Partial Public Class BarToBarData
         Dim currCol As Integer
         Dim currentRow As Integer
 
-        fd.DefaultExt = "xml"
+        fd.DefaultExt = "xls"
         fd.CheckFileExists = False
         fd.InitialDirectory = UI.GetFileSaveLocation
         fd.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         fd.Title = Translate("Save Data")
-        fd.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+        fd.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
         If (fd.ShowDialog() <> System.Windows.Forms.DialogResult.OK) Then
+            fd.Dispose()
             Exit Sub
         End If
 
@@ -403,6 +403,8 @@ Partial Public Class BarToBarData
         If fpItems.SaveExcel(fd.FileName) = False Then
             MessageBox.Show(Translate("An error occurred while attempting to save to excel"))
         End If
+        fpItems.Dispose()
+        fd.Dispose()
 
 
     End Sub
@@ -420,10 +422,10 @@ Partial Public Class BarToBarData
             myComposeMsg.AssetUUID = AssetUUID
 
             ' The call is late-bound by method name. Any failure, including a missing "Messaging"
-            ' component, is swallowed and nothing is composed.
+            ' component, is reported and nothing is composed.
             myForm.methodInterface("composeDiagnosticMsg", myComposeMsg)
         Catch ex As Exception
-
+            Debug.DisplayError(ex, "")
         End Try
 
     End Sub
