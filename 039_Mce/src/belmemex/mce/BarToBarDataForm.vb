@@ -67,6 +67,7 @@ Partial Public Class BarToBarDataForm
         ' Focus is recorded by this form's hash code.
         UI.openFormData.selectedForm = Me.GetHashCode()
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 #End Region
 #Region "Methods/functions"
@@ -196,12 +197,12 @@ Partial Public Class BarToBarDataForm
     'create and save to excel file
     Public Sub saveAsExcel()
         Dim fileDialog As New SaveFileDialog
-        fileDialog.DefaultExt = "xml"
+        fileDialog.DefaultExt = "xls"
         fileDialog.CheckFileExists = False
         fileDialog.InitialDirectory = UI.GetFileSaveLocation()
         fileDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         fileDialog.Title = MultiLang.Translate("Save Data")
-        fileDialog.FileName = "data_" & Format(Now(), "yyyyddmmhhmmss") & ".xls"
+        fileDialog.FileName = "data_" & Format(Now(), "yyyyMMddHHmmss") & ".xls"
         If fileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' The save folder is remembered before the file is written, so it is kept even if the
             ' save fails.
@@ -210,10 +211,7 @@ Partial Public Class BarToBarDataForm
             Dim mainSheet As FarPoint.Win.Spread.SheetView
 
 
-            ' This overwrites the form's own asset fields with the active selection.
-            ' updateAssetInfo and the chart drag then use these new values.
-            AssetSiteId = UI.activeSelection.testHistory.asset_org_site
-            AssetUUID = Me.UI.activeSelection.testHistory.asset_UUID
+            ' The summary is read for the form's own asset fields.
             Dim dsAsummary As DataSet = Me.pdo.getBelmeMexAssetSummaryList(AssetSiteId, AssetUUID)
             mainSheet = New FarPoint.Win.Spread.SheetView
             Dim nHeadrows As Integer
@@ -299,7 +297,7 @@ Partial Public Class BarToBarDataForm
                     HeaderRow = HeaderRow + 1
                 End If
             Catch ex As Exception
-
+                MessageBox.Show(MultiLang.Translate("An error occurred while reading the asset information. The header may be incomplete."))
 
             End Try
             ' With no summary data HeaderRow is still 0, so Motor Section and Span go in rows 0
@@ -359,10 +357,10 @@ Partial Public Class BarToBarDataForm
             sg.TestTypeID = TestTypeId
             sg.AssetName = AssetName
             sg.AssetUUID = AssetUUID
-            ' Any failure while composing the message is swallowed.
+            ' Any failure while composing the message is reported to the user.
             diagObj.methodInterface("composeDiagnosticMsg", sg)
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("An error occurred while opening the message."))
         End Try
 
 
