@@ -165,6 +165,7 @@ Partial Public Class BarToBarTest
         ' selection group is set.
         UI.OpenFormData.GetInstance().selectedForm = Me.GetHashCode()
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 
     Private Sub initMenu()
@@ -181,8 +182,6 @@ Partial Public Class BarToBarTest
 
         Controls.Add(_menuBar)
         MainMenuStrip = _menuBar
-
-        MainMenuStrip = New MenuStrip
     End Sub
 
     Private Sub showInClipBoardMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -228,6 +227,7 @@ Partial Public Class BarToBarTest
                 dialogdata.AssetUUID = _assetUUID
                 messagingdialog.methodInterface("composeDiagnosticMsg", dialogdata)
             Catch ex As Exception
+                Debug.DisplayError(ex, "")
             End Try
         End If
     End Sub
