@@ -1114,7 +1114,7 @@ Namespace belmemex.mce
                 DataGrid.ActiveSheet.AddRows(DataGrid.ActiveSheet.RowCount, 1)
                 DataGrid.ActiveSheet.Cells(_barCount, 0).Text = MultiLang.TranslateFormat("{0} to {1}", _barCount.ToString, (_barCount + _spanValue).ToString)
                 _tested(_barCount - 1) = False
-                _maxRow = DataGrid.ActiveSheet.RowCount
+                _maxRow = DataGrid.ActiveSheet.RowCount - 1
                 DataGrid.ActiveSheet.ActiveRowIndex = _maxRow
                 DataGrid.ActiveSheet.ActiveRow.BackColor = Color.LightSteelBlue
                 _charting.GraphBarToBar_IncreaseSeriesSizeBy(Chart, _chGroup_Prm, 1)
