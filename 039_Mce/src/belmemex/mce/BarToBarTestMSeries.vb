@@ -136,6 +136,7 @@ Partial Public Class BarToBarTestMSeries
     Protected Overrides Sub OnGotFocus(e As EventArgs)
         _openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 
     Private Sub initMenu()
@@ -152,7 +153,6 @@ Partial Public Class BarToBarTestMSeries
         _viewMenu.DropDownItems.Add(NotesMenu)
         Controls.Add(_menuBar)
         MainMenuStrip = _menuBar
-        MainMenuStrip = New MenuStrip
     End Sub
 
     Private Function FullPathLocation(ByVal fileName As String) As String
@@ -205,7 +205,7 @@ Partial Public Class BarToBarTestMSeries
 
                 composeNotes.methodInterface("composeDiagnosticMsg", composeMsg)
             Catch ex As Exception
-
+                Debug.DisplayError(ex, "Error caught inside NotesMenu_Click of bar to bar test for MSeries")
             End Try
         Else
         End If
@@ -1032,7 +1032,7 @@ Partial Public Class BarToBarTestMSeries
             ' example, with span 2, row 1001 reads "1001 to 1003".
             DataGrid.ActiveSheet.Cells(_barCount, 0).Text = MultiLang.TranslateFormat("{0} to {1}", _barCount.ToString, (_barCount + _spanValue).ToString)
             _tested(_barCount - 1) = False
-            _maxRow = DataGrid.ActiveSheet.RowCount
+            _maxRow = DataGrid.ActiveSheet.RowCount - 1
             DataGrid.ActiveSheet.ActiveRowIndex = _maxRow
             DataGrid.ActiveSheet.ActiveRow.BackColor = Color.LightSteelBlue
             _charting.GraphBarToBar_IncreaseSeriesSizeBy(Chart, _chGroup_Prm, 1)
