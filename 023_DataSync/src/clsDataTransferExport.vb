@@ -129,9 +129,9 @@ Public Class clsSaveData
             .Item("belmemex_tech_name") = _BelmemexTechClassName
 
             If _IsBaseline Then
-                .Item("baseline") = 0
-            Else
                 .Item("baseline") = 1
+            Else
+                .Item("baseline") = 0
             End If
 
             .Item("user_initials") = _AgentName

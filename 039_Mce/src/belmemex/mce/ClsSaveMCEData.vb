@@ -68,7 +68,7 @@ Public Class ClsSaveMCEData
         tableDR(0)("test_type_id") = _TestTypeId
         tableDR(0)("belmemex_tech_class_id") = _BelmemexTechClassId
         tableDR(0)("belmemex_tech_name") = _BelmemexTechClassName
-        If _isBaseline = True Then tableDR(0)("baseline") = 0 Else tableDR(0)("baseline") = 1
+        If _isBaseline = True Then tableDR(0)("baseline") = 1 Else tableDR(0)("baseline") = 0
         tableDR(0)("user_initials") = _agentName
         If _unitID <> 0 Then tableDR(0)("tester_id") = _unitID
         ' Only M series hardware writes a serial number; otherwise the column keeps whatever the
