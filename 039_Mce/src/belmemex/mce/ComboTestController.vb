@@ -106,9 +106,11 @@ Public Class ComboTestController
                 Debug.WriteLine("Switched to ARMATURE Off position (Field)")
             Else
                 Debug.WriteLine("Switching to ARMATURE OFF (Field) Failed")
+                Throw New InvalidOperationException("Switching to ARMATURE OFF (Field) Failed")
             End If
         Catch ex As Exception
             Debug.DisplayError(ex, "Failed to switch the combobox into the correct position ")
+            Throw
         End Try
     End Sub
 
@@ -215,6 +217,9 @@ Public Class ComboTestController
         If _testOne.MceData.DoPiTest = True Then
             AddTopChart()
         End If
+        _testResult1 = New TestResult()
+        _testResult2 = New TestResult()
+        _testTwo.MceData.PIAllowSave = False
         Try
             FlipToArmature()
             _testResult1 = _testOne.RunTest()
