@@ -177,7 +177,7 @@ Public Class FormComboTest
         _downButton.Tag = New SimplifiedButtonTag("Move Cursor Down", SimplifiedIconSelection.Down)
         _downButton.Width = 120
         _downButton.ImageAlign = ContentAlignment.MiddleCenter
-        _upButton.TextImageRelation = TextImageRelation.ImageBeforeText
+        _downButton.TextImageRelation = TextImageRelation.ImageBeforeText
         AddHandler _downButton.Click, AddressOf Me.btnDown_Click
         UI.simplifiedmenucontroller.AddButtonToPanel(_downButton, Me.GetHashCode)
 
@@ -466,7 +466,11 @@ Public Class FormComboTest
         RemoveHandler statusUpdater.UpdateTestProgress, AddressOf DisplayTestProgress
 
         'Update the test results in the grid
-        RemoveHandler statusUpdater.TestResult, AddressOf DisplayTestResultTestOne
+        RemoveHandler statusUpdater.TestResult, AddressOf DisplayTestResultTestTwo
+
+        RemoveHandler statusUpdater.UpdateSubTestProgress, AddressOf DisplaySubTestProgress
+
+        RemoveHandler statusUpdater.UpdateSubTestStatus, AddressOf DisplaySubTestMessage
     End Sub
 #End Region
 
