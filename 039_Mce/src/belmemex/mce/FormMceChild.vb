@@ -22,7 +22,6 @@ Public Class FormMceChild
 
     Public Sub New()
         Dim asmName As New System.Reflection.AssemblyName()
-        MsgBox(asmName, MsgBoxStyle.OkOnly, Nothing)
         InitializeComponent()
     End Sub
 
