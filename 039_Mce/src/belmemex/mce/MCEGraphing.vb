@@ -581,13 +581,11 @@ Public Class MCEGraphing
         End If
 
         ' This walks a regular time grid of total_ptr + 1 steps and consumes the next stored
-        ' sample only when the grid time equals its time exactly, as a Single comparison. A sample
-        ' that falls off the grid is never consumed, and every later grid point then becomes -1 as
-        ' well.
+        ' sample at the grid step nearest to its time, or at the first step after that.
         For i = 0 To total_ptr
             time_val = i * ric_time_scale
-            freq_array = freq_array_sample(buff_ptr)
-            If time_val = freq_array Then
+            If buff_ptr < freq_array_sample.Length Then freq_array = freq_array_sample(buff_ptr)
+            If buff_ptr < freq_array_sample.Length AndAlso Round(freq_array / ric_time_scale) <= i Then
                 ' Only the first three channels and the "U" boundary values feed this check. The
                 ' "L" values and the plot_value limits read above are not passed here.
                 Dim outOfRange As Boolean = DoesRowContainOutOfRange(raw_data1(buff_ptr), raw_data2(buff_ptr), raw_data3(buff_ptr), _
