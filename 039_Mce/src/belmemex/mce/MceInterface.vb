@@ -512,7 +512,7 @@ Public Class MceInterface
         saveFileDialog.InitialDirectory = ui.GetFileSaveLocation
         saveFileDialog.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         saveFileDialog.Title = MultiLang.Translate("Save Data")
-        saveFileDialog.FileName = "data_" + Format(Now, "yyyyddmmhhmmss") & ".xls"
+        saveFileDialog.FileName = "data_" + Format(Now, "yyyyMMddHHmmss") & ".xls"
         ' Cancelling the dialog exports nothing. The chosen folder is stored as the default save
         ' location before the export is tried, so it is kept even if the save fails.
         If saveFileDialog.ShowDialog() = DialogResult.OK Then
@@ -547,7 +547,7 @@ Public Class MceInterface
                     ' The current row is copied before this check. The first row with an empty
                     ' column 1 is marked and ends the copy, so later grid rows never reach the
                     ' export.
-                    If fpSheet.Cells(row, 1).Value = Nothing Then
+                    If fpSheet.Cells(row, 1).Value Is Nothing OrElse (TypeOf fpSheet.Cells(row, 1).Value Is String AndAlso CStr(fpSheet.Cells(row, 1).Value) = "") Then
                         fpSheet.Cells(row, 1).Value = MultiLang.Translate("Not Tested")
                         Exit For
                     End If
