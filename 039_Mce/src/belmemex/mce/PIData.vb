@@ -26,6 +26,7 @@ Public Class PIData
 
     Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 
     Public WriteOnly Property setParentForm() As Object
@@ -76,7 +77,6 @@ Public Class PIData
 
         Me.Controls.Add(_menuBar)
         Me.MainMenuStrip = _menuBar
-        MainMenuStrip = New MenuStrip
     End Sub
     Private Function FullPathLocation(fileName As String) As String
         Return Path.Combine(AssemblyLocation, "Icons", fileName)
@@ -139,6 +139,7 @@ Public Class PIData
             MsgData.AssetUUID = _assetUUID
             messagingDiag.methodInterface("composeDiagnosticMsg", MsgData)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -571,7 +572,7 @@ PiAvgErr:
 
         Dim aaLabels As DataSet = Report.getReportLabelDef()
         dataRow("Scale_Display_Name") = aaLabels.Tables("DataAnalysis_Report").Rows(0).Item("GraphScale")
-        dataRow("Scale") = cboScale.SelectedText
+        dataRow("Scale") = IIf(cboScale.SelectedIndex = 0, "", Convert.ToString(cboScale.SelectedItem))
         tempDataTable.Rows.Add(dataRow)
     End Sub
 
@@ -756,13 +757,13 @@ PiAvgErr:
     ''' </summary>
     Public Sub saveAsExcel()
         Dim s As New SaveFileDialog
-        s.DefaultExt = "xml"
+        s.DefaultExt = "xls"
         s.CheckFileExists = False
 
         s.InitialDirectory = UI.GetFileSaveLocation
         s.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         s.Title = MultiLang.Translate("Save Data")
-        s.FileName = "data_" & Format(Now(), "yyyyddmmhhmmss") & ".xls"
+        s.FileName = "data_" & Format(Now(), "yyyyMMddHHmmss") & ".xls"
         Dim result As Boolean = s.ShowDialog() = DialogResult.OK
         If result Then
             UI.UpdateDefaultSaveLocation(s.FileName)
@@ -776,10 +777,12 @@ PiAvgErr:
             Dim tmpRow As DataRow
             Dim maxColWidth As Integer
 
-            ' This overwrites the form's asset ids with the current selection. Message composition
-            ' and drag-drop later read the same fields.
-            _assetSiteId = UI.activeSelection.testHistory.asset_org_site
-            _assetUUID = UI.activeSelection.testHistory.asset_UUID
+            ' The form's asset ids are taken from the current selection only when they are not set.
+            ' Message composition and drag-drop later read the same fields.
+            If String.IsNullOrEmpty(_assetUUID) Then
+                _assetSiteId = UI.activeSelection.testHistory.asset_org_site
+                _assetUUID = UI.activeSelection.testHistory.asset_UUID
+            End If
 
             tmpDS = PdO.getBelmeMexAssetSummaryList(_assetSiteId, _assetUUID)
 
