@@ -134,6 +134,7 @@ Public Class PIDataForm
     ''' </summary>
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 
     Public WriteOnly Property setParentForm() As Object
@@ -194,7 +195,7 @@ Public Class PIDataForm
     End Sub
 
     ''' <summary>
-    ''' Any failure, including a missing Messaging component, is swallowed, and no message is
+    ''' Any failure, including a missing Messaging component, is reported, and no message is
     ''' composed.
     ''' </summary>
     Private Sub createMsgMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -213,6 +214,7 @@ Public Class PIDataForm
             composeMsg.AssetUUID = AssetUUID
             detailTab.methodInterface("composeDiagnosticMsg", composeMsg)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -566,12 +568,12 @@ Merr:
     ''' </summary>
     Sub saveAsExcel()
         Dim saveFileDlg As New SaveFileDialog
-        saveFileDlg.DefaultExt = "xml"
+        saveFileDlg.DefaultExt = "xls"
         saveFileDlg.CheckFileExists = False
         saveFileDlg.InitialDirectory = UI.GetFileSaveLocation()
         saveFileDlg.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
         saveFileDlg.Title = MultiLang.Translate("Save Data")
-        saveFileDlg.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+        saveFileDlg.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
         If (saveFileDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             UI.UpdateDefaultSaveLocation(saveFileDlg.FileName)
             Dim newSpread As New FarPoint.Win.Spread.FpSpread
@@ -662,7 +664,7 @@ Merr:
                 End If
 
             Catch ex As Exception
-
+                Debug.DisplayError(ex, "")
             End Try
 
             ' Without a summary table ictr1 is still 0, so these rows start at the top of the
