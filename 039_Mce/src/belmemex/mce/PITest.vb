@@ -196,6 +196,7 @@ Partial Public Class PITest
         ' The form's hash code is the key the main UI uses to track this open form.
         UI.openFormData.selectedForm = Me.GetHashCode
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 
     'Intercept form close event to ensure that the user has 
@@ -238,7 +239,6 @@ Partial Public Class PITest
 
         Controls.Add(_menuBar)
         MainMenuStrip = _menuBar
-        MainMenuStrip = New MenuStrip
     End Sub
 
 
@@ -560,7 +560,7 @@ Partial Public Class PITest
 
     End Sub
 
-    Private Sub DoSomeStuff(ByRef pi_test_loop_save As Boolean, ByRef time_to_test As Double, ByVal beyond_midnight As Boolean, ByRef time_after_mid As Double)
+    Private Sub DoSomeStuff(ByRef pi_test_loop_save As Boolean, ByRef time_to_test As Double, ByRef beyond_midnight As Boolean, ByRef time_after_mid As Double)
         If pi_test_loop_save Then
             DADataStatus = DataStatus.CompletedTest
             PIDataStatus = DataStatus.CompletedTest
@@ -1289,7 +1289,7 @@ err_piDA_Averaging:
                 If pi_test_loop_save Then
                     result = DialogResult.Yes
                 Else
-                    result = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"), MultiLang.Translate("Save Test Data"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                    result = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"), MultiLang.Translate("Save Test Data"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 End If
 
                 If result = DialogResult.Cancel Then Return False
@@ -1332,6 +1332,7 @@ err_piDA_Averaging:
 
         Catch ex As Exception
             ClsUtil.EnableX(Me)
+            DisplayError(ex)
             Return False
         End Try
         Return True
@@ -1366,6 +1367,7 @@ err_piDA_Averaging:
     End Sub
 
     Private Sub PITest_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.Cancel Then Exit Sub
         ' Close the session in the RunningDB
         _mceRunObj.FinishTest(_gmtDateTime, _logTestCompleted)
 
