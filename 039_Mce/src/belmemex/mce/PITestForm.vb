@@ -267,6 +267,7 @@ Partial Public Class PITestForm : Inherits Form : Implements IFormStackable
     Protected Overrides Sub OnGotFocus(e As EventArgs)
         UI.openFormData.selectedForm(Me.GetHashCode) = True
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
         If Not SaveTest() Then
@@ -448,7 +449,7 @@ Partial Public Class PITestForm : Inherits Form : Implements IFormStackable
     ''' Called when a full run ends in test-loop mode. It saves without asking, clears the results
     ''' and restarts the timer for the next run at the same voltage and length.
     ''' </summary>
-    Private Sub DoSomeStuff(ByRef PITestLoopSave As Boolean, ByRef TimeToTest As Double, ByVal BeyondMidnight As Boolean, ByRef TimeAfterMid As Double)
+    Private Sub DoSomeStuff(ByRef PITestLoopSave As Boolean, ByRef TimeToTest As Double, ByRef BeyondMidnight As Boolean, ByRef TimeAfterMid As Double)
         If PITestLoopSave Then
             '*** PI Rtg Test Loop session ends. ***
             DADataStatus = DataStatus.CompletedTest
@@ -1032,7 +1033,7 @@ L0:
                 If PiTestLoopSave Then
                     UserAnswer = DialogResult.Yes
                 Else
-                    UserAnswer = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"), MultiLang.Translate("Save Test Data"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                    UserAnswer = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"), MultiLang.Translate("Save Test Data"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 End If
 
                 If UserAnswer = DialogResult.Cancel Then Return False
@@ -1074,6 +1075,7 @@ L0:
             Return True
         Catch ex As Exception
             ClsUtil.EnableX(Me)
+            Debug.DisplayError(ex, "PITestForm.SaveTest()")
             Return False
         End Try
     End Function
@@ -1094,6 +1096,7 @@ L0:
         TestVoltage = Integer.Parse(cbVoltage.Text)
     End Sub
     Private Sub PITest_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If e.Cancel Then Exit Sub
         mcerun.FinishTest(GMTDateTime, _logTestCompleted)
     End Sub
     Private Sub PIGraphData()
