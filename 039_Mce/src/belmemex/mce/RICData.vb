@@ -57,6 +57,7 @@ Partial Public Class RICData
     Private _cLineLegend3StdDev, _cLineLegend4StdDev As C1.Win.C1Chart.ChartDataSeries
     Private _cLineLegendIndImbalance As C1.Win.C1Chart.ChartDataSeries
     Private _ricChartDS As DataSet
+    Private _mode As Byte = 1
 
     ''' <summary>
     ''' Axis units saved before maximizing, restored when the window returns to Normal.
@@ -104,6 +105,7 @@ Partial Public Class RICData
                 Return False
             End If
 
+            _mode = mode
             If mode = 1 Then
                 Me.Text = MultiLang.TranslateFormat("Data History | {0} ({1} - {2})", _testName, _assetName, _formatedDisDT)
             Else
@@ -291,7 +293,6 @@ Partial Public Class RICData
 
         Me.Controls.Add(_menuBar)
         MainMenuStrip = _menuBar
-        Me.MainMenuStrip = New MenuStrip
     End Sub
     Private Sub saveBitmapMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -310,7 +311,9 @@ Partial Public Class RICData
             ChartPolar.Header.Visible = False
             ChartXY.Header.Visible = False
         Catch ex As Exception
-
+            ChartPolar.Header.Visible = False
+            ChartXY.Header.Visible = False
+            MessageBox.Show(Global.belmemex.util.MultiLang.Translate("An error occurred while attempting to save the graph image"), Global.belmemex.util.MultiLang.Translate("RIC Data"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -325,13 +328,13 @@ Partial Public Class RICData
         Dim dlg As New SaveFileDialog
         Dim row As Integer
 
-        dlg.DefaultExt = "xml"
+        dlg.DefaultExt = "xls"
         dlg.CheckFileExists = False
 
         dlg.InitialDirectory = Me.UI.GetFileSaveLocation()
         dlg.Filter = ("XLS files (*.xls)|*.xls|" & "All files (*.*)|*.*")
         dlg.Title = Global.belmemex.util.MultiLang.Translate("Save Data")
-        dlg.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+        dlg.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
         If dlg.ShowDialog() = DialogResult.OK Then
             Me.UI.UpdateDefaultSaveLocation(dlg.FileName)
 
@@ -435,7 +438,7 @@ Partial Public Class RICData
 
             ' The data table header goes one row below the blank row that follows the nameplate
             ' block.
-            row += 1
+            row = Math.Max(row + 1, 9)
 
             ' column name text
             spreadSheet2.Cells(row, 0).Value = Global.belmemex.util.MultiLang.Translate("Degrees")
@@ -515,9 +518,10 @@ Partial Public Class RICData
                 .AssetUUID = _assetUUID
             End With
             ' Late-bound call. Any failure getting or calling the Messaging component is
-            ' swallowed, and nothing is shown.
+            ' reported, and nothing is composed.
             deliveryObject.methodInterface("composeDiagnosticMsg", composeMsg)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
     Private Sub ShowStdDeviationMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -556,6 +560,7 @@ Partial Public Class RICData
 
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         Me.UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 
     Protected Overrides Sub OnClosing(ByVal e As System.ComponentModel.CancelEventArgs)
@@ -676,7 +681,7 @@ Partial Public Class RICData
                 _rawData(1, i) = -1
                 _rawData(2, i) = -1
                 _rawData(3, i) = -1
-            ElseIf pos = rowTest Then
+            ElseIf Math.Round(rowTest / Increment, 4) = i Then
                 rowIsOut = DoesRowContainOutOfRange(RICResPhase12(arrRowCnt), RICResPhase13(arrRowCnt), RICResPhase23(arrRowCnt))
 
                 If rowIsOut Then
@@ -795,7 +800,11 @@ Partial Public Class RICData
         If asset_UUID <> _assetUUID Or asset_org_site <> _assetSiteId Or as_db_id <> _asDBID Or as_db_site <> _asDBSite Or as_type_code <> _asTypeCode Then Exit Sub
 
         _assetName = dsAsset.Tables("asset").Rows(0)("user_tag_ident")
-        Me.Text = MultiLang.TranslateFormat("Data History | {0} ({1} - {2})", _testName, _assetName, _formatedDisDT)
+        If _mode = 1 Then
+            Me.Text = MultiLang.TranslateFormat("Data History | {0} ({1} - {2})", _testName, _assetName, _formatedDisDT)
+        Else
+            Me.Text = MultiLang.TranslateFormat("Test Results | {0} ({1} - {2})", _testName, _assetName, _formatedDisDT)
+        End If
 
     End Sub
     Private Sub LocalLIREccenCheck(ByVal LIR As Boolean, ByVal Eccen As Boolean)
