@@ -219,7 +219,7 @@ Public Class RICDataForm
 
     Protected Overrides Sub OnGotFocus(e As EventArgs)
         UI.activeFormSelectionGroup = Mce.name
-
+        MyBase.OnGotFocus(e)
     End Sub
 
     Protected Overrides Sub OnClosing(e As System.ComponentModel.CancelEventArgs)
@@ -307,8 +307,8 @@ Public Class RICDataForm
         ' still take part in CalcStdDev.
         ReDim _rawData2(3, raw23.Length - 1)
 
-        ' Row advances only when r * Increment exactly equals raw23(Row), so each raw23 entry is
-        ' consumed only when it lands on the grid in order. raw12, phase12, raw13 and phase13 are
+        ' Row advances when raw23(Row) rounds to grid step r or an earlier step, so each raw23 entry
+        ' is consumed in order at its nearest grid step. raw12, phase12, raw13 and phase13 are
         ' indexed by Row and must be at least as long as raw23.
         For r As Integer = 0 To arrCol
             Dim incr As Single
@@ -331,8 +331,8 @@ Public Class RICDataForm
                 _rawData(1, r) = -1.0F
                 _rawData(2, r) = -1.0F
                 _rawData(3, r) = -1.0F
-            ElseIf incr = rawData23 Then
-                'add the values to the array where Increment equals the current Row's Raw in milliseconds
+            ElseIf Math.Round(rawData23 / Increment) <= r Then
+                'add the values to the array where Increment is nearest the current Row's Raw in milliseconds
                 Dim rowContainsOverRange As Boolean = DoesRowContainOutOfRange(raw12(Row), phase12(Row), raw13(Row))
                 ' Over-range rows are blanked in _rawData but still copied into _rawData2 below,
                 ' so the standard deviation includes them; AnyRowIsOver tells the caller to show
