@@ -54,6 +54,7 @@ Partial Public Class RICTest
     Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
         UI.openFormData.selectedForm(Me.GetHashCode) = True
         UI.activeFormSelectionGroup = Mce.name
+        MyBase.OnGotFocus(e)
     End Sub
 #End Region
 
@@ -303,7 +304,6 @@ Partial Public Class RICTest
         MyBase.Controls.Add(_menuBar)
 
         MainMenuStrip = _menuBar
-        MainMenuStrip = New MenuStrip
     End Sub
     Private Sub Close_Click(ByVal sender As Object, ByVal e As EventArgs)
         Me.Close()
@@ -659,8 +659,8 @@ Partial Public Class RICTest
     Private Sub DataGrid_Click(ByVal sender As Object, ByVal e As MouseEventArgs) Handles DataGrid.MouseUp
         If _firstTest Or _inTest Then Exit Sub
         ' Detect if user has selected a new angle
-        Dim clickedOnRow As Integer = DataGrid.ActiveSheet.ActiveCell.Row.Index - 1
-        If clickedOnRow < 0 Then Exit Sub
+        Dim clickedOnRow As Integer = DataGrid.ActiveSheet.ActiveCell.Row.Index
+        If clickedOnRow < 0 Or clickedOnRow >= _maxRow Then Exit Sub
         _testRow = clickedOnRow
         HighLightRow()
         MoveVerticleLineForBothGraphs()
@@ -694,7 +694,7 @@ Partial Public Class RICTest
             cboValIncr.Text = Format(_deg, "#0.00")
             Exit Sub
         End Try
-        If curIncr >= _RIC Then
+        If curIncr <= 0 Or curIncr >= _RIC Then
             MessageBox.Show(MultiLang.TranslateFormat("Increment must be less than {0} degrees", _RIC), MultiLang.Translate("RIC Test"), MessageBoxButtons.OK)
             cboValIncr.Text = Format(_deg, "#0.00")
             Exit Sub
@@ -1125,9 +1125,9 @@ Partial Public Class RICTest
                 ' degree step, 90 Mod 90 = 0 is below the prior 85, so the averages are taken at
                 ' 90, 180 and so on. Angle 0 is excluded.
                 If angle Mod PoleDegree < GCDDegree And angle > 0 Then
-                    AvgMax = sumPh1 / Row
-                    AvgMin = sumPh2 / Row
-                    AvgPh3 = sumPh3 / Row
+                    AvgMax = sumPh1 / TempCount
+                    AvgMin = sumPh2 / TempCount
+                    AvgPh3 = sumPh3 / TempCount
 
                 End If
                 GCDDegree = angle Mod PoleDegree
@@ -1205,7 +1205,7 @@ Partial Public Class RICTest
             ' No prompt before the first test, since there is nothing to save.
             If Not _firstTest Then
                 Dim answer As DialogResult
-                answer = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"), MultiLang.Translate("Save Test Data"), MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                answer = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"), MultiLang.Translate("Save Test Data"), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
                 If answer = Windows.Forms.DialogResult.Cancel Then
                     SetTestButtonEnabledState(True)
                     Return False
@@ -1250,7 +1250,11 @@ Partial Public Class RICTest
                 EnableMenuBar()
             End If
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             ClsUtil.EnableX(Me)
+            EnableMenuBar()
+            SetTestButtonEnabledState(True)
+            Debug.DisplayError(ex, "RICTest.SaveTest()")
             Return False
         End Try
         Return True
@@ -1474,7 +1478,7 @@ Partial Public Class RICTest
             Exit Sub
         End Try
 
-        If curIncr >= _RIC Then
+        If curIncr <= 0 Or curIncr >= _RIC Then
             MessageBox.Show(MultiLang.TranslateFormat("Increment must be less than {0} degrees", _RIC), MultiLang.Translate("RIC Test"), MessageBoxButtons.OK)
             cboValIncr.Text = Format(_deg, "#0.00")
             Exit Sub
@@ -1514,7 +1518,8 @@ Partial Public Class RICTest
     End Sub
 
     Private Sub RICTest_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Powers the instrument down on every close request; the status is not checked.
+        ' Powers the instrument down when closing goes ahead; the status is not checked.
+        If e.Cancel Then Exit Sub
         Dim status As Integer = _mceRunObj.MCEPowerDown(AssemblyLocation, UI.ActiveSelection.isPractice)
     End Sub
 
