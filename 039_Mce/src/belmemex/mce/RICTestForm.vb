@@ -255,6 +255,7 @@ Public Class RICTestForm
   Protected Overrides Sub OnGotFocus(e As EventArgs)
     UI.openFormData.selectedForm = Me.GetHashCode
     UI.activeFormSelectionGroup = Mce.name
+    MyBase.OnGotFocus(e)
   End Sub
   Protected Overrides Sub OnClosing(e As System.ComponentModel.CancelEventArgs)
     ' Closing is cancelled until SaveTest succeeds. The form is removed from the open-form list
@@ -270,7 +271,9 @@ Public Class RICTestForm
 
   Private Sub Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     Me.Close()
-    MyBase.Dispose()
+    If Not Me.Visible Then
+      MyBase.Dispose()
+    End If
   End Sub
   ''' <summary>
   ''' Runs only after at least one reading and while no test is running. A title with exactly one
@@ -541,14 +544,14 @@ Public Class RICTestForm
   End Function
 
   ''' <summary>
-  ''' Clicks are ignored before the first test and during a test. Sheet row n maps to test row n -
-  ''' 1, and sheet row 0 is never selected.
+  ''' Clicks are ignored before the first test and during a test. Sheet row n maps to test row n,
+  ''' and the extra last sheet row is never selected.
   ''' </summary>
   Private Sub DataGrid_Click(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid.MouseUp
     If FirstTest Or InTest Then Exit Sub
 
-    Dim row As Integer = DataGrid.ActiveSheet.ActiveCell.Row.Index - 1
-    If row < 0 Then
+    Dim row As Integer = DataGrid.ActiveSheet.ActiveCell.Row.Index
+    If row < 0 Or row >= MaxRow Then
       Exit Sub
     Else
       TestRow = row
@@ -590,7 +593,7 @@ Public Class RICTestForm
       Exit Sub
     End Try
     ' The increment must be strictly less than RIC, so at least two rows exist.
-    If Newdeg >= RIC Then
+    If Newdeg <= 0 Or Newdeg >= RIC Then
       MessageBox.Show(MultiLang.TranslateFormat("Increment must be less than {0} degrees", RIC), MultiLang.Translate("RIC Test"), MessageBoxButtons.OK)
       cboValIncr.Text = Format(deg, "#0.00")
       Exit Sub
@@ -864,7 +867,7 @@ Public Class RICTestForm
       DataStatus_StanDev = 2
       DataStatus_AveInd = 2
       AddAlertAlarm(DeviationFactor, belmemex_mloc_over_idDevFact, LCString, 0, DataStatus_DevFact, belmemex_mloc_type_idDevFact, LCStatus_DevFact)
-      AddAlertAlarm(StandardDeviation, belmemex_mloc_over_idStanDev, StdString, 0, DataStatus_StanDev, belmemex_mloc_type_idDevFact, LCStatus_StanDev)
+      AddAlertAlarm(StandardDeviation, belmemex_mloc_over_idStanDev, StdString, 0, DataStatus_StanDev, belmemex_mloc_type_idStanDev, LCStatus_StanDev)
       AddAlertAlarm(AvInductance, belmemex_mloc_over_idAveInd, AveIndStr, 0, DataStatus_AveInd, belmemex_mloc_type_idAveInd, LCStatus_AveInd)
     Else
       LCStatus_StanDev = 0
@@ -1015,9 +1018,9 @@ Public Class RICTestForm
         ' ind12/23/31 stay 0.
         DeltaVal = DeltaDeg Mod RefDeg < DeltaIndex And DeltaDeg > 0
         If DeltaVal Then
-          ind12 = RunningAvg12 / j
-          ind23 = RunningAvg23 / j
-          ind31 = RunningAvg31 / j
+          ind12 = RunningAvg12 / NumToAverage
+          ind23 = RunningAvg23 / NumToAverage
+          ind31 = RunningAvg31 / NumToAverage
         End If
         DeltaIndex = DeltaDeg Mod RefDeg
       End If
@@ -1097,7 +1100,7 @@ Public Class RICTestForm
         Dim SaveDg As DialogResult
         SaveDg = MessageBox.Show(MultiLang.Translate("Do you want to save test data?"),
                                  MultiLang.Translate("Save Test Data"),
-                                 MessageBoxButtons.YesNo,
+                                 MessageBoxButtons.YesNoCancel,
                                  MessageBoxIcon.Warning)
         If SaveDg = DialogResult.Cancel Then
           SetTestButtonEnabledState(True)
@@ -1139,7 +1142,10 @@ Public Class RICTestForm
       End If
 
     Catch ex As Exception
+      Me.Cursor = Cursors.Default
       ClsUtil.EnableX(Me)
+      SetTestButtonEnabledState(True)
+      Debug.DisplayError(ex, "Error in RICTest.SaveTest()")
       Return False
     End Try
     Return True
@@ -1349,7 +1355,7 @@ Public Class RICTestForm
       cboValIncr.Text = Format(deg, "#0.00")
       Exit Sub
     End Try
-    If Newdeg >= RIC Then
+    If Newdeg <= 0 Or Newdeg >= RIC Then
       MessageBox.Show(MultiLang.TranslateFormat("Increment must be less than {0} degrees", RIC), MultiLang.Translate("RIC Test"), MessageBoxButtons.OK)
       cboValIncr.Text = Format(Me.deg, "#0.00")
       Exit Sub
