@@ -27,6 +27,7 @@ Namespace belmemex.mce
             Try
                 Dim voltTimeTimeSpan As DateTime
                 Dim tempString As String
+                If chargeTime = 0 Then Exit Sub
                 If chargeTime Mod 60 = 0 Then
                     Dim minutes As Integer = chargeTime / 60
                     tempString = "11:" & 60 - minutes & ":00 PM"
@@ -89,8 +90,8 @@ Namespace belmemex.mce
                     ' it.
                     If isPractice Then
                         Pause()
-                        statusUpdater.UpdateSubTestProgressChanged(1)
                         i += 1
+                        statusUpdater.UpdateSubTestProgressChanged(i)
 
                         If i Mod 10 = 0 Then
                             statusUpdater.UpdateSubTestProgressChanged(i)
