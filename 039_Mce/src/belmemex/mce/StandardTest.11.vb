@@ -54,7 +54,8 @@ Partial Public Class StandardTest
 
             Return True
 
-        Catch
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
 
         End Try
 
@@ -180,7 +181,8 @@ Partial Public Class StandardTest
 
             Return True
 
-        Catch
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
 
         End Try
 
@@ -279,8 +281,7 @@ Partial Public Class StandardTest
             Return True
 
         Catch ex As Exception
-            ' Only this test logs its exception. The others end in an empty Catch and return
-            ' False, the default for Boolean.
+            ' Each test logs its exception and returns False, the default for Boolean.
             Debug.DisplayError(ex, "")
 
         End Try
@@ -341,7 +342,8 @@ Partial Public Class StandardTest
 
             Return True
 
-        Catch
+        Catch ex As Exception
+            Debug.DisplayError(ex, "")
 
         End Try
 
