@@ -615,7 +615,7 @@ endSub:
             MessageBox.Show(MultiLang.Translate("There was an error in saving test setup."), MultiLang.Translate("Test Setup"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Debug.DisplayError(ex)
         End Try
-        Cursor.Current = Cursors.AppStarting
+        Cursor.Current = Cursors.Default
     End Sub
 
 End Class
