@@ -17,13 +17,14 @@ Partial Public Class StandardTest
 			MessageBox.Show(errorMessage, MultiLang.Translate("Error!"), MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Else
 			_ambTemp = temp
+			Dim shownTemp As String = _ambTemp.ToString()
 
 			If CInt(Int(UI.SystemPreferences.SystemPrefs(0).SpecialTempDisplay)) = 1 Then
 				' The check works in Celsius. With display setting 1 the status line shows the
 				' Fahrenheit figure instead.
-				_ambTemp = Global.belmemex.util.General.ConvertCelsiusToFahrenheit(Convert.ToDouble(_ambTemp.ToString())).ToString()
+				shownTemp = Global.belmemex.util.General.ConvertCelsiusToFahrenheit(Convert.ToDouble(_ambTemp.ToString())).ToString()
 			End If
-			LabelStatus.Text = MultiLang.Translate("Temperature Changed to:") & _ambTemp & "°"
+			LabelStatus.Text = MultiLang.Translate("Temperature Changed to:") & shownTemp & "°"
 		End If
 
 		' This runs even when the check failed, so the box is always rewritten from temp in the
@@ -60,6 +61,8 @@ Partial Public Class StandardTest
 	End Sub
 	Private Sub EnableCustomParameterFields()
 		gbTemp.Enabled = True
+		RemoveHandler tboxTemp.LostFocus, AddressOf tboxTemp_LostFocus
+		RemoveHandler tboxTemp.KeyUp, AddressOf tboxTemp_KeyUp
 		AddHandler tboxTemp.LostFocus, AddressOf tboxTemp_LostFocus
 		AddHandler tboxTemp.KeyUp, AddressOf tboxTemp_KeyUp
 
