@@ -28,7 +28,6 @@ Partial Public Class StandardTest
         If UI.runningInsimplified = False Then
             Controls.Add(_menuBar)
             MainMenuStrip = _menuBar
-            MainMenuStrip = New MenuStrip()
         End If
 
     End Sub
