@@ -226,6 +226,7 @@ Namespace belmemex.mce
 
                 ClsUtil.EnableX(Me)
             Catch ex As Exception
+                Me.Cursor = Cursors.Default
                 Debug.DisplayError(ex, "")
                 ClsUtil.EnableX(Me)
                 Return False

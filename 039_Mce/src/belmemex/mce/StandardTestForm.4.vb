@@ -149,6 +149,7 @@ Partial Public Class StandardTestForm
 
             ClsUtil.EnableX(Me)
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             Debug.DisplayError(ex, "")
             ClsUtil.EnableX(Me)
             Return False
