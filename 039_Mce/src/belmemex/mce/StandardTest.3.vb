@@ -627,7 +627,7 @@ Partial Public Class StandardTest
             ' The preselected entry is the one equal to _selectedVoltage; if it appears more than
             ' once, the last match wins. If no entry matches, nothing is selected and
             ' _selectedVoltage keeps its earlier value.
-            If voltage = _selectedVoltage Then
+            If voltage = _selectedVoltage AndAlso (MceInterface.GetInstance().ModuleEnabledFor5kv() OrElse voltage <= 1000) Then
                 cboxVoltage.SelectedIndex = cboxVoltage.Items.Count - 1
             End If
         Next
