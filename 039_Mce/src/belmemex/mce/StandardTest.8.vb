@@ -61,7 +61,7 @@ Namespace belmemex.mce
       ' Practice runs never read resistance. They re-arm the timer until _megTime and then take
       ' the finishing path.
       If IsPractice Then '   <--- The End Test Phase, for both the Practice 1kV test at 120 seconds, and the actual 5kV test at 600 seconds.
-        If _elapsedRTGTestTimeSeconds >= _megTime Then
+        If _elapsedRTGTestTimeSeconds >= _megTime OrElse GoTo_RTG_exit Then
           GoTo_RTG_exit = True
         Else
           RTGTimer.Start()
