@@ -77,6 +77,7 @@ Partial Public Class StandardTest
             If Status <> ReturnStatus.OK Then
                 TestStartError(MultiLang.Translate("Unable To Set Measuring Function"), True)
                 GetResistance = True
+                CloseHVCommportIfOpen()
                 Return True ' required
             End If
             If _pauseIsOn Then Call pause(1000) 'Wait a little longer
@@ -88,6 +89,7 @@ Partial Public Class StandardTest
             If Status <> ReturnStatus.OK Then
                 TestStartError(MultiLang.Translate("Unable To Set Supply Voltage"), True)
                 GetResistance = True
+                CloseHVCommportIfOpen()
                 Return True
             End If
             If _pauseIsOn Then Call pause(1000) 'Wait a little longer
@@ -96,6 +98,7 @@ Partial Public Class StandardTest
             If Status <> ReturnStatus.OK Then
                 TestStartError(MultiLang.Translate("Unable To Supply Voltage"), True)
                 GetResistance = True
+                CloseHVCommportIfOpen()
                 Return True ' required
             End If
             AddToTestText(MultiLang.Translate("5KV Module Power Supply On"))
@@ -105,6 +108,7 @@ Partial Public Class StandardTest
             If Status <> ReturnStatus.OK Then
                 TestStartError(MultiLang.Translate("Unable To Set Supply Voltage"), True)
                 GetResistance = True
+                CloseHVCommportIfOpen()
                 Return True ' required
             End If
 
@@ -117,6 +121,7 @@ Partial Public Class StandardTest
             If _dataQuality <> 2 Then '2 = dataQualityPassed
                 TestStartError("Unable To Set Supply Voltage", True)
                 GetResistance = True
+                CloseHVCommportIfOpen()
                 Return True ' required
             End If
         End If
@@ -150,11 +155,13 @@ Partial Public Class StandardTest
                     ' a second error message.
                     If Not ResistanceLimitCheckPassed(Rext) Then
                         GetResistance = True
+                        CloseHVCommportIfOpen()
                         Return True ' required
                     End If
                     If Status <> ReturnStatus.OK Then
                         TestStartError(MultiLang.Translate("Unable To Read Resistance"), True)
                         GetResistance = True
+                        CloseHVCommportIfOpen()
                         Return True ' required
                     End If
 
@@ -167,6 +174,7 @@ Partial Public Class StandardTest
                         lblTestProgress.Text = MultiLang.TranslateFormat("MCE Respond Error at {0} seconds", sSecs)
                         MsgBox(MultiLang.Translate("MCE Stopped Responding."), MsgBoxStyle.OkOnly, MultiLang.Translate("Test Stopped"))
                         GetResistance = True
+                        CloseHVCommportIfOpen()
                         Return True ' required
                     End If
                 End If
@@ -175,12 +183,14 @@ Partial Public Class StandardTest
 
                 buffer = buffer + 1
                 System.Threading.Thread.Sleep(1000)
+                System.Windows.Forms.Application.DoEvents()
             Else
                 If _pauseIsOn Then Call pause(1000) 'Wait a little longer
                 ProgressBar1.Increment(1)
 
                 buffer = buffer + 1
                 System.Threading.Thread.Sleep(1000)
+                System.Windows.Forms.Application.DoEvents()
             End If
             ' ProgressBar2 steps once per 10 elapsed seconds in both modes, for example 6 steps
             ' for a 60 second charge.
@@ -200,6 +210,7 @@ Partial Public Class StandardTest
             If Status <> ReturnStatus.OK Then
                 TestStartError(MultiLang.Translate("Unable To Setup Tester"), True, True)
                 GetResistance = True
+                CloseHVCommportIfOpen()
                 Return True ' required
             End If
 
@@ -213,6 +224,7 @@ Partial Public Class StandardTest
                     Status = _MCERun.ReadResistance(_dataQuality, Rext, AssemblyLocation, UI.ActiveSelection.isPractice)
                     If Not ResistanceLimitCheckPassed(Rext) Then
                         GetResistance = True
+                        CloseHVCommportIfOpen()
                         Return True ' required
                     End If
                 End If
@@ -220,6 +232,7 @@ Partial Public Class StandardTest
                 If Status <> ReturnStatus.OK Then
                     TestStartError(MultiLang.Translate("Unable To Read Resistance"), True)
                     GetResistance = True
+                    CloseHVCommportIfOpen()
                     Return True ' required
                 End If
 
@@ -229,6 +242,7 @@ Partial Public Class StandardTest
                     lblTestProgress.Text = MultiLang.TranslateFormat("MCE Respond Error at {0} seconds", MegTime)
                     MsgBox(MultiLang.Translate("MCE Stopped Responding."), MsgBoxStyle.OkOnly, MultiLang.Translate("Test Stopped"))
                     GetResistance = True
+                    CloseHVCommportIfOpen()
                     Return True ' required
                 End If
             Else
@@ -272,6 +286,10 @@ DeEnergized:
             Status = _MCERun.CloseHVCommport(AssemblyLocation, IsPractice)
         End If
     End Function
+
+    Private Sub CloseHVCommportIfOpen()
+        If Not IsPractice Then _MCERun.CloseHVCommport(AssemblyLocation, IsPractice)
+    End Sub
 
     Private Sub GetResCorrected(ByVal CellRow As Integer, Optional ByVal displayText As String = "")
 
