@@ -688,15 +688,15 @@ Partial Public Class StandardTestForm
                 DataGrid.ActiveSheet.Cells(5, 2).Text = OHMS
 
                 _testAtLoc(6) = _testTypes(2)
-                _leadVals(6, 0) = 1
+                _leadVals(6, 0) = 2
                 _leadVals(6, 1) = 3
                 DataGrid.ActiveSheet.Cells(6, 0).Text = MultiLang.Translate("Res. Ph 2 to 3")
                 DataGrid.ActiveSheet.Cells(6, 1).Text = NONETAKEN
                 DataGrid.ActiveSheet.Cells(6, 2).Text = OHMS
 
                 _testAtLoc(7) = _testTypes(2)
-                _leadVals(7, 0) = 2
-                _leadVals(7, 1) = 3
+                _leadVals(7, 0) = 3
+                _leadVals(7, 1) = 1
                 DataGrid.ActiveSheet.Cells(7, 0).Text = MultiLang.Translate("Res. Ph 3 to 1")
                 DataGrid.ActiveSheet.Cells(7, 1).Text = NONETAKEN
                 DataGrid.ActiveSheet.Cells(7, 2).Text = OHMS
