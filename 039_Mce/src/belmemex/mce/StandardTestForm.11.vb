@@ -49,6 +49,7 @@ Partial Public Class StandardTestForm
             AddToTestText("")
             AddLeadCheckStatusToStatusWindow(Lead1, Multi)
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
             Return False
         End Try
         Return True
@@ -156,6 +157,7 @@ Partial Public Class StandardTestForm
             ResisLeadToLead = True
         Catch ex As Exception
             ResisLeadToLead = False
+            Debug.DisplayError(ex, "")
         End Try
         Return ResisLeadToLead
     End Function
@@ -299,6 +301,7 @@ Partial Public Class StandardTestForm
             CapTest1Gnd = True
         Catch ex As Exception
             CapTest1Gnd = False
+            Debug.DisplayError(ex, "")
         End Try
         Return CapTest1Gnd
     End Function
