@@ -153,6 +153,8 @@ Partial Public Class StandardTestForm
                     ' container. Otherwise the diagnostic component is called and this form
                     ' closes.
                     If Not UI.SimpleContainer Is Nothing Then UI.SimpleContainer.DisplayFaultZone()
+                    ClsUtil.EnableX(Me)
+                    DisplayExitButton(True)
                 Else
                     ' The Boolean is converted, so the single argument is the string "True".
                     Dim a() As String = {True}
@@ -240,8 +242,7 @@ Partial Public Class StandardTestForm
         End Try
 
 
-        ' The cursor is left as AppStarting, not Default.
-        Cursor.Current = Cursors.AppStarting
+        Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub VerifyTemperature(ByVal textToVerify As String)
@@ -284,8 +285,9 @@ Partial Public Class StandardTestForm
     End Sub
     Private Sub EnableCustomParameterFields()
         gbTemp.Enabled = True
-        ' Handlers are added on every call and never removed here. A second call would validate
-        ' twice on each focus loss.
+        ' Removed first, so a repeated call leaves one handler each.
+        RemoveHandler tboxTemp.LostFocus, AddressOf tboxTemp_LostFocus
+        RemoveHandler tboxTemp.KeyUp, AddressOf tboxTemp_KeyUp
         AddHandler tboxTemp.LostFocus, AddressOf tboxTemp_LostFocus
         AddHandler tboxTemp.KeyUp, AddressOf tboxTemp_KeyUp
 
