@@ -442,7 +442,7 @@ Partial Public Class StandardTestForm
             End If
 
             'Select listItem in dropdown box
-            If cur = _selectedVoltage Then cboxVoltage.SelectedIndex = cboxVoltage.Items.Count - 1
+            If cur = _selectedVoltage AndAlso (MceInterface.GetInstance.ModuleEnabledFor5kv OrElse cur <= 1000) Then cboxVoltage.SelectedIndex = cboxVoltage.Items.Count - 1
 
         Next
     End Sub
