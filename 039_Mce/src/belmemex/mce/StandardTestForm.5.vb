@@ -33,8 +33,7 @@ Partial Public Class StandardTestForm
     ''' <summary>
     ''' Runs every AC step in a fixed order and returns True only when all of them finish. Any
     ''' capture that does not return 1 reports through TestStartError and returns False, and so does
-    ''' an operator stop. If an exception is caught, the function returns whatever ACStandard last
-    ''' held, which can be a MagneticDischarge result.
+    ''' an operator stop. If an exception is caught, the function shows it and returns False.
     ''' </summary>
     Private Function ACStandard() As Boolean
         Dim cont_test As Boolean
@@ -427,6 +426,7 @@ Partial Public Class StandardTestForm
             Return True
         Catch ex As Exception
             Debug.DisplayError(ex, "Error occurred in StandardTest.ACStandard")
+            Return False
         End Try
     End Function
 
