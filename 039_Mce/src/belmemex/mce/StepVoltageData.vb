@@ -117,6 +117,8 @@ Namespace belmemex.mce
                 ChartVoltage.Header.Visible = False
                 ChartTime.Header.Visible = False
             Catch ex As System.Exception
+                ChartVoltage.Header.Visible = False
+                ChartTime.Header.Visible = False
 
             End Try
 
@@ -139,7 +141,7 @@ Namespace belmemex.mce
 
             saveFile.Filter = "XLS files (*.xls)|*.xls|All files (*.*)|*.*"
             saveFile.Title = MultiLang.Translate("Save Data")
-            saveFile.FileName = "data_" & Format(Now, "yyyyddmmhhmmss") & ".xls"
+            saveFile.FileName = "data_" & Format(Now, "yyyyMMddHHmmss") & ".xls"
 
             ' Only a confirmed dialog updates the remembered save folder. Cancel leaves before any
             ' sheet is built.
@@ -269,6 +271,7 @@ Namespace belmemex.mce
                     row = row + 1
                 Next
             Catch ex As Exception
+                MessageBox.Show(MultiLang.Translate("An error occurred while reading the graph data"))
 
             End Try
 
@@ -299,6 +302,7 @@ Namespace belmemex.mce
             If Not SaveSuccess Then
                 MessageBox.Show(MultiLang.Translate("An error occurred while attempting to save to excel"))
             End If
+            mySheet.Dispose()
 
 
         End Sub
@@ -735,11 +739,11 @@ Namespace belmemex.mce
             ElseIf showChartTimeMenu.Checked Then
                 nRow = tblInfo.Rows(1)
                 nRow("ShowGraph") = "True"
-                nRow("Displayed_Data") = "Current/Time/Voltage"
-                If cboScaleCV.SelectedIndex = 0 Then
+                nRow("Displayed_Data") = "Current/Time"
+                If cboScaleCT.SelectedIndex = 0 Then
                     nRow("Scale") = ""
                 Else
-                    nRow("Scale") = cboScaleCV.Text
+                    nRow("Scale") = cboScaleCT.Text
                 End If
             Else
                 nRow = tblInfo.Rows(1)
