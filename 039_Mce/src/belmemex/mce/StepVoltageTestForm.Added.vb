@@ -83,6 +83,8 @@ Partial Class StepVoltageTestForm
                 Exit Sub
             End If
         End If
+        ' Set from here on, so closing the screen during the run de-energizes the motor (StepVoltageTest_Closing).
+        _closeOnExit = True
         _testStarted = True
         tmrTestTime.Start()
     End Sub

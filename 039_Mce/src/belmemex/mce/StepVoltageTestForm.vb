@@ -184,6 +184,7 @@ Namespace belmemex.mce
             If SaveTest() = False Then
                 e.Cancel = True
             Else
+                MyBase.OnClosing(e)
             End If
         End Sub
 
@@ -360,6 +361,7 @@ Namespace belmemex.mce
         Private Sub StepVoltageTest_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
             Try
                 If _closeOnExit Then
+                    tmrTestTime.Stop()
                     CloseCommPortsAndDeEnergize()
                 End If
 
@@ -620,11 +622,11 @@ Namespace belmemex.mce
 
             'Modify the Start Combo box to insert or remove items depending
             'on the current Final value selected.
-            Do While cboValStart.Items.Contains(s) : cboValStart.Items.RemoveAt(cboValStart.Items.Count - 1) : Loop
+            Do While cboValStart.Items.Count > 0 AndAlso CInt(cboValStart.Items(cboValStart.Items.Count - 1)) >= CInt(s) : cboValStart.Items.RemoveAt(cboValStart.Items.Count - 1) : Loop
 
             'Rebuild the start values
             Do While i < StartVoltArray.Length
-                If StartVoltArray(i).Equals(s) Then Exit Do
+                If CInt(StartVoltArray(i)) >= CInt(s) Then Exit Do
                 If Not cboValStart.Items.Contains(StartVoltArray(i)) Then cboValStart.Items.Add(StartVoltArray(i))
                 i += 1
             Loop
@@ -889,8 +891,7 @@ Namespace belmemex.mce
 
             ElseIf LowLimitTriggered Then
             ElseIf CurrentSpike Then
-                lblTestProgress.Text = MultiLang.TranslateFormat("Current Spike at {0} seconds.", (_betweenTest * 2.5)) & _
-                                       MultiLang.Translate(" seconds")
+                lblTestProgress.Text = MultiLang.TranslateFormat("Current Spike at {0} seconds.", (_betweenTest * 2.5))
                 testTitle = MultiLang.Translate("Test Error")
                 testMsg = MultiLang.TranslateFormat("Test stopped due to current spike.  Current level was {0}.", CurrentErrorValue)
             ElseIf _userStopTest Then
@@ -1314,13 +1315,13 @@ ErrorTrap:
             End If
 
             If _userStopTest = True Then
-                Dim endString As String = MultiLang.TranslateFormat("User stopped test at {0} seconds", _testsCompleted * 5)
+                Dim endString As String = MultiLang.TranslateFormat("User stopped test at {0} seconds", PITestsCompleted * 5)
                 lblTestProgress.Text = endString
                 MessageBox.Show(endString, MultiLang.Translate("User Stopped"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
             ElseIf LowLimitError Then
-                lblTestProgress.Text = MultiLang.TranslateFormat("Low Limit Error at {0} seconds", _testsCompleted * 5)
-                StepVoltageLowLimitErrorMessage.DisplayStepVoltageTest((_testsCompleted * 5))
+                lblTestProgress.Text = MultiLang.TranslateFormat("Low Limit Error at {0} seconds", PITestsCompleted * 5)
+                StepVoltageLowLimitErrorMessage.DisplayStepVoltageTest((PITestsCompleted * 5))
             Else
 
             End If
