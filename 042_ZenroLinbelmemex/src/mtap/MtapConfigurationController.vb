@@ -147,7 +147,7 @@ Namespace mtap
             End If
             Dim tempMtapId As Integer = References.GetComponentRef("AssetManager").methodInterface("mtap.enterMtapManually", New Object() {mtapId})
             ' Zero or a negative value is treated as no entry.
-            If tempMtapId > 0 Then
+            If tempMtapId > 0 AndAlso _asset IsNot Nothing Then
                 Dim tempMtap As New Mtap(tempMtapId, _mtapDataStore)
                 If ShouldRemoveExistingLinkIfExists(_asset, tempMtap) Then
                     _asset.LinkToMtap(tempMtap.MtapId)
