@@ -229,7 +229,7 @@ Public Class FormAudit
         LBtests.DisplayMember = "Text"
         ' Only the first schedule row is read; its schedule_detail XML must hold an "actions"
         ' table for the loop below.
-        bytes = System.Text.Encoding.ASCII.GetBytes(_dsSchedule.Tables("q_belmemex_as_schedule").Rows(0).Item("schedule_detail"))
+        bytes = System.Text.Encoding.UTF8.GetBytes(_dsSchedule.Tables("q_belmemex_as_schedule").Rows(0).Item("schedule_detail"))
         ms.Write(bytes, 0, bytes.Length)
         ' Rewinds the stream so ReadXml starts at the first byte instead of the end left by Write.
         ms.Position = 0
@@ -270,7 +270,7 @@ Public Class FormAudit
             Next
             CBAuditTypes.DisplayMember = "Text"
         Catch ex As Exception
-
+            MessageBox.Show(util.MultiLang.Translate("Error loading audit types.") & " " & ex.Message, util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -284,7 +284,8 @@ Public Class FormAudit
             pdo.createAsScheduleAudit(ds, ds_reply, _ui.activeSelection.site.site_code)
             Return True
         Catch ex As Exception
-            ' Any failure is reported only as False, so the caller sees no message about why.
+            ' Any failure is shown to the user and reported to the caller as False.
+            MessageBox.Show(util.MultiLang.Translate("Error creating the schedule audit.") & " " & ex.Message, util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
     End Function
@@ -303,7 +304,7 @@ Public Class FormAudit
             txtSubject.Enabled = True
             rtbMessage.Enabled = True
         Catch ex As Exception
-
+            MessageBox.Show(util.MultiLang.Translate("Error loading the message template.") & " " & ex.Message, util.MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub ToolBar1_ButtonClick(ByVal sender As Object, _
@@ -407,8 +408,10 @@ Public Class FormAudit
                         MessageBox.Show(util.MultiLang.Translate("Cannot attach file with duplicate name. Please try again."), util.MultiLang.Translate("File Attachment"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End If
-                    attachbox.Items.Add(file_name)
                     AddDataToTEMPBlob(blobData, filePath)
+                    If _tempNotesBlobDataSet.Tables("item").Select("name = '" & file_name.Replace("'", "''") & "'").Length > 0 Then
+                        attachbox.Items.Add(file_name)
+                    End If
                 End If
             End If
         Catch
@@ -472,10 +475,8 @@ Public Class FormAudit
         End Try
         Cursor.Current = Cursors.AppStarting
     End Sub
-    ''' <summary>
-    ''' MyBase.OnLoad is not called, so handlers of the Load event are not raised.
-    ''' </summary>
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
         Left = 200
         Top = 200
     End Sub
