@@ -620,9 +620,9 @@ Partial Public Class FormCompose
 
                 End If
 
-                attachbox.Items.Add(newStrKeyPath)
-
                 AddDataToTEMPBlob(retAttach, strKeyPath)
+
+                If _tempNotesBlobDS.Tables("item").Select("name = '" + output + "'").Length > 0 Then attachbox.Items.Add(newStrKeyPath)
 
 
             End If
@@ -641,15 +641,15 @@ Partial Public Class FormCompose
 
     Public Shared Function binaryFromFile(ByVal filename As String) As Byte()
 
-        Dim f As New IO.FileStream(filename, IO.FileMode.Open)
-        ' The array is sized to the file length; an empty file gives a zero-length array.
-        Dim data(f.Length - 1) As Byte
+        Using f As New IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
+            ' The array is sized to the file length; an empty file gives a zero-length array.
+            Dim data(f.Length - 1) As Byte
 
-        f.Read(data, 0, f.Length)
-        f.Close()
+            f.Read(data, 0, f.Length)
 
-        'return the byte array buffer (data)
-        Return data
+            'return the byte array buffer (data)
+            Return data
+        End Using
 
     End Function
 
@@ -725,10 +725,10 @@ Partial Public Class FormCompose
 
 #Region "Subs"
     ''' <summary>
-    ''' MyBase.OnLoad is not called, so Load event handlers are not raised; the fixed position
-    ''' replaces the centring done in the constructor.
+    ''' The fixed position replaces the centring done in the constructor.
     ''' </summary>
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
         MyBase.Left = 200
         MyBase.Top = 200
     End Sub

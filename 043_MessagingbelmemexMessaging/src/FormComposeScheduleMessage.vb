@@ -522,7 +522,7 @@ Public Class FormComposeScheduleMessage
             CBAgent.DisplayMember = "Text"
 
         Catch ex As Exception
-
+            MessageBox.Show(Multilang.Translate("ERROR! Agent list failed to load."))
 
         End Try
     End Sub
@@ -579,9 +579,9 @@ Public Class FormComposeScheduleMessage
                     Return False
                 End If
 
-                'Update Attachment Listbox
-                attachbox.Items.Add(nameFile)
                 AddDataToTEMPBlob(Blob, selectedFile)
+                'Update Attachment Listbox
+                If _tempNotesBlobDataSet.Tables("item").Select("name = '" & Replace(nameFile, "'", "''") & "'").Length > 0 Then attachbox.Items.Add(nameFile)
             ElseIf dialogChoice = DialogResult.Cancel Then
                 Return False
             End If
@@ -609,11 +609,14 @@ Public Class FormComposeScheduleMessage
     ''' </summary>
     Public Shared Function binaryFromFile(ByVal filename As String) As Byte()
         Dim fileStream As System.IO.FileStream
-        fileStream = New System.IO.FileStream(filename, System.IO.FileMode.Open)
-        Dim byteArray(fileStream.Length - 1) As Byte
-        fileStream.Read(byteArray, 0, fileStream.Length)
-        fileStream.Close()
-        Return byteArray
+        fileStream = New System.IO.FileStream(filename, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+        Try
+            Dim byteArray(fileStream.Length - 1) As Byte
+            fileStream.Read(byteArray, 0, fileStream.Length)
+            Return byteArray
+        Finally
+            fileStream.Close()
+        End Try
     End Function
 #End Region
 
@@ -795,6 +798,7 @@ Public Class FormComposeScheduleMessage
         ' Places the form 200 pixels from the left and top of the screen on each load.
         Me.Left = 200
         Me.Top = 200
+        MyBase.OnLoad(e)
     End Sub
 
     ''' <summary>
