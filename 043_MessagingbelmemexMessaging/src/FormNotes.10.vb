@@ -103,6 +103,7 @@ Partial Public Class FormNotes : Inherits BelmemexForm
                 If mrow.Item("lc_isUsed") = True Then
                     Dim mitem As New ToolStripMenuItem(Translate(mrow.Item("name")))
                     mitem.Tag = mrow.Item("sched_audit_type_code")
+                    mitem.AccessibleDescription = "Status"
                     AddHandler mitem.Click, AddressOf menu_scheduleFilterUpdate
                     ' The checked state here must agree with the contents of
                     ' _scheduleAuditFilterArrayList, which the handler adds to or removes from
@@ -120,12 +121,15 @@ Partial Public Class FormNotes : Inherits BelmemexForm
             ''by user
             Dim mcUserMenuItem As New ToolStripMenuItem(Translate("Users"))
             _viewAgentScheduleMyCreated.Text = Translate("Created by me")
+            _viewAgentScheduleMyCreated.AccessibleDescription = "Created by me"
             AddHandler _viewAgentScheduleMyCreated.Click, AddressOf menu_scheduleFilterUpdate
 
             _viewAgentScheduleMyAssigned.Text = Translate("Assigned to me")
+            _viewAgentScheduleMyAssigned.AccessibleDescription = "Assigned to me"
             AddHandler _viewAgentScheduleMyAssigned.Click, AddressOf menu_scheduleFilterUpdate
 
             _viewAgentScheduleAllUsers.Text = Translate("All Users")
+            _viewAgentScheduleAllUsers.AccessibleDescription = "All Users"
             ' All Users is the default, matching both agent filter lists being empty.
             _viewAgentScheduleAllUsers.Checked = True
             AddHandler _viewAgentScheduleAllUsers.Click, AddressOf menu_scheduleFilterUpdate
@@ -278,9 +282,9 @@ Partial Public Class FormNotes : Inherits BelmemexForm
 
             'checkboxes 
             sender.checked = Not sender.checked
-            ' This branches on Description, not on the translated Text, so the case labels
+            ' This branches on AccessibleDescription, not on the translated Text, so the case labels
             ' stay as untranslated strings.
-            Select Case sender.description.ToString
+            Select Case sender.AccessibleDescription.ToString
 
                 Case "Created by me"
                     _viewAgentScheduleAllUsers.Checked = False
@@ -381,7 +385,7 @@ Partial Public Class FormNotes : Inherits BelmemexForm
             ' The toggle inside menuShowLastDaysMsg inverts the 7-day item. In the first
             ' branch it was pre-set to True, so it ends unchecked with _lastDaysToShow = 0. In
             ' the second branch it was cleared, so it ends checked with _lastDaysToShow = 7.
-            menuShowLastDaysMsg(_last7DaysTSM, New EventArgs())
+            menuShowLastDaysMsg(_last7DaysTSM, Nothing)
 
             ' A Nothing sender lets callers change the filter state without reloading the
             ' list.
@@ -410,7 +414,7 @@ Partial Public Class FormNotes : Inherits BelmemexForm
             ' the coming-days side, so the two filters don't mix.
             If _nextDaysToShow = 29999 Then _nextDaysToShow = 0 ' clean up from clicking All Messages menu before this
 
-            If sender IsNot Nothing Then ChangeListMenuListViewSelection()
+            If sender IsNot Nothing AndAlso e IsNot Nothing Then ChangeListMenuListViewSelection()
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
