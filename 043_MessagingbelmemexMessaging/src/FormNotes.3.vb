@@ -89,6 +89,7 @@ Partial Public Class FormNotes
                     dataItem.mcegold_msg_type = messageTypes.Diagnostic
                     newItem.Tag = dataItem
                 Catch ex As Exception
+                    SubjectListView.Items.Remove(newItem)
                     newItem = New ListViewItem
                     newItem.SubItems.Add("")
                 End Try
@@ -142,9 +143,11 @@ Partial Public Class FormNotes
                             End Try
                             newItem.SubItems.Add(tmp)
                         Else
-                            ' A DBNull value adds no subitem at all.
+                            ' A DBNull value adds an empty subitem.
                             If datarow(item_name) IsNot DBNull.Value Then
                                 newItem.SubItems.Add(datarow(item_name))
+                            Else
+                                newItem.SubItems.Add("")
                             End If
                         End If
                         Application.DoEvents()
@@ -159,6 +162,7 @@ Partial Public Class FormNotes
                     dataItem.mcegold_msg_type = messageTypes.EACEventMessages
                     newItem.Tag = dataItem
                 Catch ex As Exception
+                    SubjectListView.Items.Remove(newItem)
                     newItem = New ListViewItem
                     newItem.SubItems.Add("")
                 End Try
@@ -235,10 +239,9 @@ Partial Public Class FormNotes
 
                     Dim stream As System.IO.MemoryStream = New System.IO.MemoryStream()
                     Dim BinaryStream As System.IO.BinaryWriter = New System.IO.BinaryWriter(stream)
-                    ' Encoding.ASCII turns any non-ASCII character in schedule_detail into "?"
-                    ' before ReadXml parses it. Both schedule queries are read from the table
-                    ' "q_belmemex_as_schedule".
-                    Dim bytes() As Byte = System.Text.Encoding.ASCII.GetBytes(qds1.Tables("q_belmemex_as_schedule").Rows(0).Item("schedule_detail"))
+                    ' schedule_detail is encoded as UTF-8 before ReadXml parses it. Both schedule
+                    ' queries are read from the table "q_belmemex_as_schedule".
+                    Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(qds1.Tables("q_belmemex_as_schedule").Rows(0).Item("schedule_detail"))
                     stream.Write(bytes, 0, bytes.Length)
                     ' The stream must be rewound after the write, or ReadXml starts at the end and
                     ' reads nothing.
