@@ -223,6 +223,7 @@ Partial Public Class FormNotes
                     Dim myImage As Image = System.Drawing.Image.FromFile(filePath)
                     Dim myCallback As New System.Drawing.Image.GetThumbnailImageAbort(AddressOf ThumbnailAbortCallback)
                     Dim myImageThumb As Image = myImage.GetThumbnailImage(32, 32, myCallback, IntPtr.Zero)
+                    myImage.Dispose()
                     ' ImageList.Images has no (Integer, Image) overload, so the order value
                     ' becomes the string key here. Position in the list still follows the sorted
                     ' row order, the same as the .ico branch.
@@ -461,15 +462,15 @@ Partial Public Class FormNotes
     Public Shared Function binaryFromFile(ByVal file_name As String) As Byte()
 
         ' Open the file to read from.
-        Dim FileStream As New System.IO.FileStream( _
-            file_name, System.IO.FileMode.Open)
+        Using FileStream As New System.IO.FileStream( _
+            file_name, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
-        ' Read the source file into a byte array.
-        Dim bytes(FileStream.Length - 1) As Byte
-        FileStream.Read(bytes, 0, FileStream.Length)
+            ' Read the source file into a byte array.
+            Dim bytes(FileStream.Length - 1) As Byte
+            FileStream.Read(bytes, 0, FileStream.Length)
 
-        FileStream.Close()
-        Return bytes
+            Return bytes
+        End Using
     End Function
 
     Private Sub createBlobDataDirectory()
@@ -514,7 +515,7 @@ Partial Public Class FormNotes
             DecodedByteArray = Convert.FromBase64String(r("image_data"))
 
             Try
-                Global.belmemex.util.FilesControl.ClearFolder(_blobDirectoryInfo.FullName, False)
+                If r Is _msgBlobTempDataXSDDS.Tables("item").Rows(0) Then Global.belmemex.util.FilesControl.ClearFolder(_blobDirectoryInfo.FullName, False)
                 Dim fs As System.IO.FileStream = System.IO.File.Create(subjectAttachmentFilePath)
                 Dim bw As New System.IO.BinaryWriter(fs)
                 bw.Write(DecodedByteArray)
