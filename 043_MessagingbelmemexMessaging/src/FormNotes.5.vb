@@ -88,7 +88,7 @@ Partial Public Class FormNotes
                         End If
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
 
@@ -120,7 +120,9 @@ Partial Public Class FormNotes
                                     dr.Item("rstat_type_code") = 3
                                     ' lc_ispending is set to 2 only while in SentTrash mode, and
                                     ' to 0 otherwise.
-                                    If UI.activeSelection.appMode = AppMode.SentTrash Then
+                                    If Not dt.Columns.Contains("lc_ispending") Then
+                                        '--  asset_label has no lc_ispending column to set
+                                    ElseIf UI.activeSelection.appMode = AppMode.SentTrash Then
                                         dr.Item("lc_ispending") = 2
                                     Else
                                         dr.Item("lc_ispending") = 0
@@ -151,7 +153,7 @@ Partial Public Class FormNotes
                             End If
 
                         Catch ex As Exception
-
+                            Throw
                         End Try
                     End If
 
@@ -207,13 +209,22 @@ Partial Public Class FormNotes
                     Exit Sub
                 End If
 
-                Dim fstream As FileStream = File.Create(strFile)
-                Dim bwriter As BinaryWriter = New BinaryWriter(fstream)
-                bwriter.Write(image_data)
-                ' Closing the BinaryWriter also closes the FileStream beneath it.
-                bwriter.Close()
+                Using fstream As FileStream = File.Create(strFile)
+                    Dim bwriter As BinaryWriter = New BinaryWriter(fstream)
+                    bwriter.Write(image_data)
+                    ' Closing the BinaryWriter also closes the FileStream beneath it.
+                    bwriter.Close()
+                End Using
             Catch ex As Exception
+                Try
+                    If File.Exists(strFile) Then File.Delete(strFile)
+                Catch
+                End Try
                 Cursor.Current = Cursors.AppStarting
+                MessageBox.Show(MultiLang.Translate("Cannot open attachment. Please try again."),
+                    MultiLang.Translate("Error"),
+                    MessageBoxButtons.OK,
+                    MessageBoxIcon.Error)
                 Exit Sub
             End Try
         End If
