@@ -193,7 +193,7 @@ Partial Public Class FormNotes
                 fpsSchedules.ActiveSheet.SortRows(_lastColumnSortedIndex, Not _lastColumnSortedAscending, False)
             End If
 
-            If fpsSchedules.ActiveSheet.Rows.Count > -1 Then
+            If fpsSchedules.ActiveSheet.Rows.Count > 0 Then
                 fpsSchedules.ActiveSheet.ActiveRowIndex = 0
                 rtbMessage.Text = fpsSchedules.ActiveSheet.Cells(0, 3).Text
                 lblAgent.Text = fpsSchedules.ActiveSheet.Cells(0, 4).Text
@@ -256,7 +256,7 @@ Partial Public Class FormNotes
                 fpsSchedules.ActiveSheet.SortRows(_lastColumnSortedIndex, Not _lastColumnSortedAscending, False)
             End If
 
-            If fpsSchedules.ActiveSheet.Rows.Count > -1 Then
+            If fpsSchedules.ActiveSheet.Rows.Count > 0 Then
                 fpsSchedules.ActiveSheet.ActiveRowIndex = 0
                 rtbMessage.Text = fpsSchedules.ActiveSheet.Cells(0, 3).Text
                 lblAgent.Text = fpsSchedules.ActiveSheet.Cells(0, 4).Text
@@ -290,12 +290,14 @@ Partial Public Class FormNotes
                     Dim scheduleColumnIdx As Integer = 0
                     If fpsSchedules IsNot Nothing Then
                         If fpsSchedules.ActiveSheet IsNot Nothing Then
-                            ds = fpsSchedules.ActiveSheet.DataSource
-                            scheduleColumnIdx = ds.Tables("audits").Columns.IndexOf("as_schedule_id")
-                            If fpsSchedules.ActiveSheet.Rows.Count > 0 Then
+                            ds = TryCast(fpsSchedules.ActiveSheet.DataSource, DataSet)
+                            If ds IsNot Nothing AndAlso ds.Tables.Contains("audits") Then
+                                scheduleColumnIdx = ds.Tables("audits").Columns.IndexOf("as_schedule_id")
+                                If fpsSchedules.ActiveSheet.Rows.Count > 0 Then
 
-                                scheduleId = fpsSchedules.ActiveSheet.Cells(fpsSchedules.ActiveSheet.ActiveRow.Index, scheduleColumnIdx).Text
+                                    scheduleId = fpsSchedules.ActiveSheet.Cells(fpsSchedules.ActiveSheet.ActiveRow.Index, scheduleColumnIdx).Text
 
+                                End If
                             End If
                         End If
                     End If
