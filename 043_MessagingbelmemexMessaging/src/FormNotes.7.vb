@@ -42,7 +42,7 @@ Partial Public Class FormNotes
                 ' Same redirect as above: a click on "Updated On" sorts the raw gmt_audit column
                 ' rather than the formatted local-time text.
                 For Each mColumn As FarPoint.Win.Spread.Column In sender.activesheet.columns
-                    If sender.activesheet.columns(mColumn).Label = "gmt_audit" Then
+                    If sender.activesheet.columns(mColumn.Index).Label = "gmt_audit" Then
                         If _lastColumnSortedIndex = mColumn.Index Then
                             _lastColumnSortedAscending = Not _lastColumnSortedAscending
                         Else
@@ -113,7 +113,7 @@ Partial Public Class FormNotes
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -172,7 +172,7 @@ Partial Public Class FormNotes
                 If ds3.Tables("q_belmemex_belmemex_agent").Rows.Count = 1 Then
                     nRow(MultiLang.Translate("Updated By")) = ds3.Tables("q_belmemex_belmemex_agent").Rows(0).Item("alias")
                 Else
-                    nRow(MultiLang.Translate("Updated By")) = """"
+                    nRow(MultiLang.Translate("Updated By")) = ""
                 End If
 
                 ds.Tables("audits").Rows.Add(nRow)
@@ -180,7 +180,7 @@ Partial Public Class FormNotes
 
             drawFPSColors("", False)
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
