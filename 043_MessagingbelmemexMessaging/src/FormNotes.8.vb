@@ -113,8 +113,8 @@ Partial Public Class FormNotes
                     Dim menuItem_Update As New MenuItem("&" + MultiLang.Translate("Update"))
                     AddHandler menuItem_Update.Click, AddressOf UpdateSchedule_Click
                     ContextMenu1.MenuItems.Add(menuItem_Update)
-                    menuItem_Update.Enabled = _manageScheduleRight
-                    menuItem_Remove.Enabled = _updateScheduleRight
+                    menuItem_Update.Enabled = _updateScheduleRight
+                    menuItem_Remove.Enabled = _manageScheduleRight
                 End If
             End If
         Catch ex As Exception
@@ -155,6 +155,9 @@ Partial Public Class FormNotes
                     MessagingInterface.GetInstance().AssetUpdateOthers()
 
                 Catch ex As Exception
+                    CType(messageMenuStrip.Items(1), ToolStripMenuItem).DropDownItems(0).Enabled = False
+                    CType(messageMenuStrip.Items(1), ToolStripMenuItem).DropDownItems(1).Enabled = False
+                    refreshMsgScreen()
                 End Try
                 ' Sits outside the Try, so the cursor is restored even when loading the notes
                 ' fails.
@@ -239,6 +242,7 @@ Partial Public Class FormNotes
             form.setpdoRef(PdO)
             form.forminitialize()
             Dim result As DialogResult = form.ShowDialog()
+            form.Dispose()
             ' Schedules are reloaded only when the dialog ends with something other than Cancel.
             If result = System.Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
@@ -247,6 +251,7 @@ Partial Public Class FormNotes
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MultiLang.Translate("Update"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub CreateSchedule_Click(sender As Object, e As EventArgs)
@@ -278,7 +283,7 @@ Partial Public Class FormNotes
             '' remove the other tables below
             rowstodelete = modified_config_dataset.Tables("q_belmemex_as_schedule_summary_list").Select("sched_config_item_id" + "<>" + "'" + scheduleconfigid + "'")
             For i As Integer = 0 To rowstodelete.Length - 1
-                modified_config_dataset.Tables("q_belmemex_sched_config_items_on_as_sched_config_list").Rows.Remove(rowstodelete(i))
+                modified_config_dataset.Tables("q_belmemex_as_schedule_summary_list").Rows.Remove(rowstodelete(i))
             Next
 
             rowstodelete = modified_config_dataset.Tables("q_belmemex_as_sched_config_item_list").Select("as_sched_config_item_id" + "<>" + "'" + scheduleconfigid + "'")
