@@ -84,7 +84,7 @@ Partial Public Class FormNotes
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -354,7 +354,9 @@ Partial Public Class FormNotes
                         If dt.Columns.Contains("rstat_type_code") Then
                             For Each dr As DataRow In dt.Rows
                                 dr("rstat_type_code") = 1
-                                If (UI.activeSelection.appMode = AppMode.lifeCycle) Then
+                                If Not dt.Columns.Contains("lc_ispending") Then
+                                    '--  asset_label has no lc_ispending column to set
+                                ElseIf (UI.activeSelection.appMode = AppMode.lifeCycle) Then
                                     dr("lc_ispending") = 2          '--  2=history
                                 Else
                                     dr("lc_ispending") = 0          '--  0=history or current
