@@ -87,6 +87,7 @@ Public Class FormQuestionBox
 #Region "Override routines"
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
         ' Fixed screen position in pixels, applied each time the form loads.
         Left = 400
         Top = 330
