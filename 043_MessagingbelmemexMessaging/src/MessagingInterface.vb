@@ -449,6 +449,7 @@ Public Class MessagingInterface
                 FormCMD.ShowDialog()
 
                 If FormCMD.isSaved Then
+                    Return True
                 Else
                 End If
 
@@ -465,6 +466,8 @@ Public Class MessagingInterface
             System.Windows.Forms.MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
 
+        Finally
+            FormCMD.Dispose()
         End Try
 
     End Function
@@ -495,6 +498,7 @@ Public Class MessagingInterface
             frm.forminitialize()
 
             frm.ShowDialog()
+            frm.Dispose()
 
         Catch ex As Exception
 
@@ -672,6 +676,8 @@ Public Class MessagingInterface
             Debug.DisplayError(ex)
             System.Windows.Forms.MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
+        Finally
+            FormCMD.Dispose()
         End Try
     End Function
 
