@@ -113,6 +113,8 @@ Partial Public Class FormNotes
 		Catch ex As Exception
 			MessageBox.Show(Global.belmemex.util.MultiLang.Translate("ERROR! AddtoListView has failed to load."))
                Exit Sub
+		Finally
+			SubjectListView.ResumeLayout()
 		End Try
 
 		'======================================================================================
@@ -249,8 +251,10 @@ Partial Public Class FormNotes
                        Dim assetTypeDS As New DataSet
 
                        assetTypeDS = PdO.getAssetOnSegmentTableList("", "", asset_UUID)
-                       ' Uses the segment of the first row returned for the asset.
-                       chanid = assetTypeDS.Tables(0).Rows(0).Item("segment_uuid").ToString
+                       ' Uses the segment of the first row returned for the asset, when there is one.
+                       If assetTypeDS.Tables(0).Rows.Count > 0 Then
+                           chanid = assetTypeDS.Tables(0).Rows(0).Item("segment_uuid").ToString
+                       End If
                    End If
 
                    ' Stops when there is neither an asset nor a segment to filter on.
