@@ -39,6 +39,7 @@ Public Class Debug
                 content = content & items(i).ToString & ", "
             End If
         Next
+        Console.WriteLine(content)
     End Sub
 
     Public Shared Sub Write(ByVal message As String)
