@@ -38,8 +38,8 @@ Public Class IISAndCompDetection
     ''' </summary>
     Private Function GetRegValue(RegKeyName As String, RegKeyVal As String, ByRef regValue As Integer, getSpecificVersion As Boolean) As Boolean
         Dim hasValue As Boolean = False
-        Dim regCon As RegistryKey
-        Dim subReg As RegistryKey
+        Dim regCon As RegistryKey = Nothing
+        Dim subReg As RegistryKey = Nothing
         Dim regKey As RegistryHive = RegistryHive.LocalMachine
 
         Try
@@ -59,6 +59,9 @@ Public Class IISAndCompDetection
         Catch
             ' hasValue is still False here, because it is set only after every call succeeds.
             Return hasValue
+        Finally
+            If subReg IsNot Nothing Then subReg.Close()
+            If regCon IsNot Nothing Then regCon.Close()
         End Try
         Return hasValue
     End Function
