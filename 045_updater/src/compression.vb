@@ -31,7 +31,7 @@ Public Class compression
         If zipOutputStream Is Nothing Then
 
             If File.Exists(DestFile) Then
-                s = New ZipOutputStream(System.IO.File.Open(DestFile, FileMode.Append))
+                s = New ZipOutputStream(System.IO.File.Open(DestFile, FileMode.Create))
             Else
                 s = New ZipOutputStream(System.IO.File.Create(DestFile))
             End If
@@ -101,6 +101,7 @@ Public Class compression
 
                 If do_include_file Then
                     Dim fs As FileStream = File.OpenRead(fi.FullName)
+                    Try
                     ' The whole file is loaded into one array, so file size bounds memory use. An
                     ' empty file gives a zero-length array and an empty entry.
                     ReDim buffer(fs.Length - 1)
@@ -116,7 +117,7 @@ Public Class compression
                         If displayStatus.Length > maxStatusLabelTextLength Then
                             statusLabelText = displayStatus.Remove(0, displayStatus.Length - maxStatusLabelTextLength + 5)
                             Dim firstSeparatorIndex As Integer = statusLabelText.IndexOf("\")
-                            statusLabelText = statusLabelText.Remove(0, firstSeparatorIndex)
+                            statusLabelText = statusLabelText.Remove(0, Math.Max(firstSeparatorIndex, 0))
                             statusLabelText = "..." & statusLabelText
                         Else
                             statusLabelText = displayStatus
@@ -130,7 +131,9 @@ Public Class compression
                     ' Size and Crc are set before PutNextEntry so they are known when the entry
                     ' header is written.
                     entry.Size = fs.Length
+                    Finally
                     fs.Close()
+                    End Try
                     Application.DoEvents()
                     crc.Reset()
                     crc.Update(buffer)
@@ -191,7 +194,16 @@ Public Class compression
                 Application.DoEvents()
                 ' Passes the open stream down, so all subfolders go into the same archive and the
                 ' nested call does not close it.
-                ZipAll(di.FullName, DestFile, rootPath, s, progressBar, statusLabel, exceptionFile, parentForm, createSubFolder)
+                Try
+                    ZipAll(di.FullName, DestFile, rootPath, s, progressBar, statusLabel, exceptionFile, parentForm, createSubFolder)
+                Catch When zipOutputStream Is Nothing
+                    Try
+                        s.Finish()
+                    Finally
+                        s.Close()
+                    End Try
+                    Throw
+                End Try
                 If parentForm IsNot Nothing Then
                     If parentForm.pause Then
                         While parentForm.pause
@@ -267,6 +279,7 @@ Public Class compression
                 Dim entry As ZipEntry
 
                 Dim fs As FileStream = File.OpenRead(fi.FullName)
+                Try
                 ReDim buffer(fs.Length - 1)
 
                 If statusLabel IsNot Nothing Then
@@ -277,7 +290,7 @@ Public Class compression
                     If displayStatus.Length > maxStatusLabelTextLength Then
                         statusLabelText = displayStatus.Remove(0, displayStatus.Length - maxStatusLabelTextLength + 5)
                         Dim firstSeparatorIndex As Integer = statusLabelText.IndexOf("\")
-                        statusLabelText = statusLabelText.Remove(0, firstSeparatorIndex)
+                        statusLabelText = statusLabelText.Remove(0, Math.Max(firstSeparatorIndex, 0))
                         statusLabelText = "..." & statusLabelText
                     Else
                         statusLabelText = displayStatus
@@ -290,7 +303,9 @@ Public Class compression
                 entry = New ZipEntry(fi.Name)
                 entry.DateTime = DateTime.Now
                 entry.Size = fs.Length
+                Finally
                 fs.Close()
+                End Try
                 Application.DoEvents()
                 crc.Reset()
                 crc.Update(buffer)
@@ -341,9 +356,10 @@ Public Class compression
 
     'Extract everything in a ZipFile
     Shared Sub UnzipAll(ByVal Source As String, ByVal DestFolder As String, Optional ByRef progressBar As Object = Nothing, Optional ByRef statusLabel As Object = Nothing, Optional ByRef parentForm As Object = Nothing)
+        Dim zipArchive As ZipFile = Nothing
         Try
             ' Extracts every entry. Entries that would land outside DestFolder are skipped.
-            Dim zipArchive As New ZipFile(File.OpenRead(Source))
+            zipArchive = New ZipFile(File.OpenRead(Source))
 
 
             Dim numberOfFiles As Integer = zipArchive.Size
@@ -432,6 +448,11 @@ Public Class compression
             zipArchive.Close()
 
         Catch ex As Exception
+            Throw
+        Finally
+            If zipArchive IsNot Nothing Then
+                zipArchive.Close()
+            End If
         End Try
     End Sub
 
@@ -439,6 +460,7 @@ Public Class compression
     Shared Sub unzipAFile(ByVal Source As String, ByVal fileName As String, ByVal DestFolder As String)
         Dim entryToUnzip As ZipEntry = Nothing
         Dim zipArchive As New ZipFile(File.OpenRead(Source))
+        Try
         Dim numberOfFiles As Integer = zipArchive.Size
         Dim maxStatusLength As Integer = 60
         Dim statusFile = ""
@@ -473,7 +495,9 @@ Public Class compression
             End Try
             Application.DoEvents()
         Next
+        Finally
         zipArchive.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -514,7 +538,7 @@ Public Class compression
     ''' Copies exactly entry.Size bytes from the stream's current entry, one byte at a time.
     ''' </summary>
     Private Shared Sub UnzipFile(ByVal destinationFolder As String, ByRef entry As ZipEntry, ByRef inputStream As ZipInputStream)
-        Using outputFileStreamHandle As FileStream = File.OpenWrite(destinationFolder)
+        Using outputFileStreamHandle As FileStream = File.Create(destinationFolder)
             Dim count As Long = entry.Size
             Dim k As Long
             For k = 1 To count
