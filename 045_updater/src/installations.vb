@@ -272,8 +272,7 @@ Public Class installations
     ''' <remarks></remarks>
     Public Function runExe(ByVal path As String, ByVal cmd As String) As Integer
 
-        ' Any exception, including a failed start, leaves this at 0, the same value a clean run
-        ' returns.
+        ' Any exception, including a failed start, sets this to -1.
         Dim exitCode As Integer
 
         Try
@@ -298,7 +297,7 @@ Public Class installations
             End If
 
         Catch ex As Exception
-
+            exitCode = -1
         End Try
 
         Return exitCode
@@ -3463,6 +3462,8 @@ Public Class installations
                 regTitle = "Missing File"
             End If
 
+            MessageBox.Show(regMessage, regTitle)
+
         Catch ex As Exception
             Throw ex
         End Try
@@ -3691,11 +3692,11 @@ Public Class installations
                     ds.Tables("added_component").Rows.Add(dr)
                     ds.AcceptChanges()
 
-                End If
+                    Dim updateString As String = ds.GetXml()
+                    encoder.WriteEncodedXMLFile(updateString, dssFilePath)
+                    result = True
 
-                Dim updateString As String = ds.GetXml()
-                encoder.WriteEncodedXMLFile(updateString, dssFilePath)
-                result = True
+                End If
 
             End If
 
@@ -4566,7 +4567,9 @@ Public Class installations
 
             Try
 
-                encoder.getEncodedXMLFile(dssFullPath, dataset)
+                If Not encoder.getEncodedXMLFile(dssFullPath, dataset) Then
+                    Exit Sub
+                End If
 
                 ' An empty spVersion removes the sp_info table; otherwise only the first row's
                 ' version is set.
@@ -4627,7 +4630,9 @@ Public Class installations
 
             Try
 
-                encoder.getEncodedXMLFile(dss_full_path, dataset)
+                If Not encoder.getEncodedXMLFile(dss_full_path, dataset) Then
+                    Exit Sub
+                End If
 
                 ' Same rule as editSPVersionInDSS, applied to the sr_info table.
                 If sr_version = "" Then 'if no sr remove information from dataset
@@ -5442,6 +5447,8 @@ Public Class installations
         'initialize boolean if file successfully created
         Dim success As Boolean = False
 
+        Dim iniFileStream As System.IO.FileStream = Nothing
+
         'create file if none found
         Try
 
@@ -5455,7 +5462,7 @@ Public Class installations
 
             ' FileMode.Create truncates the INI before the XML is read, so a failed read leaves an
             ' empty file.
-            Dim iniFileStream As New System.IO.FileStream(mainProgramFileInfo.DirectoryName & Path.DirectorySeparatorChar & cmd(2), FileMode.Create, FileAccess.Write)
+            iniFileStream = New System.IO.FileStream(mainProgramFileInfo.DirectoryName & Path.DirectorySeparatorChar & cmd(2), FileMode.Create, FileAccess.Write)
             Dim tableToModify As String = cmd(3)
             Dim stringModificationString As String = cmd(4)
             ' The whole string is lowercased when the placeholder is present, so any other text in
@@ -5483,10 +5490,13 @@ Public Class installations
             Next
 
             iniStreamWriter.Close()
+            success = True
 
 
         Catch ex As Exception
-
+            If iniFileStream IsNot Nothing Then
+                iniFileStream.Close()
+            End If
         End Try
 
         Return success
