@@ -14,7 +14,7 @@ Public Class CommChecker
         Try
             _assemblyLocation = Path.GetDirectoryName(System.Reflection.Assembly.GetAssembly(Me.GetType).Location)
             ' The DLL must sit in a Req folder beside this assembly. If any step here throws, the
-            ' later fields stay Nothing and their calls fail.
+            ' error is passed on to the caller, which shows it.
             _MCIAssembly = Assembly.LoadFrom(Path.Combine(_assemblyLocation, "Req", "MCI_CommCheck.DLL"))
             _online = Activator.CreateInstance(_MCIAssembly.GetType("CalreLin.OnLine"))
             _EMaxCalibration = Activator.CreateInstance(_MCIAssembly.GetType("CalreLin.EMaxCalibration"))
@@ -32,7 +32,7 @@ Public Class CommChecker
             _offline.ExternalSineResetDelay = 200
             _offline.ExternalSineDetectDelay = 100
         Catch ex As Exception
-            MessageBox.Show(ex.Message)
+            Throw
         End Try
     End Sub
 
@@ -49,7 +49,8 @@ Public Class CommChecker
 
             ConnectSucceeded = _offline.GetTesterSerialNumber(newSerialNumber)
             'Removes flag from tester to not sleep for a minute
-            Return _offline.TurnOnPowerTestingBacklight("", False)
+            _offline.TurnOnPowerTestingBacklight("", False)
+            Return ConnectSucceeded
         Catch ex As Exception
             Return False
         End Try
@@ -251,6 +252,7 @@ Public Class CommChecker
         Dim TestName As String = "TesterManifest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml") 'the file wher the xml will be written
         'Get the Tester Serial Number, and replace the beginning of contents 
+        File.Delete(FullPath)
         _online.GetTesterManifest(FilePath, TestName, Message)
 
         Try 'Replace the ID that was obtained in the Manifest with what's on the tester
@@ -298,6 +300,7 @@ Public Class CommChecker
         Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "RtgSelfTest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
+        File.Delete(FullPath)
         _offline.RtgSelfTest(FilePath, TestName, message)
 
         Return DisplayTestResults(FullPath, message)
@@ -308,6 +311,7 @@ Public Class CommChecker
         Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "SwitchMoveTest"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
+        File.Delete(FullPath)
         _offline.SwitchMoveTest(FilePath, TestName, message)
 
         'Display the result
@@ -318,6 +322,7 @@ Public Class CommChecker
         Dim FilePath As String = IO.Path.Combine(_assemblyLocation, "Req") & IO.Path.DirectorySeparatorChar
         Dim TestName As String = "MCELeadCheck"
         Dim FullPath As String = IO.Path.Combine(FilePath, TestName & ".xml")
+        File.Delete(FullPath)
         _offline.MCELeadCheck(FilePath, TestName, message)
 
         Return DisplayTestResults(FullPath, message)
@@ -330,6 +335,7 @@ Public Class CommChecker
         Dim Voltage As Long = 1000 'NOTE: adjust range when adjusting voltage
         ' Unlike the other tests, this call takes the full file path rather than a folder and a
         ' test name.
+        File.Delete(FullPath)
         _EMaxCalibration.SelfTest(FullPath, Voltage, message)
 
         Return DisplayTestResults(FullPath, message)
@@ -344,10 +350,11 @@ Public Class CommChecker
             'Open the resulting xml path in Internet Explorer
             Dim viewerProcess As New Process
             viewerProcess.StartInfo.FileName = "iexplore.exe"
-            viewerProcess.StartInfo.Arguments = filePath
+            viewerProcess.StartInfo.Arguments = """" & filePath & """"
             viewerProcess.StartInfo.CreateNoWindow = True
             ' The viewer is started without waiting for it to close.
             viewerProcess.Start()
+            viewerProcess.Dispose()
 
             'Puts the controller back into the ready for testing
             TurnOnReadyForTestingBacklight("")
