@@ -77,6 +77,7 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If _commCheck Is Nothing Then Return
         Try
             ' Nothing sets e.Cancel, so the window closes even when the shutdown calls fail.
             Enabled = False
@@ -115,6 +116,11 @@ Public Class Form1
     Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         TabControl1.SelectedIndex = 0
+
+        If _commCheck Is Nothing Then
+            Me.Close()
+            Return
+        End If
 
         _commCheck.ConnectTester()
 
