@@ -208,8 +208,8 @@ Public Class ClsMCIRun
     ''' vendor reports an error, the exception leaves it True.
     ''' </summary>
     Public Sub TurnOnTesterUSB()
-        _online.DeviceControlOn = True
         If _online IsNot Nothing Then
+            _online.DeviceControlOn = True
             Dim errMsg = ""
             _online.EnableTesterUSB(errMsg)
             ' The vendor reports failure through errMsg rather than by throwing, so a non-empty
@@ -486,11 +486,12 @@ Public Class ClsMCIRun
     ''' file; Message is not changed.
     ''' </summary>
     Public Function DisplayTestResults(ByVal FilePath As String, ByRef Message As String) As Boolean
-        Dim p2 = New Process
-        p2.StartInfo.FileName = "iexplore.exe"
-        p2.StartInfo.Arguments = FilePath
-        p2.StartInfo.CreateNoWindow = True
-        p2.Start()
+        Using p2 As New Process
+            p2.StartInfo.FileName = "iexplore.exe"
+            p2.StartInfo.Arguments = """" & FilePath & """"
+            p2.StartInfo.CreateNoWindow = True
+            p2.Start()
+        End Using
 
         TurnOnReadyForTestingBacklight("")
         Return True
@@ -719,7 +720,7 @@ Public Class ClsMCIRun
 
             ShowVoltageStatusForm = True
 
-            DeEnergizeMotorCheck(Enums.MceDischargeMode, "..\..\MCE\bin\Req\mcecfg.xml")
+            GuiDeEnergizedCheck = DeEnergizeMotorCheck(Enums.MceDischargeMode, "..\..\MCE\bin\Req\mcecfg.xml")
 
             ShowVoltageStatusForm = False
             UpdateBatteryStatus()
@@ -756,8 +757,8 @@ Public Class ClsMCIRun
                 _offline.DeEnergizedCheck(CommPort, FilePath, DischargeTime, DischargeMode, MessageText, IsPractice, bRecalibrate) Then
                 bSuccess = True
             End If
-            ' The port is closed without leaving HV power on. This cleanup runs only on the normal
-            ' path, because an exception is rethrown with only its message.
+            ' The port is closed without leaving HV power on. This cleanup also runs before an
+            ' exception is rethrown with only its message.
             _offline.CloseHVCommport(FilePath, LeaveHVPortOpen, IsPractice)
 
             TurnOnReadyForTestingBacklight("")
@@ -765,6 +766,12 @@ Public Class ClsMCIRun
             _offline.DisableTesterUSB(errMsg)
             _offline.FinishLogging()
         Catch ex As Exception
+            Try
+                _offline.CloseHVCommport(".\", False, False)
+                _offline.DisableTesterUSB("")
+                _offline.FinishLogging()
+            Catch
+            End Try
             Throw New Exception("Failed to discharge the motor: " & ex.Message)
         End Try
         Return bSuccess
@@ -906,7 +913,9 @@ Public Class ClsMCIRun
     'MCE discharge test cfg
     ReadOnly Property PSeriesUnitID() As Short
         Get
-            Return SerialID
+            Dim unitID As Short = 0
+            Short.TryParse(If(SerialID, "").TrimEnd("*"c), unitID)
+            Return unitID
         End Get
     End Property
 
@@ -1027,8 +1036,8 @@ Public Class ClsMCIRun
     End Function
 
     ''' <summary>
-    ''' USB is enabled first. If that throws, ErrorStr is shown (it may still be empty) and the
-    ''' power call is made anyway.
+    ''' USB is enabled first. If that throws, the error is shown and rethrown, and no power call
+    ''' is made.
     ''' </summary>
     Public Function MCEPowerOn(ByRef UnitID As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
 
@@ -1037,7 +1046,8 @@ Public Class ClsMCIRun
         Try
             _offline.EnableTesterUSB(ErrorStr)
         Catch ex As Exception
-            MessageBox.Show(ErrorStr, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Throw
         End Try
 
         Return _offline.MCEPowerOn(UnitID, FilePath, IsPractice)
@@ -1051,7 +1061,8 @@ Public Class ClsMCIRun
         Try
             _offline.EnableTesterUSB(ErrorStr)
         Catch ex As Exception
-            MessageBox.Show(ErrorStr, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Throw
         End Try
 
         Return _offline.MCEPowerUp(FilePath, IsPractice)
@@ -1065,7 +1076,8 @@ Public Class ClsMCIRun
         Try
             _offline.EnableTesterUSB(ErrorStr)
         Catch ex As Exception
-            MessageBox.Show(ErrorStr, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Throw
         End Try
 
         Return _offline.MCEPowerDown(FilePath, IsPractice)

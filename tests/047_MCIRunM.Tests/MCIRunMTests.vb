@@ -31,6 +31,32 @@ Public Class MCIRunMTests
     End Sub
 
     <Fact>
+    Public Sub TheBatteryRunsOutOnlyWhenItEmptiesBeforeTheTestEnds()
+        Dim program As New TesterProgram(True, "MCIRunM")
+        Dim mcirunm As Object = program.getComponentRef("MCIRunM")
+        Assert.True(mcirunm.GetAndUpdateBatteryStatus(True))
+
+        ' 312 minutes (18720 s) left in the battery.
+        Assert.False(mcirunm.UpdateBatteryStatus(600))
+        Assert.True(mcirunm.UpdateBatteryStatus(20000))
+    End Sub
+
+    <Fact>
+    Public Sub ATesterWithABlankIdTakesItsUnitIdFromTheLicence()
+        TesterProgram.WithTesterSettings(
+            Function(xml) xml.Replace("<SerialNumber>20417</SerialNumber>", "<SerialNumber></SerialNumber>"),
+            Sub()
+                Dim program As New TesterProgram(True, "MCIRunM")
+                Dim mcirunm As Object = program.getComponentRef("MCIRunM")
+
+                mcirunm.SetupTesterSerialID()
+
+                Assert.Equal("5150*", program.serialid)
+                Assert.Equal(5150S, CShort(mcirunm.PSeriesUnitID))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ReportsATesterThatIsNotThere()
         TesterProgram.WithTesterSettings(
             Function(xml) xml.Replace("<Connected>true</Connected>", "<Connected>false</Connected>"),
