@@ -47,8 +47,8 @@ Public Class ModularTesterBatteryMonitor
         'Return indicatating tester is about to die 
         Dim BatteryRanOut As Boolean
         Try
-            ' Any exception in this block is caught below, so the method then returns False and
-            ' the label may be left partly updated.
+            ' Any exception in this block is caught below, so the method then shows the status as
+            ' not available and returns True.
             With _driver.BatteryStatus
                 Dim p As Integer = .PercentRemaining
                 Dim t As Integer = .Temperature
@@ -60,7 +60,7 @@ Public Class ModularTesterBatteryMonitor
                 ' Under 1 percent the tester counts as exhausted. Otherwise TimeToEmpty times 60
                 ' is compared with TestTimeRemaining; for example, 5 minutes gives 300.
                 If p < 1.0 Then
-                    BatteryStatusBar.Value = 100
+                    BatteryStatusBar.Value = 0
                     'Flag to the ModularTestRunUI this battery needs to be replaced
                     BatteryRanOut = True
                 Else
@@ -68,12 +68,15 @@ Public Class ModularTesterBatteryMonitor
                     BatteryStatusBar.Value = p
 
                     'UI Battery Exhaustion Comparision
-                    BatteryRanOut = (.TimeToEmpty * 60) > TestTimeRemaining
+                    BatteryRanOut = (.TimeToEmpty * 60) < TestTimeRemaining
                 End If
 
                 BatteryStatusBar.ForeColor = .FuelGaugeColor
             End With
         Catch ex As Exception
+            BatteryLabel.Text = "Not Available"
+            BatteryStatusBar.Value = 0
+            BatteryRanOut = True
             Application.DoEvents()
         End Try
 
