@@ -91,8 +91,9 @@ Public Class FormAgentOnGroup : Inherits clsAccountManagerUtil
             UpdateCheckBoxSite()
             Me.TopLevel = True
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         Finally
-            ' This runs even when a step above failed; the error is not shown, and the form stays
+            ' This runs even when a step above failed; the error is shown, and the form stays
             ' as far as setup got.
             _frmSplash.Close()
             _frmSplash.Dispose()
@@ -117,7 +118,7 @@ Public Class FormAgentOnGroup : Inherits clsAccountManagerUtil
                 groupPanel.Dock = DockStyle.Fill
             Else
                 PanelLabel.Height = 0
-                PanelTop.Height = topHeight
+                PanelTop.Height = topHeight + bottomHeight
             End If
             Dim barPanel As Panel = BuildBarPanel()
             PanelTop.Controls.Add(barPanel)
@@ -178,8 +179,15 @@ Public Class FormAgentOnGroup : Inherits clsAccountManagerUtil
             End If
 
         Catch ex As Exception
-            ' On any failure the list falls back to all active sites, with no site restriction.
-            filter = baseFilter
+            ' On any failure a global admin falls back to all active sites; anyone else keeps the
+            ' operator's own sites, or gets none when the operator has none.
+            If ui.activeSelection().agent.agent_role_type_code = 0 And ASI.hasGlobalAdmin Then
+                filter = baseFilter
+            ElseIf sitesFilter.Length > 2 Then
+                filter = baseFilter & " and site_code in " & sitesFilter
+            Else
+                filter = baseFilter & " and site_code is null"
+            End If
         Finally
             dr = _dsSiteList.Tables("site").Select(filter, "user_tag_ident ASC")
         End Try
@@ -278,6 +286,7 @@ Public Class FormAgentOnGroup : Inherits clsAccountManagerUtil
 
             Application.DoEvents()
         Next
+        g.Dispose()
     End Sub
 
     Private Sub AddEventHandlers()
@@ -333,7 +342,7 @@ Public Class FormAgentOnGroup : Inherits clsAccountManagerUtil
             For Each siteDataRow As DataRow In sites
                 Dim siteCode As String = siteDataRow("site_code")
                 ' Site access is queued only where the account has none yet.
-                If exitingAgentOnSiteDS.Tables("q_belmemex_agent_on_site_list").Select("agent_uuid='" & _agentUUID & "' AND site_code" & "='" & siteCode & "'").Length = 0 Then
+                If exitingAgentOnSiteDS.Tables("q_belmemex_agent_on_site_list").Select("agent_uuid='" & _agentUUID & "' AND site_code" & "='" & siteCode & "'").Length = 0 AndAlso _dsAgentOnSiteTemplate.Tables("q_belmemex_agent_on_site_list").Select("agent_uuid='" & _agentUUID & "' AND site_code" & "='" & siteCode & "'").Length = 0 Then
                     Dim T = _dsAgentOnSiteTemplate.Tables("q_belmemex_agent_on_site_list")
                     Dim datarow As DataRow
                     datarow = T.NewRow()
@@ -400,6 +409,16 @@ Public Class FormAgentOnGroup : Inherits clsAccountManagerUtil
             AMAccountManager.internalMethodInterface("refresh", acountInterfaceObj)
             Return True
         Catch ex As Exception
+            ' Stored memberships are reloaded so that the next Apply does not resubmit rows
+            ' already saved.
+            Try
+                _dsAgentOnGroupTemplate = pdo.getAgentOnGroupTemplate()
+                ASI.dsAgentOnGroupList = pdo.getAgentOnGroupList()
+                _dsAgentOnGroupList = ASI.dsAgentOnGroupList
+                _dsRemoveAgentOnGroupList = _dsAgentOnGroupList.Clone()
+            Catch
+            End Try
+            MessageBox.Show(ex.Message)
             ' A False result keeps the form open when OK was pressed.
             Return False
         End Try
