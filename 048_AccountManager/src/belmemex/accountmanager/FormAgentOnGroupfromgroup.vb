@@ -50,8 +50,8 @@ Public Class FormAgentOnGroupfromgroup
 
     ''' <summary>
     ''' Call after setGroupID and setGroupTypeID, because the loads below filter by _groupID. A list
-    ''' passed through setdsAgentGroupList is replaced here. Errors are swallowed, so a failed load
-    ''' leaves a partly built dialog.
+    ''' passed through setdsAgentGroupList is replaced here. On a failed load the error is shown and
+    ''' only Cancel stays usable.
     ''' </summary>
     Public Sub FormInitialize(Optional enable_interface As Boolean = True)
         Try
@@ -100,6 +100,9 @@ Public Class FormAgentOnGroupfromgroup
             ButtonOK.Enabled = enable_interface
 
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
+            ButtonApply.Enabled = False
+            ButtonOK.Enabled = False
         End Try
     End Sub
 
@@ -123,9 +126,9 @@ Public Class FormAgentOnGroupfromgroup
                 ct_Panel.Dock = DockStyle.Fill
             Else
                 Me.PanelLabel.Height = 0
-                ' Without a label panel the top shrinks to the description height, dropping that
+                ' Without a label panel the top keeps the description height plus that
                 ' extra space.
-                Me.PanelTop.Height = panelTopDescriptionHeight
+                Me.PanelTop.Height = panelTopDescriptionHeight + panelAvailableHeight
             End If
 
             Dim bar As Panel = Me.BuildBarPanel
@@ -200,6 +203,7 @@ Public Class FormAgentOnGroupfromgroup
                     index_error = index_error + 1
                 End If
             Next
+            g.Dispose()
             ' When no agent qualifies, this gives an empty array, so later loops do nothing.
             ReDim Me._checkBoxesSite(arr_chbox.Count - 1)
             For i = 0 To Me._checkBoxesSite.Length - 1
