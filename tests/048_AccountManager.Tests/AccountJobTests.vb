@@ -157,6 +157,26 @@ Public Class AccountJobTests
     End Sub
 
     <Fact>
+    Public Sub APasswordPolicyWithoutExpirationIsSavedWithoutExpiryAlerts()
+        Using program As New ProgramBehindTheCheck()
+            Dim boxes = ServerSettings(program,
+                Sub(settings)
+                    ' No expiration (the default of a server without a policy) switches the expiry alerts off.
+                    Assert.True(Find(Of CheckBox)(settings, "cbNoExpiration").Checked)
+                    Find(Of TextBox)(settings, "minLengthTB").Text = "6"
+                    Click(settings, "applyPasswordBtn")
+                    settings.Close()
+                End Sub)
+            Assert.Equal({"Password Status|Password requirements updated successfully"}, boxes)
+            Dim policy = New Global.belmemex.util.passwordRequirements().getPasswordRequirements(program.Pdl)
+            Assert.Equal(6, policy.minimum_length)
+            Assert.Equal(0, policy.expiration_in_days)
+            Assert.False(policy.alert_user_before_password_expires)
+            Assert.Equal(0, policy.number_days_alert_user_of_expiration)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheWindowsAccountImportFindsNoAccountWhereNoDomainAnswers()
         Using program As New ProgramBehindTheCheck()
             SelectNode(Navigator(program), "Sites", "Plant")
@@ -199,6 +219,40 @@ Public Class AccountJobTests
             Assert.Empty(boxes)
             Assert.Equal(1, CInt(program.Scalar("select count(*) from agent_on_site where agent_uuid = @u and site_code = @site", "@u", program.AgentUuid, "@site", depot)))
             Assert.Equal(1, CInt(program.Scalar("select count(*) from agent_on_site where agent_uuid = @u and site_code = @site", "@u", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AccountsPutTogetherOnASiteInTheSitesWindowKeepTheirOwnHomeSites()
+        Using program As New ProgramBehindTheCheck()
+            ' Two more sites of the enterprise, and a second account whose home site is the Depot.
+            Dim depot = "000003F000000002"
+            Dim yard = "000003F000000003"
+            Dim fitter = Guid.NewGuid
+            program.Exec("insert into site (site_code, name, user_tag_ident, st_db_site, st_db_id, st_type_code, rstat_type_code, enterprise_id, lc_virtual_sg) values (@depot, 'Depot', 'Depot', @depot, 1, 2, 1, 1008, @sg1), (@yard, 'Yard', 'Yard', @yard, 1, 2, 1, 1008, @sg2);" &
+                         "insert into segment (segment_UUID, name, is_virtual, rstat_type_code) values (@sg1, 'Depot', 1, 1), (@sg2, 'Yard', 1, 1);" &
+                         "insert into segment_on_site (site_code, segment_UUID) values (@depot, @sg1), (@yard, @sg2);" &
+                         "insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, 'fitter', '0000000000000000', 1, 3, @depot, 1, 1);" &
+                         "insert into belmemex_agent (agent_uuid, logon, first_name, last_name, rstat_type_code, password, agent_creation_orig, status) values (@uuid, 'fitter', 'Fred', 'Fitter', 1, '', '1', 1);" &
+                         "insert into agent_on_site (agent_uuid, site_code, org_agent_site, lc_status, rstat_type_code) values (@uuid, @depot, @depot, 1, 1)",
+                         "@depot", depot, "@yard", yard, "@sg1", Guid.NewGuid, "@sg2", Guid.NewGuid, "@uuid", fitter)
+            Navigator(program)
+            ' Both accounts selected, as the navigator sends a selection of several.
+            Dim selection As DataSet = program.Pdl.getBelmeMexAgentList(program.AgentUuid.ToString)
+            selection.Merge(CType(program.Pdl.getBelmeMexAgentList(fitter.ToString), DataSet))
+            Assert.Equal(2, selection.Tables("q_belmemex_belmemex_agent").Rows.Count)
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.internalMethodInterface("editpdmaagent_sites", New Global.belmemex.util.accountInterfaceObject With {.interfaceDataSet = selection}), Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    Dim yard_box = AllControls(window).OfType(Of CheckBox)().Where(Function(c) c.Tag IsNot Nothing).Single(Function(c) c.Text = "Yard")
+                    Assert.Equal(CheckState.Unchecked, yard_box.CheckState)
+                    yard_box.CheckState = CheckState.Checked
+                    Click(window, "ButtonOK")
+                End Sub)
+            Assert.Empty(boxes)
+            Dim home_site = Function(uuid As Guid) program.Scalar("select org_agent_site from agent_on_site where agent_uuid = @u and site_code = @site", "@u", uuid, "@site", yard)
+            Assert.Equal(ProgramBehindTheCheck.SiteCode, home_site(program.AgentUuid))
+            Assert.Equal(depot, home_site(fitter))
         End Using
     End Sub
 

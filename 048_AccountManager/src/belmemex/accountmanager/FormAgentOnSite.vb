@@ -131,10 +131,10 @@ Partial Public Class FormAgentOnSite
                 PanelLabel.Controls.Add(tmppanel)
                 tmppanel.Dock = DockStyle.Fill
             Else
-                ' With no account panel, the top collapses to the description height and drops the
-                ' spare margin.
+                ' With no account panel, the top keeps the description height plus the spare
+                ' margin.
                 PanelLabel.Height = 0
-                PanelTop.Height = formLabelHM
+                PanelTop.Height = formLabelHM + panelLabelHM
             End If
 
             tmppanel2 = BuildBarPanel()
@@ -150,7 +150,8 @@ Partial Public Class FormAgentOnSite
         Dim dsSiteList As DataSet
         Dim sitesRows() As DataRow
         Dim tmpcb As New CheckBox
-        Dim gr As Graphics
+        Dim measureCb As CheckBox = tmpcb
+        Dim gr As Graphics = Nothing
         Dim nextTopPlacement As Integer
 
         Try
@@ -204,8 +205,18 @@ Partial Public Class FormAgentOnSite
             Next
         Catch ex As Exception
 
+        Finally
+            If gr IsNot Nothing Then gr.Dispose()
+            measureCb.Dispose()
         End Try
     End Sub
+
+    Private Function getBelmeMexAgentTable() As DataTable
+        If _dsBelmeMexAgentList.Tables("q_belmemex_belmemex_agent") IsNot Nothing Then
+            Return _dsBelmeMexAgentList.Tables("q_belmemex_belmemex_agent")
+        End If
+        Return _dsBelmeMexAgentList.Tables("q_belmemex_agent_list")
+    End Function
 
     Private Function getSitesAgentIsOn() As DataRow()
         Dim dsSiteList As DataSet
@@ -291,7 +302,7 @@ Partial Public Class FormAgentOnSite
 
                 ' One pass over every selected account decides whether all, some or none of them
                 ' are on this site.
-                For Each pdmDataRow In _dsBelmeMexAgentList.Tables("q_belmemex_belmemex_agent").Rows
+                For Each pdmDataRow In getBelmeMexAgentTable().Rows
                     rowCount += 1
 
                     ' Find if agent is on site
@@ -375,8 +386,8 @@ Partial Public Class FormAgentOnSite
                     End Select
                 End If
 
-                ' Only fully checked boxes count, so Indeterminate sites do not count as selected.
-                If cb.CheckState = CheckState.Checked Then
+                ' Checked and Indeterminate sites both count, since accounts remain on them.
+                If cb.CheckState <> CheckState.Unchecked Then
                     numberOfSelectedSites += 1
                 End If
 
@@ -408,6 +419,7 @@ Partial Public Class FormAgentOnSite
                 Dim agentAdminOnSite As DataRow()
                 Dim isAgentAdminOnSite As Boolean
                 Dim numberOfAdminsOnSite As Integer
+                Dim isEditedAgentAdmin As Boolean = False
 
                 ' get the list of agent admins
                 dsAgentAdmin = pdo.getAgentRoleList("", "")
@@ -417,6 +429,9 @@ Partial Public Class FormAgentOnSite
                 ' find the number of admins on site
                 agentAdminDataRow = dsAgentAdmin.Tables("q_belmemex_agent_role_list").Select("name='Administrator'")
                 For Each row In agentAdminDataRow
+                    If getBelmeMexAgentTable().Select("agent_uuid='" & row("agent_uuid").ToString & "'").Length > 0 Then
+                        isEditedAgentAdmin = True
+                    End If
                     ' check how many is on  the site
                     agentAdminOnSite = _dsAgentOnSiteList.Tables("q_belmemex_agent_on_site_list").Select("agent_uuid='" & row("agent_uuid").ToString & "'")
                     isAgentAdminOnSite = agentAdminOnSite.Length > 0
@@ -426,7 +441,7 @@ Partial Public Class FormAgentOnSite
                 Next
 
                 ' check if user is trying to remove an agent admin from all sites
-                If numberOfAdminsOnSite = 1 And numberOfSelectedSites = 0 Then
+                If isEditedAgentAdmin And numberOfAdminsOnSite = 1 And numberOfSelectedSites = 0 Then
                     MessageBox.Show(Translate("Operation incomplete. Cannot delete all sites from last Administrator."))
                     Return True
                 End If
@@ -444,6 +459,8 @@ Partial Public Class FormAgentOnSite
             ' The removal list is emptied again with a fresh schema copy.
             _dsRemoveAgentOnSiteList = _dsAgentOnSiteList.Clone
             _dsAgentTemplate = pdo.getAgentTemplate
+            ' Accounts created above are in the master list now, so they are not created again.
+            _dsAgentList = filterDeletedAgents(pdo.getAgentList)
 
             ' This resets Tag(1) to the new stored state, which is what the next Apply compares
             ' against.
@@ -453,7 +470,7 @@ Partial Public Class FormAgentOnSite
             Dim tmpAccountInterfaceObject As New accountInterfaceObject
             tmpAccountInterfaceObject.refreshInterfaceName = "agent"
             ' The refresh is keyed on the first selected account.
-            tmpAccountInterfaceObject.agentID = _dsBelmeMexAgentList.Tables("q_belmemex_belmemex_agent").Rows(0).Item("agent_uuid").ToString
+            tmpAccountInterfaceObject.agentID = getBelmeMexAgentTable().Rows(0).Item("agent_uuid").ToString
             Dim am As New AccountManager
             am.internalMethodInterface("refresh", tmpAccountInterfaceObject)
 
@@ -482,7 +499,7 @@ Partial Public Class FormAgentOnSite
             Dim dataTableQBelmemexAgentOnSiteList As DataTable
             Dim newDataRowQBelmemexAgentOnSiteList As DataRow
 
-            For Each row As DataRow In _dsBelmeMexAgentList.Tables("q_belmemex_belmemex_agent").Rows
+            For Each row As DataRow In getBelmeMexAgentTable().Rows
                 filter = "site_code='" & belmemex_agent_datarow("Site_code") & "' AND agent_uuid='" & row("agent_uuid").ToString & "'"
                 dsRows = _dsAgentOnSiteList.Tables("q_belmemex_agent_on_site_list").Select(filter)
 
@@ -495,11 +512,15 @@ Partial Public Class FormAgentOnSite
                 Else
                     If is_insert = 1 Then
 
-                        ' _orgSite is worked out once, from the first account that needs it, and
-                        ' is then reused for every later account and site in this dialog.
+                        ' _orgSite is worked out for each account that needs it, from the master
+                        ' list or from an entry already queued for creation.
+                        _orgSite = ""
                         If _orgSite = "" Then
                             org_agent_site_dsRowsFilter = "agent_uuid='" & row("agent_uuid").ToString & "'"
                             org_agent_site_dsRows = _dsAgentList.Tables("q_belmemex_agent_list").Select(org_agent_site_dsRowsFilter)
+                            If org_agent_site_dsRows.Length = 0 Then
+                                org_agent_site_dsRows = _dsAgentTemplate.Tables("q_belmemex_agent_list").Select(org_agent_site_dsRowsFilter)
+                            End If
                             If org_agent_site_dsRows.Length > 0 Then
                                 _orgSite = org_agent_site_dsRows(0).Item("org_agent_site")
                             Else
