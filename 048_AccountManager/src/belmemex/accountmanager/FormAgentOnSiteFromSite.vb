@@ -67,6 +67,7 @@ Public Class FormAgentOnSiteFromSite
             UpdateCheckBoxSite()
             Me.TopLevel = True
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -104,7 +105,7 @@ Public Class FormAgentOnSiteFromSite
 
             Else
                 PanelLabel.Height = 0
-                PanelTop.Height = descHeight
+                PanelTop.Height = descHeight + panelHeight
             End If
 
             Dim panelBar = BuildBarPanel()
@@ -128,6 +129,7 @@ Public Class FormAgentOnSiteFromSite
             myRows = myTable.Select("agent_uuid<>'" & Guid.Empty.ToString & "'", "name ASC")
             ReDim _checkBoxesSite(myRows.GetUpperBound(0))
 
+            Dim measureCheckBox As CheckBox = myCheckBox
             Dim graphics As Drawing.Graphics = myCheckBox.CreateGraphics()
             Dim aList As New ArrayList
             For Each row In myRows
@@ -166,6 +168,8 @@ Public Class FormAgentOnSiteFromSite
                     End If
                 End If
             Next
+            graphics.Dispose()
+            measureCheckBox.Dispose()
 
             ' Resized to the boxes actually shown, because the role filter may drop rows. No shown
             ' boxes gives an empty array.
@@ -291,7 +295,7 @@ Public Class FormAgentOnSiteFromSite
 
             Return True
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Function
 
