@@ -119,6 +119,7 @@ Partial Public Class FormGroupOnSite
                 cbWidth = checkboxSite.CreateGraphics
                 ' The 20 pixels leave room for the check glyph next to the measured text.
                 checkboxSite.Width = cbWidth.MeasureString(checkboxSite.Text, checkboxSite.Font).Width + 20
+                cbWidth.Dispose()
 
                 Me._checkBoxesSite(i) = checkboxSite
             Next i
@@ -256,6 +257,15 @@ Partial Public Class FormGroupOnSite
 
             Return True
         Catch ex As Exception
+            Windows.Forms.MessageBox.Show(ex.Message)
+            Try
+                _dsAgentGroupOnSiteTemplate = pdo.getAgentGroupOnSiteTemplate()
+                _dsAgentGroupOnSiteList = pdo.getAgentGroupOnSiteList()
+                ASI.dsAgentGroupOnSiteList = _dsAgentGroupOnSiteList
+                _dsRemoveAgentGroupOnSiteList = _dsAgentGroupOnSiteList.Clone
+                UpdateCheckBoxSite()
+            Catch
+            End Try
         End Try
     End Function
 
