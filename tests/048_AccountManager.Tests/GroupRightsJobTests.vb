@@ -55,4 +55,46 @@ Public Class GroupRightsJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RightsTickedInTheGroupRightsWindowAreNotSavedWhenItIsCancelled()
+        Using program As New ProgramBehindTheCheck()
+            program.Form.activeSelection.agent.agent_role_type_code = "0"
+            program.StartUpComponents()
+            SelectNode(program.Form.MdiChildren.Single(Function(f) f.GetType().Name = "frmListManager"), "Sites", "Plant")
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("creategroupwizard", Nothing), Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    Select Case window.GetType().Name
+                        Case "frmCreateGroupWizard"
+                            Find(Of TextBox)(window, "txtBoxDisplayName").Text = "Messengers"
+                            Click(window, "btnNext")
+                            Find(Of Control)(window, "PanelGroupTypes").Controls.OfType(Of RadioButton)().Single(Function(r) r.Text = "Local Group").Checked = True
+                            Click(window, "btnCreate")
+                            Click(window, "btnAddAccounts")
+                            Click(window, "btnEditGroup")
+                            Click(window, "btnCancel")
+                        Case "FormAgentOnGroupfromgroup"
+                            Find(Of Control)(window, "PanelGroupsList").Controls.OfType(Of CheckBox)().Single(Function(c) c.Text = "Administrator").Checked = True
+                            Click(window, "ButtonOK")
+                        Case "FormGroupRights"
+                            Dim category_list = Find(Of ListBox)(window, "rightsGroupLB")
+                            category_list.SelectedIndex = category_list.Items.Cast(Of Object)().Select(Function(i) i.ToString).ToList().IndexOf("Messages")
+                            Dim rights_list = Find(Of CheckedListBox)(window, "rightsCLB")
+                            For i = 0 To rights_list.Items.Count - 1
+                                If rights_list.Items(i).ToString = "composeMsgs" Then rights_list.SetItemChecked(i, True)
+                            Next
+                            Click(window, "ButtonCancel")
+                    End Select
+                End Sub)
+
+            ' Cancel leaves the group's rights as they were: nothing saved, no message.
+            Assert.Empty(boxes)
+            Dim rights As New Global.belmemex.util.selection.AgentRights
+            rights.setpdoRef(program.Pdl)
+            rights.setActiveSelectionRef(program.Form.activeSelection)
+            Assert.True(rights.initialize())
+            Assert.False(rights.checkRights(Global.belmemex.util.agentRightsEnum.composeMsgs))
+        End Using
+    End Sub
+
 End Class

@@ -142,16 +142,16 @@ Public Class FormGroupRights
         End If
 
         ' Keeps the 10-requires-23 pairing for stored rights: if right 10 was saved as allowed
-        ' ("1"), right 23 is turned on in the template.
+        ' ("1" or "true"), right 23 is turned on in the template.
         If rightsDS IsNot Nothing Then
             rows = rightsDS.Tables("user_right_def").Select("right_id='10'")
             If (rows.Length > 0) Then
                 Dim right_10_value As String
 
-                right_10_value = rows(0).Item("isAllowed")
+                right_10_value = rows(0).Item("isAllowed").ToString.ToLower
 
                 Select Case right_10_value
-                    Case "1"
+                    Case "1", "true"
                         rows = _rightsTemplateDS.Tables(1).Select("right_id='23'")
                         If (rows.Length > 0) Then
                             rows(0).Item("isAllowed") = 1
@@ -401,6 +401,7 @@ Public Class FormGroupRights
                                     Exit For
                                 End If
                             Next
+                            updateRightsDS("23", right_enabled)
                         End If
                     Case "23"
                         If (e.NewValue = CheckState.Unchecked) Then
@@ -431,10 +432,6 @@ Public Class FormGroupRights
 
 
     Private Sub ButtonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonCancel.Click
-        If (_editFromCreateGroupWizard = False) Then
-            saveChanges()
-        End If
-
         Close()
     End Sub
 
