@@ -282,10 +282,10 @@ Public Class FormPasswordPolicyManager
             _passwordReq.number_of_old_passwords_that_cannot_be_used = CInt(lastPasswordPreventionCB.Text)
 
 
-            If alertUserExpirationCB.Enabled And alertUserExpirationCB.SelectedIndex = 0 Then
-                _passwordReq.alert_user_before_password_expires = False
-            Else
+            If alertUserExpirationCB.Enabled And alertUserExpirationCB.SelectedIndex = 1 Then
                 _passwordReq.alert_user_before_password_expires = True
+            Else
+                _passwordReq.alert_user_before_password_expires = False
             End If
 
             If daysToAlertUserTB.Enabled Then
@@ -319,11 +319,12 @@ Public Class FormPasswordPolicyManager
 
             'set authenticaion mode
             Dim all_accounts_ds As DataSet = _PDO.getAgentAccountSettingsList(, , , , "0", "1,2")
-            If all_accounts_ds.Tables(0).Rows.Count > 0 And srverAuthenticationModeCB.SelectedIndex = 1 Then
-                'turning on
+            If all_accounts_ds.Tables(0).Rows.Count > 0 Or srverAuthenticationModeCB.SelectedIndex <> 1 Then
+                'keep the selected mode
             Else
                 'turning off
                 MessageBox.Show("NO VALID ACCOUNTS FOR SSO", MultiLang.Translate("Update Status"), Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
+                srverAuthenticationModeCB.SelectedIndex = 0
             End If
 
             ' The selected index is stored as the mode, not the item's M_VALUE. The combo order in
@@ -503,7 +504,7 @@ Public Class FormPasswordPolicyManager
         Else
             alertUserExpirationCB.Enabled = True
             If alertUserExpirationCB.SelectedIndex = 1 Then
-                If daysToAlertUserTB.Text > sender.Text Then
+                If Val(daysToAlertUserTB.Text) > Val(sender.Text) Then
                     daysToAlertUserTB.Text = sender.Text
                 End If
             Else
