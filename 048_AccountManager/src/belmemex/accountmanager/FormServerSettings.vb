@@ -270,7 +270,7 @@ Partial Public Class FormServerSettings
                 Me._passwordReq.number_of_old_passwords_that_cannot_be_used = Me.lastPasswordPreventionCB.Text
 
                 'Have to translate the combo box text into a boolean value right here.
-                If (Me.alertUserExpirationCB.Enabled And Me.alertUserExpirationCB.SelectedIndex = 0) Then
+                If ((Not Me.alertUserExpirationCB.Enabled) Or Me.alertUserExpirationCB.SelectedIndex = 0) Then
                     'Double check to ensure 0 index is the same as no
                     Me._passwordReq.alert_user_before_password_expires = False
                 Else
@@ -471,7 +471,7 @@ Partial Public Class FormServerSettings
             'Enable expiration and update the number of days to warn user
             Me.alertUserExpirationCB.Enabled = True
             If (Me.alertUserExpirationCB.SelectedIndex = 1) Then
-                If (Me.daysToAlertUserTB.Text > sender.Text) Then
+                If (Val(Me.daysToAlertUserTB.Text) > Val(sender.Text)) Then
                     Me.daysToAlertUserTB.Text = sender.Text
                 End If
             Else
@@ -1373,7 +1373,11 @@ closeOut:
         Dim map As Bitmap = qr.GenerateCodeWithoutLogo(proc_Layer_kvp) ' returns the QR code bitmap
 
         Me.QRCodePB.SizeMode = PictureBoxSizeMode.StretchImage
+        Dim old_image As System.Drawing.Image = Me.QRCodePB.Image
         Me.QRCodePB.Image = map
+        If (old_image IsNot Nothing) Then
+            old_image.Dispose()
+        End If
     End Sub
 
 #End Region
