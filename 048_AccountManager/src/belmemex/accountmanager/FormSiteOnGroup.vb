@@ -63,6 +63,15 @@ Partial Public Class FormSiteOnGroup
 
             _dsRemoveAgentGroupOnSiteList = _dsAgentGroupOnSiteList.Clone
 
+            If _checkBoxesSite IsNot Nothing Then
+                For Each old_box As CheckBox In _checkBoxesSite
+                    If old_box IsNot Nothing Then
+                        PanelSitesList.Controls.Remove(old_box)
+                        old_box.Dispose()
+                    End If
+                Next
+            End If
+
             getPanelLabel()
             If _isClone Then
                 LoadCloneSitesList()
@@ -71,12 +80,13 @@ Partial Public Class FormSiteOnGroup
             End If
 
             ' UpdateCheckBoxSite must run after the boxes exist, because LoadSitesList leaves the
-            ' saved state in Tag(1) unset. Each run of FormInitialize attaches the button handlers
-            ' again.
+            ' saved state in Tag(1) unset. The button handlers stay attached only once, however
+            ' often FormInitialize runs.
             AddEventHandlers()
             UpdateCheckBoxSite()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
         End Try
 
@@ -106,7 +116,7 @@ Partial Public Class FormSiteOnGroup
 
             Else
                 PanelLabel.Height = 0
-                PanelTop.Height = mainLabelHt
+                PanelTop.Height = mainLabelHt + remainingLabelPanelHt
             End If
 
             'GET THE BAR AND ADD IT TO THE TOP PANEL
@@ -163,7 +173,7 @@ Partial Public Class FormSiteOnGroup
 
                 ' Matched by group name, not id, so a site that already holds a copy of this group
                 ' is shown checked. It is locked so it cannot be removed here.
-                If _dsAgentGroupOnSiteList.Tables("q_belmemex_agent_group_on_site").Select("site_code='" & site_list_datarowarray(i)("site_code") & "' AND agent_group_name='" & group_name & "'").Length > 0 Then
+                If _dsAgentGroupOnSiteList.Tables("q_belmemex_agent_group_on_site").Select("site_code='" & site_list_datarowarray(i)("site_code") & "' AND agent_group_name='" & group_name.Replace("'", "''") & "'").Length > 0 Then
 
                     cbox.CheckState = CheckState.Checked
                     cbox.Tag(1) = 1
@@ -174,6 +184,7 @@ Partial Public Class FormSiteOnGroup
                 End If
                 _checkBoxesSite(i) = cbox
             Next
+            g.Dispose()
         Catch ex As Exception
 
         End Try
@@ -217,6 +228,7 @@ Partial Public Class FormSiteOnGroup
 
                 _checkBoxesSite(i) = cbox
             Next
+            g.Dispose()
 
 
         Catch ex As Exception
@@ -232,6 +244,9 @@ Partial Public Class FormSiteOnGroup
                 AddHandler _checkBoxesSite(i).Click, AddressOf CheckBoxesSite_Clicked
             Next
 
+            RemoveHandler ButtonApply.Click, AddressOf buttonApply_Click
+            RemoveHandler ButtonOK.Click, AddressOf buttonOK_Click
+            RemoveHandler ButtonCancel.Click, AddressOf buttonCancel_Click
             AddHandler ButtonApply.Click, AddressOf buttonApply_Click
             AddHandler ButtonOK.Click, AddressOf buttonOK_Click
             AddHandler ButtonCancel.Click, AddressOf buttonCancel_Click
@@ -390,7 +405,15 @@ Partial Public Class FormSiteOnGroup
             Return True
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
+            Try
+                _dsAgentGroupOnSiteList = pdo.getAgentGroupOnSiteList()
+                ASI.dsAgentGroupOnSiteList = _dsAgentGroupOnSiteList
+                _dsRemoveAgentGroupOnSiteList = _dsAgentGroupOnSiteList.Clone
+                UpdateCheckBoxSite()
+            Catch
+            End Try
+            Return False
         End Try
 
     End Function
@@ -423,7 +446,7 @@ Partial Public Class FormSiteOnGroup
 
                     ' An existing group with this name on the site is reused, and the row keeps
                     ' its original id.
-                    If ds.Tables("q_belmemex_agent_group_on_site").Select("site_code='" & dr("site_code") & "' AND agent_group_name='" & dr("agent_group_name") & "'").Length = 0 Then
+                    If ds.Tables("q_belmemex_agent_group_on_site").Select("site_code='" & dr("site_code") & "' AND agent_group_name='" & dr("agent_group_name").ToString.Replace("'", "''") & "'").Length = 0 Then
                         Dim ds_group As DataSet
                         Dim ds_temp2 As New DataSet
 
@@ -452,7 +475,7 @@ Partial Public Class FormSiteOnGroup
                 End If
             Next dr
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
