@@ -45,7 +45,7 @@ Public Class FormWatchListManagment
 
             loadWLList()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -137,6 +137,13 @@ Public Class FormWatchListManagment
                 Return
             End If
             Dim qualifier As String = ""
+            If _CheckBoxesWL IsNot Nothing Then
+                For Each old_cb As CheckBox In _CheckBoxesWL
+                    If old_cb IsNot Nothing Then
+                        old_cb.Dispose()
+                    End If
+                Next
+            End If
             Me.PanelWLList.Controls.Clear()
             PanelWLList.Tag = Nothing
 
@@ -175,9 +182,10 @@ Public Class FormWatchListManagment
                 ' Rows are stacked at their own height with no gap. For example, the row at index
                 ' 3 with height 24 sits at Top 72.
                 wl_cb.Top = i * wl_cb.Height
-                Dim g As Graphics = wl_cb.CreateGraphics()
-                ' Measured text width plus 25 pixels. Text measuring 80 gives a width of 105.
-                wl_cb.Width = (g.MeasureString(wl_cb.Text, wl_cb.Font).Width + 25)
+                Using g As Graphics = wl_cb.CreateGraphics()
+                    ' Measured text width plus 25 pixels. Text measuring 80 gives a width of 105.
+                    wl_cb.Width = (g.MeasureString(wl_cb.Text, wl_cb.Font).Width + 25)
+                End Using
                 _CheckBoxesWL(i) = wl_cb
                 AddHandler wl_cb.CheckedChanged, AddressOf CheckBoxesSite_CheckedChanged
                 AddHandler wl_cb.MouseLeave, AddressOf CheckBoxesSite_MouseLeave
@@ -240,13 +248,14 @@ Public Class FormWatchListManagment
                 ' the application's active selection, not from cbSite.
                 belmemex.accountmanager.clsAccountManagerUtil.pdo.PostWatchListChanges(_dsWLList, belmemex.accountmanager.clsAccountManagerUtil.ui.activeSelection.site.site_code)
 
+                _isModifed = False
                 Me.Text = Global.belmemex.util.MultiLang.Translate("Watch List Manager")
             End If
             ' Reached only when nothing threw. An exception falls through to the function's
             ' default False, so OK keeps the form open.
             Return True
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Function
@@ -256,8 +265,9 @@ Public Class FormWatchListManagment
             result = MessageBox.Show(Global.belmemex.util.MultiLang.Translate("Save changes to watchlists?"), Global.belmemex.util.MultiLang.Translate("Watchlists Modified"), MessageBoxButtons.YesNoCancel)
             ' Cancel in the message box leaves the form open with its edits.
             If result = Windows.Forms.DialogResult.Yes Then
-                applychanges()
-                Me.Close()
+                If applychanges() Then
+                    Me.Close()
+                End If
             ElseIf result = Windows.Forms.DialogResult.No Then
                 Me.Close()
             End If
