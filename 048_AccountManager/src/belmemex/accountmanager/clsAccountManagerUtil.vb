@@ -65,7 +65,7 @@ Public Class clsAccountManagerUtil
             End Select
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -116,10 +116,12 @@ Public Class clsAccountManagerUtil
                 For Each row As DataRow In belmemex_agent_dataset.Tables("q_belmemex_belmemex_agent").Rows
                     row.Item("status") = status
                 Next
-                pdo.editBelmeMexAgent(belmemex_agent_dataset, , ui.activeSelection.site.site_code)
+                If Not pdo.editBelmeMexAgent(belmemex_agent_dataset, , ui.activeSelection.site.site_code) Then
+                    Throw New Exception(MultiLang.Translate("Account information could not be updated"))
+                End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -142,13 +144,15 @@ Public Class clsAccountManagerUtil
                 For Each row As DataRow In agent_dataset.Tables("q_belmemex_agent_group_list").Rows
                     row.Item("status") = status
                 Next
-                pdo.editAgentGroup(agent_dataset, ui.activeSelection.site.site_code)
+                If Not pdo.editAgentGroup(agent_dataset, ui.activeSelection.site.site_code) Then
+                    Throw New Exception(MultiLang.Translate("The group could not be saved."))
+                End If
                 ' Reloads the shared group-on-site cache, which RemoveGroup reads instead of
                 ' querying when it is set.
                 ASI.dsAgentGroupOnSiteList = pdo.getAgentGroupOnSiteList
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -242,7 +246,8 @@ Public Class clsAccountManagerUtil
             ' True is returned even when the user answered No to deleting the watchlists.
             Return True
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         End Try
     End Function
 
@@ -274,15 +279,17 @@ Public Class clsAccountManagerUtil
 
             Dim dsSite As DataSet = pdo.getSitesList(sSiteCode)
 
-            ui.activeSelection.site.site_code = sSiteCode
-            ui.activeSelection.site.site_name = dsSite.Tables("site").Rows(0).Item("user_tag_ident")
-            ui.activeSelection.nodeType = "site"
+            Try
+                ui.activeSelection.site.site_code = sSiteCode
+                ui.activeSelection.site.site_name = dsSite.Tables("site").Rows(0).Item("user_tag_ident")
+                ui.activeSelection.nodeType = "site"
 
-            ui.executeMethod("pdmaremovesite", "DataSync")
-
-            ui.activeSelection.site.site_code = sCurSiteCode
-            ui.activeSelection.site.site_name = sCurSiteCode_Node
-            ui.activeSelection.nodeType = sCurNodeType
+                ui.executeMethod("pdmaremovesite", "DataSync")
+            Finally
+                ui.activeSelection.site.site_code = sCurSiteCode
+                ui.activeSelection.site.site_name = sCurSiteCode_Node
+                ui.activeSelection.nodeType = sCurNodeType
+            End Try
 
             'new reset
             Dim refresh_object As New accountInterfaceObject
@@ -291,7 +298,7 @@ Public Class clsAccountManagerUtil
             ' Refreshes the site interface so the removed site no longer appears.
             am.internalMethodInterface("refresh", refresh_object)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -373,7 +380,7 @@ Public Class clsAccountManagerUtil
                 sDialogedMessage &= MultiLang.TranslateFormat("Group Name: {0}", row.Item("name")) & vbCrLf
                 sDialogedMessage &= MultiLang.TranslateFormat("Number of Accounts in this group: {0}", accounts_in_this_group.Length) & vbCrLf
                 sDialogedMessage &= MultiLang.TranslateFormat("Number of sites this group belongs to: {0}", ds_agent_group_on_site.Tables(0).Select("agent_group_id='" & row.Item("agent_group_id") & "'").Length) & vbCrLf
-                If ds_agent_group_assignment.Tables("q_belmemex_agent_on_group").Rows.Count > 0 Then
+                If accounts_in_this_group.Length > 0 Then
                     sDialogedMessage &= StringUtil.NewLine(2)
                     sDialogedMessage &= MultiLang.Translate("WARNING : Any accounts assigned to the group may have read only privileges until assigned to a new group.")
                 End If
