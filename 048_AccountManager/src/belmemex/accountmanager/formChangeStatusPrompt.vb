@@ -15,6 +15,7 @@ Public Class formChangeStatusPrompt
     Private _siteFound As Boolean
     Private _siteCode As String
     Private _itemCount As String
+    Private _actionFailed As Boolean
 
     Public formid As New clsFormId
 
@@ -79,7 +80,6 @@ Public Class formChangeStatusPrompt
                         _isSingleItemEdit = True
                     End If
                 Case "group"
-                    Exit Try
                 Case Else
             End Select
 
@@ -276,20 +276,20 @@ Public Class formChangeStatusPrompt
 
                         For Each r As DataRow In _gentSelectionDS.Tables("q_belmemex_belmemex_agent").Rows
                             ' This makes one site lookup per selected row. If the lookup returns
-                            ' no rows, Rows(0) throws, and the catch below returns the default
-                            ' Unchecked.
+                            ' no rows, Rows(0) throws, and the catch below returns
+                            ' Indeterminate.
                             belmemexOnSiteInfo = pdo.getAgentOnSiteList(_siteCode, , r("agent_uuid").ToString)
                             dr = belmemexOnSiteInfo.Tables("q_belmemex_agent_on_site_list").Rows(0)
                             ' The first row sets the status and each later row is compared with
                             ' it. The first mismatch marks the selection as mixed and stops the
                             ' scan.
                             If status <> -2 Then
-                                If status <> r("status") Then
+                                If status <> dr("status") Then
                                     status = -2
                                     Exit For
                                 End If
                             Else
-                                status = r("status")
+                                status = dr("status")
                             End If
                         Next
 
@@ -311,12 +311,12 @@ Public Class formChangeStatusPrompt
                             belmemexOnSiteInfo = pdo.getAgentOnSiteList(_siteCode, , r("group_id"))
                             dr = belmemexOnSiteInfo.Tables("q_agent_group_on_site_list").Rows(0)
                             If status <> -2 Then
-                                If status <> r("status") Then
+                                If status <> dr("status") Then
                                     status = -2
                                     Exit For
                                 End If
                             Else
-                                status = r("status")
+                                status = dr("status")
                             End If
                         Next
                     Else
@@ -350,6 +350,8 @@ Public Class formChangeStatusPrompt
             End Select
 
         Catch ex As Exception
+            CheckBoxActive.ThreeState = True
+            getCheckBoxState = CheckState.Indeterminate
 
         End Try
     End Function
@@ -361,14 +363,17 @@ Public Class formChangeStatusPrompt
 
         Call selectAction()
         ' Rebuilds the baseline after writing, so Apply stays disabled until the next change.
-        Call reload()
+        If Not _actionFailed Then
+            Call reload()
+        End If
 
     End Sub
     Private Sub buttonOK_click(sender As Object, e As EventArgs)
 
-        ' OK writes only when there is a pending change, then closes either way.
+        ' OK writes only when there is a pending change, then closes unless that write failed.
         If ButtonApply.Enabled = True Then
             Call selectAction()
+            If _actionFailed Then Exit Sub
         End If
 
         Me.Close()
@@ -380,6 +385,7 @@ Public Class formChangeStatusPrompt
     ''' "group" the group view.
     ''' </summary>
     Private Sub selectAction()
+        _actionFailed = False
         Try
 
             Select Case _selectionType
@@ -409,6 +415,8 @@ Public Class formChangeStatusPrompt
             End Select
 
         Catch ex As Exception
+            _actionFailed = True
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
