@@ -128,7 +128,7 @@ Partial Public Class formEditAgentGroup
 
     Private Sub LoadPanelGroupTypes()
         Try
-            LoadGroupTypes()
+            LoadGroupRoleTypes()
             Dim dr As DataRow = _dsAgentGroup.Tables("q_belmemex_agent_group_list").Rows(0)
             For Each rdo As RadioButton In _rdoGroupTypes
                 ' Every button records the saved type id, so AccountTypeChanged can compare
@@ -355,10 +355,13 @@ Partial Public Class formEditAgentGroup
     Private Sub btnok_click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             ' OK saves only when Apply is enabled, meaning something changed and the name is not
-            ' blank. The form closes whether or not the save ran.
+            ' blank. The form stays open when the name clashes; otherwise it closes whether or not
+            ' the save ran.
             If btnApply.Enabled Then
                 If checkForDuplicateLogonID() Then
                     EditAgentGroup()
+                Else
+                    Return
                 End If
             End If
 
@@ -405,7 +408,7 @@ Partial Public Class formEditAgentGroup
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "", MessageBoxButtons.OK)
         End Try
     End Sub
 
@@ -466,10 +469,13 @@ Partial Public Class formEditAgentGroup
     Private Function checkForDuplicateLogonID() As Boolean
         Try
 
-            ' This takes the site of the first row listing this group. If the group is on no site,
-            ' indexing (0) throws. The Catch then ends the function with its default False, so the
-            ' save is skipped and the tab switch is undone.
-            Dim site_code As String = _dsBelmeMexAgentGroupOnSitesList.Tables("q_belmemex_agent_group_on_site").Select("agent_group_id='" & _groupID & "'")(0).Item("site_code")
+            ' This takes the site of the first row listing this group. A group on no site has no
+            ' name clash to check.
+            Dim siteRows() As DataRow = _dsBelmeMexAgentGroupOnSitesList.Tables("q_belmemex_agent_group_on_site").Select("agent_group_id='" & _groupID & "'")
+            If siteRows.Length = 0 Then
+                Return True
+            End If
+            Dim site_code As String = siteRows(0).Item("site_code")
             ' Doubling single quotes keeps the filter literal intact, so O'Brien becomes
             ' 'O''Brien'. Excluding this group's own id lets the group keep its current name.
             Dim DRow() As DataRow = _dsBelmeMexAgentGroupOnSitesList.Tables("q_belmemex_agent_group_on_site").Select("agent_group_name='" & txtBoxDisplayName.Text.Trim(" "c).Replace("'", "''") & "' AND site_code='" & site_code & "' AND agent_group_id<>'" & _groupID & "'")
@@ -480,7 +486,8 @@ Partial Public Class formEditAgentGroup
             Return True
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "", MessageBoxButtons.OK)
+            Return False
         End Try
 
     End Function
@@ -494,8 +501,11 @@ Partial Public Class formEditAgentGroup
             Dim theAccountManager As New AccountManager
             theAccountManager.internalMethodInterface("editgroup_sites", cAgentInterfaceObject)
 
-            ' The rights button is enabled when the site list table has any rows at all.
-            If _dsBelmeMexAgentGroupOnSitesList.Tables("q_belmemex_agent_group_on_site").Rows.Count > 0 Then
+            ' The site list is reloaded, and the rights button is enabled when this group is on at
+            ' least one site.
+            _dsBelmeMexAgentGroupOnSitesList = pdo.getAgentGroupOnSiteList
+            ASI.dsAgentGroupOnSiteList = _dsBelmeMexAgentGroupOnSitesList
+            If _dsBelmeMexAgentGroupOnSitesList.Tables("q_belmemex_agent_group_on_site").Select("agent_group_id='" & _groupID & "'").Length > 0 Then
                 btnEditGroup.Enabled = True
                 lblEditGroups.Enabled = True
             Else
@@ -510,11 +520,12 @@ Partial Public Class formEditAgentGroup
 
     Private Sub AddUserToGroups_click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            Dim theForm As New FormAgentOnGroupfromgroup
-            theForm.setGroupID = _groupID
-            theForm.FormInitialize(True)
-            theForm.StartPosition = FormStartPosition.CenterScreen
-            theForm.ShowDialog()
+            Using theForm As New FormAgentOnGroupfromgroup
+                theForm.setGroupID = _groupID
+                theForm.FormInitialize(True)
+                theForm.StartPosition = FormStartPosition.CenterScreen
+                theForm.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -522,11 +533,12 @@ Partial Public Class formEditAgentGroup
 
     Private Sub EditGroupRights_click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            Dim theFormGroupRights As New FormGroupRights
-            theFormGroupRights.SetGroupID = _groupID
-            theFormGroupRights.FormInitialize(Nothing, True)
-            theFormGroupRights.StartPosition = FormStartPosition.CenterScreen
-            theFormGroupRights.ShowDialog()
+            Using theFormGroupRights As New FormGroupRights
+                theFormGroupRights.SetGroupID = _groupID
+                theFormGroupRights.FormInitialize(Nothing, True)
+                theFormGroupRights.StartPosition = FormStartPosition.CenterScreen
+                theFormGroupRights.ShowDialog()
+            End Using
         Catch ex As Exception
 
         End Try
