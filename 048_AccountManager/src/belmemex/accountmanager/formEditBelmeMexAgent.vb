@@ -513,6 +513,7 @@ Partial Public Class formEditBelmeMexAgent
             formOnSite.setdsBelmeMexAgentList = _dsBelmeMexAgent
             formOnSite.FormInitialize(False)
             formOnSite.ShowDialog()
+            formOnSite.Dispose()
             formOnSite = Nothing
             ' After the sites dialog, groups can be edited only if the account is on at least one
             ' site. On load the button is enabled without this check.
@@ -539,6 +540,7 @@ Partial Public Class formEditBelmeMexAgent
             formOnGroup.FormInitialize()
             formOnGroup.StartPosition = FormStartPosition.CenterScreen
             formOnGroup.ShowDialog()
+            formOnGroup.Dispose()
         Catch ex As Exception
             DisplayError(ex, "")
 
@@ -553,6 +555,7 @@ Partial Public Class formEditBelmeMexAgent
             formSetPassword.formInitialize()
             formSetPassword.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
             formSetPassword.ShowDialog()
+            formSetPassword.Dispose()
         Catch ex As Exception
             DisplayError(ex, "")
 
@@ -613,6 +616,21 @@ Partial Public Class formEditBelmeMexAgent
 
             _dsBelmeMexAgent = pdo.getBelmeMexAgentList(nDataRow.Item("agent_uuid").ToString)
             _dsBelmeMexAgent = filterDeletedBELMEMEXAgents(_dsBelmeMexAgent)
+            ' The reloaded dataset holds the stored (encoded) values again.
+            _isBelmemexDSDecoded = False
+            ' The saved values become the new baselines for detecting changes.
+            txtBoxFirstName.Tag(1) = txtBoxFirstName.Text
+            txtBoxLastName.Tag(1) = txtBoxLastName.Text
+            txtBoxLogonID.Tag(1) = txtBoxLogonID.Text
+            txtBoxEmail.Tag(1) = txtBoxEmail.Text
+            txtBoxDescription.Tag(1) = txtBoxDescription.Text
+            txtBoxTitle.Tag(1) = txtBoxTitle.Text
+            txtBoxDisplayName.Tag(1) = txtBoxDisplayName.Text
+            If CheckBoxStatus.Checked Then
+                CheckBoxStatus.Tag(1) = "1"
+            Else
+                CheckBoxStatus.Tag(1) = "0"
+            End If
             Dim thisinterface As New accountInterfaceObject
             thisinterface.refreshInterfaceName = "agent"
             thisinterface.agentID = nDataRow.Item("agent_uuid").ToString
@@ -674,6 +692,13 @@ Partial Public Class formEditBelmeMexAgent
                     acceptedagentroletype = pdo.removeAgentRole(original_dsAgentRole)
                     If acceptedagentroletype Then
                         acceptedagentroletype = pdo.createAgentRole(_dsAgentRole, ui.activeSelection.site.site_code)
+                        If Not acceptedagentroletype Then
+                            pdo.createAgentRole(original_dsAgentRole, ui.activeSelection.site.site_code)
+                        End If
+                    End If
+                    If Not acceptedagentroletype Then
+                        agent_datarow.Item("default_ag_role_type_code") = original_dsAgentRole.Tables("q_belmemex_agent_role_list").Rows(0).Item("ag_role_type_code")
+                        MessageBox.Show(MultiLang.Translate("The user's role could not be updated."), MultiLang.Translate("Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
                 End If
             End If
@@ -941,7 +966,13 @@ Partial Public Class formEditBelmeMexAgent
 
     Private Sub setButtonProperties()
         Try
-            If _isAccountTypeChanged Or _isAccountInfoChanged Then
+            ' A required name (display, first or last) that the user has emptied is not saved; one
+            ' that was stored empty does not block other edits.
+            Dim isNameCleared As Boolean = False
+            For Each box As TextBox In {txtBoxDisplayName, txtBoxFirstName, txtBoxLastName}
+                If box.Text.Trim(" ").Length = 0 And CStr(box.Tag(1)).Trim(" ").Length > 0 Then isNameCleared = True
+            Next
+            If (_isAccountTypeChanged Or _isAccountInfoChanged) And Not isNameCleared Then
                 btnApply.Enabled = True
             Else
                 btnApply.Enabled = False
