@@ -60,7 +60,8 @@ Public Class formEditEnterpriseAgentGroup
 
 			_isLoaded = True
 		Catch ex As Exception
-
+			applyBtn.Enabled = False
+			okBtn.Enabled = False
 		End Try
 	End Sub
 
@@ -117,12 +118,13 @@ Public Class formEditEnterpriseAgentGroup
 
 
     Private Sub EditAgentGroup()
+        _isGroupInfoValid = False
         Try
             Dim dr As DataRow = _dsAgentGroup.Tables("q_belmemex_agent_group_list").Rows(0)
 
-			' Trim(" ") removes only spaces, while validation uses Trim(), so leading tabs or
-			' newlines are saved but were ignored in the check.
-			dr("name") = groupNameTB.Text.Trim(" ")
+			' Trim() removes the same whitespace as validation, so the saved name matches the
+			' checked one.
+			dr("name") = groupNameTB.Text.Trim()
 			dr("group_Description") = groupDescriptionTB.Text
 
 			' Lists are reloaded only when the save succeeds, so later checks and saves use fresh
@@ -136,20 +138,23 @@ Public Class formEditEnterpriseAgentGroup
                 iFace.agentGroupID = dr("agent_group_id")
 				Dim CN5 As New AccountManager
 				CN5.internalMethodInterface("refresh", iFace)
+				_isGroupInfoValid = True
+			Else
+				MessageBox.Show(MultiLang.Translate("The group could not be saved."))
 			End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 	End Sub
 
 	Private Sub okBtn_Click(sender As Object, e As EventArgs) Handles okBtn.Click
-        ' The form closes even when validation or saving fails, so unsaved edits are lost without
-        ' a prompt.
+        ' The form closes only when validation and saving succeed, so unsaved edits stay open.
         If (isNewGroupNameValid() = True) Then
             EditAgentGroup()
+            If _isGroupInfoValid Then
+                Close()
+            End If
         End If
-
-        Close()
 
     End Sub
 
@@ -169,7 +174,7 @@ Public Class formEditEnterpriseAgentGroup
     Private Sub groupRightsBtn_Click(sender As Object, e As EventArgs) Handles groupRightsBtn.Click
         Try
 
-            Dim childform As New FormGroupRights
+            Using childform As New FormGroupRights
             childform.SetGroupID = _groupID
             Dim readOnlyAccess As Boolean = True
 
@@ -181,6 +186,7 @@ Public Class formEditEnterpriseAgentGroup
 
             childform.StartPosition = FormStartPosition.CenterScreen
             childform.ShowDialog()
+            End Using
 
         Catch ex As Exception
 
@@ -191,7 +197,7 @@ Public Class formEditEnterpriseAgentGroup
 	Private Sub accountsBtn_Click(sender As Object, e As EventArgs) Handles accountsBtn.Click
 		Try
 
-			Dim childform As New FormAgentOnGroupfromgroup
+			Using childform As New FormAgentOnGroupfromgroup
 			childform.setGroupID = _groupID
 			childform.setGroupTypeID = _groupTypeID
 			Dim readOnlyAccess As Boolean = True
@@ -204,6 +210,7 @@ Public Class formEditEnterpriseAgentGroup
 
             childform.StartPosition = FormStartPosition.CenterScreen
             childform.ShowDialog()
+			End Using
 
         Catch ex As Exception
 
@@ -228,7 +235,7 @@ Public Class formEditEnterpriseAgentGroup
 	Private Sub formEditEnterpriseAgentGroup_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
 		For Each cForm As Object In clsFormRef.frmEditEnterpriseGroup
             If CType(cForm, formEditEnterpriseAgentGroup).formid.groupid = formid.groupid Then
-                clsFormRef.frmEditGroup.Remove(cForm)
+                clsFormRef.frmEditEnterpriseGroup.Remove(cForm)
                 Exit For
             End If
         Next
