@@ -123,7 +123,7 @@ Partial Public Class formEditSite
     End Sub
     Private Sub LoadPanelGroupTypes()
         Try
-            LoadGroupTypes()
+            LoadGroupRoleTypes()
             Dim grouprow As DataRow
             grouprow = _dsAgentGroup.Tables("q_belmemex_agent_group_list").Rows(0)
             Dim group As RadioButton
@@ -351,6 +351,7 @@ Partial Public Class formEditSite
 
                 ' Re-fetches the list so later duplicate checks see the saved name.
                 Me._dsSiteList = pdo.getSitesList()
+                _siteName = editedSiteRow("user_tag_ident")
                 FormReload()
 
                 Dim aio As New accountInterfaceObject()
@@ -365,7 +366,8 @@ Partial Public Class formEditSite
                 am.internalMethodInterface("refresh", aio)
             End If
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("The site could not be saved.") & StringUtil.NewLine(2) & ex.Message, "", MessageBoxButtons.OK)
+            Throw
         End Try
     End Sub
     Private Sub btncancel_click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -404,7 +406,7 @@ Partial Public Class formEditSite
             If _dsSiteList.Tables("site").Select("user_tag_ident='" & txtBoxDisplayName.Text.Trim(" ") & "'").Length > 0 Or _siteName = txtBoxDisplayName.Text.Trim(" ") Then isValid = False
             _isSiteInfoValid = isValid
         Catch ex As Exception
-
+            _isSiteInfoValid = False
         End Try
     End Sub
     Private Sub rdoButton_GroupTypes_checkedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -461,7 +463,7 @@ Partial Public Class formEditSite
     Private Sub formEditAgentGroup_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Stops at the first form with the same site code.
         For Each frm As formeditSite In clsFormRef.frmeditSite
-            If frm.siteCode = _siteCode Then clsFormRef.frmEditGroup.Remove(frm) : Exit For
+            If frm.siteCode = _siteCode Then clsFormRef.frmeditSite.Remove(frm) : Exit For
         Next
     End Sub
     Private Sub tabcontrol_SelectedIndexchanged(ByVal sender As Object, ByVal e As System.EventArgs)
