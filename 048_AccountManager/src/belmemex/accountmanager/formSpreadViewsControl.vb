@@ -31,6 +31,7 @@ Public Class formSpreadViewsControl
     ''' account lookups then throw inside the callers' Try blocks.
     ''' </summary>
     Private _dsBelmemexAgentList As DataSet
+    Private _checkImage As Image
     Public Property dsAgentGroup() As DataSet
         Set(ByVal value As DataSet)
             _dsAgentGroup = value
@@ -167,10 +168,15 @@ Public Class formSpreadViewsControl
             sv.VerticalGridLine = gdl
             Dim tct As New FarPoint.Win.Spread.CellType.TextCellType()
             Dim activecell As New FarPoint.Win.Spread.CellType.GeneralCellType()
-            ' The check image is read from the Req folder next to the assembly. If the file is
+            ' The check image is read once from the Req folder next to the assembly. If the file is
             ' missing this throws, the rest of the grid is not built, and only the splash is
             ' closed.
-            activecell.BackgroundImage = New FarPoint.Win.Picture(Image.FromFile(IO.Path.Combine(assemblyLocation, "Req", "check.PNG")))
+            If _checkImage Is Nothing Then
+                Using img As Image = Image.FromFile(IO.Path.Combine(assemblyLocation, "Req", "check.PNG"))
+                    _checkImage = New Bitmap(img)
+                End Using
+            End If
+            activecell.BackgroundImage = New FarPoint.Win.Picture(_checkImage)
             activecell.BackgroundImage.AlignHorz = FarPoint.Win.HorizontalAlignment.Center
             Dim deactivecell As New FarPoint.Win.Spread.CellType.GeneralCellType()
             deactivecell.BackgroundImage = New FarPoint.Win.Picture()
@@ -256,6 +262,7 @@ Public Class formSpreadViewsControl
             FpSpread1.ActiveSheet.ColumnHeader.DefaultStyle = sinfo
 
             FpSpread1.ActiveSheet.RowHeader.Visible = False
+            RemoveHandler FpSpread1.AutoSortingColumn, AddressOf FpSpread_AutoSortingColumn
             AddHandler FpSpread1.AutoSortingColumn, AddressOf FpSpread_AutoSortingColumn
 
             MultiLang.TranslateSpreadSheet(FpSpread1)
@@ -502,8 +509,10 @@ Public Class formSpreadViewsControl
 
 
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
 
+            RemoveHandler FpSpread1.AutoSortingColumn, AddressOf FpSpread_AutoSortingColumn
             AddHandler FpSpread1.AutoSortingColumn, AddressOf FpSpread_AutoSortingColumn
 
             MultiLang.TranslateSpreadSheet(FpSpread1)
@@ -564,6 +573,7 @@ Public Class formSpreadViewsControl
             FpSpread1.BackColor = ColorTranslator.FromHtml("#e7eff5")
             FpSpread1.ActiveSheet.RowHeader.Visible = False
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
 
@@ -649,6 +659,7 @@ Public Class formSpreadViewsControl
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
             FpSpread1.BackColor = ColorTranslator.FromHtml("#e7eff5")
             FpSpread1.ActiveSheet.RowHeader.Visible = False
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
         Catch ex As Exception
@@ -797,6 +808,7 @@ Public Class formSpreadViewsControl
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
 
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
         Catch ex As Exception
@@ -886,7 +898,7 @@ Public Class formSpreadViewsControl
                             System.Windows.Forms.Application.DoEvents()
                         Next
                     Else
-                        dt_ChildTable.Rows.Add(New Object() {" " & MultiLang.Translate("No Accounts"), site_row("site_code"), 0})
+                        dt_ChildTable.Rows.Add(New Object() {" " & MultiLang.Translate("No Accounts"), site_row("site_code"), 0, site_row("site_code")})
                     End If
                     System.Windows.Forms.Application.DoEvents()
                 Next
@@ -905,9 +917,11 @@ Public Class formSpreadViewsControl
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
             FpSpread1.BackColor = ColorTranslator.FromHtml("#e7eff5")
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             ' The Expand handler resizes the panel and styles new child sheets the first time they
             ' open.
+            RemoveHandler FpSpread1.Expand, AddressOf FpSpreadExpandOrCollapse
             AddHandler FpSpread1.Expand, AddressOf FpSpreadExpandOrCollapse
             MultiLang.TranslateSpreadSheet(FpSpread1)
 
@@ -1010,7 +1024,9 @@ Public Class formSpreadViewsControl
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
             FpSpread1.BackColor = ColorTranslator.FromHtml("#e7eff5")
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
+            RemoveHandler FpSpread1.Expand, AddressOf FpSpreadExpandOrCollapse
             AddHandler FpSpread1.Expand, AddressOf FpSpreadExpandOrCollapse
             MultiLang.TranslateSpreadSheet(FpSpread1)
 
@@ -1155,6 +1171,7 @@ Public Class formSpreadViewsControl
             FpSpread1.BackColor = ColorTranslator.FromHtml("#e7eff5")
             FpSpread1.ActiveSheet.RowHeader.Visible = False
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
 
@@ -1238,6 +1255,7 @@ Public Class formSpreadViewsControl
             FpSpread1.HorizontalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
             FpSpread1.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
         Catch ex As Exception
@@ -1305,6 +1323,7 @@ Public Class formSpreadViewsControl
             FpSpread1.ActiveSheet.RowHeader.Visible = False
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
         Catch ex As Exception
@@ -1433,7 +1452,9 @@ Public Class formSpreadViewsControl
 
             FpSpread1.BackColor = ColorTranslator.FromHtml("#e7eff5")
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
+            RemoveHandler FpSpread1.Expand, AddressOf FpSpreadExpandOrCollapse
             AddHandler FpSpread1.Expand, AddressOf FpSpreadExpandOrCollapse
             MultiLang.TranslateSpreadSheet(FpSpread1)
         Catch ex As Exception
@@ -1499,8 +1520,8 @@ Public Class formSpreadViewsControl
                     ' A non-empty name marks this child as styled, so later expansions skip it.
                     sheet_view.SheetName = "accounts"
                     sheet_view.ActiveSkin = FpSpread1.Sheets(0).ActiveSkin
-                    sheet_view.Columns("1").Visible = False
-                    sheet_view.Columns("2").Visible = False
+                    sheet_view.Columns(1).Visible = False
+                    sheet_view.Columns(2).Visible = False
                     sheet_view.RowHeaderAutoText = HeaderAutoText.Blank
                     sheet_view.RestrictColumns = True
                     sheet_view.RestrictRows = True
@@ -1585,6 +1606,7 @@ Public Class formSpreadViewsControl
             FpSpread1.VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Never
             FpSpread1.ActiveSheet.SheetCornerStyle.CellType = New GeneralCellType()
             ResizeFPSpreadParentContainer(FpSpread1, True)
+            RemoveHandler FpSpread1.Resize, AddressOf FpSpreadResize
             AddHandler FpSpread1.Resize, AddressOf FpSpreadResize
             MultiLang.TranslateSpreadSheet(FpSpread1)
         Catch ex As Exception
