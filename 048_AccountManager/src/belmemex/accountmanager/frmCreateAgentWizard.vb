@@ -141,6 +141,10 @@ Public Class frmCreateAgentWizard
             'Fill agent info panel with default values
             'and populate the agent group membership
 
+            If _dsBelmeMexAgentToCopy IsNot Nothing Then
+                _currentRoleID = _dsBelmeMexAgentToCopy.Tables("q_belmemex_belmemex_agent").Rows(0).Item("ag_role_type_code")
+            End If
+
             InitPanels()
 
             ' determine if the form is copy an agent
@@ -149,6 +153,7 @@ Public Class frmCreateAgentWizard
                 getBelmeMexAgentCopiedInformation()
             End If
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
@@ -514,6 +519,7 @@ Public Class frmCreateAgentWizard
                 End If
             End If
         Catch ex As Exception
+            Debug.DisplayError(ex, "")
         End Try
     End Sub
 
