@@ -157,6 +157,7 @@ Public Class frmCreateGroupWizard
             End With
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MultiLang.Translate("Create Group"), MessageBoxButtons.OK)
 
         End Try
 
@@ -217,6 +218,14 @@ Public Class frmCreateGroupWizard
         Try
             ' Always exactly two buttons: index 0 enterprise, index 1 local, and Tag(1) holds that
             ' index.
+            If _rdoGroupTypes IsNot Nothing Then
+                For Each oldRdo As RadioButton In _rdoGroupTypes
+                    If oldRdo IsNot Nothing Then
+                        PanelGroupTypes.Controls.Remove(oldRdo)
+                        oldRdo.Dispose()
+                    End If
+                Next
+            End If
             ReDim _rdoGroupTypes(1)
             'Create Enterprise and Local Radio Buttons SCR#146
 
@@ -395,8 +404,8 @@ Public Class frmCreateGroupWizard
                     txtBoxItemDescription.Visible = False
                     For idx = 0 To _rdoGroupTypes.GetUpperBound(0) 'SCR#260
                         ' Closes the wizard instead of showing the last page when the checked
-                        ' button's text is "Enterprise Group" or the form is in multi-group mode.
-                        If (_rdoGroupTypes(idx).Checked = True And _rdoGroupTypes(idx).Text = "Enterprise Group") Or _isMultiGroup Then
+                        ' button's text is the translated "Enterprise Group" or the form is in multi-group mode.
+                        If (_rdoGroupTypes(idx).Checked = True And _rdoGroupTypes(idx).Text = MultiLang.Translate("Enterprise Group")) Or _isMultiGroup Then
                             Me.Close()
                         End If
                     Next
@@ -770,6 +779,7 @@ Public Class frmCreateGroupWizard
             Return True
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MultiLang.Translate("Group Name Error"), MessageBoxButtons.OK)
 
         End Try
 
@@ -791,6 +801,7 @@ Public Class frmCreateGroupWizard
                 frm.FormInitialize(True, dr)
                 frm.StartPosition = FormStartPosition.CenterScreen
                 Dim siteForm As DialogResult = frm.ShowDialog
+                frm.Dispose()
 
                 If siteForm = DialogResult.Cancel Then
 
@@ -851,6 +862,7 @@ Public Class frmCreateGroupWizard
             _dsAgentGroupOnSiteList = ASI.dsAgentGroupOnSiteList
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MultiLang.Translate("Create Group"), MessageBoxButtons.OK)
 
         End Try
 
@@ -864,6 +876,7 @@ Public Class frmCreateGroupWizard
             m_formpoint.FormInitialize(True)
             m_formpoint.StartPosition = FormStartPosition.CenterScreen
             m_formpoint.ShowDialog()
+            m_formpoint.Dispose()
         Catch ex As Exception
 
         End Try
