@@ -95,7 +95,8 @@ Public Class frmCreateSiteWizard
             ' site list must be loaded before the panels are set up.
             InitPanels()
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("Unable to load the site list.") & " " & ex.Message)
+            InitPanels()
         End Try
 
     End Sub
@@ -223,7 +224,7 @@ Public Class frmCreateSiteWizard
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(MultiLang.Translate("Unable to add the enterprise groups to the new site.") & " " & ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -405,10 +406,11 @@ Public Class frmCreateSiteWizard
             If _dsSiteList.Tables("site").Select("user_tag_ident='" & txtBoxDisplayName.Text.Trim(" "c) & "' AND rstat_type_code='1'").Length > 0 Then
                 validInfo = False
             End If
-            ' If an exception is thrown above, this line is skipped and the previous validity
-            ' stays in force.
+            ' If an exception is thrown above, this line is skipped and the site information is
+            ' treated as invalid.
             _isSiteInfoValid = validInfo
         Catch
+            _isSiteInfoValid = False
         End Try
 
     End Sub
