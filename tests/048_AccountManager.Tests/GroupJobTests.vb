@@ -25,7 +25,8 @@ Public Class GroupJobTests
             Dim boxes = MessageBoxAnswerer.Run(
                 Sub() program.AccountManager.methodInterface("creategroupwizard", Nothing), Function(caption, text) DialogResult.OK,
                 Sub(window)
-                    windows.Add(window.GetType().Name)
+                    ' The navigator then selects the new group, whose view shows its loading splash for a moment.
+                    If window.GetType().Name <> "loadingSplashScreen" Then windows.Add(window.GetType().Name)
                     Select Case window.GetType().Name
                         Case "frmCreateGroupWizard"
                             Find(Of TextBox)(window, "txtBoxDisplayName").Text = "Testers"

@@ -238,8 +238,7 @@ Namespace belmemex.accountmanager
                 ' after clearing the tree.
                 ReDim _currentNode(255)
                 Dim file_name = Path.Combine(assemblyLocation, "Req", "managerlayout.xml")
-                Dim xmlReader As XmlTextReader
-                xmlReader = New XmlTextReader(file_name)
+                Using xmlReader As New XmlTextReader(file_name)
                 ' With no resolver, DTDs or external entities named in the layout file are not
                 ' fetched.
                 xmlReader.XmlResolver = Nothing
@@ -318,6 +317,7 @@ Namespace belmemex.accountmanager
 
                     End Select
                 End While
+                End Using
                 'expand the one tree node:
                 If TreeViewManager.Nodes.Count = 1 Then
                     TreeViewManager.Nodes(0).Expand()
@@ -723,7 +723,7 @@ Namespace belmemex.accountmanager
                 If Not is_refresh Then
                     siteStatusNode = TreeViewManager.Nodes(0)
                     'find the sites list
-                    For n = 1 To siteStatusNode.Nodes.Count
+                    For n = 0 To siteStatusNode.Nodes.Count - 1
                         If siteStatusNode.Nodes(n).Text.ToLower = "sites" Then
                             siteStatusNode = siteStatusNode.Nodes(n)
                             Exit For
@@ -1568,10 +1568,9 @@ Namespace belmemex.accountmanager
         Private Sub buildlinklabel_group()
             Try
 
-                Dim lilist(2) As LinkLabelSetup
+                Dim lilist(1) As LinkLabelSetup
                 lilist(0) = New LinkLabelSetup
                 lilist(1) = New LinkLabelSetup
-                lilist(2) = New LinkLabelSetup
                 lilist(0).text = MultiLang.Translate("Edit Group")
                 lilist(0).tag = "editagentgroup"
                 lilist(1).text = MultiLang.Translate("Remove Group")
@@ -2010,6 +2009,7 @@ Namespace belmemex.accountmanager
 
             If agent_uuid IsNot Nothing Or agent_uuid <> "" Then
                 For Each nd As TreeNode In _accountsManagerNode.Nodes
+                    LoadAccounTypeAgentListNode(nd)
                     For Each nd2 As TreeNode In nd.Nodes
                         If nd2.Tag.DataRow IsNot Nothing Then
                             If nd2.Tag.DataRow("agent_uuid").ToString = agent_uuid Then
@@ -2048,9 +2048,9 @@ Namespace belmemex.accountmanager
                 refreshGlobalAgentDataSets(True)
                 LoadSiteListNode(True)
                 If group_id IsNot Nothing Then
-                    ' Searches under the second child of the first top node. Each site node there
+                    ' Searches under the third child of the first top node. Each site node there
                     ' is scanned for a group node with this id.
-                    For Each site_nd As TreeNode In TreeViewManager.Nodes(0).Nodes(1).Nodes
+                    For Each site_nd As TreeNode In TreeViewManager.Nodes(0).Nodes(navIndex.navSite).Nodes
                         For Each nd As TreeNode In site_nd.Nodes
                             If Not nd.Tag.DataRow Is Nothing Then
                                 If nd.Tag.DataRow("agent_group_id") = group_id Then
@@ -2086,12 +2086,12 @@ Namespace belmemex.accountmanager
                 clsListManagerInformation.SiteList_DatasetUpdated = dateval
                 LoadSiteListNode(True)
                 If site_code IsNot Nothing Then
-                    For Each nd As TreeNode In _accountsManagerNode.Nodes
+                    For Each nd As TreeNode In TreeViewManager.Nodes(0).Nodes(navIndex.navSite).Nodes
                         If Not nd.Tag.DataRow Is Nothing Then
                             If nd.Tag.DataRow("site_code") = site_code Then
                                 TreeViewManager.CollapseAll()
                                 _accountsManagerNode.Expand()
-                                TreeViewManager.SelectedNode = nd.Parent
+                                TreeViewManager.SelectedNode = nd
                                 Exit For
                             End If
                         End If
