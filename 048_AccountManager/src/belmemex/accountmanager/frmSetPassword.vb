@@ -43,8 +43,8 @@ Public Class frmSetPassword
         If ValidatePassword() Then
             If UpdatePassword() Then
                 Me.DialogResult = vbOK
+                Me.Close()
             End If
-            Me.Close()
         End If
     End Sub
 
@@ -101,9 +101,13 @@ Public Class frmSetPassword
                 .Item("Password") = txtNewPassWord.Text.Trim(" ")
                 .Item("data_value") = buildBelmeMexAgentDataValue(pdo.getDBServerTimeAsString, txtNewPassWord.Text.Trim(" "), .Item("data_value").ToString)
             End With
-            pdo.editBelmeMexAgent(dsAgent, Nothing, ui.activeSelection.site.site_code)
+            If Not pdo.editBelmeMexAgent(dsAgent, Nothing, ui.activeSelection.site.site_code) Then
+                MessageBox.Show(Translate("The password could not be saved."), Translate("Edit Password"), MessageBoxButtons.OK)
+                Return False
+            End If
             Return True
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Translate("Edit Password"), MessageBoxButtons.OK)
             Return False
         End Try
     End Function
@@ -121,6 +125,10 @@ Public Class frmSetPassword
             dsDataInfo.Tables.Add(DtPasswordInfo)
         End Try
         Try
+            ' A stored value without password_info (the create wizard's, a Windows account's) gets it here.
+            If Not dsDataInfo.Tables.Contains("password_info") Then dsDataInfo.Tables.Add("password_info")
+            If Not dsDataInfo.Tables("password_info").Columns.Contains("last_updated_gmt") Then dsDataInfo.Tables("password_info").Columns.Add("last_updated_gmt")
+            If dsDataInfo.Tables("password_info").Rows.Count = 0 Then dsDataInfo.Tables("password_info").Rows.Add(dsDataInfo.Tables("password_info").NewRow)
             dsDataInfo.Tables("password_info").Rows(0).Item("last_updated_gmt") = last_updated_date
             'synchronized with mce - track a history of the passwords.
             If dsDataInfo.Tables.Contains("password_history") Then
@@ -141,7 +149,7 @@ Public Class frmSetPassword
 
             'end synchronize with mce - track a history of the passwords.
         Catch ex As Exception
-
+            Throw
         End Try
         Return dsDataInfo.GetXml
 
