@@ -63,8 +63,8 @@ Public Class oAuthForm
         If testWebServicesConnection() Then
 
             setURLTextBox(MultiLang.Translate("Passed"), Color.LightGreen)
-            Me.getToken()
             Me.setOauthTextBox(MultiLang.Translate("Pending"))
+            Me.getToken()
 
         Else
 
@@ -269,6 +269,7 @@ Public Class oAuthForm
 
             VALID_OAUTH_VALIDATION = False
             statusTB.Text = MultiLang.TranslateFormat("Could not validate OAuth Account.{0}Please check your credentials and try again later.", Environment.NewLine)
+            Me.setOauthTextBox(MultiLang.Translate("Failed"), Color.Red)
             closeBtn.Visible = True
 
         Else

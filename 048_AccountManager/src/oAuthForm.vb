@@ -72,10 +72,10 @@ Public Class oAuthForm
 
         If testWebServicesConnection() Then
             setURLTextBox("Passed", Color.LightGreen)
-            getToken()
-            ' getToken returns at its first incomplete Await, so this shows while the request
-            ' runs; its result replaces this text later.
+            ' Set before getToken so this shows while the request runs; its result replaces this
+            ' text later.
             setOauthTextBox(MultiLang.Translate("Pending"))
+            getToken()
         Else
             _oAuthConnectionPassed = False
             setURLTextBox("Failed", Color.Red)
@@ -181,7 +181,9 @@ Public Class oAuthForm
             End If
 
         Catch ex As Exception
-
+            statusTB.Text = ex.Message
+            _oAuthConnectionPassed = False
+            setOauthTextBox(MultiLang.Translate("Failed"), Color.Red)
         End Try
 
         ' Reached after any exception too, because the Catch above swallows it.
