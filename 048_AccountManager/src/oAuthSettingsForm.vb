@@ -49,9 +49,11 @@ Public Class oAuthSettingsForm
 
 
     Private Sub MCEGold_TextChanged(sender As Object, e As EventArgs)
+        _megoldOAuthValidated = False
         applyAuthModeBtn.Enabled = False
     End Sub
     Private Sub EAC_TextChanged(sender As Object, e As EventArgs)
+        _eacOAuthValidated = False
         applyAuthModeBtn.Enabled = False
     End Sub
     Private Sub loadOAthSettingsFromDBInfo()
