@@ -347,6 +347,7 @@ Public Class FormInstallations
 								Dim iniFilePath As String
 								Dim iniFileInfo As FileInfo
 								Dim ReturnValue As Integer
+								Dim iniFileStreamWriter As StreamWriter = Nothing
 								Try
 									iniFileInfo = New FileInfo(IO.Path.Combine(desktopInstallationUtilityPath, currentComponentRow("location")))
 									iniFilePath = IO.Path.Combine(iniFileInfo.DirectoryName, instructions(1))
@@ -366,7 +367,7 @@ Public Class FormInstallations
 
 									Dim iniFileStream As New FileStream(iniFileInfo.DirectoryName & System.IO.Path.DirectorySeparatorChar & iniFileName, IO.FileMode.Create, IO.FileAccess.Write)
 
-									Dim iniFileStreamWriter As New StreamWriter(iniFileStream)
+									iniFileStreamWriter = New StreamWriter(iniFileStream)
 
 									' Each table becomes a [section] and each row's first column
 									' becomes one line, followed by a blank line. For example,
@@ -388,6 +389,7 @@ Public Class FormInstallations
 									Next
 									iniFileStreamWriter.Close()
 								Catch ex As Exception
+									If iniFileStreamWriter IsNot Nothing Then iniFileStreamWriter.Close()
 									MessageBox.Show("Installation could not be compeleted." & Environment.NewLine _
 										& "The ini file for the " & currentComponentRow("name") & " component could not be written: " & ex.Message)
 									_currentlyInstalling = False

@@ -258,8 +258,8 @@ Public Class update
                             ' assembly_version or date is newer in the package manifest.
                             If localversionRows.Length > 0 Then
                                 Dim localDate As Date = Date.Parse(localversionRows(0)("modified_date"), cultInfo, DateTimeStyles.None)
-                                If localversionRows(0)("file_version") < tempRow("file_version") Or _
-                                localversionRows(0)("assembly_version") < tempRow("assembly_version") Or _
+                                If isVersionLower(localversionRows(0)("file_version"), tempRow("file_version")) Or _
+                                isVersionLower(localversionRows(0)("assembly_version"), tempRow("assembly_version")) Or _
                                 tempDate > localDate Then
                                     validation = True
                                 Else
@@ -275,9 +275,9 @@ Public Class update
                             If File.Exists(tempInstallPath) Then
                                 localVersion = FileVersionInfo.GetVersionInfo(tempInstallPath)
                                 localFileInfo = New FileInfo(tempInstallPath)
-                                Dim localDate As Date = Date.Parse(localFileInfo.LastWriteTime.ToString, cultInfo, DateTimeStyles.None)
-                                If localVersion.FileVersion < tempRow("file_version") Or _
-                                localVersion.ProductVersion < tempRow("assembly_version") Or _
+                                Dim localDate As Date = localFileInfo.LastWriteTime
+                                If isVersionLower(localVersion.FileVersion, tempRow("file_version")) Or _
+                                isVersionLower(localVersion.ProductVersion, tempRow("assembly_version")) Or _
                                 tempDate > localDate Then
                                     validation = True
                                 Else
@@ -353,12 +353,24 @@ Public Class update
     ''' A path with no backslash comes back unchanged. Example: "a\b" becomes "a\bin\b".
     ''' </summary>
     Private Function InsertBinFolderToPath(ByVal folderPath As String) As String
-        Dim lastIndexOfSepar As Integer = folderPath.IndexOf("\")
+        Dim lastIndexOfSepar As Integer = folderPath.LastIndexOf("\")
         If lastIndexOfSepar <> -1 Then
             Return folderPath.Insert(lastIndexOfSepar, Path.DirectorySeparatorChar + "bin")
         Else
             Return folderPath
         End If
+    End Function
+
+    ''' <summary>
+    ''' True when localVer is lower than newVer, compared numerically when both parse as versions.
+    ''' </summary>
+    Private Function isVersionLower(ByVal localVer As Object, ByVal newVer As Object) As Boolean
+        Dim localParsed As Version = Nothing
+        Dim newParsed As Version = Nothing
+        If Version.TryParse(Convert.ToString(localVer), localParsed) AndAlso Version.TryParse(Convert.ToString(newVer), newParsed) Then
+            Return localParsed < newParsed
+        End If
+        Return localVer < newVer
     End Function
 
     ''' <summary>
@@ -440,6 +452,7 @@ Public Class update
             ' on to the caller.
             For Each localMCERegFilePath As String In localRegPaths
                 If File.Exists(localMCERegFilePath) Then
+                    regDS = New DataSet
                     encoded = encoder.getEncodedXMLFile(localMCERegFilePath, regDS)
                     editRegDS(regDS, installationMode, , modelNumber)
                     ' The result reflects only the last existing file's write. It is False when
@@ -1143,7 +1156,7 @@ Public Class update
                     compDepsRow = compRifDS.Tables("components").Select(compRowFilter)
 
                     'looks for components and their respective dependencies
-                    If Not compDepsRow(0)("dependency") = -1 Then
+                    If compDepsRow.Length > 0 AndAlso Not compDepsRow(0)("dependency") = -1 Then
                         ' A dependency of -1 means none. Other values select the dependency rows
                         ' whose dependant equals it.
                         depsRowFilter = ("dependant='" & compDepsRow(0)("dependency") & "'")
@@ -1549,6 +1562,7 @@ Public Class update
                                 exitCode = 1603
                             End If
                         Case "edit_ini"
+                            Dim w2 As IO.StreamWriter = Nothing
                             Try
                                 Dim setupConfigINI2 As New DataSet
                                 Dim redistFile As New IO.FileInfo(Path.Combine(redistParentFolder, row("location")))
@@ -1571,7 +1585,7 @@ Public Class update
                                 End Using
                                 ' The source is read first; FileMode.Create then truncates an existing output file.
                                 Dim newSetupConfig As New IO.FileStream(Path.Combine(redistFile.DirectoryName, tmpCommandStringArray(2)), FileMode.Create, FileAccess.Write)
-                                Dim w2 As New IO.StreamWriter(newSetupConfig)
+                                w2 = New IO.StreamWriter(newSetupConfig)
                                 Dim ScsTable2 As DataTable
                                 Dim ScsRow2 As DataRow
                                 ' Each table becomes an INI section. Example: table "Opt" with
@@ -1593,6 +1607,7 @@ Public Class update
                                 Call w2.Close()
                             Catch ex As Exception
                                 ' A failed conversion counts as a failed install of this row.
+                                If w2 IsNot Nothing Then w2.Close()
                                 Return 0
                             End Try
 
@@ -1719,6 +1734,10 @@ Public Class update
                             isInstallMethodparameters = row("is_installed_call_parameters").ToString.Split(";")
                             If isInstallMethodparameters.Length = 1 And isInstallMethodparameters(0) = "" Then
                                 parameterChk = isInstallMethod.Invoke(tempInstallation, Nothing)
+                                If Not parameterChk Then
+                                    'Installation of component failed
+                                    Return 0
+                                End If
                             Else
                                 'replaces "installDirectory" with the user's installation path
                                 For i As Integer = 0 To isInstallMethodparameters.Length - 1

@@ -108,9 +108,10 @@ Public Class InstallerTests
     ''' from the built media's component package as installed by an older build: its Utility\setup.isn (the media's, of the
     ''' given version) dates MCEGold.exe before the media's, whose copy is the older one. The built media (its setup.isn,
     ''' dep.rif, MCEGold\index.isn and UI.zip) copied beside, its setup.isn with the given version and minimum if any; runs
-    ''' the update page's steps and gives what was printed.
+    ''' the update page's steps and gives what was printed. With versioned_files, the files carry their build's version (the
+    ''' installed copy's installed_version, the media's media_version) and the same dates, as each build's media writes them.
     ''' </summary>
-    Private Shared Function RunUpdate(ByVal root As String, ByVal installed_version As String, Optional ByVal media_version As String = Nothing, Optional ByVal minimum As String = Nothing) As String
+    Private Shared Function RunUpdate(ByVal root As String, ByVal installed_version As String, Optional ByVal media_version As String = Nothing, Optional ByVal minimum As String = Nothing, Optional ByVal versioned_files As Boolean = False) As String
         Dim installation = Path.Combine(root, "BelmeMex Corporation", "MCEGold")
         Dim media = Path.Combine(root, "media", "Installations")
         ZipFile.ExtractToDirectory(Path.Combine(MediaFolder, "MCEGold", "UI.zip"), installation)
@@ -118,7 +119,11 @@ Public Class InstallerTests
         Dim installed_isn As New DataSet
         Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(MediaFolder, "setup.isn"), installed_isn))
         installed_isn.Tables("AppInfo").Rows(0)("version") = installed_version
-        installed_isn.Tables("files").Select("name = 'MCEGold.exe'")(0)("modified_date") = "2020-01-01T00:00:00"
+        If versioned_files Then
+            SetFileVersions(installed_isn, installed_version)
+        Else
+            installed_isn.Tables("files").Select("name = 'MCEGold.exe'")(0)("modified_date") = "2020-01-01T00:00:00"
+        End If
         WriteEncoded(installed_isn.GetXml, Path.Combine(installation, "Utility", "setup.isn"))
         Using key = Registry.LocalMachine.CreateSubKey(UninstallKey & "MCEGold")
             key.SetValue("DisplayName", "MCEGold Version " & installed_version)
@@ -132,6 +137,7 @@ Public Class InstallerTests
             Assert.True(updater.encoder.getEncodedXMLFile(Path.Combine(media, "setup.isn"), media_isn))
             media_isn.Tables("AppInfo").Rows(0)("version") = media_version
             media_isn.Tables("AppInfo").Rows(0)("minimum_supported_mcegold_version") = minimum
+            If versioned_files Then SetFileVersions(media_isn, media_version)
             WriteEncoded(media_isn.GetXml, Path.Combine(media, "setup.isn"))
         End If
         Directory.CreateDirectory(Path.Combine(media, "MCEGold"))
@@ -140,6 +146,13 @@ Public Class InstallerTests
         Next
         Return Run(media, "update")
     End Function
+
+    Private Shared Sub SetFileVersions(ByVal isn As DataSet, ByVal version As String)
+        For Each row As DataRow In isn.Tables("files").Rows
+            row("file_version") = version
+            row("assembly_version") = version
+        Next
+    End Sub
 
     <Fact>
     Public Sub AnUpdateBringsTheMediasNewerFileIntoTheInstalledCopy()
@@ -151,6 +164,22 @@ Public Class InstallerTests
             Assert.Contains("page: FormUpdate", output)
             Assert.Contains("progress says: File update complete.", output)
             Assert.Contains("installer closed: True", output)
+            Assert.True(File.ReadAllBytes(Path.Combine(InstallFolder, "MCEGold.exe")).SequenceEqual(File.ReadAllBytes(Path.Combine(installation, "UI", "MCEGold.exe"))), output)
+        Finally
+            If IsRegistered("MCEGold") Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & "MCEGold")
+            If Directory.Exists(root) Then Directory.Delete(root, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnUpdateFrom1_9To1_10BringsTheMediasNewerFilesByTheirVersion()
+        Dim root = Path.Combine(Path.GetTempPath(), "obroto-" & Guid.NewGuid.ToString("N"))
+        Dim installation = Path.Combine(root, "BelmeMex Corporation", "MCEGold")
+        Try
+            ' The files are dated alike, so only their versions tell them apart: 1.10.0 is newer than 1.9.0.
+            Dim output = RunUpdate(root, "1.9.0", "1.10.0", "1.0.0", True)
+
+            Assert.Contains("progress says: File update complete.", output)
             Assert.True(File.ReadAllBytes(Path.Combine(InstallFolder, "MCEGold.exe")).SequenceEqual(File.ReadAllBytes(Path.Combine(installation, "UI", "MCEGold.exe"))), output)
         Finally
             If IsRegistered("MCEGold") Then Registry.LocalMachine.DeleteSubKeyTree(UninstallKey & "MCEGold")
