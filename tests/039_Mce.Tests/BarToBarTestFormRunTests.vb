@@ -26,7 +26,7 @@ Public Class BarToBarTestFormRunTests
             Using answer As New Timer With {.Interval = 100}
                 AddHandler answer.Tick,
                     Sub()
-                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
+                        For Each box In MessageBoxAnswerer.OpenWindows().Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
                             Dim text = CStr(box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
                             shown.Add(box.Text & "|" & text)
                             box.DialogResult = If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK)

@@ -62,7 +62,7 @@ Public Class BarToBarTestRunTests
                     history.test_type_id = 1
                     history.gmt_date_time = Global.belmemex.util.General.convertTestDateTime(program.Scalar("select gmt_event from belmemex_test_event"), 1)
                     program.Part.Component.methodInterface("showbartobardata", Nothing)
-                    Dim viewer As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "BarToBarData")
+                    Dim viewer As Form = MessageBoxAnswerer.OpenWindows().Single(Function(f) f.GetType.Name = "BarToBarData")
                     viewed.Add(CType(Control(viewer, "lblValMotSect"), Label).Text & "|" & CType(Control(viewer, "lblValSpan"), Label).Text)
                     Dim bars = CType(Control(viewer, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
                     For r As Integer = 1 To bars.RowCount - 1
@@ -104,7 +104,7 @@ Public Class BarToBarTestRunTests
             Using answer As New Timer With {.Interval = 100}
                 AddHandler answer.Tick,
                     Sub()
-                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
+                        For Each box In MessageBoxAnswerer.OpenWindows().Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.DialogResult = DialogResult.None).ToList
                             Dim text = CStr(box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
                             shown.Add(box.Text & "|" & text)
                             box.DialogResult = If(text.StartsWith("Do you want to save"), DialogResult.Yes, DialogResult.OK)

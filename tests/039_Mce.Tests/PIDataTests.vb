@@ -85,7 +85,7 @@ Public Class PIDataTests
                     part.Component.methodInterface("showpolarizationindextest", Nothing)
                     Dim test As Form = Nothing
                     Assert.True(WaitFor(Function()
-                                            test = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "PITest")
+                                            test = MessageBoxAnswerer.OpenWindows().FirstOrDefault(Function(f) f.GetType.Name = "PITest")
                                             Return test IsNot Nothing AndAlso test.Visible
                                         End Function, 20), "the PI test window did not open")
                     ' As a run stopped after three readings (every 5 s) leaves the window (cancelled, incomplete), on its own thread; then closed.

@@ -40,7 +40,7 @@ Public Class PITestRunTests
                     program.Part.Component.methodInterface("showpolarizationindextest", Nothing)
                     Dim test As Form = Nothing
                     Assert.True(WaitFor(Function()
-                                            test = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "PITest")
+                                            test = MessageBoxAnswerer.OpenWindows().FirstOrDefault(Function(f) f.GetType.Name = "PITest")
                                             Return test IsNot Nothing AndAlso test.Visible
                                         End Function, 20), "the PI test window did not open")
                     Dim sheet = CType(Control(test, "DataGrid"), FarPoint.Win.Spread.FpSpread).ActiveSheet
@@ -65,7 +65,7 @@ Public Class PITestRunTests
                         Next
                     Next
                     test.BeginInvoke(Sub() test.Close())
-                    Assert.True(WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Contains(test), 15), "the window did not close")
+                    Assert.True(WaitFor(Function() Not MessageBoxAnswerer.OpenWindows().Contains(test), 15), "the window did not close")
                     ' The saved test picked in the asset's test history, its PI data window opened.
                     Dim history = program.Part.Form.activeSelection.testhistory
                     history.asset_org_site = MceProgram.SiteCode

@@ -45,7 +45,7 @@ Public Class PITestVoltageRefusedTests
                     program.Part.Component.methodInterface("showpolarizationindextest", Nothing)
                     Dim test As Form = Nothing
                     Assert.True(WaitFor(Function()
-                                            test = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "PITest")
+                                            test = MessageBoxAnswerer.OpenWindows().FirstOrDefault(Function(f) f.GetType.Name = "PITest")
                                             Return test IsNot Nothing AndAlso test.Visible
                                         End Function, 20), "the PI test window did not open")
                     Dim button = CType(Control(test, "ButtonTest"), Button)
@@ -61,7 +61,7 @@ Public Class PITestVoltageRefusedTests
                     Assert.True(WaitFor(Function() ended, 90), "the test did not end")
                     Assert.True(button.Enabled, "the Test button was not given back")
                     test.BeginInvoke(Sub() test.Close())
-                    Assert.True(WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Contains(test), 30), "the window did not close")
+                    Assert.True(WaitFor(Function() Not MessageBoxAnswerer.OpenWindows().Contains(test), 30), "the window did not close")
                 End Sub,
                 Function(caption, text) DialogResult.OK, Nothing, 150000)
             Assert.Equal("6000", voltage)

@@ -52,7 +52,7 @@ Public Class RICTestFormRunTests
                     ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {.AssetOrgSite = MceProgram.SiteCode, .AssetUUID = uuid})
                     Dim container = program.Part.Form.SimpleContainer.GetContainerForm()
                     ProgramFixture.ReopenFromAnalystTestHistory(container, "btnMCE", "RIC")
-                    Dim viewer As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "RICDataForm")
+                    Dim viewer As Form = MessageBoxAnswerer.OpenWindows().Single(Function(f) f.GetType.Name = "RICDataForm")
                     viewed.Add(viewer.Text)
                     Dim curves = CType(ProgramFixture.Member(viewer, "ChartXY"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
                     Dim keys = CType(ProgramFixture.Member(viewer, "ChartLegend"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList

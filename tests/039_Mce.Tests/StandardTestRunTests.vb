@@ -148,7 +148,7 @@ Public Class StandardTestRunTests
                     Dim timer As New Timer With {.Interval = 200}
                     AddHandler timer.Tick,
                         Sub()
-                            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                            For Each f As Form In MessageBoxAnswerer.OpenWindows()
                                 If f.GetType.Name <> "StandardTestData" Then Continue For
                                 temperature = CType(f.GetType.GetField("_textTemp", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), TextBox).Text
                                 f.Close()
@@ -294,7 +294,7 @@ Public Class StandardTestRunTests
                     MainWindow.GrantRights(program.Part.Form, Global.belmemex.util.agentRightsEnum.CreateStandardData)
                     Dim timer As New Timer With {.Interval = 200}
                     AddHandler timer.Tick, Sub()
-                                               For Each f In Application.OpenForms.Cast(Of Form).Where(Function(d) d.GetType.Name = "StandardTestData").ToArray
+                                               For Each f In MessageBoxAnswerer.OpenWindows().Where(Function(d) d.GetType.Name = "StandardTestData").ToArray
                                                    rows.Add(f.Controls(1).Text)
                                                    f.Close()
                                                Next
@@ -337,7 +337,7 @@ Public Class StandardTestRunTests
                     ' Start, Perform RTG ticked, Test: the run with the limit saved.
                     CType(setup.Controls.Find("cboxPerformRTG", True).Single, CheckBox).Checked = True
                     CType(setup.Controls.Find("btnStart", True).Single, Button).PerformClick()
-                    Dim window = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType.Name = "StandardTestForm")
+                    Dim window = MessageBoxAnswerer.OpenWindows().Single(Function(f) f.GetType.Name = "StandardTestForm")
                     CType(ProgramFixture.Member(window, "ButtonTest"), Button).PerformClick()
                     Assert.True(WaitFor(Function() CType(ProgramFixture.Member(window, "btnSave"), Button).Visible, 150), "the test did not end")
                     CObj(window).CloseFormStackable()

@@ -20,11 +20,11 @@ Public Class MessageBoxAnswerer
         Dim finished As New Threading.ManualResetEvent(False)
         Dim ui As New Threading.Thread(
             Sub()
-                Dim handled As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+                Dim handled As New List(Of Form)(OpenWindows())
                 Dim timer As New Timer With {.Interval = 100}
                 AddHandler timer.Tick,
                     Sub()
-                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                        For Each f As Form In OpenWindows()
                             If handled.Contains(f) Then Continue For
                             If f.GetType().Name = "MessageBoxForm" Then
                                 handled.Add(f)
@@ -73,9 +73,22 @@ Public Class MessageBoxAnswerer
     Public Shared KeepLeftWindows As Boolean
     Private Shared ReadOnly _waiting As New List(Of Tuple(Of Threading.ManualResetEvent, Threading.ManualResetEvent))
 
+    ''' <summary>
+    ''' The open windows. Mono keeps one list of them for every thread, so a window that opens or closes on its own
+    ''' thread meanwhile ends the read ("Collection was modified"); the list is then read again.
+    ''' </summary>
+    Public Shared Function OpenWindows() As Form()
+        Do
+            Try
+                Return Application.OpenForms.Cast(Of Form)().ToArray()
+            Catch ex As InvalidOperationException
+            End Try
+        Loop
+    End Function
+
     ''' <summary>The open windows made on this thread.</summary>
     Private Shared Function OwnWindows() As List(Of Form)
-        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.IsHandleCreated AndAlso Not f.IsDisposed AndAlso Not f.InvokeRequired).ToList()
+        Return OpenWindows().Where(Function(f) f.IsHandleCreated AndAlso Not f.IsDisposed AndAlso Not f.InvokeRequired).ToList()
     End Function
 
     Private Shared Sub StayUntilClosed()
