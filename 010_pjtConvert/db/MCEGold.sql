@@ -2876,7 +2876,7 @@ INSERT INTO [dbo].[ref_belmemex_rights_id] ([right_id], [right_group_id], [name]
     (60, 1, 'procstruct_layout', 'Plant layout', 60, 0), (61, 5, 'setcc', 'Set cc', 61, 0), (62, 2, 'testSetup', 'Test setup', 62, 0),
     (63, 2, 'testSetupEdit', 'Edit test setup', 63, 0), (64, 1, 'writeasset', 'Write assets', 64, 0), (65, 5, 'EditInvestigation', 'Edit investigations', 65, 0),
     (66, 6, 'AgentComponent', 'Account component', 66, 0)
--- Issue 44, EMAX: the probe the shipped calibration files name (019 EmaxCal.xml, emaxprb.xml: index 1, 'Probe 1'),
+-- EMAX: the probe the shipped calibration files name (019 EmaxCal.xml, emaxprb.xml: index 1, 'Probe 1'),
 -- which the test set-up's probe list offers (032 q_belmemex_test_probe).
 INSERT INTO [dbo].[ref_belmemex_probes] ([probe_id], [name]) VALUES (1, 'Probe 1')
 -- The AC in-rush (test type 12): the set-up items its test selection panels and capture read besides line frequency,
@@ -2899,7 +2899,7 @@ INSERT INTO [dbo].[ref_belmemex_channel_mapping] ([belmemex_as_type_id], [multi_
 INSERT INTO [dbo].[ts_belmemex_global] ([belmemex_g_ts_id], [belmemex_as_type_id], [by_agent_uuid]) VALUES (1, 1, '00000000-0000-0000-0000-000000000001')
 INSERT INTO [dbo].[ref_belmemex_channel_ts_setup] ([ts_nc_id], [channel_ts_id], [eu_db_site], [eu_db_id], [eu_type_code], [test_type_id], [belmemex_as_sect_id], [ordering_seq]) VALUES (1, 1, 'BELMEMEX', 1, 1, 13, 1, 1), (7, 2, 'BELMEMEX', 1, 1, 13, 1, 2)
 INSERT INTO [dbo].[ts_belmemex_channel_global_num_data] ([belmemex_channel_g_ts_id], [channel_ts_id]) VALUES (1, 1), (1, 2)
--- Issue 44, messaging (043, 025): the message classes (1 asset notes, 2 event messages) and types by the numbers of
+-- Messaging (043, 025): the message classes (1 asset notes, 2 event messages) and types by the numbers of
 -- 043 messageTypes, each in its class; the message characteristics (q_belmemex_msg_chr_tmp / _num_tmp, by
 -- belmemex_msg_nc_type_id): 1 the section and 2 the test type of a diagnostic note (FormCompose.SaveNotesInfo), the
 -- section of a warning settings change, the test type of a pretest note (005 createPreTestMsg), and the numeric 3, the
@@ -2927,7 +2927,7 @@ INSERT INTO [dbo].[ref_belmemex_faultzone_desc] ([faultzone_id], [belmemex_as_ty
 INSERT INTO [dbo].[ref_belmemex_faultzone_rec] ([faultzone_id], [belmemex_as_type_id], [severity_rank], [recommendation]) VALUES (2, 4, '10', 'Dry or clean the armature and test the insulation again.')
 INSERT INTO [dbo].[ref_belmemex_mloc_base_type_desc] ([belmemex_mloc_base_type_id], [belmemex_as_type_id], [description]) VALUES (82, 1, 'Voltage imbalance between the phases.'), (19, 1, 'Current imbalance between the phases.')
 -- The induction motor's MCE warning point (005 Manage Models shows the first technology's points first and selects its
--- first, FormManageModels.4): the resistive imbalance (4) of the standard test on the stator, settable from 0 to 100 %.
+-- first, FormManageModels.ApplyChangesAndSectionTabs): the resistive imbalance (4) of the standard test on the stator, settable from 0 to 100 %.
 INSERT INTO [dbo].[ref_belmemex_aa_meas_loc] ([belmemex_as_sect_id], [belmemex_mloc_id], [belmemex_mloc_type_id], [min_value], [max_value], [decimal_point]) VALUES (1, 4, 4, 0, 100, 2)
 INSERT INTO [dbo].[ref_belmemex_aa_mloc_grp] ([belmemex_as_sect_id], [belmemex_mloc_type_id], [ordering_seq]) VALUES (1, 4, 3)
 GO

@@ -2,7 +2,7 @@
 ''' The simplified bar-to-bar test once every recommended bar is read: ContinueTest (as the worker calls it when the last
 ''' bar is read) adds one bar to the grid and makes that new row the row under test.
 ''' </summary>
-Public Class MendsBarToBarTests
+Public Class BarToBarContinueTests
 
     <Fact>
     Public Sub SimplifiedBarToBarTest_PastTheRecommendedBars_AddsARowAndMakesItTheRowUnderTest()

@@ -2,7 +2,7 @@
 ''' The resistor bank test run as a user runs it: a retest of a phase-to-phase row measures the lead
 ''' pair its label names.
 ''' </summary>
-Public Class MendsStandardTestTests
+Public Class ResistorBankRetestTests
 
     Private Shared Function WaitFor(done As Func(Of Boolean), seconds As Integer) As Boolean
         Dim until As DateTime = DateTime.Now.AddSeconds(seconds)

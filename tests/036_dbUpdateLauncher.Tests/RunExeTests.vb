@@ -1,4 +1,4 @@
-Public Class MendsRunExeTests
+Public Class RunExeTests
 
     ' A files/DBUpdate.exe that may not be run (no execute right): Main's Catch is to say "Could not run file".
     <Fact>
@@ -7,7 +7,7 @@ Public Class MendsRunExeTests
         Directory.CreateDirectory(dir)
         Dim tool As String = Path.Combine(dir, "DBUpdate.exe")
         File.WriteAllText(tool, "#!/bin/sh" & vbLf & "exit 3" & vbLf)
-        Dim runExe As MethodInfo = Assembly.LoadFrom(Path.Combine(Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(MendsRunExeTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "Utility")), "dbUpdateLauncher.exe")).GetType("dbUpdateLauncher.ModStart").GetMethod("runExe")
+        Dim runExe As MethodInfo = Assembly.LoadFrom(Path.Combine(Path.GetFullPath(Path.Combine(Path.GetDirectoryName(New Uri(GetType(RunExeTests).Assembly.CodeBase).LocalPath), "..", "..", "..", "install", "Utility")), "dbUpdateLauncher.exe")).GetType("dbUpdateLauncher.ModStart").GetMethod("runExe")
 
         Dim thrown = Assert.Throws(Of TargetInvocationException)(Function() runExe.Invoke(Nothing, New Object() {tool, ""}))
 

@@ -2,7 +2,7 @@
 ''' The step voltage test window of component "1" closed by the user while its run is still going: closing the test
 ''' screen de-energizes the motor (its closing handler, over MCERunNet and the P-series tester stand-in).
 ''' </summary>
-Public Class MendsStepVoltageTests
+Public Class StepVoltageTestClosingTests
 
     Private Shared Function Control(form As Form, name As String) As Object
         Return form.GetType.GetField("_" & name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form)

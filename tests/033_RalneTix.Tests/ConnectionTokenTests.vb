@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports RalneTix.BelmeMex.Diagnostic.Connection
 
 ' The connection string that every connection and permission test opens with.
-Public Class MendsConnectionTokenTests
+Public Class ConnectionTokenTests
 
     <Fact>
     Public Sub LoginAndPasswordWithSemicolonsReachTheConnectionWhole()

@@ -3,7 +3,7 @@
 ''' without the events an EAC task has queued.
 ''' </summary>
 <Collection("pdl")>
-Public Class MendsTestEventTests
+Public Class TestEventTests
     Private ReadOnly _f As PdlFixture
 
     Public Sub New(ByVal f As PdlFixture)

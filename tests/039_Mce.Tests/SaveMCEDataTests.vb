@@ -2,7 +2,7 @@
 ''' The test event that component "1" saves for an MCE test (ClsSaveMCEData): its baseline flag as the
 ''' history and the data layer read it (baseline = 1 marks a baseline test).
 ''' </summary>
-Public Class MendsSaveTests
+Public Class SaveMCEDataTests
     Private ReadOnly _mce As New McePart
 
     <Fact>

@@ -1,10 +1,10 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Mends of issue 123 in the data layer's own code (PDL.22, PDL.27), through the data layer as the main program loads it.
+''' The data layer's clear request and raw-data reading (PDL.DataSyncTransfers, PDL.TaskQueueEditsAndPackages), through the data layer as the main program loads it.
 ''' </summary>
 <Collection("pdl")>
-Public Class MendsPdlTests
+Public Class ClearAndRawDataTests
     Private ReadOnly _f As PdlFixture
 
     Public Sub New(ByVal f As PdlFixture)
