@@ -1,4 +1,0 @@
-Partial Class FormCostAnalysis
-    Inherits System.Windows.Forms.Form
-
-End Class
