@@ -5,12 +5,12 @@ Namespace emax
 ''' member carries it, so that the caller reaches its own branch.
 ''' </summary>
 Public Enum TestTypes
-    ' EmaxCalculations.4's diagnostic run passes -1 with no test data and reads back the array
+    ' EmaxCalculations.CaptureProcessing's diagnostic run passes -1 with no test data and reads back the array
     ' that only the INRUSH branch fills.
     INRUSH = -1
-    ' emaxCalculations.6 passes these for its demodulation and rotor evaluation simulations and
+    ' emaxCalculations.TestTypeSetup passes these for its demodulation and rotor evaluation simulations and
     ' as its inrush and eccentricity ids, and formats the raw inrush capture as
-    ' eUnbalanceLineVoltage; EmaxCalculations.3 tests 13 as the active power test. The power test's
+    ' eUnbalanceLineVoltage; EmaxCalculations.CaptureProcessingOld tests 13 as the active power test. The power test's
     ' six-value samples (V1, Ia, V2, Ib, V3, Ic) take SignalModification's six-value branch under
     ' UnbalancedVoltage, as the corrections dialog's voltage swaps for test 13 need.
     DEMOD = BelmemexTestTypes.eDemodulation
