@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Data.SqlClient
-Imports JALNEBEX
+Imports PDL
 Imports System.String
 
 Namespace PDL

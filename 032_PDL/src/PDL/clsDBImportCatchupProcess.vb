@@ -1,4 +1,4 @@
-Imports JALNEBEX.clsDBGlobals
+Imports PDL.clsDBGlobals
 Imports System.Data.SqlClient
 Imports System.Environment
 Imports System.Text

@@ -6,7 +6,7 @@ Imports System.Data.Sql
 Imports System.Data.SqlClient
 Imports System.Math
 Imports System.DBNull
-Imports JALNEBEX.clsDBCtl
+Imports PDL.clsDBCtl
 
 Namespace PDL
 Partial Public Class clsDBTestQrys

@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports System.Data.DataSet
 Imports System.Data.SqlClient
-Imports JALNEBEX.clsDBGlobals
+Imports PDL.clsDBGlobals
 Imports PDL.ClsUtil
 
 Namespace PDL
