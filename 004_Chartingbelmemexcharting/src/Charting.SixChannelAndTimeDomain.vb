@@ -225,7 +225,7 @@ Partial Public Class Charting
             Dim xn As Integer
             For i As Integer = 0 To upperBound
                 xn = i * resolution
-                timeArray(i) = CSng(deltaT * xn + offset)
+                timeArray(i) = deltaT * xn + offset
                 For phase As Integer = 0 To 2
                     voltageArrays(phase)(i) = rmsData(phase * 2)(xn)
                     currentArrays(phase)(i) = rmsData(phase * 2 + 1)(xn)

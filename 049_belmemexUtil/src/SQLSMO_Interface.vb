@@ -171,7 +171,7 @@ Namespace belmemex.util
 
         Public Function setDBCompatibilityLevel(ByVal database As String, ByVal level As Integer) As Boolean
             Try
-                Execute("ALTER DATABASE " & Quote(database) & " SET COMPATIBILITY_LEVEL = " & CInt(level))
+                Execute("ALTER DATABASE " & Quote(database) & " SET COMPATIBILITY_LEVEL = " & level)
                 Return True
             Catch ex As Exception
                 Debug.DisplayError(ex, "setDBCompatibilityLevel")

@@ -46,7 +46,7 @@ namespace FcmStandIn
                 string path = context.Request.Url.AbsolutePath;
                 if (context.Request.HttpMethod == "GET" && path == "/sent")
                 {
-                    lock (_sent) Reply(context, 200, new JsonArray(_sent.ConvertAll(s => (JsonNode)s.DeepClone()).ToArray()).ToJsonString());
+                    lock (_sent) Reply(context, 200, new JsonArray(_sent.ConvertAll(s => s.DeepClone()).ToArray()).ToJsonString());
                     return;
                 }
                 string[] p = path.Trim('/').Split('/');

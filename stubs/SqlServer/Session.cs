@@ -166,8 +166,8 @@ namespace SqlServerStandIn
                     for (int i = 2; i < ps.Count; i++)
                     {
                         string pn = string.IsNullOrEmpty(ps[i].Name) ? (i - 2 < types.Count ? types[i - 2].name : "@p" + i) : ps[i].Name;
-                        var decl1 = types.FirstOrDefault(x => x.name.Equals(pn, StringComparison.OrdinalIgnoreCase));
-                        scope.Vars[pn] = new Variable { Type = decl1.type ?? ps[i].TypeName, Value = ToStorage(ps[i].Value) };
+                        var declared = types.FirstOrDefault(x => x.name.Equals(pn, StringComparison.OrdinalIgnoreCase));
+                        scope.Vars[pn] = new Variable { Type = declared.type ?? ps[i].TypeName, Value = ToStorage(ps[i].Value) };
                     }
                     var saved = _scope; _scope = scope;
                     // SET options changed inside sp_executesql (the client's FMTONLY / NO_BROWSETABLE for key information)
@@ -183,7 +183,7 @@ namespace SqlServerStandIn
                         if (ps[i].Output) sink.ReturnValue(i, ps[i].Name, ColumnForType(scope.Vars[ps[i].Name].Type, "x"), FromStorage(scope.Vars[ps[i].Name]));
                     return;
                 }
-                var args = ps.Select(p => (p.Name, (object)ToStorage(p.Value), p.Output)).ToList();
+                var args = ps.Select(p => (p.Name, ToStorage(p.Value), p.Output)).ToList();
                 var outScope = CallProcedure(n, args, sink, out int ret);
                 sink.ReturnStatus(ret);
                 for (int i = 0; i < ps.Count; i++)
@@ -864,8 +864,6 @@ namespace SqlServerStandIn
             }
             return null;
         }
-
-        static bool Keywordish(Token t) => t.Is("JOIN") || t.Is("ON") || t.Is("INNER") || t.Is("LEFT") || t.Is("OUTER") || t.Is("AND") || t.Is("AS") || t.Is("FROM");
 
         static List<Token> StripSetQualifiers(List<Token> t, int setAt, int end)
         {

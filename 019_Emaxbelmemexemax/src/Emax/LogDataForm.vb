@@ -259,7 +259,7 @@ Public Class LogDataForm
                 For i As Integer = 0 To v1.Length - 1
                     If LogDataBackgroundWorker.CancellationPending Then Return False
                     writer.WriteLine(String.Join(",", {v1(i), v2(i), v3(i), c1(i), c2(i), c3(i)}.Select(Function(x) x.ToString(Globalization.CultureInfo.InvariantCulture))))
-                    If SampNum > 0 Then LogDataBackgroundWorker.ReportProgress(CInt(Math.Min(i, SampNum)))
+                    If SampNum > 0 Then LogDataBackgroundWorker.ReportProgress(Math.Min(i, SampNum))
                 Next
             End Using
             Return True

@@ -13,7 +13,7 @@ namespace CalreLin
         {
             using (OnLine online = new OnLine())
             {
-                return (short)online.SelfTest(FilePath, ref Message) == (short)Test.eCaptureStatus.Complete ? Mci.eStatus.Complete : Mci.eStatus.NoResponse;
+                return online.SelfTest(FilePath, ref Message) == (short)Test.eCaptureStatus.Complete ? Mci.eStatus.Complete : Mci.eStatus.NoResponse;
             }
         }
 

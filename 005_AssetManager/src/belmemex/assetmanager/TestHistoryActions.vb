@@ -99,10 +99,10 @@ Friend Module TestHistoryActions
         Dim history As Object = process_layer.TestHistory
         ' The alarm levels of the values come from component "Alert Alarm", set on the history as the other callers set it.
         history.setAARef(refs.GetComponentRef("Alert Alarm"))
-        Dim package As Object = history.getTestHistoryTestEvents_local(asset_org_site, asset_uuid, CStr(right_tab_attribs.belmemex_as_sect_id), CStr(right_tab_attribs.test_type_id), "1", "", "", "")
+        Dim package As Object = history.getTestHistoryTestEvents_local(asset_org_site, asset_uuid, right_tab_attribs.belmemex_as_sect_id, right_tab_attribs.test_type_id, "1", "", "", "")
         right_tab_attribs.numberOfTests = package.testEventEntries.Count
         ' The tests' values as the history graph and the in-rush check read them (q_belmemex_test_event_num_data), of the same tests.
-        right_tab_attribs.ScalarDataset = refs.Pdo.getBelmeMexTestScalarDataDataSetWithoutTableRelations(asset_org_site, asset_uuid, CStr(right_tab_attribs.belmemex_as_sect_id), CStr(right_tab_attribs.test_type_id), "", "", "", 1, "1")
+        right_tab_attribs.ScalarDataset = refs.Pdo.getBelmeMexTestScalarDataDataSetWithoutTableRelations(asset_org_site, asset_uuid, right_tab_attribs.belmemex_as_sect_id, right_tab_attribs.test_type_id, "", "", "", 1, "1")
         Return package
     End Function
 End Module

@@ -122,7 +122,7 @@ Partial Public Class DesignerForm
 
 
                         '--- load template for multiple asset print preview
-                        LoadTemplate(_templateLoadPath & _reportDetails.rptFileName, CStr(assetDataSet(fss).Item("asset_org_site")), CStr(assetDataSet(fss).Item("asset_UUID").ToString), False, Nothing)
+                        LoadTemplate(_templateLoadPath & _reportDetails.rptFileName, CStr(assetDataSet(fss).Item("asset_org_site")), assetDataSet(fss).Item("asset_UUID").ToString, False, Nothing)
 
                         ms = New MemoryStream
                         CurrentDesigner.Report.SaveLayout(ms)
