@@ -38,12 +38,12 @@ Namespace belmemex.util.selection
 
         Public Sub setMultiSelectMode()
             isMultiSelectMode = True
-            UISelectionMode = 1
+            UISelectionMode = enumarationSelectionMode.multi_selection
         End Sub
 
         Public Sub setSingleSelectMode()
             isMultiSelectMode = False
-            UISelectionMode = 0
+            UISelectionMode = enumarationSelectionMode.single_selection
         End Sub
 
         Private Shared Function NewMultiSelectionDataSet() As DataSet

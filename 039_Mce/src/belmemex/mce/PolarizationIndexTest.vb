@@ -310,12 +310,12 @@ Partial Public Class PolarizationIndexTest
         If _data.isPractice Then Return True
         Dim quality As Short = 0
         Dim status As Integer = MCERun.OpenHVCommport(CShort(1), _data.Location, _data.isPractice)
-        If status = 1 Then status = MCERun.SetFunction("02", _data.Location, _data.isPractice)
-        If status = 1 Then status = MCERun.SetUISOWithRamping(CShort(0), _data.Location, _data.isPractice)
-        If status = 1 Then status = MCERun.SetHVPowerSupplyOn(_data.Location, _data.isPractice)
-        If status = 1 Then status = MCERun.SetUISOWithRamping(CShort(_data.DefVolt1), _data.Location, _data.isPractice)
-        If status = 1 Then status = MCERun.HVPowerToleranceCheck(CShort(_data.DefVolt1), quality, _data.Location, _data.isPractice)
-        Return status = 1 AndAlso quality = eDataQuality.HVON_NO_RDGS
+        If status = MCEExecutionStatus.STATUS_NOERROR Then status = MCERun.SetFunction("02", _data.Location, _data.isPractice)
+        If status = MCEExecutionStatus.STATUS_NOERROR Then status = MCERun.SetUISOWithRamping(CShort(0), _data.Location, _data.isPractice)
+        If status = MCEExecutionStatus.STATUS_NOERROR Then status = MCERun.SetHVPowerSupplyOn(_data.Location, _data.isPractice)
+        If status = MCEExecutionStatus.STATUS_NOERROR Then status = MCERun.SetUISOWithRamping(CShort(_data.DefVolt1), _data.Location, _data.isPractice)
+        If status = MCEExecutionStatus.STATUS_NOERROR Then status = MCERun.HVPowerToleranceCheck(CShort(_data.DefVolt1), quality, _data.Location, _data.isPractice)
+        Return status = MCEExecutionStatus.STATUS_NOERROR AndAlso quality = eDataQuality.HVON_NO_RDGS
     End Function
 
     ''' <summary>One PI reading: kept raw (row 0) and smoothed (row 1); the run stops when all are in or on a stop or no answer.</summary>
@@ -330,7 +330,7 @@ Partial Public Class PolarizationIndexTest
         Else
             Dim quality As Short = 0
             Dim status As Integer = MCERun.ReadResistance(quality, reading, _data.Location, _data.isPractice)
-            If status <> 1 OrElse reading = einvalidReadingNumber.einvalidRead Then
+            If status <> MCEExecutionStatus.STATUS_NOERROR OrElse reading = einvalidReadingNumber.einvalidRead Then
                 _data.PIMCENotRespond = True
                 _data.PIDataStatus = DataStatus.NotTested
                 _data.DADataStatus = DataStatus.NotTested
