@@ -1,5 +1,5 @@
 ''' <summary>
-''' The parts of the login dialog its code calls and the first commit lacks: the sign-in method
+''' The login dialog's server sign-in: the sign-in method
 ''' of the chosen server and the sign-in over the web services.
 ''' </summary>
 Partial Public Class LoginDialog

@@ -227,10 +227,6 @@ Namespace belmemex.util
             Next
         End Sub
 
-        ''' <summary>
-        ''' A number written in the selected culture, else invariantly, as a Double ("1,770" is 1770 in en-US, "1,5" 1.5 in de-DE).
-        ''' Empty or unreadable values give 0.
-        ''' </summary>
         ''' <summary>The culture choices of the program (MultiLang.CultureSelections.SelectedCulture).</summary>
         Public Shared ReadOnly Property CultureSelections As CultureSelection
             Get
@@ -244,6 +240,10 @@ Namespace belmemex.util
             End Function
         End Class
 
+        ''' <summary>
+        ''' A number written in the selected culture, else invariantly, as a Double ("1,770" is 1770 in en-US, "1,5" 1.5 in de-DE).
+        ''' Empty or unreadable values give 0.
+        ''' </summary>
         Public Shared Function ParseNumberToInvariantCulture(ByVal value As Object) As Double
             If value Is Nothing OrElse value Is DBNull.Value Then Return 0
             If TypeOf value Is Double OrElse TypeOf value Is Single OrElse TypeOf value Is Integer OrElse TypeOf value Is Decimal OrElse TypeOf value Is Long OrElse TypeOf value Is Short OrElse TypeOf value Is Byte Then

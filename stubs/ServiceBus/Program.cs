@@ -231,7 +231,7 @@ namespace ServiceBusStandIn
     /// The listener's connection events. A message sent from a subscription goes out with its lock token as delivery tag
     /// (the client settles by that tag). And each connection sends an empty frame after HeartbeatMs without a frame:
     /// Mono 6.8's SslStream leaves BeginRead/BeginWrite to Stream's defaults, which let one run at a time (mono/mono
-    /// issue 18865, mended in Mono 6.10), and the client's TLS transport calls both; so its next frame waits until its
+    /// issue 18865, fixed in Mono 6.10), and the client's TLS transport calls both; so its next frame waits until its
     /// pending read has got something. The empty frames (AMQP 1.0 2.4.5: one may be sent at any time) give it that.
     /// The client's open names no idle time-out; the listener sends empty frames at half the one it finds there. Those
     /// start with the client's open, which can itself wait behind the client's pending read (on a loaded machine: the

@@ -108,7 +108,7 @@ Public Enum BelmemexTestTypes
     DC = HIPOT_DCCURANLYSIS
     DCRUNNINGSURGE = INRUSH_DC
     HIGHPOT = PA_WAV_DRIVE_IN
-    ' Invented: the code gives no id for the names below; each keeps a number no test type uses.
+    ' Arbitrary ids: the code gives no id for the names below; each keeps a number no test type uses.
     STEPSURGE = 29
     FAULTZONES = 31
     CollectorMode = 33

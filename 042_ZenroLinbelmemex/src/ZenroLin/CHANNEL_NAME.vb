@@ -22,7 +22,7 @@ Public Enum CHANNEL_NAME
     INR_PHASE_ANGLE = 99
     INR_MISSING_CURRENTS = 100
     INR_SP_RAW_DATA = 23
-    ' Invented, shared with the DataElementNum member that reads the value back (no writer gives the id).
+    ' Arbitrary ids, shared with the DataElementNum member that reads the value back (no writer gives the id).
     CAPTURE_LENGTH = 302
     TEST_TYPE = 303
     INR_STARTAMP = 304
@@ -45,7 +45,7 @@ Public Enum CHANNEL_NAME
     VCPK0 = 322
     VCUR3 = 323
     VCPK1 = 324
-    ' Invented: written only, no reader.
+    ' Arbitrary id: written only, no reader.
     IND_OFFSET = 422
 End Enum
 End Namespace

@@ -3,7 +3,7 @@ Namespace Global.BelmemexTypes.ConstantValues
     ''' Measurement-location types: each value is the belmemex_mloc_type_id of the rows that hold
     ''' the quantity in the test-data tables. The values are those the Emax save code (019) writes
     ''' each quantity under (CarrierSelect: 11 by ActiveTestData's note; Phase2UnscaledCurrentRMSData:
-    ''' 23, the row the in-rush window is read from). Those from 301 on are invented: no writer gives
+    ''' 23, the row the in-rush window is read from). Those from 301 on are arbitrary: no writer gives
     ''' their id, and CHANNEL_NAME writes the in-rush ones under the same numbers.
     ''' </summary>
     Public Enum DataElementNum

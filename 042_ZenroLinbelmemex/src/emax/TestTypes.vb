@@ -19,7 +19,7 @@ Public Enum TestTypes
     UnbalancedVoltage = BelmemexTestTypes.POWER_ACTIVE
     Startup = BelmemexTestTypes.eInrush
     DynamicEccentricity = BelmemexTestTypes.eEccentricity
-    ' Invented: the code gives no id for the names below; each keeps a number no test type uses.
+    ' Arbitrary ids: the code gives no id for the names below; each keeps a number no test type uses.
     SWEDCIR = 200
     COGGINGTORQUE = 201
     TRANSIENT = 202

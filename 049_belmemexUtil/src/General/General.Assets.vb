@@ -29,12 +29,6 @@ Namespace belmemex.util
         End Function
 
         ''' <summary>
-        ''' The alert/alarm limits that apply to an asset (rows belmemex_mloc_id, calc_type_id, value in the
-        ''' first table, asset_aa_mlocs): its own limits, or, when it has none and its lc_aa_local_as is 0, those
-        ''' of its template lc_aa_tmp_id. asset_dataset is the asset's getAssetsList result (read when not given).
-        ''' An empty DataSet when neither gives limits.
-        ''' </summary>
-        ''' <summary>
         ''' The alert/alarm settings of every asset in the list's table, in one data set: each table of each
         ''' asset's settings, its rows marked with the asset's asset_UUID (GetAAFromDataSet takes one back).
         ''' </summary>
@@ -75,6 +69,12 @@ Namespace belmemex.util
             Return result
         End Function
 
+        ''' <summary>
+        ''' The alert/alarm limits that apply to an asset (rows belmemex_mloc_id, calc_type_id, value in the
+        ''' first table, asset_aa_mlocs): its own limits, or, when it has none and its lc_aa_local_as is 0, those
+        ''' of its template lc_aa_tmp_id. asset_dataset is the asset's getAssetsList result (read when not given).
+        ''' An empty DataSet when neither gives limits.
+        ''' </summary>
         Public Shared Function GetAASettingsDataSet(ByRef pdl As Object, ByVal asset_org_site As String, ByVal asset_uuid As String, ByVal lc_aa_tmp_id As String, Optional ByVal asset_dataset As DataSet = Nothing) As DataSet
             Dim settings As DataSet = GetInnerDataSet(pdl.getAssetAA(asset_uuid), "data_value")
             If settings.Tables.Contains("user_aa_mlocs") Then settings.Tables("user_aa_mlocs").TableName = "asset_aa_mlocs"

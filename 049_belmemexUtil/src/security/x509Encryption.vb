@@ -123,16 +123,16 @@ Namespace belmemex.util
             Return Nothing
         End Function
 
-        ''' <summary>
-        ''' A certificate from a file (.cer for a public key, .pfx/.p12 with its password for a
-        ''' private one). Nothing, with the reason in message, when it cannot be read; a wrong
-        ''' password gives "The certificate password is not correct."
-        ''' </summary>
         ''' <summary>A certificate file without password (for callers that cannot leave out a ByRef argument).</summary>
         Public Shared Function GetX509CertificateFromFilePath(ByVal file_path As String) As X509Certificate2
             Return GetX509CertificateFromFilePath(file_path, "", "")
         End Function
 
+        ''' <summary>
+        ''' A certificate from a file (.cer for a public key, .pfx/.p12 with its password for a
+        ''' private one). Nothing, with the reason in message, when it cannot be read; a wrong
+        ''' password gives "The certificate password is not correct."
+        ''' </summary>
         Public Shared Function GetX509CertificateFromFilePath(ByVal file_path As String, Optional ByVal password As String = "", Optional ByRef message As String = "") As X509Certificate2
             Try
                 message = ""
