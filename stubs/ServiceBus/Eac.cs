@@ -48,7 +48,6 @@ namespace ServiceBusStandIn
             public string TestModeId { get; set; } = "0";
         }
 
-        readonly BusNamespace _ns;
         readonly string _uuid;
         readonly Topic _requests, _replies;
         readonly List<Eam> _eams;
@@ -57,7 +56,6 @@ namespace ServiceBusStandIn
 
         public EacStandIn(BusNamespace ns, IConfiguration settings)
         {
-            _ns = ns;
             _uuid = settings["Uuid"];
             _requests = ns.CreateTopic(settings["RequestTopic"] ?? "mcegold-to-eac");
             _replies = ns.CreateTopic(settings["ReplyTopic"] ?? "eac-to-mcegold");

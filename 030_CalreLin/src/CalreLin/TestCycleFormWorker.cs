@@ -73,10 +73,10 @@ namespace CalreLin
 
                     short port = 0, volts = 500;
                     string hvMessage = "";
-                    ValueType quality2 = (short)0, megOhms = 0f, output = 0f;
+                    ValueType hvQuality = (short)0, megOhms = 0f, output = 0f;
                     _Mce.OpenHVCommport(ref port, ref none, ref isPractice, ref hvMessage);
                     _Mce.SetUISONonRamping(ref volts, ref none, ref isPractice);
-                    _Mce.ReadResistancePlus(ref quality2, ref megOhms, ref output, none, isPractice);
+                    _Mce.ReadResistancePlus(ref hvQuality, ref megOhms, ref output, none, isPractice);
                     _Mce.SupplyShort(ref none, ref isPractice);
                     _Mce.CloseHVCommport(ref none, false, ref isPractice);
                     m_ResistanceToGround = megOhms;
