@@ -682,10 +682,12 @@ namespace busInterface
             // Deletes both the sender and the receiver subscription for this user before the
             // receive client is closed.
             DeleteTopicSubscriptions();
-            // Throws NullReferenceException when no listener was ever initialized, because
-            // _subscriptionClient is then still null.
-            await _subscriptionClient.CloseAsync();
-            _subscriptionClient = null;
+            // A bus set up only for sending has no listener, so there is no receive client to close.
+            if (_subscriptionClient != null)
+            {
+                await _subscriptionClient.CloseAsync();
+                _subscriptionClient = null;
+            }
             // The sending process is shut down too (the program's close calls this for both), and a later
             // InitializeBusListener/InitializeBusSender makes new clients.
             if (_topicClient != null)

@@ -84,6 +84,18 @@ namespace busInterface.Tests
             Assert.False(bus.CheckIfTopicSubscriptionExists());
         }
 
+        /// <summary>A bus set up only for sending (no listener) closes without error and removes its subscription.</summary>
+        [Fact]
+        public void SenderOnlyBusClosesAndRemovesItsSubscription()
+        {
+            string agent = Guid.NewGuid().ToString();
+            dynamic bus = BusStandIn.NewBus();
+            bus.InitializeBus(BusStandIn.Address, BusStandIn.ReceiverTopic, BusStandIn.SenderTopic, agent, true);
+            ((Task)bus.InitializeBusSender(true)).Wait();
+            ((Task)bus.CloseComponent()).Wait();
+            Assert.False(bus.CheckIfTopicSubscriptionExists());
+        }
+
         /// <summary>
         /// A wrong bus address (nothing answers there): the topic check says no and gives the reason; a topic the
         /// namespace does not hold is no error, just absent.
