@@ -335,9 +335,9 @@ Partial Public Class Charting
         Dim ptr As C1.Win.C1Chart.ChartDataSeries
         ptr = Chart.ChartGroups(ChGroup_Prm).ChartData.SeriesList(0)
 
-        ' An index past the current length appends the value at the end instead of at TestPoint.
+        ' An index at or past the current length appends the value at the end instead of at TestPoint.
         ' Otherwise the existing slot is overwritten.
-        If ptr.Y.Length < TestPoint Then
+        If ptr.Y.Length <= TestPoint Then
             ptr.Y.Add(TestValue)
         Else
             ptr.Y(TestPoint) = TestValue
