@@ -94,6 +94,35 @@ namespace ProcessLayerAPI.Tests
             Assert.Equal("Motor 7 is in alarm", (string)push["body"]);
         }
 
+        /// <summary>
+        /// A signed-in app registers its device (saveToken with its session token): the device is bound to the session's
+        /// user, whatever name the route carries, and that user's pushes reach it.
+        /// </summary>
+        [Fact]
+        public void SaveToken_WithASessionToken_BindsTheDeviceToTheSessionsUser()
+        {
+            string password = "Pass-8";
+            byte[] encoded = null;
+            Assert.True(belmemex.util.General.WriteEncodedXMLFile(ref password, ref encoded));
+            Guid agent = Guid.NewGuid();
+            _site.Exec("INSERT INTO agent (agent_uuid, name, rstat_type_code) VALUES (@p0, 'hosted2-name', 1)", agent);
+            _site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code, password) VALUES (@p0, 'hosted2', 1, @p1)",
+                agent, Encoding.ASCII.GetBytes(Convert.ToBase64String(encoded)));
+            _site.Exec("INSERT INTO mobile_api_keys (apikey) VALUES ('key-hosted2')");
+            string session = (string)JObject.Parse(_client.PostAsync("api/Mobile/secure-auth", new StringContent(JsonConvert.SerializeObject(
+                new { EncryptedCredentials = MobileSignInTests.Seal("hosted2|Pass-8") }), Encoding.UTF8, "application/json")).Result.Content.ReadAsStringAsync().Result)["sessionToken"];
+
+            var save = new HttpRequestMessage(HttpMethod.Get, "api/Mobile/saveToken/" + B64("device-88") + "/someone-else");
+            save.Headers.TryAddWithoutValidation("Authorization", session);
+            Assert.Equal(HttpStatusCode.OK, _client.SendAsync(save).Result.StatusCode);
+
+            var push = new HttpRequestMessage(HttpMethod.Get, "api/Mobile/pushNotification/hosted2-name/" + B64("Motor 7 is in alarm") + "/" + B64("MCEGold alert"));
+            push.Headers.Add("X-API", "key-hosted2");
+            Assert.Equal(HttpStatusCode.OK, _client.SendAsync(push).Result.StatusCode);
+            JArray taken = JArray.Parse(new HttpClient().GetStringAsync("http://127.0.0.1:" + _fcmPort + "/sent").Result);
+            Assert.Equal("device-88", (string)Assert.Single(taken)["token"]);
+        }
+
         public void Dispose()
         {
             _client.Dispose();

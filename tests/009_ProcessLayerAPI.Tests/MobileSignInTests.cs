@@ -31,7 +31,7 @@ namespace ProcessLayerAPI.Tests
         }
 
         /// <summary>"user|pass" sealed as the app seals it: IV and AES-256-CBC ciphertext under the SHA-256 of the shared key (none set here).</summary>
-        static string Seal(string credentials)
+        internal static string Seal(string credentials)
         {
             using (Aes aes = Aes.Create())
             using (SHA256 sha = SHA256.Create())

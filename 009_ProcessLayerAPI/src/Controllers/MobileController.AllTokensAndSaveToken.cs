@@ -80,6 +80,11 @@ namespace ProcessLayerAPI.Controllers
                     }
 
                 }
+                else
+                {
+                    // A session names its user: the device is bound to that user, not to the name in the route.
+                    user = (string)new System.IdentityModel.Tokens.Jwt.JwtSecurityTokenHandler().ReadJwtToken(sessionToken).Payload["unique_name"];
+                }
 
                 //ok, by this point, we have either a valid session key or a valid api key
 
