@@ -76,4 +76,24 @@ Public Class MessageTests
         Assert.Equal("Line 2 quarterly", row("user_tag_ident"))
     End Sub
 
+    <Fact>
+    Public Sub AssetMessagesOfASiteCodeWithAnApostrophe_AreListed()
+        Dim asset_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim segment_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim agent_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        Dim msg_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) VALUES ('" & asset_uuid & "', 1, 'BELMEMEX', 1, 'S401', 'Fan 1', 1)")
+        _f.Exec("INSERT INTO asset_on_segment (asset_UUID, segment_uuid, gmt_installed, asset_org_site, rstat_type_code) VALUES ('" & asset_uuid & "', '" & segment_uuid & "', '2024-01-01', 'S401', 1)")
+        _f.Exec("INSERT INTO segment_on_site (site_code, segment_UUID) VALUES ('O''Hare', '" & segment_uuid & "')")
+        _f.Exec("INSERT INTO agent (agent_uuid, name) VALUES ('" & agent_uuid & "', 'Bo')")
+        _f.Exec("INSERT INTO belmemex_agent (agent_uuid, first_name, last_name) VALUES ('" & agent_uuid & "', 'Bo', 'Kim')")
+        _f.Exec("INSERT INTO messages (UUID, msg_class_id, msg_type_id, agent_uuid, title, gmt_created, rstat_type_code) VALUES ('" & msg_uuid & "', 1, 1, '" & agent_uuid & "', 'Hangar fan', '2024-03-01', 1)")
+        _f.Exec("INSERT INTO asset_msgs (asset_UUID, msg_UUID, asset_org_site, rstat_type_code) VALUES ('" & asset_uuid & "', '" & msg_uuid & "', 'S401', 1)")
+
+        ' The site code is a filter value of the asset message list query.
+        Dim list As DataSet = _f.Pdl.getAssetMsgList(, "O'Hare", asset_uuid)
+
+        Assert.Equal({msg_uuid}, list.Tables("q_belmemex_asset_msg_list").Rows.Cast(Of DataRow).Select(Function(r) r("msg_UUID").ToString.ToUpper).ToArray())
+    End Sub
+
 End Class

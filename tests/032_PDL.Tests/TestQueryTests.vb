@@ -50,4 +50,17 @@ Public Class TestQueryTests
 
         Assert.Equal({tested}, FoundAssets(result))
     End Sub
+
+    <Fact>
+    Public Sub AdvancedSearch_ByCriticalityBelowAValue_FindsTheMotor()
+        Dim motor As String = NewMotor("S733", "K1")
+        _f.Exec("UPDATE asset SET lc_criticality = 1 WHERE UUID = '" & motor & "'")
+        _f.Exec("UPDATE asset SET lc_criticality = 3 WHERE UUID = '" & NewMotor("S733", "K3") & "'")
+        Dim template As DataSet = _f.Pdl.getAdvancedAssetSearchTemplate()
+        template.Tables("dsAssetData").Rows.Add("lc_criticality", "2", "<")
+
+        Dim result As DataSet = _f.Pdl.getAssetListByAdvancedSearch("", "", "", 0, False, True, template, "S733")
+
+        Assert.Equal({motor}, FoundAssets(result))
+    End Sub
 End Class

@@ -10,7 +10,8 @@ Public Class clsDBMsgQrys
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_clause = sWhere_clause & "ref_belmemex_msg_group." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_clause = sWhere_clause & "ref_belmemex_msg_group." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select DISTINCT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM eng_unit_type " & _
@@ -39,7 +40,8 @@ Public Class clsDBMsgQrys
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_clause = sWhere_clause & "ref_belmemex_msg_group." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_clause = sWhere_clause & "ref_belmemex_msg_group." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select DISTINCT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM eng_unit_type " & _
@@ -159,9 +161,11 @@ Public Class clsDBMsgQrys
                         bCounting_Only = True
                     End If
                 ElseIf UCase(RTrim(sql_parameters(iParameterIdx, 0))) = "MSG_CLASS_ID" Then
-                    sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_class." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                    sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_class." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 Else
-                    sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_type." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                    sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_type." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End If
             End If
         Next
@@ -200,7 +204,8 @@ Public Class clsDBMsgQrys
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_class." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_class." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -229,7 +234,8 @@ Public Class clsDBMsgQrys
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -258,11 +264,14 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 If UCase(RTrim(sql_parameters(iParameterIdx, 0))) = "MIN_GMT_CREATED" Then
-                    sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                    sWhere_Clause = sWhere_Clause & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 ElseIf UCase(RTrim(sql_parameters(iParameterIdx, 0))) = "MAX_GMT_CREATED" Then
-                    sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                    sWhere_Clause = sWhere_Clause & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 Else
-                    sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                    sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End If
             End If
         Next
@@ -303,7 +312,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " in ("
                     For i = 0 To sParseInputList.Length - 1
                         If sParseInputList(i) <> "" Then
-                            sWhere_Clause = sWhere_Clause & "'" & sParseInputList(i) & "'"
+                            sWhere_Clause = sWhere_Clause & "@p" & iParameterIdx & "_" & i
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx & "_" & i, sParseInputList(i))
                             If i < sParseInputList.Length - 1 Then
                                 sWhere_Clause = sWhere_Clause & ","
                             End If
@@ -377,7 +387,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                 If sParseInputList.Length > 0 Then
                     sWhere_Clause = "messages." & sql_parameters(iParameterIdx, 0) & " in ("
                     For i = 0 To sParseInputList.Length - 1
-                        sWhere_Clause = sWhere_Clause & "'" & sParseInputList(i) & "'"
+                        sWhere_Clause = sWhere_Clause & "@p" & iParameterIdx & "_" & i
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx & "_" & i, sParseInputList(i))
                         If i < sParseInputList.Length - 1 Then
                             sWhere_Clause = sWhere_Clause & ","
                         End If
@@ -447,11 +458,14 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                 If sql_parameters(iParameterIdx, 1) <> "" Then
                     Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                         Case "MIN_GMT_CREATED"
-                            sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                         Case "MAX_GMT_CREATED"
-                            sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                         Case Else
-                            sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     End Select
                 End If
             Next
@@ -495,19 +509,25 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(i_idx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(i_idx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause_ = sWhere_Clause_ & "messages.gmt_created >= '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause_ = sWhere_Clause_ & "messages.gmt_created >= @p" & i_idx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & i_idx, sql_parameters(i_idx, 1))
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause_ = sWhere_Clause_ & "messages.gmt_created <= '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause_ = sWhere_Clause_ & "messages.gmt_created <= @p" & i_idx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & i_idx, sql_parameters(i_idx, 1))
                     Case "SITE_CODE"
-                        sWhere_Clause_ = sWhere_Clause_ & "segment_on_site.site_code = '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause_ = sWhere_Clause_ & "segment_on_site.site_code = @p" & i_idx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & i_idx, sql_parameters(i_idx, 1))
                     Case "ASSET_ORG_SITE", "ASSET_ID"
-                        sWhere_Clause_ = sWhere_Clause_ & "asset." & sql_parameters(i_idx, 0) & " = '" & sql_parameters(i_idx, 1) & "' and "
-                        lsWhere_as_schedule = lsWhere_as_schedule & "as_schedule." & sql_parameters(i_idx, 0) & " = '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause_ = sWhere_Clause_ & "asset." & sql_parameters(i_idx, 0) & " = @p" & i_idx & " and "
+                        lsWhere_as_schedule = lsWhere_as_schedule & "as_schedule." & sql_parameters(i_idx, 0) & " = @p" & i_idx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & i_idx, sql_parameters(i_idx, 1))
                     Case "ASSET_UUID"
-                        sWhere_Clause_ = sWhere_Clause_ & "asset.UUID = '" & sql_parameters(i_idx, 1) & "' and "
-                        lsWhere_as_schedule = lsWhere_as_schedule & "as_schedule." & sql_parameters(i_idx, 0) & " = '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause_ = sWhere_Clause_ & "asset.UUID = @p" & i_idx & " and "
+                        lsWhere_as_schedule = lsWhere_as_schedule & "as_schedule." & sql_parameters(i_idx, 0) & " = @p" & i_idx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & i_idx, sql_parameters(i_idx, 1))
                     Case Else
-                        sWhere_Clause_ = sWhere_Clause_ & "messages." & sql_parameters(i_idx, 0) & " = '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause_ = sWhere_Clause_ & "messages." & sql_parameters(i_idx, 0) & " = @p" & i_idx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & i_idx, sql_parameters(i_idx, 1))
                 End Select
             Else
                 If sql_parameters(i_idx, 0).ToString.ToUpper = "MSG_TYPE_ID" Then attr_from_as_schedule = True
@@ -562,15 +582,20 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "SEGMENT_SITE"
-                        sWhere_Clause = sWhere_Clause & "segment_on_site.site_code = '" & sql_parameters(iParameterIdx, 1) & "' and "  ' logic for site code.
+                        sWhere_Clause = sWhere_Clause & "segment_on_site.site_code = @p" & iParameterIdx & " and "  ' logic for site code.
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "SEGMENT_UUID"
-                        sWhere_Clause = sWhere_Clause & "segment." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "segment." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End Select
             End If
         Next
@@ -613,15 +638,15 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
                     Case "BSHOWMSG"
                         bShowMsg = sql_parameters(iParameterIdx, 1)
                     Case "MSG_TYPE_ID"
                         sMsgType = sql_parameters(iParameterIdx, 1)
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
                 End Select
             End If
         Next
@@ -647,7 +672,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         sSql = sSql & " GROUP BY asset.UUID, asset.asset_org_site, messages.msg_type_id"
 
         If sMsgType <> "" Then
-            sSql = sSql & " HAVING(messages.msg_type_id = " & sMsgType & ")"
+            sSql = sSql & " HAVING(messages.msg_type_id = " & CLng(sMsgType) & ")"
 
         End If
 
@@ -727,13 +752,16 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "BSHOWMSG"
                         bShowMsg = sql_parameters(iParameterIdx, 1)
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                         If UCase(RTrim(sql_parameters(iParameterIdx, 0))) = "MSG_TYPE_ID" Then sMsgType = sql_parameters(iParameterIdx, 1)
                 End Select
             End If
@@ -793,9 +821,11 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                 If sql_parameters(iParameterIdx, 1) <> "" Then
                     Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                         Case "UUID"
-                            sWhere_Clause = sWhere_Clause & "msg_num_data.msg_UUID = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "msg_num_data.msg_UUID = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                         Case Else
-                            sWhere_Clause = sWhere_Clause & "msg_num_data." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "msg_num_data." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     End Select
                 End If
             Next
@@ -835,9 +865,11 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                 If sql_parameters(iParameterIdx, 1) <> "" Then
                     Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                         Case "UUID"
-                            sWhere_Clause = sWhere_Clause & "msg_chr_data.msg_UUID = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "msg_chr_data.msg_UUID = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                         Case Else
-                            sWhere_Clause = sWhere_Clause & "msg_chr_data." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "msg_chr_data." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     End Select
                 End If
             Next
@@ -880,9 +912,11 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "UUID"
-                        sWhere_Clause = sWhere_Clause & "msg_blob_data.msg_UUID = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "msg_blob_data.msg_UUID = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "msg_blob_data." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "msg_blob_data." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End Select
             End If
         Next
@@ -918,9 +952,11 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                                 bCountOnly = True
                             End If
                         Case "UUID"
-                            sWhere_Clause = sWhere_Clause & "msg_blob_data.msg_UUID = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "msg_blob_data.msg_UUID = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                         Case Else
-                            sWhere_Clause = sWhere_Clause & "msg_blob_data." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                            sWhere_Clause = sWhere_Clause & "msg_blob_data." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                            sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     End Select
                 End If
             Next
@@ -967,9 +1003,11 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                             bCountOnly = True
                         End If
                     Case "UUID"
-                        sWhere_Clause = sWhere_Clause & "asset_msgs.msg_UUID = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "asset_msgs.msg_UUID = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "asset_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "asset_msgs." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End Select
             End If
         Next
@@ -1012,7 +1050,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     bCountOnly = True
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "segment_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "segment_msgs." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sWhere_Clause = ClsUtil.removeLastAndORInString(sWhere_Clause)
@@ -1055,7 +1094,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     bCountOnly = True
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "as_schedule." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "as_schedule." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1099,7 +1139,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     bCountOnly = True
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "sg_schedule." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "sg_schedule." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1143,7 +1184,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     bCountOnly = True
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "as_schedule_audit." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "as_schedule_audit." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1187,7 +1229,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     bCountOnly = True
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "sg_schedule_audit." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "sg_schedule_audit." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1227,7 +1270,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         For iParameterIdx = 0 To UBound(sql_parameters)
             If UCase(RTrim(sql_parameters(iParameterIdx, 0))) <> "COUNT_ONLY" Then
                 If sql_parameters(iParameterIdx, 1) <> "" Then
-                    sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_values." & sql_parameters(iParameterIdx, 0) & "='" & sql_parameters(iParameterIdx, 1) & "' and "
+                    sWhere_Clause = sWhere_Clause & "ref_belmemex_msg_values." & sql_parameters(iParameterIdx, 0) & "='" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
                 If sql_parameters(iParameterIdx, 1) = 1 Then
@@ -1272,7 +1315,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     bCounting_Only = True
                 End If
             ElseIf sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "ref_belmemex_pre_test_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "ref_belmemex_pre_test_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
             End If
         Next
 
@@ -1304,7 +1347,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "ref_belmemex_faultzone_rec." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "ref_belmemex_faultzone_rec." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select  " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_belmemex_faultzone_rec "
@@ -1328,7 +1372,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "ref_belmemex_faultzone_desc." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "ref_belmemex_faultzone_desc." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select  " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_belmemex_faultzone_desc "
@@ -1353,9 +1398,11 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 If UCase(RTrim(sql_parameters(iParameterIdx, 0))) = "FAULTZONE_ID" Then
-                    sWhere_Clause = sWhere_Clause & "ref_belmemex_faultzone." & sql_parameters(iParameterIdx, 0) & " = " & sql_parameters(iParameterIdx, 1) & " And "
+                    sWhere_Clause = sWhere_Clause & "ref_belmemex_faultzone." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " And "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 Else
-                    sWhere_Clause = sWhere_Clause & "ref_BelmeMex_asset_faultzone_type." & sql_parameters(iParameterIdx, 0) & " = " & sql_parameters(iParameterIdx, 1) & " And "
+                    sWhere_Clause = sWhere_Clause & "ref_BelmeMex_asset_faultzone_type." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " And "
+                    sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End If
             End If
         Next
@@ -1449,7 +1496,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "ref_belmemex_mloc_base_type_desc." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "ref_belmemex_mloc_base_type_desc." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select  " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_belmemex_mloc_base_type_desc "
@@ -1474,7 +1522,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "user_mloc_base_type_desc." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "user_mloc_base_type_desc." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select  " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM user_mloc_base_type_desc "
@@ -1498,7 +1547,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "user_mloc_base_type_desc." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "user_mloc_base_type_desc." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "SELECT * from user_mloc_base_type_desc where 1 = 2"
@@ -1522,7 +1572,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "user_faultzone_desc." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "user_faultzone_desc." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM user_faultzone_desc "
@@ -1545,7 +1596,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "user_faultzone_rec." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "user_faultzone_rec." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "Select " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM user_faultzone_rec "
@@ -1569,7 +1621,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "ref_BelmeMex_as_sect_type." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "ref_BelmeMex_as_sect_type." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
         sSql = "SELECT DISTINCT " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_BelmeMex_mloc_base_type INNER JOIN ref_BelmeMex_meas_loc_type ON ref_BelmeMex_mloc_base_type.belmemex_mloc_base_type_id = ref_BelmeMex_meas_loc_type.belmemex_mloc_base_type_id INNER JOIN ref_BelmeMex_meas_loc ON ref_BelmeMex_meas_loc_type.belmemex_mloc_type_id = ref_BelmeMex_meas_loc.belmemex_mloc_type_id" & _
@@ -1606,7 +1659,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "asset_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "asset_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
             End If
         Next
         sWhere_Clause = ClsUtil.removeLastAndORInString(sWhere_Clause)
@@ -1668,21 +1721,27 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
-                        wee_min_date = "'" & sql_parameters(iParameterIdx, 1) & "'"
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                        wee_min_date = "@p" & iParameterIdx
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
-                        wee_max_date = "'" & sql_parameters(iParameterIdx, 1) & "'"
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                        wee_max_date = "@p" & iParameterIdx
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "INSTALLED_ONLY"
                         bif_as_installed_only = sql_parameters(iParameterIdx, 1)
                     Case "ASSET_ORG_SITE", "ASSET_ID", "ASSET_UUID"
-                        sWhere_Clause = sWhere_Clause & "asset_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "asset_msgs." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "SEGMENT_SITE"
-                        sWhere_Clause = sWhere_Clause & "segment_on_site.site_code = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "segment_on_site.site_code = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "SEGMENT_UUID"
-                        sWhere_Clause = sWhere_Clause & "asset_on_segment." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "asset_on_segment." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End Select
             End If
         Next
@@ -1743,20 +1802,25 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "MAX_GMT_CREATED"
-                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Msg_Date = sWhere_Msg_Date & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "MSG_TYPE_ID"
                         If sql_parameters(iParameterIdx, 1) = "8" Then
                             sWhere_Msg_Type = sWhere_Msg_Type & " (messages." & sql_parameters(iParameterIdx, 0) & " = " & sql_parameters(iParameterIdx, 1)
                         End If
 
                     Case "SITE_CODE"
-                        sWhere_Asset = sWhere_Asset & "segment_on_site.site_code = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Asset = sWhere_Asset & "segment_on_site.site_code = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "ASSET_ORG_SITE", "ASSET_ID", "ASSET_UUID"
-                        sWhere_Asset = sWhere_Asset & "asset_on_segment." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Asset = sWhere_Asset & "asset_on_segment." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case Else
-                        sWhere_Asset = sWhere_Asset & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Asset = sWhere_Asset & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End Select
             End If
         Next
@@ -1799,15 +1863,20 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(iParameterIdx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(iParameterIdx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created >= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages.gmt_created <= @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "SITE_CODE"
-                        sWhere_Clause = sWhere_Clause & "segment_on_site.site_code = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "segment_on_site.site_code = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case "ASSET_ORG_SITE", "ASSET_ID", "ASSET_UUID"
-                        sWhere_Clause = sWhere_Clause & "asset_on_segment." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "asset_on_segment." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " and "
+                        sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
                 End Select
             End If
         Next
@@ -1837,7 +1906,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & " asset_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' or "
+                sWhere_Clause = sWhere_Clause & " asset_msgs." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " or "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1864,7 +1934,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & " messages." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' or "
+                sWhere_Clause = sWhere_Clause & " messages." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " or "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1890,7 +1961,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & " msg_num_data." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' or "
+                sWhere_Clause = sWhere_Clause & " msg_num_data." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " or "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1916,7 +1988,8 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & " msg_chr_data." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' or "
+                sWhere_Clause = sWhere_Clause & " msg_chr_data." & sql_parameters(iParameterIdx, 0) & " = @p" & iParameterIdx & " or "
+                sqlCommand.Parameters.AddWithValue("@p" & iParameterIdx, sql_parameters(iParameterIdx, 1))
             End If
         Next
 
@@ -1947,7 +2020,7 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
 
         For iParameterIdx = 0 To UBound(sql_parameters)
             If sql_parameters(iParameterIdx, 1) <> "" Then
-                sWhere_Clause = sWhere_Clause & "channel_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & sql_parameters(iParameterIdx, 1) & "' and "
+                sWhere_Clause = sWhere_Clause & "channel_msgs." & sql_parameters(iParameterIdx, 0) & " = '" & Replace(CStr(sql_parameters(iParameterIdx, 1)), "'", "''") & "' and "
             End If
         Next
 
@@ -2004,9 +2077,9 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
             If sql_parameters(i_idx, 1) <> "" Then
                 Select Case UCase(RTrim(sql_parameters(i_idx, 0)))
                     Case "MIN_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "event_message.gmt_event >= '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "event_message.gmt_event >= '" & Replace(CStr(sql_parameters(i_idx, 1)), "'", "''") & "' and "
                     Case "MAX_GMT_CREATED"
-                        sWhere_Clause = sWhere_Clause & "event_message.gmt_event <= '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "event_message.gmt_event <= '" & Replace(CStr(sql_parameters(i_idx, 1)), "'", "''") & "' and "
                     Case "STRUCTURE_ONLY"
                         If sql_parameters(i_idx, 1) = 1 Then
                             bStructure_Only = True
@@ -2018,20 +2091,20 @@ ClsUtil.removeLastAndORInString(sWhere_Clause)
                     Case "UUID_LIST"
                         sWhere_Clause = sWhere_Clause & "event_message.uuid in (" & sql_parameters(i_idx, 1) & ") and "
                     Case "MAX_RETURN_RESULTS"
-                        sSelectTopN = " top " & sql_parameters(i_idx, 1) & " "
+                        sSelectTopN = " top " & CLng(sql_parameters(i_idx, 1)) & " "
                     Case "STARTING_ROW_INDEX"
                         bUseFilterRange = True
-                        sRowIndexStatement = sRowIndexStatement & " t.row_index>=" & sql_parameters(i_idx, 1) & " and "
+                        sRowIndexStatement = sRowIndexStatement & " t.row_index>=" & CLng(sql_parameters(i_idx, 1)) & " and "
                     Case "ENDING_ROW_INDEX"
                         bUseFilterRange = True
-                        sRowIndexStatement = sRowIndexStatement & " t.row_index<=" & sql_parameters(i_idx, 1) & " and "
+                        sRowIndexStatement = sRowIndexStatement & " t.row_index<=" & CLng(sql_parameters(i_idx, 1)) & " and "
                     Case "EAM_UUID"
-                        sEventClause = "event_message.eam_uuid = '" & sql_parameters(i_idx, 1) & "' or "
+                        sEventClause = "event_message.eam_uuid = '" & Replace(CStr(sql_parameters(i_idx, 1)), "'", "''") & "' or "
                     Case "SEGMENT_UUID"
                         ' conditions the segment to a given uuid.
-                        lsWhere_asset_seg = "event_message.segment_uuid = '" & sql_parameters(i_idx, 1) & "' or "
+                        lsWhere_asset_seg = "event_message.segment_uuid = '" & Replace(CStr(sql_parameters(i_idx, 1)), "'", "''") & "' or "
                     Case Else
-                        sWhere_Clause = sWhere_Clause & "event_message." & sql_parameters(i_idx, 0) & " = '" & sql_parameters(i_idx, 1) & "' and "
+                        sWhere_Clause = sWhere_Clause & "event_message." & sql_parameters(i_idx, 0) & " = '" & Replace(CStr(sql_parameters(i_idx, 1)), "'", "''") & "' and "
                 End Select
             End If
         Next

@@ -141,92 +141,62 @@ Partial Public Class clsDBTestQrys
 
                     For i As Integer = 0 To meas_event_num_data_dataset.Tables(0).Rows.Count - 1
 
+                        Dim criteria As String = SafeNumCriteria(meas_event_num_data_dataset.Tables(0).Rows(i).Item(2), meas_event_num_data_dataset.Tables(0).Rows(i).Item(1))
                         Select Case meas_event_num_data_dataset.Tables(0).Rows(i).Item(0).ToString
 
                             Case "79"
-                                criteria_meas_event = criteria_meas_event & " ([79] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[149] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[150] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([79] " & criteria & " or " & _
+                                  "[149] " & criteria & " or " & _
+                                  "[150] " & criteria & ") "
 
                             Case "78"
-                                criteria_meas_event = criteria_meas_event & " ([78] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[147] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[148] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([78] " & criteria & " or " & _
+                                  "[147] " & criteria & " or " & _
+                                  "[148] " & criteria & ") "
 
                             Case "86"
-                                criteria_meas_event = criteria_meas_event & " ([86] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[157] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[158] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([86] " & criteria & " or " & _
+                                  "[157] " & criteria & " or " & _
+                                  "[158] " & criteria & ") "
 
                             Case "80"
-                                criteria_meas_event = criteria_meas_event & " ([80] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[151] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[152] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([80] " & criteria & " or " & _
+                                  "[151] " & criteria & " or " & _
+                                  "[152] " & criteria & ") "
 
                             Case "85"
-                                criteria_meas_event = criteria_meas_event & " ([85] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[153] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[154] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([85] " & criteria & " or " & _
+                                  "[153] " & criteria & " or " & _
+                                  "[154] " & criteria & ") "
 
                             Case "87"
-                                criteria_meas_event = criteria_meas_event & " ([87] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[155] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[156] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([87] " & criteria & " or " & _
+                                  "[155] " & criteria & " or " & _
+                                  "[156] " & criteria & ") "
 
                             Case "16"
-                                criteria_meas_event = criteria_meas_event & " ([16] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[121] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[122] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([16] " & criteria & " or " & _
+                                  "[121] " & criteria & " or " & _
+                                  "[122] " & criteria & ") "
 
                             Case "18"
-                                criteria_meas_event = criteria_meas_event & " ([18] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[125] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[126] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([18] " & criteria & " or " & _
+                                  "[125] " & criteria & " or " & _
+                                  "[126] " & criteria & ") "
 
                             Case "17"
-                                criteria_meas_event = criteria_meas_event & " ([17] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[123] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[124] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([17] " & criteria & " or " & _
+                                  "[123] " & criteria & " or " & _
+                                  "[124] " & criteria & ") "
 
                             Case "30"
-                                criteria_meas_event = criteria_meas_event & " ([30] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[129] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & " or " & _
-                                  "[130] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                 & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([30] " & criteria & " or " & _
+                                  "[129] " & criteria & " or " & _
+                                  "[130] " & criteria & ") "
 
                             Case Else 'search for the num_param by name
 
-                                criteria_meas_event = criteria_meas_event & " ([" & meas_event_num_data_dataset.Tables(0).Rows(i).Item(0) & "] " & meas_event_num_data_dataset.Tables(0).Rows(i).Item(2) & " " _
-                                & meas_event_num_data_dataset.Tables(0).Rows(i).Item(1) & ") "
+                                criteria_meas_event = criteria_meas_event & " ([" & Convert.ToString(meas_event_num_data_dataset.Tables(0).Rows(i).Item(0)).Replace("]", "]]") & "] " & criteria & ") "
 
                         End Select
 

@@ -160,15 +160,15 @@ Partial Public Class clsDBTestQrys
                 meas_asset_by_asset_num_np += " and "
                 With asset_nameplate_criteria_dataset.Tables(0).Rows(i)
                     If RTrim(.Item(0)).ToUpper.StartsWith("DRIVE_") = True Then
-                        meas_asset_by_asset_num_np &= .Item(0).ToString.Replace("drive_", "drive_on_asset.") + "='" & sqlText(.Item(1)) & "' "
+                        meas_asset_by_asset_num_np &= ColumnName(.Item(0)).Replace("drive_", "drive_on_asset.") + "='" & sqlText(.Item(1)) & "' "
                     Else
                         Select Case UCase(RTrim(.Item(0)))
                             Case "LC_CRITICALITY"
-                                meas_asset_by_asset_num_np &= " ( " & .Item(0) & " " & .Item(1) & " and lc_criticality is not null and lc_criticality < 'zzzzz') "
+                                meas_asset_by_asset_num_np &= " ( " & .Item(0) & " " & SafeCompareOp(.Item(2)) & " '" & sqlText(.Item(1)) & "' and lc_criticality is not null and lc_criticality < 'zzzzz') "
                             Case "BELMEMEX_AS_TYPE_ID"
                                 meas_asset_by_asset_num_np &= " belmemex_as_type_id='" & sqlText(.Item(1)) & "' "
                             Case Else
-                                meas_asset_by_asset_num_np &= .Item(0) & "=N'" & sqlText(.Item(1)) & "' "
+                                meas_asset_by_asset_num_np &= ColumnName(.Item(0)) & "=N'" & sqlText(.Item(1)) & "' "
                         End Select
                     End If
                 End With

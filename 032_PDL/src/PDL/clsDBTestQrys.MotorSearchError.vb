@@ -142,7 +142,7 @@ Partial Public Class clsDBTestQrys
                 Select Case UCase(RTrim(asset_list_dataset.Tables(0).Rows(i).Item(0)))
 
                     Case "LC_CRITICALITY"
-                        param_qry &= " ( " & asset_list_dataset.Tables(0).Rows(i).Item(0) & " " & asset_list_dataset.Tables(0).Rows(i).Item(1) & " and lc_criticality is not null and lc_criticality < 'zzzzz') "
+                        param_qry &= " ( " & asset_list_dataset.Tables(0).Rows(i).Item(0) & " " & CompareOperator(asset_list_dataset.Tables(0).Rows(i).Item(2)) & " " & add_param(asset_list_dataset.Tables(0).Rows(i).Item(1)) & " and lc_criticality is not null and lc_criticality < 'zzzzz') "
                     Case "DRIVE_RSTAT_TYPE_CODE"
                         param_qry += " (drive_rstat_type_code is not null) "
                     Case Else

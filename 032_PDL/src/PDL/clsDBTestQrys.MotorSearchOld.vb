@@ -166,9 +166,9 @@ Partial Public Class clsDBTestQrys
                         Case "LC_MANU_ID"
                             whereClauseAsset = whereClauseAsset & "asset." & asset_list_dataset.Tables(0).Rows(i)(0) & "=" & CLng(asset_list_dataset.Tables(0).Rows(i)(1)) & "  and "
                         Case "LC_CRITICALITY"
-                            whereClauseAsset = whereClauseAsset & "(asset." & asset_list_dataset.Tables(0).Rows(i)(0) & " " & asset_list_dataset.Tables(0).Rows(i)(1) & " and asset.lc_criticality is not null and asset.lc_criticality < 'zzzzz') and "
+                            whereClauseAsset = whereClauseAsset & "(asset." & asset_list_dataset.Tables(0).Rows(i)(0) & " " & SafeCompareOp(asset_list_dataset.Tables(0).Rows(i)(2)) & " '" & Replace(asset_list_dataset.Tables(0).Rows(i)(1).ToString(), "'", "''") & "' and asset.lc_criticality is not null and asset.lc_criticality < 'zzzzz') and "
                         Case Else
-                            whereClauseAsset = whereClauseAsset & "asset." & asset_list_dataset.Tables(0).Rows(i)(0) & "=N'" & Replace(asset_list_dataset.Tables(0).Rows(i)(1).ToString(), "'", "''") & "' and "
+                            whereClauseAsset = whereClauseAsset & "asset." & ColumnName(asset_list_dataset.Tables(0).Rows(i)(0)) & "=N'" & Replace(asset_list_dataset.Tables(0).Rows(i)(1).ToString(), "'", "''") & "' and "
                     End Select
                 Next i
 
