@@ -1003,11 +1003,11 @@ Public Class FormTrendPlotChart
 
             Dim [cBool] As Boolean = True
             ' Steps one minute at a time until the next row falls in the same or the following
-            ' minute of the same hour. Example: rows at 10:05 and 10:08 add fillers at 10:06 and
-            ' 10:07.
+            ' minute, also across an hour. Example: rows at 10:05 and 10:08 add fillers at 10:06
+            ' and 10:07, and rows at 10:59 and 11:00 add none.
             While [cBool]
 
-                If dCurrent.Year = dNext.Year AndAlso dCurrent.Month = dNext.Month AndAlso dCurrent.Day = dNext.Day AndAlso dCurrent.Hour = dNext.Hour AndAlso (dCurrent.Minute + 1 = dNext.Minute Or dCurrent.Minute = dNext.Minute) Then
+                If dNext.Ticks \ TimeSpan.TicksPerMinute - dCurrent.Ticks \ TimeSpan.TicksPerMinute <= 1 Then
                     [cBool] = False
                 Else
                     dCurrent = dCurrent.AddMinutes(1)

@@ -64,16 +64,13 @@ Public Class HistorySpreadGenerationObj
             Dim combobox_of_test_locations = combobox_test_location
             Dim test_loc_name_list = New List(Of String)
             ' The three-argument body gets each entry's position in testEventEntries as
-            ' currentSpreadCol, so column n always holds entry n whichever worker runs it. Up to
-            ' twice the processor count of entries are filled at once.
-            If Threading.Tasks.Parallel.ForEach(test_history_event_package.testEventEntries, New Threading.Tasks.ParallelOptions With {.MaxDegreeOfParallelism = Environment.ProcessorCount * 2},
+            ' currentSpreadCol, so column n always holds entry n. One entry is filled at a time, on
+            ' the calling thread, because the spread, the window and DoEvents belong to that thread.
+            If Threading.Tasks.Parallel.ForEach(test_history_event_package.testEventEntries, New Threading.Tasks.ParallelOptions With {.MaxDegreeOfParallelism = 1},
                                                     Sub(currentTestHistoryEventItem, state, currentSpreadCol)
                                                         Dim rowIndex As Integer = 0 'row 0 is the date row
-                                                        ' The body runs on several threads at once, so the
-                                                        ' shared name list is only read and changed under
-                                                        ' this lock. Names enter it in the order workers
-                                                        ' reach them, so that order can differ from entry
-                                                        ' order.
+                                                        ' The name list is read and changed under this
+                                                        ' lock. Names enter it in entry order.
                                                         SyncLock test_loc_name_list
                                                             If Not test_loc_name_list.Contains(currentTestHistoryEventItem.testEventDataVal.test_loc_name.Trim) Then
                                                                 test_loc_name_list.Add(currentTestHistoryEventItem.testEventDataVal.test_loc_name.Trim)
@@ -215,8 +212,8 @@ Public Class HistorySpreadGenerationObj
         End Try
     End Sub
     ''' <summary>
-    ''' Same layout as addDataToWorkBook, but entries are filled one at a time in list order.
-    ''' Location names therefore reach the combobox in entry order.
+    ''' Same layout as addDataToWorkBook, but each entry's location name reaches the combobox as
+    ''' that entry is filled.
     ''' </summary>
     Public Sub addDataToWorkBook_non_parallel(ByRef fp_spread As FarPoint.Win.Spread.FpSpread, ByRef test_history_event_package As TestHistory.TestHistoryEventPackage,
                                  ByVal right_tab_attribs As belmemexTechSummaryAttribs, ByVal update_test_loc As Boolean, ByRef combobox_test_location As ComboBox, Optional ByVal non_eac As Boolean = True)

@@ -106,7 +106,7 @@ namespace FarPoint.Win.Spread
             UpdateScrollBars();
             Invalidate();
         }
-        // A sheet changed on another thread (the test history fills its columns from several at once): the scroll bars
+        // A sheet changed on another thread: the scroll bars
         // and the drawing are redone once on the control's own thread, as a window may only be changed there.
         private int layoutPosted;
         private void LayoutOnOwnThread()

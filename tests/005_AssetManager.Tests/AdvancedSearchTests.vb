@@ -58,6 +58,39 @@ Public Class AdvancedSearchTests
         End Using
     End Sub
 
+    ''' <summary>The criticality box with "<" checked lists the motors whose criticality is below the value typed.</summary>
+    <Fact>
+    Public Sub AdvancedSearch_ByCriticalityBelowAValue_ListsTheLessCriticalMotorOnly()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint)
+            Dim folder = program.NewFolder("Line 12")
+            program.Exec("update asset set lc_criticality = 3 where UUID = @uuid", "@uuid", program.NewAsset("Motor C3", folder))
+            program.Exec("update asset set lc_criticality = 1 where UUID = @uuid", "@uuid", program.NewAsset("Motor C1", folder))
+            Dim found As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 12")
+                    SelectAsset(navigator, "Motor C1")
+                    program.AssetManager.methodInterface("showAdvancedSearch")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+                    CType(ProgramBehindTheCheck.Member(window, "cbCritLess"), CheckBox).Checked = True
+                    CType(ProgramBehindTheCheck.Member(window, "txtCriticality"), TextBox).Text = "2"
+                    ProgramBehindTheCheck.Click(window, "btnSearch")
+                    Dim sheet = ProgramBehindTheCheck.Member(ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults"), "fpAdvSearch").ActiveSheet
+                    For r = 0 To sheet.RowCount - 1
+                        For c = 0 To sheet.ColumnCount - 1
+                            If CStr(sheet.Cells(r, c).Text).StartsWith("Motor ") Then found.Add(sheet.Cells(r, c).Text)
+                        Next
+                    Next
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal("", String.Join(" / ", shown))
+            Assert.Equal({"Motor C1"}, found.Distinct())
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A click on the results' HP header sorts the motors by their horsepower as numbers (its hidden numeric copy), so 50 hp
     ''' comes before 100 hp (as text "100" sorts before "50").

@@ -20,4 +20,30 @@ Public Class AssetSelectionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The component's AssetChange after the active asset was set without a notice (updateAssetActiveSelections, no
+    ''' notification): the open navigator shows the new asset's folder (the change's own broadcast had marked the asset
+    ''' as seen, and the update that follows it stopped with no window updated).
+    ''' </summary>
+    <Fact>
+    Public Sub AssetChange_OfAnAssetSetWithoutNotice_ShowsItsFolderInTheNavigator()
+        Using program As New ProgramBehindTheCheck()
+            program.NewAsset("Motor 7", program.NewFolder("Line 1"))
+            Dim motor = program.NewAsset("Motor 8", program.NewFolder("Line 2"))
+            Dim shown_folder As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 1")
+                    ProgramBehindTheCheck.GetField(program.AssetManager, "_assetInterface").updateAssetActiveSelections(ProgramBehindTheCheck.SiteCode, motor, False)
+                    program.AssetManager.methodInterface("AssetChange")
+                    Application.DoEvents()
+                    shown_folder = CType(ProgramBehindTheCheck.Member(navigator, "TreeViewSegment"), TreeView).SelectedNode.Text
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal("Line 2", shown_folder)
+        End Using
+    End Sub
+
 End Class

@@ -42,4 +42,39 @@ Public Class ConsolidatedViewTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Both motors of a folder selected in the navigator, the view opened from the menu and opened again (which lists the
+    ''' active selection anew), then one motor removed from the view's list: the active selection keeps both.
+    ''' </summary>
+    <Fact>
+    Public Sub ConsolidatedView_AssetRemovedAfterRefresh_LeavesTheActiveSelection()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(Global.belmemex.util.agentRightsEnum.procstruct_layout, Global.belmemex.util.agentRightsEnum.asset_maint)
+            Dim folder = program.NewFolder("Line 5")
+            program.NewAsset("Motor 3", folder)
+            program.NewAsset("Motor 4", folder)
+            Dim listed As Integer
+            MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 5")
+                    ' Edit > Select All in the navigator: both motors become the selection.
+                    CType(ProgramBehindTheCheck.Member(navigator, "SelectAllToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+                    Application.DoEvents()
+                    program.Form.executeMethod("showConsolidatedView", "AssetManager")
+                    Application.DoEvents()
+                    program.Form.executeMethod("showConsolidatedView", "AssetManager")
+                    Application.DoEvents()
+                    ' The user selects the first row of the list, then Remove.
+                    Dim view = ProgramBehindTheCheck.OpenForm("FormConsolidatedView")
+                    ProgramBehindTheCheck.Member(view, "fpList").ActiveSheet.AddSelection(0, 0, 1, 1)
+                    ProgramBehindTheCheck.Click(view, "btnRemoveFromSelection")
+                    listed = ProgramBehindTheCheck.Member(view, "fpList").ActiveSheet.RowCount
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal(1, listed)
+            Assert.Equal(2, program.Form.activeSelection.UIMultiSelectionDataSet.Tables(0).Rows.Count)
+        End Using
+    End Sub
+
 End Class

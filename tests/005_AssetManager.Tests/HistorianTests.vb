@@ -67,4 +67,32 @@ Public Class HistorianTests
         Throw New InvalidOperationException("No row of the list shows " & asset_name)
     End Sub
 
+    ''' <summary>
+    ''' The trend plot of an EAC's readings (its package as the site navigator opens FormTrendPlotChart with it): readings
+    ''' at 10:59 and 11:00, the minutes around them filled; each minute is one point of the chart (11:00 was also added
+    ''' as a filler, a second point after the reading).
+    ''' </summary>
+    <Fact>
+    Public Sub TrendPlot_ReadingsAtTheTurnOfAnHour_EachMinuteIsOnePoint()
+        Using program As New ProgramBehindTheCheck()
+            Dim rows = String.Join("", {"10:59", "11:00"}.Select(Function(t, i) "<Table><gmt_event>2026-12-14T" & t & ":00</gmt_event><lc_status>0</lc_status><data_value>" & (5 + i) & ".5</data_value></Table>"))
+            Dim data = Convert.ToBase64String(Text.Encoding.Unicode.GetBytes("<NewDataSet>" & rows & "</NewDataSet>"))
+            Dim package = "{""showMeventNumData"":{""dataArea"":{""meventNumData"":{""package"":[{""belmemex_mloc_type_id"":""69"",""belmemex_ml_name"":""KW_PhaseTotal_69"",""data"":""" & data & """}]}}}}"
+            Dim window_type = CObj(program.AssetManager).GetType.Assembly.GetType("AssetManager.FormTrendPlotChart", True)
+            Dim chart As Form = Activator.CreateInstance(window_type, package, ProgramBehindTheCheck.GetField(program.AssetManager, "_refs"))
+            Try
+                ' The time of each point, as the cursor shows it: 10:00 to 12:01, each minute once.
+                Dim minutes = CType(ProgramBehindTheCheck.Member(chart, "dateList"), Dictionary(Of Integer, String)).Values.ToList()
+                Assert.Equal(122, minutes.Count)
+                Assert.Equal(minutes.Distinct(), minutes)
+                ' The two readings, side by side.
+                Dim series = ProgramBehindTheCheck.Member(chart, "C1Chart2").ChartGroups.Group0.ChartData.SeriesList(0)
+                Dim values = CType(series.Y, IEnumerable).Cast(Of Object)().Select(Function(y) CDbl(y)).ToList()
+                Assert.Equal({5.5, 6.5}, values.Skip(values.IndexOf(5.5)).Take(2))
+            Finally
+                chart.Dispose()
+            End Try
+        End Using
+    End Sub
+
 End Class

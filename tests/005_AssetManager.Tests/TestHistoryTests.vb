@@ -6,7 +6,7 @@ Public Class TestHistoryTests
     <Fact>
     Public Sub TestHistory_FromTheAssetMenu_ListsTheSavedTestsWithTheirDatesAndValues()
         Using program As New ProgramBehindTheCheck()
-            ' Ten more tests, 12/11 to 12/20 at 44 to 80 V: more than a page of ten, whose columns the history fills from several threads at once.
+            ' Ten more tests, 12/11 to 12/20 at 44 to 80 V: more than a page of ten.
             Dim asset_uuid = NewMotorWithTwoPowerTests(program, Enumerable.Range(11, 10).Select(Function(d) {"2026-12-" & d & " 10:00:00", CStr(d * 4)}).ToArray())
             ' Its horsepower typed in its nameplate.
             program.Exec("update asset_num_data set data_value = 40 where asset_UUID = @uuid and an_type_code = @code", "@uuid", asset_uuid, "@code", program.HorsepowerCode)
@@ -41,6 +41,35 @@ Public Class TestHistoryTests
             ' The count of tests shown, first-last/total.
             Assert.All(counts, Sub(count) Assert.Equal("1-12/12", count))
             Assert.Null(ProgramBehindTheCheck.OpenForm("FormTestHistory"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Twelve power tests, each at its own test location (Bay 1 to Bay 12 in the order of their dates): the history's
+    ''' location list names them in that order, then All Tests, each time it opens (the columns were filled from several
+    ''' threads at once, the names listed in the order the threads reached them).
+    ''' </summary>
+    <Fact>
+    Public Sub TestHistory_ListsTheTestLocationsInTheOrderOfTheTests()
+        Using program As New ProgramBehindTheCheck()
+            Dim days = {1, 10}.Concat(Enumerable.Range(11, 10)).ToArray()
+            Dim asset_uuid = NewMotorWithTwoPowerTests(program, days.Skip(2).Select(Function(d) {"2026-12-" & d & " 10:00:00", CStr(d * 4)}).ToArray())
+            For bay = 1 To days.Length
+                program.Exec("insert into belmemex_test_loc_items (Test_Loc_ID, Test_Loc_Item_ID, Test_Loc_Type_ID, ordering_seq, name, display) values (@id, @id, 0, -1, @name, 1)", "@id", 100 + bay, "@name", "Bay " & bay)
+                program.Exec("update belmemex_test_event set test_loc_item_id = @id where asset_UUID = @asset and gmt_event = @at", "@id", 100 + bay, "@asset", asset_uuid, "@at", "2026-12-" & days(bay - 1).ToString("00") & " 10:00:00")
+            Next
+            Dim listed As New List(Of String())
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    For open = 1 To 3
+                        Dim history = OpenPowerHistory(program)
+                        listed.Add(CType(ProgramBehindTheCheck.Member(history, "ComboBoxTestLocation"), ComboBox).Items.Cast(Of Object)().Select(Function(i) CStr(i)).ToArray())
+                        ProgramBehindTheCheck.Click(history, "btnBack")
+                    Next
+                End Sub, Function(caption, text) DialogResult.Yes)
+
+            Assert.Empty(shown)
+            Assert.All(listed, Sub(items) Assert.Equal(Enumerable.Range(1, 12).Select(Function(n) "Bay " & n).Concat({"All Tests"}), items))
         End Using
     End Sub
 

@@ -930,17 +930,15 @@ Public Class AssetInterface
         ' ensure that real change in selection has actually occured.
         Dim asl As Global.belmemex.util.selection.Asset = activeSelection.asset
         If ActiveSelectionIsLastSelection() Then Exit Sub
+        ' A call made while _inUpdate is set (AssetChange's broadcast) records nothing, so the
+        ' call that follows the broadcast still counts as new and updates the forms.
+        If _inUpdate Then Exit Sub
 
-        ' The last selection is recorded before the _inUpdate check, so a call made while
-        ' _inUpdate is set still counts as seen. A later call for the same asset, segment and
-        ' site, with selectionType still 2, then stops at the check above without updating any
-        ' form.
         _lastSelection.asset_UUID = asl.asset_UUID
         _lastSelection.asset_org_site = asl.asset_org_site
         _lastSelection.asset_segment_uuid = asl.asset_segment_uuid
         _lastSelection.selectionType = 2
         asl = Nothing
-        If _inUpdate Then Exit Sub
 
         ' Multi-select is recorded as the last selection but leaves the forms unchanged.
         If Not AssertSingleAssetIsSelected() Then Exit Sub

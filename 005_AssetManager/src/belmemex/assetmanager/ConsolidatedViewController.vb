@@ -42,9 +42,9 @@ Public Class ConsolidatedViewController
 
     Public Sub PerformActiveSelectionRefresh(Optional ByVal error_code As Integer = -1)
         SetErrorCode(error_code)
-        ' This assigns the active selection dataset itself, not a copy, so later removals here
-        ' change that dataset directly.
-        _internalMultiSelectDS = References.UI.activeselection.uImultiSelectionDataset
+        ' A copy, as in the constructor, so that later removals here leave the active selection
+        ' as it is.
+        _internalMultiSelectDS = References.UI.activeselection.uImultiSelectionDataset.copy
         GetSummaryList(_internalMultiSelectDS)
         DisplayAssetSummaryList()
     End Sub

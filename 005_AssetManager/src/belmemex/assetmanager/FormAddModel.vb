@@ -637,9 +637,9 @@ Partial Public Class FormAddModel
                         Loop
                     Else
                         ' Reached only when the value was below min_value. Multiplying by ten
-                        ' stops at the first value not below max_value, so 0.5 with max_value 600
-                        ' becomes 5, 50, 500 and finally 5000.
-                        Do While (d_val < row("max_value"))
+                        ' stops at the first value not below min_value, so 0.5 with min_value 1
+                        ' becomes 5. Zero or less is left as it is, and is not stored.
+                        Do While (d_val > 0 AndAlso d_val < row("min_value"))
                             d_val *= 10
                         Loop
                     End If
@@ -752,7 +752,7 @@ Partial Public Class FormAddModel
                             d_val /= 10
                         Loop
                     Else
-                        Do While (d_val < row("max_value"))
+                        Do While (d_val > 0 AndAlso d_val < row("min_value"))
                             d_val *= 10
                         Loop
                     End If

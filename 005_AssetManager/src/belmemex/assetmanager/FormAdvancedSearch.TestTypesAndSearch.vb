@@ -31,8 +31,8 @@ Partial Public Class FormAdvancedSearch
         GetAssetHealth(_dsSearchTemplate)
 
         Dim asset_data As DataTable = _dsSearchTemplate.Tables("dsAssetData")
-        Dim criticality_constraint As String = If(cbCritLess.Checked, "<", "") & If(cbCritEqual.Checked, "=", "") & If(cbCritGreater.Checked, ">", "")
-        If criticality_constraint <> "" AndAlso txtCriticality.Text.Trim <> "" Then asset_data.Rows.Add("criticality", txtCriticality.Text.Trim, criticality_constraint)
+        Dim criticality_constraint As String = If(cbCritLess.Checked, "<", "") & If(cbCritGreater.Checked, ">", "") & If(cbCritEqual.Checked, "=", "")
+        If criticality_constraint <> "" AndAlso txtCriticality.Text.Trim <> "" Then asset_data.Rows.Add("lc_criticality", txtCriticality.Text.Trim, criticality_constraint)
         If txtSerialNumber.Text.Trim <> "" Then asset_data.Rows.Add("serial_number", txtSerialNumber.Text.Trim, "=")
         If txtModelNumber.Text.Trim <> "" Then asset_data.Rows.Add("model_number", txtModelNumber.Text.Trim, "=")
         If _lc_manu_idsearch <> "" Then asset_data.Rows.Add("lc_manu_id", _lc_manu_idsearch, "=")

@@ -224,6 +224,7 @@ Partial Public Class FormEditTempWarningSettings
         ' page is added.
         TabControlMotorSection.Visible = False
         TabControlMotorSection.Controls.Clear()
+        listViewPtrList.Clear()
         ' Builds one tab per motor section. Each tab's list view is filtered by that section's id.
         For Each row As DataRow In originalDataSet.Tables("section_by_asset_id").Rows
             Dim tabPageNew As New TabPage(row("belmemex_as_sect_name"))
