@@ -19,6 +19,28 @@ Public Class AdvancedSearchTests
         Throw New InvalidOperationException("No row of the list shows " & asset_name)
     End Sub
 
+    ''' <summary>Opens the navigator at the folder, selects the asset there and opens the advanced search from the Assets menu's command.</summary>
+    Private Shared Function OpenAdvancedSearch(program As ProgramBehindTheCheck, folder_name As String, asset_name As String) As Form
+        Dim navigator = program.OpenNavigatorAtSite()
+        ProgramBehindTheCheck.ClickFolder(navigator, folder_name)
+        SelectAsset(navigator, asset_name)
+        program.AssetManager.methodInterface("showAdvancedSearch")
+        Application.DoEvents()
+        Return ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+    End Function
+
+    ''' <summary>The motors that the results window's asset list shows, as the user reads it.</summary>
+    Private Shared Function ListedMotors() As IEnumerable(Of String)
+        Dim found As New List(Of String)
+        Dim sheet = ProgramBehindTheCheck.Member(ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults"), "fpAdvSearch").ActiveSheet
+        For r = 0 To sheet.RowCount - 1
+            For c = 0 To sheet.ColumnCount - 1
+                If CStr(sheet.Cells(r, c).Text).StartsWith("Motor ") Then found.Add(sheet.Cells(r, c).Text)
+            Next
+        Next
+        Return found.Distinct()
+    End Function
+
     <Fact>
     Public Sub AdvancedSearch_ByHorsepower_ListsTheMatchingMotorOnly()
         Using program As New ProgramBehindTheCheck()
@@ -28,33 +50,21 @@ Public Class AdvancedSearchTests
             Dim small = program.NewAsset("Motor 100", folder)
             program.Exec("update asset_num_data set data_value = 250 where asset_UUID = @uuid", "@uuid", big)
             program.Exec("update asset_num_data set data_value = 100 where asset_UUID = @uuid", "@uuid", small)
-            Dim found As New List(Of String)
+            Dim found As IEnumerable(Of String) = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim navigator = program.OpenNavigatorAtSite()
-                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 11")
-                    SelectAsset(navigator, "Motor 100")
-                    program.AssetManager.methodInterface("showAdvancedSearch")
-                    Application.DoEvents()
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+                    Dim window = OpenAdvancedSearch(program, "Line 11", "Motor 100")
                     ' The nameplate row of the horsepower: "=" checked, the value typed.
                     Dim nameplate = CType(ProgramBehindTheCheck.Member(window, "pnl_NP_NC"), Panel)
                     Dim row = nameplate.Controls.Cast(Of Panel)().Single(Function(p) p.Controls.OfType(Of Label)().Any(Function(l) l.Text = "Horsepower"))
                     CType(row.Controls("cbEqual"), CheckBox).Checked = True
                     row.Controls("txtValue").Text = "250"
                     ProgramBehindTheCheck.Click(window, "btnSearch")
-                    Dim results = ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults")
-                    ' The results window's asset list, as the user reads it.
-                    Dim sheet = ProgramBehindTheCheck.Member(results, "fpAdvSearch").ActiveSheet
-                    For r = 0 To sheet.RowCount - 1
-                        For c = 0 To sheet.ColumnCount - 1
-                            If CStr(sheet.Cells(r, c).Text).StartsWith("Motor ") Then found.Add(sheet.Cells(r, c).Text)
-                        Next
-                    Next
+                    found = ListedMotors()
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal({"Motor 250"}, found.Distinct())
+            Assert.Equal({"Motor 250"}, found)
         End Using
     End Sub
 
@@ -66,28 +76,18 @@ Public Class AdvancedSearchTests
             Dim folder = program.NewFolder("Line 12")
             program.Exec("update asset set lc_criticality = 3 where UUID = @uuid", "@uuid", program.NewAsset("Motor C3", folder))
             program.Exec("update asset set lc_criticality = 1 where UUID = @uuid", "@uuid", program.NewAsset("Motor C1", folder))
-            Dim found As New List(Of String)
+            Dim found As IEnumerable(Of String) = Nothing
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim navigator = program.OpenNavigatorAtSite()
-                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 12")
-                    SelectAsset(navigator, "Motor C1")
-                    program.AssetManager.methodInterface("showAdvancedSearch")
-                    Application.DoEvents()
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+                    Dim window = OpenAdvancedSearch(program, "Line 12", "Motor C1")
                     CType(ProgramBehindTheCheck.Member(window, "cbCritLess"), CheckBox).Checked = True
                     CType(ProgramBehindTheCheck.Member(window, "txtCriticality"), TextBox).Text = "2"
                     ProgramBehindTheCheck.Click(window, "btnSearch")
-                    Dim sheet = ProgramBehindTheCheck.Member(ProgramBehindTheCheck.OpenForm("FormAdvancedSearchResults"), "fpAdvSearch").ActiveSheet
-                    For r = 0 To sheet.RowCount - 1
-                        For c = 0 To sheet.ColumnCount - 1
-                            If CStr(sheet.Cells(r, c).Text).StartsWith("Motor ") Then found.Add(sheet.Cells(r, c).Text)
-                        Next
-                    Next
+                    found = ListedMotors()
                 End Sub, Function(caption, text) DialogResult.OK)
 
             Assert.Equal("", String.Join(" / ", shown))
-            Assert.Equal({"Motor C1"}, found.Distinct())
+            Assert.Equal({"Motor C1"}, found)
         End Using
     End Sub
 
@@ -107,12 +107,7 @@ Public Class AdvancedSearchTests
             Dim order As New List(Of String)
             Dim shown = MessageBoxAnswerer.Run(
                 Sub()
-                    Dim navigator = program.OpenNavigatorAtSite()
-                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 13")
-                    SelectAsset(navigator, "Motor 50")
-                    program.AssetManager.methodInterface("showAdvancedSearch")
-                    Application.DoEvents()
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormAdvancedSearch")
+                    Dim window = OpenAdvancedSearch(program, "Line 13", "Motor 50")
                     Dim nameplate = CType(ProgramBehindTheCheck.Member(window, "pnl_NP_NC"), Panel)
                     Dim row = nameplate.Controls.Cast(Of Panel)().Single(Function(p) p.Controls.OfType(Of Label)().Any(Function(l) l.Text = "Horsepower"))
                     CType(row.Controls("cbGreater"), CheckBox).Checked = True

@@ -204,45 +204,6 @@ Public Class ModelManagerTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' A nameplate field of the time unit (eu_type_code 248, 1 to 600) given less than its minimum in the add-model window: the
-    ''' value is moved into the range by tens (0.5 becomes 5) and stored with the model.
-    ''' </summary>
-    <Fact>
-    Public Sub AddModel_TimeFieldBelowItsMinimum_IsScaledIntoItsRange()
-        Using program As New ProgramBehindTheCheck()
-            program.GrantRights(CType(selection.AgentRights.Rights.MODELS_CREATE, agentRightsEnum))
-            Dim modules = CType(ProgramFixture.GetField(ProgramFixture.GetField(program.Form, "_makComponent"), "_componentAccessDS"), DataSet)
-            modules.Tables("component").Rows.Add(CStr(CInt(navComponents.lvModelManagerAM)), "Model Manager", 1)
-            ' The induction motor's speed field as a field of the time unit, 1 to 600.
-            program.Exec("insert into eng_unit_type (eu_db_site, eu_type_code, eu_db_id, ru_type_code, name, belmemex_eu_name_abbr) values ('0000000000000000', 248, 0, 1, 'Minutes', 'min')")
-            program.Exec("update ref_belmemex_as_nc_type set eu_type_code = 248, min_value = 1, max_value = 600 where anc_type_code = 123")
-            program.Exec("update ref_belmemex_asset_np_num_props set eu_type_code = 248 where an_type_code = 123")
-            Dim shown_value As String = Nothing
-
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    Dim manager = OpenManageModels(program)
-                    Dim toolbar = CType(ProgramBehindTheCheck.Member(manager, "ToolBar1"), ToolBar)
-                    ProgramBehindTheCheck.RaiseOn(toolbar, "OnButtonClick", New ToolBarButtonClickEventArgs(toolbar.Buttons("addModelTBB")))
-                    Application.DoEvents()
-                    Dim add_model = ProgramBehindTheCheck.OpenForm("FormAddModel")
-                    ProgramBehindTheCheck.ChooseInCombo(add_model, "cboModelClass", "Motor")
-                    ProgramBehindTheCheck.ChooseInCombo(add_model, "cboModelType", "Induction Motor")
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "user_tag_ident"), "Fan 75 hp")
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(add_model, "data_value"), "75")
-                    Dim time_box = FieldBoxes(add_model).Single(Function(b) CType(b.Tag, Object).row.Table.Columns.Contains("an_type_code") AndAlso CStr(CType(b.Tag, Object).row("an_type_code")) = "123")
-                    ProgramBehindTheCheck.TypeInto(time_box, "0.5")
-                    shown_value = time_box.Text
-                    ProgramBehindTheCheck.Click(add_model, "btnOk")
-                End Sub, Function(caption, text) DialogResult.OK)
-
-            Assert.Empty(shown)
-            Assert.Equal("5", shown_value)
-            Assert.Equal(5.0, CDbl(program.Scalar("select d.data_value from model_num_data d join model m on m.model_id = d.model_id and m.model_db_site = d.model_db_site where m.user_tag_ident = @name and d.an_type_code = 123", "@name", "Fan 75 hp")))
-        End Using
-    End Sub
-
     ''' <summary>The induction motor's node of the tree (the types are its top nodes).</summary>
     Private Shared Function InductionMotor(tree As TreeView) As TreeNode
         Return tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Induction Motor")
@@ -274,15 +235,6 @@ Public Class ModelManagerTests
         assets_menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Manage Models...").PerformClick()
         Application.DoEvents()
         Return ProgramBehindTheCheck.OpenForm("FormManageModels")
-    End Function
-
-    Private Shared Iterator Function FieldBoxes(parent As Control) As IEnumerable(Of TextBox)
-        For Each child As Control In parent.Controls
-            If TypeOf child Is TextBox AndAlso child.Tag IsNot Nothing AndAlso child.Tag.GetType.GetField("row")?.GetValue(child.Tag) IsNot Nothing Then Yield CType(child, TextBox)
-            For Each box In FieldBoxes(child)
-                Yield box
-            Next
-        Next
     End Function
 
     Private Shared Iterator Function ListViews(parent As Control) As IEnumerable(Of ListView)

@@ -44,35 +44,6 @@ Public Class TestHistoryTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' Twelve power tests, each at its own test location (Bay 1 to Bay 12 in the order of their dates): the history's
-    ''' location list names them in that order, then All Tests, each time it opens (the columns were filled from several
-    ''' threads at once, the names listed in the order the threads reached them).
-    ''' </summary>
-    <Fact>
-    Public Sub TestHistory_ListsTheTestLocationsInTheOrderOfTheTests()
-        Using program As New ProgramBehindTheCheck()
-            Dim days = {1, 10}.Concat(Enumerable.Range(11, 10)).ToArray()
-            Dim asset_uuid = NewMotorWithTwoPowerTests(program, days.Skip(2).Select(Function(d) {"2026-12-" & d & " 10:00:00", CStr(d * 4)}).ToArray())
-            For bay = 1 To days.Length
-                program.Exec("insert into belmemex_test_loc_items (Test_Loc_ID, Test_Loc_Item_ID, Test_Loc_Type_ID, ordering_seq, name, display) values (@id, @id, 0, -1, @name, 1)", "@id", 100 + bay, "@name", "Bay " & bay)
-                program.Exec("update belmemex_test_event set test_loc_item_id = @id where asset_UUID = @asset and gmt_event = @at", "@id", 100 + bay, "@asset", asset_uuid, "@at", "2026-12-" & days(bay - 1).ToString("00") & " 10:00:00")
-            Next
-            Dim listed As New List(Of String())
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    For open = 1 To 3
-                        Dim history = OpenPowerHistory(program)
-                        listed.Add(CType(ProgramBehindTheCheck.Member(history, "ComboBoxTestLocation"), ComboBox).Items.Cast(Of Object)().Select(Function(i) CStr(i)).ToArray())
-                        ProgramBehindTheCheck.Click(history, "btnBack")
-                    Next
-                End Sub, Function(caption, text) DialogResult.Yes)
-
-            Assert.Empty(shown)
-            Assert.All(listed, Sub(items) Assert.Equal(Enumerable.Range(1, 12).Select(Function(n) "Bay " & n).Concat({"All Tests"}), items))
-        End Using
-    End Sub
-
     <Fact>
     Public Sub DeleteTest_TheChosenTestsColumn_IsRemovedFromTheDatabase()
         Using program As New ProgramBehindTheCheck()

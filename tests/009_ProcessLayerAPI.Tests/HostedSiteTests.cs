@@ -101,13 +101,7 @@ namespace ProcessLayerAPI.Tests
         [Fact]
         public void SaveToken_WithASessionToken_BindsTheDeviceToTheSessionsUser()
         {
-            string password = "Pass-8";
-            byte[] encoded = null;
-            Assert.True(belmemex.util.General.WriteEncodedXMLFile(ref password, ref encoded));
-            Guid agent = Guid.NewGuid();
-            _site.Exec("INSERT INTO agent (agent_uuid, name, rstat_type_code) VALUES (@p0, 'hosted2-name', 1)", agent);
-            _site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code, password) VALUES (@p0, 'hosted2', 1, @p1)",
-                agent, Encoding.ASCII.GetBytes(Convert.ToBase64String(encoded)));
+            MobileSignInTests.NewAgent(_site, "hosted2", "Pass-8");
             _site.Exec("INSERT INTO mobile_api_keys (apikey) VALUES ('key-hosted2')");
             string session = (string)JObject.Parse(_client.PostAsync("api/Mobile/secure-auth", new StringContent(JsonConvert.SerializeObject(
                 new { EncryptedCredentials = MobileSignInTests.Seal("hosted2|Pass-8") }), Encoding.UTF8, "application/json")).Result.Content.ReadAsStringAsync().Result)["sessionToken"];

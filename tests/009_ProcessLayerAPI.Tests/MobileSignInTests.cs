@@ -19,13 +19,13 @@ namespace ProcessLayerAPI.Tests
         public MobileSignInTests(ApiSite site) { _site = site; }
 
         /// <summary>An active agent with its password as the data layer stores it (Base64 of the encoded text).</summary>
-        Guid NewAgent(string logon, string password)
+        internal static Guid NewAgent(ApiSite site, string logon, string password)
         {
             Guid agent = Guid.NewGuid();
             byte[] encoded = null;
             Assert.True(General.WriteEncodedXMLFile(ref password, ref encoded));
-            _site.Exec("INSERT INTO agent (agent_uuid, name, rstat_type_code) VALUES (@p0, @p1, 1)", agent, logon + " name");
-            _site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code, password) VALUES (@p0, @p1, 1, @p2)",
+            site.Exec("INSERT INTO agent (agent_uuid, name, rstat_type_code) VALUES (@p0, @p1, 1)", agent, logon + "-name");
+            site.Exec("INSERT INTO belmemex_agent (agent_uuid, logon, rstat_type_code, password) VALUES (@p0, @p1, 1, @p2)",
                 agent, logon, Encoding.ASCII.GetBytes(Convert.ToBase64String(encoded)));
             return agent;
         }
@@ -54,7 +54,7 @@ namespace ProcessLayerAPI.Tests
         [Fact]
         public void SignIn_WithTheRightPassword_GivesAValidSessionToken_AndAWrongOneIsRefused()
         {
-            Guid agent = NewAgent("mobile1", "Secret-42");
+            Guid agent = NewAgent(_site, "mobile1", "Secret-42");
 
             HttpResponseMessage refused = SignIn("mobile1", "secret-42");
             Assert.Equal(HttpStatusCode.BadRequest, refused.StatusCode);
@@ -77,7 +77,7 @@ namespace ProcessLayerAPI.Tests
         [Fact]
         public void SessionRefresh_RotatesTheRefreshToken_AndAnExpiredOrUsedOneEndsTheSession()
         {
-            NewAgent("mobile2", "Pass-2");
+            NewAgent(_site, "mobile2", "Pass-2");
             string first = (string)JObject.Parse(SignIn("mobile2", "Pass-2").Content.ReadAsStringAsync().Result)["refreshToken"];
 
             HttpResponseMessage renewed = Refresh(first);
