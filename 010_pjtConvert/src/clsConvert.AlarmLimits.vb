@@ -109,8 +109,7 @@ Partial Public Class clsconvert
                                 ' For section 51 on an asset type other than 1, 2 or 3, this
                                 ' stores the XML built so far as the aa_asset row and leaves at
                                 ' once. Later sections are not read, and the asset update below is
-                                ' skipped. The function returns False here because InsertAAValues
-                                ' is never set on this path.
+                                ' skipped. The function returns True, as the row is saved.
                                 strXML = dsXML.GetXml
                                 xmlbyte = m_err.GetBytes(strXML)
 
@@ -142,6 +141,7 @@ Partial Public Class clsconvert
                                 daAsset.Dispose()
                                 cb.Dispose()
 
+                                InsertAAValues = True
                                 Exit Function
                             End If
 

@@ -279,7 +279,7 @@ Public Class ConvertCalFiles
         Dim test_string As String = input_string
         Dim date_string As String
         Dim time_string As String
-        While Not work_string = "at"
+        While Not work_string = "at" And test_string <> ""
             work_string = GetFirstValue(test_string, test_string)
         End While
         time_string = GetFirstValue(test_string, test_string)

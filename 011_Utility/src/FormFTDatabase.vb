@@ -188,7 +188,7 @@ Public Class FormFTDatabase
                                 dbToolsPanel.Visible = True
                             End If
 
-                            If connection_setting_dr("isSQL") = "0" Then
+                            If ds_return_value.Tables("connectionstring").Columns.Contains("isSQL") AndAlso connection_setting_dr("isSQL") = "0" Then
                                 secWinRB.Checked = True
                             Else
                                 secSqlRB.Checked = True

@@ -211,13 +211,12 @@ Public Class FormCommCheck
         Dim aProc As Process
         For Each aProc In allprocess
             ' ProcessName carries no ".exe", and the name is compared in lower case.
-            If LCase(belmemex.util.General.GetProgramName(aProc)) = "ui" Then
+            If LCase(belmemex.util.General.GetProgramName(aProc)) = "mcegold" Then
                 mcegoldRunningCount += 1
             End If
         Next
-        ' Exits only when two or more processes named "ui" are running, so a single one is let
-        ' through.
-        If (mcegoldRunningCount > 1) Then
+        ' Exits when the main program (MCEGold.exe) is running at all.
+        If (mcegoldRunningCount > 0) Then
             WinForm.MessageBox.Show("Please turn off MCEGold before running communication check.", "MCEGold", WinForm.MessageBoxButtons.OK, WinForm.MessageBoxIcon.Exclamation)
             End
         Else

@@ -814,6 +814,7 @@ Public Class LoginDialog
         Else
             _localPDO = Nothing
         End If
+        Return _isLoginOKDataSync
 
     End Function
 

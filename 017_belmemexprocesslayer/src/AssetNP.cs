@@ -124,9 +124,8 @@ namespace belmemex.processlayer
 
                     Manufacturer oManuf = new Manufacturer();
                     oManuf.ManufTradeName = row["manuf_trade_name"].ToString();
-                    // Manufacturer ID and tag are filled from health columns, as the code stands.
-                    oManuf.ManuID = row["belmemex_health_name"].ToString();
-                    oManuf.Tag = row["lc_health_level_id"].ToString();
+                    oManuf.ManuID = row["lc_manu_id"].ToString();
+                    oManuf.Tag = row["manuf_trade_name"].ToString();
                     oAsset.oManuf = oManuf;
 
                     List<AssetAttribute> oAttributes = new List<AssetAttribute>();

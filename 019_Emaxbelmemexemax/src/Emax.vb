@@ -218,10 +218,9 @@ Public Class DisplayUpdater
             ' block is ignored, so the corrected display below is still updated.
             Try
                 If atd.com.m_Mode = ZenroLin.belmemex.emax.Mode.ThreeChannel Then
-                    ' Clone copies only the outer array. The channel arrays inside it are the
-                    ' same objects held by OriginalRawData, so the writes below also reach
-                    ' them.
-                    Dim adjustedData As Object() = CType(atd.inrush.OriginalRawData.Clone, Object())
+                    ' Each channel array is copied, so the writes below leave OriginalRawData
+                    ' as captured and every recalibration starts from it.
+                    Dim adjustedData As Object() = atd.inrush.OriginalRawData.Select(Function(channel) channel.Clone).ToArray()
                     Dim i As Integer
                     ' The length of channel 0 bounds the loop, so all six channel arrays must
                     ' be at least that long. The odd indexes take the current scale and the
@@ -237,7 +236,7 @@ Public Class DisplayUpdater
                     atd.inrush.AdjustedRawDataSixChannel = CType((adjustedData).Clone, Object())
 
                     'so adjusted data is on the screen...now adjust rms data...
-                    Dim adjustedRMS() As Array = CType(atd.inrush.defSixChannelRmsData.Clone, Array())
+                    Dim adjustedRMS() As Array = atd.inrush.defSixChannelRmsData.Select(Function(channel) CType(channel.Clone, Array)).ToArray()
                     Dim k As Integer
                     For k = 0 To adjustedRMS(0).Length - 1
                         adjustedRMS(1)(k) = adjustedRMS(1)(k) / prevCalScaleWf * scaleWf

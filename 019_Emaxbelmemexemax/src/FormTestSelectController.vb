@@ -266,6 +266,7 @@ Public Class FormTestSelectController
 #Region "public methods"
     Public Sub New(ByRef form As IFormTestSelect)
         _formTestSelect = form
+        CType(form, Object).Controller = Me
         addhandlers()
     End Sub
 

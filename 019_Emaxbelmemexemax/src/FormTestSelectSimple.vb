@@ -365,8 +365,11 @@ Public Class FormTestSelectSimple
         End Get
     End Property
 
+    ''' <summary>The controller this view was made for; it sets itself here and holds the checks.</summary>
+    Public Controller As FormTestSelectController
+
     Public Function RunPretestChecks() As Boolean Implements IFormTestSelect.RunPretestChecks
-        Return RunPretestChecks()
+        Return Controller.RunPretestChecks()
     End Function
 
     ''' <summary>

@@ -296,8 +296,8 @@ Public Class FrmMissingNamePlateInfo
     End Function
 
     ''' <summary>
-    ''' The text box Tag is the template row, not an import row. Accepted numbers are written to its
-    ''' data_value column.
+    ''' A numeric text box's Tag is the import's asset_num_data row of the entry. Accepted numbers are
+    ''' written to its data_value column.
     ''' </summary>
     Private Sub AddFieldAsTextField(ByRef container_panel As Panel, ByVal y_location As Integer, ByVal num_char_entry As missingNumCharEntry, ByRef missing_datarow As DataRow)
         'Create the label
@@ -318,6 +318,7 @@ Public Class FrmMissingNamePlateInfo
             'If its character, handle here
         Else
             'If its numeric handle here
+            textBox.Tag = getImportNumDataRow(num_char_entry)
             AddHandler textBox.KeyPress, AddressOf TextBoxNumData_KeyPress
             ' LostFocus and Enter in KeyUp run the same check, so a value confirmed with Enter is
             ' checked again when focus leaves.
@@ -330,6 +331,41 @@ Public Class FrmMissingNamePlateInfo
         container_panel.Controls.Add(textBox)
         container_panel.Controls.Add(current_label)
     End Sub
+
+    ''' <summary>
+    ''' Finds or creates the import's asset_num_data row of the entry, as ComboBoxNum2_SelectedIndexChanged does.
+    ''' </summary>
+    Private Function getImportNumDataRow(ByVal num_char_entry As missingNumCharEntry) As DataRow
+        Dim import_table As DataTable = _importAssetDS.Tables("asset_num_data")
+        Dim searchDataRowArray() As DataRow = import_table.Select("an_db_site='" & num_char_entry.anc_db_site & "' and an_db_id=" & num_char_entry.anc_db_id & " and an_type_code=" & num_char_entry.anc_type_code)
+        If searchDataRowArray.Length > 0 Then Return searchDataRowArray(0)
+
+        Dim newDataRow As DataRow = import_table.NewRow()
+        For Each col As DataColumn In import_table.Columns
+            Select Case (col.ColumnName)
+                Case "an_db_site"
+                    newDataRow.Item("an_db_site") = num_char_entry.anc_db_site
+                Case "an_db_id"
+                    newDataRow.Item("an_db_id") = num_char_entry.anc_db_id
+                Case "an_type_code"
+                    newDataRow.Item("an_type_code") = num_char_entry.anc_type_code
+                Case "eu_db_site"
+                    newDataRow.Item("eu_db_site") = num_char_entry.eu_db_site
+                Case "eu_db_id"
+                    newDataRow.Item("eu_db_id") = num_char_entry.eu_db_id
+                Case "eu_type_code"
+                    newDataRow.Item("eu_type_code") = num_char_entry.eu_type_code
+                Case "data_value"
+                    ' Left empty until a number is accepted in the text box.
+                Case Else
+                    If import_table.Rows.Count > 0 AndAlso import_table.Rows(0).Item(col.ColumnName) IsNot DBNull.Value Then
+                        newDataRow.Item(col.ColumnName) = import_table.Rows(0).Item(col.ColumnName)
+                    End If
+            End Select
+        Next
+        import_table.Rows.Add(newDataRow)
+        Return newDataRow
+    End Function
 
 
     Private Sub TextBoxNumData_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)

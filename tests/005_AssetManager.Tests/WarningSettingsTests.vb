@@ -80,6 +80,42 @@ Public Class WarningSettingsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The Warning Settings item of the navigator's list menu (as the menu key opens it before a right-click has set it
+    ''' up) opens the chosen asset's warning settings and nothing else: no add, move, edit, copy or delete of folders or assets.
+    ''' </summary>
+    <Fact>
+    Public Sub WarningSettingsItem_OfTheListMenu_OpensOnlyTheWarningSettings()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.cLO)
+            Dim folder = program.NewFolder("Line 7")
+            Dim asset_uuid = program.NewAsset("Motor 11", folder)
+            GiveOwnLimits(program, asset_uuid)
+            Dim expected = {"FormSiteNavigator", "FormAssetAA", program.Form.GetType.Name}
+            Dim others As New List(Of String)
+            Dim window_opened As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim navigator = program.OpenNavigatorAtSite()
+                    ProgramBehindTheCheck.ClickFolder(navigator, "Line 7")
+                    HistorianTests.ClickListRow(navigator, "Motor 11")
+                    Dim menu = CType(ProgramBehindTheCheck.Member(navigator, "ContextMenu1"), ContextMenu)
+                    menu.MenuItems.Cast(Of MenuItem)().Single(Function(m) m.Text = "Warning Settings").PerformClick()
+                    Application.DoEvents()
+                    window_opened = ProgramBehindTheCheck.OpenForm("FormAssetAA") IsNot Nothing
+                End Sub, Function(caption, text) DialogResult.Cancel,
+                Sub(window)
+                    If expected.Contains(window.GetType.Name) Then Return
+                    others.Add(window.GetType.Name)
+                    window.Close()
+                End Sub)
+
+            Assert.Empty(shown)
+            Assert.Empty(others)
+            Assert.True(window_opened)
+        End Using
+    End Sub
+
     ''' <summary>The asset's own limits, as the add-asset window gives them from the type's global template (voltage imbalance: alert above 2, alarm above 3).</summary>
     Friend Shared Sub GiveOwnLimits(program As ProgramBehindTheCheck, asset_uuid As String)
         program.Exec("update asset set lc_aa_local_as = '1' where UUID = @uuid", "@uuid", asset_uuid)

@@ -88,6 +88,32 @@ Public Class ConnectionPageTests
     End Sub
 
     <Fact>
+    Public Sub AConnectionFileWithoutIsSqlIsShownAsASqlLogIn()
+        Dim folder = ConnectionFolder()
+        Dim dbc = Path.Combine(folder, "mcegold.dbc")
+        belmemex.util.General.WriteUnicodeEncodedXmlFile("<connection><connectionstring><alias>MCEGold</alias><databasetype>SQL</databasetype><server>plant-server</server><database>plant</database><userid>sa</userid><password>x</password></connectionstring></connection>", dbc)
+        Dim server = "", sql_login = False
+        Dim shown = MessageBoxAnswerer.Run(
+            Sub()
+                Dim program = Assembly.LoadFrom(Path.Combine(ProgramFolder, "Utility.exe"))
+                Using main As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormMain")), Form),
+                      page As Form = CType(Activator.CreateInstance(program.GetType("Utility.FormFTDatabase")), Form)
+                    CObj(main).dbcFullPath = dbc
+                    page.GetType.GetField("MainForm").SetValue(page, main)
+                    page.GetType.GetField("MyParent").SetValue(page, main)
+                    CObj(page).formInitialize(Nothing, Nothing, dbc, "", CType(4, belmemex.util.AppMode))
+                    server = page.Controls.Find("serverTB", True)(0).Text
+                    sql_login = CType(page.Controls.Find("secSqlRB", True)(0), RadioButton).Checked
+                End Using
+            End Sub,
+            Function(caption, text) DialogResult.OK)
+        Assert.DoesNotContain(shown, Function(box) box.StartsWith("Invalid database connection information."))
+        Assert.Equal("plant-server", server)
+        Assert.True(sql_login)
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(folder)), True)
+    End Sub
+
+    <Fact>
     Public Sub TestRightsFindsTheSqlLoginsRightsSufficient()
         Dim database = "utilityrights" & Guid.NewGuid.ToString("N").Substring(0, 8)
         _server.CreateDatabaseWithSchema(database)

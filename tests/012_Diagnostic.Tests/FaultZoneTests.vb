@@ -28,9 +28,12 @@ Public Class FaultZoneTests
 
     Public Class DiagnosticData
         Public Result As FaultZone
+        ''' <summary>Where set, the one asset that has the fault zones (the others have none).</summary>
+        Public ForAsset As String
         Public Sub setRefObjects(ByVal refs As Object)
         End Sub
         Public Function getFaultZone(ByVal asset_org_site As String, ByVal asset_UUID As String) As Object
+            If ForAsset IsNot Nothing AndAlso asset_UUID <> ForAsset Then Return Nothing
             Return Result
         End Function
     End Class
@@ -149,6 +152,35 @@ Public Class FaultZoneTests
             Finally
                 window.Close()
             End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The fault-zone window the simplified screens ask for with an asset's selection (a test's results, of an asset
+    ''' other than the one chosen in the main window): it shows the zones of the asset asked for.
+    ''' </summary>
+    <Fact>
+    Public Sub FaultZoneDisplayForSelection_OfAnAssetNotChosen_ShowsThatAssetsZones()
+        Using w As New MainWindow
+            Dim motor = w.SelectNewAsset("Fan motor 3")
+            GiveFaultZones(w, motor)
+            ' The process layer has fault zones for the fan motor only; the pump motor is chosen since.
+            CType(w.Component("ProcessLayer"), ProcessLayerOfTheTest).Diagnostic.ForAsset = motor
+            w.SelectNewAsset("Pump motor")
+            Dim selection As New ZenroLin.SelectionIdentifier With {.AssetOrgSite = MainWindow.Site, .AssetUUID = motor}
+            Dim window As Form = Nothing
+            Dim zones As New List(Of String)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    window = w.Component("Diagnostic").methodInterface("get_fault_zone_display_for_selection", New Object() {selection, Nothing})
+                    If window Is Nothing Then Return
+                    Dim chart = CType(MainWindow.Member(window, "Chart1"), System.Windows.Forms.DataVisualization.Charting.Chart)
+                    zones.AddRange(chart.Series("INNER_SERIES").Points.Where(Function(p) p.YValues(0) > 0).Select(Function(p) p.AxisLabel))
+                    window.Dispose()
+                End Sub, Function(c, t) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Power Quality", "Stator", "Rotor"}, zones)
         End Using
     End Sub
 

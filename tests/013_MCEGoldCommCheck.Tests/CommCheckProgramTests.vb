@@ -57,6 +57,46 @@ Public Class CommCheckProgramTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub WhileMCEGoldRunsItAsksToTurnItOffBeforeLookingForItsFiles()
+        ' The main program, started as installed, waits at its licence message (caption MCEGold).
+        Dim ui_folder As String = TesterProgram.ProgramBin
+        Dim root As String = Path.Combine(Path.GetTempPath(), "mcegold-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(root, "Utility"))
+        For Each name In {"MCEGoldCommCheck.exe", "MCEGoldCommCheck.exe.config", "belmemex.util.dll", "ZenroLin.belmemex.dll"}.
+                         Concat(Directory.GetFiles(ui_folder, "System.*.dll").Select(Function(f) Path.GetFileName(f)))
+            File.Copy(Path.Combine(If(name.StartsWith("System."), ui_folder, Path.Combine(ui_folder, "..", "Utility")), name), Path.Combine(root, "Utility", name))
+        Next
+        Dim count = Function() WindowTitles().Split({"""MCEGold"":"}, StringSplitOptions.None).Length - 1
+        Using mcegold = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(ui_folder, "MCEGold.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = ui_folder})
+            Try
+                Dim until = DateTime.Now.AddSeconds(60)
+                Do Until count() > 0 OrElse mcegold.HasExited OrElse DateTime.Now > until
+                    Threading.Thread.Sleep(300)
+                Loop
+                Dim before = count()
+                Assert.True(before > 0)
+                Using program = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(root, "Utility", "MCEGoldCommCheck.exe") & """") With {.UseShellExecute = False})
+                    Try
+                        ' Its own box (caption MCEGold) comes first, before the missing registry file is looked for.
+                        until = DateTime.Now.AddSeconds(60)
+                        Do Until count() > before OrElse program.HasExited OrElse DateTime.Now > until
+                            Threading.Thread.Sleep(300)
+                        Loop
+                        Assert.True(count() > before, "no box of its own with caption MCEGold")
+                    Finally
+                        If Not program.HasExited Then program.Kill()
+                        program.WaitForExit()
+                    End Try
+                End Using
+            Finally
+                If Not mcegold.HasExited Then mcegold.Kill()
+                mcegold.WaitForExit()
+                Directory.Delete(root, True)
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>The window with what its start-up gives once the licence check has passed: the registry file read, MCERunNet
     ''' loaded from it, the licence data (a P-series MCE tester, not modular) and the component set up on the window.</summary>
     Private Function BehindTheCheck(serialPortPattern As String) As Form

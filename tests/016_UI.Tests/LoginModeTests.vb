@@ -48,4 +48,24 @@ Public Class LoginModeTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FieldTesterNetwork_DataSyncConnectionToTheLocalDatabase_ReportsSuccess()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            ' The tester's local database: on this machine, the stand-in (as the test's network server).
+            Dim dbc_file = Path.Combine(db.DbcFolder, "mcegold.dbc")
+            Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_file)
+            dbc.Tables("localserver").Rows(0)("server") = "127.0.0.1," & dbc.Tables("connectionstring").Rows(0)("port").ToString
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, dbc_file)
+            Dim set_up As Boolean
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = LoginTests.OpenLoginDialog(form, db, Global.belmemex.util.AppMode.FieldTesterNetwork)
+                    set_up = login.SetupDataSyncConnection()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.True(set_up, String.Join(" / ", shown))
+        End Using
+    End Sub
+
 End Class

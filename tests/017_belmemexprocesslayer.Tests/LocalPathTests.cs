@@ -132,6 +132,18 @@ namespace ProcessLayer.Tests
             Assert.Equal("Fan motor", (string)summary.oAsset.Tag);
             Assert.Equal("1", (string)summary.oAsset.oAssetType.AssetTypeCode);
         }
+
+        [Fact]
+        public void NameplateSummary_GivesTheAssetsManufacturer()
+        {
+            var s = NewSite("N200");
+            // The motor's manufacturer as chosen for it: the schema's "Unknown" (0).
+            _p.Exec("UPDATE asset SET lc_manu_id = 0 WHERE UUID = @p0", s.motor);
+            var summary = _p.ProcessLayer.AssetNP.getAssetNPSummary(s.site, s.motor.ToString());
+            Assert.Equal(1, (int)summary.oMessage.Success);
+            Assert.Equal("0", (string)summary.oAsset.oManuf.ManuID);
+            Assert.Equal("Unknown", (string)summary.oAsset.oManuf.Tag);
+        }
     
 
         [Fact]

@@ -266,6 +266,36 @@ Public Class TestSelectionCurrentTestsTests
         End Using
     End Sub
 
+    ''' <summary>The set-up panel's pretest checks asked through its view (IFormTestSelect.RunPretestChecks) for a motor with no
+    ''' probe for its rotor evaluation: the panel's own check asks for a probe and fails (the view called itself until the
+    ''' stack overflowed).</summary>
+    <Fact>
+    Public Sub PretestChecks_ThroughThePanelsView_RunThePanelsChecks()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = program.NewAsset("Motor 15")
+            program.Emax.loadConfigEmaxXml()
+            With program.Form.activeSelection
+                .asset.asset_UUID = uuid
+                .asset.asset_org_site = ProgramBehindTheCheck.SiteCode
+                .asset.belmemex_as_type_id = "1"
+                .asset.as_type_code = "1"
+                .test.belmemex_as_sect_id = "1"
+                .test.test_type_id = "14"
+                .test.test_name = "Rotor Evaluation"
+            End With
+            Dim passed As Boolean = True
+            Dim boxes = MessageBoxAnswerer.Run(Sub()
+                                                   Dim panel As Object = program.Emax.testSelection()
+                                                   Dim host As New Form
+                                                   host.Controls.Add(panel.PanelMain)
+                                                   panel.forminitialize(program.Form, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid))
+                                                   passed = panel.View.RunPretestChecks()
+                                               End Sub, Function(caption, text) DialogResult.OK)
+            Assert.False(passed)
+            Assert.Equal({"Missing Input Value|Please select a probe from the list."}, boxes)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' The asset (of the type) and its section's test picked in the test selection: the test type's Test command
     ''' (Req\emaxComp.xml) run on component "2"'s set-up panel opened on the asset's set-up (pick: what the user chooses on the

@@ -242,6 +242,53 @@ Public Class TemplateDesignerTests
         Assert.Contains("Vibration within limits", listed_preview)
     End Sub
 
+    ''' <summary>
+    ''' The EMAX Power Results sheet dragged to the designer (event type 300000, as the EMAX component hands it over) and
+    ''' pasted twice into the one area of the one-area layout: the sheet is cut down for the area once, not once a paste.
+    ''' </summary>
+    <Fact>
+    Public Sub PowerResultsPastedTwiceAreCutDownOnce()
+        Dim definitions As String = TemplatesList()
+        Dim power_results As New FpSpread
+        power_results.Sheets.Add(New SheetView)
+        power_results.ActiveSheet.RowCount = 30
+        power_results.ActiveSheet.ColumnCount = 6
+        For row = 0 To 29
+            power_results.ActiveSheet.Rows(row).Height = 20
+        Next
+        power_results.ActiveSheet.Columns(5).Width = 100
+        Try
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim report As ReportComponent = _db.Component()
+                    report.Ref.methodInterface("showreportselection", Nothing)
+                    Dim window As Form = report.MainWindow.Children.Single()
+                    Try
+                        Dim page As Object = DesignPage(DesignNew(window, "10"))
+                        With report.MainWindow.activeSelection.reportitems_dragdrop
+                            .dragitemslist = New Global.belmemex.util.methodInterfaceObjects.BelmemexRefType With {
+                                .ObjectID = "1314", .SiteID = ReportDatabase.SiteCode, .AssetUUID = report.MainWindow.activeSelection.asset.asset_UUID,
+                                .ComponentID = "2", .ObjectType = "spread", .DisplayEventType = "300000"}
+                            .spread = power_results
+                        End With
+                        For paste = 1 To 2
+                            ClickArea(page, "ShapeBorder_Slot1")
+                            page.MIPaste_Click(Nothing, EventArgs.Empty)
+                        Next
+                    Finally
+                        CloseWithItsDesigners(window)
+                    End Try
+                End Sub,
+                Function(caption, text) If(caption = "Save Report", DialogResult.No, DialogResult.OK))
+            Assert.Empty(shown.Where(Function(m) Not m.StartsWith("Save Report|")))
+        Finally
+            PutBackTemplatesList(definitions)
+        End Try
+        ' Its row 15 taken out and its column 5 narrowed to a fifth.
+        Assert.Equal(29, power_results.ActiveSheet.RowCount)
+        Assert.Equal(20.0F, power_results.ActiveSheet.Columns(5).Width)
+    End Sub
+
     ''' <summary>The text of the detail preview just opened (its document written as HTML), the preview then closed.</summary>
     Friend Shared Function PreviewText() As String
         Dim preview As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType().Name = "FormDetailReportPreview")

@@ -280,6 +280,38 @@ Public Class AssetPackageTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ANumberTypedForAMissingRequiredNameplateValueGoesIntoTheImportedAssetsValues()
+        Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+            ' The package's nameplate values, as its Export_Asset.pdx holds them: the voltage given, the horsepower (required) left out.
+            Dim import_ds As New DataSet
+            Dim values = import_ds.Tables.Add("asset_num_data")
+            For Each column In {"asset_UUID", "an_db_site", "an_db_id", "an_type_code", "eu_db_site", "eu_db_id", "eu_type_code", "data_value"}
+                values.Columns.Add(column)
+            Next
+            values.Rows.Add(Guid.NewGuid.ToString, "0000000000000000", "1", "98", "0000000000000000", "0", "244", "460")
+            ' The import's check against the motor's template (as checkPDPAgainstRequiredFields runs it), then its dialog.
+            Dim data_sync = AppDomain.CurrentDomain.GetAssemblies().Single(Function(a) a.GetName().Name = "DataSync")
+            Dim template As DataSet = program.Pdl.getAssetTemplateByAsType("1")
+            Dim missing As Object = Activator.CreateInstance(GetType(List(Of )).MakeGenericType(data_sync.GetType("DataSync.missingNumCharEntry")))
+            Dim import_export As Object = Activator.CreateInstance(data_sync.GetType("DataSync.clsImportExport"))
+            Assert.False(import_export.compareNumCharReqFieldsWithData(values, template.Tables("asset_num_tmp"), missing, New List(Of String) From {"asset_num_data"}, New List(Of String) From {"16"}))
+            Assert.Equal(1, CInt(missing.Count))
+            MessageBoxAnswerer.Run(
+                Sub()
+                    Using dialog = CType(Activator.CreateInstance(data_sync.GetType("DataSync.FrmMissingNamePlateInfo"), import_ds, template, missing), Form)
+                        dialog.Show()
+                        ' The horsepower typed in and confirmed with Enter.
+                        Dim box = CType(dialog.Controls.Find("mainSC", True).Single(), SplitContainer).Panel1.Controls.OfType(Of TextBox)().Single()
+                        box.Text = "150"
+                        GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(box, {New KeyEventArgs(Keys.Enter)})
+                    End Using
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal(150.0, CDbl(values.Select("an_type_code = 96").Single()("data_value")))
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Runs the action on a UI thread, over the program's main window shown, that answers the file dialog with file_name and every message box with Yes/OK;
     ''' gives the message boxes shown, once the main window is usable again; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has

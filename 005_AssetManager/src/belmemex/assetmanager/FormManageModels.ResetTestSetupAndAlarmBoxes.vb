@@ -105,11 +105,12 @@ Partial Public Class FormManageModels
                             dsUserTSByModel.Tables("ts_test_location").Rows.Add(drNew)
                         Next
 
-                        ' Each pass sends the whole table, including rows added for earlier assets
-                        ' in this loop.
+                        ' Each pass sends the rows added for this asset; the saved rows are then
+                        ' accepted so that later passes do not send them again.
                         PdO.updateDB("update_ts_asset_num_data", General.copyTableToNewDataset(dsUserTSByModel.Tables("ts_asset_num_data"), "ts_asset_num_data"))
                         PdO.updateDB("update_ts_probe", General.copyTableToNewDataset(dsUserTSByModel.Tables("ts_probe"), "ts_probe"))
                         PdO.updateDB("update_ts_test_location", General.copyTableToNewDataset(dsUserTSByModel.Tables("ts_test_location"), "ts_test_location"))
+                        dsUserTSByModel.AcceptChanges()
 
                     Next
                     If bIsChanged Then

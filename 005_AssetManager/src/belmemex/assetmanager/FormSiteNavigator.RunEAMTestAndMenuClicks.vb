@@ -204,43 +204,43 @@ Partial Public Class FormSiteNavigator
         End With
     End Sub
 
-    Private Sub addFolder_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub addFolder_Click(sender As Object, e As EventArgs)
         _assetInterface.addFolder()
     End Sub
 
-    Private Sub addSegment_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub addSegment_Click(sender As Object, e As EventArgs)
         _assetInterface.addSegment()
     End Sub
 
-    Private Sub removeSegment_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub removeSegment_Click(sender As Object, e As EventArgs)
         _assetInterface.removeSegment()
     End Sub
 
-    Private Sub moveSegment_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub moveSegment_Click(sender As Object, e As EventArgs)
         _assetInterface.moveSegment()
     End Sub
 
-    Private Sub editSegment_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub editSegment_Click(sender As Object, e As EventArgs)
         _assetInterface.editSegment()
     End Sub
 
-    Private Sub addAsset_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub addAsset_Click(sender As Object, e As EventArgs)
         _assetInterface.addAsset(Nothing)
     End Sub
 
-    Private Sub addAssetFromModel_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub addAssetFromModel_Click(sender As Object, e As EventArgs)
         _assetInterface.addAssetFromModel()
     End Sub
 
-    Private Sub removeAsset_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub removeAsset_Click(sender As Object, e As EventArgs)
         _assetInterface.removeAsset()
     End Sub
 
-    Private Sub moveAsset_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub moveAsset_Click(sender As Object, e As EventArgs)
         _assetInterface.moveAsset()
     End Sub
 
-    Private Sub copyAsset_Click(sender As Object, e As EventArgs) Handles MenuItem3.Click
+    Private Sub copyAsset_Click(sender As Object, e As EventArgs)
         _assetInterface.copyAsset()
     End Sub
 

@@ -273,7 +273,7 @@ Public Class DiagnosticInterface
 			Dim fz = puiData.FaultZone
 			diagData.setRefObjects(ReferenceObjects.CreateReferenceObject(Me.UI))
 
-			fz = diagData.getFaultZone(Me.UI.activeSelection.asset.asset_org_site, Me.UI.activeSelection.asset.asset_UUID)
+			fz = diagData.getFaultZone(selection_ident.AssetOrgSite, selection_ident.AssetUUID)
 			If Not ConvertFaultZoneObjToDsFaultZone(fz, faultzone_dataset) Then
 				MessageBox.Show(MultiLang.Translate("No FaultZone information exists for this asset."), MultiLang.Translate("No Data"), MessageBoxButtons.OK, MessageBoxIcon.Information)
 				Return Nothing
@@ -307,7 +307,7 @@ Public Class DiagnosticInterface
 			Dim diag_obj As Object = process_layer.Diagnostic
 			faultzone_obj = process_layer.FaultZone
 			diag_obj.setRefObjects(ReferenceObjects.CreateReferenceObject(UI))
-			faultzone_obj = diag_obj.getFaultZone(UI.activeSelection.asset.asset_org_site, UI.activeSelection.asset.asset_UUID)
+			faultzone_obj = diag_obj.getFaultZone(fzByAsset.AssetOrgSite, fzByAsset.AssetUUID)
 			If Not ConvertFaultZoneObjToDsFaultZone(faultzone_obj, faultzone_dataset) Then
 				iserror = False
 			End If

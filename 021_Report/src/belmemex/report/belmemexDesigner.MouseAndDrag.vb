@@ -14,7 +14,7 @@ Partial Public Class belmemexDesigner
 
         If Not e.Data Is Nothing Then
             If e.Data.GetDataPresent(DataFormats.StringFormat) Then
-                Dim belmemex_drag As BelmemexRefType = _ui.activeselection.reportitems_dragdrop.dragitemslist
+                Dim belmemex_drag As methodInterfaceObjects.BelmemexRefType = _ui.activeselection.reportitems_dragdrop.dragitemslist
                 ' For this one item type and ID, the drop is refused everywhere except over the
                 ' control named BigChart. The type check ignores case and the ID check does not.
                 If (belmemex_drag.ObjectType.ToLower() = "spread") And (belmemex_drag.ObjectID = "1314") Then
@@ -35,7 +35,7 @@ Partial Public Class belmemexDesigner
 
         If Not e.Data Is Nothing Then
             If e.Data.GetDataPresent(DataFormats.StringFormat) Then
-                Dim belmemex_drag As BelmemexRefType = _ui.activeselection.reportitems_dragdrop.dragitemslist
+                Dim belmemex_drag As methodInterfaceObjects.BelmemexRefType = _ui.activeselection.reportitems_dragdrop.dragitemslist
                 If (belmemex_drag.ObjectType.ToLower() = "spread") And (belmemex_drag.ObjectID = "1314") Then
                     Dim shape_control As ARControl = Me.controlAt(New Point(e.X, e.Y))
                     If shape_control Is Nothing OrElse shape_control.Name <> "BigChart" Then

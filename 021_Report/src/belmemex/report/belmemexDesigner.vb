@@ -10,8 +10,12 @@ Partial Public Class belmemexDesigner
     Inherits GrapeCity.ActiveReports.Design.Designer
 
 #Region "Copy Paste/Drag Drop"
+    ' The last dragged spread TrimPowerResultsSpreadForARC cut down. The cut changes the spread
+    ' itself, so a spread pasted again is not cut again.
+    Private Shared _trimmedPowerResultsSpread As FarPoint.Win.Spread.FpSpread
+
     Sub MIPaste_Click(sender As Object, e As EventArgs)
-        Dim spreadRef As BelmemexRefType
+        Dim spreadRef As methodInterfaceObjects.BelmemexRefType
         Dim renderChart As Chart
         Dim renderChartImage As Bitmap
         Dim spreadImage As Bitmap
@@ -67,9 +71,10 @@ Partial Public Class belmemexDesigner
                                 spreadsheet = TrimSpreadForARC(_ui.activeselection.reportitems_dragdrop.spread, IMSize)
                                 DS = TrimDataForARC(_ui.activeselection.reportitems_dragdrop.spreadinfo, IMSize)
                             ElseIf IMSize.Height > 300 Then
-                                ' This changes the dragged spread itself and hands back the same
-                                ' instance. DS stays an empty DataSet on this path.
-                                spreadsheet = TrimPowerResultsSpreadForARC(_ui.activeselection.reportitems_dragdrop.spread)
+                                ' This changes the dragged spread itself, once however often it is
+                                ' pasted. DS stays an empty DataSet on this path.
+                                spreadsheet = _ui.activeselection.reportitems_dragdrop.spread
+                                If spreadsheet IsNot _trimmedPowerResultsSpread Then _trimmedPowerResultsSpread = TrimPowerResultsSpreadForARC(spreadsheet)
                             Else
                                 ' For event type "300000", a slot under 300 pixels high ends the
                                 ' paste with no change and no message. A slot exactly 300 pixels

@@ -199,18 +199,16 @@ Namespace PDL.belmemex.pdl
                                         If dtAsset_num_data.Rows(y).Item("ts_point_name").ToString = "Motor Temp" Then
                                             dtAsset_num_data.Rows(y).Item("data_value") = ConvertFahrenheitToCelsius(dtAsset_num_data.Rows(y).Item("data_value"))
                                             ' The matching source row is found by ts_id, and the
-                                            ' search stops at the first match.
+                                            ' search stops at the first match. The loop writes the
+                                            ' converted Celsius value back into the caller's table,
+                                            ' because the caller's dataset is passed ByRef and should
+                                            ' show the value that was saved.
                                             For x = 0 To test_setup_dataset.Tables("q_belmemex_ts_num_data_by_asset").Rows.Count - 1
                                                 If test_setup_dataset.Tables("q_belmemex_ts_num_data_by_asset").Rows(x).Item("ts_id").ToString = dtAsset_num_data.Rows(y).Item("ts_id").ToString Then
                                                     test_setup_dataset.Tables("q_belmemex_ts_num_data_by_asset").Rows(x).Item("data_value") = dtAsset_num_data.Rows(y).Item("data_value")
                                                     Exit For
                                                 End If
                                             Next
-                                            ' This line and the loop above it write the converted
-                                            ' Celsius value back into the caller's table, because
-                                            ' the caller's dataset is passed ByRef and should show
-                                            ' the value that was saved.
-                                            test_setup_dataset.Tables("q_belmemex_ts_num_data_by_asset").Rows(y).Item("data_value") = dtAsset_num_data.Rows(y).Item("data_value")
                                         End If
                                     Next
                                 End If

@@ -445,7 +445,7 @@ Namespace PDL.belmemex.pdl
 
             ' On failure Nothing is returned, not an empty dataset.
             Try
-                ds = processGetObjectRequest("getMsgTemplate", param_names, param_values, row_count, data_definition_dataset)
+                ds = processGetObjectRequest("getChannelMsgTemplate", param_names, param_values, row_count, data_definition_dataset)
             Catch
                 ds = Nothing
             End Try
