@@ -1772,7 +1772,7 @@ Public Class FormFTDatabase
         Dim login_method_value As Integer = 0
         Dim java_dataset As DataSet = getDbInfoDataValue(incoming_db_info_dataset)
 
-        If java_dataset.Tables.Contains("login_method") Then
+        If java_dataset IsNot Nothing AndAlso java_dataset.Tables.Contains("login_method") Then
             If java_dataset.Tables("login_method").Rows.Count > 0 Then
                 login_method_value = java_dataset.Tables("login_method").Rows(0)("authentication_mode")
             End If

@@ -81,6 +81,7 @@ Public Class LocalDB
         Dim sqlAsset = "select count(*) from asset"
         sql_smo_interface_by.initialize(connectToken, False)
         sql_smo_interface_by.runSQLSelect(connectToken.Database, sqlAsset, dscheck)
+        sql_smo_interface_by.closeConnection()
         Dim numAssets As Integer = 0
         If dscheck.Tables.Count > 0 Then
             If dscheck.Tables(0).Rows.Count > 0 Then

@@ -848,6 +848,8 @@ Partial Public Class FormCompose
             End If
             Me.cbTestType.Items.Clear()
             If cbSection.SelectedItem.tag Is Nothing Then
+                Me._belmemexAsSectID = ""
+                Me._testTypeID = ""
                 Exit Sub
             End If
 

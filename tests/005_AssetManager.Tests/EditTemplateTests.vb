@@ -95,4 +95,54 @@ Public Class EditTemplateTests
                 CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox).Text}
     End Function
 
+    ''' <summary>
+    ''' Keys pressed in Edit Template's lists of the DC motor's warning points: one pressed in the field's list, where no point is
+    ''' marked, changes nothing; the down arrow from the armature's voltage imbalance marks its current imbalance and shows its limits.
+    ''' </summary>
+    <Fact>
+    Public Sub EditTemplate_KeysInAListOfPoints_ShowTheLimitsOfThePointMarked()
+        Using program As New ProgramBehindTheCheck()
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            ' "DC drives": alert above 2, alarm above 4 on the armature's voltage imbalance; 3 and 7 on its current imbalance.
+            Dim limits = BelmemexDataset.GetUserInnerAADataset()
+            limits.Tables(0).Rows.Add(40082, 5, 1, 4, "2", Nothing, Nothing, 1)
+            limits.Tables(0).Rows.Add(40082, 10, 5, 4, "4", Nothing, Nothing, 1)
+            limits.Tables(0).Rows.Add(40019, 5, 1, 4, "3", Nothing, Nothing, 1)
+            limits.Tables(0).Rows.Add(40019, 10, 5, 4, "7", Nothing, Nothing, 1)
+            program.Exec("insert into aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, by_agent_site, tmp_name, tmp_id, user_defined, date_created, data_value, rstat_type_code) values (6, 4, @agent, @site, 'DC drives', 1, 1, '2026-12-01T08:00:00', @data, 1)",
+                         "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode, "@data", General.DataSetToByteArray(limits))
+            Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            Dim moved As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    ' Edit Template opens on the first type, the DC motor, its armature's voltage imbalance marked.
+                    program.Form.executeMethod("editTempWarningSettingsAsset", "AssetManager")
+                    Application.DoEvents()
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormEditTempWarningSettings")
+                    Dim lists = ProgramBehindTheCheck.AllListViews(window).ToList()
+                    Dim field = lists.Single(Function(l) l.Parent.Text = "Field")
+                    CType(field.Parent.Parent, TabControl).SelectedTab = CType(field.Parent, TabPage)
+                    PressKey(field, Keys.Tab, Nothing)
+                    Dim armature = lists.Single(Function(l) l.Parent.Text = "Armature")
+                    CType(armature.Parent.Parent, TabControl).SelectedTab = CType(armature.Parent, TabPage)
+                    PressKey(armature, Keys.Down, armature.Items(1))
+                    moved = {armature.Items(1).Text, ShownLimits(window)(1), ShownLimits(window)(2)}
+                    window.Close()
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal({"CurrentFundRMSImbal_47", "3", "7"}, moved)
+        End Using
+    End Sub
+
+    ''' <summary>A key pressed and let go in a list, as the list takes it: the point it moves to (if any) is marked between the two.</summary>
+    Private Shared Sub PressKey(list As ListView, key As Keys, moved_to As ListViewItem)
+        ProgramBehindTheCheck.RaiseOn(list, "OnKeyDown", New KeyEventArgs(key))
+        If moved_to IsNot Nothing Then moved_to.Selected = True
+        ProgramBehindTheCheck.RaiseOn(list, "OnKeyUp", New KeyEventArgs(key))
+    End Sub
+
 End Class

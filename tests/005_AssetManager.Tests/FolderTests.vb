@@ -139,4 +139,25 @@ Public Class FolderTests
         End Using
     End Sub
 
+    ''' <summary>A folder's new name put into its name box without a key (pasted from the box's menu) and the box left: OK saves it.</summary>
+    <Fact>
+    Public Sub EditFolder_NamePastedAndLeft_IsSaved()
+        Using program As New ProgramBehindTheCheck()
+            Dim folder = program.NewFolder("Boiler room")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.SelectFolder(folder)
+                    program.AssetManager.methodInterface("editSegment")
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormEditSegment")
+                    Dim box = ProgramBehindTheCheck.FieldBox(window, "user_tag_ident")
+                    box.Text = "Boiler house"
+                    ProgramBehindTheCheck.RaiseOn(box, "OnLostFocus", EventArgs.Empty)
+                    ProgramBehindTheCheck.Click(window, "btnOk")
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Equal({"Edit Segment|Segment Information has been Updated"}, shown)
+            Assert.Equal("Boiler house", program.Scalar("select user_tag_ident from segment where segment_UUID = @uuid", "@uuid", folder))
+        End Using
+    End Sub
+
 End Class

@@ -77,6 +77,24 @@ Public Class ConnectionPageTests
     End Sub
 
     <Fact>
+    Public Sub SubmitOnADatabaseWithoutALicenceDocumentSavesTheConnectionWithAuthenticationModeZero()
+        ' A database as the schema makes it: its db_info row holds no data_value.
+        Dim database = "utilitynodoc" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        _server.CreateDatabaseWithSchema(database)
+        Dim folder = ConnectionFolder()
+        Dim dbc = Path.Combine(folder, "mcegold.dbc")
+        File.Copy(Path.Combine(ProgramFolder, "..", "UI", "Req", "mcegold.dbc"), dbc)
+
+        Dim shown = Click(dbc, "127.0.0.1," & _server.Port, database, StandInFixture.Password, "submit_Click")
+        ' Failed before: 'File could not be updated' and the file kept the shipped server.
+        Assert.Contains("MCEGold|Database connection updated", shown)
+        Dim row = belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc).Tables("connectionstring").Rows(0)
+        Assert.Equal("127.0.0.1," & _server.Port, CStr(row("server")))
+        Assert.Equal("0", CStr(row("authenticationmode")))
+        Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(folder)), True)
+    End Sub
+
+    <Fact>
     Public Sub AnUnreachableServerIsReportedAndNotSaved()
         Dim folder = ConnectionFolder()
         Dim dbc = Path.Combine(folder, "mcegold.dbc")

@@ -60,6 +60,68 @@ Public Class PowerRetestTests
     End Sub
 
     ''' <summary>
+    ''' The pre-EMAX power test's Quick Power window (RunPreEmaxPowerTest) retested twice: its nameplate box holds the
+    ''' newest capture's nameplate panel alone.
+    ''' </summary>
+    <Fact>
+    Public Sub QuickPower_Retest_KeepsOneNameplatePanel()
+        Using program As New ProgramBehindTheCheck
+            Dim uuid = NewPowerTestAsset(program, "Motor 13", 2)
+            DemodTestTests.AddNameplate(program, uuid)
+            Dim panels As New List(Of Integer)
+            Dim boxes = MessageBoxAnswerer.Run(Sub() program.Emax.RunPreEmaxPowerTest(program.Emax.testSelection(), True, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)),
+                                               Function(caption, text) DialogResult.OK,
+                                               Sub(window)
+                                                   If window.GetType.Name <> "FormQuickPower" Then Return
+                                                   Dim box = window.Controls.Find("PanelNamePlate", True).Single
+                                                   For retest = 1 To 2
+                                                       ProgramBehindTheCheck.Invoke(window, "btnRetest_Click", Nothing, EventArgs.Empty)
+                                                       panels.Add(box.Controls.Count)
+                                                   Next
+                                                   CType(window.Controls.Find("btnCancel", True).Single, Button).PerformClick()
+                                               End Sub)
+            Assert.Empty(boxes)
+            ' Was 2, then 3: each Retest added its panel beside (under) the old ones.
+            Assert.Equal({1, 1}, panels)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The same window on an M-series tester (as MSeriesPowerTests): its Retest's logging cancelled, the window keeps the
+    ''' first capture, and Continue takes it.
+    ''' </summary>
+    <Fact>
+    Public Sub QuickPower_RetestCancelledWhileLogged_KeepsTheFirstCapture()
+        Using program As New ProgramBehindTheCheck
+            BehindTheCheck.PassCheck(program.Form, Global.belmemex.util.AppMode.NetworkDesktop, ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0))
+            program.Form.activeSelection.TechComponent = ProgramComponents.OneRow("emax", "Modular", 1, "Hybrid", 0)
+            BehindTheCheck.SetField(program.Form, "_isMSeries", program.Form.Licensing.isMSeries)
+            Dim uuid = NewPowerTestAsset(program, "Motor 14", 5)
+            Dim kept As Boolean, first As Object = Nothing, shown As Object = Nothing
+            Dim boxes = MessageBoxAnswerer.Run(Sub() kept = program.Emax.RunPreEmaxPowerTest(program.Emax.testSelection(), True, program.Pdl.getTestSetupDatasetByAsset(ProgramBehindTheCheck.SiteCode, uuid)),
+                                               Function(caption, text) DialogResult.OK,
+                                               Sub(window)
+                                                   If window.GetType.Name <> "FormQuickPower" Then Return
+                                                   first = CObj(window).ActiveTestData
+                                                   ' The logging window's Cancel pressed as soon as it shows (as CaptureErrorTests).
+                                                   Using look As New Timer With {.Interval = 1, .Enabled = True}
+                                                       AddHandler look.Tick, Sub()
+                                                                                 Dim logging = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "LogDataForm")
+                                                                                 If logging IsNot Nothing Then look.Stop() : CType(logging.Controls.Find("Cancel", True).Single, Button).PerformClick()
+                                                                             End Sub
+                                                       ProgramBehindTheCheck.Invoke(window, "btnRetest_Click", Nothing, EventArgs.Empty)
+                                                   End Using
+                                                   shown = CObj(window).ActiveTestData
+                                                   If window.Visible Then CType(window.Controls.Find("btnContinue", True).Single, Button).PerformClick()
+                                               End Sub)
+            ' Failed before: the capture became Nothing, 'Object reference not set' and the window closed as Cancel.
+            Assert.Equal({"Power Capture|Data Logging Cancelled by User"}, boxes)
+            Assert.Same(first, shown)
+            Assert.True(kept)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A new motor with its EMAX auto-test set-up (test type 16, as the test selection saves it) on a probe of the
     ''' given tech class: probe 1, a 60 Hz line, no transformers (1), phase to ground, clockwise, 120 degrees, no missing
     ''' current (set-up items 2 to 8), selected for its power test; returns its id.

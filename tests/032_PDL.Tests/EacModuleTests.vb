@@ -1,7 +1,8 @@
 ''' <summary>
 ''' A controller's modules through the data layer as the main program loads it, over the stand-in: the module on its
 ''' controller found by the module's serial (getEAMOnEACList), and the count of the serial modules that hang on no
-''' controller's module (getEACHangingSCMsList with count_only) against the rows that list returns.
+''' controller's module (getEACHangingSCMsList with count_only) against the rows that list returns, and a module's
+''' corrections template (getSCMCorrectionsTemplate): whole, or Nothing when a step fails.
 ''' </summary>
 <Collection("pdl")>
 Public Class EacModuleTests
@@ -40,5 +41,20 @@ Public Class EacModuleTests
         Dim row_count As String = ""
         _f.Pdl.getEACHangingSCMsList(True, row_count)
         Assert.Equal(listed.Tables(0).Rows.Count, CInt(row_count))
+    End Sub
+
+    <Fact>
+    Public Sub ScmCorrectionsTemplate_IsWholeOrReportedAsFailed()
+        Dim eam_uuid As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO scm_on_eam (scm_serial_number, eam_UUID) VALUES ('SCM-C-" & eam_uuid.Substring(0, 8) & "', '" & eam_uuid & "')")
+
+        ' The module's serial modules, the global corrections and the corrections table, which 005's
+        ' buildSCMCorrectionInfo joins; a step that fails makes the template Nothing, not a part of it.
+        Dim template As DataSet = _f.Pdl.getSCMCorrectionsTemplate(eam_uuid)
+        If template IsNot Nothing Then
+            For Each table As String In {"q_belmemex_scm_info_on_eam", "q_belmemex_ref_belmemex_scm_global_correction_info", "q_belmemex_scm_correction_info"}
+                Assert.True(template.Tables.Contains(table), table)
+            Next
+        End If
     End Sub
 End Class

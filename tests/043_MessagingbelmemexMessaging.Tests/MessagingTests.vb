@@ -103,6 +103,39 @@ Public Class MessagingTests
     End Sub
 
     <Fact>
+    Public Sub DiagnosticMessage_WhoseSectionIsChosenBackToBlank_IsSavedWithoutSectionOrTest()
+        Using w As New MainWindow
+            Dim asset_uuid = w.SelectNewAsset("Pump 11")
+            w.GrantRights(Global.belmemex.util.agentRightsEnum.UserCanComposeAssetMsg, Global.belmemex.util.agentRightsEnum.MessageCreate)
+            Dim screen As New FormsOnScreen
+            screen.WhenShown("FormCompose",
+                Sub(compose)
+                    MainWindow.Member(compose, "txtSubject").Text = "General note"
+                    MainWindow.Member(compose, "rtbMessage").Text = "Not about one section."
+                    ' A section and a test picked, then the section set back to its blank entry.
+                    Dim sections As ComboBox = MainWindow.Member(compose, "cbSection")
+                    sections.SelectedItem = sections.Items.Cast(Of Object).Single(Function(i) i.Text = "Stator")
+                    Dim test_types As ComboBox = MainWindow.Member(compose, "cbTestType")
+                    test_types.SelectedItem = test_types.Items.Cast(Of Object).Single(Function(i) i.Text = "Power")
+                    sections.SelectedIndex = 0
+                    MainWindow.Member(compose, "btnSave").PerformClick()
+                End Sub)
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    screen.Watch()
+                    w.Form.Show()
+                    w.Component("Messaging").methodInterface("composeDiagnosticMsg", New Global.belmemex.util.methodInterfaceObjects.composeDiagnosticMsg With {
+                        .AssetOrgSite = MainWindow.Site, .AssetUUID = asset_uuid, .AssetName = "Pump 11"})
+                End Sub, AddressOf Answer)
+            Assert.Empty(shown)
+            Dim note = w.Scalar("SELECT m.UUID FROM messages m JOIN asset_msgs a ON a.msg_UUID = m.UUID WHERE a.asset_UUID = @p0 AND m.title = 'General note'", asset_uuid)
+            Assert.NotNull(note)
+            ' Neither the section (characteristic 1) nor the test (2) is stored with the note.
+            Assert.Equal(0, CInt(w.Scalar("SELECT COUNT(*) FROM msg_chr_data WHERE msg_UUID = @p0 AND belmemex_msg_nc_type_id IN (1, 2) AND data_value IS NOT NULL", note)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Composing_IsRefusedWithoutTheRight_AndForAnAssetDeletedMeanwhile()
         Using w As New MainWindow
             Dim asset_uuid = w.SelectNewAsset("Fan 2")

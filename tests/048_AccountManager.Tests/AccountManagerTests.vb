@@ -38,4 +38,41 @@ Public Class AccountManagerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The account signed in through the main program's seat step (with the log-in's site code: "0" on a desktop), the
+    ''' server's enterprise added as the component adds it, then the component's system activity: its first account row.
+    ''' </summary>
+    Private Shared Function ActivityAfterSignIn(program As ProgramBehindTheCheck, mode As Global.belmemex.util.AppMode, site_code As String) As String()
+        Dim folder = Path.Combine(Path.GetTempPath(), "mcegold-seat-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(folder)
+        Global.belmemex.util.General.WriteUnicodeEncodedXmlFile("<dbc><application><LogonToken>0</LogonToken></application></dbc>", Path.Combine(folder, "mcegold.dbc"))
+        Dim signed_in As Boolean
+        Call New Global.UI.SeatManagement(program.Pdl).GetSeatConnectionToken(New Global.UI.DBCFile(folder), mode, ProgramBehindTheCheck.SiteCode, program.AgentUuid.ToString, signed_in, site_code, site_code)
+        Assert.True(signed_in)
+        program.AccountManager.methodInterface("createnewenterprise", Nothing)
+
+        program.AccountManager.methodInterface("showsystemactivity", Nothing)
+        Dim activity = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.GetType().Name = "FormSystemActivities")
+        Dim sheet = CObj(Find(Of Control)(activity, "FpSpread")).Sheets(0)
+        ' Each account a separator row, then its row: name, log-in mode, tester id, company.
+        Return Enumerable.Range(0, 4).Select(Function(c) CStr(sheet.Cells(1, c).Text)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TheSystemActivityListsTheAccountSignedInOnADesktop()
+        Using program As New ProgramBehindTheCheck()
+            Assert.Equal({"Administrator", "Desktop", "N/A", "Plant Co"}, ActivityAfterSignIn(program, Global.belmemex.util.AppMode.NetworkDesktop, "0"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheSystemActivityListsATesterSignedInOnASiteThatIsNoTesterSite()
+        Using program As New ProgramBehindTheCheck()
+            ' Handheld tester 1001 on the network; the site of its code is kept as a customer site (type 2), not a tester site (type 1).
+            Dim tester_site = Global.belmemex.util.General.generateSiteCode(1008, 1001)
+            program.Exec("insert into site (site_code, name, user_tag_ident, st_type_code, rstat_type_code, enterprise_id, site_id) values (@site, 'Depot', 'Depot', 2, 1, 1008, 1001)", "@site", tester_site)
+            Assert.Equal({"Administrator", "Tester", "", "Plant Co"}, ActivityAfterSignIn(program, Global.belmemex.util.AppMode.HandHeldNetwork, tester_site))
+        End Using
+    End Sub
+
 End Class

@@ -58,4 +58,25 @@ Public Class GroupJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AGroupCreatedInTheEnterpriseGroupWizardIsSavedAsAnEnterpriseGroup()
+        Using program As New ProgramBehindTheCheck()
+            program.Form.activeSelection.agent.agent_role_type_code = "0"
+            program.StartUpComponents()
+            Dim boxes = MessageBoxAnswerer.Run(
+                Sub() program.AccountManager.methodInterface("createenterprisegroupwizard", Nothing), Function(caption, text) DialogResult.OK,
+                Sub(window)
+                    If window.GetType().Name <> "frmCreateGroupWizard" Then Exit Sub
+                    Find(Of TextBox)(window, "txtBoxDisplayName").Text = "Managers"
+                    Click(window, "btnNext")
+                    ' The wizard offers the enterprise type only: the user picks none.
+                    Click(window, "btnCreate")
+                    Click(window, "btnCancel")
+                End Sub)
+
+            Assert.Empty(boxes)
+            Assert.Equal(1, CInt(program.Scalar("select belmemex_agent_group_type_id from agent_group where name = 'Managers'")))
+        End Using
+    End Sub
+
 End Class

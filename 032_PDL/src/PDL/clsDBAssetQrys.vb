@@ -97,7 +97,7 @@ Partial Public Class clsDBAssetQrys
                 Return return_dataset.Tables("as_chr_data").Rows.Count
             End If
         Catch ex As Exception
-
+            Throw ex
         End Try
 
     End Function

@@ -638,7 +638,7 @@ Partial Public Class clsPDSProcess
             For j As Integer = 0 To agent_group_ids.Length - 1
                 If incoming_params(j, 0) = "get_agent_rights" _
                 And incoming_params(j, 1) = "1" Then
-                    user_has_rights = False
+                    user_has_rights = True
                 End If
             Next
 

@@ -6,8 +6,7 @@ Imports System.Data.SqlClient
 Namespace PDL
 Partial Public Class clsPDSProcess
     ''' <summary>
-    ''' An exception from any step ends the sequence, and the method still returns the dataset with
-    ''' whatever the earlier steps merged. row_count is left unchanged.
+    ''' An exception from any step ends the sequence and is rethrown. row_count is left unchanged.
     ''' </summary>
     Protected Function getSCMCorrectionsTemplate(ByVal connection_string As String, ByVal incoming_params As String(,), ByVal level_2_qry_xml As XmlDocument, ByRef row_count As String) As DataSet
         Dim ds As New BelmemexDataset
@@ -48,6 +47,8 @@ Partial Public Class clsPDSProcess
             scm_ds.Clear()
 
         Catch ex As Exception
+            ex.Source = "getSCMCorrectionsTemplate"
+            Throw ex
         Finally
             conn.Close()
         End Try

@@ -257,10 +257,7 @@ Partial Public Class FormEditSegment
                 row("last_upd_db_site") = _segmentSite
                 row("last_upd_db_id") = "1"
                 row("rstat_type_code") = "1"
-                ' This runs after the lc_IsPending assignment above and writes "1" to the same
-                ' column, unless an earlier line in this Try fails.
-                row("lc_isPending") = "1" 'Note +++ If this changes it will need to change elsewhere. 
-                'set gmt_last_updated, last_upd_db_site, last_upd_db_id, rstat_type_code, & lc_is_pending
+                'set gmt_last_updated, last_upd_db_site, last_upd_db_id, & rstat_type_code
             Catch ex As Exception
             End Try
             _dataChanged = True
@@ -300,10 +297,12 @@ Partial Public Class FormEditSegment
                 row("name") = row(field)
             End If
 
-            If UI.activeSelection.appMode = AppMode.projectEditing Then
-                row("lc_IsPending") = 2
-            Else
-                row("lc_IsPending") = 0
+            If row.Table.Columns.Contains("lc_IsPending") Then
+                If UI.activeSelection.appMode = AppMode.projectEditing Then
+                    row("lc_IsPending") = 2
+                Else
+                    row("lc_IsPending") = 0
+                End If
             End If
             _dataChanged = True
             btnApply.Enabled = True

@@ -252,7 +252,7 @@ Partial Public Class FormEditTempWarningSettings
         listViewNew.MultiSelect = False
 
         AddHandler listViewNew.Click, AddressOf listViewNew_Click
-        AddHandler listViewNew.KeyDown, AddressOf listViewNew_KeyDown
+        AddHandler listViewNew.KeyUp, AddressOf listViewNew_KeyUp
 
         Call addTestPointsToListView(listViewNew, key)
 
@@ -266,7 +266,7 @@ Partial Public Class FormEditTempWarningSettings
         tabPageNew.Controls.Add(listViewNew)
     End Sub
 
-    Private Sub listViewNew_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub listViewNew_KeyUp(sender As Object, e As KeyEventArgs)
         Call processEvent(sender)
     End Sub
 
@@ -275,9 +275,12 @@ Partial Public Class FormEditTempWarningSettings
     End Sub
 
     Private Sub processEvent(sender As Object)
+        ' With no selected item (a key in a list where nothing is marked) the boxes stay as they
+        ' are. With MultiSelect off there is at most one.
+        If CType(sender, ListView).SelectedIndices.Count = 0 Then
+            Exit Sub
+        End If
         currentlySelectedListView = sender
-        ' Needs a selected item. With MultiSelect off there is at most one, and SelectedIndices(0)
-        ' throws when nothing is selected.
         Dim selectedlvi As ListViewItem = currentlySelectedListView.Items(currentlySelectedListView.SelectedIndices(0))
         Dim mlocTag As ListViewTag = CType(selectedlvi.Tag, ListViewTag)
         Call loadAAMLocTextBoxes(mlocTag.key, mlocTag.belmemex_eu_name)

@@ -135,7 +135,7 @@ Namespace belmemex.accountmanager
                 Case "editenterprisegroup_details"
                     Call group_interface.editEnterpriseGroup_details(incoming_account_interface_object)
                 Case "createenterprisegroupwizard"
-                    Call group_interface.createGroupWizard(Nothing)
+                    Call group_interface.createGroupWizard(True)
                 Case "editgroup_sites"
                     Call group_interface.editGroup_sites(incoming_account_interface_object)
                 Case "copygroup_createnew"

@@ -202,7 +202,7 @@ Public Class FormSystemActivities
                 For x As Integer = 0 To FpSheet.ColumnCount - 1
                     ' Values are copied by position, so the column order above must match header
                     ' columns 0 to 5.
-                    FpSheet.Cells(col_no, x).Text = ven_row(x)
+                    FpSheet.Cells(col_no, x).Text = ven_row(x).ToString
                 Next
 
                 col_no = col_no + 1
@@ -312,13 +312,13 @@ Public Class FormSystemActivities
     Private Function getServerTime() As DateTime
         Try
             Dim dbservertime As String
-            ' Expects "date T time", with the date as year-month-day and the time as
+            ' Expects "date T time" or "date time", with the date as year-month-day and the time as
             ' hours:minutes:seconds. Trim only strips dots at either end. CInt rounds any
             ' fractional seconds left in the last part.
             dbservertime = pdo.getDBServerTimeAsString
             dbservertime = dbservertime.Trim(".")
             Dim dbservertime_a As String()
-            dbservertime_a = dbservertime.Split("T")
+            dbservertime_a = dbservertime.Split("T"c, " "c)
             Dim dbservertime_date As String()
             dbservertime_date = dbservertime_a(0).Split("-")
             Dim dbservertime_time As String()

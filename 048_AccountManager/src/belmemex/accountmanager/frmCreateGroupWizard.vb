@@ -698,6 +698,8 @@ Public Class frmCreateGroupWizard
             ' Any CheckedChanged, including the one for the button being unchecked, sets this;
             ' once True it never returns to False.
             _isGroupTypeValid = True
+            ' Button 0 is the enterprise type: the group is saved as its checked type.
+            _isEnterprise = _rdoGroupTypes(0).Checked
             setButtonProperties()
 
         Catch ex As Exception
