@@ -611,7 +611,7 @@ Public Class FormTrendPlotChart
 
         Dim valToFind As String = Format(C1Chart2.ChartGroups.Group0.ChartData.SeriesList(0).Y(cLineChart_VLine.X(0)), "#.000000000000")
         Dim fCount As Integer = 0
-        Dim countLast As Integer = 1
+        Dim countLast As Integer = 0
         Dim index As Integer = 1
 
         Dim index2 As Integer = 1
@@ -676,13 +676,13 @@ Public Class FormTrendPlotChart
             End While
         Catch ex As Exception
 
-            ' When the forward walk runs off the end, countFirst is clamped so the end key stays
-            ' inside dateList.
-            Dim tSet As Double = cLineChart_VLine.X(0) + countFirst
-            If tSet > dateList.Count Then
-                countFirst = (dateList.Count - cLineChart_VLine.X(0)) - 1
-            End If
         End Try
+        ' When the forward walk runs past the last minute (into the spare slot or off the end),
+        ' countFirst is clamped so the end key stays inside dateList.
+        Dim tSet As Double = cLineChart_VLine.X(0) + countFirst
+        If tSet >= dateList.Count Then
+            countFirst = (dateList.Count - cLineChart_VLine.X(0)) - 1
+        End If
 
         lastSuc = 0
         Try
@@ -707,7 +707,7 @@ Public Class FormTrendPlotChart
         Dim vallast As Double = cLineChart_VLine.X(0) - 4
         Dim vallast1 As Double = cLineChart_VLine.X(0) - 1
         Dim vallast2 As Double = cLineChart_VLine.X(0) + 5
-        Dim e0 As String = Format(C1Chart2.ChartGroups.Group0.ChartData.SeriesList(0).Y(vallast), "#.00")
+        Dim e0 As String = If(vallast < 0, "", Format(C1Chart2.ChartGroups.Group0.ChartData.SeriesList(0).Y(vallast), "#.00"))
         ' countLast and countFirst are point offsets, so both ends are dateList keys, converted
         ' back to UTC.
         fsn.getTestHistoryPackage(DateTime.Parse(dateList(cLineChart_VLine.X(0) - countLast)).ToUniversalTime, DateTime.Parse(dateList(cLineChart_VLine.X(0) + countFirst)).ToUniversalTime)

@@ -842,8 +842,9 @@ Public Class HistorySpreadGenerationObj
                         fp_spread.Sheets(0).Cells(row_for_cell, current_spread_col_index).BackColor = ColorTranslator.FromWin32(scalar_data_color)
                     Case Else
                         Dim no_color As String = ""
-                        ' _num is one instance shared by every numeric scalar cell, and its
-                        ' DecimalPlaces is overwritten for each value.
+                        ' Each numeric scalar cell gets its own number cell type, so it keeps its
+                        ' value's decimal places.
+                        _num = New FarPoint.Win.Spread.CellType.NumberCellType
                         _num.DecimalPlaces = current_test_event_scalar_data.spreadSheetNumericDecimalPlaces
                         fp_spread.Sheets(0).Cells(row_for_cell, current_spread_col_index).CellType = _num
                         fillFPSpreadWithValue(fp_spread, row_for_cell, current_spread_col_index, current_test_event_scalar_data.displayText)

@@ -231,4 +231,29 @@ Public Class AddAssetTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Add Asset asked of the component with a name (as the simplified search's Create Asset asks it, with the name searched
+    ''' for that no asset has): the add-asset window opens with that name in its name box once a type is chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub AddAsset_AskedWithAName_OpensTheAddWindowWithThatName()
+        Using program As New ProgramBehindTheCheck()
+            program.GrantRights(agentRightsEnum.procstruct_layout, agentRightsEnum.asset_maint, agentRightsEnum.CreateAsset)
+            Dim name As String = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    program.AssetManager.methodInterface("addAsset", "Pump 3")
+                    Application.DoEvents()
+                    ' The user picks the asset's class and type: its boxes come up.
+                    Dim window = ProgramBehindTheCheck.OpenForm("FormAddAsset")
+                    ProgramBehindTheCheck.ChooseInductionMotor(window)
+                    name = ProgramBehindTheCheck.FieldBox(window, "user_tag_ident").Text
+                End Sub, Function(caption, text) DialogResult.OK)
+
+            Assert.Empty(shown)
+            Assert.Equal("Pump 3", name)
+        End Using
+    End Sub
+
 End Class

@@ -75,11 +75,7 @@ Public Class HistorianTests
     <Fact>
     Public Sub TrendPlot_ReadingsAtTheTurnOfAnHour_EachMinuteIsOnePoint()
         Using program As New ProgramBehindTheCheck()
-            Dim rows = String.Join("", {"10:59", "11:00"}.Select(Function(t, i) "<Table><gmt_event>2026-12-14T" & t & ":00</gmt_event><lc_status>0</lc_status><data_value>" & (5 + i) & ".5</data_value></Table>"))
-            Dim data = Convert.ToBase64String(Text.Encoding.Unicode.GetBytes("<NewDataSet>" & rows & "</NewDataSet>"))
-            Dim package = "{""showMeventNumData"":{""dataArea"":{""meventNumData"":{""package"":[{""belmemex_mloc_type_id"":""69"",""belmemex_ml_name"":""KW_PhaseTotal_69"",""data"":""" & data & """}]}}}}"
-            Dim window_type = CObj(program.AssetManager).GetType.Assembly.GetType("AssetManager.FormTrendPlotChart", True)
-            Dim chart As Form = Activator.CreateInstance(window_type, package, ProgramBehindTheCheck.GetField(program.AssetManager, "_refs"))
+            Dim chart = TrendPlotOf(program, {"10:59", "11:00"})
             Try
                 ' The time of each point, as the cursor shows it: 10:00 to 12:01, each minute once.
                 Dim minutes = CType(ProgramBehindTheCheck.Member(chart, "dateList"), Dictionary(Of Integer, String)).Values.ToList()
@@ -93,6 +89,51 @@ Public Class HistorianTests
                 chart.Dispose()
             End Try
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' A double-click on the trend plot's first or last reading (10:00 or 10:09 of ten; the minutes after the last filled to
+    ''' the next hour) asks the navigator for the tests around the cursor: the window of points stays within the chart's
+    ''' minutes, at its start and at its end.
+    ''' </summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(9)>
+    Public Sub TrendPlot_DoubleClickOnTheFirstOrLastReading_AsksForTheTestsAroundIt(point As Integer)
+        Using program As New ProgramBehindTheCheck()
+            Dim chart = TrendPlotOf(program, Enumerable.Range(0, 10).Select(Function(m) "10:0" & m).ToArray())
+            Try
+                Dim shown = MessageBoxAnswerer.Run(
+                    Sub()
+                        chart.Show()
+                        Application.DoEvents()
+                        DoubleClickPoint(chart, point)
+                    End Sub, Function(caption, text) DialogResult.OK)
+                Assert.Empty(shown)
+            Finally
+                chart.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The trend plot of an EAC's readings of KW_PhaseTotal_69 at the given minutes of 12/14 (values 5.5, 6.5, ...), as the site navigator opens FormTrendPlotChart with their package.</summary>
+    Private Shared Function TrendPlotOf(program As ProgramBehindTheCheck, minutes As String()) As Form
+        Dim rows = String.Join("", minutes.Select(Function(t, i) "<Table><gmt_event>2026-12-14T" & t & ":00</gmt_event><lc_status>0</lc_status><data_value>" & (5 + i) & ".5</data_value></Table>"))
+        Dim data = Convert.ToBase64String(Text.Encoding.Unicode.GetBytes("<NewDataSet>" & rows & "</NewDataSet>"))
+        Dim package = "{""showMeventNumData"":{""dataArea"":{""meventNumData"":{""package"":[{""belmemex_mloc_type_id"":""69"",""belmemex_ml_name"":""KW_PhaseTotal_69"",""data"":""" & data & """}]}}}}"
+        Dim window_type = CObj(program.AssetManager).GetType.Assembly.GetType("AssetManager.FormTrendPlotChart", True)
+        Return Activator.CreateInstance(window_type, package, ProgramBehindTheCheck.GetField(program.AssetManager, "_refs"))
+    End Function
+
+    ''' <summary>The user clicks the chart at a point (its index: the minute's place) to put the cursor on it, then double-clicks there.</summary>
+    Private Shared Sub DoubleClickPoint(chart As Form, point As Integer)
+        Dim plot = CType(ProgramBehindTheCheck.Member(chart, "C1Chart2"), Control)
+        Dim group = CObj(plot).ChartGroups.Group0
+        Dim x As Integer, y As Integer
+        group.DataCoordToCoord(CDbl(point), CDbl(group.ChartData.SeriesList(0).Y(point)), x, y)
+        ProgramBehindTheCheck.RaiseOn(plot, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+        ProgramBehindTheCheck.RaiseOn(plot, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, x, y, 0))
+        Application.DoEvents()
     End Sub
 
 End Class

@@ -848,10 +848,13 @@ Public Class AssetInterface
     Friend Sub SiteChange(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none)
         ' _inUpdate is set while the UI broadcasts the change, so any SiteSelectionNotification
         ' call made during the broadcast exits at once. The forms are then updated once, by the
-        ' call below.
+        ' call below. It is cleared also when the broadcast throws, so later notifications still run.
         _inUpdate = True
-        _ui.SiteSelectionNotification()
-        _inUpdate = False
+        Try
+            _ui.SiteSelectionNotification()
+        Finally
+            _inUpdate = False
+        End Try
         SiteSelectionNotification(update_from_form)
     End Sub
 
@@ -998,13 +1001,15 @@ Public Class AssetInterface
     Friend Sub SegmentChange(Optional update_from_form As belmemex.assetmanager.tree_form_type = belmemex.assetmanager.tree_form_type.none, Optional full_path As String = "")
         Try
             ' Same guard as SiteChange. While it is set, SegmentSelectionNotification only marks
-            ' the selection type and returns.
+            ' the selection type and returns. The handler also clears _inUpdate, so an exception
+            ' from the UI broadcast does not leave every later notification blocked.
             _inUpdate = True
             _ui.SegmentSelectionNotification()
             _inUpdate = False
             SegmentSelectionNotification(update_from_form, full_path)
         Catch ex As Exception
             Debug.DisplayError(ex)
+            _inUpdate = False
         End Try
     End Sub
 

@@ -622,8 +622,8 @@ Namespace belmemex.assetmanager
 
                 Case "addAsset"
                     If argument_object IsNot Nothing Then
-                        If argument_object.GetType() Is Type.GetType("String") Then
-                            _assetInterface.addAsset(0)
+                        If argument_object.GetType() Is GetType(String) Then
+                            _assetInterface.addAsset(argument_object)
                         Else
                             _assetInterface.addAsset(Nothing)
                         End If
