@@ -92,8 +92,11 @@ Public Class FolderTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub EditFolder_NewNameSaved()
+    ''' <summary>A folder's new name, typed or put into its name box without a key (pasted from the box's menu) and the box left: OK saves it.</summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub EditFolder_NewNameSaved(pasted As Boolean)
         Using program As New ProgramBehindTheCheck()
             Dim folder = program.NewFolder("Boiler room")
             Dim shown = MessageBoxAnswerer.Run(
@@ -101,7 +104,13 @@ Public Class FolderTests
                     program.SelectFolder(folder)
                     program.AssetManager.methodInterface("editSegment")
                     Dim window = ProgramBehindTheCheck.OpenForm("FormEditSegment")
-                    ProgramBehindTheCheck.TypeInto(ProgramBehindTheCheck.FieldBox(window, "user_tag_ident"), "Boiler house")
+                    Dim box = ProgramBehindTheCheck.FieldBox(window, "user_tag_ident")
+                    If pasted Then
+                        box.Text = "Boiler house"
+                        ProgramBehindTheCheck.RaiseOn(box, "OnLostFocus", EventArgs.Empty)
+                    Else
+                        ProgramBehindTheCheck.TypeInto(box, "Boiler house")
+                    End If
                     ProgramBehindTheCheck.Click(window, "btnOk")
                 End Sub, Function(caption, text) DialogResult.Yes)
 
@@ -136,27 +145,6 @@ Public Class FolderTests
             Assert.Contains("Add Folder", items)
             Assert.Contains("Edit Folder", items)
             Assert.Contains("Move Folder", items)
-        End Using
-    End Sub
-
-    ''' <summary>A folder's new name put into its name box without a key (pasted from the box's menu) and the box left: OK saves it.</summary>
-    <Fact>
-    Public Sub EditFolder_NamePastedAndLeft_IsSaved()
-        Using program As New ProgramBehindTheCheck()
-            Dim folder = program.NewFolder("Boiler room")
-            Dim shown = MessageBoxAnswerer.Run(
-                Sub()
-                    program.SelectFolder(folder)
-                    program.AssetManager.methodInterface("editSegment")
-                    Dim window = ProgramBehindTheCheck.OpenForm("FormEditSegment")
-                    Dim box = ProgramBehindTheCheck.FieldBox(window, "user_tag_ident")
-                    box.Text = "Boiler house"
-                    ProgramBehindTheCheck.RaiseOn(box, "OnLostFocus", EventArgs.Empty)
-                    ProgramBehindTheCheck.Click(window, "btnOk")
-                End Sub, Function(caption, text) DialogResult.OK)
-
-            Assert.Equal({"Edit Segment|Segment Information has been Updated"}, shown)
-            Assert.Equal("Boiler house", program.Scalar("select user_tag_ident from segment where segment_UUID = @uuid", "@uuid", folder))
         End Using
     End Sub
 

@@ -233,7 +233,6 @@ Namespace belmemex.mce
           GetUntestedResCorrected(_rtgDisplayRowIndex)
         End If
 
-        StandardTestCompleted()
         EnableX(Me)
         _logTestCompleted = False
       End If

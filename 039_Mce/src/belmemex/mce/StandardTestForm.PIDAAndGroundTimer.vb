@@ -234,9 +234,9 @@ Partial Public Class StandardTestForm
             stopCurrentTest = True
         End If
         ' In practice mode no reading is taken. Ticks only advance the clock until _megTime is
-        ' reached.
+        ' reached or the test is stopped.
         If IsPractice Then
-            If (_elapsedRTGTestTimeSeconds >= _megTime) Then
+            If (_elapsedRTGTestTimeSeconds >= _megTime) OrElse stopCurrentTest Then
                 stopCurrentTest = True
             Else
                 RTGTimer.Start()
@@ -415,7 +415,6 @@ Partial Public Class StandardTestForm
             GetUntestedResCorrected(_rtgDisplayRowIndex)
         End If
 
-        StandardTestCompleted()
         Call ClsUtil.EnableX(Me)
         _logTestCompleted = False
     End Sub
