@@ -77,8 +77,8 @@ Public Class ConnectionPageTests
     End Sub
 
     <Fact>
-    Public Sub SubmitOnADatabaseWithoutALicenceDocumentSavesTheConnectionWithAuthenticationModeZero()
-        ' A database as the schema makes it: its db_info row holds no data_value.
+    Public Sub SubmitOnADatabaseWithoutALoginMethodSavesTheConnectionWithAuthenticationModeZero()
+        ' A database as the schema makes it: its db_info row holds no data_value, so no login method.
         Dim database = "utilitynodoc" & Guid.NewGuid.ToString("N").Substring(0, 8)
         _server.CreateDatabaseWithSchema(database)
         Dim folder = ConnectionFolder()
