@@ -315,7 +315,7 @@ Partial Public Class Charting
             .SymbolStyle.Size = 3
             .Label = Util.MultiLang.Translate("Inductive Imbalance")
         End With
-        Chart.ChartArea.AxisX.Max = InitTotPoints - 1
+        Chart.ChartArea.AxisX.Max = InitTotPoints
         Chart.ChartArea.AxisX.Min = 0
         Chart.ChartArea.AxisY.Max = 1
         Chart.ChartArea.AxisY.Min = 0

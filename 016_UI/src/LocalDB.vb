@@ -336,7 +336,7 @@ Public Class LocalDB
 
     ''' <summary>
     ''' PDOObj is late-bound, so getTableDataList is resolved at run time and must exist on the
-    ''' object passed in. Returns -1 when no data set comes back.
+    ''' object passed in. Returns -1 when no data set or no version row comes back.
     ''' </summary>
     Public Shared Function GetDBVersionFromDBAsInt(ByRef PDOObj As Object) As Integer
         Dim dbv As String = ""
@@ -352,6 +352,7 @@ Public Class LocalDB
                 dsDB.Tables("db_info").Rows.Remove(dr_db)
                 dsDB.AcceptChanges()
             Next
+            If dsDB.Tables("db_info").Rows.Count = 0 Then Return -1
             If dsDB.Tables("db_info").Columns.Contains("db_version") Then
                 If dsDB.Tables(0).Rows(0).Item("db_version") Is System.DBNull.Value = False Then
                     If dsDB.Tables(0).Rows(0).Item("db_version").ToString <> "" Then

@@ -186,9 +186,9 @@ Partial Public Class EmaxCalculations
                     active_test_data.com.defRawData = CType(active_test_data.inrush.RMSData.Clone(), Array)
                 ElseIf active_test_data.inrush.CaptureType = ZenroLin.belmemex.emax.eInRushCaptureType.FileLoadRaw Then
                     active_test_data.com.defRawData = CType(active_test_data.inrush.SixChannelRawData.Clone(), Array)
-                    ' Clone copies only the outer array of this jagged data. The inner arrays stay
-                    ' shared with SixChannelRmsData.
-                    active_test_data.inrush.defSixChannelRmsData = CType(active_test_data.inrush.SixChannelRmsData.Clone(), Array())
+                    ' Each channel array is copied, so rescaling SixChannelRmsData in place leaves the
+                    ' saved defaults as captured.
+                    active_test_data.inrush.defSixChannelRmsData = active_test_data.inrush.SixChannelRmsData.Select(Function(channel) CType(channel.Clone, Array)).ToArray()
                     active_test_data.inrush.defSampFreq = active_test_data.inrush.SampFreq
                     active_test_data.inrush.defSampFreqFactor = active_test_data.inrush.SampFreqFactor
                 End If

@@ -157,7 +157,7 @@ Partial Public Class clsImportExport
                 eac_agent_dataset.WriteXml(fileFullPath)
 
             Catch ex As Exception
-
+                Throw ex
             End Try
 
         End If

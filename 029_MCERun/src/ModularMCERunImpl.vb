@@ -536,7 +536,7 @@ Public Class ModularMCERunImpl
 
     Public Function SetUISOWithRamping(ByRef Voltage As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short Implements ZenroLin.IMCERun.SetUISOWithRamping
         Dim result As Short
-        result = _mciRunM.SetUISONonRamping(Voltage, FilePath, IsPractice)
+        result = _mciRunM.SetUISOWithRamping(Voltage, FilePath, IsPractice)
         _mciRunM.UpdateBatteryStatus()
         Return result
     End Function

@@ -1187,8 +1187,19 @@ Public Class ClsMCIRun
         Return _offline.LogDA(RawDataDA, PolynomialDA, MovingAverageDA, DA, FilePath, IsPractice)
     End Function
 
+    ''' <summary>
+    ''' Up to 2500 V the voltage is set at once; above it the supply is stepped up from 2000 V by 500 V every 400 ms, and
+    ''' the first step that fails stops the ramp and gives the result.
+    ''' </summary>
     Public Function SetUISOWithRamping(ByRef Voltage As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short
-        Return _offline.SetUISONonRamping(Voltage, FilePath, IsPractice)
+        If Not Voltage > 2500 Then Return _offline.SetUISONonRamping(Voltage, FilePath, IsPractice)
+        Dim voltSetting As Short = 2000
+        Do While voltSetting < Voltage
+            voltSetting = Math.Min(voltSetting + 500S, Voltage)
+            SetUISOWithRamping = _offline.SetUISONonRamping(voltSetting, FilePath, IsPractice)
+            If SetUISOWithRamping <> 1 Then Exit Do
+            Threading.Thread.Sleep(400)
+        Loop
     End Function
 
     Public Function HVPowerToleranceCheck(ByRef commandedVoltage As Short, ByRef DataQuality As Short, ByRef FilePath As String, Optional ByRef IsPractice As Boolean = False) As Short

@@ -167,8 +167,8 @@ Public Class ChartingTests
 
     ''' <summary>
     ''' The bar-to-bar test's live plot (039 BarToBarTestMSeries): bars numbered from 1 start blank (the hole
-    ''' value), each reading fills its bar and rescales the Y axis to the readings, and a bar beyond the planned
-    ''' count is added after the last one.
+    ''' value) with the X axis reaching the last bar, each reading fills its bar and rescales the Y axis to the
+    ''' readings, and a bar beyond the planned count is added after the last one.
     ''' </summary>
     <Fact>
     Public Sub BarToBarPlotFillsBarsAsReadingsArriveAndGrowsPastThePlannedCount()
@@ -176,6 +176,7 @@ Public Class ChartingTests
         Assert.True(_charting.GraphBarToBar_BeginTest(_chart, CByte(0), 4, 0.0F))
         Dim bars = _chart.ChartGroups(0).ChartData.SeriesList(0)
         Assert.Equal({1.0, 2, 3, 4}, Values(bars.X))
+        Assert.Equal(4.0, _chart.ChartArea.AxisX.Max)
         Assert.Equal({0.0, -1, -1, -1}, Values(bars.Y))
 
         _charting.GraphBarToBar_AddTestPoint(_chart, CByte(0), 0, 2.0)

@@ -79,6 +79,50 @@ Public Class EditTemplateTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A limit of the induction motor's "Pumps" changed, then "Fans" chosen and No answered to saving the change: Assign
+    ''' sends nothing, and "Pumps" keeps its limit.
+    ''' </summary>
+    <Fact>
+    Public Sub EditTemplate_ChangeNotSavedAtTemplateChange_IsNotSentByAssign()
+        Using program As New ProgramBehindTheCheck()
+            program.Exec("insert into agent (agent_uuid, name, agent_db_site, agent_db_id, agent_type_code, org_agent_site, rstat_type_code) values (@agent, 'jdoe', @site, 0, 1, @site, 1)", "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode)
+            Dim limits = BelmemexDataset.GetUserInnerAADataset()
+            limits.Tables(0).Rows.Add(82, 5, 1, 1, "2", Nothing, Nothing, 1)
+            limits.Tables(0).Rows.Add(82, 10, 5, 1, "4", Nothing, Nothing, 1)
+            For Each template In {New Object() {7, "Pumps"}, New Object() {8, "Fans"}}
+                program.Exec("insert into aa_user_global (user_g_aa_id, belmemex_as_type_id, by_agent_uuid, by_agent_site, tmp_name, tmp_id, user_defined, date_created, data_value, rstat_type_code) values (@id, 1, @agent, @site, @name, 1, 1, '2026-12-01T08:00:00', @data, 1)",
+                             "@id", template(0), "@agent", program.AgentUuid, "@site", ProgramBehindTheCheck.SiteCode, "@name", template(1), "@data", General.DataSetToByteArray(limits))
+            Next
+            Dim asset_uuid = program.NewAsset("Motor 4", program.NewFolder("Line 2"))
+            ZenroLin.Events.AssetSelectionEvents.RaiseAssetSelectedEvent(Me, New ZenroLin.AssetManager.Asset With {
+                .AssetOrgSite = ProgramBehindTheCheck.SiteCode, .AssetUUID = asset_uuid})
+            Dim reopened As String() = Nothing
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    program.Form.Show()
+                    Dim window = OpenEditTemplate(program)
+                    ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxTemplate", "Pumps")
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
+                    ProgramBehindTheCheck.TypeInto(CType(ProgramBehindTheCheck.Member(window, "TextBoxAlarmAbove5"), TextBox), "6")
+                    ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxTemplate", "Fans")
+                    ProgramBehindTheCheck.Click(window, "ButtonAssign")
+                    window.Close()
+                    window = OpenEditTemplate(program)
+                    ProgramBehindTheCheck.ChooseInCombo(window, "ComboBoxTemplate", "Pumps")
+                    ProgramBehindTheCheck.ShowTabOfPoint(window, "VoltLtLFundRMSImbal_13")
+                    reopened = ShownLimits(window)
+                    window.Close()
+                End Sub, Function(caption, text) DialogResult.OK,
+                Sub(dialog)
+                    If dialog.GetType.Name = "FormEditTempWarningConfirmation" Then CType(ProgramBehindTheCheck.Member(dialog, "No"), Button).PerformClick()
+                End Sub)
+
+            Assert.Empty(shown)
+            Assert.Equal({"Pumps", "2", "4"}, reopened)
+        End Using
+    End Sub
+
     Private Shared Function OpenEditTemplate(program As ProgramBehindTheCheck) As Form
         program.Form.executeMethod("editTempWarningSettingsAsset", "AssetManager")
         Application.DoEvents()

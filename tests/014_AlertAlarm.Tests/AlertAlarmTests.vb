@@ -148,6 +148,25 @@ Public Class AlertAlarmTests
     End Sub
 
     <Fact>
+    Public Sub AnAdditionalLocationMatchesOnlyAWholeItemOfTheRulesList()
+        Dim global_rules As New DataSet
+        Dim g As DataTable = global_rules.Tables.Add("q_belmemex_aa_mlocs_by_belmemex_global")
+        For Each name In {"belmemex_mloc_id", "calc_type", "severity_rank", "lc_color_code", "additional_belmemex_mloc_id"}
+            g.Columns.Add(name)
+        Next
+        g.Rows.Add("6029", "1", "5", YELLOW, "4029,5029")
+        Dim asset_values = Table("calc_type_id|belmemex_mloc_id|value", "1|6029|10")
+
+        Dim ds = Batch()
+        Dim listed = AddReading(ds, 5029, "20")
+        Dim inside_an_item = AddReading(ds, 29, "20")
+        _aa.CalaTestHistoryAAByMloc(listed, asset_values, 5029L, global_rules)
+        _aa.CalaTestHistoryAAByMloc(inside_an_item, asset_values, 29L, global_rules)
+        AssertRated(listed, "5", YELLOW)
+        Assert.True(inside_an_item.IsNull("severity_rank"))
+    End Sub
+
+    <Fact>
     Public Sub StatusCodesGiveLabelsInsteadOfRanks()
         Dim settings = Rules({50, 1, "1", 10, RED})
         Dim ds = Batch()

@@ -60,6 +60,32 @@ Public Class LoginTests
     End Sub
 
     <Fact>
+    Public Sub ATesterLoginOnADatabaseWithOnlyAPlaceholderVersionRowTakesItAsOlderAndOffersTheUpdate()
+        Dim form = NewMainForm()
+        Using db As New LoginDatabase
+            ' This machine's local database is the stand-in's database, its Administrator without password (as AnalystGuiTests);
+            ' its db_info holds only a placeholder row (version_id 0).
+            Dim dbc_file = Path.Combine(db.DbcFolder, "mcegold.dbc")
+            Dim dbc = Global.belmemex.util.General.getEncodedXMLFileWithUnknownEncoding(dbc_file)
+            Dim connection = dbc.Tables("connectionstring").Rows(0)
+            dbc.Tables("localserver").Rows(0)("server") = connection("server").ToString & "," & connection("port").ToString
+            Global.belmemex.util.General.WriteUnicodeEncodedXmlFile(dbc.GetXml, dbc_file)
+            db.Scalar("update belmemex_agent set password = null; update db_info set version_id = 0")
+            Dim shown = MessageBoxAnswerer.Run(
+                Sub()
+                    Dim login = OpenLoginDialog(form, db, Global.belmemex.util.AppMode.Tester)
+                    form.Licensing.SerialNumber = "4660"
+                    Dim modes = CType(GetField(login, "_cboxLoginMode"), ComboBox)
+                    modes.SelectedItem = modes.Items.Cast(Of Object).Single(Function(i) CInt(i.Tag) = Global.belmemex.util.AppMode.Tester)
+                    login.LogIntoMceGold()
+                End Sub, Function(caption, text) DialogResult.No)
+
+            Assert.Equal("Incompatible Database Version", shown.Single().Split("|"c)(0))
+            Assert.Contains("The local database you are attempting to connect to is an older version", shown.Single())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AsInstalled_NotInDevelopmentMode_ExpiredSeatsGo_ASecondLoginOfTheSameAgentIsRefused()
         Dim form = NewMainForm()
         Using db As New LoginDatabase

@@ -289,6 +289,29 @@ Public Class TemplateDesignerTests
         Assert.Equal(20.0F, power_results.ActiveSheet.Columns(5).Width)
     End Sub
 
+    ''' <summary>
+    ''' The designer's File > Print Preview where its layout cannot be written to the template folder (the temporary
+    ''' layout's name taken by a folder): the preview is not built, and a message says why.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintPreviewThatFailsSaysSo()
+        Dim definitions As String = TemplatesList()
+        Dim blocked As String = Nothing
+        Try
+            Dim shown = InReportSelection(
+                Sub(window)
+                    Dim designer As Form = DesignNew(window, "10")
+                    blocked = CStr(designer.GetType().GetField("_templateLoadPath", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(designer)) & "temporarytemplate.xml"
+                    Directory.CreateDirectory(blocked)
+                    MenuItems(designer).First(Function(i) i.Text = "Print Preview").PerformClick()
+                End Sub)
+            Assert.Single(shown, Function(m) m.StartsWith("Print Preview|"))
+        Finally
+            If blocked IsNot Nothing Then Directory.Delete(blocked)
+            PutBackTemplatesList(definitions)
+        End Try
+    End Sub
+
     ''' <summary>The text of the detail preview just opened (its document written as HTML), the preview then closed.</summary>
     Friend Shared Function PreviewText() As String
         Dim preview As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.GetType().Name = "FormDetailReportPreview")

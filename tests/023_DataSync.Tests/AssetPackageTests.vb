@@ -312,6 +312,17 @@ Public Class AssetPackageTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnEACAgentExportThatCannotWriteItsFilesReportsTheFailure()
+        Using program As New ProgramBehindTheCheck(Global.belmemex.util.AppMode.NetworkDesktop)
+            Dim data_sync = AppDomain.CurrentDomain.GetAssemblies().Single(Function(a) a.GetName().Name = "DataSync")
+            Dim import_export As Object = Activator.CreateInstance(data_sync.GetType("DataSync.clsImportExport"), program.Form, Path.GetDirectoryName(data_sync.Location), program.Pdl)
+            ' The component's folder as freshly installed: no Temp folder to write in.
+            Global.belmemex.util.FilesControl.ClearFolder(import_export.TempDir(), True)
+            Assert.ThrowsAny(Of IOException)(Sub() import_export.exportEACAgentTables(New List(Of String) From {program.AgentUuid.ToString}))
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Runs the action on a UI thread, over the program's main window shown, that answers the file dialog with file_name and every message box with Yes/OK;
     ''' gives the message boxes shown, once the main window is usable again; the window named (if any) is confirmed with its button ok_button. The dialog fills its file list from a worker thread: it is answered once it has

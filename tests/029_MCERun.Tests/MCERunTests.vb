@@ -56,6 +56,23 @@ Public Class MCERunTests
     End Sub
 
     <Fact>
+    Public Sub MSeriesRampsTheSupplyUpInSteps()
+        Dim mceRun = SetUp(True)
+        Dim port As Short = 1, unit As Short = 0, volts As Short = 3500
+        mceRun.MCEPowerOn(port, unit, _log)
+        mceRun.OpenHVCommport(port, _log)
+        mceRun.StartTest(_log, "ramp", "MCE Auto")
+
+        Assert.Equal(1S, mceRun.SetUISOWithRamping(volts, _log))
+        mceRun.FinishTest()
+
+        Dim steps = Xml.Linq.XDocument.Load(Directory.GetFiles(_log, "*.xml").Single()).Descendants("SetUISO").Select(Function(x) x.Value)
+        Assert.Equal({"2500", "3000", "3500"}, steps)
+        mceRun.CloseHVCommport(_log, False, False)
+        mceRun.MCEPowerOff(False)
+    End Sub
+
+    <Fact>
     Public Sub MSeriesLeadCheckKeepsToTheLeadImpedanceLimits()
         Dim mceRun = SetUp(True)
         Dim port As Short = 1, unit As Short = 0, lead As Short = 1, quality As Short

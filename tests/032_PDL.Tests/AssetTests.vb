@@ -65,4 +65,29 @@ Public Class AssetTests
         Assert.True(pdl.removeAsset("S300", asset_uuid))
         Assert.Equal(0, CInt(_f.Scalar("SELECT COUNT(*) FROM asset WHERE UUID = '" & asset_uuid & "'")))
     End Sub
+
+    ''' <summary>A motor (asset type 1) with a horsepower and an excitation type nameplate value.</summary>
+    Private Function NewMotorWithNameplate() As String
+        Dim motor As String = Guid.NewGuid().ToString().ToUpper()
+        _f.Exec("INSERT INTO asset (UUID, as_type_code, as_db_site, as_db_id, asset_org_site, user_tag_ident, rstat_type_code) VALUES ('" & motor & "', 1, 'BELMEMEX', 1, 'S310', 'Motor', 1)")
+        _f.Exec("INSERT INTO asset_num_data (UUID, asset_UUID, an_type_code, an_db_site, an_db_id, asset_org_site, rstat_type_code, data_value) VALUES ('" & Guid.NewGuid().ToString().ToUpper() & "', '" & motor & "', 96, '0000000000000000', 1, 'S310', 1, 250)")
+        _f.Exec("INSERT INTO asset_chr_data (UUID, asset_UUID, ac_type_code, ac_db_site, ac_db_id, asset_org_site, rstat_type_code, data_value) VALUES ('" & Guid.NewGuid().ToString().ToUpper() & "', '" & motor & "', 14, '0000000000000000', 1, 'S310', 1, '1')")
+        Return motor
+    End Function
+
+    ''' <summary>A count of an asset's nameplate values (count_only with its UUID) counts what the list gives.</summary>
+    <Theory>
+    <InlineData("getAssetNumData")>
+    <InlineData("getAssetChrData")>
+    Public Sub NameplateDataCount_OfOneAsset_IsTheNumberOfItsRows(ByVal interface_name As String)
+        Dim motor As String = NewMotorWithNameplate()
+        NewMotorWithNameplate()
+        Dim rows As String = ""
+        Dim count As String = ""
+
+        _f.ListFromDB(interface_name, New String(,) {{"UUID", motor, "200"}}, rows)
+        _f.ListFromDB(interface_name, New String(,) {{"UUID", motor, "200"}, {"count_only", "1", "3"}}, count)
+
+        Assert.Equal(rows, count)
+    End Sub
 End Class

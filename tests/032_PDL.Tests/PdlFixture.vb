@@ -38,6 +38,27 @@ Public NotInheritable Class PdlFixture
                                    False, CStr(Port), "", ConnectionToken.security_mode.None, Nothing, Nothing, 0, 15)
     End Function
 
+    ''' <summary>
+    ''' A list the server side answers (clsPDSProcess.getListFromDBUsingLookupXML, as PDS.getList calls it) with the
+    ''' program's Req folder and level 2 queries; row_count gets what the query returns.
+    ''' </summary>
+    Public Function ListFromDB(ByVal interface_name As String, ByVal params As String(,), ByRef row_count As String) As DataSet
+        Return Process().getListFromDBUsingLookupXML(interface_name, NewToken().GetSqlAuthenticationConnectionString, params, Level2Queries(), row_count)
+    End Function
+
+    ''' <summary>The server side's query process (PDS's clsPDSProcess) over the program folder.</summary>
+    Public Function Process() As Object
+        Dim p As Object = Activator.CreateInstance(PdlAssembly.GetType("PDL.clsPDSProcess"))
+        p.assemblyLocation = Path.Combine(Root, "install", "UI")
+        Return p
+    End Function
+
+    Public Function Level2Queries() As Xml.XmlDocument
+        Dim doc As New Xml.XmlDocument
+        doc.Load(Path.Combine(Root, "install", "UI", "Req", "level2_qrys.xml"))
+        Return doc
+    End Function
+
     Public Function Connect(Optional ByVal database As String = DatabaseName) As SqlConnection
         Dim c As New SqlConnection(_server.ConnectionString(database))
         c.Open()

@@ -63,4 +63,41 @@ Public Class TestQueryTests
 
         Assert.Equal({motor}, FoundAssets(result))
     End Sub
+
+    ''' <summary>
+    ''' The num data of a motor since a date with its baseline event added (as getBELMEMEXTestScalarDataDataSet sends
+    ''' it): another motor's reading at the baseline's time is not among them.
+    ''' </summary>
+    <Fact>
+    Public Sub TestEventNumData_WithAnAdditionalEvent_KeepsTheAssetFilter()
+        Dim motor As String = Guid.NewGuid().ToString().ToUpper()
+        Dim other As String = Guid.NewGuid().ToString().ToUpper()
+        ' Tests of type 22 with their sampling frequency (location 58 of section 1).
+        For Each reading In {({motor, "2024-01-01 10:00:00"}), ({motor, "2024-06-01 10:00:00"}), ({other, "2024-01-01 10:00:00"})}
+            _f.Exec("INSERT INTO belmemex_test_event_num_data (gmt_event, belmemex_as_sect_id, belmemex_mloc_id, test_type_id, asset_UUID, eu_db_site, eu_db_id, eu_type_code, data_value) VALUES ('" & reading(1) & "', 1, 58, 22, '" & reading(0) & "', 'BELMEMEX', 1, 1, 5000)")
+            _f.Exec("INSERT INTO belmemex_test_event (asset_UUID, gmt_event, test_type_id, belmemex_as_sect_id) VALUES ('" & reading(0) & "', '" & reading(1) & "', 22, 1)")
+        Next
+        Dim params As String(,) = {{"asset_UUID", motor, "200"}, {"min_gmt_event", "2024-05-01 00:00:00", "50"},
+                                   {"additional_gmt_event_list", "2024-01-01 10:00:00.000", "3"}, {"show_all", "1", "3"}}
+
+        Dim result As DataSet = _f.ListFromDB("getBelmeMexTestEventNumData", params, "")
+
+        Assert.Equal({motor, motor}, result.Tables("q_belmemex_test_event_num_data").Rows.Cast(Of DataRow).Select(Function(r) r("asset_UUID").ToString.ToUpper))
+    End Sub
+
+    ''' <summary>The count of the last tests' scalar values of a test type (getReportTestScalarData with count_only).</summary>
+    <Fact>
+    Public Sub ReportTestScalarDataCount_OfATestType_GivesTheCount()
+        Dim assets As New DataSet
+        assets.Tables.Add("asset_list").Columns.Add("asset_UUID")
+        assets.Tables(0).Columns.Add("gmt_event")
+        Dim mloc_types As New DataSet
+        mloc_types.Tables.Add("mloc_type_list").Columns.Add("belmemex_mloc_type_id")
+        Dim result As New DataSet
+
+        _f.Process().getReportTestScalarData(_f.NewToken().GetSqlAuthenticationConnectionString, New Object(,) {{"test_type_id", "22", "3"}, {"count_only", "1", "3"}},
+                                             _f.Level2Queries(), assets, mloc_types, result)
+
+        Assert.Equal(0, CInt(result.Tables("q_belmemex_last_test_scalar_data").Rows(0)(0)))
+    End Sub
 End Class

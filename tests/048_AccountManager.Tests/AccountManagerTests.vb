@@ -75,4 +75,13 @@ Public Class AccountManagerTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheSystemActivityListsATesterSignedInOnASiteNotInTheSiteList()
+        Using program As New ProgramBehindTheCheck()
+            ' Handheld tester 1002 on the network, whose site is not (yet) in the network database.
+            Dim tester_site = Global.belmemex.util.General.generateSiteCode(1008, 1002)
+            Assert.Equal({"Administrator", "Tester", "", ""}, ActivityAfterSignIn(program, Global.belmemex.util.AppMode.HandHeldNetwork, tester_site))
+        End Using
+    End Sub
+
 End Class

@@ -375,30 +375,30 @@ Partial Public Class clsDBAssetQrys
             'BUILD THE SELECT....Return count ONLY OR all values
             'Build the select (or select count(*))
             If l_count_only Then
-                ' Counts asset_num_data alone, without the joins used by the record query.
-                l_SQL = "Select count(*) from asset_num_data "
+                ' Counts over the same joins as the record query, which the filters name.
+                l_SQL = "Select count(*) "
             Else
-
                 ' display_value is always the first column, ahead of return_columns.
-                l_SQL = "SELECT asset_num_data.data_value as display_value, " & _clsDBGlobs.BuildSelectColumns(return_columns, "") & " FROM ref_belmemex_grp_as_nc_type  INNER JOIN asset_num_data   " &
-                          " LEFT JOIN as_num_dat_type ON asset_num_data.an_db_site = as_num_dat_type.an_db_site AND asset_num_data.an_db_id = as_num_dat_type.an_db_id AND asset_num_data.an_type_code = as_num_dat_type.an_type_code   " &
-                         " LEFT JOIN eng_unit_type ON asset_num_data.eu_db_site = eng_unit_type.eu_db_site AND asset_num_data.eu_db_id = eng_unit_type.eu_db_id AND asset_num_data.eu_type_code = eng_unit_type.eu_type_code    " &
-                         " LEFT JOIN eng_unit_enum ON eng_unit_type.eu_db_site =eng_unit_enum.eu_db_site AND eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id AND eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code     " &
-                         " LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code = ref_unit_type.ru_type_code    " &
-                         "INNER JOIN ref_belmemex_as_nc_type ON  asset_num_data.an_db_site = ref_belmemex_as_nc_type.anc_db_site AND asset_num_data.an_db_id =ref_belmemex_as_nc_type.anc_db_id AND asset_num_data.an_type_code = ref_belmemex_as_nc_type.anc_type_code    " &
-                         "INNER JOIN asset ON asset_num_data.asset_UUID = asset.UUID " &
-                         " ON ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id AND ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code AND ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id      AND ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site " &
-                         " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id" &
-                         " left join ref_BelmeMex_asset_NP_num_props ON asset_num_data.eu_db_site = ref_BelmeMex_asset_NP_num_props.eu_db_site AND asset_num_data.eu_db_id = ref_BelmeMex_asset_NP_num_props.eu_db_id AND asset_num_data.eu_type_code = ref_BelmeMex_asset_NP_num_props.eu_type_code  and      asset_num_data.an_db_site = ref_BelmeMex_asset_NP_num_props.an_db_site AND asset_num_data.an_db_id = ref_BelmeMex_asset_NP_num_props.an_db_id AND asset_num_data.an_type_code = ref_BelmeMex_asset_NP_num_props.an_type_code and      ref_BelmeMex_asset_NP_num_props.belmemex_as_type_id = ref_BelmeMex_grp_as_nc_type.belmemex_as_type_id "
+                l_SQL = "SELECT asset_num_data.data_value as display_value, " & _clsDBGlobs.BuildSelectColumns(return_columns, "")
+            End If
 
-                ' eam_on_segment exists in the query only through these joins, so the EAM_UUID
-                ' filter depends on this flag being set.
-                If l_eam_uuid_in_criteria Then
-                    ' The select above ends with a space, so this text can follow it directly.
-                    l_SQL = l_SQL & "left join asset_on_segment on asset_on_segment.asset_UUID = asset.UUID " &
-                                    "left join eam_on_segment on asset_on_segment.segment_UUID = eam_on_segment.segment_UUID  "
-                End If
+            l_SQL = l_SQL & " FROM ref_belmemex_grp_as_nc_type  INNER JOIN asset_num_data   " &
+                      " LEFT JOIN as_num_dat_type ON asset_num_data.an_db_site = as_num_dat_type.an_db_site AND asset_num_data.an_db_id = as_num_dat_type.an_db_id AND asset_num_data.an_type_code = as_num_dat_type.an_type_code   " &
+                     " LEFT JOIN eng_unit_type ON asset_num_data.eu_db_site = eng_unit_type.eu_db_site AND asset_num_data.eu_db_id = eng_unit_type.eu_db_id AND asset_num_data.eu_type_code = eng_unit_type.eu_type_code    " &
+                     " LEFT JOIN eng_unit_enum ON eng_unit_type.eu_db_site =eng_unit_enum.eu_db_site AND eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id AND eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code     " &
+                     " LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code = ref_unit_type.ru_type_code    " &
+                     "INNER JOIN ref_belmemex_as_nc_type ON  asset_num_data.an_db_site = ref_belmemex_as_nc_type.anc_db_site AND asset_num_data.an_db_id =ref_belmemex_as_nc_type.anc_db_id AND asset_num_data.an_type_code = ref_belmemex_as_nc_type.anc_type_code    " &
+                     "INNER JOIN asset ON asset_num_data.asset_UUID = asset.UUID " &
+                     " ON ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id AND ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code AND ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id      AND ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site " &
+                     " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id" &
+                     " left join ref_BelmeMex_asset_NP_num_props ON asset_num_data.eu_db_site = ref_BelmeMex_asset_NP_num_props.eu_db_site AND asset_num_data.eu_db_id = ref_BelmeMex_asset_NP_num_props.eu_db_id AND asset_num_data.eu_type_code = ref_BelmeMex_asset_NP_num_props.eu_type_code  and      asset_num_data.an_db_site = ref_BelmeMex_asset_NP_num_props.an_db_site AND asset_num_data.an_db_id = ref_BelmeMex_asset_NP_num_props.an_db_id AND asset_num_data.an_type_code = ref_BelmeMex_asset_NP_num_props.an_type_code and      ref_BelmeMex_asset_NP_num_props.belmemex_as_type_id = ref_BelmeMex_grp_as_nc_type.belmemex_as_type_id "
 
+            ' eam_on_segment exists in the query only through these joins, so the EAM_UUID
+            ' filter depends on this flag being set.
+            If l_eam_uuid_in_criteria Then
+                ' The select above ends with a space, so this text can follow it directly.
+                l_SQL = l_SQL & "left join asset_on_segment on asset_on_segment.asset_UUID = asset.UUID " &
+                                "left join eam_on_segment on asset_on_segment.segment_UUID = eam_on_segment.segment_UUID  "
             End If
 
             ' Each condition already ends in " and ", which joins straight onto the fixed tests,

@@ -39,50 +39,50 @@ Partial Public Class clsDBAssetQrys
                 End If
             Next
 
-            'if the count_only flag was set to true then don't load the data
+            'the count_only flag counts the rows of the record query instead of loading them
+            where_condition = ClsUtil.removeLastAndORInString(where_condition)
+            columns = _clsDBGlobs.BuildSelectColumns(return_columns, "")
+
+            sql = "SELECT asset_chr_data.data_value AS display_value, " & columns & " FROM ref_belmemex_grp_as_nc_type " & _
+                  " INNER JOIN ((asset_chr_data LEFT JOIN as_chr_dat_type ON (asset_chr_data.ac_db_site = as_chr_dat_type.ac_db_site) AND (asset_chr_data.ac_db_id = as_chr_dat_type.ac_db_id) AND (asset_chr_data.ac_type_code = as_chr_dat_type.ac_type_code)" & _
+                  " LEFT JOIN eng_unit_type ON (asset_chr_data.eu_db_site = eng_unit_type.eu_db_site) AND (asset_chr_data.eu_db_id = eng_unit_type.eu_db_id) AND (asset_chr_data.eu_type_code = eng_unit_type.eu_type_code)" & _
+                  " LEFT JOIN eng_unit_enum ON (eng_unit_type.eu_db_site = eng_unit_enum.eu_db_site) AND (eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id) AND (eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code)" & _
+                  " LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code = ref_unit_type.ru_type_code )" & _
+                  " INNER JOIN ref_belmemex_as_nc_type ON (asset_chr_data.ac_db_site = ref_belmemex_as_nc_type.anc_db_site) AND (asset_chr_data.ac_db_id = ref_belmemex_as_nc_type.anc_db_id)" & _
+                  " AND (asset_chr_data.ac_type_code = ref_belmemex_as_nc_type.anc_type_code) INNER JOIN asset ON (asset_chr_data.asset_UUID = asset.UUID)  ) ON (ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id)" & _
+                  " AND (ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code) AND (ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id) AND (ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site)" & _
+                " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id " & _
+                " left join ref_BelmeMex_asset_NP_chr_props on  " & _
+                "   (asset_chr_data.eu_db_site = ref_BelmeMex_asset_NP_chr_props.eu_db_site) And (asset_chr_data.eu_db_id = ref_BelmeMex_asset_NP_chr_props.eu_db_id) And  " & _
+                " (asset_chr_data.eu_type_code = ref_BelmeMex_asset_NP_chr_props.eu_type_code) And (asset_chr_data.ac_db_site = ref_BelmeMex_asset_NP_chr_props.ac_db_site) AND  " & _
+                " (asset_chr_data.ac_db_id = ref_BelmeMex_asset_NP_chr_props.ac_db_id) AND (asset_chr_data.ac_type_code = ref_BelmeMex_asset_NP_chr_props.ac_type_code) and   " & _
+                " (ref_BelmeMex_asset_NP_chr_props.belmemex_as_type_id = ref_BelmeMex_grp_as_nc_type.belmemex_as_type_id)  "
+            If where_condition <> "" Then
+                sql = sql & " where " & where_condition & " and asset_chr_data.rstat_type_code = 1 And ref_belmemex_as_nc_type.num_or_chr = 'C'  and ref_BelmeMex_as_nc_type.list_style is null"
+            End If
+
+            sql = sql & " UNION SELECT ref_BelmeMex_NP_values.np_value AS display_value, " & columns & " FROM ref_belmemex_grp_as_nc_type " & _
+                                      " INNER JOIN ( (asset_chr_data " & _
+                                      " LEFT JOIN as_chr_dat_type ON (asset_chr_data.ac_db_site = as_chr_dat_type.ac_db_site) AND (asset_chr_data.ac_db_id = as_chr_dat_type.ac_db_id) AND (asset_chr_data.ac_type_code = as_chr_dat_type.ac_type_code)" & _
+                                      " LEFT JOIN eng_unit_type ON (asset_chr_data.eu_db_site = eng_unit_type.eu_db_site) AND (asset_chr_data.eu_db_id = eng_unit_type.eu_db_id) AND (asset_chr_data.eu_type_code = eng_unit_type.eu_type_code)" & _
+                                      " LEFT JOIN eng_unit_enum ON (eng_unit_type.eu_db_site = eng_unit_enum.eu_db_site) AND (eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id) AND (eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code)" & _
+                                      " LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code = ref_unit_type.ru_type_code )" & _
+                                      " INNER JOIN ref_belmemex_as_nc_type ON (asset_chr_data.ac_db_site = ref_belmemex_as_nc_type.anc_db_site) AND (asset_chr_data.ac_db_id = ref_belmemex_as_nc_type.anc_db_id)" & _
+                                      " AND (asset_chr_data.ac_type_code = ref_belmemex_as_nc_type.anc_type_code)" & _
+                                      " INNER JOIN asset ON (asset_chr_data.asset_UUID = asset.UUID)  ) ON (ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id)" & _
+                                      " AND (ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code) AND (ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id)" & _
+                                      " AND (ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site)" & _
+                                      " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id " & _
+                                      " LEFT OUTER JOIN ref_BelmeMex_NP_values ON ref_BelmeMex_grp_as_nc_type.belmemex_np_ref_id = ref_BelmeMex_NP_values.np_list_id AND convert(nvarchar(100),asset_chr_data.data_value) = convert(nvarchar(100),ref_BelmeMex_NP_values.np_value_id) " & _
+                                      " left join ref_BelmeMex_asset_NP_chr_props on  	(asset_chr_data.eu_db_site = ref_BelmeMex_asset_NP_chr_props.eu_db_site) AND (asset_chr_data.eu_db_id = ref_BelmeMex_asset_NP_chr_props.eu_db_id) AND 	(asset_chr_data.eu_type_code = ref_BelmeMex_asset_NP_chr_props.eu_type_code) " & _
+                                      " and (asset_chr_data.ac_db_site = ref_BelmeMex_asset_NP_chr_props.ac_db_site) AND 	(asset_chr_data.ac_db_id = ref_BelmeMex_asset_NP_chr_props.ac_db_id) AND (asset_chr_data.ac_type_code = ref_BelmeMex_asset_NP_chr_props.ac_type_code) and  	(ref_BelmeMex_asset_NP_chr_props.belmemex_as_type_id = ref_BelmeMex_grp_as_nc_type.belmemex_as_type_id)  "
+            If where_condition <> "" Then
+                sql = sql & " where " & where_condition & " And ref_belmemex_as_nc_type.num_or_chr = 'C'  AND ref_BelmeMex_as_nc_type.list_style = 2 "
+            End If
+
             If count_only Then
-                sql = "Select count(*) from asset_chr_data "
+                sql = "Select count(*) FROM (" & sql & ") counted_chr_data"
             Else
-                where_condition = ClsUtil.removeLastAndORInString(where_condition)
-                columns = _clsDBGlobs.BuildSelectColumns(return_columns, "")
-
-                sql = "SELECT asset_chr_data.data_value AS display_value, " & columns & " FROM ref_belmemex_grp_as_nc_type " & _
-                      " INNER JOIN ((asset_chr_data LEFT JOIN as_chr_dat_type ON (asset_chr_data.ac_db_site = as_chr_dat_type.ac_db_site) AND (asset_chr_data.ac_db_id = as_chr_dat_type.ac_db_id) AND (asset_chr_data.ac_type_code = as_chr_dat_type.ac_type_code)" & _
-                      " LEFT JOIN eng_unit_type ON (asset_chr_data.eu_db_site = eng_unit_type.eu_db_site) AND (asset_chr_data.eu_db_id = eng_unit_type.eu_db_id) AND (asset_chr_data.eu_type_code = eng_unit_type.eu_type_code)" & _
-                      " LEFT JOIN eng_unit_enum ON (eng_unit_type.eu_db_site = eng_unit_enum.eu_db_site) AND (eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id) AND (eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code)" & _
-                      " LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code = ref_unit_type.ru_type_code )" & _
-                      " INNER JOIN ref_belmemex_as_nc_type ON (asset_chr_data.ac_db_site = ref_belmemex_as_nc_type.anc_db_site) AND (asset_chr_data.ac_db_id = ref_belmemex_as_nc_type.anc_db_id)" & _
-                      " AND (asset_chr_data.ac_type_code = ref_belmemex_as_nc_type.anc_type_code) INNER JOIN asset ON (asset_chr_data.asset_UUID = asset.UUID)  ) ON (ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id)" & _
-                      " AND (ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code) AND (ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id) AND (ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site)" & _
-                    " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id " & _
-                    " left join ref_BelmeMex_asset_NP_chr_props on  " & _
-                    "   (asset_chr_data.eu_db_site = ref_BelmeMex_asset_NP_chr_props.eu_db_site) And (asset_chr_data.eu_db_id = ref_BelmeMex_asset_NP_chr_props.eu_db_id) And  " & _
-                    " (asset_chr_data.eu_type_code = ref_BelmeMex_asset_NP_chr_props.eu_type_code) And (asset_chr_data.ac_db_site = ref_BelmeMex_asset_NP_chr_props.ac_db_site) AND  " & _
-                    " (asset_chr_data.ac_db_id = ref_BelmeMex_asset_NP_chr_props.ac_db_id) AND (asset_chr_data.ac_type_code = ref_BelmeMex_asset_NP_chr_props.ac_type_code) and   " & _
-                    " (ref_BelmeMex_asset_NP_chr_props.belmemex_as_type_id = ref_BelmeMex_grp_as_nc_type.belmemex_as_type_id)  "
-                If where_condition <> "" Then
-                    sql = sql & " where " & where_condition & " and asset_chr_data.rstat_type_code = 1 And ref_belmemex_as_nc_type.num_or_chr = 'C'  and ref_BelmeMex_as_nc_type.list_style is null"
-                End If
-
-                sql = sql & " UNION SELECT ref_BelmeMex_NP_values.np_value AS display_value, " & columns & " FROM ref_belmemex_grp_as_nc_type " & _
-                                          " INNER JOIN ( (asset_chr_data " & _
-                                          " LEFT JOIN as_chr_dat_type ON (asset_chr_data.ac_db_site = as_chr_dat_type.ac_db_site) AND (asset_chr_data.ac_db_id = as_chr_dat_type.ac_db_id) AND (asset_chr_data.ac_type_code = as_chr_dat_type.ac_type_code)" & _
-                                          " LEFT JOIN eng_unit_type ON (asset_chr_data.eu_db_site = eng_unit_type.eu_db_site) AND (asset_chr_data.eu_db_id = eng_unit_type.eu_db_id) AND (asset_chr_data.eu_type_code = eng_unit_type.eu_type_code)" & _
-                                          " LEFT JOIN eng_unit_enum ON (eng_unit_type.eu_db_site = eng_unit_enum.eu_db_site) AND (eng_unit_type.eu_db_id = eng_unit_enum.eu_db_id) AND (eng_unit_type.eu_type_code = eng_unit_enum.eu_type_code)" & _
-                                          " LEFT JOIN ref_unit_type ON eng_unit_type.ru_type_code = ref_unit_type.ru_type_code )" & _
-                                          " INNER JOIN ref_belmemex_as_nc_type ON (asset_chr_data.ac_db_site = ref_belmemex_as_nc_type.anc_db_site) AND (asset_chr_data.ac_db_id = ref_belmemex_as_nc_type.anc_db_id)" & _
-                                          " AND (asset_chr_data.ac_type_code = ref_belmemex_as_nc_type.anc_type_code)" & _
-                                          " INNER JOIN asset ON (asset_chr_data.asset_UUID = asset.UUID)  ) ON (ref_belmemex_grp_as_nc_type.belmemex_as_nc_type_id = ref_belmemex_as_nc_type.belmemex_as_nc_type_id)" & _
-                                          " AND (ref_belmemex_grp_as_nc_type.as_type_code = asset.as_type_code) AND (ref_belmemex_grp_as_nc_type.as_db_id = asset.as_db_id)" & _
-                                          " AND (ref_belmemex_grp_as_nc_type.as_db_site = asset.as_db_site)" & _
-                                          " INNER JOIN ref_belmemex_groups ON ref_belmemex_grp_as_nc_type.group_id = ref_belmemex_groups.group_id " & _
-                                          " LEFT OUTER JOIN ref_BelmeMex_NP_values ON ref_BelmeMex_grp_as_nc_type.belmemex_np_ref_id = ref_BelmeMex_NP_values.np_list_id AND convert(nvarchar(100),asset_chr_data.data_value) = convert(nvarchar(100),ref_BelmeMex_NP_values.np_value_id) " & _
-                                          " left join ref_BelmeMex_asset_NP_chr_props on  	(asset_chr_data.eu_db_site = ref_BelmeMex_asset_NP_chr_props.eu_db_site) AND (asset_chr_data.eu_db_id = ref_BelmeMex_asset_NP_chr_props.eu_db_id) AND 	(asset_chr_data.eu_type_code = ref_BelmeMex_asset_NP_chr_props.eu_type_code) " & _
-                                          " and (asset_chr_data.ac_db_site = ref_BelmeMex_asset_NP_chr_props.ac_db_site) AND 	(asset_chr_data.ac_db_id = ref_BelmeMex_asset_NP_chr_props.ac_db_id) AND (asset_chr_data.ac_type_code = ref_BelmeMex_asset_NP_chr_props.ac_type_code) and  	(ref_BelmeMex_asset_NP_chr_props.belmemex_as_type_id = ref_BelmeMex_grp_as_nc_type.belmemex_as_type_id)  "
-                If where_condition <> "" Then
-                    sql = sql & " where " & where_condition & " And ref_belmemex_as_nc_type.num_or_chr = 'C'  AND ref_BelmeMex_as_nc_type.list_style = 2 "
-                End If
-
                 sql = sql & " ORDER BY ref_belmemex_grp_as_nc_type.group_id, ref_belmemex_grp_as_nc_type.ordering_seq"
             End If
 

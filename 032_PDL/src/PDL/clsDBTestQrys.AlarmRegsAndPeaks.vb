@@ -137,6 +137,7 @@ Partial Public Class clsDBTestQrys
         Dim count_only As Boolean
         Dim structure_only As Boolean
         Dim show_all As Boolean
+        Dim gmt_range_at As Integer = -1
 
 
 
@@ -172,18 +173,20 @@ Partial Public Class clsDBTestQrys
                         End Select
 
                     Case "MIN_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = sql_where.Length
                         sql_where = sql_where & "BelmeMex_test_event.gmt_event >= '" & Replace(CStr(sql_parameters(parameter_row, 1)), "'", "''") & "' and "
                     Case "MAX_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = sql_where.Length
                         sql_where = sql_where & "BelmeMex_test_event.gmt_event <= '" & Replace(CStr(sql_parameters(parameter_row, 1)), "'", "''") & "' and "
                     Case "ADDITIONAL_GMT_EVENT_LIST"
                         ' Items are not trimmed, so a space after a comma stays part of the value.
                         Dim gmt_event() As String = sql_parameters(parameter_row, 1).ToString().Split(",")
                         If (gmt_event.Length > 0) Then
-                            ' The preceding trailing "and" is turned into "or". Because AND binds
-                            ' tighter than OR, rows from the listed events pass regardless of
-                            ' earlier filters, and filters from later rows apply only to this
-                            ' list. So row order matters. For example, MIN_GMT_EVENT "m" then list
-                            ' "x,y" gives "gmt_event >= 'm' or gmt_event in ('x','y') and ...".
+                            ' The preceding trailing "and" is turned into "or" inside a group
+                            ' that starts at the date range. For example, MIN_GMT_EVENT "m" then
+                            ' list "x,y" gives "(gmt_event >= 'm' or gmt_event in ('x','y')) and
+                            ' ...", and the other filters hold for the listed events too.
+                            sql_where = sql_where.Insert(If(gmt_range_at < 0, sql_where.Length, gmt_range_at), "(")
                             If (sql_where.EndsWith("and ")) Then
                                 sql_where = ClsUtil.removeLastAndORInString(sql_where)
                                 sql_where = sql_where + " or "
@@ -193,7 +196,7 @@ Partial Public Class clsDBTestQrys
                                 sql_where = sql_where & "'" & Replace(gmt_event(i), "'", "''") & "'"
                                 If (i < gmt_event.Length - 1) Then sql_where = sql_where + ","
                             Next
-                            sql_where = sql_where + ") and  "
+                            sql_where = sql_where + ")) and  "
                         End If
 
                     Case "SHOW_ALL"

@@ -23,6 +23,7 @@ Partial Public Class clsDBTestQrys
         Dim count_only As Boolean
         Dim last_n_data As Boolean
         Dim last_n_data_count As Integer
+        Dim gmt_range_at As Integer = -1
 
         Dim upperCase As String
 
@@ -45,8 +46,10 @@ Partial Public Class clsDBTestQrys
                         End If
 
                     Case "MIN_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = parameter_str.Length
                         parameter_str = parameter_str & "BelmeMex_test_event.gmt_event >= " & AddSqlValueParameter(sql_command, sql_parameters(counter, 1)) & " and "
                     Case "MAX_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = parameter_str.Length
                         parameter_str = parameter_str & "BelmeMex_test_event.gmt_event <= " & AddSqlValueParameter(sql_command, sql_parameters(counter, 1)) & " and "
                     ' Unlike SOURCE_FILTER, any non-empty value other than 1 keeps only source 3
                     ' rather than showing all.
@@ -68,10 +71,9 @@ Partial Public Class clsDBTestQrys
                                 parameter_str = parameter_str & "BelmeMex_test_event.measurement_source != 3 and "
                         End Select
 
-                    ' The list is ORed with everything collected before it. AND binds tighter than
-                    ' OR, so with the entries a, list, b the result is (a) or (gmt_event in (...)
-                    ' and b). The position of this entry in the array therefore changes the
-                    ' result.
+                    ' The list is ORed with the date range collected before it, so with the
+                    ' entries a, min, list, b the result is a and (min or gmt_event in (...)) and
+                    ' b. With no range before it, only the listed events pass.
                     Case "ADDITIONAL_GMT_EVENT_LIST"
 
                         ' Split always returns at least one element. Each piece is used untrimmed,
@@ -80,6 +82,8 @@ Partial Public Class clsDBTestQrys
 
                         If eventStrArray.Length > 0 Then
                             'first check and see if we need to add an OR
+                            ' The list widens only the date range; the other filters hold for it too.
+                            parameter_str = parameter_str.Insert(If(gmt_range_at < 0, parameter_str.Length, gmt_range_at), "(")
                             If parameter_str.EndsWith("and ") Then
                                 parameter_str = ClsUtil.removeLastAndORInString(parameter_str)
                                 parameter_str = parameter_str + " or "
@@ -95,7 +99,7 @@ Partial Public Class clsDBTestQrys
                                     parameter_str = parameter_str + ","
                                 End If
                             Next
-                            parameter_str += ") and  "
+                            parameter_str += ")) and  "
                         End If
 
                     Case "LAST_N_DATA"

@@ -32,6 +32,7 @@ Partial Public Class clsDBTestQrys
         Dim lastNValue As Integer
         Dim iStart As Integer
         Dim arrStr As String()
+        Dim gmt_range_at As Integer = -1
 
         For data_parameter = 0 To UBound(sql_parameters, 1)
             If sql_parameters(data_parameter, 1) = "" Then
@@ -41,13 +42,17 @@ Partial Public Class clsDBTestQrys
                     Case "COUNT_ONLY"
                         If sql_parameters(data_parameter, 1) = 1 Then countOnly = True
                     Case "MIN_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = whereClause.Length
                         whereClause = whereClause & "BelmeMex_test_event.gmt_event >= " & AddScalarQryParameter(dataCmd, sql_parameters(data_parameter, 1)) & " and "
                     Case "MAX_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = whereClause.Length
                         whereClause = whereClause & "BelmeMex_test_event.gmt_event <= " & AddScalarQryParameter(dataCmd, sql_parameters(data_parameter, 1)) & " and "
                     Case "ADDITIONAL_GMT_EVENT_LIST"
                         arrStr = sql_parameters(data_parameter, 1).ToString.Split(","c)
                         If arrStr.Length > 0 Then
                             ' if the prev clause ends in 'and', remove the 'and'
+                            ' The list widens only the date range; the other filters hold for it too.
+                            whereClause = whereClause.Insert(If(gmt_range_at < 0, whereClause.Length, gmt_range_at), "(")
                             If whereClause.EndsWith("and ") Then
                                 whereClause = ClsUtil.removeLastAndORInString(whereClause)
                                 whereClause += " or "
@@ -61,7 +66,7 @@ Partial Public Class clsDBTestQrys
                                 End If
                             Next
 
-                            whereClause += ") and  "
+                            whereClause += ")) and  "
                         End If
 
                     Case "NON_EAC_TESTS"

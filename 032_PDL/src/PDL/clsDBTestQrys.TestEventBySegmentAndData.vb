@@ -209,6 +209,7 @@ Partial Public Class clsDBTestQrys
         Dim sql_where As String = ""
         Dim count_only As Boolean
         Dim show_all_data As Boolean
+        Dim gmt_range_at As Integer = -1
 
         Dim sql_command As New SqlCommand
         Dim sql_adapter As New SqlDataAdapter
@@ -222,9 +223,11 @@ Partial Public Class clsDBTestQrys
                             count_only = True
                         End If
                     Case "MIN_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = sql_where.Length
                         sql_where &= ("BelmeMex_test_event_num_data.gmt_event >=@p" & p & " and ")
                         sql_command.Parameters.AddWithValue("@p" & p, sql_parameters(p, 1))
                     Case "MAX_GMT_EVENT"
+                        If gmt_range_at < 0 Then gmt_range_at = sql_where.Length
                         sql_where &= ("BelmeMex_test_event_num_data.gmt_event <= @p" & p & " and ")
                         sql_command.Parameters.AddWithValue("@p" & p, sql_parameters(p, 1))
                     ' A value of 1 excludes measurement_source 3, and any other non-empty value
@@ -248,13 +251,15 @@ Partial Public Class clsDBTestQrys
                             Case "2"
                                 sql_where = sql_where & "BelmeMex_test_event.measurement_source != 3 and "
                         End Select
-                    ' The list is ORed onto whatever conditions precede it in the array. Since AND
-                    ' binds tighter than OR, the order of array entries matters. For example,
-                    ' MIN_GMT_EVENT, this list of two values, then LC_TEST_STATUS gives "gmt >=
-                    ' @p0 or gmt in (@p1_0,@p1_1) and status = @p2".
+                    ' The list is ORed onto the date range that precedes it in the array. For
+                    ' example, ASSET_UUID, MIN_GMT_EVENT, this list of two values, then
+                    ' LC_TEST_STATUS gives "asset = @p0 and (gmt >= @p1 or gmt in (@p2_0,@p2_1))
+                    ' and status = @p3". With no range before it, only the listed events pass.
                     Case "ADDITIONAL_GMT_EVENT_LIST"
                         Dim events() As String = sql_parameters(p, 1).ToString.Split(",")
                         If events.Length > 0 Then
+                            ' The list widens only the date range; the other filters hold for it too.
+                            sql_where = sql_where.Insert(If(gmt_range_at < 0, sql_where.Length, gmt_range_at), "(")
                             If sql_where.EndsWith("and ") Then
                                 sql_where = ClsUtil.removeLastAndORInString(sql_where)
                                 sql_where += " or "
@@ -270,7 +275,7 @@ Partial Public Class clsDBTestQrys
                                     sql_where &= ","
                                 End If
                             Next
-                            sql_where &= ") and  "
+                            sql_where &= ")) and  "
                         End If
                     Case "LC_TEST_STATUS"
                         sql_where &= ("BelmeMex_test_event.lc_test_status = @p" & p & " and ")

@@ -1151,10 +1151,9 @@ record_name As String, textbox_tag_row As DataRow)
             textbox_temp.ReadOnly = True
             textbox_temp.TabStop = False
         End If
-        ' The final ReadOnly state comes from _readOnly alone; the ReadOnly set above for
-        ' non-updatable fields does not carry past this line. Non-updatable fields still keep no
-        ' tab stop and updateable False.
-        textbox_temp.ReadOnly = _readOnly
+        ' A read-only form makes every box read-only; a non-updatable field stays read-only as set
+        ' above.
+        textbox_temp.ReadOnly = textbox_temp.ReadOnly Or _readOnly
         tab_page.Controls.Add(label_temp)
         AddHandler textbox_temp.KeyUp, AddressOf TextBoxAsset_KeyUp
         AddHandler textbox_temp.LostFocus, AddressOf TextBoxAsset_LostFocus

@@ -610,8 +610,8 @@ Partial Public Class FormEditTempWarningSettings
         Call setSelectedListView(False)
 
         If isFormDirty Then
-            ' Asks whether to save the pending edits. The dirty flag is cleared whichever answer
-            ' is given.
+            ' Asks whether to save the pending edits. The dirty flag and the edits are cleared
+            ' whichever answer is given.
             Dim confirmation As New FormEditTempWarningConfirmation
             confirmation.ShowDialog(Me)
             If confirmation.isYes Then
@@ -624,6 +624,7 @@ Partial Public Class FormEditTempWarningSettings
             End If
             confirmation = Nothing
             Me.isFormDirty = False
+            updateDataSet = Nothing
         End If
 
     End Sub
@@ -701,6 +702,7 @@ Partial Public Class FormEditTempWarningSettings
             pdo.editUserAA(updateDataSet, UI.activeSelection.site.site_code)
             MessageBox.Show(MultiLang.Translate("The Template Settings have been Updated"), MultiLang.Translate("Template"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.isFormDirty = False
+            updateDataSet = Nothing
         Catch ex As Exception
             Debug.DisplayError(ex, "Assign Button")
             MessageBox.Show(MultiLang.Translate("An Error occurred while updating the Template Settings"), MultiLang.Translate("Template"), MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -71,8 +71,8 @@ Public Class FormWatchListTemplate
     End Sub
 
     ''' <summary>
-    ''' Call the setters and setUiRef first: the setup methods read them. Any exception is
-    ''' swallowed, so a failed setup leaves the dialog partly filled with no message.
+    ''' Call the setters and setUiRef first: the setup methods read them. An exception goes on to
+    ''' the caller, so a failed setup opens no partly filled dialog.
     ''' </summary>
     Public Sub formInitialize(obj As Object)
         Try
@@ -91,10 +91,11 @@ Public Class FormWatchListTemplate
             End Select
 
         Catch ex As Exception
-
+            Throw
+        Finally
+            ' Runs whether or not setup threw, so the wait cursor never stays on.
+            Cursor.Current = Cursors.Default
         End Try
-        ' Runs whether or not setup threw, so the wait cursor never stays on.
-        Cursor.Current = Cursors.Default
     End Sub
     Private Sub SetUpForAdd()
         Me.Text = Global.belmemex.util.MultiLang.Translate("Watch List Create")

@@ -639,7 +639,7 @@ Public Class AlertAlarm
 
     ''' <summary>
     ''' Global form of the absolute check. When no rule names this location directly, it falls back
-    ''' to rules whose additional_belmemex_mloc_id contains the id. If there is still none, the row
+    ''' to rules whose comma-separated additional_belmemex_mloc_id lists the id. If there is still none, the row
     ''' is left unchanged.
     ''' </summary>
     Sub CalaTestHistoryAAByMloc(ByRef incoming_row As DataRow, ByVal asset_aa_settings_dataset As DataSet, ByVal belmemex_mloc_id As Long, ByRef global_aa_settings_dataset As DataSet)
@@ -651,7 +651,7 @@ Public Class AlertAlarm
 
 
         If aa_settings_rows.Length = 0 Then
-            aa_settings_rows = global_aa_settings_dataset.Tables(0).Select("(additional_belmemex_mloc_id LIKE  '%" & CStr(belmemex_mloc_id) & "%') AND (calc_type = " & CStr(System.Convert.ToInt32(calkType.ALARM_BELOW_THRESHOLD)) &
+            aa_settings_rows = global_aa_settings_dataset.Tables(0).Select("((',' + additional_belmemex_mloc_id + ',') LIKE  '%," & CStr(belmemex_mloc_id) & ",%') AND (calc_type = " & CStr(System.Convert.ToInt32(calkType.ALARM_BELOW_THRESHOLD)) &
                                                                                             " OR calc_type = " & CStr(System.Convert.ToInt32(calkType.ALERT_BELOW_THRESHOLD)) &
                                                                                             " OR calc_type = " & CStr(System.Convert.ToInt32(calkType.ALERT_ABOVE_THRESHOLD)) &
                                                                                             " OR calc_type = " & CStr(System.Convert.ToInt32(calkType.ALARM_ABOVE_THRESHOLD)) & ")")

@@ -399,6 +399,7 @@ Partial Public Class DesignerForm
                 MessageBox.Show(MultiLang.TranslateFormat("Please re-select asset {0} before print previewing.", _reportDetails.asset_name), MultiLang.Translate("Asset Selection Error"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, MultiLang.Translate("Print Preview"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

@@ -486,7 +486,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
                 Case "ref"
 
                     Dim key_ref As String = xml_element.GetElementsByTagName("Source")(0).InnerXml
-                    Dim belmemex_ref As New methodInterfaceObjects.BelmemexRefType
+                    Dim belmemex_ref As New methodInterfaceObjects.BelmemexRefType(key_ref)
 
                     ' The loader's Boolean result is not used. This function returns True whenever
                     ' no exception escapes.
@@ -524,7 +524,7 @@ Optional ByRef asset_uuid As String = "") As Boolean
                 Case "ref"
 
                     Dim key_ref As String = xml_element.GetElementsByTagName("Source")(0).InnerXml
-                    Dim belmemex_ref As New methodInterfaceObjects.BelmemexRefType
+                    Dim belmemex_ref As New methodInterfaceObjects.BelmemexRefType(key_ref)
 
                     LoadSpreadFromKeyRefernence_BatchDesigner(arc_picture,
                                                arc_rich_textbox,

@@ -138,12 +138,13 @@ Public Class FormSystemActivities
                             ven_row(MultiLang.Translate("Tester ID")) = site_rows(0)("site_id").ToString
                         End If
                         ' Takes the first site with this code of any type. If there is none,
-                        ' indexing (0) throws and the outer Catch abandons the whole list.
-                        _enterpriseID = _dsSiteList.Tables("site").Select("site_code='" & agent_status_row("site_code") & "'")(0)("enterprise_id")
+                        ' the Company Name field stays unset.
+                        site_rows = _dsSiteList.Tables("site").Select("site_code='" & agent_status_row("site_code") & "'")
+                        _enterpriseID = If(site_rows.Length > 0, site_rows(0)("enterprise_id").ToString, "")
                     End If
-                    ' The enterprise must exist in _dsEnterprise. A missing one throws and ends
-                    ' the load in the same way.
-                    ven_row(MultiLang.Translate("Company Name")) = _dsEnterprise.Tables("enterprise").Select("enterprise_id='" & _enterpriseID & "'")(0)("user_tag_ident")
+                    ' No enterprise id, or one missing from _dsEnterprise, leaves the Company Name field unset.
+                    Dim enterprise_rows As DataRow() = If(_enterpriseID = "", New DataRow() {}, _dsEnterprise.Tables("enterprise").Select("enterprise_id='" & _enterpriseID & "'"))
+                    If enterprise_rows.Length > 0 Then ven_row(MultiLang.Translate("Company Name")) = enterprise_rows(0)("user_tag_ident")
                     ven_row(MultiLang.Translate("Login Time")) = login_time
                     ven_row(MultiLang.Translate("Duration")) = duration_string
                     belmemex_user_info.Rows.Add(ven_row)
