@@ -314,7 +314,7 @@ Partial Public Class EmaxSummaryReport
             Dim sectionDate As String = BelmemexTimeZoneInformation.FormatDisplayDateTime(voltage, ui.DateTimeFormat)
             ' The date is reformatted for display and then parsed back with the same patterns.
             ' ToShortDateString drops the time.
-            tempdate = DateTime.ParseExact(sectionDate, If(ui.DateTimeFormat.UseLocal, "G", ui.DateTimeFormat.DatePattern(0) & " " & ui.DateTimeFormat.TimePattern(0)), Globalization.CultureInfo.CurrentCulture)
+            tempdate = DateTime.ParseExact(sectionDate, BelmemexTimeZoneInformation.DisplayDateTimePattern(ui.DateTimeFormat), Globalization.CultureInfo.CurrentCulture)
             screendate = tempdate.ToShortDateString()
             ' A test holding the line-to-line voltage average is laid out as a power test.
             ' Otherwise, a test with phase 1 current is laid out as a current test. A test with

@@ -18,8 +18,7 @@ Public Class DbGlobalsRuleTests
 
     <Fact>
     Public Sub SelectListComesFromTheQueryColumnsOfLevel2Qrys()
-        Dim doc As New XmlDocument
-        doc.Load(Path.Combine(_f.Root, "install", "UI", "Req", "level2_qrys.xml"))
+        Dim doc As XmlDocument = _f.Level2Queries()
         Dim cols(,) As Object = Nothing
         Assert.True(General.getQueryInfoFromXML("query_sg", doc, cols))
         Dim select_list As String = NewGlobals().BuildSelectColumns(cols, "")

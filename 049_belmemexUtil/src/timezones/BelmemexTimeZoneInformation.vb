@@ -119,10 +119,15 @@ Namespace belmemex.util
             Return format.TimePattern(0)
         End Function
 
+        ''' <summary>The date and time pattern of the patterns given (the display patterns when none are given).</summary>
+        Public Shared Function DisplayDateTimePattern(Optional ByVal format As selection.DateTimeFormat = Nothing) As String
+            Dim patterns = If(format, _displayFormat)
+            Return DatePart(patterns) & " " & TimePart(patterns)
+        End Function
+
         ''' <summary>The time as date and time text in the patterns (the display patterns when none are given).</summary>
         Public Shared Function FormatDisplayDateTime(ByVal value As DateTime, Optional ByVal format As selection.DateTimeFormat = Nothing) As String
-            Dim patterns = If(format, _displayFormat)
-            Return value.ToString(DatePart(patterns) & " " & TimePart(patterns), CultureInfo.CurrentCulture)
+            Return value.ToString(DisplayDateTimePattern(format), CultureInfo.CurrentCulture)
         End Function
 
         ''' <summary>The date text and the time text, apart.</summary>
